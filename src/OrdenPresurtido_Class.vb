@@ -1,0 +1,5 @@
+Imports Microsoft.VisualBasic
+Imports System.Data.SqlClient
+
+Public Class OrdenPresurtido_Class
+End Class

@@ -1,0 +1,3 @@
+Public Class TipoRuta_Class
+	
+End Class

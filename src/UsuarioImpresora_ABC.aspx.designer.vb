@@ -1,0 +1,2 @@
+Partial Public Class UsuarioImpresora_ABC
+End Class

@@ -1,0 +1,37 @@
+Imports System.Data.SqlClient
+
+''' <summary>
+''' Add/edit page for one user printer assignment. Its designer class declares no controls and
+''' Page_Load is empty, so the page has no server-side behaviour.
+''' </summary>
+Public Class UsuarioImpresora_ABC
+    Inherits System.Web.UI.Page
+
+#Region " Código generado por el Diseñador de Web Forms "
+
+    'El Diseñador de Web Forms requiere esta llamada.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    'NOTA: el Diseñador de Web Forms necesita la siguiente declaración del marcador de posición.
+    'No se debe eliminar o mover.
+    Private designerPlaceholderDeclaration As System.Object
+
+    'NOTA: el Diseñador de Web Forms requiere el siguiente procedimiento
+    'Puede modificarse utilizando el Diseñador de Web Forms.  
+    'No lo modifique con el editor de código.
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: el Diseñador de Web Forms requiere esta llamada de método
+        'No la modifique con el editor de código.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+
+    End Sub
+
+End Class

@@ -1,0 +1,349 @@
+Imports System
+Imports System.Data
+Imports System.Web.UI.WebControls
+
+Public Class comm_UbicacionDatos
+    Inherits System.Web.UI.Page
+
+
+#Region " Código generado por el Diseñador de Web Forms "
+
+    'El Diseñador de Web Forms requiere esta llamada.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    'NOTA: el Diseñador de Web Forms requiere la siguiente declaración del marcador de posición.
+    'No se debe eliminar o mover.
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: el Diseñador de Web Forms requiere esta llamada de método
+        'No la modifique con el editor de código.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    ''' <summary>
+    ''' Binds the grid with the default sort and the current dropdown filters.
+    ''' </summary>
+    Private Sub refreshGrid()
+        Dim myObj As New Ubicacion_Class
+        Dim dsDatos As DataSet
+
+        ' Always starts from IDUbicacion ascending, so paging or changing a filter drops a column
+        ' sort picked earlier. lblSort is set so the next click on IDUbicacion sorts it
+        ' descending.
+        myObj.CampoOrdena = "IDUbicacion"
+        Me.lblSort.Text = myObj.CampoOrdena
+        myObj.TipoOrdena = "ASC"
+
+        ' Comparing a string with Nothing treats the empty string the same way, so a blank
+        ' selection leaves that filter unset.
+        If Me.ddlBodega.SelectedValue <> Nothing Then
+            myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        End If
+        If Me.ddlNave.SelectedValue <> Nothing Then
+            myObj.IDNave = CInt(Me.ddlNave.SelectedValue)
+        End If
+        If Me.ddlArea.SelectedValue <> Nothing Then
+            myObj.IDArea = CInt(Me.ddlArea.SelectedValue)
+        End If
+        If Me.ddlSector.SelectedValue <> Nothing Then
+            myObj.IDSector = CInt(Me.ddlSector.SelectedValue)
+        End If
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            ' The aisle key is passed as text, unlike the other keys.
+            myObj.IDPasillo = Me.ddlPasillo.SelectedValue
+        End If
+        If Me.ddlLado.SelectedValue <> Nothing Then
+            myObj.IDLado = CInt(Me.ddlLado.SelectedValue)
+        End If
+
+        ' Results are always limited to the session's company and the signed-in user.
+        myObj.IDCompania = CInt(Session("Cia"))
+        myObj.IDUsuario = Me.User.Identity.Name
+
+        dsDatos = myObj.SeleccionaBuscaGeneral()
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        Else
+            Me.DGDatos.DataSource = dsDatos
+            Try
+                Me.DGDatos.DataBind()
+            Catch ex As Exception
+                ' DataGrid throws when CurrentPageIndex is past the last page, as when a narrower
+                ' filter returns fewer rows, so restart at the first page and bind again.
+                Me.DGDatos.CurrentPageIndex = 0
+                Me.DGDatos.DataBind()
+            End Try
+        End If
+
+        myObj = Nothing
+        If Not dsDatos Is Nothing Then
+            dsDatos.Dispose()
+            dsDatos = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Binds the grid sorted by the clicked column, toggling the direction.
+    ''' </summary>
+    Private Sub refreshGrid(ByVal _CampoOrdena As String)
+        Dim myObj As New Ubicacion_Class
+        Dim dsDatos As DataSet
+
+        myObj.CampoOrdena = _CampoOrdena
+        ' Clicking the same column twice flips it to descending and clears lblSort, so a third
+        ' click is ascending again: Nombre ASC, then Nombre DESC, then Nombre ASC.
+        If _CampoOrdena = Me.lblSort.Text Then
+            Me.lblSort.Text = Nothing
+            myObj.TipoOrdena = "DESC"
+        Else
+            Me.lblSort.Text = _CampoOrdena
+            myObj.TipoOrdena = "ASC"
+        End If
+
+        If Me.ddlBodega.SelectedValue <> Nothing Then
+            myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        End If
+        If Me.ddlNave.SelectedValue <> Nothing Then
+            myObj.IDNave = CInt(Me.ddlNave.SelectedValue)
+        End If
+        If Me.ddlArea.SelectedValue <> Nothing Then
+            myObj.IDArea = CInt(Me.ddlArea.SelectedValue)
+        End If
+        If Me.ddlSector.SelectedValue <> Nothing Then
+            myObj.IDSector = CInt(Me.ddlSector.SelectedValue)
+        End If
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            myObj.IDPasillo = Me.ddlPasillo.SelectedValue
+        End If
+        If Me.ddlLado.SelectedValue <> Nothing Then
+            myObj.IDLado = CInt(Me.ddlLado.SelectedValue)
+        End If
+
+        myObj.IDCompania = CInt(Session("Cia"))
+        myObj.IDUsuario = Me.User.Identity.Name
+
+        dsDatos = myObj.SeleccionaBuscaGeneral()
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        Else
+            Me.DGDatos.DataSource = dsDatos
+            Try
+                Me.DGDatos.DataBind()
+            Catch ex As Exception
+                ' Same recovery as in the default refresh, for a page index past the end.
+                Me.DGDatos.CurrentPageIndex = 0
+                Me.DGDatos.DataBind()
+            End Try
+        End If
+
+        myObj = Nothing
+        If Not dsDatos Is Nothing Then
+            dsDatos.Dispose()
+            dsDatos = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Every dropdown above Lado must hold a numeric selection, since CInt of an empty value
+    ''' throws. The other fillers keep the same rule for their parents.
+    ''' </summary>
+    Private Sub LlenaComboLado()
+        Dim myObj As New Lado_Class
+
+        myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        myObj.IDNave = CInt(Me.ddlNave.SelectedValue)
+        myObj.IDArea = CInt(Me.ddlArea.SelectedValue)
+        myObj.IDSector = CInt(Me.ddlSector.SelectedValue)
+        myObj.IDPasillo = Me.ddlPasillo.SelectedValue
+        myObj.CargaComboDB(Me.ddlLado)
+
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        End If
+        myObj = Nothing
+    End Sub
+
+    Private Sub LlenaComboPasillo()
+        Dim myObj As New Pasillo_Class
+
+        myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        myObj.IDNave = CInt(Me.ddlNave.SelectedValue)
+        myObj.IDArea = CInt(Me.ddlArea.SelectedValue)
+        myObj.IDSector = CInt(Me.ddlSector.SelectedValue)
+        myObj.CargaComboDB(Me.ddlPasillo)
+
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        End If
+        myObj = Nothing
+    End Sub
+
+    Private Sub LlenaComboSector()
+        Dim myObj As New Sector_Class
+
+        myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        myObj.IDNave = CInt(Me.ddlNave.SelectedValue)
+        myObj.IDArea = CInt(Me.ddlArea.SelectedValue)
+        myObj.CargaComboDB(Me.ddlSector)
+
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        End If
+        myObj = Nothing
+    End Sub
+
+    Private Sub LlenaComboArea()
+        Dim myObj As New Area_Class
+
+        myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        myObj.IDNave = CInt(Me.ddlNave.SelectedValue)
+        myObj.CargaComboDB(Me.ddlArea)
+
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        End If
+        myObj = Nothing
+    End Sub
+
+    Private Sub LlenaComboNave()
+        Dim myObj As New Nave_Class
+
+        myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
+        myObj.CargaComboDB(Me.ddlNave)
+
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        End If
+        myObj = Nothing
+    End Sub
+
+    Private Sub LlenaComboBodega()
+        Dim myObj As New UsuarioBodegaCompania_Class
+
+        myObj.IDUsuario = Me.User.Identity.Name
+        myObj.IDCompania = CLng(Session("Cia"))
+        myObj.CargaComboDB(Me.ddlBodega)
+
+        If myObj.Err Then
+            Common_Class.DisplayError(Me, myObj.ErrorStr, False)
+        Else
+            ' The ID goes through CLng and back to text so that "007" matches "7". A missing
+            ' IDBodega becomes 0, and non-numeric text throws.
+            Me.ddlBodega.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlBodega, CStr(CLng(Me.Page.Request.QueryString.Get("IDBodega"))))
+        End If
+        myObj = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Dropdowns are filled top-down because each list is loaded from the selections above it. A
+    ''' level is filled only when its parent has a value.
+    ''' </summary>
+    Private Sub Inicializa()
+        LlenaComboBodega()
+        LlenaComboNave()
+        If Me.ddlNave.SelectedValue <> Nothing Then
+            LlenaComboArea()
+        End If
+        If Me.ddlArea.SelectedValue <> Nothing Then
+            LlenaComboSector()
+        End If
+        If Me.ddlSector.SelectedValue <> Nothing Then
+            LlenaComboPasillo()
+        End If
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            LlenaComboLado()
+        End If
+
+        ' Address presets are matched after every list is filled. IDPasillo is only trimmed
+        ' because aisle keys are text.
+        If Me.Page.Request.QueryString.Get("IDBodega") <> Nothing Then
+            Common_Class.BuscaEnCombo(Me.ddlBodega, CStr(CLng(Me.Page.Request.QueryString.Get("IDBodega"))))
+        End If
+        If Me.Page.Request.QueryString.Get("IDNave") <> Nothing Then
+            Common_Class.BuscaEnCombo(Me.ddlNave, CStr(CLng(Me.Page.Request.QueryString.Get("IDNave"))))
+        End If
+        If Me.Page.Request.QueryString.Get("IDArea") <> Nothing Then
+            Common_Class.BuscaEnCombo(Me.ddlArea, CStr(CLng(Me.Page.Request.QueryString.Get("IDArea"))))
+        End If
+        If Me.Page.Request.QueryString.Get("IDSector") <> Nothing Then
+            Common_Class.BuscaEnCombo(Me.ddlSector, CStr(CLng(Me.Page.Request.QueryString.Get("IDSector"))))
+        End If
+        If Me.Page.Request.QueryString.Get("IDPasillo") <> Nothing Then
+            Common_Class.BuscaEnCombo(Me.ddlPasillo, Trim(Me.Page.Request.QueryString.Get("IDPasillo")))
+        End If
+        If Me.Page.Request.QueryString.Get("IDLado") <> Nothing Then
+            Common_Class.BuscaEnCombo(Me.ddlLado, CStr(CLng(Me.Page.Request.QueryString.Get("IDLado"))))
+        End If
+    End Sub
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Only the first request fills the lists and the grid. Postbacks are handled by the change
+        ' and grid events below.
+        If Not Page.IsPostBack Then
+            Inicializa()
+            Me.refreshGrid()
+        End If
+    End Sub
+
+    Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As DataGridSortCommandEventArgs)
+        Me.refreshGrid(e.SortExpression)
+    End Sub
+
+    Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
+        ' The new page must be set before binding. The refresh also resets the sort to
+        ' IDUbicacion.
+        Me.DGDatos.CurrentPageIndex = e.NewPageIndex
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlBodega_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlBodega.SelectedIndexChanged
+        ' Every level below the changed one is refilled top-down, since each filler reads the
+        ' dropdowns above it. The grid is rebound last.
+        LlenaComboNave()
+        LlenaComboArea()
+        LlenaComboSector()
+        LlenaComboPasillo()
+        LlenaComboLado()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlNave_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlNave.SelectedIndexChanged
+        LlenaComboArea()
+        LlenaComboSector()
+        LlenaComboPasillo()
+        LlenaComboLado()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlArea_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlArea.SelectedIndexChanged
+        LlenaComboSector()
+        LlenaComboPasillo()
+        LlenaComboLado()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlSector_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlSector.SelectedIndexChanged
+        LlenaComboPasillo()
+        LlenaComboLado()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlPasillo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlPasillo.SelectedIndexChanged
+        LlenaComboLado()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlLado_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlLado.SelectedIndexChanged
+        Me.refreshGrid()
+    End Sub
+
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class doc_DoctosMovtoInterno
+End Class

@@ -1,0 +1,128 @@
+Partial Public Class doc_DoctosSalida
+
+    '''<summary>
+    '''lblSort control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblSort As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''cmdAplicaFiltro control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdAplicaFiltro As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdNew control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdNew As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdRegresar3 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdRegresar3 As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdRegresar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdRegresar As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''lblUsuario control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblUsuario As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''DGDatos control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DGDatos As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''txtBusqueda control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtBusqueda As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''ddlBusqueda control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ddlBusqueda As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''chkPaginacion control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents chkPaginacion As Global.System.Web.UI.WebControls.CheckBox
+
+    '''<summary>
+    '''txtBodegaID control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtBodegaID As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtBodegaDesc control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtBodegaDesc As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''cmdBodegaID control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdBodegaID As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdExportaTMS control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdExportaTMS As Global.System.Web.UI.HtmlControls.HtmlInputButton
+End Class

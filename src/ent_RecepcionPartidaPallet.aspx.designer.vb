@@ -1,0 +1,213 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ent_RecepcionPartidaPallet
+
+    '''<summary>
+    '''txtIDBodega control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDBodega As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtNombreBodega control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtNombreBodega As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtDocto control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtDocto As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDDetalleIngreso control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDDetalleIngreso As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDCompania control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDCompania As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDNivelImpresionEtiqueta control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDNivelImpresionEtiqueta As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDTipoIngreso control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDTipoIngreso As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtProductoID control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtProductoID As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtProductoDesc control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtProductoDesc As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCantidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidad As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCantidadPedida control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidadPedida As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCantidadRecibida control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidadRecibida As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCantidadAduana control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidadAduana As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtTotalCantidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtTotalCantidad As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''DGDatos control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DGDatos As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''lblSort control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblSort As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''cmdAceptar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdAceptar As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdRegresar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdRegresar As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''txtPesoPallet control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtPesoPallet As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtPesoTarima control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtPesoTarima As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtPesoTara control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtPesoTara As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCajasPorPallet control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCajasPorPallet As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCantidadSinDestino control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidadSinDestino As Global.System.Web.UI.WebControls.TextBox
+End Class

@@ -1,0 +1,123 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ent_ReimpresionAcuseRecibo
+
+    '''<summary>
+    '''ddlBusqueda control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ddlBusqueda As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''txtBusqueda control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtBusqueda As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''DGDatos control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents DGDatos As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''lblSort control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblSort As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''lblUsuario control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblUsuario As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''cmdAplicaFiltro control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdAplicaFiltro As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''Button3 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents Button3 As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdRegresar3 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdRegresar3 As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''rblTipo control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents rblTipo As Global.System.Web.UI.WebControls.RadioButtonList
+
+    '''<summary>
+    '''txtIDBodega control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDBodega As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtNombreBodega control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtNombreBodega As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''cmdBodega control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdBodega As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''chkPaginacion control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents chkPaginacion As Global.System.Web.UI.WebControls.CheckBox
+End Class

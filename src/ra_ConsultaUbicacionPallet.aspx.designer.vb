@@ -1,0 +1,123 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ra_ConsultaUbicacionPallet
+
+    '''<summary>
+    '''Control StyleSheet1.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents StyleSheet1 As Global.System.Web.UI.MobileControls.StyleSheet
+
+    '''<summary>
+    '''Control PanelNoAcceso.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelNoAcceso As Global.System.Web.UI.MobileControls.Panel
+
+    '''<summary>
+    '''Control frmNoAcceso.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmNoAcceso As Global.System.Web.UI.MobileControls.Form
+
+    '''<summary>
+    '''Control Devicespecific1.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific1 As Global.System.Web.UI.MobileControls.DeviceSpecific
+
+    '''<summary>
+    '''Control Devicespecific2.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific2 As Global.System.Web.UI.MobileControls.DeviceSpecific
+
+    '''<summary>
+    '''Control Devicespecific3.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific3 As Global.System.Web.UI.MobileControls.DeviceSpecific
+
+    '''<summary>
+    '''Control frmConsultaConjunto.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmConsultaConjunto As Global.System.Web.UI.MobileControls.Form
+
+    '''<summary>
+    '''Control frmError.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmError As Global.System.Web.UI.MobileControls.Form
+
+    '''<summary>
+    '''Control PanelConsultaProducto.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelConsultaProducto As Global.System.Web.UI.MobileControls.Panel
+
+    '''<summary>
+    '''Control PanelError.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelError As Global.System.Web.UI.MobileControls.Panel
+
+    '''<summary>
+    '''Control PanelSeleccionUbicacion.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelSeleccionUbicacion As Global.System.Web.UI.MobileControls.Panel
+
+    '''<summary>
+    '''Control frmSeleccionUbicacion.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmSeleccionUbicacion As Global.System.Web.UI.MobileControls.Form
+
+    '''<summary>
+    '''Control Devicespecific4.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific4 As Global.System.Web.UI.MobileControls.DeviceSpecific
+End Class

@@ -1,0 +1,178 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ra_SurtidoAjuste
+    
+    '''<summary>
+    '''Control Devicespecific2.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific2 As Global.System.Web.UI.MobileControls.DeviceSpecific
+    
+    '''<summary>
+    '''Control PanelSeleccionUbicacion.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelSeleccionUbicacion As Global.System.Web.UI.MobileControls.Panel
+    
+    '''<summary>
+    '''Control Devicespecific1.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific1 As Global.System.Web.UI.MobileControls.DeviceSpecific
+    
+    '''<summary>
+    '''Control PanelConsultaProducto.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelConsultaProducto As Global.System.Web.UI.MobileControls.Panel
+    
+    '''<summary>
+    '''Control frmConsultaProducto.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmConsultaProducto As Global.System.Web.UI.MobileControls.Form
+    
+    '''<summary>
+    '''Control Devicespecific4.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific4 As Global.System.Web.UI.MobileControls.DeviceSpecific
+    
+    '''<summary>
+    '''Control PanelError.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelError As Global.System.Web.UI.MobileControls.Panel
+    
+    '''<summary>
+    '''Control frmError.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmError As Global.System.Web.UI.MobileControls.Form
+    
+    '''<summary>
+    '''Control frmSeleccionUbicacion.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmSeleccionUbicacion As Global.System.Web.UI.MobileControls.Form
+    
+    '''<summary>
+    '''Control Devicespecific3.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific3 As Global.System.Web.UI.MobileControls.DeviceSpecific
+    
+    '''<summary>
+    '''Control PanelConsultaTarima.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelConsultaTarima As Global.System.Web.UI.MobileControls.Panel
+    
+    '''<summary>
+    '''Control frmConsultaConjunto.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmConsultaConjunto As Global.System.Web.UI.MobileControls.Form
+    
+    '''<summary>
+    '''Control Devicespecific5.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific5 As Global.System.Web.UI.MobileControls.DeviceSpecific
+    
+    '''<summary>
+    '''Control PanelRegistraSurtido.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelRegistraSurtido As Global.System.Web.UI.MobileControls.Panel
+    
+    '''<summary>
+    '''Control frmRegistraSurtido.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmRegistraSurtido As Global.System.Web.UI.MobileControls.Form
+    
+    '''<summary>
+    '''Control Devicespecific17.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents Devicespecific17 As Global.System.Web.UI.MobileControls.DeviceSpecific
+    
+    '''<summary>
+    '''Control PanelNoAcceso.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents PanelNoAcceso As Global.System.Web.UI.MobileControls.Panel
+    
+    '''<summary>
+    '''Control frmNoAcceso.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents frmNoAcceso As Global.System.Web.UI.MobileControls.Form
+    
+    '''<summary>
+    '''Control StyleSheet1.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents StyleSheet1 As Global.System.Web.UI.MobileControls.StyleSheet
+    
+End Class

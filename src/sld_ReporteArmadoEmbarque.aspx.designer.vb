@@ -1,0 +1,2 @@
+Partial Public Class sld_ReporteArmadoEmbarque
+End Class
