@@ -1,0 +1,19 @@
+#!/usr/bin/env bash
+# Builds the program and the tests, runs the tests under Mono, ends with "N passed, N failed".
+set -uo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build -nologo -v q LORSANIX.Tests.vbproj || exit 1
+PKGS="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
+RUNNER="$PKGS/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+mono "$RUNNER" bin/LORSANIX.Tests.dll -noappdomain -noshadow -xml bin/results.xml "$@"
+rc=$?
+if [ -f bin/results.xml ]; then
+  python3 - <<'PY'
+import xml.etree.ElementTree as ET
+a = ET.parse('bin/results.xml').getroot().find('assembly')
+p = int(a.get('passed')); f = int(a.get('failed')) + int(a.get('errors', 0))
+print(f"{p} passed, {f} failed")
+PY
+fi
+exit $rc
