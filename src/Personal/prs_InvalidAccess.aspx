@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.prs_InvalidAccess" %>
+<html>
+<head><title>prs_InvalidAccess</title></head>
+<body>
+<form id="Form1" runat="server">
+
+</form>
+</body>
+</html>

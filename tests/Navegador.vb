@@ -1,0 +1,140 @@
+Imports System.IO
+Imports System.Collections.Generic
+Imports System.Text.RegularExpressions
+Imports System.Web
+
+' A browser for the test host: GETs a page, fills its fields, clicks a button or link (postback with
+' view state and event validation), follows redirects, and gives back the HTML and the text shown.
+Public Class Navegador
+
+    Private Shared _Sitio As SitioPrueba
+    Private Shared Cuenta As Integer
+
+    Public Shared ReadOnly Property Sitio As SitioPrueba
+        Get
+            If _Sitio Is Nothing Then
+                Dim Src As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(Navegador).Assembly.Location), "..", "..", "src"))
+                _Sitio = SitioPrueba.Crea(Src)
+            End If
+            Return _Sitio
+        End Get
+    End Property
+
+    Public ReadOnly IDCliente As String
+    Public ReadOnly Usuario As String
+    Public Pagina As String = ""
+    Public Html As String = ""
+    Public Estado As Integer
+    Public ErrorServidor As String = ""
+    Private Campos As New Dictionary(Of String, String)
+
+    ' Usuario "" is a visitor who has not signed in.
+    Public Sub New(ByVal Usuario As String)
+        Cuenta += 1
+        Me.IDCliente = "cliente" & Cuenta & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Me.Usuario = Usuario
+    End Sub
+
+    Public Sub PonSesion(ByVal Llave As String, ByVal Valor As Object)
+        Sitio.PonSesion(IDCliente, Llave, Valor)
+    End Sub
+
+    Public Function LeeSesion(ByVal Llave As String) As Object
+        Return Sitio.LeeSesion(IDCliente, Llave)
+    End Function
+
+    Public ReadOnly Property Texto As String
+        Get
+            Dim T As String = Regex.Replace(Html, "<(script|style)[^>]*>.*?</\1>", " ", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+            T = Regex.Replace(T, "<[^>]+>", " ")
+            Return Regex.Replace(HttpUtility.HtmlDecode(T), "\s+", " ").Trim()
+        End Get
+    End Property
+
+    Public Function Abre(ByVal Url As String) As Navegador
+        Return Pide("GET", Url, "")
+    End Function
+
+    Public Function Llena(ByVal Nombre As String, ByVal Valor As String) As Navegador
+        Campos(Nombre) = Valor
+        Return Me
+    End Function
+
+    ' Clicks a submit button (its name goes with the fields).
+    Public Function Clic(ByVal Boton As String, Optional ByVal Valor As String = "x") As Navegador
+        Dim Datos As New Dictionary(Of String, String)(Campos)
+        Datos(Boton) = Valor
+        Return Envia(Datos)
+    End Function
+
+    ' Raises a postback event as __doPostBack(Control, Argumento) does.
+    Public Function Evento(ByVal Control As String, Optional ByVal Argumento As String = "") As Navegador
+        Dim Datos As New Dictionary(Of String, String)(Campos)
+        Datos("__EVENTTARGET") = Control
+        Datos("__EVENTARGUMENT") = Argumento
+        Return Envia(Datos)
+    End Function
+
+    Private Function Envia(ByVal Datos As Dictionary(Of String, String)) As Navegador
+        Dim Partes As New List(Of String)
+        For Each Par In Datos
+            Partes.Add(HttpUtility.UrlEncode(Par.Key) & "=" & HttpUtility.UrlEncode(If(Par.Value, "")))
+        Next
+        Return Pide("POST", Pagina, String.Join("&", Partes))
+    End Function
+
+    Private Function Pide(ByVal Verbo As String, ByVal Url As String, ByVal Cuerpo As String) As Navegador
+        For Saltos As Integer = 1 To 10
+            Url = Regex.Replace(Url, "^(https?://[^/]+)?/LORSANIX/", "", RegexOptions.IgnoreCase).TrimStart("~"c, "/"c)
+            Dim Consulta As String = ""
+            If Url.Contains("?") Then
+                Consulta = Url.Substring(Url.IndexOf("?"c) + 1)
+                Url = Url.Substring(0, Url.IndexOf("?"c))
+            End If
+            If Not Url.Contains("/") AndAlso Pagina.Contains("/") AndAlso Verbo = "GET" AndAlso Saltos > 1 Then
+                Url = Pagina.Substring(0, Pagina.LastIndexOf("/"c) + 1) & Url
+            End If
+            Dim R As String() = Sitio.Procesa(IDCliente, Usuario, Verbo, Url, Consulta, Cuerpo)
+            Pagina = Url & If(Consulta <> "", "?" & Consulta, "")
+            Estado = CInt(R(0))
+            Html = R(2)
+            ErrorServidor = R(3)
+            If (Estado = 301 OrElse Estado = 302) AndAlso R(1) <> "" Then
+                Url = R(1) : Verbo = "GET" : Cuerpo = ""
+            Else
+                Exit For
+            End If
+        Next
+        LeeCampos()
+        Return Me
+    End Function
+
+    Private Sub LeeCampos()
+        Campos = New Dictionary(Of String, String)
+        For Each M As Match In Regex.Matches(Html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
+            Dim Nombre As String = Atributo(M.Value, "name")
+            Dim Tipo As String = Atributo(M.Value, "type").ToLower()
+            If Nombre = "" OrElse Tipo = "submit" OrElse Tipo = "button" OrElse Tipo = "image" Then Continue For
+            If (Tipo = "checkbox" OrElse Tipo = "radio") AndAlso Not Regex.IsMatch(M.Value, "\bchecked\b", RegexOptions.IgnoreCase) Then Continue For
+            Campos(Nombre) = HttpUtility.HtmlDecode(Atributo(M.Value, "value"))
+        Next
+        For Each M As Match In Regex.Matches(Html, "<select\b([^>]*)>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Dim Nombre As String = Atributo(M.Groups(1).Value, "name")
+            Dim Opciones = Regex.Matches(M.Groups(2).Value, "<option\b[^>]*>", RegexOptions.IgnoreCase)
+            For Each O As Match In Opciones
+                If Not Campos.ContainsKey(Nombre) OrElse Regex.IsMatch(O.Value, "\bselected\b", RegexOptions.IgnoreCase) Then
+                    Campos(Nombre) = HttpUtility.HtmlDecode(Atributo(O.Value, "value"))
+                End If
+            Next
+        Next
+        For Each M As Match In Regex.Matches(Html, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Campos(Atributo(M.Groups(1).Value, "name")) = HttpUtility.HtmlDecode(M.Groups(2).Value)
+        Next
+    End Sub
+
+    Private Shared Function Atributo(ByVal Etiqueta As String, ByVal Nombre As String) As String
+        Dim M As Match = Regex.Match(Etiqueta, "\b" & Nombre & "\s*=\s*(""([^""]*)""|'([^']*)'|([^\s>]+))", RegexOptions.IgnoreCase)
+        If Not M.Success Then Return ""
+        Return M.Groups(2).Value & M.Groups(3).Value & M.Groups(4).Value
+    End Function
+End Class

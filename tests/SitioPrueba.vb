@@ -1,0 +1,108 @@
+Imports System.IO
+Imports System.Collections.Generic
+Imports System.Security.Principal
+Imports System.Threading
+Imports System.Web
+Imports System.Web.Compilation
+Imports System.Web.Hosting
+Imports System.Web.SessionState
+Imports System.Web.UI
+
+' Test host: runs the real site from src/ in an ASP.NET application domain at /LORSANIX and
+' serves one request at a time to a page, as the signed-in user, with that user's session.
+Public Class SitioPrueba
+    Inherits MarshalByRefObject
+
+    Private ReadOnly Sesiones As New Dictionary(Of String, SessionStateItemCollection)
+
+    Public Overrides Function InitializeLifetimeService() As Object
+        Return Nothing
+    End Function
+
+    Public Shared Function Crea(ByVal RutaSitio As String) As SitioPrueba
+        Dim Bin As String = Path.Combine(RutaSitio, "bin")
+        File.Copy(GetType(SitioPrueba).Assembly.Location, Path.Combine(Bin, Path.GetFileName(GetType(SitioPrueba).Assembly.Location)), True)
+        Return CType(ApplicationHost.CreateApplicationHost(GetType(SitioPrueba), "/LORSANIX", RutaSitio), SitioPrueba)
+    End Function
+
+    ' Sets a session value of client IDCliente before its requests (as the sign-in leaves them).
+    Public Sub PonSesion(ByVal IDCliente As String, ByVal Llave As String, ByVal Valor As Object)
+        ObtenSesion(IDCliente)(Llave) = Valor
+    End Sub
+
+    Public Function LeeSesion(ByVal IDCliente As String, ByVal Llave As String) As Object
+        Return ObtenSesion(IDCliente)(Llave)
+    End Function
+
+    Private Function ObtenSesion(ByVal IDCliente As String) As SessionStateItemCollection
+        If Not Sesiones.ContainsKey(IDCliente) Then Sesiones(IDCliente) = New SessionStateItemCollection
+        Return Sesiones(IDCliente)
+    End Function
+
+    ' Serves one request; returns status, location and the HTML written.
+    Public Function Procesa(ByVal IDCliente As String, ByVal Usuario As String, ByVal Verbo As String,
+                            ByVal Pagina As String, ByVal Consulta As String, ByVal Cuerpo As String) As String()
+        Dim Salida As New StringWriter
+        Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Cuerpo)
+        Dim Contexto As New HttpContext(Peticion)
+        If Usuario <> "" Then
+            Contexto.User = New GenericPrincipal(New GenericIdentity(Usuario, "Forms"), New String() {})
+        End If
+        Dim Contenedor As New HttpSessionStateContainer(IDCliente, ObtenSesion(IDCliente), New HttpStaticObjectsCollection(),
+                                                         20, False, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
+        SessionStateUtility.AddHttpSessionStateToContext(Contexto, Contenedor)
+        HttpContext.Current = Contexto
+        Dim Error_ As String = ""
+        Try
+            Dim Objeto As IHttpHandler = CType(BuildManager.CreateInstanceFromVirtualPath("~/" & Pagina.TrimStart("/"c), GetType(Page)), IHttpHandler)
+            Objeto.ProcessRequest(Contexto)
+        Catch ex As ThreadAbortException
+            Thread.ResetAbort()
+        Catch ex As Exception
+            Error_ = ex.ToString()
+        End Try
+        Try
+            Contexto.Response.Flush()
+        Catch
+        End Try
+        HttpContext.Current = Nothing
+        Return New String() {CStr(Contexto.Response.StatusCode), If(Contexto.Response.RedirectLocation, ""), Salida.ToString(), Error_}
+    End Function
+
+    Private Class Peticion
+        Inherits SimpleWorkerRequest
+
+        Private ReadOnly Verbo As String
+        Private ReadOnly Cuerpo As Byte()
+
+        Public Sub New(ByVal Pagina As String, ByVal Consulta As String, ByVal Salida As TextWriter, ByVal Verbo As String, ByVal Cuerpo As String)
+            MyBase.New(Pagina, Consulta, Salida)
+            Me.Verbo = Verbo
+            Me.Cuerpo = Text.Encoding.UTF8.GetBytes(If(Cuerpo, ""))
+        End Sub
+
+        Public Overrides Function GetHttpVerbName() As String
+            Return Verbo
+        End Function
+
+        Public Overrides Function GetKnownRequestHeader(ByVal index As Integer) As String
+            If Verbo = "POST" Then
+                If index = HttpWorkerRequest.HeaderContentType Then Return "application/x-www-form-urlencoded"
+                If index = HttpWorkerRequest.HeaderContentLength Then Return CStr(Cuerpo.Length)
+            End If
+            Return MyBase.GetKnownRequestHeader(index)
+        End Function
+
+        Public Overrides Function GetPreloadedEntityBody() As Byte()
+            Return Cuerpo
+        End Function
+
+        Public Overrides Function IsEntireEntityBodyIsPreloaded() As Boolean
+            Return True
+        End Function
+
+        Public Overrides Function GetTotalEntityBodyLength() As Integer
+            Return Cuerpo.Length
+        End Function
+    End Class
+End Class
