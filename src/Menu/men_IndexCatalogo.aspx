@@ -1,0 +1,80 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexCatalogo" %>
+<html>
+<head><title>men_IndexCatalogo</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblUsuario" runat="server" />
+    <asp:ImageButton id="ImgRegresar" runat="server" />
+    <asp:ImageButton id="ImgSalirSistema" runat="server" />
+    <asp:ImageButton id="Imagebutton1" runat="server" />
+    <ul class="menu">
+        <li><a href="/LORSANIX/Catalogos/Anden.aspx">Docks</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoAnden.aspx">Dock types</a></li>
+        <li><a href="/LORSANIX/Catalogos/UbicacionAnden.aspx">Dock staging locations</a></li>
+        <li><a href="/LORSANIX/Catalogos/Bodega.aspx">Warehouses</a></li>
+        <li><a href="/LORSANIX/Catalogos/Compania.aspx">Companies</a></li>
+        <li><a href="/LORSANIX/Catalogos/BodegaCompania.aspx">Warehouse-company links</a></li>
+        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaAnden.aspx">Docks per warehouse-company</a></li>
+        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaCajon.aspx">Yard bays per warehouse-company</a></li>
+        <li><a href="/LORSANIX/Catalogos/Nave.aspx">Buildings</a></li>
+        <li><a href="/LORSANIX/Catalogos/Area.aspx">Areas</a></li>
+        <li><a href="/LORSANIX/Catalogos/Sector.aspx">Sectors</a></li>
+        <li><a href="/LORSANIX/Catalogos/Pasillo.aspx">Aisles</a></li>
+        <li><a href="/LORSANIX/Catalogos/Lado.aspx">Aisle sides</a></li>
+        <li><a href="/LORSANIX/Catalogos/Zona_ABC.aspx">Zones</a></li>
+        <li><a href="/LORSANIX/Catalogos/Ubicacion.aspx">Storage locations</a></li>
+        <li><a href="/LORSANIX/Catalogos/alm_Ubicacion.aspx">Location finder</a></li>
+        <li><a href="/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx">Location labels</a></li>
+        <li><a href="/LORSANIX/Catalogos/AreaCajon.aspx">Yard areas</a></li>
+        <li><a href="/LORSANIX/Catalogos/Cajon.aspx">Yard bays</a></li>
+        <li><a href="/LORSANIX/Catalogos/PasilloCajon.aspx">Yard aisles</a></li>
+        <li><a href="/LORSANIX/Catalogos/Volumen.aspx">Volumes</a></li>
+        <li><a href="/LORSANIX/Catalogos/Estacion.aspx">Work stations</a></li>
+        <li><a href="/LORSANIX/Catalogos/EstacionUbicacion.aspx">Station to location assignment</a></li>
+        <li><a href="/LORSANIX/Catalogos/Impresora.aspx">Printers</a></li>
+        <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Containers</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoContenedor.aspx">Container types</a></li>
+        <li><a href="/LORSANIX/Catalogos/DefinicionAlmacenaje.aspx">Storage definitions</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Generic numeric-key catalogues chosen by ?Entidad=</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx">Generic string-key catalogues chosen by ?Entidad=</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
+        <li><a href="/LORSANIX/Catalogos/Producto.aspx">Products</a></li>
+        <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje_ABC.aspx">Storage criteria per product</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Product configuration per warehouse/company</a></li>
+        <li><a href="/LORSANIX/Catalogos/CriterioSurtido_ABC.aspx">Picking criteria per product</a></li>
+        <li><a href="/LORSANIX/Catalogos/Armado.aspx">Pallet build / packing pattern</a></li>
+        <li><a href="/LORSANIX/Catalogos/ArmadoOrigen.aspx">Pallet build by origin</a></li>
+        <li><a href="/LORSANIX/Catalogos/UnidadProducto.aspx">Product units and unit factors</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConversionProducto.aspx">Outside product codes</a></li>
+        <li><a href="/LORSANIX/Catalogos/ProductoConversion.aspx">Product-to-product conversion per warehouse</a></li>
+        <li><a href="/LORSANIX/Catalogos/ProductoSustituto.aspx">Substitute products</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoProducto.aspx">Product types</a></li>
+        <li><a href="/LORSANIX/Catalogos/Caducidad.aspx">Shelf-life / expiry rules</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoEmpaque.aspx">Packaging types</a></li>
+        <li><a href="/LORSANIX/Catalogos/CriterioEmpaque.aspx">Packing / mixing rules per packaging type, company and product</a></li>
+        <li><a href="/LORSANIX/Catalogos/RotacionABC.aspx">ABC rotation classes</a></li>
+        <li><a href="/LORSANIX/Catalogos/RotacionSector.aspx">Rotation class per sector</a></li>
+        <li><a href="/LORSANIX/Catalogos/PasilloSurtido.aspx">Picking aisles / fixed pick locations per product</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_EtiquetaProducto.aspx">Product labels</a></li>
+        <li><a href="/LORSANIX/Catalogos/CambiarIDProducto.aspx">Bulk product-code change</a></li>
+        <li><a href="/LORSANIX/Catalogos/Origen.aspx">Origins / suppliers</a></li>
+        <li><a href="/LORSANIX/Catalogos/Destino.aspx">Destinations / customers</a></li>
+        <li><a href="/LORSANIX/Catalogos/ClienteDestino.aspx">Customer destinations</a></li>
+        <li><a href="/LORSANIX/Catalogos/CadenaDireccionFiscal.aspx">Chain and tax address per destination</a></li>
+        <li><a href="/LORSANIX/Catalogos/DestinoTipoContenedor.aspx">Container types per destination</a></li>
+        <li><a href="/LORSANIX/Catalogos/DiasCaducidadDestino_ABC.aspx">Minimum shelf-life days per destination and exit type</a></li>
+        <li><a href="/LORSANIX/Catalogos/LineaTransporte.aspx">Carriers</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporte.aspx">Transport types</a></li>
+        <li><a href="/LORSANIX/Catalogos/UnidadTransporte.aspx">Transport units / vehicles</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Transport types allowed per dock</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Transport types allowed per yard bay</a></li>
+        <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Routes</a></li>
+        <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Route costs</a></li>
+        <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinations per route</a></li>
+        <li><a href="/LORSANIX/Catalogos/PeriodoCita.aspx">Appointment time periods</a></li>
+        <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Non-working days</a></li>
+        <li><a href="/LORSANIX/Catalogos/CalendarioCompra.aspx">Purchase calendar per warehouse, company and product division</a></li>
+    </ul>
+</form>
+</body>
+</html>

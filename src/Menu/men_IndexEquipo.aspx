@@ -1,0 +1,19 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexEquipo" %>
+<html>
+<head><title>men_IndexEquipo</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblUsuario" runat="server" />
+    <asp:ImageButton id="ImgRegresar" runat="server" />
+    <asp:ImageButton id="ImgSalirSistema" runat="server" />
+    <asp:ImageButton id="Imagebutton1" runat="server" />
+    <ul class="menu">
+        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx">Equipment per warehouse-company</a></li>
+        <li><a href="/LORSANIX/Catalogos/Equipo.aspx">Equipment / lift trucks</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoEquipo.aspx">Equipment types</a></li>
+        <li><a href="/LORSANIX/Catalogos/NoAccesoTipoEquipo.aspx">Places an equipment type may not enter</a></li>
+        <li><a href="/LORSANIX/Catalogos/EquipoUbicacion.aspx">Equipment to location assignment</a></li>
+    </ul>
+</form>
+</body>
+</html>

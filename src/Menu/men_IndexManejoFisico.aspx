@@ -1,0 +1,93 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexManejoFisico" %>
+<html>
+<head><title>men_IndexManejoFisico</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblUsuario" runat="server" />
+    <asp:ImageButton id="ImgRegresar" runat="server" />
+    <asp:ImageButton id="ImgSalirSistema" runat="server" />
+    <asp:ImageButton id="Imagebutton1" runat="server" />
+    <asp:ImageButton id="Imagebutton2" runat="server" />
+    <asp:ImageButton id="Imagebutton3" runat="server" />
+    <asp:ImageButton id="Imagebutton4" runat="server" />
+    <asp:ImageButton id="Imagebutton5" runat="server" />
+    <asp:ImageButton id="Imagebutton6" runat="server" />
+    <ul class="menu">
+        <li><a href="/LORSANIX/Documentos/doc_DoctosEntrada.aspx">Inbound documents</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoEntRecibido.aspx">Received inbound documents</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx">Cancel inbound documents</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoEntradaXDevolucion.aspx">Inbound document from a customer return</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_AnalisisDoctoIngreso.aspx">Inbound document analysis</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctosSalida.aspx">Outbound documents</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoSalEmbarcado.aspx">Shipped outbound documents</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx">Outbound document or remission from pallets by destination</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx">Cross-dock</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_DoctosEntradaEnAnden.aspx">Dock receiving of inbound documents</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_DocumentoEntrada.aspx">Blind receipt</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_DoctosEntEnAnden.aspx">Documents in a dock reception</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_CreaIngresoDetEnAnden.aspx">Pre-receipt</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_AcuseRecibo.aspx">Receipt acknowledgement</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_ReimpresionAcuseRecibo.aspx">Reprint receipt acknowledgements</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_ImpresionCargoRuta.aspx">Route charge sheet</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx">Put-away on the web</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Direct stock entry into a location</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Product weighing</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reprint pallet labels</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx">Packing-label box numbers</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_VerificacionProducto.aspx">Verification of received pallets on the web</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_Ajustes.aspx">Stock adjustments</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_ControlCalidad.aspx">Quality control</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_Traspasos.aspx">Pallet transfers between locations</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_DivisionConjunto.aspx">Split a pallet into two.</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_ModificaArmado.aspx">Change a pallet's build</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_ModificaConjunto.aspx">Modify pallet data</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_Reabasto.aspx">Replenishment tasks</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_AsociaContenedor.aspx">Containers on the web</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_TraspasoContenedor.aspx">Container transfer to another location.</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Container put-away</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx">Container labels</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_Conjunto.aspx">Container contents inquiry</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InicioInventarioCiclico.aspx">Start a cyclic count on a filtered set of locations.</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx">Close cyclic counts</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_MonitoreoInventario.aspx">Count progress monitor</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InventarioCiclicoHist.aspx">Cyclic count history</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InicioInventarioInicial.aspx">Initial inventory</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InventarioBodega.aspx">Stock per warehouse and product.</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx">Stock per product and quality state</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_PorFechaIngreso.aspx">Stock by receipt date</a></li>
+        <li><a href="/LORSANIX/Reportes/Rep_InventarioMecalux.aspx">Automated-warehouse</a></li>
+        <li><a href="/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx">Suggested replenishment from the automated warehouse</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_Embarques.aspx">Shipment building</a></li>
+        <li><a href="/LORSANIX/Salidas/asg_AsignacionExistencia.aspx">Stock assignment to outbound documents</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx">Release shipments for picking</a></li>
+        <li><a href="/LORSANIX/Salidas/emb_ListaSurtido.aspx">Pick-list views</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Register picking on the web</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoDocumentoSalida.aspx">Pick an outbound document directly</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Pick selected products of an outbound document with chosen equipment.</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Close shipments</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoRemisionII.aspx">Close remission shipments</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Close picking by transfer</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Loading guide of a shipment detail, by pallet set</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Container picking</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Outbound labels</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx">Print batches of blank truck-load labels and packing labels.</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx">Master labels per shipment</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_RegistraFaltanteCargaCamion.aspx">Truck-loading shortages</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CargaEmbarque.aspx">Loading queue by destination</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CalificaDocumentoSalida.aspx">Outbound document priority</a></li>
+        <li><a href="/LORSANIX/Salidas/transp_Embarque.aspx">Shipment report</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx">Packing station by container / master label</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_EmpaqueBascula.aspx">Packing with a scale</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_EmpaqueSurtido.aspx">Pack picked goods of an outbound document and print their packing labels.</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_EmpaqueListoCierre.aspx">Mark packed orders ready for closing.</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_ImpresionEmpaque.aspx">Print packing labels and packing lists</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_ImpresionEmpXContenedor.aspx">Packing list by container</a></li>
+        <li><a href="/LORSANIX/Empaque/emp_ReimprimirEtiquetaEmpaqueXContenedor.aspx">Reprint packing labels of packed boxes as one ZPL job on a chosen printer.</a></li>
+        <li><a href="/LORSANIX/Empaque/ImpresionEtiquetaEnvioPDF.aspx">Show a carrier</a></li>
+        <li><a href="/LORSANIX/Kardex/kar_GeneraKardex.aspx">Generate the stock ledger of a warehouse for a period.</a></li>
+        <li><a href="/LORSANIX/Kardex/kar_FechaKardex.aspx">Stock ledger inquiry</a></li>
+        <li><a href="/LORSANIX/Kardex/kar_FechaAutoKardex.aspx">Automatic stock ledger</a></li>
+    </ul>
+</form>
+</body>
+</html>

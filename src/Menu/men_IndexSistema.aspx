@@ -1,0 +1,71 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexSistema" %>
+<html>
+<head><title>men_IndexSistema</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblUsuario" runat="server" />
+    <asp:ImageButton id="ImgRegresar" runat="server" />
+    <asp:ImageButton id="ImgSalirSistema" runat="server" />
+    <asp:ImageButton id="ImgCambiarUsuario" runat="server" />
+    <ul class="menu">
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSistema.aspx">System settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionBodega.aspx">Warehouse settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionBodegaCompania.aspx">Warehouse-company settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionCompania.aspx">Company settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionEstacion.aspx">Station settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionEquipo_ABC.aspx">Equipment settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionInventario.aspx">Inventory settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionInventarioEtiq.aspx">Label used per warehouse, company and inventory type</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionProductoIngreso.aspx">Product receiving settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionReabasto.aspx">Replenishment settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtidoPC.aspx">Restocking settings per warehouse, company and product</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtido.aspx">Picking settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionAndenPatio.aspx">Dock and yard settings per warehouse, company and reception type</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionCita.aspx">Appointment settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacion.aspx">Put-away location rules</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx">Location label settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedor_ABC.aspx">Container settings per warehouse, company and container type</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx">Container type to location use rules</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx">Inbound document field settings per warehouse, company, receipt type</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoSalida.aspx">Outbound document field settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoEmbarque.aspx">Shipment document field settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoCita.aspx">Appointment document field settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx">Document number sequences</a></li>
+        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx">Secondary sequences</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuencia.aspx">Sequence settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Secondary sequence settings per warehouse</a></li>
+        <li><a href="/LORSANIX/Catalogos/PeriodoSecuencia.aspx">Sequence periods</a></li>
+        <li><a href="/LORSANIX/Catalogos/RangoDefinicionAlmacenaje.aspx">Storage-definition location ranges</a></li>
+        <li><a href="/LORSANIX/Catalogos/RangoDestino.aspx">Location ranges per destination</a></li>
+        <li><a href="/LORSANIX/Catalogos/RangoOrigen.aspx">Location ranges per origin</a></li>
+        <li><a href="/LORSANIX/Catalogos/RangoTipoContenedor.aspx">Location ranges per container type</a></li>
+        <li><a href="/LORSANIX/Catalogos/CambioCalidad.aspx">Allowed quality-state changes per warehouse</a></li>
+        <li><a href="/LORSANIX/Catalogos/MotivoAjuste.aspx">Adjustment reasons</a></li>
+        <li><a href="/LORSANIX/Catalogos/Etiqueta_ABC.aspx">Label layouts</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoEtiquetaMaestra.aspx">Master-label types</a></li>
+        <li><a href="/LORSANIX/Catalogos/PDFCab.aspx">PDF document templates</a></li>
+        <li><a href="/LORSANIX/Catalogos/IngresoTransaccion.aspx">Inbound transaction types</a></li>
+        <li><a href="/LORSANIX/Catalogos/SalidaTransaccion.aspx">Outbound transaction types</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransaccion.aspx">Transaction types</a></li>
+        <li><a href="/LORSANIX/Catalogos/CreaKardexAjuste.aspx">Stock-ledger mapping for adjustments</a></li>
+        <li><a href="/LORSANIX/Catalogos/CreaKardexIngreso.aspx">Stock-ledger mapping for receipts</a></li>
+        <li><a href="/LORSANIX/Catalogos/CreaKardexSalida.aspx">Stock-ledger mapping for issues</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoSalida.aspx">Exit types</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoProcesoBitacora.aspx">Activity-log process types</a></li>
+        <li><a href="/LORSANIX/Catalogos/Prioridad.aspx">Priorities</a></li>
+        <li><a href="/LORSANIX/Catalogos/PrioridadReabasto.aspx">Replenishment priorities</a></li>
+        <li><a href="/LORSANIX/Catalogos/PrioridadSurtido.aspx">Picking priorities</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_AnalizadorConsultasGenPass.aspx">SQL query analyser behind a generated password</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_VariablesRF.aspx">RF session variables per user</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_DiferenciasInventario.aspx">Stock consistency checks</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_ProdSinCriterioSurtido.aspx">Products without picking criteria</a></li>
+        <li><a href="/LORSANIX/Diagnostico/bit_Bitacora.aspx">Activity log search</a></li>
+        <li><a href="/LORSANIX/Diagnostico/bit_BitacoraWebService.aspx">Web-service call log search.</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_BitacoraInterfazDocto.aspx">Re-run the host-interface export of one document</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_ExportacionArchivoXML.aspx">Export documents to XML files and upload them by FTP.</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_InterfazArchivoXML.aspx">Import outbound documents from an XML file.</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_ProcesadorManual.aspx">Manual interface processor</a></li>
+    </ul>
+</form>
+</body>
+</html>

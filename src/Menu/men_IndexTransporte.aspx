@@ -1,0 +1,20 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexTransporte" %>
+<html>
+<head><title>men_IndexTransporte</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblUsuario" runat="server" />
+    <asp:ImageButton id="ImgRegresar" runat="server" />
+    <asp:ImageButton id="Imagebutton1" runat="server" />
+    <asp:ImageButton id="Imagebutton2" runat="server" />
+    <asp:ImageButton id="ImgEmbarque" runat="server" />
+    <ul class="menu">
+        <li><a href="/LORSANIX/Cita/cit_CitaTransporte.aspx">Transport appointments</a></li>
+        <li><a href="/LORSANIX/Cita/cit_IngresoCita.aspx">Receive by appointment</a></li>
+        <li><a href="/LORSANIX/Cita/cit_MonitoreoCita.aspx">Appointment monitor by supplier</a></li>
+        <li><a href="/LORSANIX/Recepcion/rec_TipoRecepcion.aspx">Truck reception documents</a></li>
+        <li><a href="/LORSANIX/Recepcion/rec_SalidaRecepcion.aspx">Truck exit</a></li>
+    </ul>
+</form>
+</body>
+</html>
