@@ -7,18 +7,6 @@ Partial Public Class Conjunto_Class
     Inherits LORSANIX.ConjuntoGenerica_Class
 
     Implements IDisposable
-    Private _NombreCompania As String
-    Private _NombreProducto As String
-    Private _NombreTipoContenedor As String
-    Private _NombreEstadoCalidad As String
-    Private _NombreUnidadMedida As String
-    Private _NombreDestino As String
-    Private _IDArea As Integer
-    Private _IDSector As Integer
-    Private _IDPasillo As String
-    Private _IDLado As Integer
-    Private _PosX As Integer
-    Private _PosY As Integer
 
     ''' <summary>
     ''' Runs the query chosen by OpcionConsulta and copies the first returned row into this entity.
@@ -214,23 +202,6 @@ Partial Public Class Conjunto_Class
         _Err = ObjectDB.Err
         _ErrorStr = ObjectDB.ErrorStr
         Return ds
-    End Function
-
-    ''' <summary>
-    ''' Only ASC or DESC are accepted, in any case and with surrounding spaces allowed. Any other
-    ''' direction falls back to ordering by IDConjunto.
-    ''' </summary>
-    Private Function _ClausulaOrden(ByVal strCampo As String, ByVal strTipo As String) As String
-        Dim strDireccion As String = strTipo.Trim().ToUpperInvariant()
-        If strDireccion <> "ASC" AndAlso strDireccion <> "DESC" Then Return " ORDER BY IDConjunto"
-        ' Each dotted part is bracketed after any existing brackets are trimmed, and inner ']' is
-        ' doubled. For example, "C.LoteInterno" with "desc" gives " ORDER BY [C].[LoteInterno]
-        ' DESC", and "[C].[LoteInterno]" gives the same.
-        Dim partes() As String = strCampo.Trim().Split("."c)
-        For i As Integer = 0 To partes.Length - 1
-            partes(i) = "[" & partes(i).Trim().Trim("["c, "]"c).Replace("]", "]]") & "]"
-        Next
-        Return " ORDER BY " & String.Join(".", partes) & " " & strDireccion
     End Function
 
 End Class

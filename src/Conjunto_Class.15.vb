@@ -95,15 +95,6 @@ Partial Public Class Conjunto_Class
         Return valor.Replace("'", "''")
     End Function
 
-    Private Shared Function _EsOrdenValido(ByVal campo As String, ByVal tipo As String) As Boolean
-        Dim t As String = tipo.Trim().ToUpperInvariant()
-        If t <> "ASC" AndAlso t <> "DESC" Then Return False
-        If campo.Trim().Length = 0 Then Return False
-        For Each c As Char In campo.Trim()
-            If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c OrElse c = "."c) Then Return False
-        Next
-        Return True
-    End Function
 #End Region
 
 #Region "DB Combo Selecciona"

@@ -163,15 +163,4 @@ Partial Public Class DetalleEmbarque_Class
         Return ods
     End Function
 
-    ''' <summary>
-    ''' Both arguments must be non-null, which the caller guarantees by short-circuiting on Nothing.
-    ''' " desc " passes. "DE.Peso" passes, while "Peso DESC" and "DE.Peso,1" fail because the field
-    ''' must be one name or alias.name.
-    ''' </summary>
-    Private Shared Function _EsOrdenValido(ByVal Campo As String, ByVal Tipo As String) As Boolean
-        Dim strTipo As String = Tipo.Trim().ToUpperInvariant()
-        If strTipo <> "ASC" AndAlso strTipo <> "DESC" Then Return False
-        Return Regex.IsMatch(Campo.Trim(), "^[A-Za-z_][A-Za-z0-9_]*(\.[A-Za-z_][A-Za-z0-9_]*)?$")
-    End Function
-
 End Class

@@ -202,20 +202,6 @@ Partial Public Class DocumentoSalida_Class
     End Function
 
 
-    ' Delimita cada parte del nombre de campo usado en el ordenamiento
-    Private Function _IdentificadorOrden(ByVal Nombre As String) As String
-        ' The name is split on every dot before brackets are handled, so "DS.FechaDocumento"
-        ' becomes "[DS].[FechaDocumento]", "[B].Nombre" becomes "[B].[Nombre]", and "[a.b]"
-        ' becomes "[a].[b]".
-        Dim Partes() As String = Trim(Nombre).Split("."c)
-        For j As Integer = 0 To Partes.Length - 1
-            ' Leading "[" and trailing "]" are stripped and any inner "]" is doubled, so "a]b"
-            ' becomes "[a]]b]".
-            Partes(j) = "[" & Trim(Partes(j)).TrimStart("["c).TrimEnd("]"c).Replace("]", "]]") & "]"
-        Next
-        Return String.Join(".", Partes)
-    End Function
-
     ' Convierte el argumento del proceso Selecciona en un valor texto que
     ' corresponde al nombre del campo en una instrucción SQL
     Private Function _ComboSeleccion(ByVal Seleccion As Integer) As String

@@ -311,12 +311,6 @@ Partial Public Class RegistroSurtido_Class
         Return r
     End Function
 
-    'Duplica las comillas simples de un valor que va entre comillas dentro de la consulta
-    Private Shared Function _TextoSQL(ByVal Valor As String) As String
-        If Valor Is Nothing Then Return Nothing
-        Return Valor.Replace("'", "''")
-    End Function
-
 
     Private Function _CreaCadenaCuentaTarMtrasEsperaDeCarga() As String
         Return "" & _

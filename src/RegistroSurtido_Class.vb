@@ -546,12 +546,6 @@ Partial Public Class RegistroSurtido_Class
 
     End Sub
     ''' <summary>
-    ''' Selects the key used by the overload of _Elimina that takes an option.
-    ''' </summary>
-    Enum TipoElimina
-        Embarque = 0
-    End Enum
-    ''' <summary>
     ''' Deletes the single record identified by document, line, sub-line and picking time.
     ''' </summary>
     Private Sub _Elimina()
@@ -582,7 +576,7 @@ Partial Public Class RegistroSurtido_Class
     End Sub
 
     ''' <summary>
-    ''' Builds a delete for every record that matches the chosen key. With Embarque, all records of
+    ''' Builds a delete for every record that matches the chosen key. With DeEmbarque, all records of
     ''' one shipment line are removed, whatever their document line.
     ''' </summary>
     Private Function _CreaCadenaElimina(ByVal OpcionElimina As TipoElimina) As String
@@ -590,7 +584,7 @@ Partial Public Class RegistroSurtido_Class
         Dim nCadena As String = "DELETE FROM RegistroSurtido"
 
         Select Case OpcionElimina
-            Case TipoElimina.Embarque
+            Case TipoElimina.DeEmbarque
                 nCadena &= " WHERE IDEmbarque = '" & _EscapaTexto(IDEmbarque) & "'"
                 nCadena &= " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         End Select

@@ -4,27 +4,6 @@ Imports LORSANIX.General_Module
 Partial Public Class Salida_Class
     Inherits ErrorGenerica_Class
 
-#Region "Constructores y variables de instancia"
-
-    ''' <summary>
-    ''' Compared with "SI" and "NO". "SI" opens the transaction from the strConnSQL connection.
-    ''' </summary>
-    Private Property InicioTransaccion As String
-
-    ''' <summary>
-    ''' "SI" hands the work to _Procesa at the end of a release. "NO" keeps it open, rolling back
-    ''' only on error.
-    ''' </summary>
-    Private Property FinTransaccion As String
-
-    ''' <summary>
-    ''' TransaccionDB is typed Object, so .Cmd is resolved by late binding at run time. VB names
-    ''' ignore case, so .cmd and .Cmd are the same member.
-    ''' </summary>
-    Private Property TransaccionDB As Object
-
-#End Region
-
 #Region "Métodos privados"
 
     Private Sub _AsignaSecuencia()

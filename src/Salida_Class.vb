@@ -30,6 +30,9 @@ Partial Public Class Salida_Class
 #End Region
 
 #Region "Propiedades"
+    ''' <summary>
+    ''' Compared with "SI" and "NO". "SI" opens the transaction from the strConnSQL connection.
+    ''' </summary>
     Private Property InicioTransaccion() As String
         Get
             Return Me._InicioTransaccion
@@ -38,6 +41,10 @@ Partial Public Class Salida_Class
             Me._InicioTransaccion = Value
         End Set
     End Property
+    ''' <summary>
+    ''' "SI" hands the work to _Procesa at the end of a release. "NO" keeps it open, rolling back
+    ''' only on error.
+    ''' </summary>
     Private Property FinTransaccion() As String
         Get
             Return Me._FinTransaccion
@@ -46,6 +53,10 @@ Partial Public Class Salida_Class
             Me._FinTransaccion = Value
         End Set
     End Property
+    ''' <summary>
+    ''' TransaccionDB is typed Object, so .Cmd is resolved by late binding at run time. VB names
+    ''' ignore case, so .cmd and .Cmd are the same member.
+    ''' </summary>
     Private Property TransaccionDB() As Object
         Get
             Return Me._TransaccionDB
