@@ -539,7 +539,7 @@ Partial Public Class DocumentoIngreso_Class
     End Sub 'EliminaDB
 
     ''' <summary>
-    ''' This builds the UPDATE text for a partial change. Only TipoModificacion.Estado adds a SET
+    ''' This builds the UPDATE text for a partial change. Only TipoModificacion.EstadoIngreso adds a SET
     ''' clause and a key filter. For any other option the returned text is just the "UPDATE
     ''' DocumentoIngreso SET" prefix.
     ''' </summary>
@@ -553,7 +553,7 @@ Partial Public Class DocumentoIngreso_Class
         Consulta = "UPDATE DocumentoIngreso SET"
 
         Select Case OpcionModifica
-            Case TipoModificacion.Estado
+            Case TipoModificacion.EstadoIngreso
 
                 ' Only the state column changes, and every other column keeps its stored value.
                 ' The leading space keeps SET and the column name apart.

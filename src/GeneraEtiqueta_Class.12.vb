@@ -14,7 +14,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Sub EtiquetaSalidaRetail(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal iIDTipoSalida As Integer, ByVal sIDUsuario As String, ByVal sOrdenCompra1 As String, ByVal sOrdenCompra2 As String, ByVal sOrdenCompra3 As String, ByVal dFecha As Date, ByVal sBultos As String, ByVal sFactura As String, ByVal sPallet As String, ByVal sProveedor As String, ByVal sDestino As String)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.EtiquetaSalidaRetail
+        _TipoDatos = TipoEtiqueta.Salida
 
         ' Every check runs and each failing one overwrites _ErrorStr. Only the last missing
         ' field is reported, while _Err is True if any check failed.
@@ -134,7 +134,7 @@ Partial Public Class GeneraEtiqueta_Class
                                         Optional ByVal _lIDEtiqueta As Integer = 0)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.EtiquetaEmpaque
+        _TipoDatos = TipoEtiqueta.Empaque
 
         If lIDBodega = 0 Then
             _Err = True
@@ -262,7 +262,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Sub EtiquetaEmpaque(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDUsuario As String, ByVal lNumeroEtiquetas As Long)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.EtiquetaEmpaque
+        _TipoDatos = TipoEtiqueta.Empaque
 
         If lIDBodega = 0 Then
             _Err = True
@@ -298,7 +298,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Sub EtiquetaEmpaqueNoImpresion(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDUsuario As String, ByVal lNumeroEtiquetas As Long)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.EtiquetaEmpaque
+        _TipoDatos = TipoEtiqueta.Empaque
 
         If lIDBodega = 0 Then
             _Err = True
@@ -337,7 +337,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Function EtiquetaEmpaqueNoImpresionmgh(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDUsuario As String, ByVal lNumeroEtiquetas As Long) As Boolean
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.EtiquetaEmpaque
+        _TipoDatos = TipoEtiqueta.Empaque
 
         If lIDBodega = 0 Then
             _Err = True
@@ -681,7 +681,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Sub CargaCamion(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDUsuario As String, ByVal iIDTipoEtiquetaMaestra As Integer, ByVal lNumeroEtiquetas As Long)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.CargaCamion
+        _TipoDatos = TipoEtiqueta.CargaCamion
 
         If lIDBodega = 0 Then
             _Err = True
@@ -725,7 +725,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Sub CargaCamion(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDUsuario As String, ByVal sEtiquetaMaestra As String, ByRef sCadenaEtiqueta As String, ByRef sExtension As String)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = TipoDatos.CargaCamion
+        _TipoDatos = TipoEtiqueta.CargaCamion
 
         If lIDBodega = 0 Then
             _Err = True

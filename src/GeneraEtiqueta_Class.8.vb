@@ -160,21 +160,21 @@ Partial Public Class GeneraEtiqueta_Class
         ' Combined levels always print the set first, then boxes, then pieces. A level not listed
         ' here adds nothing.
         Select Case IDNivelImpresionEtiqueta
-            Case TipoNivelImpresion_enum.Conjunto
+            Case NivelImpresionEtiqueta.Conjunto
                 _NivelConjunto(CadenaEtiqueta)
-            Case TipoNivelImpresion_enum.Cajas
+            Case NivelImpresionEtiqueta.Cajas
                 _NivelCajas(CadenaEtiqueta)
-            Case TipoNivelImpresion_enum.Piezas
+            Case NivelImpresionEtiqueta.Piezas
                 _NivelPiezas(CadenaEtiqueta)
-            Case TipoNivelImpresion_enum.ConjuntoyCajas
+            Case NivelImpresionEtiqueta.ConjuntoCajas
                 _NivelConjunto(CadenaEtiqueta)
 
                 _NivelCajas(CadenaEtiqueta)
-            Case TipoNivelImpresion_enum.ConjuntoyPiezas
+            Case NivelImpresionEtiqueta.ConjuntoPiezas
                 _NivelConjunto(CadenaEtiqueta)
 
                 _NivelPiezas(CadenaEtiqueta)
-            Case TipoNivelImpresion_enum.ConjuntoCajaypiezas
+            Case NivelImpresionEtiqueta.ConjuntoCajasPiezas
                 _NivelConjunto(CadenaEtiqueta)
                 _NivelCajas(CadenaEtiqueta)
                 _NivelPiezas(CadenaEtiqueta)

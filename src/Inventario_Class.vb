@@ -512,6 +512,7 @@ Partial Public Class Inventario_Class
         Dim _Dia As String
         Dim _Mes As String
         Dim _Ano As String
+        Dim _FechaPrueba As Date
         ' The string is expected as yyyyMMdd: characters 0-3 are the year, 4-5 the month and 6-7
         ' the day. A numeric string shorter than 8 characters makes Substring throw before any
         ' date check runs.
@@ -523,16 +524,16 @@ Partial Public Class Inventario_Class
                 ' This probe tells which day/month order the current culture's CDate accepts. If a
                 ' day-first string with day 31 parses, the date below is built day-first;
                 ' otherwise it is rebuilt month-first.
-                CDate("31/12/2005")
+                _FechaPrueba = CDate("31/12/2005")
                 Try
-                    CDate(_Dia & "/" & _Mes & "/" & _Ano)
+                    _FechaPrueba = CDate(_Dia & "/" & _Mes & "/" & _Ano)
                     Return True
                 Catch ex As Exception
                     Return False
                 End Try
             Catch ex As Exception
                 Try
-                    CDate(_Mes & "/" & _Dia & "/" & _Ano)
+                    _FechaPrueba = CDate(_Mes & "/" & _Dia & "/" & _Ano)
                     Return True
                 Catch ex2 As Exception
                     Return False

@@ -381,7 +381,7 @@ Partial Public Class ReportePDF_Class
                 Dim celda As New PdfPCell(New Phrase(columna.Caption, _standardFontBlack))
                 celda.Colspan = 1
                 celda.Padding = 5
-                celda.BackgroundColor = BaseColor.LIGHT_GRAY
+                celda.BackgroundColor = BaseColor.LightGray
                 celda.HorizontalAlignment = PdfPCell.ALIGN_CENTER
                 celda.VerticalAlignment = PdfPCell.ALIGN_TOP
                 tablaGeneral.AddCell(celda)

@@ -265,7 +265,7 @@ Partial Class doc_AnalisisDoctoIngreso
         ' Moves the bound to midnight after the entered day. An entered date of the 15th is sent
         ' as the 16th at 00:00, so every time on the 15th falls before it.
         If txtFechaFinal.Text <> Nothing Then Conjunto.FechaFinal = DateAdd(DateInterval.Day, 1, CDate(txtFechaFinal.Text.Trim))
-        Conjunto.TipoConsulta = Conjunto_Class.TipoConsultaConjunto.Inventario
+        Conjunto.TipoConsulta = Conjunto_Class.ConsultaCantidad.CantidadRecibida
 
         ''Depende de la opcion que se elija en el datagrid1 siempre se calculara la cantidad, origen
         ''contenedor o producto respectivamente
@@ -425,7 +425,7 @@ Partial Class doc_AnalisisDoctoIngreso
     ''' </summary>
     Private Sub refreshGrid2(ByVal DocumentoIngreso As DocumentoIngreso_Class)
 
-        DocumentoIngreso.TipoConsulta = DocumentoIngreso_Class.TipoConsultaDocumento.Recepcion
+        DocumentoIngreso.TipoConsulta = DocumentoIngreso_Class.ConsultaCantidad.CantidadRecibida
 
         ''Depende de la opcion que se elija en el datagrid1 siempre se vera la cantidad, origen
         ''contenedor o producto respectivamente
