@@ -1166,10 +1166,10 @@ Partial Public Class DetalleSalida_Class
         ' @EPROP
         Dim strSQL = "DELETE DetalleSalida"
 
-        ' IDDOCUMENTOSALIDA matches on the document alone, so every detail and sub-detail line of
+        ' PorDocumentoSalida matches on the document alone, so every detail and sub-detail line of
         ' that document is included.
         Select Case TipoEliminacion
-            Case NUM_ELIMINACION.IDDOCUMENTOSALIDA
+            Case DetalleSalida_Class.TipoEliminacion.PorDocumentoSalida
                 strSQL = strSQL & " WHERE IDDocumentoSalida = '" & EscapaTexto(IDDocumentoSalida) & "'"
         End Select
         Return strSQL
