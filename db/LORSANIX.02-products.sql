@@ -351,8 +351,8 @@ CREATE TABLE dbo.Producto (
     AnchoPieza float,
     AltoPieza float,
     VolumenPieza float,
-    EAN13 varchar(100),
     UPC128 varchar(100),
+    EAN13 varchar(100),
     DUN14 varchar(100),
     SeEmpaca varchar(100),
     Etiqueta varchar(100),
@@ -594,5 +594,11 @@ CREATE TABLE dbo.Zona (
     NombreEstado varchar(150),
     CodigoArea varchar(100),
     CONSTRAINT PK_Zona PRIMARY KEY (IDZona)
+)
+GO
+CREATE TABLE dbo.TipoReporte (
+    IDTipoReporte int NOT NULL,
+    Nombre varchar(150),
+    CONSTRAINT PK_TipoReporte PRIMARY KEY (IDTipoReporte)
 )
 GO

@@ -367,12 +367,12 @@ CREATE TABLE dbo.CreaKardexIngreso (
 )
 GO
 CREATE TABLE dbo.DesgloseIngresoFactura (
-    IDRecepciontransporte varchar(50) NOT NULL,
+    IDRecepciontransporte varchar(50),
     IDDocumentoIngreso varchar(50),
     IDDetalleIngreso int,
     IDCompania bigint,
     FacturaOriginal varchar(100),
-    CantidadAduana varchar(100),
+    CantidadAduana float,
     CantidadRecibida float,
     Fecha varchar(100),
     IDUsuario varchar(50),
@@ -381,8 +381,7 @@ CREATE TABLE dbo.DesgloseIngresoFactura (
     IEPS float,
     Nota1 varchar(500),
     DocumentoAlternativo varchar(100),
-    QR varchar(100),
-    CONSTRAINT PK_DesgloseIngresoFactura PRIMARY KEY (IDRecepciontransporte)
+    QR varchar(100)
 )
 GO
 CREATE TABLE dbo.DetalleIngreso (
@@ -495,18 +494,21 @@ CREATE TABLE dbo.EstadoRecepcion (
 )
 GO
 CREATE TABLE dbo.HistDesgloseIngresoFactura (
+    IDRecepciontransporte varchar(50),
     IDDocumentoIngreso varchar(50),
-    IdDetalleIngreso int,
+    IDDetalleIngreso int,
     IDCompania bigint,
     FacturaOriginal varchar(100),
-    IDRecepcionTransporte varchar(50),
-    DocumentoAlternativo varchar(100),
+    CantidadAduana varchar(100),
     CantidadRecibida float,
-    CantidadAduana float,
+    Fecha varchar(100),
+    IDUsuario varchar(50),
     Importe float,
     IVA float,
     IEPS float,
-    Nota1 varchar(500)
+    Nota1 varchar(500),
+    DocumentoAlternativo varchar(100),
+    QR varchar(100)
 )
 GO
 CREATE TABLE dbo.HistRecepcionDetIngreso (
@@ -924,5 +926,60 @@ GO
 CREATE TABLE dbo.UbicacionConjuntoInventario (
     IDConjunto varchar(50),
     IDProducto varchar(50)
+)
+GO
+CREATE TABLE dbo.SecuenciaCitaTransporte (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaCitaTransporte PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaConjunto (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaConjunto PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaDocumentoIngreso (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaDocumentoIngreso PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaRecepcionTransporte (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaRecepcionTransporte PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecDoctoIngresoAlternativo (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecDoctoIngresoAlternativo PRIMARY KEY (IDBodega, IDCompania)
 )
 GO

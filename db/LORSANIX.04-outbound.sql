@@ -630,8 +630,15 @@ CREATE TABLE dbo.EtiquetaEmpaque (
 )
 GO
 CREATE TABLE dbo.HistEtiquetaEmpaque (
+    IDEmbarque varchar(50),
+    FechaHora datetime,
+    IDUsuario varchar(50),
     EtiquetaEmpaque varchar(100),
-    caja varchar(100)
+    caja varchar(100),
+    IDTipoSalida int,
+    IDTipoContenedor int,
+    TipoAgrupacion varchar(100),
+    TipoRegistro varchar(100)
 )
 GO
 CREATE TABLE dbo.HistRegistroSurtido (
@@ -900,5 +907,59 @@ CREATE TABLE dbo.TransDetalleSalida (
 GO
 CREATE TABLE dbo.TransDocumentoSalida (
     idproducto varchar(50)
+)
+GO
+CREATE TABLE dbo.SecuenciaEmbarque (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaEmbarque PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaPresurtido (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaPresurtido PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaTarea (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaTarea PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecDoctoSalidaAlternativo (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecDoctoSalidaAlternativo PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaEmpaque (
+    IDBodega bigint,
+    IDCompania bigint,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint
 )
 GO

@@ -740,3 +740,67 @@ CREATE TABLE dbo.UbicacionProductoInventarioSis (
     CONSTRAINT PK_UbicacionProductoInventarioSis PRIMARY KEY (IDBodega, IDUbicacion, IDCompania, IDProducto)
 )
 GO
+CREATE TABLE dbo.SecuenciaContenedor (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaContenedor PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaLote (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaLote PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaMovimientoInterno (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaMovimientoInterno PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaMovtoIntAlternativo (
+    IDBodega bigint NOT NULL,
+    IDCompania bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaMovtoIntAlternativo PRIMARY KEY (IDBodega, IDCompania)
+)
+GO
+CREATE TABLE dbo.SecuenciaEtiquetaMaestra (
+    IDBodega bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaEtiquetaMaestra PRIMARY KEY (IDBodega)
+)
+GO
+CREATE TABLE dbo.SecuenciaBitacora (
+    IDBodega bigint NOT NULL,
+    IDPeriodoSecuencia int,
+    Secuencia bigint,
+    FechaInicioSecuencia datetime,
+    Prefijo varchar(20),
+    ValorInicial bigint,
+    CONSTRAINT PK_SecuenciaBitacora PRIMARY KEY (IDBodega)
+)
+GO

@@ -106,17 +106,16 @@ CREATE TABLE dbo.DestinoImportacion (
 )
 GO
 CREATE TABLE dbo.DetalleBackOrderInterfaz (
-    IDDocumentoSalida varchar(50) NOT NULL,
+    IDDocumentoSalida varchar(50),
     IDDetalleSalida bigint,
     IDSubDetalleSalida bigint,
-    IDMotivoCancelacion int,
-    Paso int,
+    CantidadImportada float,
     CantidadRequerida float,
     CantidadAsignada float,
     CantidadSurtida float,
     CantidadCargada float,
-    CantidadImportada float,
-    CONSTRAINT PK_DetalleBackOrderInterfaz PRIMARY KEY (IDDocumentoSalida)
+    IDMotivoCancelacion int,
+    Paso int
 )
 GO
 CREATE TABLE dbo.DetalleCamposImportacionXML (
@@ -660,5 +659,41 @@ CREATE TABLE dbo.VALORREFERENCIA (
     VALORWMS varchar(100),
     IDCompania bigint,
     CAMPO varchar(100)
+)
+GO
+CREATE TABLE dbo.TipoProductoImportacion (
+    IDTipoProducto int NOT NULL,
+    IDTipoProductoLORSANIX int,
+    Nombre varchar(150),
+    IDClaseTipoProducto int,
+    CONSTRAINT PK_TipoProductoImportacion PRIMARY KEY (IDTipoProducto)
+)
+GO
+CREATE TABLE dbo.DivisionProductoImportacion (
+    IDDivisionProducto int NOT NULL,
+    IDDivisionProductoLORSANIX int,
+    Nombre varchar(150),
+    CONSTRAINT PK_DivisionProductoImportacion PRIMARY KEY (IDDivisionProducto)
+)
+GO
+CREATE TABLE dbo.FamiliaProductoImportacion (
+    IDFamiliaProducto int NOT NULL,
+    IDFamiliaProductoLORSANIX int,
+    Nombre varchar(150),
+    CONSTRAINT PK_FamiliaProductoImportacion PRIMARY KEY (IDFamiliaProducto)
+)
+GO
+CREATE TABLE dbo.GrupoProductoImportacion (
+    IDGrupoProducto int NOT NULL,
+    IDGrupoProductoLORSANIX int,
+    Nombre varchar(150),
+    CONSTRAINT PK_GrupoProductoImportacion PRIMARY KEY (IDGrupoProducto)
+)
+GO
+CREATE TABLE dbo.LineaVentaImportacion (
+    IDLineaVenta int NOT NULL,
+    IDLineaVentaLORSANIX int,
+    Nombre varchar(150),
+    CONSTRAINT PK_LineaVentaImportacion PRIMARY KEY (IDLineaVenta)
 )
 GO
