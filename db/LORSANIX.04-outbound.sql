@@ -11,7 +11,7 @@ CREATE TABLE dbo.AndenDoctoSalida (
 )
 GO
 CREATE TABLE dbo.CargaEmbarque (
-    EtiquetaMaestra varchar(50) NOT NULL,
+    EtiquetaMaestra varchar(50),
     IDEstadoCarga int,
     FechaHora datetime,
     IDBodega bigint,
@@ -19,8 +19,7 @@ CREATE TABLE dbo.CargaEmbarque (
     IDUbicacion bigint,
     Prioridad int,
     IDUsuario varchar(50),
-    IDEmbarque varchar(50),
-    CONSTRAINT PK_CargaEmbarque PRIMARY KEY (EtiquetaMaestra)
+    IDEmbarque varchar(50)
 )
 GO
 CREATE TABLE dbo.ConfiguracionDocumentoEmbarque (
@@ -205,7 +204,7 @@ CREATE TABLE dbo.CriterioSurtido (
 )
 GO
 CREATE TABLE dbo.CriterioSurtidoAux (
-    idproducto varchar(50) NOT NULL,
+    idproducto varchar(50),
     IDCompania bigint,
     AplicaTipoContenedor varchar(100),
     TipoContenedorObligatorio varchar(100),
@@ -226,8 +225,7 @@ CREATE TABLE dbo.CriterioSurtidoAux (
     PorcentajeCancelacion float,
     PorcentajeSurtidoAdicional float,
     SurtidoConCajas varchar(100),
-    SeparaLoteSurtido varchar(100),
-    CONSTRAINT PK_CriterioSurtidoAux PRIMARY KEY (idproducto)
+    SeparaLoteSurtido varchar(100)
 )
 GO
 CREATE TABLE dbo.DesgloseDetalleTareaSurtido (
@@ -341,8 +339,7 @@ CREATE TABLE dbo.DetalleEmbarque (
 )
 GO
 CREATE TABLE dbo.DetalleOrdenPresurtido (
-    idproducto varchar(50) NOT NULL,
-    CONSTRAINT PK_DetalleOrdenPresurtido PRIMARY KEY (idproducto)
+    idproducto varchar(50)
 )
 GO
 CREATE TABLE dbo.DetalleSalida (
@@ -409,7 +406,7 @@ CREATE TABLE dbo.DetalleTareaEmpaque (
 )
 GO
 CREATE TABLE dbo.DetalleTareaIngreso (
-    IDTarea varchar(50) NOT NULL,
+    IDTarea varchar(50),
     IDBodega bigint,
     IDCompania bigint,
     IDTipoIngreso int,
@@ -419,12 +416,11 @@ CREATE TABLE dbo.DetalleTareaIngreso (
     IDConjunto varchar(50),
     IDUbicacionOrigen bigint,
     IDUbicacionDestino bigint,
-    IDAnden int,
-    CONSTRAINT PK_DetalleTareaIngreso PRIMARY KEY (IDTarea)
+    IDAnden int
 )
 GO
 CREATE TABLE dbo.DetalleTareaResurtido (
-    IDTarea varchar(50) NOT NULL,
+    IDTarea varchar(50),
     IDCompania bigint,
     IDProducto varchar(50),
     IDBodega bigint,
@@ -444,12 +440,11 @@ CREATE TABLE dbo.DetalleTareaResurtido (
     IDUsuario varchar(50),
     IDEquipo int,
     IDEstadoTarea int,
-    FechaHoraTraspaso datetime,
-    CONSTRAINT PK_DetalleTareaResurtido PRIMARY KEY (IDTarea)
+    FechaHoraTraspaso datetime
 )
 GO
 CREATE TABLE dbo.DetalleTareaSurtido (
-    IDTarea varchar(50) NOT NULL,
+    IDTarea varchar(50),
     IDBodega bigint,
     IDCompania bigint,
     IDTipoMovimiento int,
@@ -485,8 +480,7 @@ CREATE TABLE dbo.DetalleTareaSurtido (
     SurtidoInterno varchar(100),
     Fase smallint,
     AplicaSurtidoConsolidado varchar(100),
-    EtiquetaMaestra varchar(50),
-    CONSTRAINT PK_DetalleTareaSurtido PRIMARY KEY (IDTarea)
+    EtiquetaMaestra varchar(50)
 )
 GO
 CREATE TABLE dbo.DocumentoSalida (
@@ -745,15 +739,14 @@ CREATE TABLE dbo.ProductoSustituto (
 )
 GO
 CREATE TABLE dbo.ProductoTarea (
-    IDBodega bigint NOT NULL,
-    IDProducto varchar(50) NOT NULL,
-    IDUbicacionActual bigint NOT NULL,
-    IDEstadoTarea int NOT NULL,
-    IDConjunto varchar(50) NOT NULL,
+    IDBodega bigint,
+    IDProducto varchar(50),
+    IDUbicacionActual bigint,
+    IDEstadoTarea int,
+    IDConjunto varchar(50),
     IDUbicacionFinal int,
     CantidadTransito float,
-    Lote varchar(50),
-    CONSTRAINT PK_ProductoTarea PRIMARY KEY (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDConjunto)
+    Lote varchar(50)
 )
 GO
 CREATE TABLE dbo.RegistroSurtido (

@@ -538,17 +538,16 @@ CREATE TABLE dbo.ImpresionEtiquetas (
 )
 GO
 CREATE TABLE dbo.InventarioBodega (
-    IDBodega bigint NOT NULL,
-    IDCompania bigint NOT NULL,
-    IDProducto varchar(50) NOT NULL,
-    IDTipoContenedor int NOT NULL,
-    IDEstadoCalidad varchar(50) NOT NULL,
-    LoteInterno varchar(50) NOT NULL,
-    CajaXConjunto int NOT NULL,
-    UnidadXCaja float NOT NULL,
+    IDBodega bigint,
+    IDCompania bigint,
+    IDProducto varchar(50),
+    IDTipoContenedor int,
+    IDEstadoCalidad varchar(50),
+    LoteInterno varchar(50),
+    CajaXConjunto int,
+    UnidadXCaja float,
     Asignado float,
-    Inventario float,
-    CONSTRAINT PK_InventarioBodega PRIMARY KEY (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja)
+    Inventario float
 )
 GO
 CREATE TABLE dbo.InventarioInicial (
@@ -635,14 +634,13 @@ CREATE TABLE dbo.RotacionABC (
 )
 GO
 CREATE TABLE dbo.RotacionSector (
-    IDRotacionABC int NOT NULL,
+    IDRotacionABC int,
     IDBodega bigint,
     IDNave int,
     IDArea int,
     IDSector int,
     Capacidad varchar(100),
-    Prioridad varchar(100),
-    CONSTRAINT PK_RotacionSector PRIMARY KEY (IDRotacionABC)
+    Prioridad varchar(100)
 )
 GO
 CREATE TABLE dbo.TipoEtiqueta (
@@ -711,18 +709,17 @@ CREATE TABLE dbo.UbicacionInventario (
 )
 GO
 CREATE TABLE dbo.UbicacionProductoInventario (
-    IDBodega bigint NOT NULL,
-    IDUbicacion bigint NOT NULL,
-    IDCompania bigint NOT NULL,
-    IDProducto varchar(50) NOT NULL,
-    FechaCaducidad datetime NOT NULL,
-    LoteProveedor varchar(50) NOT NULL,
-    LoteFabricante varchar(50) NOT NULL,
+    IDBodega bigint,
+    IDUbicacion bigint,
+    IDCompania bigint,
+    IDProducto varchar(50),
+    FechaCaducidad datetime,
+    LoteProveedor varchar(50),
+    LoteFabricante varchar(50),
     IDEstadoInventario int,
     Cantidad float,
     CajaXConjunto varchar(100),
-    UnidadXCaja varchar(100),
-    CONSTRAINT PK_UbicacionProductoInventario PRIMARY KEY (IDBodega, IDUbicacion, IDCompania, IDProducto, FechaCaducidad, LoteProveedor, LoteFabricante)
+    UnidadXCaja varchar(100)
 )
 GO
 CREATE TABLE dbo.UbicacionProductoInventarioSis (

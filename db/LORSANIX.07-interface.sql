@@ -141,8 +141,8 @@ CREATE TABLE dbo.DetalleImportacionXML (
 )
 GO
 CREATE TABLE dbo.DetalleIngresoExportacion (
-    IDEstadoInterfaz int NOT NULL,
-    IDDocumentoIngreso varchar(50) NOT NULL,
+    IDEstadoInterfaz int,
+    IDDocumentoIngreso varchar(50),
     IDBodega bigint,
     IDEstadoCalidad varchar(50),
     IDRecepcionTransporte varchar(50),
@@ -171,8 +171,7 @@ CREATE TABLE dbo.DetalleIngresoExportacion (
     IDEstadoIngreso int,
     IVA float,
     IEPS float,
-    DocumentoAlternativo varchar(100),
-    CONSTRAINT PK_DetalleIngresoExportacion PRIMARY KEY (IDEstadoInterfaz, IDDocumentoIngreso)
+    DocumentoAlternativo varchar(100)
 )
 GO
 CREATE TABLE dbo.DetalleIngresoImportacion (
@@ -226,10 +225,10 @@ CREATE TABLE dbo.DetallePresentaciones (
 )
 GO
 CREATE TABLE dbo.DetalleSalidaExportacion (
-    IDDocumentoSalida varchar(50) NOT NULL,
-    IDEmbarque varchar(50) NOT NULL,
-    IDOpcionExportacion int NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDDocumentoSalida varchar(50),
+    IDEmbarque varchar(50),
+    IDOpcionExportacion int,
+    IDEstadoInterfaz int,
     IDDetalleSalida bigint,
     IDSubDetalleSalida bigint,
     IDCompania bigint,
@@ -250,13 +249,12 @@ CREATE TABLE dbo.DetalleSalidaExportacion (
     CantidadCargada float,
     Observacion varchar(500),
     Nota1 varchar(500),
-    Nota2 varchar(500),
-    CONSTRAINT PK_DetalleSalidaExportacion PRIMARY KEY (IDDocumentoSalida, IDEmbarque, IDOpcionExportacion, IDEstadoInterfaz)
+    Nota2 varchar(500)
 )
 GO
 CREATE TABLE dbo.DetalleSalidaExportacionHist (
-    IDDocumentoSalida varchar(50) NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDDocumentoSalida varchar(50),
+    IDEstadoInterfaz int,
     IDDetalleSalida bigint,
     IDSubDetalleSalida bigint,
     IDCompania bigint,
@@ -279,12 +277,11 @@ CREATE TABLE dbo.DetalleSalidaExportacionHist (
     Observacion varchar(500),
     Nota1 varchar(500),
     Nota2 varchar(500),
-    IDOpcionExportacion int,
-    CONSTRAINT PK_DetalleSalidaExportacionHist PRIMARY KEY (IDDocumentoSalida, IDEstadoInterfaz)
+    IDOpcionExportacion int
 )
 GO
 CREATE TABLE dbo.DetalleSalidaImportacion (
-    IDDocumentoSalida varchar(50) NOT NULL,
+    IDDocumentoSalida varchar(50),
     IDDetalleSalida bigint,
     IDSubDetalleSalida bigint,
     IDCompania bigint,
@@ -308,15 +305,14 @@ CREATE TABLE dbo.DetalleSalidaImportacion (
     Nota2 varchar(500),
     FacturaCliente varchar(100),
     IDEstadoInterfaz int,
-    IDEstadoIngreso int,
-    CONSTRAINT PK_DetalleSalidaImportacion PRIMARY KEY (IDDocumentoSalida)
+    IDEstadoIngreso int
 )
 GO
 CREATE TABLE dbo.DetalleSurtidoExportacion (
-    IDEmbarque varchar(50) NOT NULL,
-    IDDocumentoSalida varchar(50) NOT NULL,
-    IDOpcionExportacion int NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDEmbarque varchar(50),
+    IDDocumentoSalida varchar(50),
+    IDOpcionExportacion int,
+    IDEstadoInterfaz int,
     IDBodega bigint,
     IDCompania bigint,
     IDDetalleEmbarque int,
@@ -340,8 +336,7 @@ CREATE TABLE dbo.DetalleSurtidoExportacion (
     IDTipoContenedor int,
     Precio float,
     Nota1 varchar(500),
-    Nota2 varchar(500),
-    CONSTRAINT PK_DetalleSurtidoExportacion PRIMARY KEY (IDEmbarque, IDDocumentoSalida, IDOpcionExportacion, IDEstadoInterfaz)
+    Nota2 varchar(500)
 )
 GO
 CREATE TABLE dbo.DistribucionIngresoExportacion (
@@ -383,8 +378,8 @@ CREATE TABLE dbo.DoctoMovtoInternoExportacion (
 )
 GO
 CREATE TABLE dbo.DocumentoIngresoExportacion (
-    IDDocumentoIngreso varchar(50) NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDDocumentoIngreso varchar(50),
+    IDEstadoInterfaz int,
     IDBodega bigint,
     IDCompania bigint,
     IDTipoIngreso int,
@@ -402,8 +397,7 @@ CREATE TABLE dbo.DocumentoIngresoExportacion (
     Nota1 varchar(500),
     Nota2 varchar(500),
     IDClaseMotivoAjuste int,
-    IDMotivoAjuste int,
-    CONSTRAINT PK_DocumentoIngresoExportacion PRIMARY KEY (IDDocumentoIngreso, IDEstadoInterfaz)
+    IDMotivoAjuste int
 )
 GO
 CREATE TABLE dbo.DocumentoIngresoImportacion (
@@ -428,9 +422,9 @@ CREATE TABLE dbo.DocumentoIngresoImportacion (
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaExportacion (
-    IDDocumentoSalida varchar(50) NOT NULL,
-    IDOpcionExportacion int NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDDocumentoSalida varchar(50),
+    IDOpcionExportacion int,
+    IDEstadoInterfaz int,
     IDBodega bigint,
     IDCompania bigint,
     IDTipoSalida int,
@@ -451,13 +445,12 @@ CREATE TABLE dbo.DocumentoSalidaExportacion (
     Nota2 varchar(500),
     IDEstatusPedido int,
     IDRuta int,
-    IDTipoIngreso int,
-    CONSTRAINT PK_DocumentoSalidaExportacion PRIMARY KEY (IDDocumentoSalida, IDOpcionExportacion, IDEstadoInterfaz)
+    IDTipoIngreso int
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaExportacionHist (
-    IDDocumentoSalida varchar(50) NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDDocumentoSalida varchar(50),
+    IDEstadoInterfaz int,
     Cantidad float,
     IDBodega bigint,
     IDCompania bigint,
@@ -477,12 +470,11 @@ CREATE TABLE dbo.DocumentoSalidaExportacionHist (
     Nota1 varchar(500),
     Nota2 varchar(500),
     IDOpcionExportacion int,
-    IDEstatusPedido int,
-    CONSTRAINT PK_DocumentoSalidaExportacionHist PRIMARY KEY (IDDocumentoSalida, IDEstadoInterfaz)
+    IDEstatusPedido int
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaImportacion (
-    IDDocumentoSalida varchar(50) NOT NULL,
+    IDDocumentoSalida varchar(50),
     IDBodega bigint,
     IDCompania bigint,
     IDTipoSalida int,
@@ -504,8 +496,7 @@ CREATE TABLE dbo.DocumentoSalidaImportacion (
     IDEstadoInterfaz int,
     IDRuta int,
     IDEstadoIngreso int,
-    IDProcedencia int,
-    CONSTRAINT PK_DocumentoSalidaImportacion PRIMARY KEY (IDDocumentoSalida)
+    IDProcedencia int
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaRemisionExportacion (
@@ -543,8 +534,8 @@ CREATE TABLE dbo.logServicios (
 )
 GO
 CREATE TABLE dbo.MovimientoInternoExportacion (
-    IDDocumentoMovimientoInterno varchar(50) NOT NULL,
-    IDEstadoInterfaz int NOT NULL,
+    IDDocumentoMovimientoInterno varchar(50),
+    IDEstadoInterfaz int,
     IDDetalleMovimientoInterno int,
     IDBodega bigint,
     IDCompania bigint,
@@ -563,8 +554,7 @@ CREATE TABLE dbo.MovimientoInternoExportacion (
     FechaCaducidad datetime,
     iddocumentosalida varchar(50),
     idestadocalidadentra int,
-    idestadocalidadsale int,
-    CONSTRAINT PK_MovimientoInternoExportacion PRIMARY KEY (IDDocumentoMovimientoInterno, IDEstadoInterfaz)
+    idestadocalidadsale int
 )
 GO
 CREATE TABLE dbo.OrigenImportacion (

@@ -1,0 +1,30 @@
+-- LORSANIX seed: one company, one warehouse, one user in the Administrador role, sequences for them.
+-- The user's password is stored as Usuario_Class stores it: FormsAuthentication.HashPasswordForStoringInConfigFile(password, "MD5").
+
+INSERT INTO dbo.Compania (IDCompania, NMonico, Nombre, RazonSocial, Pais) VALUES (1, 'CIA1', 'Compania 1', 'Compania 1', 'Mexico');
+INSERT INTO dbo.Bodega (IDBodega, NMonico, Nombre, RazonSocial, Pais) VALUES (1, 'BOD1', 'Bodega 1', 'Bodega 1', 'Mexico');
+INSERT INTO dbo.BodegaCompania (IDBodega, IDCompania) VALUES (1, 1);
+INSERT INTO dbo.Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno) VALUES ('ADMIN', 1, 1, '20991231', '0B1E70FD850E54B20F79877B2361F7BF', 'Administrador', 'LORSANIX');
+INSERT INTO dbo.UsuarioRol (IDUsuario, IDRol) VALUES ('ADMIN', 1);
+INSERT INTO dbo.UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) VALUES ('ADMIN', 1, 1, 'SI');
+INSERT INTO dbo.PermisoBodega (IDUsuario, IDBodega) VALUES ('ADMIN', 1);
+INSERT INTO dbo.UnidadMedida (IDUnidadMedida, Nombre, Unidad) VALUES ('PZA', 'Pieza', 'PZA');
+GO
+INSERT INTO dbo.SecuenciaCitaTransporte (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'T', 0);
+INSERT INTO dbo.SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'C', 0);
+INSERT INTO dbo.SecuenciaContenedor (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'K', 0);
+INSERT INTO dbo.SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'I', 0);
+INSERT INTO dbo.SecuenciaDocumentoSalida (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'S', 0);
+INSERT INTO dbo.SecuenciaEmbarque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'E', 0);
+INSERT INTO dbo.SecuenciaEmpaque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'P', 0);
+INSERT INTO dbo.SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'L', 0);
+INSERT INTO dbo.SecuenciaPresurtido (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'R', 0);
+INSERT INTO dbo.SecuenciaRecepcionTransporte (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'V', 0);
+INSERT INTO dbo.SecuenciaTarea (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'A', 0);
+INSERT INTO dbo.SecuenciaMovimientoInterno (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'M', 0);
+INSERT INTO dbo.SecDoctoIngresoAlternativo (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'N', 0);
+INSERT INTO dbo.SecDoctoSalidaAlternativo (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'O', 0);
+INSERT INTO dbo.SecuenciaMovtoIntAlternativo (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'Q', 0);
+INSERT INTO dbo.SecuenciaEtiquetaMaestra (IDBodega, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 0, '20261214', 'G', 0);
+INSERT INTO dbo.SecuenciaBitacora (IDBodega, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 0, '20261214', 'B', 0);
+GO
