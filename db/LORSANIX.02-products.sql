@@ -96,11 +96,6 @@ CREATE TABLE dbo.Compania (
     DestinatarioWMS varchar(100),
     DestinatarioInterfaz varchar(100),
     LogoCia varchar(100),
-    Compania varchar(100),
-    IDUbicacion bigint,
-    IDConjunto varchar(50),
-    IDProducto varchar(50),
-    IDEstadoCalidad varchar(50),
     CONSTRAINT PK_Compania PRIMARY KEY (IDCompania)
 )
 GO

@@ -377,19 +377,7 @@ CREATE TABLE dbo.DetalleSalida (
     Nota1 varchar(500),
     Nota2 varchar(500),
     FacturaCliente varchar(100),
-    IDDestino varchar(50),
-    IDBodega bigint,
     Mensaje varchar(max),
-    IDTipoSalida int,
-    IDOrigen varchar(50),
-    Cantidad float,
-    IDPrioridad int,
-    IDTipoBackOrder int,
-    DocumentoReferencia varchar(100),
-    FechaDocumento datetime,
-    FechaInicio datetime,
-    FechaFin datetime,
-    FechaCaducidad datetime,
     CONSTRAINT PK_DetalleSalida PRIMARY KEY (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida)
 )
 GO
