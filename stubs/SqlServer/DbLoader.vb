@@ -1,0 +1,47 @@
+' Stand-in for Microsoft SQL Server: creates the databases from the T-SQL files of a db/ folder
+' (batches separated by GO lines), run through the same translator, when they are empty.
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports MySqlConnector
+
+Public Module DbLoader
+    Public Sub LoadIfEmpty(dir As String, schema As SchemaCache)
+        Dim db = schema.MapDatabase(schema.DefaultDatabase)
+        Using c As New MySqlConnection(schema.ConnString)
+            c.Open()
+            Using cmd As New MySqlCommand("SELECT COUNT(*) FROM information_schema.TABLES WHERE TABLE_SCHEMA = @d", c)
+                cmd.Parameters.AddWithValue("@d", db)
+                If Convert.ToInt64(cmd.ExecuteScalar()) > 0 Then
+                    Console.WriteLine("database " & db & " already has tables; db/ not loaded")
+                    Return
+                End If
+            End Using
+        End Using
+        Dim files = Directory.GetFiles(dir, "*.sql").OrderBy(Function(f) f, StringComparer.Ordinal).ToList()
+        Dim ok = 0, failed = 0
+        Dim be As New Backend(schema.ConnString, schema)
+        Using c As New MySqlConnection(schema.ConnString)
+            c.Open()
+            Using cmd As New MySqlCommand("CREATE DATABASE IF NOT EXISTS `" & db & "`", c) : cmd.ExecuteNonQuery() : End Using
+        End Using
+        be.Open(db)
+        For Each f In files
+            Dim text = File.ReadAllText(f)
+            Dim batches = Regex.Split(text, "^\s*GO\s*;?\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+            For Each b In batches
+                If b.Trim() = "" Then Continue For
+                Dim w As New TdsWriter()
+                Dim err = be.ExecuteForLoad(b)
+                If err Is Nothing Then
+                    ok += 1
+                Else
+                    failed += 1
+                    Console.Error.WriteLine("db load " & Path.GetFileName(f) & ": " & err & " :: " & Left(b.Trim().Replace(vbLf, " "), 200))
+                End If
+            Next
+        Next
+        schema.Invalidate()
+        be.Dispose()
+        Console.WriteLine("db/ loaded into " & db & ": " & ok & " batches, " & failed & " failed")
+    End Sub
+End Module
