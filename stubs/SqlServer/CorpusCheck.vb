@@ -15,7 +15,7 @@ Public Module CorpusCheck
     End Function
 
     Public Function Run(path As String, schema As SchemaCache, mysql As String) As Integer
-        Dim total = 0, excepted = 0, parseFail = 0, parseFailOrig = 0, transFail = 0, runFail = 0, ok = 0
+        Dim artefact = 0, total = 0, excepted = 0, parseFail = 0, parseFailOrig = 0, transFail = 0, runFail = 0, ok = 0
         Dim kinds As New Dictionary(Of String, Integer)
         Dim report As New List(Of String)
         Dim be As Backend = Nothing
@@ -59,6 +59,9 @@ Public Module CorpusCheck
             End Try
             If err Is Nothing Then
                 ok += 1
+            ElseIf Regex.IsMatch(sample, "\b(col_x|tbl_x|DateTime)\b") OrElse (err.Contains("Unknown table") AndAlso Not Regex.IsMatch(sample, "\bFROM\b", RegexOptions.IgnoreCase)) Then
+                artefact += 1
+                report.Add(id & " ARTEFACT " & file & ":" & ln & " " & err)
             Else
                 runFail += 1
                 Dim k = Regex.Replace(err, "'[^']*'", "'..'")
@@ -72,7 +75,7 @@ Public Module CorpusCheck
         Console.WriteLine("statements: " & total & ", excepted (broken on SQL Server too): " & excepted)
         Console.WriteLine("parse failures: " & parseFail & " (of which ScriptDom-ok in the corpus: " & parseFailOrig & ")")
         Console.WriteLine("translate failures: " & transFail)
-        If be IsNot Nothing Then Console.WriteLine("run failures: " & runFail)
+        If be IsNot Nothing Then Console.WriteLine("run failures: " & runFail & " (plus " & artefact & " that fail on rebuild placeholders col_x/tbl_x/DateTime or are fragments without FROM)")
         Console.WriteLine("ok: " & ok)
         For Each kv In kinds.OrderByDescending(Function(x) x.Value)
             Console.WriteLine(kv.Value.ToString().PadLeft(6) & "  " & kv.Key)

@@ -1050,6 +1050,17 @@ Public Class Translator
         Return t.Text
     End Function
 
+    Private Shared Function IsWordChar(c As Char) As Boolean
+        Return Char.IsLetterOrDigit(c) OrElse c = "_"c OrElse c = "`"c OrElse c = "@"c OrElse c = "#"c OrElse c = "'"c
+    End Function
+
+    ' Appends, keeping a blank between two words that the source wrote glued ("0AND", "2and").
+    Private Shared Sub Put(sb As StringBuilder, text As String)
+        If text.Length = 0 Then Return
+        If sb.Length > 0 AndAlso IsWordChar(sb(sb.Length - 1)) AndAlso IsWordChar(text(0)) Then sb.Append(" "c)
+        sb.Append(text)
+    End Sub
+
     Public Function RenderDefault(f As TSqlFragment) As String
         If f Is Nothing Then Return ""
         Dim toks = f.ScriptTokenStream
@@ -1057,11 +1068,11 @@ Public Class Translator
         Dim pos = f.FirstTokenIndex
         For Each c In Children(f)
             If c.FirstTokenIndex < pos Then Continue For
-            For i = pos To c.FirstTokenIndex - 1 : sb.Append(Tok(toks(i))) : Next
-            sb.Append(Rx(c))
+            For i = pos To c.FirstTokenIndex - 1 : Put(sb, Tok(toks(i))) : Next
+            Put(sb, Rx(c))
             pos = c.LastTokenIndex + 1
         Next
-        For i = pos To f.LastTokenIndex : sb.Append(Tok(toks(i))) : Next
+        For i = pos To f.LastTokenIndex : Put(sb, Tok(toks(i))) : Next
         Return sb.ToString()
     End Function
 
@@ -1106,7 +1117,7 @@ Public Class Translator
                 Dim b = CType(f, BinaryQueryExpression)
                 Dim op = b.BinaryQueryExpressionType.ToString().ToUpperInvariant() & If(b.All, " ALL", "")
                 Return UnionPart(b.FirstQueryExpression) & " " & op & " " & UnionPart(b.SecondQueryExpression) &
-                    If(b.OrderByClause IsNot Nothing, " " & Rx(b.OrderByClause), "")
+                    If(b.OrderByClause IsNot Nothing, " " & UnionOrderBy(b), "")
             Case TypeOf f Is QueryParenthesisExpression
                 Return "(" & Rx(CType(f, QueryParenthesisExpression).QueryExpression) & ")"
             Case TypeOf f Is FunctionCall : Return FuncCall(CType(f, FunctionCall))
@@ -1130,6 +1141,8 @@ Public Class Translator
                 End Select
             Case TypeOf f Is BinaryExpression : Return BinExpr(CType(f, BinaryExpression))
             Case TypeOf f Is InPredicate : Return InPred(CType(f, InPredicate))
+            Case TypeOf f Is ExistsPredicate : Return "EXISTS (" & Rx(CType(f, ExistsPredicate).Subquery.QueryExpression) & ")"
+            Case TypeOf f Is ScalarSubquery : Return "(" & Rx(CType(f, ScalarSubquery).QueryExpression) & ")"
             Case TypeOf f Is SubqueryComparisonPredicate
                 Dim s = CType(f, SubqueryComparisonPredicate)
                 If HasTop(s.Subquery.QueryExpression) Then
@@ -1179,6 +1192,39 @@ Public Class Translator
         Dim s = String.Join(".", ids.Select(Function(i) Qt(i)))
         If c.ColumnType = ColumnType.Wildcard Then s &= ".*"
         Return s
+    End Function
+
+    ' ORDER BY of a UNION names the first SELECT's output columns: T-SQL also takes A.Col there.
+    Private Function UnionOrderBy(b As BinaryQueryExpression) As String
+        Dim first As QueryExpression = b
+        While TypeOf first Is BinaryQueryExpression OrElse TypeOf first Is QueryParenthesisExpression
+            If TypeOf first Is BinaryQueryExpression Then first = CType(first, BinaryQueryExpression).FirstQueryExpression Else first = CType(first, QueryParenthesisExpression).QueryExpression
+        End While
+        Dim names As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        Dim spec = TryCast(first, QuerySpecification)
+        If spec IsNot Nothing Then
+            For Each e In spec.SelectElements.OfType(Of SelectScalarExpression)()
+                Dim cr = TryCast(e.Expression, ColumnReferenceExpression)
+                If cr Is Nothing OrElse cr.MultiPartIdentifier Is Nothing Then Continue For
+                Dim key = String.Join(".", cr.MultiPartIdentifier.Identifiers.Select(Function(i) i.Value))
+                If Not names.ContainsKey(key) Then names(key) = If(e.ColumnName IsNot Nothing, e.ColumnName.Value, cr.MultiPartIdentifier.Identifiers.Last().Value)
+            Next
+        End If
+        Dim parts As New List(Of String)
+        For Each o In b.OrderByClause.OrderByElements
+            Dim cr = TryCast(o.Expression, ColumnReferenceExpression)
+            Dim x As String
+            If cr IsNot Nothing AndAlso cr.MultiPartIdentifier IsNot Nothing AndAlso cr.MultiPartIdentifier.Identifiers.Count > 1 Then
+                Dim key = String.Join(".", cr.MultiPartIdentifier.Identifiers.Select(Function(i) i.Value))
+                x = Qt(If(names.ContainsKey(key), names(key), cr.MultiPartIdentifier.Identifiers.Last().Value))
+            Else
+                x = Rx(o.Expression)
+            End If
+            If o.SortOrder = SortOrder.Descending Then x &= " DESC"
+            If o.SortOrder = SortOrder.Ascending Then x &= " ASC"
+            parts.Add(x)
+        Next
+        Return "ORDER BY " & String.Join(", ", parts)
     End Function
 
     Private Function UnionPart(q As QueryExpression) As String
