@@ -41,6 +41,12 @@ Public Class Backend
         End Using
     End Sub
 
+    Public Function Scalar(sql As String) As Object
+        Using cmd As New MySqlCommand(sql, _conn)
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
     Public Sub BeginTransaction()
         Exec("START TRANSACTION")
         _inTran = True
@@ -53,11 +59,21 @@ Public Class Backend
         Exec("ROLLBACK")
         _inTran = False
     End Sub
+    Private ReadOnly _tempTables As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+
+    ' sp_reset_connection (pooled connection handed out again): no open transaction, no #tables.
     Public Sub ResetConnection()
         Try
             If _inTran Then Rollback()
+            DropTempTables()
         Catch
         End Try
+    End Sub
+
+    Public Sub DropTempTables()
+        If _tempTables.Count = 0 Then Return
+        Exec("DROP TEMPORARY TABLE IF EXISTS " & String.Join(", ", _tempTables.Select(Function(t) "`" & t & "`")))
+        _tempTables.Clear()
     End Sub
 
     Public Shared Function Literal(v As Object) As String
@@ -116,6 +132,16 @@ Public Class Backend
         Return Nothing
     End Function
 
+    Private _current As MySqlCommand
+
+    Public Sub Cancel()
+        Try
+            Dim c = _current
+            If c IsNot Nothing Then c.Cancel()
+        Catch
+        End Try
+    End Sub
+
     Private Sub RunUnit(u As SqlUnit, w As TdsWriter, doneTok As Byte)
         If u.Kind = UnitKind.Use Then
             Dim db = _schema.MapDatabase(u.Sql)
@@ -126,8 +152,12 @@ Public Class Backend
             Return
         End If
         If u.Kind = UnitKind.Nothing Then Return
+        For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(u.Sql, "CREATE TEMPORARY TABLE `([^`]+)`")
+            _tempTables.Add(m.Groups(1).Value)
+        Next
         Using cmd As New MySqlCommand(u.Sql, _conn)
             cmd.CommandTimeout = 0
+            _current = cmd
             Using rdr = cmd.ExecuteReader()
                 Do
                     If rdr.FieldCount > 0 Then
@@ -142,6 +172,7 @@ Public Class Backend
                 Dim affected = rdr.RecordsAffected
                 If u.Kind = UnitKind.Dml Then w.Done(doneTok, &H11, u.CurCmd, Math.Max(0, affected))
             End Using
+            _current = Nothing
         End Using
         If u.Kind = UnitKind.Ddl Then _schema.Invalidate()
         If u.AfterSql IsNot Nothing Then

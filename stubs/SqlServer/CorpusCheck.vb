@@ -52,8 +52,14 @@ Public Module CorpusCheck
             If be Is Nothing Then ok += 1 : Continue For
             Dim err As String
             Try
+                be.Exec("SET @__errmsg = NULL")
+                be.DropTempTables()
                 be.Exec("START TRANSACTION")
                 err = be.ExecuteForLoad(sample)
+                If err Is Nothing Then
+                    Dim caught = be.Scalar("SELECT @__errmsg")
+                    If caught IsNot Nothing AndAlso Not IsDBNull(caught) Then err = "caught in TRY/CATCH: " & CStr(caught)
+                End If
             Finally
                 Try : be.Exec("ROLLBACK") : Catch : End Try
             End Try

@@ -61,31 +61,66 @@ Public Class TdsSession
         _spid = spid
     End Sub
 
-    Public Sub Run()
+    ' A reader thread takes the client's messages off the socket, so that an attention (cancel,
+    ' timeout) can stop the running MariaDB query; this thread answers them in order.
+    Private ReadOnly _queue As New System.Collections.Concurrent.BlockingCollection(Of (Type As Byte, Status As Byte, Msg As Byte()))
+    Private _busy As Boolean
+    Private _attn As Boolean
+    Private _attnAcked As Boolean
+
+    Private Sub ReadLoop()
         Try
             Do
                 Dim status As Byte
                 Dim type As Byte
                 Dim msg = ReadMessage(type, status)
                 If msg Is Nothing Then Exit Do
+                If type = 6 Then
+                    _attn = True
+                    If _busy AndAlso _backend IsNot Nothing Then _backend.Cancel()
+                End If
+                _queue.Add((type, status, msg))
+            Loop
+        Catch ex As Exception
+        Finally
+            _queue.CompleteAdding()
+        End Try
+    End Sub
+
+    Public Sub Run()
+        Dim reader As New Thread(AddressOf ReadLoop)
+        reader.IsBackground = True
+        reader.Start()
+        Try
+            For Each item In _queue.GetConsumingEnumerable()
+                Dim type = item.Type, status = item.Status, msg = item.Msg
+                If type = 6 Then
+                    If _attnAcked Then
+                        _attnAcked = False
+                    Else
+                        Dim a As New TdsWriter()
+                        a.Done(&HFD, &H20, 0, 0)
+                        Send(a)
+                    End If
+                    _attn = False
+                    Continue For
+                End If
                 If (status And &H8) <> 0 AndAlso _backend IsNot Nothing Then _backend.ResetConnection()
+                _busy = True
                 Select Case type
                     Case 18 : HandlePrelogin(msg)
                     Case 16 : HandleLogin(msg)
                     Case 1 : HandleBatch(msg)
                     Case 3 : HandleRpc(msg)
                     Case 14 : HandleTransactionManager(msg)
-                    Case 6
-                        Dim w As New TdsWriter()
-                        w.Done(&HFD, &H20, 0, 0)
-                        Send(w)
                     Case Else
                         Dim w As New TdsWriter()
                         w.ErrorToken(4002, "Unsupported TDS packet type " & type, 20)
                         w.Done(&HFD, 2, 0, 0)
                         Send(w)
                 End Select
-            Loop
+                _busy = False
+            Next
         Catch ex As IOException
         Catch ex As SocketException
         Catch ex As Exception
@@ -124,6 +159,12 @@ Public Class TdsSession
     End Function
 
     Private Sub Send(w As TdsWriter, Optional packetType As Byte = 4)
+        If _attn AndAlso _busy Then
+            ' the client gave up on this request: acknowledge the attention instead of answering
+            w = New TdsWriter()
+            w.Done(&HFD, &H20, 0, 0)
+            _attnAcked = True
+        End If
         Dim data = w.ToArray()
         Dim max = _packetSize - 8
         Dim off = 0

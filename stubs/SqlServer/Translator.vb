@@ -1069,6 +1069,11 @@ Public Class Translator
         For Each c In Children(f)
             If c.FirstTokenIndex < pos Then Continue For
             For i = pos To c.FirstTokenIndex - 1 : Put(sb, Tok(toks(i))) : Next
+            If TypeOf c Is ExistsPredicate Then
+                ' ScriptDom sometimes leaves the EXISTS keyword outside the predicate's tokens
+                Dim t = sb.ToString().TrimEnd()
+                If t.EndsWith("EXISTS", StringComparison.OrdinalIgnoreCase) Then sb.Length = t.Length - 6
+            End If
             Put(sb, Rx(c))
             pos = c.LastTokenIndex + 1
         Next
@@ -1141,7 +1146,10 @@ Public Class Translator
                 End Select
             Case TypeOf f Is BinaryExpression : Return BinExpr(CType(f, BinaryExpression))
             Case TypeOf f Is InPredicate : Return InPred(CType(f, InPredicate))
-            Case TypeOf f Is ExistsPredicate : Return "EXISTS (" & Rx(CType(f, ExistsPredicate).Subquery.QueryExpression) & ")"
+            Case TypeOf f Is BooleanNotExpression : Return "NOT " & Rx(CType(f, BooleanNotExpression).Expression)
+            Case TypeOf f Is ExistsPredicate
+                Dim ex = CType(f, ExistsPredicate)
+                Return "EXISTS (" & Rx(ex.Subquery.QueryExpression) & ")"
             Case TypeOf f Is ScalarSubquery : Return "(" & Rx(CType(f, ScalarSubquery).QueryExpression) & ")"
             Case TypeOf f Is SubqueryComparisonPredicate
                 Dim s = CType(f, SubqueryComparisonPredicate)
