@@ -1,5 +1,10 @@
 ' Stands in for ASP.NET's mobile controls (System.Web.UI.MobileControls.MobilePage), which Mono lacks.
 ' The page renders one HTML form holding the active mobile Form; the other Forms keep their state but are not shown.
+' Markup: <%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+'   <mobile:Form id="frmX" runat="server"><mobile:Panel id="PanelX" runat="server">
+'     <mobile:DeviceSpecific id="DeviceSpecific1" runat="server"><Choice><ContentTemplate>
+'       <mobile:TextBox id="txtX" runat="server" /> <mobile:Command id="cmdX" runat="server" OnClick="cmdX_Click" Text="Aceptar" />
+'     </ContentTemplate></Choice></mobile:DeviceSpecific></mobile:Panel></mobile:Form>
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
@@ -10,6 +15,7 @@ Namespace System.Web.UI.MobileControls
         Inherits Page
 
         Private _htmlForm As HtmlForm
+        Private _activated As Boolean
 
         ' Every control of the markup goes into one server-side HTML form, so view state and postbacks work.
         Protected Overrides Sub AddParsedSubObject(ByVal obj As Object)
@@ -47,6 +53,7 @@ Namespace System.Web.UI.MobileControls
                 ViewState("ActiveForm") = value.ID
                 If old IsNot value Then
                     If old IsNot Nothing Then old.RaiseDeactivate()
+                    _activated = True
                     value.RaiseActivate()
                 End If
             End Set
@@ -54,10 +61,11 @@ Namespace System.Web.UI.MobileControls
 
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             MyBase.OnLoad(e)
-            ' On the first request the first Form becomes active.
+            ' On the first request the form shown (the first, unless Load chose another) is activated.
             Dim f As Form = ActiveForm
-            If Not IsPostBack AndAlso ViewState("ActiveForm") Is Nothing AndAlso f IsNot Nothing Then
+            If Not IsPostBack AndAlso Not _activated AndAlso f IsNot Nothing Then
                 ViewState("ActiveForm") = f.ID
+                _activated = True
                 f.RaiseActivate()
             End If
         End Sub
