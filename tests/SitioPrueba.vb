@@ -21,7 +21,11 @@ Public Class SitioPrueba
 
     Public Shared Function Crea(ByVal RutaSitio As String) As SitioPrueba
         Dim Bin As String = Path.Combine(RutaSitio, "bin")
-        File.Copy(GetType(SitioPrueba).Assembly.Location, Path.Combine(Bin, Path.GetFileName(GetType(SitioPrueba).Assembly.Location)), True)
+        Dim Propia As String = Path.GetDirectoryName(GetType(SitioPrueba).Assembly.Location)
+        For Each Archivo As String In Directory.GetFiles(Propia, "*.dll")
+            Dim Nombre As String = Path.GetFileName(Archivo)
+            If Nombre.StartsWith("LORSANIX.Tests") OrElse Nombre.StartsWith("xunit") Then File.Copy(Archivo, Path.Combine(Bin, Nombre), True)
+        Next
         Return CType(ApplicationHost.CreateApplicationHost(GetType(SitioPrueba), "/LORSANIX", RutaSitio), SitioPrueba)
     End Function
 
@@ -37,6 +41,17 @@ Public Class SitioPrueba
     Private Function ObtenSesion(ByVal IDCliente As String) As SessionStateItemCollection
         If Not Sesiones.ContainsKey(IDCliente) Then Sesiones(IDCliente) = New SessionStateItemCollection
         Return Sesiones(IDCliente)
+    End Function
+
+    ' Runs a test method inside the site's domain (its web.config, its HttpRuntime); "" when it passes.
+    Public Function Corre(ByVal Clase As String, ByVal Metodo As String) As String
+        Try
+            Dim Tipo As Type = GetType(SitioPrueba).Assembly.GetType(Clase)
+            Tipo.GetMethod(Metodo).Invoke(Activator.CreateInstance(Tipo), Nothing)
+            Return ""
+        Catch ex As Reflection.TargetInvocationException
+            Return ex.InnerException.ToString()
+        End Try
     End Function
 
     ' Serves one request; returns status, location and the HTML written.

@@ -6,7 +6,7 @@ export MONO_IOMAP=all
 dotnet build -nologo -v q LORSANIX.Tests.vbproj || exit 1
 PKGS="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
 RUNNER="$PKGS/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-mono "$RUNNER" bin/LORSANIX.Tests.dll -noappdomain -noshadow -xml bin/results.xml "$@"
+mono "$RUNNER" bin/LORSANIX.Tests.dll -noshadow -xml bin/results.xml "$@"
 rc=$?
 if [ -f bin/results.xml ]; then
   python3 - <<'PY'
