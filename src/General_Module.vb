@@ -34,6 +34,16 @@ Module General_Module
         Alto = 1
     End Enum
 
+    ''' <summary>
+    ''' Result of Usuario_Class.LogIn, as the login pages read it: 1 signed in, -1 password
+    ''' expired, 0 rejected.
+    ''' </summary>
+    Public Enum Login_Enum
+        Ok = 1
+        CaducoPassword = -1
+        [Error] = 0
+    End Enum
+
     Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
 
 
