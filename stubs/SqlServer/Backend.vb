@@ -119,7 +119,7 @@ Public Class Backend
             Try
                 RunUnit(u, w, doneTok)
             Catch ex As MySqlException
-                w.ErrorToken(MapError(ex), ex.Message, 16)
+                w.ErrorToken(MapError(ex), MapMessage(ex), 16)
                 w.Done(finalTok, 2, 0, 0)
                 Return "mariadb " & ex.Number & ": " & ex.Message
             Catch ex As Exception
@@ -179,6 +179,27 @@ Public Class Backend
             For Each s In u.AfterSql : Exec(s) : Next
         End If
     End Sub
+
+    ' SQL Server's wording for the errors the application shows most.
+    Public Shared Function MapMessage(ex As MySqlException) As String
+        Dim m = ex.Message
+        Dim g As System.Text.RegularExpressions.Match
+        Select Case ex.Number
+            Case 1146
+                g = System.Text.RegularExpressions.Regex.Match(m, "Table '(?:[^.']*\.)?([^']*)'")
+                If g.Success Then Return "Invalid object name '" & g.Groups(1).Value & "'."
+            Case 1054
+                g = System.Text.RegularExpressions.Regex.Match(m, "Unknown column '([^']*)'")
+                If g.Success Then Return "Invalid column name '" & g.Groups(1).Value.Split("."c).Last() & "'."
+            Case 1062
+                g = System.Text.RegularExpressions.Regex.Match(m, "Duplicate entry '(.*)' for key")
+                If g.Success Then Return "Violation of PRIMARY KEY constraint. Cannot insert duplicate key. The duplicate key value is (" & g.Groups(1).Value.Replace("-", ", ") & ")."
+            Case 1064
+                g = System.Text.RegularExpressions.Regex.Match(m, "near '(\S*)")
+                If g.Success Then Return "Incorrect syntax near '" & g.Groups(1).Value & "'."
+        End Select
+        Return m
+    End Function
 
     Public Shared Function MapError(ex As MySqlException) As Integer
         Select Case ex.Number

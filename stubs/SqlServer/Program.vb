@@ -38,6 +38,10 @@ Module Program
             Return CorpusCheck.Run(corpus, schema, Nothing)
         End If
         schema.ConnString = mysql
+        Using c As New MySqlConnector.MySqlConnection(mysql)
+            c.Open()
+            Using cmd As New MySqlConnector.MySqlCommand("CREATE DATABASE IF NOT EXISTS `" & schema.DefaultDatabase & "`", c) : cmd.ExecuteNonQuery() : End Using
+        End Using
         If dbDir IsNot Nothing Then DbLoader.LoadIfEmpty(dbDir, schema)
         If corpus IsNot Nothing Then Return CorpusCheck.Run(corpus, schema, mysql)
         Dim server As New TdsServer(port, Function() New Backend(mysql, schema))

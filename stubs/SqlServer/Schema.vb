@@ -22,17 +22,25 @@ Public Class SchemaCache
     Private ReadOnly _tvfs As New ConcurrentDictionary(Of String, TvfDef)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly _lock As New Object()
 
-    Public Function MapDatabase(db As String) As String
+    Private _databases As HashSet(Of String)
+
+    ' A database name of the code: its alias, itself when MariaDB has it, else the default database
+    ' (on this install the interface database and the fixed names in the code are LORSANIX itself).
+    Public Function MapDatabase(db As String, Optional mustExist As Boolean = True) As String
         If db Is Nothing Then Return Nothing
         Dim m As String = Nothing
         If Aliases.TryGetValue(db.Trim(), m) Then Return m
-        Return db.Trim()
+        If Not mustExist OrElse ConnString Is Nothing Then Return db.Trim()
+        EnsureLoaded()
+        If _databases.Contains(db.Trim()) Then Return db.Trim()
+        Return DefaultDatabase
     End Function
 
     Public Sub Invalidate()
         SyncLock _lock
             _cols = Nothing
             _anyCol = Nothing
+            _databases = Nothing
         End SyncLock
         _tvfs.Clear()
     End Sub
@@ -42,10 +50,16 @@ Public Class SchemaCache
             If _cols IsNot Nothing Then Return
             Dim cols As New Dictionary(Of String, Dictionary(Of String, Char))(StringComparer.OrdinalIgnoreCase)
             Dim anyc As New Dictionary(Of String, Char)(StringComparer.OrdinalIgnoreCase)
+            Dim dbs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             If ConnString IsNot Nothing Then
                 Try
                     Using c As New MySqlConnection(ConnString)
                         c.Open()
+                        Using cmd As New MySqlCommand("SHOW DATABASES", c)
+                            Using r = cmd.ExecuteReader()
+                                While r.Read() : dbs.Add(r.GetString(0)) : End While
+                            End Using
+                        End Using
                         Using cmd As New MySqlCommand("SELECT TABLE_SCHEMA, TABLE_NAME, COLUMN_NAME, DATA_TYPE FROM information_schema.COLUMNS WHERE TABLE_SCHEMA NOT IN ('mysql','information_schema','performance_schema','sys')", c)
                             Using r = cmd.ExecuteReader()
                                 While r.Read()
@@ -70,6 +84,7 @@ Public Class SchemaCache
             End If
             _cols = cols
             _anyCol = anyc
+            _databases = dbs
         End SyncLock
     End Sub
 

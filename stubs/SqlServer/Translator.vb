@@ -255,7 +255,7 @@ Public Class Translator
             Case TypeOf st Is TruncateTableStatement
                 Return "TRUNCATE TABLE " & ObjName(CType(st, TruncateTableStatement).TableName)
             Case TypeOf st Is CreateDatabaseStatement
-                Return "CREATE DATABASE IF NOT EXISTS " & Qt(_schema.MapDatabase(CType(st, CreateDatabaseStatement).DatabaseName.Value))
+                Return "CREATE DATABASE IF NOT EXISTS " & Qt(_schema.MapDatabase(CType(st, CreateDatabaseStatement).DatabaseName.Value, False))
             Case TypeOf st Is AlterTableAddTableElementStatement
                 Return AlterTableAdd(CType(st, AlterTableAddTableElementStatement))
             Case TypeOf st Is AlterTableConstraintModificationStatement
