@@ -65,7 +65,7 @@ Public Module CorpusCheck
             End Try
             If err Is Nothing Then
                 ok += 1
-            ElseIf Regex.IsMatch(sample, "\b(col_x|tbl_x|DateTime)\b") OrElse (err.Contains("Unknown table") AndAlso Not Regex.IsMatch(sample, "\bFROM\b", RegexOptions.IgnoreCase)) Then
+            ElseIf Regex.IsMatch(sample, "\b(col_x|tbl_x|DateTime)\b", RegexOptions.IgnoreCase) OrElse (err.Contains("Unknown table") AndAlso Not Regex.IsMatch(sample, "\bFROM\b", RegexOptions.IgnoreCase)) Then
                 artefact += 1
                 report.Add(id & " ARTEFACT " & file & ":" & ln & " " & err)
             Else
