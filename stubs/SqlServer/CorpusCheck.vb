@@ -55,7 +55,8 @@ Public Module CorpusCheck
                 be.Exec("SET @__errmsg = NULL")
                 be.DropTempTables()
                 be.Exec("START TRANSACTION")
-                err = be.ExecuteForLoad(sample)
+                ' ORDER BY {CampoOrdena} comes as col_x in the corpus: order by the first column instead
+                err = be.ExecuteForLoad(Regex.Replace(sample, "\b(?:[A-Za-z]+\.)?col_x\b", "1", RegexOptions.IgnoreCase))
                 If err Is Nothing Then
                     Dim caught = be.Scalar("SELECT @__errmsg")
                     If caught IsNot Nothing AndAlso Not IsDBNull(caught) Then err = "caught in TRY/CATCH: " & CStr(caught)
@@ -65,7 +66,7 @@ Public Module CorpusCheck
             End Try
             If err Is Nothing Then
                 ok += 1
-            ElseIf Regex.IsMatch(sample, "\b(col_x|tbl_x|DateTime)\b", RegexOptions.IgnoreCase) OrElse (err.Contains("Unknown table") AndAlso Not Regex.IsMatch(sample, "\bFROM\b", RegexOptions.IgnoreCase)) Then
+            ElseIf Regex.IsMatch(sample, "\b(tbl_x|DateTime)\b", RegexOptions.IgnoreCase) OrElse (err.Contains("Unknown table") AndAlso Not Regex.IsMatch(sample, "\bFROM\b", RegexOptions.IgnoreCase)) Then
                 artefact += 1
                 report.Add(id & " ARTEFACT " & file & ":" & ln & " " & err)
             Else
@@ -81,7 +82,7 @@ Public Module CorpusCheck
         Console.WriteLine("statements: " & total & ", excepted (broken on SQL Server too): " & excepted)
         Console.WriteLine("parse failures: " & parseFail & " (of which ScriptDom-ok in the corpus: " & parseFailOrig & ")")
         Console.WriteLine("translate failures: " & transFail)
-        If be IsNot Nothing Then Console.WriteLine("run failures: " & runFail & " (plus " & artefact & " that fail on rebuild placeholders col_x/tbl_x/DateTime or are fragments without FROM)")
+        If be IsNot Nothing Then Console.WriteLine("run failures: " & runFail & " (plus " & artefact & " that fail on rebuild placeholders tbl_x/DateTime or are fragments without FROM)")
         Console.WriteLine("ok: " & ok)
         For Each kv In kinds.OrderByDescending(Function(x) x.Value)
             Console.WriteLine(kv.Value.ToString().PadLeft(6) & "  " & kv.Key)
