@@ -794,6 +794,9 @@ Public Class Translator
             If n <> "max" Then s = "LEFT(" & s & ", " & n & ")"
             Return s
         ElseIf k = "D"c AndAlso KindOf(c.Parameter) = "S"c Then
+            ' A literal already rewritten as 'yyyy-MM-dd HH:mm:ss' (day-first or yyyyMMdd) needs no style.
+            Dim lit = TryCast(c.Parameter, StringLiteral)
+            If lit IsNot Nothing AndAlso NormalizeDate(lit.Value) <> lit.Value Then Return CastTo(x, c.DataType)
             Return "STR_TO_DATE(" & x & ", '" & fmt & "')"
         End If
         Return CastTo(x, c.DataType)
