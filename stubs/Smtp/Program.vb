@@ -45,13 +45,14 @@ Module Program
         Loop
     End Sub
 
-    ''' <summary>The certificate kept in dir, made (self-signed, 127.0.0.1 and localhost) when missing.</summary>
+    ''' <summary>The certificate kept in dir, made (self-signed, 127.0.0.1 and localhost) when missing; its
+    ''' subject differs each time, so that its trust-store file name (subject hash) is new.</summary>
     Private Function CargaCertificado(dir As String) As X509Certificate2
         Dim pfx As String = Path.Combine(dir, "cert.pfx")
         If Not File.Exists(pfx) Then
             Directory.CreateDirectory(dir)
             Using rsa As RSA = RSA.Create(2048)
-                Dim req As New CertificateRequest("CN=127.0.0.1", rsa, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1)
+                Dim req As New CertificateRequest("CN=127.0.0.1, O=LORSANIX SMTP stand-in " & Date.Now.ToString("yyyyMMddHHmmss"), rsa, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1)
                 Dim san As New SubjectAlternativeNameBuilder()
                 san.AddIpAddress(IPAddress.Loopback)
                 san.AddDnsName("localhost")
