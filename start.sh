@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts LORSANIX on http://127.0.0.1:8080/LORSANIX/ : MariaDB and the SQL Server stand-in (which
-# creates the databases from db/ when they are empty), the build, fastcgi-mono-server4 and nginx.
+# creates the databases from db/ when they are empty), the build, the outside systems' stand-ins
+# (stubs/start-outside.sh), fastcgi-mono-server4 and nginx.
 # Stop it with: bash start.sh stop
 set -euo pipefail
 ROOT="$(cd "$(dirname "$0")" && pwd)"
@@ -10,8 +11,10 @@ export MONO_IOMAP=all DEBIAN_FRONTEND=noninteractive
 stop() {
   [ -f $RUN/nginx.pid ] && kill "$(cat $RUN/nginx.pid)" 2>/dev/null || true
   [ -f $RUN/fastcgi.pid ] && kill "$(cat $RUN/fastcgi.pid)" 2>/dev/null || true
-  [ -x "$ROOT/stubs/SqlServer/start.sh" ] && bash "$ROOT/stubs/SqlServer/start.sh" stop || true
-  rm -f $RUN/*.pid
+  bash "$ROOT/stubs/start-outside.sh" stop || true
+  [ -f /tmp/lorsanix-sqlserver.pid ] && kill "$(cat /tmp/lorsanix-sqlserver.pid)" 2>/dev/null || true
+  [ -f /tmp/lorsanix-mariadb/mysqld.pid ] && kill "$(cat /tmp/lorsanix-mariadb/mysqld.pid)" 2>/dev/null || true
+  rm -f $RUN/nginx.pid $RUN/fastcgi.pid /tmp/lorsanix-sqlserver.pid
 }
 if [ "${1:-}" = "stop" ]; then stop; exit 0; fi
 
@@ -27,6 +30,7 @@ mkdir -p $RUN/config $RUN/etiquetas $RUN/packinglist $RUN/easywms $RUN/basculas 
 
 bash "$ROOT/stubs/SqlServer/start.sh"
 (cd "$ROOT/src" && dotnet build -nologo -v q)
+bash "$ROOT/stubs/start-outside.sh"
 
 stop_web() { [ -f $RUN/nginx.pid ] && kill "$(cat $RUN/nginx.pid)" 2>/dev/null || true; [ -f $RUN/fastcgi.pid ] && kill "$(cat $RUN/fastcgi.pid)" 2>/dev/null || true; }
 stop_web
