@@ -153,11 +153,11 @@ Public Class Bodega
 
         ' This runs on every request, postbacks included. Response.Redirect ends the response, so
         ' nothing after this runs for a denied user.
-        If Seguridad.Valida(User.Identity.Name, Session("Rol"), producto:=1, modulo:=5, proceso:=38) = False Then
+        If Seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 38) = False Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
             ' The add button needs the separate Agregar right on top of read access.
-            cmdAlta.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), producto:=1, modulo:=5, proceso:=38, accion:=TipoAcceso.Agregar)
+            cmdAlta.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 38, TipoAcceso.Agregar)
         End If
 
         Seguridad = Nothing

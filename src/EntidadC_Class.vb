@@ -61,6 +61,7 @@ Public Class EntidadC_Class
         UsoAnden = 54
         UsoUbicacion = 55
         TipoPDF = 56
+        Salida = 20
     End Enum
 
     Private _NombreCampo As String

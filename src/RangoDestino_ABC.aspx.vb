@@ -307,7 +307,7 @@ Public Class RangoDestino_ABC
 
         If Not Seguridad.Valida(User.Identity.Name, _
                                 Session("Rol"), _
-                                SubSistemas.Catalogos, _
+                                Sistemas.LORSANIX, SubSistemas.Catalogos, _
                                Catalogos.RangoDestino) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
@@ -324,12 +324,12 @@ Public Class RangoDestino_ABC
             (Request.QueryString.Get("PosXf") <> "0") And _
             (Request.QueryString.Get("PosYi") <> "0") And _
             (Request.QueryString.Get("PosYf") <> "0") Then
-                cmdAceptar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Modificar)
+                cmdAceptar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), Sistemas.LORSANIX, SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Modificar)
             Else
-                cmdAceptar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Agregar)
+                cmdAceptar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), Sistemas.LORSANIX, SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Agregar)
             End If
 
-            cmdBorrar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Borrar)
+            cmdBorrar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), Sistemas.LORSANIX, SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Borrar)
         End If
         Seguridad = Nothing
     End Sub

@@ -338,12 +338,12 @@ Partial Class Secuencia
 
         ' Response.Redirect ends the response here, so nothing else on the page runs for a denied
         ' user.
-        If Not oSeguridad.Valida(User.Identity.Name, CInt(Session("Rol")), General_Module.Sistema.Catalogos, IDModulo, IDOpcion) Then
+        If Not oSeguridad.Valida(User.Identity.Name, CInt(Session("Rol")), General_Module.Sistema, IDModulo, IDOpcion) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
             ' The add button is shown only with the Alta permission for the same module and
             ' option.
-            Me.cmdAlta.Visible = oSeguridad.Valida(User.Identity.Name, CInt(Session("Rol")), Sistema.Catalogos, IDModulo, IDOpcion, AccionesOpciones.Alta)
+            Me.cmdAlta.Visible = oSeguridad.Valida(User.Identity.Name, CInt(Session("Rol")), Sistema, IDModulo, IDOpcion, AccionesOpciones.Alta)
         End If
 
         oSeguridad = Nothing

@@ -241,7 +241,7 @@ Public Class Permiso
     Public Function EliminaPermiso(ByVal _IDModulo As Integer, ByVal _IDSubmodulo As Integer, ByVal _IDProceso As Integer) As Boolean
         Dim objPermiso As New Permiso_Class
         objPermiso.IDProceso = _IDProceso
-        ' Must match Sistema.SistemaLORSANIX.
+        ' Must match General_Module.Sistema.
         objPermiso.IDSistema = 1 ' LORSANIX
         objPermiso.IDModulo = _IDModulo
         objPermiso.IDSubModulo = _IDSubmodulo
@@ -305,7 +305,7 @@ Public Class Permiso
 
 
         If Not objSeg.Valida(User.Identity.Name, Session("Rol"), _
-                             Sistema.SistemaLORSANIX, _
+                             Sistema, _
                              6, _
                              12) Then
             ' Response.Redirect ends the response here, so no event handler runs for a failed

@@ -212,13 +212,13 @@ Public Class Nave
 
         ' This runs on every request, postbacks included, so grid events are also checked.
         ' Response.Redirect ends the request here.
-        If Not oSecurity.Valida(User.Identity.Name, Session("Rol"), Sistema.LORSANIX, _
+        If Not oSecurity.Valida(User.Identity.Name, Session("Rol"), Sistema, _
                                 MenuSistema.Administracion_Seccion, MenuSeccion.Administracion_Naves) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
             ' Only users with Alta permission see the add button. It is re-checked on every
             ' request.
-            cmdAlta.Visible = oSecurity.Valida(User.Identity.Name, Session("Rol"), Sistema.LORSANIX, _
+            cmdAlta.Visible = oSecurity.Valida(User.Identity.Name, Session("Rol"), Sistema, _
                                 MenuSistema.Administracion_Seccion, MenuSeccion.Administracion_Naves, Permiso.Alta)
         End If
         oSecurity = Nothing
