@@ -88,7 +88,7 @@ Partial Public Class Common_Class
     End Enum
 
     Public Enum TPantalla
-        TipoTransporteCajon = 123
+        TipoTransporteCajon = 126
     End Enum
 
     Public Enum TPermiso

@@ -222,3 +222,9 @@ Namespace Nomade.NBase.Enumeraciones
         Web = 1
     End Enum
 End Namespace
+
+Public Class Rol_Class
+    Public Enum TipoRol
+        Lectura = 1
+    End Enum
+End Class

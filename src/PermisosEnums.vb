@@ -132,7 +132,7 @@ Public Enum PaginasClave
 End Enum
 
 Public Enum Pantalla
-    c_ProcesoSubmodulo = 182
+    c_ProcesoSubmodulo = 184
 End Enum
 
 Public Enum PermisoID

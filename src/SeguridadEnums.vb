@@ -273,7 +273,7 @@ Partial Public Class Seguridad_Class
     End Enum
 
     Public Enum TiposAdministracion
-        SubModulo = 179
+        SubModulo = 176
     End Enum
 
     Public Enum Validacion
