@@ -88,7 +88,7 @@ Partial Public Class Common_Class
     End Enum
 
     Public Enum TPantalla
-        TipoTransporteCajon = 126
+        TipoTransporteCajon = 107
     End Enum
 
     Public Enum TPermiso

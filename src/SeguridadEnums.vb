@@ -273,7 +273,7 @@ Partial Public Class Seguridad_Class
     End Enum
 
     Public Enum TiposAdministracion
-        SubModulo = 176
+        SubModulo = 188
     End Enum
 
     Public Enum Validacion
