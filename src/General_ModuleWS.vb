@@ -109,7 +109,7 @@ Module General_ModuleWS
         Dim ValorElemento As String = Nothing
         Dim i As Integer
         Try
-            Dim xmlDoc As New Xml.XmlDocument
+            Dim xmlDoc As New System.Xml.XmlDocument
             Dim xNodos As XmlNodeList
             Dim xNodo As XmlNode
             xmlDoc.Load(RutaArchivo)
