@@ -24,6 +24,10 @@ Public Class Embarque_Class
         PorLiberar
         PorAnden
     End Enum
+    ' IDEstadoEmbarque of the EstadoEmbarque rows: a shipment is applied (released to picking) at 3.
+    Public Enum EstadoEmbarque
+        Aplicado = 3
+    End Enum
     'Tipos de opciones a buscar
     Private Enum TipoBusqueda
         IDEmbarque

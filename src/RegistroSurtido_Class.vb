@@ -577,7 +577,8 @@ Partial Public Class RegistroSurtido_Class
 
     ''' <summary>
     ''' Builds a delete for every record that matches the chosen key. With DeEmbarque, all records of
-    ''' one shipment line are removed, whatever their document line.
+    ''' one shipment line are removed, whatever their document line; with CamionRemision, all records
+    ''' of the document in IDDocumentoSalida.
     ''' </summary>
     Private Function _CreaCadenaElimina(ByVal OpcionElimina As TipoElimina) As String
 
@@ -587,6 +588,8 @@ Partial Public Class RegistroSurtido_Class
             Case TipoElimina.DeEmbarque
                 nCadena &= " WHERE IDEmbarque = '" & _EscapaTexto(IDEmbarque) & "'"
                 nCadena &= " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
+            Case TipoElimina.CamionRemision
+                nCadena &= " WHERE IDDocumentoSalida = '" & _EscapaTexto(IDDocumentoSalida) & "'"
         End Select
 
 

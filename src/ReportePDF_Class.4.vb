@@ -347,7 +347,7 @@ Partial Public Class ReportePDF_Class
 
 
     Public Function GetUserName() As String
-        If TypeOf (My.User.CurrentPrincipal) Is Security.Principal.WindowsPrincipal Then
+        If TypeOf (My.User.CurrentPrincipal) Is System.Security.Principal.WindowsPrincipal Then
             Dim parts As String() = Split(My.User.Name, "\")
             Dim username As String = parts(1)
             Return username

@@ -45,6 +45,45 @@ Public Class Resurtido_Class
         CreadoPorResurtidoAPasilloSurtido = 43       'Ajuste de Conjunto a reabastecer a pasillo de surtido
         UbicacionPorReabastoAPasillodeSurtido = 57
     End Enum
+
+    ' Ids of the lookup tables as the SQL of Tarea_Class and DetalleTareaResurtido_Class uses them
+    ' for restocking (Tarea type 6; state 4 queued, 5 in process, 8 transfer confirmed).
+    Private Enum TiposTareas
+        ReabastodelPasillodeSurtido = 6
+        Traspaso = 6
+    End Enum
+
+    Private Enum EstadosTarea
+        Encolada = 4
+        EnProceso = 5
+        EnAnalisis = 7
+        TraspasoConfirmado = 8
+    End Enum
+
+    Private Enum EstadosArmado
+        Abierto = 1
+        En_Tarea = 2
+    End Enum
+
+    Private Enum UsoUbicacion
+        Almacen = 1
+        PasillodeSurtido = 2
+    End Enum
+
+    Private Enum TipoUbicacion
+        Pasillo = 3
+    End Enum
+
+    Private Enum EstadosUbicacion
+        DisponibleReabasto = 1
+        Restringida = 2
+    End Enum
+
+    Private Enum TipoReposicion
+        Armados = 1
+        Cajas = 2
+        Piezas = 3
+    End Enum
 #End Region
 
 #Region "Propiedades"

@@ -159,19 +159,19 @@ Partial Public Class Salida_Class
 
     Private Sub RevisaValoresDetEmb()
         ' These fallbacks apply only to fields still empty after the configured defaults.
-        If DetalleEmbarque.IDEstadoEmbarque = Nothing Then DetalleEmbarque.IDEstadoEmbarque = EstadoEmbarque_Class.EstadoEmbarque.Creado
+        If DetalleEmbarque.IDEstadoEmbarque = Nothing Then DetalleEmbarque.IDEstadoEmbarque = EstadoEmbarque.Creado
 
-        If DetalleEmbarque.IDTipoAgrupacion = Nothing Then DetalleEmbarque.IDTipoAgrupacion = TipoAgrupacion_Class.TipoAgrupacion.Ninguno
+        If DetalleEmbarque.IDTipoAgrupacion = Nothing Then DetalleEmbarque.IDTipoAgrupacion = TipoAgrupacion.Consolidado
 
-        If DetalleEmbarque.IDTipoSecuenciaCarga = Nothing Then DetalleEmbarque.IDTipoSecuenciaCarga = TipoSecuenciaCarga_Class.TipoSecuenciaCarga.OrigenDestino
+        If DetalleEmbarque.IDTipoSecuenciaCarga = Nothing Then DetalleEmbarque.IDTipoSecuenciaCarga = TipoSecuenciaCarga.PorDestino
 
-        If DetalleEmbarque.IDEstadoSurtido = Nothing Then DetalleEmbarque.IDEstadoSurtido = EstadoSurtido_Class.EstadoSurtido.SinSurtir
+        If DetalleEmbarque.IDEstadoSurtido = Nothing Then DetalleEmbarque.IDEstadoSurtido = EstadoSurtido.PorSurtir
 
-        If DetalleEmbarque.IDEstadoCarga = Nothing Then DetalleEmbarque.IDEstadoCarga = EstadoCarga_Class.EstadoCarga.SinCargar
+        If DetalleEmbarque.IDEstadoCarga = Nothing Then DetalleEmbarque.IDEstadoCarga = EstadoCarga.PorCargar
 
-        If DetalleEmbarque.IDEstadoPresurtido = Nothing Then DetalleEmbarque.IDEstadoPresurtido = EstadoPresurtido_Class.EstadoPresurtido.SinPresurtir
+        If DetalleEmbarque.IDEstadoPresurtido = Nothing Then DetalleEmbarque.IDEstadoPresurtido = EstadoPresurtido.PorPresurtir
 
-        If DetalleEmbarque.IDEstadoEmpaque = Nothing Then DetalleEmbarque.IDEstadoEmpaque = EstadoEmpaque_Class.EstadoEmpaque.SinEmpacar
+        If DetalleEmbarque.IDEstadoEmpaque = Nothing Then DetalleEmbarque.IDEstadoEmpaque = EstadoEmpaque.SinEmpacar
 
         If DetalleEmbarque.CargaPiso = Nothing Then DetalleEmbarque.CargaPiso = "SI"
         If DetalleEmbarque.CargaCamion = Nothing Then DetalleEmbarque.CargaCamion = "NO"
@@ -474,15 +474,15 @@ Salir:
             ' The new unit is claimed first, so a unit already taken fails before the previous
             ' unit is released. If a later step fails, the new unit stays in LE until the
             ' transaction is rolled back.
-            If _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.Libre Then
-                _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.LE
+            If _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar Then
+                _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.Asignado
                 _UnidadTransporte.Modifica()
                 If _UnidadTransporte.Err = False Then
                     'Libera unidad anterior
                     _UnidadTransporte.IDUnidadTransporte = _IDUnidadTransporte
                     _UnidadTransporte.SeleccionaProceso()
                     If _UnidadTransporte.Err = False Then
-                        _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.Libre
+                        _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar
                         _UnidadTransporte.Modifica()
                         If _UnidadTransporte.Err = False Then
                             _Err = False
@@ -515,8 +515,8 @@ Salir:
         If _UnidadTransporte.Err = False Then
             ' A previous unit in any state other than LE is left unchanged, with no error and _Err
             ' untouched.
-            If _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.LE Then
-                _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.Libre
+            If _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.Asignado Then
+                _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar
                 _UnidadTransporte.Modifica()
                 If _UnidadTransporte.Err = False Then
                     _Err = False
@@ -540,8 +540,8 @@ Salir:
         _UnidadTransporte.IDUnidadTransporte = DetalleEmbarque.IDUnidadTransporte
         _UnidadTransporte.SeleccionaProceso()
         If _UnidadTransporte.Err = False Then
-            If _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.Libre Then
-                _UnidadTransporte.IDEstadoUnidadTransporte = UnidadTransporte_Class.EstadoUnidadTransporte.LE
+            If _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar Then
+                _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.Asignado
                 _UnidadTransporte.Modifica()
                 If _UnidadTransporte.Err = False Then
                     _Err = False
@@ -615,8 +615,8 @@ Salir:
         If _Anden.Err = False Then
             ' The new dock must be Libre. It is occupied before the previous dock is freed, so a
             ' busy dock fails with nothing released.
-            If _Anden.IDEstadoAnden = Anden_Class.EstadoAnden.Libre Then
-                _Anden.IDEstadoAnden = Anden_Class.EstadoAnden.Ocupado
+            If _Anden.IDEstadoAnden = EstadoAnden.Libre Then
+                _Anden.IDEstadoAnden = EstadoAnden.Ocupado
                 _Anden.Modifica()
                 If _Anden.Err = False Then
                     'Libera anden anterior
@@ -624,7 +624,7 @@ Salir:
                     _Anden.IDAnden = _IDAnden
                     _Anden.SeleccionaProceso()
                     If _Anden.Err = False Then
-                        _Anden.IDEstadoAnden = Anden_Class.EstadoAnden.Libre
+                        _Anden.IDEstadoAnden = EstadoAnden.Libre
                         _Anden.Modifica()
                         If _Anden.Err = False Then
                             _Err = False
@@ -658,8 +658,8 @@ Salir:
         _Anden.IDAnden = DetalleEmbarque.IDAnden
         _Anden.SeleccionaProceso()
         If Not _Anden.Err Then
-            If _Anden.IDEstadoAnden = Anden_Class.EstadoAnden.Libre Then
-                _Anden.IDEstadoAnden = Anden_Class.EstadoAnden.Ocupado
+            If _Anden.IDEstadoAnden = EstadoAnden.Libre Then
+                _Anden.IDEstadoAnden = EstadoAnden.Ocupado
                 _Anden.Modifica()
                 If Not _Anden.Err Then
                     _Err = False

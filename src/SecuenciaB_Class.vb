@@ -144,6 +144,81 @@ Partial Public Class SecuenciaB_Class
         _ErrorStr = Cnn.ErrorStr
     End Sub
     ''' <summary>
+    ''' Columns and names that _SeleccionaProceso reads; the sequence table is S.
+    ''' </summary>
+    Private Function _CadenaSelecciona() As String
+        Dim sql As String = "SELECT S.IDBodega, B.Nombre AS NombreBodega,"
+        sql = sql & " S.IDPeriodoSecuencia, PS.Nombre AS NombrePeriodo, S.Secuencia,"
+        sql = sql & " S.FechaInicioSecuencia, S.Prefijo, S.ValorInicial"
+        sql = sql & " FROM " & _NombreTabla & " AS S"
+        sql = sql & " INNER JOIN Bodega AS B ON S.IDBodega = B.IDBodega"
+        sql = sql & " INNER JOIN PeriodoSecuencia AS PS ON S.IDPeriodoSecuencia = PS.IDPeriodoSecuencia"
+        Return sql
+    End Function
+    Private Function _Orden() As String
+        If CampoOrdena = Nothing Or TipoOrdena = Nothing Then Return " ORDER BY S.IDBodega"
+        Return " ORDER BY " & CampoOrdena & " " & TipoOrdena
+    End Function
+    Private Function _Consulta(ByVal sql As String) As DataSet
+        Dim Cnn As Object = TipoDB("strConnSQL")
+        Dim rs As DataSet
+        If _EsTransaccion Then
+            rs = Cnn.SeleccionaDB(sql, _NombreTabla, Comando)
+        Else
+            rs = Cnn.SeleccionaDB(sql, _NombreTabla)
+        End If
+        _Err = Cnn.Err
+        _ErrorStr = Cnn.ErrorStr
+        Return rs
+    End Function
+    Private Function _Selecciona() As DataSet
+        Return _Consulta(_CadenaSelecciona() & _Orden())
+    End Function
+    Private Function _SeleccionaLlave() As DataSet
+        Return _Consulta(_CadenaSelecciona() & " WHERE S.IDBodega = " & IDBodega.ToString)
+    End Function
+    ''' <summary>
+    ''' Rows whose CampoBusca field (a ComboSeleccion name) matches ValorBusca: numbers by value,
+    ''' text by prefix. The text goes in as a parameter.
+    ''' </summary>
+    Private Function _SeleccionaBusca() As DataSet
+        Dim rs As New DataSet
+        Dim sql As String = _CadenaSelecciona() & " WHERE 1 = 1"
+        Select Case CampoBusca
+            Case "IDBodega", "IDPeriodoSecuencia", "Secuencia", "ValorInicial"
+                sql = sql & " AND S." & CampoBusca & " = " & Val(ValorBusca).ToString
+            Case "Bodega"
+                sql = sql & " AND B.Nombre LIKE @Valor"
+            Case "PeriodoSecuencia"
+                sql = sql & " AND PS.Nombre LIKE @Valor"
+            Case "FechaInicioSecuencia", "Prefijo"
+                sql = sql & " AND S." & CampoBusca & " LIKE @Valor"
+        End Select
+        sql = sql & _Orden()
+        Dim cn As System.Data.SqlClient.SqlConnection = TipoDB("strConnSQL").ConectaSqlDB("strConnSQL")
+        Try
+            Dim da As New System.Data.SqlClient.SqlDataAdapter(sql, cn)
+            da.SelectCommand.Parameters.AddWithValue("@Valor", ValorBusca & "%")
+            da.Fill(rs, _NombreTabla)
+            _Err = False
+            _ErrorStr = Nothing
+        Catch deb As System.Data.SqlClient.SqlException
+            Error_Class.ErrorDB(deb, _Err, _ErrorStr)
+        Catch ex As Exception
+            Error_Class.ErrorGral(ex, _Err, _ErrorStr)
+        Finally
+            cn.Dispose()
+        End Try
+        Return rs
+    End Function
+    Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
+        Dim rs As DataSet = _Consulta(_CreaCuentaCondicion(OpcionCuenta, CadenaOuter()))
+        If Not _Err AndAlso rs.Tables(0).Rows.Count > 0 AndAlso Not rs.Tables(0).Rows(0).IsNull("nRegistros") Then
+            Return rs.Tables(0).Rows(0).Item("nRegistros")
+        End If
+        Return 0
+    End Function
+    ''' <summary>
     ''' Also loads the warehouse and period names, which are read-only. No row for IDBodega sets an
     ''' error naming the table and warehouse.
     ''' </summary>

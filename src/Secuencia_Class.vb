@@ -196,6 +196,118 @@ Public Class Secuencia_Class
         _ErrorStr = DB.ErrorStr
     End Sub
     ''' <summary>
+    ''' Columns and names that _SeleccionaProceso reads; the sequence table is S, as the page's sort
+    ''' fields name it.
+    ''' </summary>
+    Private Function _CadenaSelecciona() As String
+        Dim strSQL As String
+
+        strSQL = "SELECT S.IDBodega, B.Nombre AS NombreBodega, S.IDCompania, C.Nombre AS NombreCompania,"
+        strSQL = strSQL & " S.IDPeriodoSecuencia, PS.Nombre AS NombrePeriodo, S.Secuencia,"
+        strSQL = strSQL & " S.FechaInicioSecuencia, S.Prefijo, S.ValorInicial"
+        strSQL = strSQL & " FROM " & _NombreTabla & " AS S"
+        strSQL = strSQL & " INNER JOIN Bodega AS B ON S.IDBodega = B.IDBodega"
+        strSQL = strSQL & " INNER JOIN Compania AS C ON S.IDCompania = C.IDCompania"
+        strSQL = strSQL & " INNER JOIN PeriodoSecuencia AS PS ON S.IDPeriodoSecuencia = PS.IDPeriodoSecuencia"
+        Return strSQL
+    End Function
+    Private Function _Orden() As String
+        If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
+            Return " ORDER BY S.IDBodega, S.IDCompania"
+        End If
+        Return " ORDER BY " & CampoOrdena & " " & TipoOrdena
+    End Function
+    ''' <summary>
+    ''' Rows of the company in IDCompania.
+    ''' </summary>
+    Private Function _Selecciona() As DataSet
+        Dim DB = TipoDB("strConnSQL")
+        Dim DS As DataSet
+        Dim strSQL As String = _CadenaSelecciona() & " WHERE S.IDCompania = " & Me.IDCompania.ToString & _Orden()
+
+        If _EsTransaccion Then
+            DS = DB.SeleccionaDB(strSQL, _NombreTabla, Me.Comando)
+        Else
+            DS = DB.SeleccionaDB(strSQL, _NombreTabla)
+        End If
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
+        Return DS
+    End Function
+    Private Function _SeleccionaLlave() As DataSet
+        Dim DB = TipoDB("strConnSQL")
+        Dim DS As DataSet
+        Dim strSQL As String = _CadenaSelecciona()
+
+        strSQL = strSQL & " WHERE S.IDBodega = " & Me.IDBodega.ToString
+        strSQL = strSQL & " AND S.IDCompania = " & Me.IDCompania.ToString
+
+        If _EsTransaccion Then
+            DS = DB.SeleccionaDB(strSQL, _NombreTabla, Me.Comando)
+        Else
+            DS = DB.SeleccionaDB(strSQL, _NombreTabla)
+        End If
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
+        Return DS
+    End Function
+    ''' <summary>
+    ''' Rows of the company whose CampoBusca field (a ComboSeleccion name) matches ValorBusca: numbers
+    ''' by value, text by prefix. The text goes in as a parameter.
+    ''' </summary>
+    Private Function _SeleccionaBusca() As DataSet
+        Dim DS As New DataSet
+        Dim strSQL As String = _CadenaSelecciona() & " WHERE S.IDCompania = " & Me.IDCompania.ToString
+
+        Select Case CampoBusca
+            Case "IDBodega", "IDCompania", "IDPeriodoSecuencia", "Secuencia", "ValorInicial"
+                strSQL = strSQL & " AND S." & CampoBusca & " = " & Val(ValorBusca).ToString
+            Case "Bodega"
+                strSQL = strSQL & " AND B.Nombre LIKE @Valor"
+            Case "Compania"
+                strSQL = strSQL & " AND C.Nombre LIKE @Valor"
+            Case "PeriodoSecuencia"
+                strSQL = strSQL & " AND PS.Nombre LIKE @Valor"
+            Case "FechaInicioSecuencia", "Prefijo"
+                strSQL = strSQL & " AND S." & CampoBusca & " LIKE @Valor"
+        End Select
+        strSQL = strSQL & _Orden()
+
+        Dim cn As SqlConnection = TipoDB("strConnSQL").ConectaSqlDB("strConnSQL")
+        Try
+            Dim Adaptador As New SqlDataAdapter(strSQL, cn)
+            Adaptador.SelectCommand.Parameters.AddWithValue("@Valor", ValorBusca & "%")
+            Adaptador.Fill(DS, _NombreTabla)
+            _Err = False
+            _ErrorStr = Nothing
+        Catch deb As SqlException
+            Error_Class.ErrorDB(deb, _Err, _ErrorStr)
+        Catch ex As Exception
+            Error_Class.ErrorGral(ex, _Err, _ErrorStr)
+        Finally
+            cn.Dispose()
+        End Try
+        Return DS
+    End Function
+    Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
+        Dim DB = TipoDB("strConnSQL")
+        Dim DS As DataSet
+        Dim nRegistros As Double = 0
+        Dim strSQL As String = _CreaCuentaCondicion(OpcionCuenta, CadenaOuter())
+
+        If _EsTransaccion Then
+            DS = DB.SeleccionaDB(strSQL, _NombreTabla, Me.Comando)
+        Else
+            DS = DB.SeleccionaDB(strSQL, _NombreTabla)
+        End If
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
+        If Not _Err AndAlso DS.Tables(0).Rows.Count > 0 AndAlso Not DS.Tables(0).Rows(0).IsNull("nRegistros") Then
+            nRegistros = DS.Tables(0).Rows(0)("nRegistros")
+        End If
+        Return nRegistros
+    End Function
+    ''' <summary>
     ''' Loads the row for IDBodega and IDCompania, including the display names. No row sets an error
     ''' naming both keys.
     ''' </summary>

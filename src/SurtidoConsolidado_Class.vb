@@ -1173,7 +1173,7 @@ Public Class SurtidoConsolidado_Class
                     ' Every SurteTarea works on this same transaction, so the commit or rollback
                     ' below covers all tasks of the package together.
                     ClaseSurteTarea.oTransaccionDB = TransaccionDB
-                    ClaseSurteTarea.TipoSurtido = SurteTarea_Class.TiposSurtido.Consolidado
+                    ClaseSurteTarea.TipoSurtido = SurteTarea_Class.TiposSurtido.MultiAnden
                     ClaseSurteTarea.DatosSurtido = New DatosSurtido_Class
                     ClaseSurteTarea.IDUsuario = _DatosSurtir.IDUsuario
                     ClaseSurteTarea.Tarea.IDTarea = Registro("IDTarea")

@@ -337,6 +337,18 @@ Public Class Tarea_Class : Inherits EntidadGenerica_Class
         TareasPorCancelar
         TareasPorReprocesar
     End Enum
+    ' Ids of the TipoTarea and EstadoTarea rows as this class's SQL uses them (picking tasks are
+    ' type 5; capturada 1, en proceso 4; cancelled 10, cancellation confirmed 11).
+    Public Enum TipoTarea
+        Surtido = 5
+    End Enum
+    Public Enum EstadoTarea
+        Capturada = 1
+        Pendiente = 3
+        Proceso = 4
+        CanceladaEnAplicacion = 10
+        CanceladaEnConfirmacion = 11
+    End Enum
     Public Enum TipoElimina
         TodoNoEnDetalleSurtido
         TodoDeDetalleEmbarque

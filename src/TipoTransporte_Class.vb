@@ -513,7 +513,7 @@ Public Class TipoTransporte_Class
 
     Private Sub _InicioArchivo(ByVal txtEscritura As System.Xml.XmlTextWriter)
         Try
-            txtEscritura.Formatting = Xml.Formatting.Indented
+            txtEscritura.Formatting = System.Xml.Formatting.Indented
             txtEscritura.Indentation = 1
             txtEscritura.WriteStartDocument(True)
             txtEscritura.WriteStartElement("Unidades")

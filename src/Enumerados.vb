@@ -1,0 +1,33 @@
+Namespace [LIB]
+    ''' <summary>
+    ''' Ids of the lookup rows that PreparacionSurtido_Class writes into Tarea and DetalleTareaSurtido,
+    ''' with the numbers the rest of the code uses for them (TipoTarea 5 picking, EstadoArmado 1,
+    ''' Prioridad 1, EstadoTarea 1 queued for the task processor; IDTipoMovimiento 1 full set,
+    ''' 2 boxes, 3 pieces).
+    ''' </summary>
+    Public Class Enumerados
+
+        Public Enum TipoMovimiento_Enum
+            PICKING_CONJUNTOS = 1
+            PICKING_CAJAS = 2
+            PICKING_PZAS = 3
+        End Enum
+
+        Public Enum TipoTarea_Enum
+            SurtidoSimple = 5
+        End Enum
+
+        Public Enum EstadoTareaArmado_Enum
+            Activo = 1
+        End Enum
+
+        Public Enum StandarPrioridadTareas_Enum
+            PrioridadTipoTareaSurtido = 1
+        End Enum
+
+        Public Enum EstadoTareaSurtido_Enum
+            Programada = 1
+        End Enum
+
+    End Class
+End Namespace
