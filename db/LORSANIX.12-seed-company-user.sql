@@ -1,4 +1,5 @@
--- LORSANIX seed: one company, one warehouse, one user in the Administrador role, sequences for them.
+-- LORSANIX seed: one company, one warehouse, an office user and an RF user in the Administrador role,
+-- sequences for them.
 -- The user's password is stored as Usuario_Class stores it: FormsAuthentication.HashPasswordForStoringInConfigFile(password, "MD5").
 
 INSERT INTO dbo.Compania (IDCompania, NMonico, Nombre, RazonSocial, Pais) VALUES (1, 'CIA1', 'Compania 1', 'Compania 1', 'Mexico');
@@ -8,6 +9,11 @@ INSERT INTO dbo.Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducid
 INSERT INTO dbo.UsuarioRol (IDUsuario, IDRol) VALUES ('ADMIN', 1);
 INSERT INTO dbo.UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) VALUES ('ADMIN', 1, 1, 'SI');
 INSERT INTO dbo.PermisoBodega (IDUsuario, IDBodega) VALUES ('ADMIN', 1);
+-- An operational (RF hand-held) user: IDTipoUsuario 2 is what the RF sign-in accepts.
+INSERT INTO dbo.Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno) VALUES ('OPERADOR', 1, 2, '20991231', '0B1E70FD850E54B20F79877B2361F7BF', 'Operador', 'LORSANIX');
+INSERT INTO dbo.UsuarioRol (IDUsuario, IDRol) VALUES ('OPERADOR', 1);
+INSERT INTO dbo.UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) VALUES ('OPERADOR', 1, 1, 'NO');
+INSERT INTO dbo.PermisoBodega (IDUsuario, IDBodega) VALUES ('OPERADOR', 1);
 INSERT INTO dbo.UnidadMedida (IDUnidadMedida, Nombre, Unidad) VALUES ('PZA', 'Pieza', 'PZA');
 GO
 INSERT INTO dbo.SecuenciaCitaTransporte (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) VALUES (1, 1, 1, 0, '20261214', 'T', 0);

@@ -12,10 +12,13 @@ Public Class Navegador
 
     Public Shared ReadOnly Property Sitio As SitioPrueba
         Get
-            If _Sitio Is Nothing Then
+            If SitioPrueba.Actual IsNot Nothing Then Return SitioPrueba.Actual
+            SyncLock GetType(Navegador)
+                If _Sitio Is Nothing Then
                 Dim Src As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(Navegador).Assembly.Location), "..", "..", "src"))
                 _Sitio = SitioPrueba.Crea(Src)
-            End If
+                End If
+            End SyncLock
             Return _Sitio
         End Get
     End Property
@@ -34,6 +37,14 @@ Public Class Navegador
         Me.IDCliente = "cliente" & Cuenta & Guid.NewGuid().ToString("N").Substring(0, 8)
         Me.Usuario = Usuario
     End Sub
+
+    ' A browser whose user signed in at prs_LogIn (seeded user of db/).
+    Public Shared Function Firmado(Optional ByVal Usuario As String = "ADMIN", Optional ByVal Password As String = "Lorsanix2024") As Navegador
+        Dim N As New Navegador(Usuario)
+        Dim Resultado As String = Sitio.Firma(N.IDCliente, Usuario, Password)
+        If Resultado <> "" Then Throw New Exception(Resultado)
+        Return N
+    End Function
 
     Public Sub PonSesion(ByVal Llave As String, ByVal Valor As Object)
         Sitio.PonSesion(IDCliente, Llave, Valor)
@@ -67,6 +78,14 @@ Public Class Navegador
         Return Envia(Datos)
     End Function
 
+    ' Clicks an image button (the browser posts the click's coordinates).
+    Public Function ClicImagen(ByVal Boton As String) As Navegador
+        Dim Datos As New Dictionary(Of String, String)(Campos)
+        Datos(Boton & ".x") = "1"
+        Datos(Boton & ".y") = "1"
+        Return Envia(Datos)
+    End Function
+
     ' Raises a postback event as __doPostBack(Control, Argumento) does.
     Public Function Evento(ByVal Control As String, Optional ByVal Argumento As String = "") As Navegador
         Dim Datos As New Dictionary(Of String, String)(Campos)
@@ -80,19 +99,19 @@ Public Class Navegador
         For Each Par In Datos
             Partes.Add(HttpUtility.UrlEncode(Par.Key) & "=" & HttpUtility.UrlEncode(If(Par.Value, "")))
         Next
-        Return Pide("POST", Pagina, String.Join("&", Partes))
+        Return Pide("POST", "/LORSANIX/" & Pagina, String.Join("&", Partes))
     End Function
 
     Private Function Pide(ByVal Verbo As String, ByVal Url As String, ByVal Cuerpo As String) As Navegador
         For Saltos As Integer = 1 To 10
+            If Not Url.StartsWith("~") Then
+                Url = New Uri(New Uri("http://127.0.0.1/LORSANIX/" & Pagina), Url).PathAndQuery
+            End If
             Url = Regex.Replace(Url, "^(https?://[^/]+)?/LORSANIX/", "", RegexOptions.IgnoreCase).TrimStart("~"c, "/"c)
             Dim Consulta As String = ""
             If Url.Contains("?") Then
                 Consulta = Url.Substring(Url.IndexOf("?"c) + 1)
                 Url = Url.Substring(0, Url.IndexOf("?"c))
-            End If
-            If Not Url.Contains("/") AndAlso Pagina.Contains("/") AndAlso Verbo = "GET" AndAlso Saltos > 1 Then
-                Url = Pagina.Substring(0, Pagina.LastIndexOf("/"c) + 1) & Url
             End If
             Dim R As String() = Sitio.Procesa(IDCliente, Usuario, Verbo, Url, Consulta, Cuerpo)
             Pagina = Url & If(Consulta <> "", "?" & Consulta, "")

@@ -1,6 +1,9 @@
 Imports System.Runtime.CompilerServices
 Imports System.Web
 
+' One site host for the run, and tests that share the database's rows: no parallel runs.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ' Base of the tests that use the program's classes as the site runs them: a test method called in
 ' the test runner's domain runs itself again in the site's domain (web.config settings, HttpRuntime).
 Public MustInherit Class PruebaEnSitio

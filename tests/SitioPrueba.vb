@@ -15,6 +15,13 @@ Public Class SitioPrueba
 
     Private ReadOnly Sesiones As New Dictionary(Of String, SessionStateItemCollection)
 
+    ' The host of this domain, for tests that run inside the site's domain.
+    Public Shared Actual As SitioPrueba
+
+    Public Sub New()
+        Actual = Me
+    End Sub
+
     Public Overrides Function InitializeLifetimeService() As Object
         Return Nothing
     End Function
@@ -24,7 +31,12 @@ Public Class SitioPrueba
         Dim Propia As String = Path.GetDirectoryName(GetType(SitioPrueba).Assembly.Location)
         For Each Archivo As String In Directory.GetFiles(Propia, "*.dll")
             Dim Nombre As String = Path.GetFileName(Archivo)
-            If Nombre.StartsWith("LORSANIX.Tests") OrElse Nombre.StartsWith("xunit") Then File.Copy(Archivo, Path.Combine(Bin, Nombre), True)
+            If Nombre.StartsWith("LORSANIX.Tests") OrElse Nombre.StartsWith("xunit") Then
+                Try
+                    File.Copy(Archivo, Path.Combine(Bin, Nombre), True)
+                Catch ex As IOException
+                End Try
+            End If
         Next
         Return CType(ApplicationHost.CreateApplicationHost(GetType(SitioPrueba), "/LORSANIX", RutaSitio), SitioPrueba)
     End Function
@@ -41,6 +53,39 @@ Public Class SitioPrueba
     Private Function ObtenSesion(ByVal IDCliente As String) As SessionStateItemCollection
         If Not Sesiones.ContainsKey(IDCliente) Then Sesiones(IDCliente) = New SessionStateItemCollection
         Return Sesiones(IDCliente)
+    End Function
+
+    ' Leaves the session of client IDCliente as prs_LogIn leaves it after a licence that passed:
+    ' password checked by Usuario_Class.LogIn, company and role of the user, a new Sesion row.
+    Public Function Firma(ByVal IDCliente As String, ByVal Usuario As String, ByVal Password As String) As String
+        Dim oUsuario As New LORSANIX.Usuario_Class
+        ' As prs_LogIn's Page_Load does for the identity of the request: ends an earlier session.
+        oUsuario.LogOut(Usuario)
+        oUsuario.IDUsuario = Usuario
+        oUsuario.Password = Password
+        If oUsuario.LogIn(oUsuario) <> 1 Then Return "LogIn: " & oUsuario.ErrorStr
+        Dim Sesion As SessionStateItemCollection = ObtenSesion(IDCliente)
+        Dim oUsuarioCia As New LORSANIX.UsuarioBodegaCompania_Class
+        oUsuarioCia.IDUsuario = Usuario
+        Dim ds As DataSet = oUsuarioCia.Selecciona(LORSANIX.UsuarioBodegaCompania_Class.TipoConsulta.Companias)
+        Sesion("Cia") = CType(ds.Tables(0).Rows(0).Item(0), Long)
+        Sesion("CiaDesc") = ds.Tables(0).Rows(0).Item(1)
+        Dim UsuRol As New LORSANIX.UsuarioRol_Class
+        UsuRol.CampoBusca = "IDUsuario"
+        UsuRol.ValorBusca = Usuario
+        UsuRol.CampoOrdena = "R.Nombre"
+        UsuRol.TipoOrdena = "ASC"
+        Dim dsRol As DataSet = UsuRol.SeleccionaBusca
+        Sesion("Rol") = dsRol.Tables(0).Rows(0).Item("IDRol")
+        Sesion("RolDesc") = dsRol.Tables(0).Rows(0).Item("NombreRol")
+        Dim oSesion As New LORSANIX.Sesion_Class
+        oSesion.IDUsuario = Usuario
+        oSesion.IP = "127.0.0.1"
+        oSesion.IDRol = oSesion.RegresaIDRol(Usuario)
+        oSesion.IniciaSesion()
+        Sesion("IDSesion") = oSesion.RegresaIDSesion
+        Sesion("IDUsuario") = Usuario
+        Return ""
     End Function
 
     ' Runs a test method inside the site's domain (its web.config, its HttpRuntime); "" when it passes.

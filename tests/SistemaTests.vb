@@ -1,0 +1,92 @@
+Imports Xunit
+
+' SYS jobs: start page, menus, sign-out, access checks, error pages.
+Public Class SistemaTests
+    Inherits PruebaEnSitio
+
+    <Fact>
+    Public Sub InicioLlevaAlIndiceConSusMenus()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/default.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Index.aspx", N.Pagina)
+        Assert.Contains("/LORSANIX/Menu/men_IndexCatalogo.aspx", N.Html)
+    End Sub
+
+    <Fact>
+    Public Sub IndiceSinCompaniaCierraLaSesion()
+        Dim N As New Navegador("ADMIN")
+        N.Abre("/LORSANIX/Index.aspx")
+        Assert.Equal(302, N.Estado)
+    End Sub
+
+    <Theory>
+    <InlineData("men_IndexCatalogo", "/LORSANIX/Catalogos/Anden.aspx")>
+    <InlineData("men_IndexEquipo", "/LORSANIX/Catalogos/")>
+    <InlineData("men_IndexManejoFisico", "/LORSANIX/Salidas/")>
+    <InlineData("men_IndexSeguridadSistema", "/LORSANIX/Catalogos/Usuario.aspx")>
+    <InlineData("men_IndexSistema", "/LORSANIX/Catalogos/")>
+    <InlineData("men_IndexVisualizacion", "/LORSANIX/Monitoreo/")>
+    <InlineData("men_IndexTransporte", "/LORSANIX/Cita/")>
+    Public Sub MenuDeAreaMuestraSusEnlaces(ByVal Menu As String, ByVal Enlace As String)
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal(200, N.Estado)
+        Assert.Contains("ADMIN", N.Texto)
+        Assert.Contains(Enlace, N.Html)
+    End Sub
+
+    <Fact>
+    Public Sub MenuDeTransporteLlevaAEmbarques()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Menu/Transporte/men_trans_Embarque.aspx")
+        N.ClicImagen("ImgArmadoEmbarque")
+        Assert.Contains("sld_Embarques.aspx", N.Pagina)
+    End Sub
+
+    <Fact>
+    Public Sub MenuGraficoMuestraLosModulos()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Menu/IndexAyuda.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal(200, N.Estado)
+    End Sub
+
+    <Fact>
+    Public Sub SalirCierraLaSesion()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = Navegador.Firmado()
+        Dim IDSesion As String = CStr(N.LeeSesion("IDSesion"))
+        N.Abre("/LORSANIX/Personal/prs_LogOut.aspx")
+        N.Clic("cmdAceptar")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.NotEqual("", New LORSANIX.DBNew_Class().ObtienePrimerDato("Select FechaHoraFin From Sesion Where IDSesion = " & IDSesion))
+    End Sub
+
+    <Fact>
+    Public Sub PaginaSinPermisoLlevaAAccesoInvalido()
+        Dim N As New Navegador("NADIE")
+        N.PonSesion("Cia", 1L)
+        N.PonSesion("Rol", 999L)
+        N.Abre("/LORSANIX/Personal/prs_DesfirmarUsuario.aspx")
+        Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
+    End Sub
+
+    <Fact>
+    Public Sub DesconectaUnUsuarioFirmado()
+        If EnOtroDominio() Then Return
+        Dim Otro As Navegador = Navegador.Firmado("OPERADOR", "Lorsanix2024")
+        Dim IDSesion As String = CStr(Otro.LeeSesion("IDSesion"))
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Personal/prs_DesfirmarUsuario.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("OPERADOR", N.Texto)
+        Dim Casilla As String = Text.RegularExpressions.Regex.Match(N.Html, "name=""([^""]*chkBorrar)""").Groups(1).Value
+        N.Llena(Casilla, "on").Clic("cmdDesconectar")
+        Assert.Equal("", N.ErrorServidor)
+        Dim DB As New LORSANIX.DBNew_Class
+        Assert.NotEqual("", DB.ObtienePrimerDato("Select FechaHoraFin From Sesion Where IDSesion = " & IDSesion))
+        Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoUsuario From Usuario Where IDUsuario = 'OPERADOR'"))
+    End Sub
+End Class
