@@ -1,8 +1,16 @@
 #!/usr/bin/env bash
-# Builds the program and the tests, runs the tests under Mono, ends with "N passed, N failed".
+# Builds the program and the tests, starts the SQL Server stand-in (MariaDB, database from db/),
+# runs the tests under Mono, ends with "N passed, N failed". Installs mono and MariaDB if missing.
 set -uo pipefail
 cd "$(dirname "$0")"
-export MONO_IOMAP=all
+export MONO_IOMAP=all DEBIAN_FRONTEND=noninteractive
+need=""
+command -v mono >/dev/null || need="$need mono-complete"
+command -v mariadbd >/dev/null || need="$need mariadb-server"
+if [ -n "$need" ]; then apt-get update -q && apt-get install -y -q $need || exit 1; fi
+mkdir -p /tmp/lorsanix/config
+cp ../src/InterfazConfig.xml /tmp/lorsanix/config/InterfazConfig.xml
+bash ../stubs/SqlServer/start.sh || exit 1
 dotnet build -nologo -v q LORSANIX.Tests.vbproj || exit 1
 PKGS="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
 RUNNER="$PKGS/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
