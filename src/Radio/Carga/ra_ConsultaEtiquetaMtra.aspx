@@ -1,0 +1,52 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_ConsultaEtiquetaMtra" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSolEtiquetaMaestra" runat="server">
+  <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtEtiquetaM" runat="server" />
+      <mobile:Command id="cmdRegresar" runat="server" OnClick="cmdRegresar_Click" Text="Regresar" />
+      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSolCantidadProducto" runat="server">
+  <mobile:Panel id="PanelSolCantidadProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsEtiqueta" runat="server">
+</mobile:Form>
+<mobile:Form id="frmConsultaEtiqueta" runat="server">
+  <mobile:Panel id="PanelConsultaEtiqueta" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblIDBodega" runat="server" />
+      <mobile:Label id="lblNombreBodega" runat="server" />
+      <mobile:Label id="lblIDCompania" runat="server" />
+      <mobile:Label id="lblNombreCompania" runat="server" />
+      <mobile:Label id="lblIDAnden" runat="server" />
+      <mobile:Label id="lblNombreAnden" runat="server" />
+      <mobile:Label id="lblNombreEstado" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="Form1" runat="server">
+</mobile:Form>

@@ -1,0 +1,57 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_ConsultaPallet" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSeleccionConjunto" runat="server">
+  <mobile:Panel id="PanelSeleccionConjunto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
+      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmDatosPallet" runat="server">
+  <mobile:Panel id="PanelDatosPallet" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblProductoID" runat="server" />
+      <mobile:Label id="lblProductoDesc" runat="server" />
+      <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label id="lblEstadoCalidadID" runat="server" />
+      <mobile:Label id="lblDoctoIngresoID" runat="server" />
+      <mobile:Label id="lblUbicacionID" runat="server" />
+      <mobile:Label id="lblAreaID" runat="server" />
+      <mobile:Label id="lblSectorID" runat="server" />
+      <mobile:Label id="lblPasilloID" runat="server" />
+      <mobile:Label id="lblLadoID" runat="server" />
+      <mobile:Label id="lblPosX" runat="server" />
+      <mobile:Label id="lblPosY" runat="server" />
+      <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Label id="lblImpresoraOrigen" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConjuntosContenedor" runat="server">
+  <mobile:Panel id="PanelConjuntosContenedor" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olConjuntos" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

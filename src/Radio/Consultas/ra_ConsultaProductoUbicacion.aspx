@@ -1,0 +1,53 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_ConsultaProductoUbicacion" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSeleccionProducto" runat="server">
+  <mobile:Panel id="PanelSeleccionProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+  <mobile:Panel id="PanelConsultaProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olConjuntos" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsultaUbicacion" runat="server">
+  <mobile:Panel id="PanelConsultaUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olUbicaciones" runat="server" />
+      <mobile:ObjectList id="olUbicacionesPS" runat="server" />
+      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsultaConjunto" runat="server">
+</mobile:Form>
+<mobile:Form id="frmSeleccionUbicacion" runat="server">
+  <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtUbicacionID" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

@@ -1,0 +1,150 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_Inventario" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSeleccionCia" runat="server">
+  <mobile:Panel id="PanelSelecionCia" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olCias" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olCias_command" />
+      <mobile:Command id="cmdCancelaInv" runat="server" OnClick="cmdCancelaInv_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaInv2" runat="server" OnClick="cmdCancelaInv2_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionUbicacion" runat="server">
+  <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtUbicacionID" runat="server" />
+      <mobile:Label id="lblCiaDesc_SU" runat="server" />
+      <mobile:Label id="lblConteo" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmacionProducto" runat="server">
+  <mobile:Panel id="PanelConfirmacionProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblConteoConfPro" runat="server" />
+      <mobile:Label id="lblCiaDesc_CP" runat="server" />
+      <mobile:Label id="lblUbicaDes_CP" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionEtiqueta" runat="server">
+  <mobile:Panel id="PanelSeleccionEtiqueta" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtEtiquetaID" runat="server" />
+      <mobile:Label id="lblConteoEtq" runat="server" />
+      <mobile:Label id="lblCiaDesc_SE" runat="server" />
+      <mobile:Label id="lblUbicaDesc_SE" runat="server" />
+      <mobile:Command id="cmdCancelaEtiqueta" runat="server" OnClick="cmdCancelaEtiqueta_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionProducto" runat="server">
+  <mobile:Panel id="PanelSeleccionProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:TextBox id="txtCantidad" runat="server" />
+      <mobile:Label id="lblConteoProd" runat="server" />
+      <mobile:Label id="lblCiaDesc_SP" runat="server" />
+      <mobile:Label id="lblUbicaDesc_SP" runat="server" />
+      <mobile:Label id="lblEtiqueta_SP" runat="server" />
+      <mobile:Command id="cmdCancelarDatosG" runat="server" OnClick="cmdCancelarDatosG_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmProductoCantidad" runat="server">
+  <mobile:Panel id="PanelProductoCantidad" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmDatosGenerales" runat="server">
+  <mobile:Panel id="PanelDatosGenerales" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblCiaID_DG" runat="server" />
+      <mobile:Label id="lblCiaDesc_DG" runat="server" />
+      <mobile:Label id="lblUbicaID_DG" runat="server" />
+      <mobile:Label id="lblUbicaDesc_DG" runat="server" />
+      <mobile:Label id="lblEtiquetalbl" runat="server" />
+      <mobile:Label id="lblEtiqueta_DG" runat="server" />
+      <mobile:Label id="lblProductoID_DG" runat="server" />
+      <mobile:Label id="lblProductoDesc_DG" runat="server" />
+      <mobile:TextBox id="txtEdoCalID" runat="server" />
+      <mobile:TextBox id="txtTipoContenedorID" runat="server" />
+      <mobile:TextBox id="txtLoteF" runat="server" />
+      <mobile:TextBox id="txtLoteP" runat="server" />
+      <mobile:TextBox id="txtUnidadCaja" runat="server" />
+      <mobile:TextBox id="txtCajaXConjunto" runat="server" />
+      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
+      <mobile:TextBox id="txtFechaRA" runat="server" />
+      <mobile:Label id="lblConteo_DG" runat="server" />
+      <mobile:Label id="lblEdoCalidadID" runat="server" />
+      <mobile:Label id="lblTipoContenedorID" runat="server" />
+      <mobile:Label id="lblLoteF" runat="server" />
+      <mobile:Label id="lblLoteP" runat="server" />
+      <mobile:Label id="lblUnidadCaja" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Label id="lblFechaCaducidad" runat="server" />
+      <mobile:Label id="lblFechaRA" runat="server" />
+      <mobile:Command id="cmdAcepta_CCU" runat="server" OnClick="cmdAcepta_CCU_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancela_CCU" runat="server" OnClick="cmdCancela_CCU_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaDatosG" runat="server" OnClick="cmdAceptaDatosG_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaSupervisor" runat="server" OnClick="cmdAceptaSupervisor_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaEtiqueta" runat="server" OnClick="cmdAceptaEtiqueta_Click" Text="Aceptar" />
+      <mobile:Command id="cmdHayProductoNO" runat="server" OnClick="cmdHayProductoNO_Click" Text="HayProductoNO" />
+      <mobile:Command id="cmdHayProductoSI" runat="server" OnClick="cmdHayProductoSI_Click" Text="HayProductoSI" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdPrimerConteo" runat="server" OnClick="cmdPrimerConteo_Click" Text="PrimerConteo" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmDatosSupervisor" runat="server">
+  <mobile:Panel id="PanelDatosSupervisor" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtUsuarioID" runat="server" />
+      <mobile:TextBox id="txtPassword" runat="server" Password="True" />
+      <mobile:TextBox id="txtEtiquetaSup" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNumeroConteo" runat="server">
+  <mobile:Panel id="PanelNumeroConteo" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblCiaID" runat="server" />
+      <mobile:Command id="cmdSegundoConteo" runat="server" OnClick="cmdSegundoConteo_Click" Text="SegundoConteo" />
+      <mobile:Command id="cmdTercerConteo" runat="server" OnClick="cmdTercerConteo_Click" Text="TercerConteo" />
+      <mobile:Command id="cmdCuartoConteo" runat="server" OnClick="cmdCuartoConteo_Click" Text="CuartoConteo" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmaCerrarUbicacion" runat="server">
+  <mobile:Panel id="PanelConfirmaCerrarUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblConteo_CCU" runat="server" />
+      <mobile:Label id="lblCompaniaDes_CCU" runat="server" />
+      <mobile:Label id="lblUbicacionDes_CCU" runat="server" />
+      <mobile:Label id="lblMensaje_CCU" runat="server" />
+      <mobile:Label id="lblMensaje2_CCU" runat="server" />
+      <mobile:Command id="cmdCerrarUbicacion" runat="server" OnClick="cmdCerrarUbicacion_Click" Text="CerrarUbicacion" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

@@ -1,0 +1,161 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_InventarioCiclico_Original" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSeleccionUbicacion" runat="server">
+  <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtUbicacionID" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionProducto" runat="server">
+  <mobile:Panel id="PanelSeleccionProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:Label id="lblUbicaDesc_SP" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmaCerrarUbicacion" runat="server">
+  <mobile:Panel id="PanelConfirmaCerrarUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblUbicacionDes_CCU" runat="server" />
+      <mobile:Label id="lblMensaje_CCU" runat="server" />
+      <mobile:Label id="lblMensaje2_CCU" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmExisteProducto" runat="server">
+  <mobile:Panel id="PanelExisteProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblUbicaDes_EP" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmCantidadProducto" runat="server">
+  <mobile:Panel id="PanelCantidadProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
+      <mobile:TextBox id="txtCantidad" runat="server" />
+      <mobile:TextBox id="txtCajaXConjunto" runat="server" />
+      <mobile:TextBox id="txtUnidadCaja" runat="server" />
+      <mobile:Label id="lblUbicaDesc_CP" runat="server" />
+      <mobile:Label id="lblProductoID_CP" runat="server" />
+      <mobile:Label id="lblProductoDesc_CP" runat="server" />
+      <mobile:Label id="lblUnidadConteo" runat="server" />
+      <mobile:Label id="lblCantidadContada" runat="server" />
+      <mobile:Label id="lblFechaCaducidad" runat="server" />
+      <mobile:Label id="lblUnidadCaja" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Command id="cmdBusquedaArmado" runat="server" Text="BusquedaArmado" />
+      <mobile:Command id="cmdAceptaEliminaInventarioCiclico" runat="server" OnClick="cmdAceptaEliminaInventarioCiclico_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEliminaInventarioCiclico" runat="server" OnClick="cmdCancelaEliminaInventarioCiclico_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAcepta_CCU" runat="server" OnClick="cmdAcepta_CCU_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancela_CCU" runat="server" OnClick="cmdCancela_CCU_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaCantidad" runat="server" OnClick="cmdAceptaCantidad_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelarCantidad" runat="server" OnClick="cmdCancelarCantidad_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaConsultaProducto" runat="server" OnClick="cmdAceptaConsultaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
+      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
+      <mobile:Command id="cmdCierraUbicacion" runat="server" OnClick="cmdCierraUbicacion_Click" Text="CierraUbicacion" />
+      <mobile:Command id="cmdConfirmaSiHayProducto" runat="server" OnClick="cmdConfirmaSiHayProducto_Click" Text="ConfirmaSiHayProducto" />
+      <mobile:Command id="cmdConfirmaNoHayProducto" runat="server" OnClick="cmdConfirmaNoHayProducto_Click" Text="ConfirmaNoHayProducto" />
+      <mobile:Command id="cmdExisteProductoSI" runat="server" OnClick="cmdExisteProductoSI_Click" Text="ExisteProductoSI" />
+      <mobile:Command id="cmdExisteProductoNo" runat="server" OnClick="cmdExisteProductoNo_Click" Text="ExisteProductoNo" />
+      <mobile:Command id="cmdCancelaCia" runat="server" OnClick="cmdCancelaCia_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
+      <mobile:ObjectList id="addCommandArmados" runat="server" OnShowItemCommands="addCommandArmados" />
+      <mobile:Command id="cmdBusquedArmado" runat="server" OnClick="cmdBusquedArmado_Click" Text="BusquedArmado" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmaAccion" runat="server">
+  <mobile:Panel id="Panel1" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+  <mobile:Panel id="PanelConfirmaAccion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblUbicacion_CA" runat="server" />
+      <mobile:Label id="lblNota" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionCia" runat="server">
+  <mobile:Panel id="PanelSelecionCia" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olCias" runat="server" OnItemCommand="olCias_command" />
+      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmBuscaProducto" runat="server">
+  <mobile:Panel id="PanelBuscaProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtNombreProducto" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionProductoVista" runat="server">
+  <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olProductosVista" runat="server" OnItemCommand="olProductosVista_command" />
+      <mobile:ObjectList id="addCommandProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsultaProducto" runat="server">
+  <mobile:Panel id="PanelConsultaProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific12" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" />
+      <mobile:ObjectList id="addCommandProductos" runat="server" OnShowItemCommands="addCommandProductos" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmEliminaInventarioCiclico" runat="server">
+  <mobile:Panel id="PanelEliminaInventarioCiclico" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblUbicaDescE" runat="server" />
+      <mobile:Label id="lblProductoIDE" runat="server" />
+      <mobile:Label id="lblProductoDescE" runat="server" />
+      <mobile:Label id="lblIDEstadoInventario" runat="server" />
+      <mobile:Label id="lblEstadoInventario" runat="server" />
+      <mobile:Label id="lblUnidadConteoE" runat="server" />
+      <mobile:Label id="lblCantidad" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific15" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="fmsSeleccionArmado" runat="server">
+</mobile:Form>
+<mobile:Form id="frmSeleccionArmado" runat="server">
+  <mobile:Panel id="PanelSeleccionArmado" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="listaArmados" runat="server" />
+      <mobile:SelectionList id="Seleccion" runat="server" />
+      <mobile:ObjectList id="listArmados" runat="server" OnItemCommand="listArmados_command" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

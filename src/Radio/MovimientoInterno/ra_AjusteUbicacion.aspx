@@ -1,0 +1,57 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_AjusteUbicacion" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSelUbicacion" runat="server">
+  <mobile:Panel id="panelSelUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDUbicacion" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSelClaseMotivoAjuste" runat="server">
+  <mobile:Panel id="PanelSelClaseMotivoAjuste" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olClaseMotivoAjuste" runat="server" OnItemCommand="olClaseMotivoAjuste_command" />
+      <mobile:ObjectList id="addCommandClase" runat="server" OnShowItemCommands="addCommandClase" />
+      <mobile:Command id="cmdCancelarClaseMotivoAjuste" runat="server" OnClick="cmdCancelarClaseMotivoAjuste_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelarMotivoAjuste" runat="server" OnClick="cmdCancelarMotivoAjuste_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+  <mobile:Panel id="PanelMotivoAjuste" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olMotivoAjuste" runat="server" OnItemCommand="olMotivoAjuste_command" />
+      <mobile:ObjectList id="addCommandMotivo" runat="server" OnShowItemCommands="addCommandMotivo" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSelMotivoAjuste" runat="server">
+</mobile:Form>
+<mobile:Form id="frmSelProducto" runat="server">
+  <mobile:Panel id="panelSelProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDProducto" runat="server" />
+      <mobile:TextBox id="txtCantidad" runat="server" />
+      <mobile:TextBox id="txtObservacion" runat="server" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

@@ -1,0 +1,62 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_ArrastreDirigido" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionAnden" runat="server">
+  <mobile:Panel id="PanelSeleccionAnden" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtAndenID" runat="server" />
+      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionEquipo" runat="server">
+  <mobile:Panel id="PanelSeleccionEquipo" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtEquipoID" runat="server" />
+      <mobile:Command id="cmdAceptaEquipo" runat="server" OnClick="cmdAceptaEquipo_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionConjunto" runat="server">
+  <mobile:Panel id="PanelSeleccionConjunto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblIDConjunto" runat="server" />
+      <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmaUbicacion" runat="server">
+  <mobile:Panel id="PanelConfirmaUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDUbicacion" runat="server" />
+      <mobile:Label id="lblArea" runat="server" />
+      <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

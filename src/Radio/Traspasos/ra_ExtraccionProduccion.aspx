@@ -1,0 +1,77 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_ExtraccionProduccion" %>
+<html>
+<head id="Head1" runat="server"><title></title></head>
+<body>
+<form id="frmSolicitaLote" runat="server">
+  <asp:Panel id="PanelSolicitaLote" runat="server">
+    <asp:Label id="Label7" runat="server" />
+    <asp:Label id="Label8" runat="server" />
+    <asp:Label id="Label9" runat="server" />
+    <asp:TextBox id="txtLote" runat="server" />
+    <asp:Label id="Label23" runat="server" />
+    <asp:TextBox id="txtCajasXModelo" runat="server" />
+    <asp:Label id="Label25" runat="server" />
+    <asp:TextBox id="txtEstadoCalidad" runat="server" />
+    <asp:Button id="cmdAceptarLote" runat="server" Text="Aceptar" />
+    <asp:Button id="cmdCancelarLote" runat="server" Text="Cancelar" />
+  </asp:Panel>
+</form>
+<form id="frmSolicitaUbicacion" runat="server">
+  <asp:Panel id="PnlSolicitaUbicacion" runat="server">
+    <asp:Label id="Label1" runat="server" />
+    <asp:Label id="Label2" runat="server" />
+    <asp:Label id="Label4" runat="server" />
+    <asp:Label id="lblUbicacion" runat="server" />
+    <asp:Label id="Label17" runat="server" />
+    <asp:Label id="lblSector" runat="server" />
+    <asp:Label id="Label18" runat="server" />
+    <asp:Label id="LblPasillo" runat="server" />
+    <asp:Label id="Label20" runat="server" />
+    <asp:Label id="lblPosX" runat="server" />
+    <asp:Label id="Label22" runat="server" />
+    <asp:Label id="lblPosY" runat="server" />
+    <asp:Label id="Label3" runat="server" />
+    <asp:TextBox id="txtIDUbicacion" runat="server" />
+    <asp:Button id="cmdAceptarUbicacion" runat="server" Text="Aceptar" />
+  </asp:Panel>
+</form>
+<form id="frmSolicitaPallet" runat="server">
+  <asp:Panel id="pnlSolicitaPallet" runat="server">
+    <asp:Label id="Label5" runat="server" />
+    <asp:Label id="Label6" runat="server" />
+    <asp:Label id="Label10" runat="server" />
+    <asp:Label id="lblPallet" runat="server" />
+    <asp:Label id="Label24" runat="server" />
+    <asp:Label id="lblProducto" runat="server" />
+    <asp:Label id="Label11" runat="server" />
+    <asp:Label id="lblMuestraCantidad" runat="server" />
+    <asp:Label id="lblCantidad" runat="server" />
+    <asp:Label id="Label12" runat="server" />
+    <asp:TextBox id="TxtPallet" runat="server" />
+    <asp:Button id="cmdAceptarPallet" runat="server" Text="Aceptar" />
+  </asp:Panel>
+</form>
+<form id="frmDistribuir" runat="server">
+  <asp:Panel id="pnlDistribuir" runat="server">
+    <asp:Label id="Label13" runat="server" />
+    <asp:Label id="Label15" runat="server" />
+    <asp:Button id="cmdDistribuir" runat="server" Text="Distribuir" />
+  </asp:Panel>
+</form>
+<form id="frmImprimir" runat="server">
+  <asp:Panel id="pnlImprimir" runat="server">
+    <asp:Label id="Label14" runat="server" />
+    <asp:Label id="Label16" runat="server" />
+    <asp:Button id="cmdImprimir" runat="server" Text="Imprimir" />
+  </asp:Panel>
+</form>
+<form id="frmMuestraMensaje" runat="server">
+  <asp:Panel id="PanelMuestraMensaje" runat="server">
+    <asp:Label id="Label19" runat="server" />
+    <asp:Label id="Label21" runat="server" />
+    <asp:Label id="lblMensaje" runat="server" />
+    <asp:Button id="cmdAceptarMensaje" runat="server" Text="Aceptar" />
+  </asp:Panel>
+</form>
+</body>
+</html>

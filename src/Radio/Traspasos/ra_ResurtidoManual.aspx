@@ -1,0 +1,117 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_ResurtidoManual" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionaProducto" runat="server">
+  <mobile:Panel id="PanelSeleccionaProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olProductos_command" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionUbicacion" runat="server">
+  <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtUbicacionID" runat="server" />
+      <mobile:Command id="cmdConfirmaResurtido" runat="server" OnClick="cmdConfirmaResurtido_Click" Text="ConfirmaResurtido" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSolicitaUbicacion" runat="server">
+  <mobile:Panel id="PanelSolicitaUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacionOrigen" runat="server" OnClick="cmdAceptaUbicacionOrigen_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacionOrigen" runat="server" OnClick="cmdCancelaUbicacionOrigen_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaUbicacionDestino" runat="server" OnClick="cmdAceptaUbicacionDestino_Click" Text="Aceptar" />
+      <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaResurtido" runat="server" OnClick="cmdAceptaResurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaResurtido" runat="server" OnClick="cmdCancelaResurtido_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSolicitaResurtido" runat="server">
+  <mobile:Panel id="PanelSolicitaResurtido" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific444" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtCantidadConf" runat="server" />
+      <mobile:Label id="lblPalletConf" runat="server" />
+      <mobile:TextBox id="txtPalletConf" runat="server" />
+      <mobile:Label id="lblProducto" runat="server" />
+      <mobile:Label id="lblProductoID" runat="server" />
+      <mobile:Label id="lblProductoDesc" runat="server" />
+      <mobile:Label id="lblLote" runat="server" />
+      <mobile:Label id="lblLoteDesc" runat="server" />
+      <mobile:Label id="lblCalidad" runat="server" />
+      <mobile:Label id="lblCalidadDesc" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Label id="lblCajaXConjuntoDesc" runat="server" />
+      <mobile:Label id="lblUnidadXCaja" runat="server" />
+      <mobile:Label id="lblUnidadXCajaDesc" runat="server" />
+      <mobile:Label id="lblContenedor" runat="server" />
+      <mobile:Label id="lblContenedorDesc" runat="server" />
+      <mobile:Label id="lblCantidadRequerida" runat="server" />
+      <mobile:Label id="lblCantidadRequeridaDesc" runat="server" />
+      <mobile:Label id="lblCantidadSurtida" runat="server" />
+      <mobile:Label id="lblCantidadSurtidaDesc" runat="server" />
+      <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label id="lblCantidadDesc" runat="server" />
+      <mobile:Label id="lblCantidadCajas" runat="server" />
+      <mobile:Label id="lblCantidadCajasDesc" runat="server" />
+      <mobile:Label id="lblUnidades" runat="server" />
+      <mobile:Label id="lblUnidadesDesc" runat="server" />
+      <mobile:Label id="lblConjunto" runat="server" />
+      <mobile:Label id="lblConjuntoDesc" runat="server" />
+      <mobile:Label id="lblCantidadConf" runat="server" />
+      <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaSurtido" runat="server" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmaResurtido" runat="server">
+  <mobile:Panel id="PanelConfirmaResurtido" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblProductoPS" runat="server" />
+      <mobile:Label id="lblProductoIDPS" runat="server" />
+      <mobile:Label id="lblProductoDescPS" runat="server" />
+      <mobile:Label id="lblLotePS" runat="server" />
+      <mobile:Label id="lblLoteDescPS" runat="server" />
+      <mobile:Label id="lblCalidadPS" runat="server" />
+      <mobile:Label id="lblCalidadDescPS" runat="server" />
+      <mobile:Label id="lblCajaXConjuntoPS" runat="server" />
+      <mobile:Label id="lblCajaXConjuntoDescPS" runat="server" />
+      <mobile:Label id="lblUnidadXCajaPS" runat="server" />
+      <mobile:Label id="lblUnidadXCajaDescPS" runat="server" />
+      <mobile:Label id="lblCantidadPS" runat="server" />
+      <mobile:Label id="lblCantidadDescPS" runat="server" />
+      <mobile:Label id="lblCantidadCajasPS" runat="server" />
+      <mobile:Label id="lblCantidadCajasDescPS" runat="server" />
+      <mobile:Label id="lblUnidadesPS" runat="server" />
+      <mobile:Label id="lblUnidadesDescPS" runat="server" />
+      <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="Form1" runat="server">
+</mobile:Form>

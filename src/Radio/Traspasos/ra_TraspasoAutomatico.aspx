@@ -1,0 +1,73 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_TraspasoAutomatico" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmError" runat="server">
+  <mobile:Label id="Label2" runat="server" />
+  <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
+  <mobile:Command id="cmdAceptaConfirmacionFin" runat="server" OnClick="cmdAceptaConfirmacionFin_Click" Text="Aceptar" />
+  <mobile:Command id="cmdCancelaConfirmacionFin" runat="server" OnClick="cmdCancelaConfirmacionFin_Click" Text="Cancelar" />
+  <mobile:Label id="Label5" runat="server" />
+  <mobile:Label id="lblErrorMsg" runat="server" />
+  <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionPallet" runat="server">
+  <mobile:Panel id="PanelSeleccionPallet" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Label id="lblPallet" runat="server" />
+      <mobile:Command id="cmdAceptaInicio" runat="server" OnClick="cmdAceptaInicio_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmUbicacionConfirmacion" runat="server">
+  <mobile:Panel id="PanelUbicacionConfirmacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionFiltroUbicacion" runat="server">
+  <mobile:Panel id="PanelSeleccionFiltroUbicacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDSector" runat="server" />
+      <mobile:TextBox id="txtIDUbicacion" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacionSector" runat="server" OnClick="cmdAceptaUbicacionSector_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacionSector" runat="server" OnClick="cmdCancelaUbicacionSector_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConfirmacionUbicacionInicio" runat="server">
+  <mobile:Command id="cmdAceptaUbicacionInicio" runat="server" OnClick="cmdAceptaUbicacionInicio_Click" Text="Aceptar" />
+  <mobile:Command id="cmdCancelaUbicacionInicio" runat="server" OnClick="cmdCancelaUbicacionInicio_Click" Text="Cancelar" />
+  <mobile:Panel id="PanelConfirmacionUbicacionInicio" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtLocalidadInicial" runat="server" />
+      <mobile:Label id="lblSector1" runat="server" />
+      <mobile:Label id="lblPasillo1" runat="server" />
+      <mobile:Label id="lblLado1" runat="server" />
+      <mobile:Label id="lblXY1" runat="server" />
+      <mobile:Label id="lblNombreUbicacion1" runat="server" />
+      <mobile:Label id="lblPosicion" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacionIni" runat="server" OnClick="cmdAceptaUbicacionIni_Click" Text="Aceptar" />
+      <mobile:Command id="cmdMenuInicio" runat="server" OnClick="cmdMenuInicio_Click" Text="MenuInicio" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

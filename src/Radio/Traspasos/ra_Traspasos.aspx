@@ -1,0 +1,66 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_Traspasos" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSeleccionaPallet" runat="server">
+  <mobile:Panel id="PanelSeleccionaPallet" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtConjuntoID" runat="server" />
+      <mobile:Command id="cmdAgregarConjunto" runat="server" OnClick="cmdAgregarConjunto_Click" Text="AgregarConjunto" />
+      <mobile:Command id="cmdCancelarTipoSalida" runat="server" OnClick="cmdCancelarTipoSalida_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+  <mobile:Panel id="frmDetallePallets" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+  <mobile:Panel id="PanelDetallePallets" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" OnShowItemCommands="addCommand" />
+      <mobile:Command id="cmdVista" runat="server" OnClick="cmdVista_Click" Text="Vista" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmOtra" runat="server">
+  <mobile:Panel id="PanelfrmOtra" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSalida" runat="server">
+</mobile:Form>
+<mobile:Form id="frmRewind" runat="server">
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionaUbicacion" runat="server">
+  <mobile:Panel id="PanelSeleccionaUbicacion" runat="server">
+    <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblPalletVal" runat="server" />
+      <mobile:TextBox id="txtLoteProveedor" runat="server" />
+      <mobile:TextBox id="txtLoteFabricante" runat="server" />
+      <mobile:TextBox id="txtObservacion" runat="server" />
+      <mobile:Label id="lblLoteProveedor" runat="server" />
+      <mobile:Label id="lblLoteFabricante" runat="server" />
+      <mobile:Label id="lblObservacion" runat="server" />
+      <mobile:TextBox id="txtUbicacionID" runat="server" />
+      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>

@@ -1,0 +1,73 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_CodigoProducto" %>
+<%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
+<mobile:StyleSheet id="StyleSheet1" runat="server" />
+<mobile:Form id="frmSeleccionProducto" runat="server">
+  <mobile:Panel id="PanelSeleccionProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtProductoID" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmBuscaProducto" runat="server">
+  <mobile:Panel id="PanelBuscaProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtNombreProducto" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionProductoVista" runat="server">
+  <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsultaProducto" runat="server">
+  <mobile:Panel id="PanelConsultaProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblProductoIDCPP" runat="server" />
+      <mobile:Label id="lblProductoDescCPP" runat="server" />
+      <mobile:Label id="lblEANDescCPP" runat="server" />
+      <mobile:Label id="lblDUN14DescCPP" runat="server" />
+      <mobile:Label id="lblUPC128DescCPP" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmNoAcceso" runat="server">
+  <mobile:Panel id="PanelNoAcceso" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblMsgAcceso" runat="server" />
+      <mobile:Command id="cmdAceptaNoAcceso" runat="server" OnClick="cmdAceptaNoAcceso_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmCodigoProducto" runat="server">
+  <mobile:Panel id="PanelCodigoProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtUPC128" runat="server" />
+      <mobile:TextBox id="txtDUN14" runat="server" />
+      <mobile:TextBox id="txtEAN13" runat="server" />
+      <mobile:Label id="lblUbicaDescCP" runat="server" />
+      <mobile:Label id="lblProductoIDCP" runat="server" />
+      <mobile:Label id="lblProductoDescCP" runat="server" />
+      <mobile:Command id="cmdAceptaConsultaProducto" runat="server" OnClick="cmdAceptaConsultaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaCodigoProducto" runat="server" OnClick="cmdAceptaCodigoProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCodigoProducto" runat="server" OnClick="cmdCancelaCodigoProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
+      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
