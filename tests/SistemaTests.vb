@@ -46,11 +46,23 @@ Public Class SistemaTests
     End Sub
 
     <Fact>
-    Public Sub MenuGraficoMuestraLosModulos()
+    Public Sub MenuGraficoMuestraModulosYSubmodulos()
         Dim N As Navegador = Navegador.Firmado()
         N.Abre("/LORSANIX/Menu/IndexAyuda.aspx")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Equal(200, N.Estado)
+        Assert.Contains("Modulo 6 ...", N.Texto)
+        N.Abre("/LORSANIX/Menu/men_IndexAyuda.aspx?IDSistema=1&IDModulo=6&IDSubmodulo=0&NodoRaiz=1")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Submodulo 6.7", N.Texto)
+    End Sub
+
+    <Fact>
+    Public Sub FirmaDeOficinaSeDetieneEnLaLicencia()
+        ' The install has no licence: the sign-in page stops in Licencia_Class before its form.
+        Dim N As New Navegador("")
+        N.Abre("/LORSANIX/Personal/prs_LogIn.aspx")
+        Assert.Contains("Licencia_Class", N.ErrorServidor)
+        Assert.DoesNotContain("txtUser", N.Html)
     End Sub
 
     <Fact>
