@@ -226,7 +226,7 @@ Public Class Cita_Class
         ' The path is the first value of the strRutaArchivoAdjunto app setting, joined directly to
         ' the ID with no separator added. The setting must therefore end with one. FileMode.Create
         ' later overwrites any earlier file for the same appointment.
-        Dim strFileName As String = Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) & IDCitaTransporte & ".pdf"
+        Dim strFileName As String = ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) & IDCitaTransporte & ".pdf"
         ' The first data row goes 10 points below the column header drawn at Height - 180, and
         ' each row moves down another 10.
         Dim line As Integer = 190
@@ -382,7 +382,7 @@ Public Class Cita_Class
         Dim writer As PdfWriter
         Dim canvas As PdfContentByte
         Dim baseFont As BaseFont
-        Dim strFileName As String = Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) & _sIDDocumentoIngreso.Trim & ".pdf"
+        Dim strFileName As String = ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) & _sIDDocumentoIngreso.Trim & ".pdf"
         ' Detail rows start 10 points below the column header at Height - 150.
         Dim line As Integer = 160
         Dim varCantidad As Double = 0

@@ -274,18 +274,18 @@ Public Class ConfiguracionReabasto_Class
                 ' Val reads only the leading number and gives 0 when there is none, e.g. "12abc"
                 ' gives 12 and "abc" gives 0; invariant culture keeps the decimal point as "." in
                 ' the SQL.
-                strSQL += " AND CR.IDBodega = " & Val(ValorBusca).ToString(Globalization.CultureInfo.InvariantCulture)
+                strSQL += " AND CR.IDBodega = " & Val(ValorBusca).ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case TipoBusqueda.Bodega.ToString
                 ' The trailing % makes text searches match by prefix: "Cen" matches "Central".
                 strSQL += " AND B.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case TipoBusqueda.IDEstacion.ToString
-                strSQL += " AND CR.IDEstacion = " & Val(ValorBusca).ToString(Globalization.CultureInfo.InvariantCulture)
+                strSQL += " AND CR.IDEstacion = " & Val(ValorBusca).ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case TipoBusqueda.Estacion.ToString
                 strSQL += " AND E.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case TipoBusqueda.IDTipoReabasto.ToString
                 strSQL += " AND CR.IDTipoReabasto LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case TipoBusqueda.IDPrioridadReabasto.ToString
-                strSQL += " AND CR.IDPrioridadReabasto = " & Val(ValorBusca).ToString(Globalization.CultureInfo.InvariantCulture)
+                strSQL += " AND CR.IDPrioridadReabasto = " & Val(ValorBusca).ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case TipoBusqueda.PrioridadReabasto.ToString
                 strSQL += " AND PR.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case TipoBusqueda.UtilizarContenedor.ToString

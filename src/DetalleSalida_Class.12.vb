@@ -130,6 +130,14 @@ Partial Public Class DetalleSalida_Class
         PorDocumentoSalida
     End Enum
 
+    ''' <summary>
+    ''' IDMotivoCancelacion of lines cancelled because their document expired unshipped; the
+    ''' history view of unshipped lines reads them under this value.
+    ''' </summary>
+    Public Enum TipoMotivoCancelacion
+        NoAutorizado = 4
+    End Enum
+
 #End Region
 
 End Class

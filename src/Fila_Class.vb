@@ -311,9 +311,9 @@ Public Class Fila_Class
     Private Function _ComboSeleccion(ByVal Seleccion As Integer) As String
 
         Select Case Seleccion
-            Case CampoCombo.IDBodega
+            Case TipoBusqueda.IDBodega
                 _ComboSeleccion = "IDBodega"
-            Case CampoCombo.IDUbicacion
+            Case TipoBusqueda.IDUbicacion
                 _ComboSeleccion = "IDUbicacion"
         End Select
 

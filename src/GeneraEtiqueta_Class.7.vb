@@ -163,6 +163,90 @@ Partial Public Class GeneraEtiqueta_Class
     End Sub
 
     ''' <summary>
+    ''' Appends one label field from the packing label data (EtiquetaEmpaque, ReimprimeEtiquetaEmpaque)
+    ''' to CadenaEtiqueta, in the same way as _DatosEmpaqueDetalle.
+    ''' </summary>
+    Private Sub _DatosEmpaque(ByRef CadenaEtiqueta As String, ByVal DetalleEtiqueta As DetalleEtiqueta_Class)
+        Select Case DetalleEtiqueta.Campo
+            Case "EtiquetaMaestra"
+                If EtiquetaMaestra <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + EtiquetaMaestra.Trim()
+            Case "EtiquetaEmpaque"
+                If sEtiquetaEmpaque <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + sEtiquetaEmpaque
+            Case "IDBodega"
+                If IDBodega <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDBodega.ToString
+            Case "NombreBodega"
+                If NombreBodega <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Mid(NombreBodega.Trim(), 1, DetalleEtiqueta.TamanoCampo)
+            Case "IDCompania"
+                If IDCompania <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDCompania.ToString
+            Case "NombreCompania"
+                If NombreCompania <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Mid(NombreCompania.Trim(), 1, DetalleEtiqueta.TamanoCampo)
+            Case "IDUsuario"
+                If IDUsuario <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDUsuario
+            Case "IDDocumentoSalida"
+                If IDDocumentoSalida <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDDocumentoSalida
+            Case "IDEmbarque"
+                If IDEmbarque <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDEmbarque
+            Case "IDDestino"
+                If IDDestino <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDDestino
+            Case "NombreDestino"
+                If NombreDestino <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + NombreDestino
+            Case "IDTipoSalida"
+                If IDTipoSalida <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDTipoSalida.ToString
+            Case "NombreTipoSalida"
+                If NombreTipoSalida <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + NombreTipoSalida
+            Case "IDAnden"
+                If IDAnden <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDAnden
+            Case "CalleNumero"
+                If CalleNumero <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + CalleNumero
+            Case "ColoniaPoblacion"
+                If ColoniaPoblacion <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + ColoniaPoblacion
+            Case "DelegacionMunicipio"
+                If DelegacionMunicipio <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + DelegacionMunicipio
+            Case "EstadoFederativo"
+                If EstadoFederativo <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + EstadoFederativo
+            Case "CodigoPostal"
+                If CodigoPostal <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + CodigoPostal
+            Case "Telefono"
+                If Telefono <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Telefono
+            Case "RFC"
+                If RFC <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + RFC
+            Case "PesoTeorico"
+                If PesoTeorico <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + PesoTeorico
+            Case "PesoBascula"
+                If PesoBascula <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + PesoBascula
+            Case "NombreBascula"
+                If NombreBascula <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + NombreBascula
+            Case "NumeroEtiqueta"
+                If NumeroDeEtiqueta <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + NumeroDeEtiqueta
+            Case "NumeroEtiquetas"
+                If NumeroDeEtiquetas <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + NumeroDeEtiquetas
+            Case "FechaHora"
+                If FechaHora <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + CStr(FechaHora)
+            Case "Factura"
+                If Factura <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Factura
+            Case "UsuarioSurtio"
+                If _UsuarioSurtio <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + _UsuarioSurtio
+            Case "IDProducto"
+                If IDProducto <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + IDProducto
+            Case "Cantidad"
+                If Cantidad <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Cantidad.ToString
+            Case "Observacion"
+                If Observacion <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Observacion
+            Case "Nota1"
+                If Nota1 <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Nota1
+            Case "Nota2"
+                If Nota2 <> Nothing Then CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + Nota2
+            Case "Fecha"
+                CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor + General_Module.ConvierteFecha(Date.Today)
+            Case Else
+
+                CadenaEtiqueta = CadenaEtiqueta + DetalleEtiqueta.Valor
+
+        End Select
+
+    End Sub
+
+    ''' <summary>
     ''' Adds one detail line to the label text. CadenaEtiqueta builds up across calls, so details
     ''' must be passed in print order.
     ''' </summary>

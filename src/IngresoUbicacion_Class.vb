@@ -452,7 +452,7 @@ Public Class IngresoUbicacion_Class
 
         Dim EtiquetaGenera As New GeneraEtiqueta_Class
 
-        EtiquetaGenera.DetalleIngreso(IDBodega, IDCompania, IDTipoIngreso, _IDDocumentoIngreso, _IDDetalleIngreso, IDUsuario, TipoEtiquetaImpresion.IngresoDetalle, IDNivelImpresionEtiqueta, Nothing)
+        EtiquetaGenera.DetalleIngreso(IDBodega, IDCompania, IDTipoIngreso, _IDDocumentoIngreso, _IDDetalleIngreso, IDUsuario, TipoTransaccion.CreaConjuntoPorIngresoDeProductoAUnaUbicacion, IDNivelImpresionEtiqueta, Nothing)
 
         If EtiquetaGenera.Err = False Then
             _Err = False

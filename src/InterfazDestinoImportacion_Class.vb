@@ -18,7 +18,7 @@ Public Class InterfazDestinoImportacion_Class
     Private Sub _MarcaDestinoImportacion(ByVal _IDDestino As String, ByVal _IDTipoAfectacion As String, ByVal _FechaHoraCondicion As Date)
         Dim DestinoImportacion As New DestinoImportacion_Class
         DestinoImportacion.IDDestino = _IDDestino
-        DestinoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ParaImportar
+        DestinoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.Migrado
         DestinoImportacion.FechaHora = _FechaHora
         ' The match covers only the row's own timestamp up to AgregaHoraAFecha(..., 0, 0, 1)
         ' later, and only rows still ParaImportar. A row with the same IDDestino but another
@@ -30,21 +30,21 @@ Public Class InterfazDestinoImportacion_Class
         ' is not retried. Any other failure becomes ErrorImportacion, which the next run resets to
         ' ParaImportar and tries again.
         If UCase(_IDTipoAfectacion) = "B" And _Err Then
-            DestinoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Cuarentena
+            DestinoImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
         ElseIf Not _Err Then
-            DestinoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Importado
+            DestinoImportacion.IDEstadoInterfaz = EstadoInterfaz.ImportadoExportado
         Else
-            DestinoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.ErrorImportacion
+            DestinoImportacion.IDEstadoInterfaz = EstadoInterfaz.ErrorImportacionExportacion
         End If
 
         DestinoImportacion.Modifica(DestinoImportacion_Class.TipoModificacion.CondicionDestinoEdoIntFecha)
         If Not DestinoImportacion.Err Then
             Select Case DestinoImportacion.IDEstadoInterfaz
-                Case TipoEstadoInterfaz.Importado
+                Case EstadoInterfaz.ImportadoExportado
                     _RegistraBitacora(TipoIntercambio.CatalogoDestinoImportacion, "---> Importado")
-                Case TipoEstadoInterfaz.ErrorImportacion
+                Case EstadoInterfaz.ErrorImportacionExportacion
                     _RegistraBitacora(TipoIntercambio.CatalogoDestinoImportacion, "---> Error Importacion")
-                Case TipoEstadoInterfaz.Cuarentena
+                Case EstadoInterfaz.Cuarentena
                     _RegistraBitacora(TipoIntercambio.CatalogoDestinoImportacion, "---> Cuarentena")
             End Select
         Else
@@ -138,7 +138,7 @@ Public Class InterfazDestinoImportacion_Class
                                 Destino.IDPrioridad = _IDPrioridad
                             End If
                         Else
-                            Destino.IDPrioridad = TipoPrioridad.Alta
+                            Destino.IDPrioridad = Prioridad.Alta
                         End If
                     End If
                 End If
@@ -390,7 +390,7 @@ Public Class InterfazDestinoImportacion_Class
         _LimiteItems = _ValorConfiguracionInterfaz("ValorMaximoProceso", TipoIntercambio.CatalogoDestinoImportacion)
 
         If Not _Err Then
-            DestinoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ParaImportar
+            DestinoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.Migrado
 
             DestinoImportacionDs = DestinoImportacion.Selecciona()
             If Not DestinoImportacion.Err Then
@@ -475,8 +475,8 @@ Public Class InterfazDestinoImportacion_Class
     End Sub
     Private Sub _ReprocesoDestinoImportacion()
         Dim DestinoImportacion As New DestinoImportacion_Class
-        DestinoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.ParaImportar
-        DestinoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ErrorImportacion
+        DestinoImportacion.IDEstadoInterfaz = EstadoInterfaz.Migrado
+        DestinoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         DestinoImportacion.Modifica(DestinoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If Not DestinoImportacion.Err Then
             _Err = False
@@ -513,7 +513,7 @@ Public Class InterfazDestinoImportacion_Class
 
     Private Sub _CancelaDestinoImportacionAntiguo()
         Dim DestinoImportacion As New DestinoImportacion_Class
-        DestinoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Cuarentena
+        DestinoImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
         ' The cutoff is _FechaHora less RestaDiasRegistroAntiguo days. With 30, a run at noon
         ' gives noon 30 days earlier.
         DestinoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
@@ -534,8 +534,8 @@ Public Class InterfazDestinoImportacion_Class
         _InicializaBitacora(TipoIntercambio.CatalogoDestinoImportacion)
         ' Moves every ErrorImportacion row to Cuarentena. After this call those rows are no longer
         ' reset by the reprocess step.
-        DestinoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Cuarentena
-        DestinoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ErrorImportacion
+        DestinoImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
+        DestinoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         DestinoImportacion.Modifica(DestinoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If Not DestinoImportacion.Err Then
             _Err = False

@@ -39,7 +39,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         ' Modifica el estado de la tabla distribucion_ingreso_Importacion
         Dim DistribucionIngresoImportacion As New DistribucionIngresoImportacion_Class
         DistribucionIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso
-        DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Exportado
+        DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Migrado
         DistribucionIngresoImportacion.FechaHoraInicial = _FechaHoraCondicion
         DistribucionIngresoImportacion.IDEstadoInterfaz = _IDEstadoInterfaz
         DistribucionIngresoImportacion.FechaHora = _FechaHora
@@ -60,7 +60,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         ' Modifica el estado de la tabla detalle_ingreso_Importacion
         Dim DetalleIngresoImportacion As New DetalleIngresoImportacion_Class
         DetalleIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso
-        DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Exportado
+        DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Migrado
         DetalleIngresoImportacion.FechaHoraInicial = _FechaHoraCondicion
         DetalleIngresoImportacion.IDEstadoInterfaz = _IDEstadoInterfaz
         DetalleIngresoImportacion.FechaHora = _FechaHora
@@ -81,7 +81,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         ' Modifica el estado del documento
         Dim DocumentoIngresoImportacion As New DocumentoIngresoImportacion_Class
         DocumentoIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso
-        DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Exportado
+        DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Migrado
         DocumentoIngresoImportacion.FechaHoraInicial = _FechaHoraCondicion
         DocumentoIngresoImportacion.IDEstadoInterfaz = _IDEstadoInterfaz
         DocumentoIngresoImportacion.FechaHora = _FechaHora
@@ -96,9 +96,9 @@ Public Class InterfazDocumentoIngresoImportacion_Class
             ' The state tested is the one assigned above from _IDEstadoInterfaz. It only chooses
             ' the log line.
             Select Case DocumentoIngresoImportacion.IDEstadoInterfaz
-                Case InterfazComun_Class.EstadoInterfaz.Procesado
+                Case InterfazComun_Class.EstadoInterfaz.ImportadoExportado
                     _RegistraBitacora(InterfazComun_Class.TipoIntercambio.DocumentoIngresoImportacion, "---> Importado")
-                Case InterfazComun_Class.EstadoInterfaz.Error
+                Case InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
                     _RegistraBitacora(InterfazComun_Class.TipoIntercambio.DocumentoIngresoImportacion, "---> Error Importacion")
                 Case InterfazComun_Class.EstadoInterfaz.Cuarentena
                     _RegistraBitacora(InterfazComun_Class.TipoIntercambio.DocumentoIngresoImportacion, "---> Cuarentena")
@@ -277,7 +277,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         ' Carga los datos de la distribucion para proceso
         DistribucionIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso
         DistribucionIngresoImportacion.IDDetalleIngreso = _IDDetalleIngreso
-        DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Exportado
+        DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Migrado
         ' The cutoff is _FechaHora minus _DiasRegistroAntiguo days. With a setting of 7 it falls
         ' seven days before _FechaHora. The staging table is read without the transaction command.
         DistribucionIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
@@ -612,7 +612,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         ' Valida si existe una distribucion que se pueda ingresar
         DistribucionIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso.Trim
         DistribucionIngresoImportacion.IDDetalleIngreso = _IDDetalleIngreso
-        DistribucionIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Exportado
+        DistribucionIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Migrado
         DistribucionIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         _Cuenta = DistribucionIngresoImportacion.CuentaPorCondicion(DistribucionIngresoImportacion_Class.OpcionCuenta.CuentaPorDocumentoEstado)
         If DistribucionIngresoImportacion.Err = False Then
@@ -776,7 +776,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         Dim _i As Integer = 0
         ' Carga los datos del detalle para proceso
         DetalleIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso
-        DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Exportado
+        DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Migrado
         DetalleIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         _DataSet = DetalleIngresoImportacion.Selecciona()
         If DetalleIngresoImportacion.Err = False Then
@@ -1026,7 +1026,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         Dim _Existe As Boolean = False
         ' Valida si existe un detalle de ingreso por recibir
         DetalleIngresoImportacion.IDDocumentoIngreso = _IDDocumentoIngreso.Trim
-        DetalleIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Exportado
+        DetalleIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Migrado
         DetalleIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         _Cuenta = DetalleIngresoImportacion.CuentaPorCondicion(DetalleIngresoImportacion_Class.OpcionCuenta.CuentaPorDocumentoEstado)
         If DetalleIngresoImportacion.Err = False Then
@@ -1218,13 +1218,13 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         End If
         ' Actualiza el documento con el estado de la interfaz importado o error
         If _Err = False Then
-            _IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Procesado
+            _IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.ImportadoExportado
         Else
             ' A Cuarentena set by a failed insert, a failed delete or a failed state read takes
             ' precedence. A failure becomes Error only when nothing set a state. Failed updates
             ' leave the state empty, so they end as Error.
             If _IDEstadoInterfaz = Nothing Then
-                _IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Error
+                _IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
             End If
         End If
         ' Marking runs for every document that gets this far, after the commit or rollback and
@@ -1244,7 +1244,7 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         Dim _ValorMaximoProceso As Long = _ValorConfiguracionInterfaz("ValorMaximoProceso", InterfazComun_Class.TipoIntercambio.DocumentoIngresoImportacion)
         ' Carga los datos del documento para proceso
         If _Err = False Then
-            DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Exportado
+            DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Migrado
             DocumentoIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
             _DataSet = DocumentoIngresoImportacion.Selecciona()
             If DocumentoIngresoImportacion.Err = False Then
@@ -1325,8 +1325,8 @@ Public Class InterfazDocumentoIngresoImportacion_Class
     Private Sub _ReprocesoDistribucionIngresoImportacion()
         ' Actualiza a carga las distribuciones que fueron rechazadas
         Dim DistribucionIngresoImportacion As New DistribucionIngresoImportacion_Class
-        DistribucionIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Exportado
-        DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Error
+        DistribucionIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Migrado
+        DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
         DistribucionIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         DistribucionIngresoImportacion.Modifica(DistribucionIngresoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If DistribucionIngresoImportacion.Err = False Then
@@ -1346,8 +1346,8 @@ Public Class InterfazDocumentoIngresoImportacion_Class
     Private Sub _ReprocesoDetalleIngresoImportacion()
         ' Actualiza a carga los detalles que fueron rechazados
         Dim DetalleIngresoImportacion As New DetalleIngresoImportacion_Class
-        DetalleIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Exportado
-        DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Error
+        DetalleIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Migrado
+        DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
         DetalleIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         DetalleIngresoImportacion.Modifica(DetalleIngresoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If DetalleIngresoImportacion.Err = False Then
@@ -1367,8 +1367,8 @@ Public Class InterfazDocumentoIngresoImportacion_Class
     Private Sub _ReprocesoDocumentoIngresoImportacion()
         ' Actualiza a carga los documentos que fueron rechazados
         Dim DocumentoIngresoImportacion As New DocumentoIngresoImportacion_Class
-        DocumentoIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Exportado
-        DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Error
+        DocumentoIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Migrado
+        DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
         DocumentoIngresoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         DocumentoIngresoImportacion.Modifica(DocumentoIngresoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If DocumentoIngresoImportacion.Err = False Then
@@ -1557,17 +1557,17 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         _InicializaBitacora(InterfazComun_Class.TipoIntercambio.DocumentoIngresoImportacion)
         ' Pasa a cuarentena los registros (documento) que fueron rechazados
         DocumentoIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Cuarentena
-        DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Error
+        DocumentoIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
         DocumentoIngresoImportacion.Modifica(DocumentoIngresoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If DocumentoIngresoImportacion.Err = False Then
             ' Pasa a cuarentena los registros (detalle documento) que fueron rechazados
             DetalleIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Cuarentena
-            DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Error
+            DetalleIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
             DetalleIngresoImportacion.Modifica(DetalleIngresoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
             If DetalleIngresoImportacion.Err = False Then
                 ' Pasa a cuarentena los registros (distribucion documento) que fueron rechazados
                 DistribucionIngresoImportacion.IDEstadoInterfaz = InterfazComun_Class.EstadoInterfaz.Cuarentena
-                DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.Error
+                DistribucionIngresoImportacion.IDEstadoInterfazCondicion = InterfazComun_Class.EstadoInterfaz.ErrorImportacionExportacion
                 DistribucionIngresoImportacion.Modifica(DistribucionIngresoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
                 If DistribucionIngresoImportacion.Err = False Then
                     _Err = False

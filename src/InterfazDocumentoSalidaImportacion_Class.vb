@@ -178,7 +178,7 @@ Public Class InterfazDocumentoSalidaImportacion_Class
             _RevisaDocumentoSalida(DetalleSalida, DetalleSalidaImportacion.IDProducto)
         Else
             ' A failed delete quarantines the document.
-            _IDEstadoInterfaz = ConstantesEstadoInterfaz.Cuarentena
+            _IDEstadoInterfaz = EstadoInterfaz.Cuarentena
             _Err = DetalleSalida.Err
             _ErrorStr = DetalleSalida.ErrorStr
             _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, _ErrorStr)
@@ -272,7 +272,7 @@ Public Class InterfazDocumentoSalidaImportacion_Class
             _ErrorStr = Nothing
         Else
             ' A failed line insert also sends the whole document to quarantine.
-            _IDEstadoInterfaz = ConstantesEstadoInterfaz.Cuarentena
+            _IDEstadoInterfaz = EstadoInterfaz.Cuarentena
             _Err = DetalleSalida.Err
             _ErrorStr = DetalleSalida.ErrorStr
             _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... " & _ErrorStr)
@@ -690,7 +690,7 @@ Public Class InterfazDocumentoSalidaImportacion_Class
             _ErrorStr = Nothing
         Else
             ' A failed insert marks the record for quarantine rather than as an import error.
-            _IDEstadoInterfaz = ConstantesEstadoInterfaz.Cuarentena
+            _IDEstadoInterfaz = EstadoInterfaz.Cuarentena
             _Err = DocumentoSalida.Err
             _ErrorStr = DocumentoSalida.ErrorStr
             _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... " & _ErrorStr)
@@ -731,7 +731,7 @@ Public Class InterfazDocumentoSalidaImportacion_Class
                 _Bandera = True
             End If
         Else
-            _IDEstadoInterfaz = ConstantesEstadoInterfaz.Cuarentena
+            _IDEstadoInterfaz = EstadoInterfaz.Cuarentena
             _Err = DocumentoSalida.Err
             _ErrorStr = DocumentoSalida.ErrorStr
             _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... " & _ErrorStr)
@@ -1001,12 +1001,12 @@ Public Class InterfazDocumentoSalidaImportacion_Class
         End If
 
         If Not _Err Then
-            _IDEstadoInterfaz = ConstantesEstadoInterfaz.Importado
+            _IDEstadoInterfaz = EstadoInterfaz.ImportadoExportado
         Else
             ' Only an unset state becomes ErrorImportacion. A Cuarentena set by a failed insert,
             ' delete or shipment query is kept, so that record ends in state 9 instead of 4.
             If _IDEstadoInterfaz = Nothing Then
-                _IDEstadoInterfaz = ConstantesEstadoInterfaz.ErrorImportacion
+                _IDEstadoInterfaz = EstadoInterfaz.ErrorImportacionExportacion
             End If
         End If
 
@@ -1034,7 +1034,7 @@ Public Class InterfazDocumentoSalidaImportacion_Class
         If Not _Err Then
             ' Only requested headers within the cutoff are selected. The same entity object is
             ' reused for every row.
-            DocumentoSalidaImportacion.IDEstadoInterfazCondicion = ConstantesEstadoInterfaz.Solicitado
+            DocumentoSalidaImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.Migrado
             DocumentoSalidaImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
 
             _DS = DocumentoSalidaImportacion.Selecciona
@@ -1304,14 +1304,14 @@ Public Class InterfazDocumentoSalidaImportacion_Class
 
         ' Moves headers in state 4 to state 9. Reprocessing only picks up state 4, so anything
         ' moved here is no longer retried.
-        DocumentoSalidaImportacion.IDEstadoInterfaz = ConstantesEstadoInterfaz.Cuarentena
-        DocumentoSalidaImportacion.IDEstadoInterfazCondicion = ConstantesEstadoInterfaz.ErrorImportacion
+        DocumentoSalidaImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
+        DocumentoSalidaImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
 
         DocumentoSalidaImportacion.Modifica(DocumentoSalidaImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
 
         If Not DocumentoSalidaImportacion.Err Then
-            DetalleSalidaImportacion.IDEstadoInterfaz = ConstantesEstadoInterfaz.Cuarentena
-            DetalleSalidaImportacion.IDEstadoInterfazCondicion = ConstantesEstadoInterfaz.ErrorImportacion
+            DetalleSalidaImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
+            DetalleSalidaImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
 
             ' Lines follow only if the header update succeeded. Neither failure is written to the
             ' log, because it is only left in _Err and _ErrorStr.

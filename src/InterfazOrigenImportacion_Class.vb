@@ -30,7 +30,7 @@ Public Class InterfazOrigenImportacion_Class
         Dim _OrigenImportacion As New OrigenImportacion_Class
 
         _OrigenImportacion.IDOrigen = _IDOrigen
-        _OrigenImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.Inicio
+        _OrigenImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.Migrado
         _OrigenImportacion.FechaHora = _FechaHora
         ' The condition pairs IDOrigen and state Inicio with a window that runs from the staged
         ' timestamp to AgregaHoraAFecha with a last argument of 1. This ties the update to the
@@ -41,22 +41,22 @@ Public Class InterfazOrigenImportacion_Class
         ' resets only ErrorImportacion rows to Inicio, so a failed delete is not retried
         ' automatically, while any other failed row is retried on the next run.
         If (UCase(_IDTipoAfectacion) = "B") And _Err Then
-            _OrigenImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Cuarentena
+            _OrigenImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
         Else
             If Not _Err Then
-                _OrigenImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Importada
+                _OrigenImportacion.IDEstadoInterfaz = EstadoInterfaz.ImportadoExportado
             Else
-                _OrigenImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.ErrorImportacion
+                _OrigenImportacion.IDEstadoInterfaz = EstadoInterfaz.ErrorImportacionExportacion
             End If
         End If
         _OrigenImportacion.Modifica(OrigenImportacion_Class.TipoModificacion.CondicionOrigenEdoIntFecha)
         If Not _OrigenImportacion.Err Then
             Select Case _OrigenImportacion.IDEstadoInterfaz
-                Case TipoEstadoInterfaz.Importada
+                Case EstadoInterfaz.ImportadoExportado
                     _RegistraBitacora(TipoIntercambio.CatalogoOrigenImportacion, "---> Importado")
-                Case TipoEstadoInterfaz.ErrorImportacion
+                Case EstadoInterfaz.ErrorImportacionExportacion
                     _RegistraBitacora(TipoIntercambio.CatalogoOrigenImportacion, "---> Error Importacion")
-                Case TipoEstadoInterfaz.Cuarentena
+                Case EstadoInterfaz.Cuarentena
                     _RegistraBitacora(TipoIntercambio.CatalogoOrigenImportacion, "---> Cuarentena")
             End Select
         Else
@@ -141,7 +141,7 @@ Public Class InterfazOrigenImportacion_Class
                                 Origen.IDPrioridad = _IDPrioridad
                             End If
                         Else
-                            Origen.IDPrioridad = TipoPrioridad.Media
+                            Origen.IDPrioridad = Prioridad.Regular
                         End If
                     End If
                 End If
@@ -378,7 +378,7 @@ Public Class InterfazOrigenImportacion_Class
         ' config error stops the whole import.
         _ValorMaximoProceso = CLng(_ValorConfiguracionInterfaz("ValorMaximoProceso", TipoIntercambio.CatalogoOrigenImportacion))
         If Not _Err Then
-            _OrigenImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.Inicio
+            _OrigenImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.Migrado
             _DataSet = _OrigenImportacion.Selecciona
             If Not _OrigenImportacion.Err Then
                 _DataTable = _DataSet.Tables.Item(_Indice)
@@ -464,8 +464,8 @@ Public Class InterfazOrigenImportacion_Class
     Private Sub _ReprocesoOrigenImportacion()
         Dim _OrigenImportacion As New OrigenImportacion_Class
 
-        _OrigenImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Inicio
-        _OrigenImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ErrorImportacion
+        _OrigenImportacion.IDEstadoInterfaz = EstadoInterfaz.Migrado
+        _OrigenImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         _OrigenImportacion.Modifica(OrigenImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If Not _OrigenImportacion.Err Then
             _Err = False
@@ -506,7 +506,7 @@ Public Class InterfazOrigenImportacion_Class
     Private Sub _CancelaOrigenImportacionAntiguo()
         Dim _OrigenImportacion As New OrigenImportacion_Class
 
-        _OrigenImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Cuarentena
+        _OrigenImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
         _OrigenImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
         _OrigenImportacion.Modifica(OrigenImportacion_Class.TipoModificacion.CancelaOrigenAntiguo)
         If Not _OrigenImportacion.Err Then
@@ -528,8 +528,8 @@ Public Class InterfazOrigenImportacion_Class
         Dim _OrigenImportacion As New OrigenImportacion_Class
 
         _InicializaBitacora(TipoIntercambio.CatalogoOrigenImportacion)
-        _OrigenImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Cuarentena
-        _OrigenImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ErrorImportacion
+        _OrigenImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
+        _OrigenImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         _OrigenImportacion.Modifica(OrigenImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If Not _OrigenImportacion.Err Then
             _Err = False

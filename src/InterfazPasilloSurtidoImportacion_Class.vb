@@ -45,9 +45,9 @@ Public Class InterfazPasilloSurtidoImportacion_Class
         If Not PasilloSurtidoImportacion.Err Then
 
             Select Case PasilloSurtidoImportacion.IDEstadoInterfaz
-                Case TipoEstadoInterfaz.Importado
+                Case EstadoInterfaz.ImportadoExportado
                     _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "---> Importado")
-                Case TipoEstadoInterfaz.ErrorImportacion
+                Case EstadoInterfaz.ErrorImportacionExportacion
                     _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "---> Error Importacion")
                 Case 9
                     _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "---> Cuarentena")
@@ -300,10 +300,10 @@ Public Class InterfazPasilloSurtidoImportacion_Class
         End If
 
         If Not _Err Then
-            _IDEstadoInterfaz = TipoEstadoInterfaz.Importado
+            _IDEstadoInterfaz = EstadoInterfaz.ImportadoExportado
         Else
             If _IDEstadoInterfaz = Nothing Then
-                _IDEstadoInterfaz = TipoEstadoInterfaz.ErrorImportacion
+                _IDEstadoInterfaz = EstadoInterfaz.ErrorImportacionExportacion
             End If
         End If
 
@@ -327,7 +327,7 @@ Public Class InterfazPasilloSurtidoImportacion_Class
 
         If Not _Err Then
 
-            PasilloSurtidoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.Preliminar
+            PasilloSurtidoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.Migrado
             PasilloSurtidoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
 
             DatosPasilloSurtidoImportacion = PasilloSurtidoImportacion.Selecciona()
@@ -401,8 +401,8 @@ Public Class InterfazPasilloSurtidoImportacion_Class
 
         Dim PasilloSurtidoImportacion As New PasilloSurtidoImportacion_Class
 
-        PasilloSurtidoImportacion.IDEstadoInterfaz = TipoEstadoInterfaz.Preliminar
-        PasilloSurtidoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ErrorImportacion
+        PasilloSurtidoImportacion.IDEstadoInterfaz = EstadoInterfaz.Migrado
+        PasilloSurtidoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         PasilloSurtidoImportacion.FechaHora = RestaDiaAFecha(_FechaHora, _DiasRegistroAntiguo)
 
         PasilloSurtidoImportacion.Modifica(PasilloSurtidoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
@@ -472,7 +472,7 @@ Public Class InterfazPasilloSurtidoImportacion_Class
         _InicializaBitacora(TipoIntercambio.PasilloSurtidoImportacion)
 
         PasilloSurtidoImportacion.IDEstadoInterfaz = 9
-        PasilloSurtidoImportacion.IDEstadoInterfazCondicion = TipoEstadoInterfaz.ErrorImportacion
+        PasilloSurtidoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         PasilloSurtidoImportacion.Modifica(PasilloSurtidoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
 
         If Not PasilloSurtidoImportacion.Err Then

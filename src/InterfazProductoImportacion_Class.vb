@@ -51,14 +51,14 @@ Public Class InterfazProductoImportacion_Class
         ElseIf Not _Err Then
             _DBProductoImportacion.IDEstadoInterfaz = EstadoInterfaz.ImportadoExportado
         Else
-            _DBProductoImportacion.IDEstadoInterfaz = EstadoInterfaz.ErrorImportacion
+            _DBProductoImportacion.IDEstadoInterfaz = EstadoInterfaz.ErrorImportacionExportacion
         End If
         _DBProductoImportacion.Modifica(ProductoImportacion_Class.TipoModificacion.CondicionCiaProdEdoIntFecha)
         If Not _DBProductoImportacion.Err Then
             Select Case _DBProductoImportacion.IDEstadoInterfaz
                 Case EstadoInterfaz.ImportadoExportado
                     _RegistraBitacora(TipoIntercambio.CatalogoProductoImportacion, "---> Importado")
-                Case EstadoInterfaz.ErrorImportacion
+                Case EstadoInterfaz.ErrorImportacionExportacion
                     _RegistraBitacora(TipoIntercambio.CatalogoProductoImportacion, "---> Error Importacion")
                 Case EstadoInterfaz.Cuarentena
                     _RegistraBitacora(TipoIntercambio.CatalogoProductoImportacion, "---> Cuarentena")
@@ -2054,7 +2054,7 @@ Public Class InterfazProductoImportacion_Class
     Private Sub _ReprocesoProductoImportacion()
         Dim _DBProductoImportacion As New ProductoImportacion_Class
         _DBProductoImportacion.IDEstadoInterfaz = 1
-        _DBProductoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacion
+        _DBProductoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         _DBProductoImportacion.Modifica(ProductoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If Not _DBProductoImportacion.Err Then
             _Err = False
@@ -2114,7 +2114,7 @@ Public Class InterfazProductoImportacion_Class
         Dim _DBProductoImportacion As New ProductoImportacion_Class
         _InicializaBitacora(TipoIntercambio.CatalogoProductoImportacion)
         _DBProductoImportacion.IDEstadoInterfaz = EstadoInterfaz.Cuarentena
-        _DBProductoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacion
+        _DBProductoImportacion.IDEstadoInterfazCondicion = EstadoInterfaz.ErrorImportacionExportacion
         _DBProductoImportacion.Modifica(ProductoImportacion_Class.TipoModificacion.CondicionEstadoInterfaz)
         If Not _DBProductoImportacion.Err Then
             _Err = False

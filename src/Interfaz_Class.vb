@@ -1206,7 +1206,7 @@ Public Class Interfaz_Class
             '= Valida que el detalle no esté en embarque.....................
             If Not (_detalleSalidaEnEmbarque(_IDDocumentoSalida, _TransaccionDB)) Then
                 '= Por tipo de salida identifica el almacen...........
-                _IDBodega = _LeerConfiguracion(_IDProyecto, "Pedidos" & Trim(_IDTipoSalida))
+                _IDBodega = Persistencia_Class._LeerConfiguracion(_IDProyecto, "Pedidos" & Trim(_IDTipoSalida))
 
                 _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... Bodega: " & _IDBodega)
 
@@ -1225,8 +1225,8 @@ Public Class Interfaz_Class
 
                 _IDPrioridad = IIf(_dr.IsNull("IDPrioridad") = True, "Null", _dr("IDPrioridad"))
 
-                If _LeerConfiguracion(_IDProyecto, "PedBackOrderAuto") = "True" Then
-                    _IDTipoBackOrder = _LeerConfiguracion(_IDProyecto, "PedBackOrderAutoTipo")
+                If Persistencia_Class._LeerConfiguracion(_IDProyecto, "PedBackOrderAuto") = "True" Then
+                    _IDTipoBackOrder = Persistencia_Class._LeerConfiguracion(_IDProyecto, "PedBackOrderAutoTipo")
                 Else
                     _IDTipoBackOrder = _dr("IDTipoBackOrder")
                 End If
@@ -1245,7 +1245,7 @@ Public Class Interfaz_Class
                 End If
 
                 Dim _FecFinAddDays As String
-                _FecFinAddDays = _LeerConfiguracion(_IDProyecto, "PedFecFinAddDays")
+                _FecFinAddDays = Persistencia_Class._LeerConfiguracion(_IDProyecto, "PedFecFinAddDays")
                 If _FecFinAddDays = "0" Then
                     If _dr.IsNull("FechaFin") = True Then
                         _FechaFin = "Null"
@@ -1351,7 +1351,7 @@ Public Class Interfaz_Class
                     _Nota2 = IIf(drDetalleSalida.IsNull("Nota2") = True, "Null", "'" & drDetalleSalida("Nota2") & "'")
 
                     If Not _BuscaDetalle Then
-                        If _LeerConfiguracion(_IDProyecto, "PedBuscaDetalle") = "True" Then
+                        If Persistencia_Class._LeerConfiguracion(_IDProyecto, "PedBuscaDetalle") = "True" Then
                             _IDDetalleSalida = _buscaDetalleSalida(_IDDocumentoSalida, _IDProducto, _TransaccionDB)
                             If _IDDetalleSalida = 0 Then
                                 _IDDetalleSalida = _nextDetalleSalida(_IDDocumentoSalida, _TransaccionDB)
@@ -1515,7 +1515,7 @@ Public Class Interfaz_Class
         Dim _Query As String
         Dim _FactorIngreso As Double
         Dim _FactorEgreso As Double
-        Dim _IDUnidadNula As Double = CDbl(_LeerConfiguracion(_IDProyecto, "IngUnidadproductoNull"))
+        Dim _IDUnidadNula As Double = CDbl(Persistencia_Class._LeerConfiguracion(_IDProyecto, "IngUnidadproductoNull"))
 
         _Query = " SELECT " & _
                  "	A.IDProducto, " & _
@@ -1585,9 +1585,9 @@ Public Class Interfaz_Class
         Dim _Query As String
 
         '= Tipo de Ingresos INTERNOS
-        Dim _Flujo0 As String = "," & _LeerConfiguracion(_IDProyectoExp, "IngNoInterfaz") & ","      '-- OTROS - No incluir en la Interfaz
-        Dim _IngToInMov As String = "," & _LeerConfiguracion(_IDProyectoExp, "IngToMovInv") & ","
-        Dim _IngToXtoI1 As String = "," & _LeerConfiguracion(_IDProyectoExp, "IngXToIng1") & ","
+        Dim _Flujo0 As String = "," & Persistencia_Class._LeerConfiguracion(_IDProyectoExp, "IngNoInterfaz") & ","      '-- OTROS - No incluir en la Interfaz
+        Dim _IngToInMov As String = "," & Persistencia_Class._LeerConfiguracion(_IDProyectoExp, "IngToMovInv") & ","
+        Dim _IngToXtoI1 As String = "," & Persistencia_Class._LeerConfiguracion(_IDProyectoExp, "IngXToIng1") & ","
 
         '= Campos para el almacenamiento
         Dim _IDDocumentoIngreso

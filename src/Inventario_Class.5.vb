@@ -21,7 +21,7 @@ Partial Public Class Inventario_Class
         Dim iCantidadUnidadesSuelto As Double
         Dim dContenedores() As Double
 
-        IDTipoTransaccion = TiposDeTransacciones.CreaConjunto
+        IDTipoTransaccion = TipoTransaccion.CreaConjuntoInventarioCiclico
 
 
         Call _AgregaDetalleIngreso()
@@ -92,8 +92,8 @@ Partial Public Class Inventario_Class
         FinTransaccion = "NO"
 
         oAjuste.AjustaConjunto(sIDConjunto, IDUsuario, _
-        Ajuste_Class.TiposDeMovimientoMaterial.Egreso, 1, Ajuste_Class.TipoDeAjuste.Cero, _
-        dCantidad, IDRol, sObservacion, TransaccionDB)
+        MotivoAjuste.AjustePorInventarioCiclico, 1, Ajuste_Class.TipoDeAjuste.AjusteACero, _
+        dCantidad, IDRol, sObservacion, "NO", "NO", TransaccionDB)
 
         ' Only a successful adjustment is pushed. Success also clears _Err and _ErrorStr, so a
         ' failure reported here comes from this adjustment alone.
@@ -285,8 +285,8 @@ Partial Public Class Inventario_Class
         sObservacion = "Ajuste a mas por inventario ciclico"
 
         oAjuste.AjustaConjunto(sIDConjunto, IDUsuario, _
-        Ajuste_Class.TiposDeMovimientoMaterial.Egreso, 1, Ajuste_Class.TipoDeAjuste.Mas, _
-        dCantidad, IDRol, sObservacion, TransaccionDB)
+        MotivoAjuste.AjustePorInventarioCiclico, 1, Ajuste_Class.TipoDeAjuste.AjusteAMas, _
+        dCantidad, IDRol, sObservacion, "NO", "NO", TransaccionDB)
 
         If Not oAjuste.Err Then
             _PilaIDMovimientosInterno.Push(oAjuste.IDDocumentoMovimientoInterno)
@@ -728,8 +728,8 @@ Partial Public Class Inventario_Class
         sObservacion = "Ajuste a menos por inventario ciclico"
 
         oAjuste.AjustaConjunto(sIDConjunto, IDUsuario, _
-        Ajuste_Class.TiposDeMovimientoMaterial.Egreso, 1, Ajuste_Class.TipoDeAjuste.Menos, _
-        dCantidad, IDRol, sObservacion, TransaccionDB)
+        MotivoAjuste.AjustePorInventarioCiclico, 1, Ajuste_Class.TipoDeAjuste.AjusteAMenos, _
+        dCantidad, IDRol, sObservacion, "NO", "NO", TransaccionDB)
 
         If Not oAjuste.Err Then
             _PilaIDMovimientosInterno.Push(oAjuste.IDDocumentoMovimientoInterno)

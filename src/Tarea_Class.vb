@@ -319,6 +319,9 @@ Public Class Tarea_Class : Inherits EntidadGenerica_Class
         IDUsuario
         Mensaje
     End Enum
+    Public Enum TipoTarea
+        Surtido = 5
+    End Enum
     Public Enum TipoConsulta
         PorProcesarXCola
         SurtidoXProcesarUsuario
