@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Dock states (IDEstadoAnden of table EstadoAnden). A dock being loaded is occupied (2).
 ''' </summary>
-Partial Public Class EstadoAnden_Class
+Public Class EstadoAnden_Class
     Public Enum enumEstadoAnden
         Cargando = 2
     End Enum

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Picking states (IDEstadoSurtido of table EstadoSurtido) of a shipment detail line.
 ''' </summary>
-Partial Public Class EstadoSurtido_Class
+Public Class EstadoSurtido_Class
     Public Enum enumEstadoSurtido
         Parcial = 2
         Total = 3

@@ -319,9 +319,6 @@ Public Class Tarea_Class : Inherits EntidadGenerica_Class
         IDUsuario
         Mensaje
     End Enum
-    Public Enum TipoTarea
-        Surtido = 5
-    End Enum
     Public Enum TipoConsulta
         PorProcesarXCola
         SurtidoXProcesarUsuario
