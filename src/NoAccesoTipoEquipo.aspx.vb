@@ -60,7 +60,7 @@ Public Class NoAccesoTipoEquipo
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Active, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch myException As Exception
 
@@ -72,7 +72,7 @@ Public Class NoAccesoTipoEquipo
                 ' fails the bind.
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Active, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Finally
                 ' The paging choice is saved only when rows came back; an empty result is bound to
@@ -140,7 +140,7 @@ Public Class NoAccesoTipoEquipo
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Active, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch myException As Exception
 
@@ -150,7 +150,7 @@ Public Class NoAccesoTipoEquipo
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Active, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Finally
                 If DGDatos.Items.Count > 0 Then

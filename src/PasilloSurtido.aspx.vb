@@ -49,11 +49,11 @@ Public Class PasilloSurtido
                     Try
                         chkPaginacion.Enabled = True
                         DGDatos.DataBind()
-                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.eMinimo, DGDatos)
+                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Catch exc As Exception
                         DGDatos.CurrentPageIndex = 0
                         DGDatos.DataBind()
-                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.eMinimo, DGDatos)
+                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     End Try
                 Finally
                     ' The Finally block runs even when the retry throws. The paging choice is
@@ -113,11 +113,11 @@ Public Class PasilloSurtido
                     Try
                         chkPaginacion.Enabled = True
                         DGDatos.DataBind()
-                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.eMinimo, DGDatos)
+                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Catch exc As Exception
                         DGDatos.CurrentPageIndex = 0
                         DGDatos.DataBind()
-                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.eMinimo, DGDatos)
+                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     End Try
                 Finally
                     If DGDatos.Items.Count > 0 Then

@@ -49,14 +49,14 @@ Public Class PasilloCajon
                 'Habilitamos el checkbox de paginación
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.cien, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' If binding fails, for example when the current page index is past the last page
                 ' after a search returned fewer rows, the grid goes back to page 0 and binds
                 ' again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.cien, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is saved only when rows came back; an empty result rebinds
                 ' with no source so the grid shows nothing.
@@ -121,11 +121,11 @@ Public Class PasilloCajon
                 'Habilitamos el checkbox de paginación
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.cien, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.cien, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

@@ -89,7 +89,7 @@ Public Class PeriodoSecuencia
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
                     'Revisa los límites de paginación
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PermiteInactivo, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' DataBind throws when CurrentPageIndex is past the last page, for example
                     ' when on page 3 and a search leaves one page of rows. Going back to the first
@@ -98,7 +98,7 @@ Public Class PeriodoSecuencia
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
                     'Revisa los límites de paginación
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PermiteInactivo, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' Runs after either bind path. The paging choice is stored only when rows are
@@ -182,13 +182,13 @@ Public Class PeriodoSecuencia
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
                     'Revisa los límites de paginación
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PermiteInactivo, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' Same out-of-range page recovery as in the no-argument refresh.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
                     'Revisa los límites de paginación
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PermiteInactivo, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -56,7 +56,7 @@ Partial Public Class PermisoBodega
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MinimoUno, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataGrid throws when CurrentPageIndex is past the last page, for example after a
                 ' filter leaves fewer rows. Resetting to the first page and binding again
@@ -65,7 +65,7 @@ Partial Public Class PermisoBodega
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MinimoUno, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is saved only when rows were returned. Otherwise the grid is
                 ' rebound with no source so it renders empty.
@@ -127,13 +127,13 @@ Partial Public Class PermisoBodega
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MinimoUno, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MinimoUno, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString(), chkPaginacion.Checked)

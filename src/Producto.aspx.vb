@@ -68,7 +68,7 @@ Public Class Producto
 
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MenosDeDos, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch objException As Exception
 
@@ -77,7 +77,7 @@ Public Class Producto
                 ' page and binds again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MenosDeDos, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Finally
 
@@ -155,7 +155,7 @@ Public Class Producto
 
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MenosDeDos, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch objException As Exception
 
@@ -163,7 +163,7 @@ Public Class Producto
                 ' goes back to the first page and binds again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MenosDeDos, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Finally
 

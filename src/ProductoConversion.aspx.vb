@@ -58,11 +58,11 @@ Public Class ProductoConversion
                     'Se obtiene la preferencia del usuario sobre la paginacion del Grid
                     Me.chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Subir, DGDatos)
+                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Subir, DGDatos)
+                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' The Finally block runs even if the retry bind throws. The paging preference is
@@ -126,11 +126,11 @@ Public Class ProductoConversion
                     'Se obtiene la preferencia del usuario sobre la paginacion del Grid
                     Me.chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Subir, DGDatos)
+                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Subir, DGDatos)
+                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

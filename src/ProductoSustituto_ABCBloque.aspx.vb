@@ -311,14 +311,14 @@ Public Class ProductoSustituto_ABCBloque
                 Me.DGDatos.DataBind()
 
                 'Se agregó para mostrar correctamente el tamaño de la tabla y el número de páginas
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.diez, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
 
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
 
                 'Se agregó para mostrar correctamente el tamaño de la tabla y el número de páginas
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.diez, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
 
             End Try
         End If

@@ -54,11 +54,11 @@ Public Class RangoDefinicionAlmacenaje
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.valor1, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.valor1, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is saved only when rows were shown. An empty result is rebound
                 ' with no source so the grid renders empty.
@@ -128,11 +128,11 @@ Public Class RangoDefinicionAlmacenaje
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.valor1, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.valor1, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, LORSANIX.Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

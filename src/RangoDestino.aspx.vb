@@ -53,13 +53,13 @@ Public Class RangoDestino
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.DosPaginas, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima2, DGDatos)
                 Catch ex As Exception
                     ' If binding fails, for example when a narrower result leaves CurrentPageIndex
                     ' past the last page, the grid returns to the first page and binds again.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.DosPaginas, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima2, DGDatos)
                 End Try
             Finally
                 ' This runs even if the second bind fails. The paging choice is saved only when
@@ -118,11 +118,11 @@ Public Class RangoDestino
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.DosPaginas, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima2, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.DosPaginas, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima2, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

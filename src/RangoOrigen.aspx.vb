@@ -76,7 +76,7 @@ Public Class RangoOrigen
                 DGDatos.DataBind()
 
                 'Revisa que el numero de renglones sea suficiente para el paginador
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginaEntera, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch exc As Exception
                 'Error, probablemente de indice
@@ -84,7 +84,7 @@ Public Class RangoOrigen
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
                 'Revisa que el numero de renglones sea suficiente para el paginador
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginaEntera, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is saved only when rows were bound. With no rows, the grid is
                 ' bound to Nothing so it renders empty.
@@ -167,7 +167,7 @@ Public Class RangoOrigen
                 DGDatos.DataBind()
 
                 'Revisa que el numero de renglones sea suficiente para el paginador
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginaEntera, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
 
             Catch exc As Exception
@@ -176,7 +176,7 @@ Public Class RangoOrigen
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
                 'Revisa que el numero de renglones sea suficiente para el paginador
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginaEntera, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

@@ -77,13 +77,13 @@ Public Class RangoTipoContenedor
                 chkPaginacion.Enabled = True
 
                 DGDatos.DataBind() ' Se Hace el Bind
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch ex As Exception
 
                 DGDatos.CurrentPageIndex = 0 ' Se blanquea la página que se va a mostrar
                 DGDatos.DataBind() ' Se Hace el Bind
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Finally
 
@@ -174,13 +174,13 @@ Public Class RangoTipoContenedor
                 chkPaginacion.Enabled = True
 
                 DGDatos.DataBind() ' Se Hace el Bind
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch ex As Exception
 
                 DGDatos.CurrentPageIndex = 0 ' Se blanquea la página que se va a mostrar
                 DGDatos.DataBind() ' Se Hace el Bind
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Finally
 

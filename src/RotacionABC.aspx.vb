@@ -63,13 +63,13 @@ Public Class RotacionABC
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.grid, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' DataBind throws when CurrentPageIndex is past the last page, for example
                     ' after a search shrinks the result, so the grid retries from the first page.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.grid, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' Finally also runs when the retry throws. Paging is saved per user and page path
@@ -115,11 +115,11 @@ Public Class RotacionABC
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.grid, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.grid, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

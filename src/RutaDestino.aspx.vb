@@ -46,14 +46,14 @@ Public Class RutaDestino
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.validaTamDataGrid, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             ' The DataGrid throws when CurrentPageIndex is past the last page of the new data, for
             ' example after a search returns fewer rows, so the grid falls back to the first page
             ' and binds again.
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.validaTamDataGrid, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' Si hay registros, se debe escribir el estado de la paginacion
             If DGDatos.Items.Count > 0 Then
@@ -116,11 +116,11 @@ Salir:
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.validaTamDataGrid, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.validaTamDataGrid, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' Si hay registros, se debe escribir el estado de la paginacion
             If DGDatos.Items.Count > 0 Then

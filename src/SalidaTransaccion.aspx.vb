@@ -54,13 +54,13 @@ Public Class SalidaTransaccion
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Pagina, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' DataBind throws when CurrentPageIndex is past the last page, for example
                     ' after a filter leaves fewer rows. The fallback rebinds from page 0.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Pagina, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' This runs even if the retry also throws. The paging choice is saved only when
@@ -124,11 +124,11 @@ Public Class SalidaTransaccion
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Pagina, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Pagina, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -62,7 +62,7 @@ Public Class Sector
                     DGDatos.DataBind()
 
                     'Revisa numero de registros despues de recuperada la pagina
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.InThreePages, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' If binding fails, for example because the saved page index is past the last
                     ' page after rows were removed, go back to the first page and bind again.
@@ -70,7 +70,7 @@ Public Class Sector
                     DGDatos.DataBind()
 
                     'Revisa numero de registros despues de recuperada la pagina
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.InThreePages, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 'Escribe en la BD el estado de la paginación
@@ -140,13 +140,13 @@ Public Class Sector
                     DGDatos.DataBind()
 
                     'Revisa numero de registros despues de recuperada la pagina
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.InThreePages, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
 
                     'Revisa numero de registros despues de recuperada la pagina
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.InThreePages, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
                 End Try
             Finally

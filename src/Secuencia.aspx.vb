@@ -107,11 +107,11 @@ Partial Class Secuencia
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.VeinteRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.VeinteRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Finally
                     ' The paging choice is saved only when rows came back. Otherwise the grid is
                     ' rebound to an empty source.
@@ -174,11 +174,11 @@ Partial Class Secuencia
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.VeinteRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.VeinteRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Finally
                     If DGDatos.Items.Count > 0 Then
                         Common_Class.EscribePaginacion(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

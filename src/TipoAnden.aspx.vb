@@ -62,12 +62,12 @@ Public Class TipoAnden
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SiHayDatos, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             'an error happens in case of canceling the delete operation in last page of grid
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SiHayDatos, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows are shown; an empty result is rebound with
             ' no source so the grid renders empty.
@@ -134,12 +134,12 @@ SalirRefresh:
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SiHayDatos, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             'an error happens in case of canceling the delete operation in last page of grid
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SiHayDatos, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             If DGDatos.Items.Count > 0 Then
                 EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString(), chkPaginacion.Checked, Nothing)

@@ -52,13 +52,13 @@ Partial Public Class TipoContenedor
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MODO_ITEMS_1, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' DataBind fails when the kept page index is past the last page, for example
                     ' on page 4 after a filter leaves one page, so paging restarts at page 0.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind() 'FORZAMOS A INICIAR EN 0
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MODO_ITEMS_1, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' The paging preference is saved only when rows are shown. An empty result is
@@ -91,11 +91,11 @@ Partial Public Class TipoContenedor
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MODO_ITEMS_1, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind() 'FORZAMOS A INICIAR EN 0
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.MODO_ITEMS_1, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

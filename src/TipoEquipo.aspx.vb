@@ -55,13 +55,13 @@ Public Class TipoEquipo
             'Tambien cuando borrar del url (moverse de página), para empezar marca
             Me.chkPaginacion.Enabled = True
             Me.DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.General, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             ' DataBind throws when CurrentPageIndex is past the last page, for example after a
             ' filter leaves fewer rows, so the grid goes back to page 0 and binds again.
             Me.DGDatos.CurrentPageIndex = 0 'Restauramos el indice
             Me.DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.General, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows are shown. With no rows the grid is bound
             ' to nothing.
@@ -127,11 +127,11 @@ Public Class TipoEquipo
             'Tambien cuando borrar del url (moverse de página), para empezar marca
             Me.chkPaginacion.Enabled = True
             Me.DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.General, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             Me.DGDatos.CurrentPageIndex = 0 'Restauramos el indice
             Me.DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.General, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             If Me.DGDatos.Items.Count > 0 Then
                 EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, Me.chkPaginacion.Checked)

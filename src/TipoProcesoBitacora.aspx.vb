@@ -54,11 +54,11 @@ Public Class TipoProcesoBitacora
             Try
                 chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, Me.chkPaginacion.Checked, Nothing)
@@ -105,12 +105,12 @@ Public Class TipoProcesoBitacora
             Try
                 chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
 
                 If DGDatos.Items.Count > 0 Then

@@ -52,14 +52,14 @@ Partial Public Class TipoTransporteCajon
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima._20000, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch
                 ' DataBind throws when CurrentPageIndex is past the last page, for example after a
                 ' search shrinks the result. Going back to page 0 and binding again recovers from
                 ' that.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima._20000, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' This runs after either branch. Paging state is saved only when rows were shown;
                 ' otherwise the grid is bound to nothing.
@@ -128,11 +128,11 @@ Partial Public Class TipoTransporteCajon
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima._20000, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima._20000, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     Common_Class.EscribePaginacion(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked)

@@ -47,11 +47,11 @@ Partial Public Class UsuarioRol
                 DGDatos.DataBind()
                 ' If DataBind throws, a likely cause is a page index left past the last page after
                 ' the row count shrinks. The catch resets to page 0 and binds again.
-                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.tienePaginacion,dgdatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.PaginacionMinima1,dgdatos)
             Catch
                 DGDatos.CurrentPageIndex=0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.tienePaginacion,dgdatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.PaginacionMinima1,dgdatos)
             Finally
                 ' The paging choice is only saved when rows came back. An empty result is bound
                 ' again with no source so the grid shows no rows.
@@ -105,11 +105,11 @@ Partial Public Class UsuarioRol
             Try
                 chkPaginacion.Enabled=True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.tienePaginacion,dgdatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.PaginacionMinima1,dgdatos)
             Catch
                 DGDatos.CurrentPageIndex=0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.tienePaginacion,dgdatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion,Common_Class.TipoPaginacionMinima.PaginacionMinima1,dgdatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     Common_Class.EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString(), chkPaginacion.Checked, Nothing)

@@ -52,11 +52,11 @@ Public Class ProcesoSubmodulo
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Una, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Una, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             End Try
         End If
         pProcesoSubModulo = Nothing
@@ -100,11 +100,11 @@ Public Class ProcesoSubmodulo
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Una, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Una, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             End Try
         End If
 

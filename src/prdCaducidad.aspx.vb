@@ -59,12 +59,12 @@ Public Class Caducidad
 
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.GridMaxima, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
         Catch ex As Exception
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.GridMaxima, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
         Finally
             ' The paging preference is saved only when rows are shown. An empty result is rebound
@@ -115,12 +115,12 @@ Salta:
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.GridMaxima, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
         Catch ex As Exception
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.GridMaxima, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
         Finally
             If DGDatos.Items.Count > 0 Then

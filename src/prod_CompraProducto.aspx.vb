@@ -392,7 +392,7 @@ Public Class prod_CompraProducto
         ' DatePart with FirstDayOfWeek.Sunday yields 1 for Sunday through 7 for Saturday, for
         ' example 4 on a Wednesday. DiaDeSemana's result must match the exact unaccented names the
         ' Select Case blocks test, such as "Miercoles" and "Sabado", or no branch runs.
-        txtDia.Text = DiaDeSemana(DatePart(DateInterval.Weekday, Date.Now, FirstDayOfWeek.Sunday))
+        txtDia.Text = DiaDeSemana(DatePart(DateInterval.Weekday, Date.Now, Microsoft.VisualBasic.FirstDayOfWeek.Sunday))
         txtDiaHoy.Text = txtDia.Text
         LlenacomboDia(ddlDia)
 

@@ -53,12 +53,12 @@ Public Class ConfiguracionReabasto
 
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.TamanoUno, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
 
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.TamanoUno, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging preference is saved only when rows were shown. An empty result is
                 ' bound again with no source so the grid renders without rows.

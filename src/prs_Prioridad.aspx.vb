@@ -59,7 +59,7 @@ Public Class Prioridad
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
 
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginaTamanoGridMinimo, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             'if an error occurs it's generally because the user
             'was viewing a page number that existed when he executed
@@ -71,7 +71,7 @@ Public Class Prioridad
             'bind the datagrid to the data
             DGDatos.DataBind()
 
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginaTamanoGridMinimo, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' This runs after both the first bind and the page-zero retry. The paging choice is
             ' saved only when the grid has rows. An empty result is rebound with no data source so
@@ -127,7 +127,7 @@ Public Class Prioridad
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
 
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginaTamanoGridMinimo, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             'if an error occurs it's generally because the user
             'was viewing a page number that existed when he executed
@@ -139,7 +139,7 @@ Public Class Prioridad
             'bind the datagrid to the data
             DGDatos.DataBind()
 
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginaTamanoGridMinimo, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             If (DGDatos.Items.Count > 0) Then
                 Common_Class.EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

@@ -49,11 +49,11 @@ Public Class SubModulo
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Uno, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Uno, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' This runs even after a failed retry. The paging choice is saved only when rows are
             ' shown; otherwise the grid is unbound so no stale rows remain.

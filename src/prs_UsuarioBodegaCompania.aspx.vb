@@ -56,7 +56,7 @@ Public Class UsuarioBodegaCompania
 
                 DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.DosPaginas, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima2, DGDatos)
             Catch ex As Exception
                 ' DataBind throws when the kept page index is beyond the new page count, for
                 ' example page 3 after a filter leaves one page. Reset to the first page and bind
@@ -64,7 +64,7 @@ Public Class UsuarioBodegaCompania
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.DosPaginas, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima2, DGDatos)
             Finally
                 'No se encontraron registros
                 If DGDatos.Items.Count > 0 Then
@@ -135,14 +135,14 @@ Public Class UsuarioBodegaCompania
 
                 DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.DosPaginas, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima2, DGDatos)
             Catch ex As Exception
                 ' DataBind throws when the kept page index is beyond the new page count. Reset to
                 ' the first page and bind again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.DosPaginas, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima2, DGDatos)
             Finally
                 'No se encontraron registros
                 If DGDatos.Items.Count > 0 Then

@@ -69,11 +69,11 @@ Partial Class sld_EtiquetaSalida
                     Try
                         chkPaginacion.Enabled = True
                         .DataBind()
-                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Uno, DGDatos)
+                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Catch ex As Exception
                         .CurrentPageIndex = 0
                         .DataBind()
-                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Uno, DGDatos)
+                        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Finally
                         ' Only a result with rows saves the warehouse and paging choice. An empty
                         ' result rebinds with no source so the grid shows no old rows.

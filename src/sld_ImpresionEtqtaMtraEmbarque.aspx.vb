@@ -37,24 +37,24 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
 
 #End Region
 
-    Private Sub Grid(ByVal _DetalleEmbarque As Nomade.DetalleEmbarque.DetalleEmbarque_Class)
+    Private Sub Grid(ByVal _DetalleEmbarque As DetalleEmbarque_Class)
         Dim ds As DataSet
 
         _DetalleEmbarque.IDBodega = CLng(txtIDBodega.Text)
-        txtNombreBodega.Text = Nomade.NBase.Bodega.Bodega_Class.readIndex(CLng(txtIDBodega.Text))
+        txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
 
         _DetalleEmbarque.IDCompania = CLng(txtIDCompania.Text)
         ' In VB an empty Text equals Nothing, so a blank box means no filter on that field.
         If txtIDAnden.Text <> Nothing Then
             _DetalleEmbarque.IDAnden = CInt(txtIDAnden.Text)
-            txtNombreAnden.Text = Nomade.Anden.Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
+            txtNombreAnden.Text = Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
         Else
             txtNombreAnden.Text = Nothing
         End If
         If txtIDEmbarque.Text <> Nothing Then
             _DetalleEmbarque.IDEmbarque = Trim(txtIDEmbarque.Text)
         End If
-        ds = _DetalleEmbarque.Selecciona(Nomade.DetalleEmbarque.DetalleEmbarque_Class.TipoConsulta.EmbarquesPorSurtirConsolidado)
+        ds = _DetalleEmbarque.Selecciona(DetalleEmbarque_Class.TipoConsulta.EmbarquesPorSurtirConsolidado)
 
         If _DetalleEmbarque.Err = True Then
             DisplayError(Me, _DetalleEmbarque.ErrorStr, False)
@@ -64,13 +64,13 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
 
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Activada, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch exc As Exception
                 ' A stored CurrentPageIndex past the last page of a smaller result makes DataGrid
                 ' binding throw, so the grid rebinds from the first page.
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Activada, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' The paging preference is saved only when rows came back. An empty result is
                 ' rebound with no source so the grid shows nothing.
@@ -91,7 +91,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
     End Sub
 
     Private Sub refreshGrid()
-        Dim _DetalleEmbarque As New Nomade.DetalleEmbarque.DetalleEmbarque_Class
+        Dim _DetalleEmbarque As New DetalleEmbarque_Class
 
         ' This default multi-column order never equals a column sort expression, so the first
         ' header click after a refresh always sorts ascending.
@@ -111,7 +111,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
     End Sub
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
         Dim ds As DataSet
-        Dim _DetalleEmbarque As New Nomade.DetalleEmbarque.DetalleEmbarque_Class
+        Dim _DetalleEmbarque As New DetalleEmbarque_Class
 
         ' Known grid sort expressions map to columns under the DE alias. Any other expression goes
         ' to the query unchanged.
@@ -151,13 +151,13 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
 
         Me.txtIDBodega.Text = Me.Page.Request.QueryString.Get("IDBodega")
         If txtIDBodega.Text <> Nothing Then
-            txtNombreBodega.Text = Nomade.NBase.Bodega.Bodega_Class.readIndex(CLng(txtIDBodega.Text))
+            txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
         End If
         Me.txtIDCompania.Text = Session("Cia")
         txtNombreCompania.Text = Session("CiaDesc")
         Me.txtIDAnden.Text = Me.Page.Request.QueryString.Get("IDAnden")
         If txtIDAnden.Text <> Nothing Then
-            txtNombreAnden.Text = Nomade.Anden.Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
+            txtNombreAnden.Text = Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
         Else
             txtNombreAnden.Text = Nothing
         End If
@@ -169,7 +169,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
         End If
     End Sub
     Private Sub ValidaPermisos()
-        Dim _Seguridad As New Nomade.NBase.Seguridad.Seguridad_Class
+        Dim _Seguridad As New Seguridad_Class
 
         If Me.Page.IsPostBack = True Then
             ' On postback the cookie is removed before permissions are checked again.

@@ -61,11 +61,11 @@ Partial Class sld_SurtidoDocumentoSalida
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Pequena, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Pequena, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The warehouse and paging choice are saved only when rows came back. An empty
                 ' result binds Nothing so no stale rows stay on screen.

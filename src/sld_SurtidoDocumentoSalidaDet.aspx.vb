@@ -370,7 +370,7 @@ Public Class sld_SurtidoDocumentoSalidaDet
         Dim iIDAnden As Integer
 
         iIDBodega = Me.txtBodegaID.Text.Trim()
-        iIDAnden = CType(SSi(Me.txtAndenID.Text, , Me.txtAndenID.Text), Integer)
+        iIDAnden = CType(SSi(Me.txtAndenID.Text, Nothing, Me.txtAndenID.Text), Integer)
 
         LiberacionEmbarque = False
 
@@ -1242,7 +1242,7 @@ Public Class sld_SurtidoDocumentoSalidaDet
         MiDetalleEmbarque.IDDetalleEmbarque = iIDDetalleEmbarque
         MiDetalleEmbarque.SeleccionaProceso()
         If Not MiDetalleEmbarque.Err Then
-            Me.txtAndenID.Text = CType(SSi(CType(MiDetalleEmbarque.IDAnden, String), , CType(MiDetalleEmbarque.IDAnden, String)), Integer)
+            Me.txtAndenID.Text = CType(SSi(CType(MiDetalleEmbarque.IDAnden, String), Nothing, CType(MiDetalleEmbarque.IDAnden, String)), Integer)
             Me.txtIDEstadoEmbarque.Text = CType(MiDetalleEmbarque.IDEstadoEmbarque(), Integer)
             If Me.txtAndenID.Text <> Nothing Then
                 Me.txtAndenDesc.Text = Anden_Class.readIndex(Me.txtBodegaID.Text, Me.txtAndenID.Text)

@@ -76,7 +76,7 @@ Partial Class sld_SurtidoProductoSeleccionado
 
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.GridSinPaginacion, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
         Catch ex As Exception
 
@@ -85,7 +85,7 @@ Partial Class sld_SurtidoProductoSeleccionado
             ' from that.
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.GridSinPaginacion, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
         Finally
 

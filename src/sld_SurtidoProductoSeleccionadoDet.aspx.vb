@@ -199,7 +199,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         Return bValidaEmbarque
     End Function
 
-    Private Function CierreEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB, ByRef _Mensaje As String) As Boolean
+    Private Function CierreEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object, ByRef _Mensaje As String) As Boolean
         Dim oSalida As New Salida_Class(Salida_Class.TipoConstructor.CierraEmbarque)
         Dim lIDCompania As Long = CLng(Session("Cia"))
         Dim sUsuario As String = lblUsuario.Text.Trim
@@ -332,7 +332,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         Return bSurtidoEmbarque
     End Function
 
-    Private Function LiberacionEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB, ByRef _Mensaje As String) As Boolean
+    Private Function LiberacionEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object, ByRef _Mensaje As String) As Boolean
         Dim oSalida As New Salida_Class(Salida_Class.TipoConstructor.LiberaEmbarque)
         Dim lIDBodega As Long = CLng(txtBodegaID.Text.Trim)
         Dim iIDAnden As Integer = SSi(txtAndenID.Text, Nothing, txtAndenID.Text)
@@ -505,7 +505,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         End If
     End Sub
 
-    Private Function AsignaEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB) As Boolean
+    Private Function AsignaEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object) As Boolean
         Dim oSalida As New Salida_Class(Salida_Class.TipoConstructor.AsignaEmbarque)
         Dim sIDDocumentoSalida As String = txtDocto.Text.Trim
         Dim lIDCompania As Long = CLng(txtCompaniaID.Text.Trim)
@@ -528,7 +528,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         Return bAEmbarque
     End Function
 
-    Private Function DetalleEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB) As Boolean
+    Private Function DetalleEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object) As Boolean
         Dim oSalida As New Salida_Class(Salida_Class.TipoConstructor.DetalleEmbarque)
         Dim iIDTipoEmbarque As Integer = CInt(txtIDTipoEmbarque.Text)
         Dim lIDBodega As Long = CLng(txtBodegaID.Text.Trim)
@@ -555,7 +555,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         Return bDEmbarque
     End Function
 
-    Private Function Embarque(ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB, ByRef _IDEmbarque As String) As Boolean
+    Private Function Embarque(ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object, ByRef _IDEmbarque As String) As Boolean
         Dim oSalida As New Salida_Class(Salida_Class.TipoConstructor.Embarque)
         Dim lIDBodega As Long = CLng(txtBodegaID.Text.Trim)
         Dim lIDCompania As Long = CLng(txtCompaniaID.Text.Trim)
@@ -580,7 +580,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         Return bEmbarque
     End Function
 
-    Private Function ArmadoEmbarque(ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB, ByRef _IDEmbarque As String, ByRef _Mensaje As String) As Boolean
+    Private Function ArmadoEmbarque(ByVal _IDDetalleEmbarque As Integer, ByRef _InicioTransaccion As String, ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object, ByRef _IDEmbarque As String, ByRef _Mensaje As String) As Boolean
         Dim bArmadoEmbarque As Boolean = False
 
         bArmadoEmbarque = Embarque(_InicioTransaccion, _FinTransaccion, _TransaccionDB, _IDEmbarque)
@@ -729,7 +729,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
 
     End Sub
 
-    Private Function ModificaDetalleSalida(ByVal _IDDocumentoSalida As String, ByVal _IDDetalleSalida As Integer, ByVal _IDSubdetalleSalida As Integer, ByVal _CantidadXPresurtir As Double, ByVal _TransaccionDB) As Boolean
+    Private Function ModificaDetalleSalida(ByVal _IDDocumentoSalida As String, ByVal _IDDetalleSalida As Integer, ByVal _IDSubdetalleSalida As Integer, ByVal _CantidadXPresurtir As Double, ByVal _TransaccionDB As Object) As Boolean
         Dim oDetalleSalida As New DetalleSalida_Class
         Dim bModifica As Boolean = False
 
