@@ -56,7 +56,7 @@ Partial Class SecuenciaB_ABC
     ''' only need the Boolean.
     ''' </summary>
     Private Function ControlaValidaPrefijo() As Boolean
-        If ValidaPrefijoEnSecuencia(LORSANIX.Secuencia_Class.Entidad.SecuenciaCita, "Secuencia Cita Transporte") Then
+        If ValidaPrefijoEnSecuencia(LORSANIX.Secuencia_Class.Entidad.SecuenciaCitaTransporte, "Secuencia Cita Transporte") Then
             If ValidaPrefijoEnSecuencia(LORSANIX.Secuencia_Class.Entidad.SecuenciaConjunto, "Secuencia Conjunto") Then
                 If ValidaPrefijoEnSecuencia(LORSANIX.Secuencia_Class.Entidad.SecuenciaDocumentoIngreso, "Secuencia Documento Ingreso") Then
                     If ValidaPrefijoEnSecuencia(LORSANIX.Secuencia_Class.Entidad.SecuenciaDocumentoSalida, "Secuencia Documento Salida") Then

@@ -95,12 +95,8 @@ Public Class Secuencia_ABC
                                             If ValidaPrefijoEnSecuencia(CType(Secuencia_Class.Entidad.SecuenciaRecepcionTransporte, Byte), "Secuencia Recepción Transporte") Then
                                                 If ValidaPrefijoEnSecuencia(CType(Secuencia_Class.Entidad.SecuenciaTarea, Byte), "Secuencia Tarea") Then
                                                     If ValidaPrefijoEnSecuencia(CType(Secuencia_Class.Entidad.SecuenciaMovimientoInterno, Byte), "Secuencia Movimiento Interno") Then
-                                                        ' Secuencia_Class.EntidadB values are passed by
-                                                        ' number into SecuenciaB_Class.Entidad, so both
-                                                        ' enumerations must keep the same numeric values for
-                                                        ' these two entities.
-                                                        If ValidaPrefijoEnSecuenciaB(CType(Secuencia_Class.EntidadB.SecuenciaEtiquetaMaestra, Byte), "Secuencia Etiqueta Maestra") Then
-                                                            If ValidaPrefijoEnSecuenciaB(CType(Secuencia_Class.EntidadB.SecuenciaBitacora, Byte), "Secuencia Bitácora") Then
+                                                        If ValidaPrefijoEnSecuenciaB(CType(SecuenciaB_Class.Entidad.SecuenciaEtiquetaMaestra, Byte), "Secuencia Etiqueta Maestra") Then
+                                                            If ValidaPrefijoEnSecuenciaB(CType(SecuenciaB_Class.Entidad.SecuenciaBitacora, Byte), "Secuencia Bitácora") Then
                                                                 If ValidaPrefijoEnSecuencia(CType(Secuencia_Class.Entidad.SecDoctoIngresoAlternativo, Byte), "Sec. Docto. Ingreso Alternativo") Then
                                                                     If ValidaPrefijoEnSecuencia(CType(Secuencia_Class.Entidad.SecDoctoSalidaAlternativo, Byte), "Sec. Docto. Salida Alternativo") Then
                                                                         If ValidaPrefijoEnSecuencia(CType(Secuencia_Class.Entidad.SecuenciaMovtoIntAlternativo, Byte), "Sec. Movto. Interno Alternativo") Then
