@@ -325,7 +325,7 @@ Public Class mi_Ajustes
         ' Menos is mapped to the adjustment class's own constant. Cero and Mas go through as the
         ' raw radio value, 0 or 1.
         If CDbl(rblTipoAjuste.SelectedValue) = TipoAjuste.Menos Then
-            _TipoAjuste = Ajuste_Class.TipoDeAjuste.Menos
+            _TipoAjuste = Ajuste_Class.TipoDeAjuste.AjusteAMenos
         Else
             _TipoAjuste = CInt(rblTipoAjuste.SelectedValue)
         End If

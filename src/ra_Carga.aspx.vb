@@ -493,7 +493,7 @@ Public Class ra_Carga
             cmdCierraCarga.Visible = True
             'Si la cantidad total anteriormente escaneada, muestro el valor en el label
             If _DatosCarga.CantidadTotal = Nothing Then
-                _DatosCarga.CantidadTotal = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadTotUsu"), nDECIMALES)
+                _DatosCarga.CantidadTotal = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadTotUsu"), Double), nDECIMALES)
             End If
             lblCantTotDesc.Text = _DatosCarga.CantidadTotal.ToString
         End If
@@ -765,9 +765,9 @@ Public Class ra_Carga
                     If txtCantidad.Text > 0 Then
                         ' System quantity, entry and running total are all rounded to nDECIMALES,
                         ' so the equality test compares values at the same precision.
-                        _DatosCarga.CantidadSistema = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), nDECIMALES)
-                        _DatosCarga.CantidadUsuario = Math.Round(txtCantidad.Text, nDECIMALES)
-                        _DatosCarga.CantidadTotal = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadTotal"), nDECIMALES)
+                        _DatosCarga.CantidadSistema = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), Double), nDECIMALES)
+                        _DatosCarga.CantidadUsuario = Math.Round(CType(txtCantidad.Text, Double), nDECIMALES)
+                        _DatosCarga.CantidadTotal = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadTotal"), Double), nDECIMALES)
                         _DatosCarga.CantidadTotal += _DatosCarga.CantidadUsuario
                         _DatosCarga.CantidadTotal = Math.Round(_DatosCarga.CantidadTotal, nDECIMALES)
 
@@ -964,8 +964,8 @@ Public Class ra_Carga
                             _ActivafrmSolCantidadProducto()
                         Else
                             'Se registra de forma diferente la carga del producto
-                            _DatosCarga.CantidadTotal = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadTotal"), nDECIMALES)
-                            _DatosCarga.CantidadSistema = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), nDECIMALES)
+                            _DatosCarga.CantidadTotal = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadTotal"), Double), nDECIMALES)
+                            _DatosCarga.CantidadSistema = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), Double), nDECIMALES)
                             If _DatosCarga.CantidadTotal > _DatosCarga.CantidadSistema Then
                                 Dim NumRegs As Double
                                 'En caso de que se haya escrito una cantidad superior a la que se especifico en el sistema
@@ -1049,9 +1049,9 @@ Public Class ra_Carga
             If Trim(txtConfirmaCantidad.Text) <> Nothing Then
                 If IsNumeric(Trim(txtConfirmaCantidad.Text)) Then
                     If txtConfirmaCantidad.Text >= 0 Then
-                        _DatosCarga.CantidadSistema = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), nDECIMALES)
-                        _DatosCarga.CantidadUsuario = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadUsuario"), nDECIMALES)
-                        _DatosCarga.CantidadUsuario2 = Math.Round(txtConfirmaCantidad.Text, nDECIMALES)
+                        _DatosCarga.CantidadSistema = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), Double), nDECIMALES)
+                        _DatosCarga.CantidadUsuario = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadUsuario"), Double), nDECIMALES)
+                        _DatosCarga.CantidadUsuario2 = Math.Round(CType(txtConfirmaCantidad.Text, Double), nDECIMALES)
                         If _DatosCarga.CantidadUsuario = _DatosCarga.CantidadUsuario2 Then
                             _ObtieneDatosProceso(VarRF)
 
@@ -1147,8 +1147,8 @@ Public Class ra_Carga
             If Trim(txtCantidad.Text) <> Nothing Then
                 If IsNumeric(Trim(txtCantidad.Text)) Then
                     If txtCantidad.Text >= 0 Then
-                        _DatosCarga.CantidadSistema = Math.Round(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), nDECIMALES)
-                        _DatosCarga.CantidadUsuario = Math.Round(txtCantidad.Text, nDECIMALES)
+                        _DatosCarga.CantidadSistema = Math.Round(CType(VarRF.ObtieneValor(User.Identity.Name, "CantidadSistema"), Double), nDECIMALES)
+                        _DatosCarga.CantidadUsuario = Math.Round(CType(txtCantidad.Text, Double), nDECIMALES)
                         If _DatosCarga.CantidadUsuario = _DatosCarga.CantidadSistema Then
                             _RegistraCargaProducto()
                         Else

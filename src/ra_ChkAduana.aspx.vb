@@ -52,8 +52,8 @@ Public Class ra_ChkAduana
     ''' </summary>
     Private Structure configDoctoRecibe
         Dim calidad As String
-        Dim contenedor As Long
-        Dim niveletiquetas As Long
+        Dim contenedor As Integer
+        Dim niveletiquetas As Integer
         Dim mostrardatosverificacion As String
         Dim verificacionautomatica As String
         Dim ubicacionautomatica As String
@@ -410,7 +410,7 @@ Public Class ra_ChkAduana
         Dim documento As String = variables.Valor
 
         variables.SeleccionaProceso(Me.User.Identity.Name, "IDRol")
-        Dim rol As Long = variables.Valor
+        Dim rol As Integer = variables.Valor
 
         variables.SeleccionaProceso(Me.User.Identity.Name, "IDUbicacion")
         Dim idUbicacion As Long = variables.Valor

@@ -78,7 +78,7 @@ Partial Public Class ra_ControlCalidad
         Dim _ArregloConjuntos As DataSet = Nothing
 
         ' Ejecuta proceso de Interfaz
-        _Interfaz.InterfazPredeterminada(InterfazComun_Class.TipoIntercambio.MovimientoInternoExportacion, _IDDocumentoMovimientoInterno, _ArregloConjuntos)
+        _Interfaz.InterfazPredeterminada(InterfazComun_Class.TipoIntercambio.MovimientoInternoExportacion, _IDDocumentoMovimientoInterno, Nothing)
 
     End Sub
     Private Function Calidad(ByVal _IDConjunto As String, ByVal _Cantidad As Double, _
