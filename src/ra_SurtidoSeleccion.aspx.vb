@@ -202,8 +202,8 @@ Public Class ra_SurtidoSeleccion
         Dim PrecioUnitario As Double
         Dim EtiquetaMaestra As String
         Dim TipoBloqueo As String = "LoteInterno"
-        ' This local shadows the page's TipoBackOrder enum; the value comes from Salida_Class.
-        Dim TipoBackOrder As Integer = Salida_Class.TipoBackOrder.PedidosCompletos
+        ' This local shadows the page's TipoBackOrder enum; so the enum is named through the page class.
+        Dim TipoBackOrder As Integer = ra_SurtidoSeleccion.TipoBackOrder.PedidosCompletos
 
         Dim IDUsuario As String = Me.User.Identity.Name.Trim
         Dim Retval As Boolean = False
@@ -288,7 +288,7 @@ Public Class ra_SurtidoSeleccion
         Dim Salida As New Salida_Class(Salida_Class.TipoConstructor.DocumentoSalida)
         Dim IDBodega, IDCompania As Long
         Dim IDTipoSalida As Integer
-        Dim TipoBackOrder As Integer = Salida_Class.TipoBackOrder.PedidosCompletos
+        Dim TipoBackOrder As Integer = ra_SurtidoSeleccion.TipoBackOrder.PedidosCompletos
         Dim IDDestino As String
         Dim IDDocumentoSalida As String
 
