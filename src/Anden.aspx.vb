@@ -48,12 +48,12 @@ Public Class Anden
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Amplia, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             'Si tuvo problemas en cargar dará el error que el índice no existe, eso se reconfigura
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Amplia, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             'Aunque hay error TAM_PAG el select muestra los datos correctos una vez configurado
         Finally
             ' This runs even if the rebind in Catch throws. The paging choice is saved only when

@@ -52,14 +52,14 @@ Public Class Area
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Paginacion, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             ' DataBind throws when CurrentPageIndex is past the last page, for example after a
             ' filter shrinks the result. The grid then falls back to the first page and binds
             ' again.
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Paginacion, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows were shown. With no rows the grid is
             ' rebound without a source so it renders empty.
@@ -118,14 +118,14 @@ Public Class Area
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Paginacion, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             ' DataBind throws when CurrentPageIndex is past the last page, for example after a
             ' filter shrinks the result. The grid then falls back to the first page and binds
             ' again.
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Paginacion, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows were shown. With no rows the grid is
             ' rebound without a source so it renders empty.

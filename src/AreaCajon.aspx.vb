@@ -50,11 +50,11 @@ Public Class AreaCajon
       Try
         chkPaginacion.Enabled = True
         DGDatos.DataBind()
-        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PagMinima, DGDatos)
+        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
       Catch ex As Exception
         DGDatos.CurrentPageIndex = 0
         DGDatos.DataBind()
-        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PagMinima, DGDatos)
+        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
       Finally
         ' The paging choice is saved only when rows are shown. An empty result is bound to Nothing
         ' so the grid renders no rows.
@@ -106,11 +106,11 @@ Public Class AreaCajon
       Try
         chkPaginacion.Enabled = True
         DGDatos.DataBind()
-        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PagMinima, DGDatos)
+        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
       Catch ex As Exception
         DGDatos.CurrentPageIndex = 0
         DGDatos.DataBind()
-        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PagMinima, DGDatos)
+        RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
       Finally
         If DGDatos.Items.Count > 0 Then
           EscribePaginacion(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

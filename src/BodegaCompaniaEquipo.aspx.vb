@@ -56,11 +56,11 @@ Partial Public Class BodegaCompaniaEquipo
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.G10_Registros, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.G10_Registros, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' This runs even if the retry bind throws. The paging choice is saved only when
@@ -118,11 +118,11 @@ Partial Public Class BodegaCompaniaEquipo
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.G10_Registros, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.G10_Registros, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -61,13 +61,13 @@ Public Class Cajon
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Se_Pagina, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 ' DataBind throws when the stored page index is past the last page, for example
                 ' after a search returns fewer rows. The retry starts again from the first page.
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Se_Pagina, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' The paging choice is saved only when rows were shown. With no rows, the grid is
                 ' bound to Nothing so it shows an empty grid.
@@ -145,11 +145,11 @@ Public Class Cajon
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Se_Pagina, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Se_Pagina, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, Me.chkPaginacion.Checked, Nothing)

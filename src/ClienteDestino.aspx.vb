@@ -45,13 +45,13 @@ Public Class ClienteDestino
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Relacion_Campos, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     ' Binding throws when CurrentPageIndex is past the last page, for example
                     ' after a filter leaves fewer rows. Go back to the first page and bind again.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Relacion_Campos, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' This runs even if the second bind fails, and the exception still propagates.
@@ -112,11 +112,11 @@ Public Class ClienteDestino
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Relacion_Campos, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Relacion_Campos, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -58,13 +58,13 @@ Public Class ConfiguracionContenedorUbica
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.SoloDefault, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataBind throws if CurrentPageIndex is past the last page, for example after a
                 ' search leaves fewer rows. The grid then rebinds from the first page.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.SoloDefault, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' This runs even if the retry in Catch throws. The paging choice is saved only
                 ' when rows are shown. Otherwise the grid is rebound empty.
@@ -121,13 +121,13 @@ Public Class ConfiguracionContenedorUbica
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.SoloDefault, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataBind throws if CurrentPageIndex is past the last page, for example after a
                 ' search leaves fewer rows. The grid then rebinds from the first page.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.SoloDefault, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' This runs even if the retry in Catch throws. The paging choice is saved only
                 ' when rows are shown. Otherwise the grid is rebound empty.

@@ -63,11 +63,11 @@ Public Class Compania
                 chkPaginacion.Enabled = True
 
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Minima, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Minima, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     EscribePaginacion(Me.lblUsuario.Text, _
@@ -113,11 +113,11 @@ Public Class Compania
             Try
                 chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Minima, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Minima, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' Paging choices are saved only when rows are shown. An empty result is bound to
                 ' Nothing so no stale rows remain.

@@ -68,14 +68,14 @@ Public Class ConfiguracionAndenPatio
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MaxRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch es As Exception
                     ' DataGrid throws when CurrentPageIndex is past the last page, which happens
                     ' when a search or sort leaves fewer rows than before. Going back to page 0
                     ' and binding again recovers from that.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MaxRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 ' Paging state is saved only when rows are shown. An empty result is bound to
@@ -138,13 +138,13 @@ Public Class ConfiguracionAndenPatio
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MaxRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch es As Exception
                     ' Same recovery as the parameterless refreshGrid: go back to page 0 when the
                     ' old page index is out of range.
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MaxRegistros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

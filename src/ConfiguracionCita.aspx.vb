@@ -56,7 +56,7 @@ Public Class ConfiguracionCita
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
                 '===================================================================
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.GridConPaginacion, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 '===================================================================
             Catch       'si truena 'cliente'-->error de paginación
                 ' A bind fails when CurrentPageIndex is past the last page, for example after a
@@ -65,7 +65,7 @@ Public Class ConfiguracionCita
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
                 '===================================================================
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.GridConPaginacion, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 '===================================================================
             Finally
                 ' This also runs if the retry in Catch fails. The paging preference is only
@@ -130,13 +130,13 @@ Public Class ConfiguracionCita
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
                 '===================================================================
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.GridConPaginacion, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 '===================================================================
             Catch       'si truena 'cliente'-->error de paginación
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
                 '===================================================================
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.GridConPaginacion, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 '===================================================================
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -68,11 +68,11 @@ Public Class ConfiguracionDoctoEmbarque
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.sin_reglon_inv, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.sin_reglon_inv, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then
@@ -127,11 +127,11 @@ Public Class ConfiguracionDoctoEmbarque
             Try
                 Try
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.sin_reglon_inv, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 Catch ex As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.sin_reglon_inv, DGDatos)
+                    RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -52,11 +52,11 @@ Public Class ConfiguracionInventarioEtiq
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.paginacion_ON, Me.DGDatos)
+                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.paginacion_ON, Me.DGDatos)
+                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If (Me.DGDatos.Items.Count > 0) Then
                     Call EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, Me.chkPaginacion.Checked, Nothing)
@@ -115,11 +115,11 @@ Public Class ConfiguracionInventarioEtiq
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.paginacion_ON, Me.DGDatos)
+                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.paginacion_ON, Me.DGDatos)
+                Call RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If (Me.DGDatos.Items.Count > 0) Then
                     Call EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, Me.chkPaginacion.Checked, Nothing)

@@ -73,7 +73,7 @@ Partial Class ConfiguracionProductoIngreso
                 Me.DGDatos.DataBind()
 
                 'Revisa el número mínimo de renglones para poder paginar
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.MaterialesConfiguracion, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
 
             Catch _Excepcion As Exception
 
@@ -86,7 +86,7 @@ Partial Class ConfiguracionProductoIngreso
                 Me.DGDatos.DataBind()
 
                 'Revisa el número mínimo de renglones para poder paginar
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.MaterialesConfiguracion, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
 
                 'Verifica que el grid tenga datos

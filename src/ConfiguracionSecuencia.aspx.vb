@@ -60,12 +60,12 @@ Public Class ConfiguracionSecuencia
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.AlCambiarParametros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
                 Catch exc As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.AlCambiarParametros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then
@@ -135,12 +135,12 @@ Public Class ConfiguracionSecuencia
                 Try
                     chkPaginacion.Enabled = True
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.AlCambiarParametros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
                 Catch exc As Exception
                     DGDatos.CurrentPageIndex = 0
                     DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.AlCambiarParametros, DGDatos)
+                    Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 End Try
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -63,14 +63,14 @@ Public Class ConfiguracionSecuenciaB
                 chkPaginacion.Enabled = True
                 ' Try binding the data to the server and catch any page index out of range exceptions
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Grande, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch exh As Exception
                 'Se movió a la primera página
                 DGDatos.CurrentPageIndex = 0
                 'vuelve a hacer el Bind
                 DGDatos.DataBind()
                 'Inicializa el DropDownList para la paginación
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Grande, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is saved only when rows were bound. An empty result is
                 ' rebound with no source so the grid shows no stale rows.
@@ -134,14 +134,14 @@ Public Class ConfiguracionSecuenciaB
                 chkPaginacion.Enabled = True
                 ' Try binding the data to the server and catch any page index out of range exceptions
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Grande, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch exh As Exception
                 'Se movió a la primera página
                 DGDatos.CurrentPageIndex = 0
                 'vuelve a hacer el Bind
                 DGDatos.DataBind()
                 'Inicializa el DropDownList para la paginación
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Grande, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     Call EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

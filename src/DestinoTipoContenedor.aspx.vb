@@ -52,11 +52,11 @@ Public Class DestinoTipoContenedor
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)
@@ -104,11 +104,11 @@ Public Class DestinoTipoContenedor
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

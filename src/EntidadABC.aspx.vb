@@ -168,11 +168,11 @@ Public Class EntidadABC
                 ' binding, with the grid already filled.
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Paginacion, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Paginacion, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' The paging choice is saved only when rows are shown. With no rows the grid is
                 ' bound to Nothing so that it renders empty.
@@ -236,11 +236,11 @@ Public Class EntidadABC
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Paginacion, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Paginacion, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString, Me.chkPaginacion.Checked, Nothing)

@@ -65,11 +65,11 @@ Public Class EntidadABCStr
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Rapida, Me.DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch errGrid As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Rapida, Me.DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' The paging choice is saved only when rows came back; an empty result rebinds to
                 ' Nothing so the grid shows no stale rows.
@@ -123,11 +123,11 @@ Public Class EntidadABCStr
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Rapida, Me.DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch errGrid As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Rapida, Me.DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString(), chkPaginacion.Checked, Nothing)

@@ -58,13 +58,13 @@ Public Class Estacion
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionDefault, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             ' DataBind throws when CurrentPageIndex is past the last page, for example after a
             ' filter shrinks the result, so the grid drops back to the first page and binds again.
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionDefault, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows came back. An empty result rebinds with no
             ' source so the grid shows no rows.
@@ -126,11 +126,11 @@ Public Class Estacion
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionDefault, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionDefault, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             If DGDatos.Items.Count > 0 Then
 

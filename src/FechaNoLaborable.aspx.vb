@@ -71,13 +71,13 @@ Public Class FechaNoLaborable
                     Try
                         chkPaginacion.Enabled = True
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Total, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
                     Catch ex As Exception
                         'Quitando la referencia recupera un estado inicial del grid
                         DGDatos.CurrentPageIndex = 0
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Total, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     End Try
                 Finally
 
@@ -136,13 +136,13 @@ HandleExit:
                     Try
                         chkPaginacion.Enabled = True
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Total, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 
                     Catch ex As Exception
                         'Quitando la referencia recupera un estado inicial del grid
                         DGDatos.CurrentPageIndex = 0
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Total, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     End Try
                 Finally
 

@@ -50,11 +50,11 @@ Public Class PermisoNave
         Try
             Me.chkPaginacion.Enabled = True
             Me.DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Dos, Me.DGDatos)
+            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
         Catch
             Me.DGDatos.CurrentPageIndex = 0
             Me.DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Dos, Me.DGDatos)
+            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
         Finally
             ' This runs after either bind. The paging preference is saved only when rows are
             ' shown; otherwise the grid is bound to Nothing so it renders empty.
@@ -118,11 +118,11 @@ Public Class PermisoNave
         Try
             Me.chkPaginacion.Enabled = True
             Me.DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Dos, Me.DGDatos)
+            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
         Catch
             Me.DGDatos.CurrentPageIndex = 0
             Me.DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Dos, Me.DGDatos)
+            Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
         Finally
             If Me.DGDatos.Items.Count > 0 Then
                 Common_Class.EscribePaginacion(Me.lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

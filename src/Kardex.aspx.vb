@@ -62,12 +62,12 @@ Public Class kar_Kardex
             Try
                 DGDatos.DataBind()
                 'REVISA EL TAMANO DEL GRID SI EL chkPaginacion DEL GRID ACTIVADO
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Itera, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch er As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
                 'REVISA EL TAMANO DEL GRID SI EL chkPaginacion DEL GRID ACTIVADO
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Itera, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' With no rows, the grid is bound again to Nothing so it shows empty rather than
                 ' leftover rows.
@@ -120,12 +120,12 @@ Public Class kar_Kardex
             Try
                 DGDatos.DataBind()
                 'REVISA EL TAMANO DEL GRID SI EL chkPaginacion DEL GRID ACTIVADO
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Itera, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch er As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
                 'REVISA EL TAMANO DEL GRID SI EL chkPaginacion DEL GRID ACTIVADO
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Itera, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count <= 0 Then
                     DGDatos.DataSource = Nothing

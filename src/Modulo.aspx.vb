@@ -64,14 +64,14 @@ Public Class Modulo
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
                 'Esta parte del codigo valida si hay menos de TAM_PAGINACION_MINIMA registros, deshabilita la paginacion
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.chkPaginacionCheckbox, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' A DataGrid throws when CurrentPageIndex is past the last page of the new data,
                 ' such as after a filter shrinks the list, so the grid returns to the first page
                 ' and binds again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.chkPaginacionCheckbox, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is stored only when rows were shown; an empty result is bound
                 ' to Nothing to clear the grid.
@@ -135,11 +135,11 @@ Public Class Modulo
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
                 'Esta parte del codigo valida si hay menos de TAM_PAGINACION_MINIMA registros, deshabilita la paginacion
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.chkPaginacionCheckbox, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.chkPaginacionCheckbox, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     Common_Class.EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)

@@ -122,14 +122,14 @@ Partial Class mon_MonitoreoConjuntoTarea
                 chkPaginacion.Enabled = True
                 cmdConfiguracion.Disabled = False
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SI, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataGrid.DataBind throws when CurrentPageIndex is past the last page, for
                 ' example page 5 kept from an earlier, larger result. Going back to the first page
                 ' and binding again recovers from that.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SI, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' Filters are saved and the column view is applied only when the search returns
                 ' rows. An empty result is rebound with no source so the grid shows nothing.
@@ -196,13 +196,13 @@ Partial Class mon_MonitoreoConjuntoTarea
                 chkPaginacion.Enabled = True
                 cmdConfiguracion.Disabled = False
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SI, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' Same recovery as in the default-sort overload: return to the first page and bind
                 ' again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.SI, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribeValores()

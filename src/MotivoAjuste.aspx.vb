@@ -47,10 +47,10 @@ Public Class MotivoAjuste
                 ' se obliga a mostrar solo los primeros registros
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.Normal, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 DGDatos.DataBind()
             Finally
                 If DGDatos.Items.Count > 0 Then

@@ -46,14 +46,14 @@ Partial Public Class Contenedor
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Diez, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch exGrid As Exception
                 ' This path runs when binding fails, for example when the current page index lies
                 ' past the last page of a smaller result. The grid returns to the first page and
                 ' binds again.
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Diez, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     Common_Class.EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString(), Me.chkPaginacion.Checked, Nothing)
@@ -118,11 +118,11 @@ Partial Public Class Contenedor
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Diez, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch exGrid As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Diez, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     Common_Class.EscribePaginacion(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString(), Me.chkPaginacion.Checked, Nothing)

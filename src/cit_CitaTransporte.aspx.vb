@@ -52,11 +52,11 @@ Public Class cit_CitaTransporte
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grid, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grid, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' DataBind throws when CurrentPageIndex is past the last page of a smaller result,
                 ' so the catch resets to page 0 and binds again.

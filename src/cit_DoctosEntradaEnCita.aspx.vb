@@ -258,11 +258,11 @@ Public Class cit_DoctosEntradaEnCita
                     Try
                         chkPaginacion.Enabled = True
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Con, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Catch ex As Exception
                         DGDatos.CurrentPageIndex = 0
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Con, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Finally
                         ' The appointment id and the paging choice are stored only when the grid
                         ' has rows. An empty result is rebound with no source.
@@ -328,11 +328,11 @@ Public Class cit_DoctosEntradaEnCita
                     Try
                         chkPaginacion.Enabled = True
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Con, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     Catch ex As Exception
                         DGDatos.CurrentPageIndex = 0
                         DGDatos.DataBind()
-                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Con, DGDatos)
+                        Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                     End Try
                     If (DGDatos.Items.Count > 0) Then
                         Call EscribeValores()

@@ -203,13 +203,13 @@ Public Class cit_PeriodoCitaAnden
             Try
                 chkPaginacion1.Enabled = True
                 DGDatos1.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.FixedPaginacionMinima, DGDatos1)
+                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Catch ex As Exception
                 ' DataBind can fail when CurrentPageIndex is beyond the pages of a smaller result,
                 ' so the grid rebinds from page 0.
                 DGDatos1.CurrentPageIndex = 0
                 DGDatos1.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.FixedPaginacionMinima, DGDatos1)
+                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Finally
                 If DGDatos1.Items.Count > 0 Then
                     Do

@@ -50,11 +50,11 @@ Public Class ConfiguracionBodega
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PagMinUno, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch ex As Exception
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PagMinUno, DGDatos)
+            RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows were shown; an empty result unbinds the
             ' grid instead.

@@ -47,11 +47,11 @@ Public Class ConfiguracionEstacion
         Try
             chkPaginacion.Enabled = True
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TercerLugar, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Catch
             DGDatos.CurrentPageIndex = 0
             DGDatos.DataBind()
-            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TercerLugar, DGDatos)
+            Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
         Finally
             ' The paging choice is saved only when rows are shown. An empty result is bound to
             ' Nothing so no old rows remain.

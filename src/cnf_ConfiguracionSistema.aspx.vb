@@ -57,14 +57,14 @@ Public Class ConfiguracionSistema
                 'Inhibe paging, si hay menos de 25 registros
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TP_Minima, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataBind throws when CurrentPageIndex is past the last page, for example after a
                 ' filter shrinks the result. Going back to the first page and binding again
                 ' recovers.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TP_Minima, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
                 'Fin del código inhibe paging, si hay menos de 25 registros 
             Finally
                 ' The paging choice is saved only when rows were bound. Otherwise the source is
@@ -116,13 +116,13 @@ Public Class ConfiguracionSistema
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TP_Minima, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataBind throws when CurrentPageIndex is past the last page. Going back to the
                 ' first page and binding again recovers.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TP_Minima, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The paging choice is saved only when rows were bound. Otherwise the source is
                 ' cleared so the grid renders empty.

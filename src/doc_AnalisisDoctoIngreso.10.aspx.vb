@@ -430,14 +430,14 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
                 ' Math.Round receives the box text converted to a number. This relies on each box
                 ' holding a numeric value, which starts as the 0 set in the header.
-                e.Item.Cells(9).Text = Math.Round(txtTotalCantidadDisponible.Text, nDecimales)
-                e.Item.Cells(10).Text = Math.Round(txtTotalCantidadImportada.Text, nDecimales)
-                e.Item.Cells(11).Text = Math.Round(txtTotalCantidadPedida.Text, nDecimales)
-                e.Item.Cells(12).Text = Math.Round(txtTotalCantidadRecibida.Text, nDecimales)
-                e.Item.Cells(13).Text = Math.Round(txtTotalCantidadAduana.Text, nDecimales)
-                e.Item.Cells(14).Text = Math.Round(txtTotalCantidadPorRecibir.Text, nDecimales)
-                e.Item.Cells(15).Text = Math.Round(txtTotalPeso.Text, nDecimales)
-                e.Item.Cells(16).Text = Math.Round(txtTotalVolumen.Text, nDecimales)
+                e.Item.Cells(9).Text = Math.Round(CDbl(txtTotalCantidadDisponible.Text), nDecimales)
+                e.Item.Cells(10).Text = Math.Round(CDbl(txtTotalCantidadImportada.Text), nDecimales)
+                e.Item.Cells(11).Text = Math.Round(CDbl(txtTotalCantidadPedida.Text), nDecimales)
+                e.Item.Cells(12).Text = Math.Round(CDbl(txtTotalCantidadRecibida.Text), nDecimales)
+                e.Item.Cells(13).Text = Math.Round(CDbl(txtTotalCantidadAduana.Text), nDecimales)
+                e.Item.Cells(14).Text = Math.Round(CDbl(txtTotalCantidadPorRecibir.Text), nDecimales)
+                e.Item.Cells(15).Text = Math.Round(CDbl(txtTotalPeso.Text), nDecimales)
+                e.Item.Cells(16).Text = Math.Round(CDbl(txtTotalVolumen.Text), nDecimales)
 
                 ' The customs-to-ordered percentage is (customs / ordered) * 100, rounded to 2
                 ' places. For example, 45 customs against 60 ordered gives 75. It shows 0 when

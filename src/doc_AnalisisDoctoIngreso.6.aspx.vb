@@ -16,22 +16,22 @@ Partial Public Class doc_AnalisisDoctoIngreso
                 ' number, so such rows are skipped. Both the running total and the cell are
                 ' rounded to nDECIMALES before adding. With 2 decimals, a total of 10.5 and a
                 ' cell of 2.3333 give 12.83.
-                If e.Item.Cells(11).Text <> "&nbsp;" Then txtTotalEmbarques.Text = Math.Round(txtTotalEmbarques.Text, nDECIMALES) + Math.Round(e.Item.Cells(11).Text, nDECIMALES)
+                If e.Item.Cells(11).Text <> "&nbsp;" Then txtTotalEmbarques.Text = Math.Round(CDbl(txtTotalEmbarques.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES)
 
             Case 2 'Agrupado por origen
-                If e.Item.Cells(11).Text <> "&nbsp;" Then txtTotalEmbarques.Text = Math.Round(txtTotalEmbarques.Text, nDECIMALES) + Math.Round(e.Item.Cells(11).Text, nDECIMALES)
+                If e.Item.Cells(11).Text <> "&nbsp;" Then txtTotalEmbarques.Text = Math.Round(CDbl(txtTotalEmbarques.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES)
 
             Case 3 'Agrupado por detalle de ingreso
-                If e.Item.Cells(11).Text <> "&nbsp;" Then txtTotalEmbarques.Text = Math.Round(txtTotalEmbarques.Text, nDECIMALES) + Math.Round(e.Item.Cells(11).Text, nDECIMALES)
+                If e.Item.Cells(11).Text <> "&nbsp;" Then txtTotalEmbarques.Text = Math.Round(CDbl(txtTotalEmbarques.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES)
 
             Case 4 'Agrupado por producto
-                If e.Item.Cells(8).Text <> "&nbsp;" Then txtTotalCantidad.Text = Math.Round(txtTotalCantidad.Text, nDECIMALES) + Math.Round(e.Item.Cells(8).Text, nDECIMALES)
+                If e.Item.Cells(8).Text <> "&nbsp;" Then txtTotalCantidad.Text = Math.Round(CDbl(txtTotalCantidad.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(8).Text), nDECIMALES)
 
             Case 5 'Agrupado por conjunto o serie
-                If e.Item.Cells(10).Text <> "&nbsp;" Then txtTotalCantidad.Text = Math.Round(txtTotalCantidad.Text, nDECIMALES) + Math.Round(e.Item.Cells(10).Text, nDECIMALES)
+                If e.Item.Cells(10).Text <> "&nbsp;" Then txtTotalCantidad.Text = Math.Round(CDbl(txtTotalCantidad.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(10).Text), nDECIMALES)
 
             Case 6 'Agrupado por contenedor-pallet-casa o caja
-                If e.Item.Cells(10).Text <> "&nbsp;" Then txtTotalCantidad.Text = Math.Round(txtTotalCantidad.Text, nDECIMALES) + Math.Round(e.Item.Cells(10).Text, nDECIMALES)
+                If e.Item.Cells(10).Text <> "&nbsp;" Then txtTotalCantidad.Text = Math.Round(CDbl(txtTotalCantidad.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(10).Text), nDECIMALES)
 
             ' Any other option leaves both totals unchanged.
             Case Else

@@ -231,7 +231,7 @@ Public Class doc_DoctoCruceAnden
     ''' Moves the shipment detail to Programado. It uses the transaction's command so the change is
     ''' committed or rolled back with the outbound document.
     ''' </summary>
-    Private Function ModificaDetalleEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _TransaccionDB) As Boolean
+    Private Function ModificaDetalleEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _TransaccionDB As Object) As Boolean
         Dim DetalleEmbarque As New DetalleEmbarque_Class
         Dim Continua As Boolean = False
 
@@ -259,7 +259,7 @@ Public Class doc_DoctoCruceAnden
     ''' after the link succeeds.
     ''' </summary>
     Private Function AsignaEmbarque(ByVal _IDDocumentoSalida As String, ByRef _InicioTransaccion As String,
-                                            ByRef _FinTransaccion As String, ByRef _TransaccionDB) As Boolean
+                                            ByRef _FinTransaccion As String, ByRef _TransaccionDB As Object) As Boolean
         Dim Salida As New Salida_Class(Salida_Class.TipoConstructor.AsignaEmbarque)
         Dim IDCompania As Long = CLng(txtIDCompania.Text.Trim())
         Dim IDEmbarque As String = txtEmbarque.Text.Trim()
@@ -286,7 +286,7 @@ Public Class doc_DoctoCruceAnden
     ''' means nothing is pending, and that counts as success.
     ''' </summary>
     Private Function AsignaExistencias(ByVal _IDDocumentoSalida As String, ByVal _InicioTransaccion As String,
-                                        ByVal _FinTransaccion As String, ByRef _TransaccionDB) As Boolean
+                                        ByVal _FinTransaccion As String, ByRef _TransaccionDB As Object) As Boolean
         Dim DocumentoSalida As New DocumentoSalida_Class
         Dim Salida As New Salida_Class(Salida_Class.TipoConstructor.AsignaExistencias)
         Dim IDBodega As Long = txtIDBodega.Text
@@ -359,7 +359,7 @@ Public Class doc_DoctoCruceAnden
     ''' </summary>
     Private Function DetalleSalida(ByVal _IDDocumentoSalida As String, ByVal _IDProducto As String, ByVal _LoteInterno As String, ByVal _Cantidad As Double,
                                    ByVal _IDDetalleSalida As Long, ByVal _InicioTransaccion As String, ByVal _FinTransaccion As String,
-                                   ByRef _TransaccionDB) As Boolean
+                                   ByRef _TransaccionDB As Object) As Boolean
 
         Dim Salida As New Salida_Class(Salida_Class.TipoConstructor.DetalleSalida)
         Dim IDTipoSalida As Integer = CInt(txtIDTipoSalida.Text)
@@ -390,7 +390,7 @@ Public Class doc_DoctoCruceAnden
     ''' 3, and the next one starts at 4.
     ''' </summary>
     Private Function RecorreProducto(ByVal _IDDocumentoSalida As String, ByVal _IDContenedor As String, ByVal _InicioTransaccion As String,
-                                     ByVal _FinTransaccion As String, ByRef _TransaccionDB, ByRef _IDDetalleSalida As Long) As Boolean
+                                     ByVal _FinTransaccion As String, ByRef _TransaccionDB As Object, ByRef _IDDetalleSalida As Long) As Boolean
         Dim Conjunto As New Conjunto_Class
         Dim ds As DataSet
         Dim dt As DataTable

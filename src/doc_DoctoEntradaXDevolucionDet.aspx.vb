@@ -396,14 +396,14 @@ Partial Public Class doc_DoctoEntradaXDevolucionDet
                     End If
                     Select Case _Parametro
                         Case "Dia"
-                            dRet = DateAdd(DateInterval.Day, _Cantidad, dRet)
+                            dRet = DateAdd(DateInterval.Day, CDbl(_Cantidad), dRet)
                         Case "Mes"
                             ' DateAdd by month clamps to the last day of a shorter month. The 31st
                             ' plus one Mes lands on the last day of a following month that has
                             ' fewer days.
-                            dRet = DateAdd(DateInterval.Month, _Cantidad, dRet)
+                            dRet = DateAdd(DateInterval.Month, CDbl(_Cantidad), dRet)
                         Case "Anio"
-                            dRet = DateAdd(DateInterval.Year, _Cantidad, dRet)
+                            dRet = DateAdd(DateInterval.Year, CDbl(_Cantidad), dRet)
                     End Select
                 End If
             End If

@@ -281,31 +281,31 @@ Public Class doc_DoctoSalEmbarcado
             ' Each row's value is rounded before it is added, so a total equals the sum of the
             ' rounded figures shown, not the rounding of the raw sum. The running total lives in
             ' the text box between rows and is read back as a number on every step.
-            txtTotalCantidadImportada.Text = Math.Round(txtTotalCantidadImportada.Text, nDECIMALES) + Math.Round(e.Item.Cells(11).Text, nDECIMALES)
+            txtTotalCantidadImportada.Text = Math.Round(CDbl(txtTotalCantidadImportada.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES)
         End If
         ' Cells(12)"Requerido"
         If Not e.Item.Cells(12).Text = "&nbsp;" Then
-            txtTotalCantidadRequerida.Text = Math.Round(txtTotalCantidadRequerida.Text, nDECIMALES) + Math.Round(e.Item.Cells(12).Text, nDECIMALES)
+            txtTotalCantidadRequerida.Text = Math.Round(CDbl(txtTotalCantidadRequerida.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(12).Text), nDECIMALES)
         End If
         ' Cells(13)"Asignado"
         If Not e.Item.Cells(13).Text = "&nbsp;" Then
-            txtTotalCantidadAsignada.Text = Math.Round(txtTotalCantidadAsignada.Text, nDECIMALES) + Math.Round(e.Item.Cells(13).Text, nDECIMALES)
+            txtTotalCantidadAsignada.Text = Math.Round(CDbl(txtTotalCantidadAsignada.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(13).Text), nDECIMALES)
         End If
         ' Cells(14)"Surtido"
         If Not e.Item.Cells(14).Text = "&nbsp;" Then
-            txtTotalCantidadSurtida.Text = Math.Round(txtTotalCantidadSurtida.Text, nDECIMALES) + Math.Round(e.Item.Cells(14).Text, nDECIMALES)
+            txtTotalCantidadSurtida.Text = Math.Round(CDbl(txtTotalCantidadSurtida.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(14).Text), nDECIMALES)
         End If
         ' Cells(15)"Embarque"
         If Not e.Item.Cells(15).Text = "&nbsp;" Then
-            txtTotalCantidadCargada.Text = Math.Round(txtTotalCantidadCargada.Text, nDECIMALES) + Math.Round(e.Item.Cells(15).Text, nDECIMALES)
+            txtTotalCantidadCargada.Text = Math.Round(CDbl(txtTotalCantidadCargada.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(15).Text), nDECIMALES)
         End If
         ' Cells(16)"Peso"
         If Not e.Item.Cells(16).Text = "&nbsp;" Then
-            txtTotalPeso.Text = Math.Round(txtTotalPeso.Text, nDECIMALES) + Math.Round(e.Item.Cells(16).Text, nDECIMALES)
+            txtTotalPeso.Text = Math.Round(CDbl(txtTotalPeso.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(16).Text), nDECIMALES)
         End If
         ' Cells(17)"Volumen"
         If Not e.Item.Cells(17).Text = "&nbsp;" Then
-            txtTotalVolumen.Text = Math.Round(txtTotalVolumen.Text, nDECIMALES) + Math.Round(e.Item.Cells(17).Text, nDECIMALES)
+            txtTotalVolumen.Text = Math.Round(CDbl(txtTotalVolumen.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(17).Text), nDECIMALES)
         End If
     End Sub
 
@@ -532,21 +532,21 @@ Public Class doc_DoctoSalEmbarcado
                         If e.Item.Cells(11).Visible Or e.Item.Cells(12).Visible Or e.Item.Cells(13).Visible Or e.Item.Cells(14).Visible Or e.Item.Cells(15).Visible Or e.Item.Cells(16).Visible Or e.Item.Cells(17).Visible Then e.Item.Cells(6).Text = "Total: "
                 End Select
                 ' 'Importacion"
-                e.Item.Cells(11).Text = Math.Round(txtTotalCantidadImportada.Text, nDECIMALES)
+                e.Item.Cells(11).Text = Math.Round(CDbl(txtTotalCantidadImportada.Text), nDECIMALES)
                 ' 'Requerido"
-                e.Item.Cells(12).Text = Math.Round(txtTotalCantidadRequerida.Text, nDECIMALES)
+                e.Item.Cells(12).Text = Math.Round(CDbl(txtTotalCantidadRequerida.Text), nDECIMALES)
                 ' 'Asignado"
-                e.Item.Cells(13).Text = Math.Round(txtTotalCantidadAsignada.Text, nDECIMALES)
+                e.Item.Cells(13).Text = Math.Round(CDbl(txtTotalCantidadAsignada.Text), nDECIMALES)
                 ' 'Surtido"
-                e.Item.Cells(14).Text = Math.Round(txtTotalCantidadSurtida.Text, nDECIMALES)
+                e.Item.Cells(14).Text = Math.Round(CDbl(txtTotalCantidadSurtida.Text), nDECIMALES)
                 ' 'Embarque"
-                e.Item.Cells(15).Text = Math.Round(txtTotalCantidadCargada.Text, nDECIMALES)
+                e.Item.Cells(15).Text = Math.Round(CDbl(txtTotalCantidadCargada.Text), nDECIMALES)
 
                 ' 'Peso"
-                e.Item.Cells(16).Text = Math.Round(txtTotalPeso.Text, nDECIMALES)
+                e.Item.Cells(16).Text = Math.Round(CDbl(txtTotalPeso.Text), nDECIMALES)
 
                 ' 'Volumen"
-                e.Item.Cells(17).Text = Math.Round(txtTotalVolumen.Text, nDECIMALES)
+                e.Item.Cells(17).Text = Math.Round(CDbl(txtTotalVolumen.Text), nDECIMALES)
 
         End Select
 

@@ -97,12 +97,12 @@ Public Class doc_DoctosEntrada
                 'Selecciona y enlaza el datagrid
                 Me.DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Pequena, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Pequena, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' The warehouse and paging preferences are saved only when rows are shown. An
                 ' empty result unbinds the grid instead.

@@ -78,12 +78,12 @@ Public Class doc_IngresoDistribucion
                 chkPaginacion.Enabled = True
 
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.DataGrid, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 'Usually happens when delete leaves one page and page count is lower
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.DataGrid, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count > 0 Then
                     EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked)
@@ -156,15 +156,15 @@ Public Class doc_IngresoDistribucion
     Private Sub CeldaGrid(ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
 
         If (e.Item.Cells(8).Text <> "&nbsp;") Then
-            txtTotalCantidadPedida.Text = Math.Round(txtTotalCantidadPedida.Text, nDECIMALES) + Math.Round(e.Item.Cells(8).Text, nDECIMALES)
+            txtTotalCantidadPedida.Text = Math.Round(CDbl(txtTotalCantidadPedida.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(8).Text), nDECIMALES)
         End If
 
         If (e.Item.Cells(9).Text <> "&nbsp;") Then
-            txtTotalCantidadRecibida.Text = Math.Round(txtTotalCantidadRecibida.Text, nDECIMALES) + Math.Round(e.Item.Cells(9).Text, nDECIMALES)
+            txtTotalCantidadRecibida.Text = Math.Round(CDbl(txtTotalCantidadRecibida.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(9).Text), nDECIMALES)
         End If
 
         If (e.Item.Cells(10).Text <> "&nbsp;") Then
-            txtTotalCantidadAduana.Text = Math.Round(txtTotalCantidadAduana.Text, nDECIMALES) + Math.Round(e.Item.Cells(10).Text, nDECIMALES)
+            txtTotalCantidadAduana.Text = Math.Round(CDbl(txtTotalCantidadAduana.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(10).Text), nDECIMALES)
         End If
     End Sub
 
@@ -426,9 +426,9 @@ Public Class doc_IngresoDistribucion
                 e.Item.Cells(1).Text = "Registros:"
                 e.Item.Cells(2).Text = DGDatos.Items.Count.ToString()
                 e.Item.Cells(5).Text = "Total: "
-                e.Item.Cells(8).Text = Math.Round(Me.txtTotalCantidadPedida.Text, nDECIMALES)
-                e.Item.Cells(9).Text = Math.Round(Me.txtTotalCantidadRecibida.Text, nDECIMALES)
-                e.Item.Cells(10).Text = Math.Round(Me.txtTotalCantidadAduana.Text, nDECIMALES)
+                e.Item.Cells(8).Text = Math.Round(CDbl(Me.txtTotalCantidadPedida.Text), nDECIMALES)
+                e.Item.Cells(9).Text = Math.Round(CDbl(Me.txtTotalCantidadRecibida.Text), nDECIMALES)
+                e.Item.Cells(10).Text = Math.Round(CDbl(Me.txtTotalCantidadAduana.Text), nDECIMALES)
         End Select
 
     End Sub

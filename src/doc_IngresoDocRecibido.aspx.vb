@@ -67,11 +67,11 @@ Public Class doc_IngresoDocRecibido
             Try
                 chkPaginacion1.Enabled = True
                 DGDatos1.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.ninguna, DGDatos1)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Catch ex As Exception
                 DGDatos1.CurrentPageIndex = 0
                 DGDatos1.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.ninguna, DGDatos1)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Finally
                 ' The paging choice is saved only when rows are shown. The "1" keeps this grid's
                 ' setting apart from DGDatos's setting under the same user and page path. An empty
@@ -154,11 +154,11 @@ Public Class doc_IngresoDocRecibido
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.ninguna, DGDatos)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.ninguna, DGDatos)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 If DGDatos.Items.Count() > 0 Then
                     Call Common_Class.EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString(), chkPaginacion.Checked)

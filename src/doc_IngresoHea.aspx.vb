@@ -314,11 +314,11 @@ Partial Class doc_IngresoHea
 
                     Select Case DimensionCampo
                         Case "Dia"
-                            FechaDefault = DateAdd(DateInterval.Day, TipoDia, FechaDefault)
+                            FechaDefault = DateAdd(DateInterval.Day, CDbl(TipoDia), FechaDefault)
                         Case "Mes"
-                            FechaDefault = DateAdd(DateInterval.Month, TipoDia, FechaDefault)
+                            FechaDefault = DateAdd(DateInterval.Month, CDbl(TipoDia), FechaDefault)
                         Case "Anio"
-                            FechaDefault = DateAdd(DateInterval.Year, TipoDia, FechaDefault)
+                            FechaDefault = DateAdd(DateInterval.Year, CDbl(TipoDia), FechaDefault)
                     End Select
 
                 End If

@@ -55,11 +55,11 @@ Public Class PrioridadReabasto
 			Try
 				chkPaginacion.Enabled = True
 				DGDatos.DataBind()
-				Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Mostrar, DGDatos)
+				Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 			Catch ex As Exception
 				DGDatos.CurrentPageIndex = 0
 				DGDatos.DataBind()
-				Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Mostrar, DGDatos)
+				Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
 			Finally
 				' This runs after either bind. The paging choice is saved only when rows exist. An
 				' empty result is rebound to Nothing so no stale rows remain.

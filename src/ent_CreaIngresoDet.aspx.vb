@@ -463,11 +463,11 @@ Public Class ent_CreaIngresoDet
                     End Select
                     Select Case UnidadTiempo
                         Case "Dia"
-                            DateTemp = DateAdd(DateInterval.Day, Num, DateTemp)
+                            DateTemp = DateAdd(DateInterval.Day, CDbl(Num), DateTemp)
                         Case "Mes"
-                            DateTemp = DateAdd(DateInterval.Month, Num, DateTemp)
+                            DateTemp = DateAdd(DateInterval.Month, CDbl(Num), DateTemp)
                         Case "Anio"
-                            DateTemp = DateAdd(DateInterval.Year, Num, DateTemp)
+                            DateTemp = DateAdd(DateInterval.Year, CDbl(Num), DateTemp)
                     End Select
                 End If
             End If

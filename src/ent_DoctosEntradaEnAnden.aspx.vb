@@ -194,11 +194,11 @@ Public Class ent_DoctosEntradaEnAnden
             ' returns fewer rows; the catch goes back to page 0 and binds again.
             Try
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.TPM_10, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.TPM_10, DGDatos)
+                RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' Runs even if the second bind fails. Warehouse and dock are remembered only when
                 ' rows were shown; otherwise the grid is emptied so no stale pages remain.

@@ -123,11 +123,11 @@ Partial Public Class ent_DocumentoEntrada
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MasDeCinco, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.MasDeCinco, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' The chosen warehouse is saved only when the query returns rows. An empty result
                 ' unbinds the grid instead.

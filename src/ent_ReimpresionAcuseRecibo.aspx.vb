@@ -67,11 +67,11 @@ Public Partial Class ent_ReimpresionAcuseRecibo
                 Try
                     Me.chkPaginacion.Enabled = True
                     Me.DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grid, Me.DGDatos)
+                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
                 Catch ex As Exception
                     Me.DGDatos.CurrentPageIndex = 0
                     Me.DGDatos.DataBind()
-                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grid, Me.DGDatos)
+                    Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
                 Finally
                     ' The chosen warehouse is saved only when it returned rows. Otherwise the grid
                     ' is cleared so no old rows stay shown.
@@ -141,11 +141,11 @@ Public Partial Class ent_ReimpresionAcuseRecibo
             Try
                 Me.chkPaginacion.Enabled = True
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grid, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grid, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count > 0 Then
                     EscribeValores()

@@ -126,32 +126,32 @@ Public Class ent_ReporteAcuseReciboXDoctoTrans
     Private Sub CeldaGrid(ByVal e As DataGridItemEventArgs)
         'Cantidad importada
         If e.Item.Cells(10).Text <> "&nbsp;" Then
-            txtTotalCantidadImportada.Text = System.Math.Round(txtTotalCantidadImportada.Text, nDECIMALES) + System.Math.Round(e.Item.Cells(10).Text, nDECIMALES)
+            txtTotalCantidadImportada.Text = System.Math.Round(CDbl(txtTotalCantidadImportada.Text), nDECIMALES) + System.Math.Round(CDbl(e.Item.Cells(10).Text), nDECIMALES)
         End If
 
         'Cantidad pedida
         If e.Item.Cells(11).Text <> "&nbsp;" Then
-            txtTotalCantidadPedida.Text = System.Math.Round(txtTotalCantidadPedida.Text, nDECIMALES) + System.Math.Round(e.Item.Cells(11).Text, nDECIMALES)
+            txtTotalCantidadPedida.Text = System.Math.Round(CDbl(txtTotalCantidadPedida.Text), nDECIMALES) + System.Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES)
         End If
 
         'Cantidad recibida
         If e.Item.Cells(12).Text <> "&nbsp;" Then
-            txtTotalCantidadRecibida.Text = System.Math.Round(txtTotalCantidadRecibida.Text, nDECIMALES) + System.Math.Round(e.Item.Cells(12).Text, nDECIMALES)
+            txtTotalCantidadRecibida.Text = System.Math.Round(CDbl(txtTotalCantidadRecibida.Text), nDECIMALES) + System.Math.Round(CDbl(e.Item.Cells(12).Text), nDECIMALES)
         End If
 
         'Cantidad aduana
         If e.Item.Cells(13).Text <> "&nbsp;" Then
-            txtTotalCantidadAduana.Text = System.Math.Round(txtTotalCantidadAduana.Text, nDECIMALES) + System.Math.Round(e.Item.Cells(13).Text, nDECIMALES)
+            txtTotalCantidadAduana.Text = System.Math.Round(CDbl(txtTotalCantidadAduana.Text), nDECIMALES) + System.Math.Round(CDbl(e.Item.Cells(13).Text), nDECIMALES)
         End If
 
         'Peso
         If e.Item.Cells(14).Text <> "&nbsp;" Then
-            txtTotalPeso.Text = System.Math.Round(txtTotalPeso.Text, nDECIMALES) + System.Math.Round(e.Item.Cells(14).Text, nDECIMALES)
+            txtTotalPeso.Text = System.Math.Round(CDbl(txtTotalPeso.Text), nDECIMALES) + System.Math.Round(CDbl(e.Item.Cells(14).Text), nDECIMALES)
         End If
 
         'Volumen
         If e.Item.Cells(15).Text <> "&nbsp;" Then
-            txtTotalVolumen.Text = System.Math.Round(txtTotalVolumen.Text, nDECIMALES) + System.Math.Round(e.Item.Cells(15).Text, nDECIMALES)
+            txtTotalVolumen.Text = System.Math.Round(CDbl(txtTotalVolumen.Text), nDECIMALES) + System.Math.Round(CDbl(e.Item.Cells(15).Text), nDECIMALES)
         End If
 
     End Sub
@@ -318,17 +318,17 @@ Public Class ent_ReporteAcuseReciboXDoctoTrans
                 End If
 
                 'Cantidad importada
-                e.Item.Cells(10).Text = System.Math.Round(txtTotalCantidadImportada.Text, nDECIMALES)
+                e.Item.Cells(10).Text = System.Math.Round(CDbl(txtTotalCantidadImportada.Text), nDECIMALES)
                 'Cantidad pedida
-                e.Item.Cells(11).Text = System.Math.Round(txtTotalCantidadPedida.Text, nDECIMALES)
+                e.Item.Cells(11).Text = System.Math.Round(CDbl(txtTotalCantidadPedida.Text), nDECIMALES)
                 'Cantidad recibida
-                e.Item.Cells(12).Text = System.Math.Round(txtTotalCantidadRecibida.Text, nDECIMALES)
+                e.Item.Cells(12).Text = System.Math.Round(CDbl(txtTotalCantidadRecibida.Text), nDECIMALES)
                 'Cantidad aduana
-                e.Item.Cells(13).Text = System.Math.Round(txtTotalCantidadAduana.Text, nDECIMALES)
+                e.Item.Cells(13).Text = System.Math.Round(CDbl(txtTotalCantidadAduana.Text), nDECIMALES)
                 'Peso
-                e.Item.Cells(14).Text = System.Math.Round(txtTotalPeso.Text, nDECIMALES)
+                e.Item.Cells(14).Text = System.Math.Round(CDbl(txtTotalPeso.Text), nDECIMALES)
                 'Volumen
-                e.Item.Cells(15).Text = System.Math.Round(txtTotalVolumen.Text, nDECIMALES)
+                e.Item.Cells(15).Text = System.Math.Round(CDbl(txtTotalVolumen.Text), nDECIMALES)
         End Select
     End Sub
 

@@ -192,19 +192,19 @@ Public Class ifz_BitacoraInterfazDocto
 
             ' An unknown type matches no case, so no fields are set up and Aceptar does nothing.
             Select Case CInt(txtIDTipoInterfaz.Text)
-                Case e_TipoInterfaz.DocumentoIngreso
+                Case InterfazComun_Class.TipoIntercambio.DocumentoIngresoExportacion
                     lblDocumento.Text = "Documento Ingreso"
                     lblRecepcion.Visible = True
-                    Common_Class.CambioTamano(txtIDRecepcion, e_Control_Len.e_N4, 200)
+                    Common_Class.CambioTamano(txtIDRecepcion, 22, 200)
                     lblDetalleEmbarque.Visible = False
                     txtIDDetalleEmbarque.Visible = False
-                Case e_TipoInterfaz.Embarque
+                Case InterfazComun_Class.TipoIntercambio.DocumentoSalidaExportacion
                     lblDocumento.Text = "Embarque"
                     lblRecepcion.Visible = False
                     txtIDRecepcion.Visible = False
                     lblDetalleEmbarque.Visible = True
-                    Common_Class.CambioTamano(txtIDDetalleEmbarque, e_Control_Len.e_N4, 50)
-                Case e_TipoInterfaz.DocumentoMovimientoInterno
+                    Common_Class.CambioTamano(txtIDDetalleEmbarque, 22, 50)
+                Case InterfazComun_Class.TipoIntercambio.MovimientoInternoExportacion
                     lblDocumento.Text = "Documento Movimiento Interno"
                     lblRecepcion.Visible = False
                     txtIDRecepcion.Visible = False
@@ -219,11 +219,11 @@ Public Class ifz_BitacoraInterfazDocto
         ' The interface type comes from the text box filled on the first load, not from the query
         ' string.
         Select Case CInt(txtIDTipoInterfaz.Text)
-            Case e_TipoInterfaz.DocumentoIngreso
+            Case InterfazComun_Class.TipoIntercambio.DocumentoIngresoExportacion
                 ValidaDocumentoIngreso()
-            Case e_TipoInterfaz.Embarque
+            Case InterfazComun_Class.TipoIntercambio.DocumentoSalidaExportacion
                 ValidaEmbarque()
-            Case e_TipoInterfaz.DocumentoMovimientoInterno
+            Case InterfazComun_Class.TipoIntercambio.MovimientoInternoExportacion
                 ValidaDocumentoMovimientoInterno()
         End Select
     End Sub

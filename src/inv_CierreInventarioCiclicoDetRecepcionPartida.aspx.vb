@@ -601,7 +601,7 @@ Public Class inv_CierreInventarioCiclicoDetRecepcionPartida
                 bValidaFechaFactura = ValidaFecha(txtFechaFactura.Text.Trim)
                 If bValidaFechaFactura Then
                     If esSupervisor = "NO" Then 'si no es supervisor
-                        cargaMes = DatePart(DateInterval.Month, txtFechaFactura.Text.Trim)
+                        cargaMes = DatePart(DateInterval.Month, CDate(txtFechaFactura.Text.Trim))
 
                         If actualMes = cargaMes Then
                             bValidaFechaFactura = True

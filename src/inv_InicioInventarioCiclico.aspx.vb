@@ -256,17 +256,17 @@ Partial Class inv_InicioInventarioCiclico
             txtNombreNave.Text = Nothing
         End If
         If Not txtIDArea.Text = Nothing Then
-            txtNombreArea.Text = Area_Class.readIndex(CLng(txtIDBodega.Text), CLng(Proceso.General_Module.SSi(txtIDNave.Text, Nothing, txtIDNave.Text)), CLng(txtIDArea.Text))
+            txtNombreArea.Text = Area_Class.readIndex(CLng(txtIDBodega.Text), CLng(General_Module.SSi(txtIDNave.Text, Nothing, txtIDNave.Text)), CLng(txtIDArea.Text))
         Else
             txtNombreArea.Text = Nothing
         End If
         If Not txtIDSector.Text = Nothing Then
-            txtNombreSector.Text = Sector_Class.readIndex(CLng(txtIDBodega.Text), CLng(Proceso.General_Module.SSi(txtIDNave.Text, Nothing, txtIDNave.Text)), CLng(Proceso.General_Module.SSi(txtIDArea.Text, Nothing, txtIDArea.Text)), CLng(txtIDSector.Text))
+            txtNombreSector.Text = Sector_Class.readIndex(CLng(txtIDBodega.Text), CLng(General_Module.SSi(txtIDNave.Text, Nothing, txtIDNave.Text)), CLng(General_Module.SSi(txtIDArea.Text, Nothing, txtIDArea.Text)), CLng(txtIDSector.Text))
         Else
             txtNombreSector.Text = Nothing
         End If
         If Not txtIDPasillo.Text = Nothing Then
-            txtNombrePasillo.Text = Pasillo_Class.readIndex(CLng(txtIDBodega.Text), CLng(Proceso.General_Module.SSi(txtIDNave.Text, Nothing, txtIDNave.Text)), CLng(Proceso.General_Module.SSi(txtIDArea.Text, Nothing, txtIDArea.Text)), CLng(Proceso.General_Module.SSi(txtIDSector.Text, Nothing, txtIDSector.Text)), txtIDPasillo.Text.Trim)
+            txtNombrePasillo.Text = Pasillo_Class.readIndex(CLng(txtIDBodega.Text), CLng(General_Module.SSi(txtIDNave.Text, Nothing, txtIDNave.Text)), CLng(General_Module.SSi(txtIDArea.Text, Nothing, txtIDArea.Text)), CLng(General_Module.SSi(txtIDSector.Text, Nothing, txtIDSector.Text)), txtIDPasillo.Text.Trim)
         Else
             txtNombrePasillo.Text = Nothing
         End If

@@ -96,11 +96,11 @@ Partial Public Class kar_SumAutoKardex
             ' page 0.
             Try
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima._MinimaPaginacion, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima._MinimaPaginacion, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' Column visibility is applied only after a bind produced rows. An empty result is
                 ' rebound with no source.

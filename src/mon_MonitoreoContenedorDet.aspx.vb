@@ -119,13 +119,13 @@ Partial Class mon_MonitoreoContenedorDet
                 chkPaginacion.Enabled = True
                 Me.cmdConfiguracion.Disabled = False
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Mostrar, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 ' Binding throws when CurrentPageIndex is past the last page, for example after a
                 ' new query returns fewer rows, so it rebinds from the first page.
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.Mostrar, Me.DGDatos)
+                RevisaTamanoGrid(Me.chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' This runs after either bind. The ID is saved and the column layout applied only
                 ' when rows came back; otherwise the grid is rebound empty.

@@ -263,11 +263,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
                 Call VisualizaDG6(False)
                 DGDatos6.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.Alta, DGDatos6)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos6)
             Catch ex As Exception
                 DGDatos6.CurrentPageIndex = 0
                 DGDatos6.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.Alta, DGDatos6)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos6)
                 ' If the retry still yields no rows, the grid is bound to Nothing so it shows
                 ' empty.
                 If DGDatos6.Items.Count <= 0 Then
@@ -342,11 +342,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                 chkRegistroSurtido.Enabled = True
                 Call VisualizaDG6(True)
                 DGDatos6.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.Alta, DGDatos6)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos6)
             Catch ex As Exception
                 DGDatos6.CurrentPageIndex = 0
                 DGDatos6.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.Alta, DGDatos6)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion6, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos6)
                 If DGDatos6.Items.Count <= 0 Then
                     DGDatos6.DataSource = Nothing
                     DGDatos6.DataBind()
@@ -431,11 +431,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkDetalleTarea.Enabled = True
                     Call VisualizaDG5(False)
                     DGDatos5.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.Alta, DGDatos5)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos5)
                 Catch ex As Exception
                     DGDatos5.CurrentPageIndex = 0
                     DGDatos5.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.Alta, DGDatos5)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos5)
                 End Try
             Finally
                 If DGDatos5.Items.Count > 0 Then
@@ -487,11 +487,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkDetalleTarea.Enabled = True
                     Call VisualizaDG5(True)
                     DGDatos5.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.Alta, DGDatos5)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos5)
                 Catch ex As Exception
                     DGDatos5.CurrentPageIndex = 0
                     DGDatos5.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.Alta, DGDatos5)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion5, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos5)
 
                 End Try
             Finally
@@ -576,11 +576,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkPaginacion4.Enabled = True
                     chkTarea.Enabled = True
                     DGDatos4.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.Alta, DGDatos4)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos4)
                 Catch ex As Exception
                     DGDatos4.CurrentPageIndex = 0
                     DGDatos4.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.Alta, DGDatos4)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos4)
                 End Try
             Finally
                 If DGDatos4.Items.Count > 0 Then
@@ -634,11 +634,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkPaginacion4.Enabled = True
                     chkTarea.Enabled = True
                     DGDatos4.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.Alta, DGDatos4)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos4)
                 Catch ex As Exception
                     DGDatos4.CurrentPageIndex = 0
                     DGDatos4.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.Alta, DGDatos4)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion4, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos4)
                 End Try
             Finally
                 If DGDatos4.Items.Count <= 0 Then
@@ -735,11 +735,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkDesgloseDetalleTareaSurtido.Enabled = True
                     Call VisualizaDG3(False)
                     DGDatos3.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.Alta, DGDatos3)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos3)
                 Catch ex As Exception
                     DGDatos3.CurrentPageIndex = 0
                     DGDatos3.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.Alta, DGDatos3)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos3)
                 End Try
             Finally
                 ' Selecting the first row sets txtIDTarea, which feeds the tasks grid. Cascading
@@ -820,11 +820,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkDesgloseDetalleTareaSurtido.Enabled = True
                     Call VisualizaDG3(True)
                     DGDatos3.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.Alta, DGDatos3)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos3)
                 Catch ex As Exception
                     DGDatos3.CurrentPageIndex = 0
                     DGDatos3.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.Alta, DGDatos3)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion3, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos3)
                 End Try
             Finally
                 If DGDatos3.Items.Count <= 0 Then
@@ -940,11 +940,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                     chkDetalleSalida.Enabled = True
                     Call VisualizaDG2(False)
                     DGDatos2.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.Alta, DGDatos2)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos2)
                 Catch ex As Exception
                     DGDatos2.CurrentPageIndex = 0
                     DGDatos2.DataBind()
-                    Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.Alta, DGDatos2)
+                    Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos2)
                 End Try
             Finally
                 ' Document, line and sub-line ids come from cells 0, 1 and 3. Cell 2 is not a key
@@ -1041,11 +1041,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
                 chkDetalleSalida.Enabled = True
                 Call VisualizaDG2(True)
                 DGDatos2.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.Alta, DGDatos2)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos2)
             Catch ex As Exception
                 DGDatos2.CurrentPageIndex = 0
                 DGDatos2.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.Alta, DGDatos2)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos2)
                 ' In this overload the grids below are cleared only on this path, after the first
                 ' bind has failed.
                 If DGDatos2.Items.Count <= 0 Then
@@ -1131,11 +1131,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
                 chkPaginacion1.Enabled = True
                 DGDatos1.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.Alta, DGDatos1)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Catch ex As Exception
                 DGDatos1.CurrentPageIndex = 0
                 DGDatos1.DataBind()
-                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.Alta, DGDatos1)
+                Call Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Finally
                 ' The first document is selected and drives the lines grid. The cascade runs down
                 ' through the grids whose "all" box is unchecked.

@@ -160,7 +160,7 @@ Public Class mon_MonitoreoInventarioProducto
 
                 Me.DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grande, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 ' DataBind throws when CurrentPageIndex is past the last page, e.g. after a
                 ' narrower filter leaves fewer pages, so the grid goes back to the first page and
@@ -168,7 +168,7 @@ Public Class mon_MonitoreoInventarioProducto
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grande, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' With no rows, the grid is bound to Nothing so it renders empty.
                 If Me.DGDatos.Items.Count <= 0 Then
@@ -292,11 +292,11 @@ Public Class mon_MonitoreoInventarioProducto
                 chkPaginacion.Enabled = True
 
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grande, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch ex As Exception
                 Me.DGDatos.CurrentPageIndex = 0
                 Me.DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.Grande, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(Me.chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 If Me.DGDatos.Items.Count <= 0 Then
                     Me.DGDatos.DataSource = Nothing

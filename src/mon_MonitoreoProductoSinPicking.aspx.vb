@@ -35,14 +35,14 @@ Public Class mon_MonitoreoProductoSinPicking
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
 
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Default, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
                 ' DataBind throws when CurrentPageIndex is past the last page, which can happen
                 ' after a narrower filter shrinks the result. Rebinding from page 0 recovers from
                 ' that.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.Default, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' An empty result is rebound with no source so the grid shows no leftover rows.
                 If DGDatos.Items.Count <= 0 Then

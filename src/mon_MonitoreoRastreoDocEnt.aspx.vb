@@ -55,13 +55,13 @@ Public Class mon_MonitoreoRastreoDocEnt
             Try
                 chkPaginacion1.Enabled = True
                 DGDatos1.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.TipoServidor, DGDatos1)
+                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Catch exp As Exception
                 ' Same recovery as in refreshGrid: an out of range page index is reset to 0 before
                 ' binding again.
                 DGDatos1.CurrentPageIndex = 0
                 DGDatos1.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.TipoServidor, DGDatos1)
+                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos1)
             Finally
                 ' The filter values are saved here only when the selected document has detail
                 ' rows.
@@ -123,14 +123,14 @@ Public Class mon_MonitoreoRastreoDocEnt
             Try
                 chkPaginacion.Enabled = True
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TipoServidor, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch exp As Exception
                 ' DataBind throws when CurrentPageIndex points past the last page, e.g. after a
                 ' narrower filter leaves fewer rows, so the grid goes back to page 0 and binds
                 ' again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.TipoServidor, DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Finally
                 ' This runs even after a failed bind. With no rows both grids are cleared, so
                 ' details of an earlier document never stay under an empty list.

@@ -74,13 +74,13 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
                 DGDatos2.DataBind()
 
                 'REVISA SI AMERITA PAGINACION
-                Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.DataGrid, Me.DGDatos2)
+                Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos2)
             Catch
                 DGDatos2.CurrentPageIndex = 0
                 DGDatos2.DataBind()
 
                 'REVISA SI AMERITA PAGINACION
-                Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.DataGrid, Me.DGDatos2)
+                Common_Class.RevisaTamanoGrid(chkPaginacion2, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos2)
             Finally
                 ' The history grid ends the chain, so an empty column set here only clears it.
                 If DGDatos2.Columns.Count <= 0 Then
@@ -118,14 +118,14 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
 
 
                 'REVISA SI AMERITA PAGINACION
-                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.DataGrid, Me.DGDatos1)
+                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos1)
             Catch
                 DGDatos1.CurrentPageIndex = 0
                 DGDatos1.DataBind()
 
 
                 'REVISA SI AMERITA PAGINACION
-                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.DataGrid, Me.DGDatos1)
+                Common_Class.RevisaTamanoGrid(chkPaginacion1, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos1)
             Finally
                 If DGDatos1.Columns.Count > 0 Then
                     refreshGrid2()
@@ -166,14 +166,14 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
 
 
                 'REVISA SI AMERITA PAGINACION
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.DataGrid, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Catch
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
 
 
                 'REVISA SI AMERITA PAGINACION
-                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.DataGrid, Me.DGDatos)
+                Common_Class.RevisaTamanoGrid(chkPaginacion, Common_Class.TipoPaginacionMinima.PaginacionMinima1, Me.DGDatos)
             Finally
                 ' The grids refresh as a chain: this grid, then the kit fill grid, then the
                 ' history grid. Paging or toggling this grid therefore reloads all three.
