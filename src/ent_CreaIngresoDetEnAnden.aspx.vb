@@ -265,7 +265,7 @@ Public Class ent_CreaIngresoDetEnAnden
     End Sub
     Private Sub IniciaCamposGrid()
         Dim oCriterios As New RecepcionDoctoIngreso_Class
-        oCriterios.ComboBusqueda(RecepcionDoctoIngreso_Class.TipoComboBusqueda.CriteriosBusqueda, ddlBusqueda)
+        oCriterios.ComboBusqueda(RecepcionDoctoIngreso_Class.TipoComboBusqueda.DocumentoIngreso, ddlBusqueda)
         If oCriterios.Err Then
             Common_Class.DisplayError(Me.Page, oCriterios.ErrorStr)
         Else

@@ -555,7 +555,7 @@ Public Class ent_RecepcionPartidaPeso
             .IDDocumentoIngreso = txtDocto.Text.Trim
             .IDDetalleIngreso = CLng(txtIDDetalleIngreso.Text)
             .IDTipoTarea = TipoTarea.PorVerificarConjunto
-            .CargaComboDB(Conjunto_Class.OpcionConsulta.PorTipoTareaDetIngreso, ddlIDConjunto)
+            .CargaComboDB(Conjunto_Class.OpcionConsulta.SeleccionaTipoTareaDetIngreso, ddlIDConjunto)
             If .Err Then
                 Common_Class.DisplayError(Me, .ErrorStr)
             Else
