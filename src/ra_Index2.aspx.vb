@@ -28,12 +28,9 @@ Inherits System.Web.UI.MobileControls.MobilePage
         Dim URLi As String
 
         If Not Page.IsPostBack Then
-            'AQUI REDIRECCIONAMOS LA PAGINA PARA QUE ESTE CON ROL ASIGNADO (COHERENCIA DE DATOS)
-            If Session("Rol") = Nothing Then
-                RedirectToMobilePage("/LORSANIX/Radio/ra_Index2.aspx")
-            Else
-                ' A user who already has a role is sent back to the last function they ran, if one
-                ' is stored.
+            ' Without a role the sign-in form is shown. A user who already has a role is sent back
+            ' to the last function they ran, if one is stored.
+            If Session("Rol") <> Nothing Then
                 URLi = varRF.ObtieneValor(Me.User.Identity.Name, "URL") 'obtiene ultima funcion ejecutada
 
                 If URLi <> Nothing Then

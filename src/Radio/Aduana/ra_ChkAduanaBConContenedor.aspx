@@ -91,10 +91,9 @@
 <mobile:Form id="frmSeleccionaEstadoCalidad" runat="server">
   <mobile:Panel id="PanelSeleccionaEstadoCalidad" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olEstadosCalidad" runat="server" OnItemCommand="olEstadosCalidad_command" />
+      <mobile:ObjectList id="olEstadosCalidad" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olEstadosCalidad_command" />
       <mobile:Label id="lblMsgConfirmaEstadoCalidad" runat="server" />
       <mobile:Label id="lblTituloSeleccionaEstadoCalidad" runat="server" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

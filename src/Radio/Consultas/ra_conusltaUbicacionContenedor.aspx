@@ -15,9 +15,8 @@
 <mobile:Form id="frmConsultaContenedor" runat="server">
   <mobile:Panel id="PanelConsultaContenedor" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olContenedores" runat="server" OnItemCommand="olContenedores_command" />
+      <mobile:ObjectList id="olContenedores" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olContenedores_command" />
       <mobile:Label id="lblContenedores" runat="server" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelConsultaProducto" runat="server">

@@ -14,8 +14,7 @@
 <mobile:Form id="frmSolDocumentoIngreso" runat="server">
   <mobile:Panel id="PanelSolDocumentoIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDocumentoIngreso" runat="server" OnItemCommand="olDocumentoIngreso_command" />
-      <mobile:ObjectList id="addCommandDocumento" runat="server" OnShowItemCommands="addCommandDocumento" />
+      <mobile:ObjectList id="olDocumentoIngreso" runat="server" OnItemCommand="olDocumentoIngreso_command" OnShowItemCommands="addCommandDocumento" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -23,8 +22,7 @@
   <mobile:Panel id="PanelDetalleIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDetalleProducto" runat="server" />
-      <mobile:ObjectList id="olDetalleIngreso" runat="server" OnItemCommand="olDetalleIngreso_command" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
+      <mobile:ObjectList id="olDetalleIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDetalleIngreso_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -41,8 +39,7 @@
   <mobile:Panel id="PanelSeleccionArmado" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblProductoArmado" runat="server" />
-      <mobile:ObjectList id="olArmados" runat="server" OnItemCommand="olArmados_command" />
-      <mobile:ObjectList id="addCommandArmados" runat="server" OnShowItemCommands="addCommandArmados" />
+      <mobile:ObjectList id="olArmados" runat="server" OnItemCommand="olArmados_command" OnShowItemCommands="addCommandArmados" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -79,7 +79,6 @@
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
-      <mobile:ObjectList id="addCommandArmados" runat="server" OnShowItemCommands="addCommandArmados" />
       <mobile:Command id="cmdBusquedArmado" runat="server" OnClick="cmdBusquedArmado_Click" Text="BusquedArmado" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -99,8 +98,7 @@
 <mobile:Form id="frmSeleccionCia" runat="server">
   <mobile:Panel id="PanelSelecionCia" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olCias" runat="server" OnItemCommand="olCias_command" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
+      <mobile:ObjectList id="olCias" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olCias_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -114,16 +112,14 @@
 <mobile:Form id="frmSeleccionProductoVista" runat="server">
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductosVista" runat="server" OnItemCommand="olProductosVista_command" />
-      <mobile:ObjectList id="addCommandProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" />
+      <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmConsultaProducto" runat="server">
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific12" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" />
-      <mobile:ObjectList id="addCommandProductos" runat="server" OnShowItemCommands="addCommandProductos" />
+      <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommandProductos" OnItemCommand="olProductos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -155,7 +151,7 @@
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="listaArmados" runat="server" />
       <mobile:SelectionList id="Seleccion" runat="server" />
-      <mobile:ObjectList id="listArmados" runat="server" OnItemCommand="listArmados_command" />
+      <mobile:ObjectList id="listArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="listArmados_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

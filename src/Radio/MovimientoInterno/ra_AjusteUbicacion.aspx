@@ -13,16 +13,14 @@
 <mobile:Form id="frmSelClaseMotivoAjuste" runat="server">
   <mobile:Panel id="PanelSelClaseMotivoAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olClaseMotivoAjuste" runat="server" OnItemCommand="olClaseMotivoAjuste_command" />
-      <mobile:ObjectList id="addCommandClase" runat="server" OnShowItemCommands="addCommandClase" />
+      <mobile:ObjectList id="olClaseMotivoAjuste" runat="server" OnShowItemCommands="addCommandClase" OnItemCommand="olClaseMotivoAjuste_command" />
       <mobile:Command id="cmdCancelarClaseMotivoAjuste" runat="server" OnClick="cmdCancelarClaseMotivoAjuste_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelarMotivoAjuste" runat="server" OnClick="cmdCancelarMotivoAjuste_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelMotivoAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olMotivoAjuste" runat="server" OnItemCommand="olMotivoAjuste_command" />
-      <mobile:ObjectList id="addCommandMotivo" runat="server" OnShowItemCommands="addCommandMotivo" />
+      <mobile:ObjectList id="olMotivoAjuste" runat="server" OnShowItemCommands="addCommandMotivo" OnItemCommand="olMotivoAjuste_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

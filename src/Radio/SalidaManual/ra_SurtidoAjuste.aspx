@@ -4,15 +4,13 @@
 <mobile:Form id="frmConsultaProducto" runat="server">
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" />
-      <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
+      <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" OnShowItemCommands="addCommand" />
+      <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" OnShowItemCommands="addCommandRegistro" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelConsultaTarima" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" />
-      <mobile:ObjectList id="addCommandRegistro" runat="server" OnShowItemCommands="addCommandRegistro" />
+      <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" OnShowItemCommands="addCommandRegistro" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -26,8 +26,7 @@
 <mobile:Form id="frmSeleccionDestinoVista" runat="server">
   <mobile:Panel id="PanelSeleccionDestinoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDestinosVista" runat="server" OnItemCommand="olDestinosVista_command" />
-      <mobile:ObjectList id="addCommandDestinosVista" runat="server" OnShowItemCommands="addCommandDestinosVista" />
+      <mobile:ObjectList id="olDestinosVista" runat="server" OnShowItemCommands="addCommandDestinosVista" OnItemCommand="olDestinosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -40,6 +39,30 @@
       <mobile:Label id="lblDocumentoSalidaU" runat="server" />
       <mobile:Label id="lblPesoU" runat="server" />
       <mobile:Label id="lblVolumenU" runat="server" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmError" runat="server">
+  <mobile:Panel id="PanelError" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmSeleccionProducto" runat="server">
+  <mobile:Panel id="Panel1" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
+  <mobile:Panel id="PanelSeleccionProducto" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:Label id="lblUbicacionID" runat="server" />
+      <mobile:Label id="lblUbicacionDesc" runat="server" />
+      <mobile:Label id="lblDocumentoSalidaP" runat="server" />
+      <mobile:Label id="lblPesoP" runat="server" />
+      <mobile:Label id="lblVolumenP" runat="server" />
       <mobile:Command id="cmdAceptaSurtidoSeleccion" runat="server" OnClick="cmdAceptaSurtidoSeleccion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaSurtidoSeleccion" runat="server" OnClick="cmdCancelaSurtidoSeleccion_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelaConsultaConjunto" runat="server" OnClick="cmdCancelaConsultaConjunto_Click" Text="Cancelar" />
@@ -68,43 +91,17 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmError" runat="server">
-  <mobile:Panel id="PanelError" runat="server">
-    <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
-      <mobile:Label id="lblErrorMsg" runat="server" />
-      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
-    </ContentTemplate></Choice></mobile:DeviceSpecific>
-  </mobile:Panel>
-</mobile:Form>
-<mobile:Form id="frmSeleccionProducto" runat="server">
-  <mobile:Panel id="Panel1" runat="server">
-    <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
-    </ContentTemplate></Choice></mobile:DeviceSpecific>
-  </mobile:Panel>
-  <mobile:Panel id="PanelSeleccionProducto" runat="server">
-    <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtProductoID" runat="server" />
-      <mobile:Label id="lblUbicacionID" runat="server" />
-      <mobile:Label id="lblUbicacionDesc" runat="server" />
-      <mobile:Label id="lblDocumentoSalidaP" runat="server" />
-      <mobile:Label id="lblPesoP" runat="server" />
-      <mobile:Label id="lblVolumenP" runat="server" />
-    </ContentTemplate></Choice></mobile:DeviceSpecific>
-  </mobile:Panel>
-</mobile:Form>
 <mobile:Form id="frmSeleccionProductoVista" runat="server">
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductosVista" runat="server" OnItemCommand="olProductosVista_command" />
-      <mobile:ObjectList id="addCommandProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" />
+      <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionConjuntoVista" runat="server">
   <mobile:Panel id="PanelSeleccionConjuntoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olConjuntosVista" runat="server" OnItemCommand="olConjuntosVista_command" />
-      <mobile:ObjectList id="addCommandConjuntosVista" runat="server" OnShowItemCommands="addCommandConjuntosVista" />
+      <mobile:ObjectList id="olConjuntosVista" runat="server" OnShowItemCommands="addCommandConjuntosVista" OnItemCommand="olConjuntosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

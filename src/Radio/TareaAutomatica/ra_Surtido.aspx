@@ -145,16 +145,14 @@
 <mobile:Form id="frmSeleccionaDestino" runat="server">
   <mobile:Panel id="PanelSeleccionaDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDestinos" runat="server" OnItemCommand="olDestinos_command" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
+      <mobile:ObjectList id="olDestinos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDestinos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionDestinoVista" runat="server">
   <mobile:Panel id="PanelSeleccionDestinoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDestinosVista" runat="server" OnItemCommand="olDestinosVista_command" />
-      <mobile:ObjectList id="addCommandVista" runat="server" OnShowItemCommands="addCommandVista" />
+      <mobile:ObjectList id="olDestinosVista" runat="server" OnShowItemCommands="addCommandVista" OnItemCommand="olDestinosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -182,9 +180,8 @@
 <mobile:Form id="frmSeleccionEstacionVista" runat="server">
   <mobile:Panel id="PanelSeleccionEstacionVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific14" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olEstacionesVista" runat="server" OnItemCommand="olEstacionesVista_command" />
+      <mobile:ObjectList id="olEstacionesVista" runat="server" OnShowItemCommands="addCommandEstaciones" OnItemCommand="olEstacionesVista_command" />
       <mobile:Command id="cmdCancelarDetSurt" runat="server" OnClick="cmdCancelarDetSurt_Click" Text="Cancelar" />
-      <mobile:ObjectList id="addCommandEstaciones" runat="server" OnShowItemCommands="addCommandEstaciones" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -223,9 +220,8 @@
 <mobile:Form id="frmVistaDocumento" runat="server">
   <mobile:Panel id="PnlVistaDocumento" runat="server">
     <mobile:DeviceSpecific id="Devicespecific19" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olVistaDocumentos" runat="server" OnItemCommand="olVistaDocumentos_command" />
+      <mobile:ObjectList id="olVistaDocumentos" runat="server" OnItemCommand="olVistaDocumentos_command" OnShowItemCommands="addCommandVistaDocumentos" />
       <mobile:Command id="cmdVistaDocumento" runat="server" OnClick="cmdVistaDocumento_Click" Text="VistaDocumento" />
-      <mobile:ObjectList id="addCommandVistaDocumentos" runat="server" OnShowItemCommands="addCommandVistaDocumentos" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -30,8 +30,7 @@
 <mobile:Form id="frmSeleccionaProducto" runat="server">
   <mobile:Panel id="PanelSeleccionaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" />
-      <mobile:ObjectList id="addCommand" runat="server" OnShowItemCommands="addCommand" />
+      <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olProductos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelSeleccionaEstacion" runat="server">
@@ -83,9 +82,8 @@
 <mobile:Form id="frmVistaProductosXestacion" runat="server">
   <mobile:Panel id="pnelVistaProductosXestacion" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductosVistaXEstacion" runat="server" OnItemCommand="olProductosVistaXEstacion_command" />
+      <mobile:ObjectList id="olProductosVistaXEstacion" runat="server" OnItemCommand="olProductosVistaXEstacion_command" OnShowItemCommands="addCommand2" />
       <mobile:Command id="cmdVistaUbicaciones" runat="server" OnClick="cmdVistaUbicaciones_Click" Text="VistaUbicaciones" />
-      <mobile:ObjectList id="addCommand2" runat="server" OnShowItemCommands="addCommand2" />
       <mobile:Command id="cmdSalirVistaProductosXestacion" runat="server" OnClick="cmdSalirVistaProductosXestacion_Click" Text="SalirVistaProductosXestacion" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>

@@ -54,16 +54,14 @@
 <mobile:Form id="frmSeleccionProductoVista" runat="server">
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductosVista" runat="server" OnItemCommand="olProductosVista_command" />
-      <mobile:ObjectList id="addCommandProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" />
+      <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionArmadoVista" runat="server">
   <mobile:Panel id="PanelSeleccionArmadoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olArmados" runat="server" OnItemCommand="olArmados_command" />
-      <mobile:ObjectList id="addCommandArmados" runat="server" OnShowItemCommands="addCommandArmados" />
+      <mobile:ObjectList id="olArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="olArmados_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -131,8 +129,7 @@
 <mobile:Form id="frmSeleccionOrigenVista" runat="server">
   <mobile:Panel id="PanelSeleccionOrigenVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olOrigenesVista" runat="server" OnItemCommand="olOrigenesVista_command" />
-      <mobile:ObjectList id="addCommandOrigenesVista" runat="server" OnShowItemCommands="addCommandOrigenesVista" />
+      <mobile:ObjectList id="olOrigenesVista" runat="server" OnShowItemCommands="addCommandOrigenesVista" OnItemCommand="olOrigenesVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -153,8 +150,7 @@
 <mobile:Form id="frmSeleccionArmadoOrigenVista" runat="server">
   <mobile:Panel id="PanelSeleccionArmadoOrigenVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olArmadoOrigenVista" runat="server" OnItemCommand="olArmadoOrigenVista_command" />
-      <mobile:ObjectList id="addCommandArmadoOrigenVista" runat="server" OnShowItemCommands="addCommandArmadoOrigenVista" />
+      <mobile:ObjectList id="olArmadoOrigenVista" runat="server" OnShowItemCommands="addCommandArmadoOrigenVista" OnItemCommand="olArmadoOrigenVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -36,8 +36,7 @@
 <mobile:Form id="frmSeleccionProductoVista" runat="server">
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductosVista" runat="server" OnItemCommand="olProductosVista_command" />
-      <mobile:ObjectList id="addCommandProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" />
+      <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -86,8 +85,7 @@
 <mobile:Form id="frmConsultaProducto" runat="server">
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" />
-      <mobile:ObjectList id="addCommandProductos" runat="server" OnShowItemCommands="addCommandProductos" />
+      <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommandProductos" OnItemCommand="olProductos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
