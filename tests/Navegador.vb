@@ -24,7 +24,7 @@ Public Class Navegador
     End Property
 
     Public ReadOnly IDCliente As String
-    Public ReadOnly Usuario As String
+    Public Usuario As String
     Public Pagina As String = ""
     Public Html As String = ""
     Public Estado As Integer
@@ -64,6 +64,13 @@ Public Class Navegador
 
     Public Function Abre(ByVal Url As String) As Navegador
         Return Pide("GET", Url, "")
+    End Function
+
+    ' The posted name of the field or button whose id is Id (inside templates the name has its containers' ids before it).
+    Public Function Nombre(ByVal Id As String) As String
+        Dim M As Match = Regex.Match(Html, "\bname=""([^""]*\$)?" & Id & """")
+        If Not M.Success Then Return Id
+        Return M.Groups(1).Value & Id
     End Function
 
     Public Function Llena(ByVal Nombre As String, ByVal Valor As String) As Navegador
@@ -118,6 +125,8 @@ Public Class Navegador
             Estado = CInt(R(0))
             Html = R(2)
             ErrorServidor = R(3)
+            ' A forms-authentication cookie set or cleared by the page signs the browser in or out.
+            If R(4) IsNot Nothing Then Usuario = R(4)
             If (Estado = 301 OrElse Estado = 302) AndAlso R(1) <> "" Then
                 Url = R(1) : Verbo = "GET" : Cuerpo = ""
             Else

@@ -105,9 +105,8 @@ Public Class SitioPrueba
         Dim Salida As New StringWriter
         Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Cuerpo)
         Dim Contexto As New HttpContext(Peticion)
-        If Usuario <> "" Then
-            Contexto.User = New GenericPrincipal(New GenericIdentity(Usuario, "Forms"), New String() {})
-        End If
+        ' A visitor not signed in is the anonymous user, as the site's pipeline makes it.
+        Contexto.User = New GenericPrincipal(New GenericIdentity(Usuario, If(Usuario <> "", "Forms", "")), New String() {})
         Dim Contenedor As New HttpSessionStateContainer(IDCliente, ObtenSesion(IDCliente), New HttpStaticObjectsCollection(),
                                                          20, False, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
         SessionStateUtility.AddHttpSessionStateToContext(Contexto, Contenedor)
@@ -125,8 +124,20 @@ Public Class SitioPrueba
             Contexto.Response.Flush()
         Catch
         End Try
+        Dim UsuarioFirmado As String = UsuarioDeCookie(Contexto)
         HttpContext.Current = Nothing
-        Return New String() {CStr(Contexto.Response.StatusCode), If(Contexto.Response.RedirectLocation, ""), Salida.ToString(), Error_}
+        Return New String() {CStr(Contexto.Response.StatusCode), If(Contexto.Response.RedirectLocation, ""), Salida.ToString(), Error_, UsuarioFirmado}
+    End Function
+
+    ' (Read while the request is current.) The user named by the forms-authentication cookie the response sets ("" when it clears it), Nothing when it sets none.
+    Private Shared Function UsuarioDeCookie(ByVal Contexto As HttpContext) As String
+        For Each Nombre As String In Contexto.Response.Cookies.AllKeys
+            If Nombre <> System.Web.Security.FormsAuthentication.FormsCookieName Then Continue For
+            Dim Cookie As HttpCookie = Contexto.Response.Cookies(Nombre)
+            If Cookie.Value = "" OrElse (Cookie.Expires <> DateTime.MinValue AndAlso Cookie.Expires < DateTime.Now) Then Return ""
+            Return System.Web.Security.FormsAuthentication.Decrypt(Cookie.Value).Name
+        Next
+        Return Nothing
     End Function
 
     Private Class Peticion

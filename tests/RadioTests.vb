@@ -1,0 +1,86 @@
+Imports Xunit
+
+' RF jobs: sign-in at ra_Index2 (RF-02), the menus of ra_Index (RF-01) and ra_MenuIndex (RF-03), sign-out (RF-04).
+Public Class RadioTests
+    Inherits PruebaEnSitio
+
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+
+    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
+    Private Shared Function FirmaRF(ByVal Password As String) As Navegador
+        Dim Usuario As New LORSANIX.Usuario_Class
+        Usuario.LogOut("OPERADOR")
+        Dim Variables As New LORSANIX.VariablesRF_Class
+        Variables.IDUsuario = "OPERADOR"
+        Variables.Elimina(LORSANIX.VariablesRF_Class.TipoEliminacion.PorUsuario)
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), "operador").Llena(N.Nombre("txtPassword"), Password)
+        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
+    <Fact>
+    Public Sub FirmaRFLlevaAlMenuConCompaniaYRol()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("OPERADOR", N.Usuario)
+        Assert.Equal("Radio/ra_Index.aspx", N.Pagina)
+        Assert.Contains("9.- Salir del Sistema", N.Texto)
+        Assert.NotNull(N.LeeSesion("Cia"))
+        Assert.NotNull(N.LeeSesion("Rol"))
+    End Sub
+
+    <Fact>
+    Public Sub FirmaRFConPasswordErroneoMuestraElError()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Otra2024")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("", N.Usuario)
+        Assert.Equal("Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx", N.Pagina)
+        Assert.Contains("El password es incorrecto", N.Texto)
+    End Sub
+
+    <Fact>
+    Public Sub MenuRFNavegaPorNumeroDeOpcion()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "7").Clic(N.Nombre("cmdAceptaOpcionMain"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("1.- Resurtido Manual", N.Texto)
+        Assert.DoesNotContain("9.- Salir del Sistema", N.Texto)
+        N.Llena(N.Nombre("txtOpcionMenuResurtido"), "9").Clic(N.Nombre("cmdAceptaOpcionResurtido"))
+        Assert.Contains("9.- Salir del Sistema", N.Texto)
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "8").Clic(N.Nombre("cmdAceptaOpcionMain"))
+        N.Llena(N.Nombre("txtOpcionMenuInventario"), "1").Clic(N.Nombre("cmdAceptaOpcionInventario"))
+        Assert.Equal("Radio/Inventarios/ra_Inventario.aspx", N.Pagina)
+    End Sub
+
+    ' ra_MenuIndex finds its list and title in the Panel's template; a list item raises the list's command.
+    <Fact>
+    Public Sub MenuIndexRFMuestraSuListaYSubmenus()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        N.Abre("/LORSANIX/Radio/ra_MenuIndex.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Menú Principal Radio Frecuencia", N.Texto)
+        Assert.Contains("1.- Recibo", N.Texto)
+        N.Clic(N.Nombre("lstMenuPrincipal"), "0")
+        Assert.Contains("Menú General del Recibo", N.Texto)
+        Assert.Contains("1.- Aduana", N.Texto)
+    End Sub
+
+    <Fact>
+    Public Sub SalirRFCierraLaSesion()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "9").Clic(N.Nombre("cmdAceptaOpcionMain"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Radio/ra_LogOut.aspx", N.Pagina)
+        Assert.Equal("", N.Usuario)
+        Assert.Null(N.LeeSesion("Rol"))
+        Dim Usuario As New LORSANIX.Usuario_Class
+        Assert.False(Usuario.EstaFirmado("OPERADOR"))
+        Assert.Contains("/LORSANIX/Radio/ra_Index2.aspx", N.Html)
+    End Sub
+End Class
