@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
-# Builds the program and the tests, starts the SQL Server stand-in (MariaDB, database from db/),
+# Builds the program and the tests, starts the SQL Server stand-in (MariaDB, database from db/) and
+# the outside systems' stand-ins (SMTP, FTP, TMS),
 # runs the tests under Mono, ends with "N passed, N failed". Installs mono and MariaDB if missing.
 set -uo pipefail
 cd "$(dirname "$0")"
@@ -11,6 +12,7 @@ if [ -n "$need" ]; then apt-get update -q && apt-get install -y -q $need || exit
 mkdir -p /tmp/lorsanix/config
 cp ../src/InterfazConfig.xml /tmp/lorsanix/config/InterfazConfig.xml
 bash ../stubs/SqlServer/start.sh || exit 1
+bash ../stubs/start-outside.sh || exit 1
 dotnet build -nologo -v q LORSANIX.Tests.vbproj || exit 1
 PKGS="${NUGET_PACKAGES:-$HOME/.nuget/packages}"
 RUNNER="$PKGS/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"

@@ -20,6 +20,7 @@ Public Class Backend
     End Sub
 
     Public Sub Open(database As String)
+        If database IsNot Nothing AndAlso _schema.RefusedLogins.Contains(database) Then Throw New InvalidOperationException("Cannot open database """ & database & """ requested by the login. The login failed.")
         Dim b As New MySqlConnectionStringBuilder(_connString)
         b.AllowUserVariables = True
         b.ConvertZeroDateTime = True

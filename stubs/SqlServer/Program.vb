@@ -20,6 +20,7 @@ Module Program
                     i += 1
                     Dim kv = args(i).Split("="c)
                     schema.Aliases(kv(0)) = kv(1)
+                Case "--refuse-login" : i += 1 : schema.RefusedLogins.Add(args(i))
                 Case "--check-corpus" : i += 1 : corpus = args(i)
                 Case "--run" : runCorpus = True
                 Case "--translate"

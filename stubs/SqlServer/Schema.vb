@@ -16,6 +16,8 @@ Public Class SchemaCache
     Public ConnString As String
     Public DefaultDatabase As String = "LORSANIX"
     Public ReadOnly Aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    ' Databases whose logins are refused (--refuse-login): the outside licensing database (HOSTS.md H4).
+    Public ReadOnly RefusedLogins As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
     ' db.table -> column -> kind (S string, N number, D date, B binary)
     Private _cols As Dictionary(Of String, Dictionary(Of String, Char))
     Private _anyCol As Dictionary(Of String, Char)
