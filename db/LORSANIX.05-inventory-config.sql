@@ -194,6 +194,7 @@ CREATE TABLE dbo.ConfiguracionCompania (
     ActualizaCamposProductoInterfaz varchar(100),
     longitudconjunto varchar(100),
     vistavisible varchar(100),
+    IDSubProyecto varchar(100),
     CONSTRAINT PK_ConfiguracionCompania PRIMARY KEY (IDCompania)
 )
 GO

@@ -5,7 +5,7 @@ Imports System.IO
 Imports Xunit
 
 ' Jobs that reach an outside system (HOSTS.md), each against its stand-in: the host system's
-' procedures (H3), the licensing database (H4), SMTP (H9), the EasyWMS FTP drop (H10).
+' procedures (H3), the licensing database (H4), the TMS (H5), SMTP (H9), the EasyWMS FTP drop (H10).
 Public Class ExternosTests
     Inherits PruebaEnSitio
 
@@ -141,5 +141,38 @@ Public Class ExternosTests
         Dim Subido As String = "/tmp/lorsanix/ftp/easywms/" & Easy.NombreArchivo & ".txt"
         Assert.Equal("AP9001     ", File.ReadAllText(Subido))
         Assert.False(File.Exists(ConfigurationSettings.AppSettings("strRutaArchivosWebS") & Easy.NombreArchivo & ".txt"))
+    End Sub
+
+    <Fact>
+    Public Sub DestinoNuevoSeExportaAlTms()
+        If EnOtroDominio() Then Return
+        ' Destino_Class._Agrega sends the new destination to the TMS when the company is linked to it.
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
+        DB.EjecutaQuery("Delete From ConfiguracionCompania Where IDCompania = 1")
+        DB.EjecutaQuery("Insert Into ConfiguracionCompania (IDCompania, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, " &
+                        "EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado, ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, MultipleEmpaque, EmpacaFraccion, " &
+                        "EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen, SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz) " &
+                        "Values (1, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 1, 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO')")
+        Try
+            Dim Destino As New Destino_Class
+            Destino.IDDestino = "TMS9001"
+            Destino.IDTipoDestino = 1
+            Destino.IDPrioridad = 1
+            Destino.IDCompania = 1
+            Destino.Nombre = "Tienda Norte"
+            Destino.RazonSocial = "Tienda Norte SA"
+            Destino.CodigoPostal = "64000"
+            Destino.Agrega()
+            Assert.False(Destino.Err, Destino.ErrorStr)
+            Dim Tms As New DataSet
+            Tms.ReadXml("/tmp/lorsanix/tms/tms.xml")
+            Assert.Equal(1, Tms.Tables("Destinatarios").Select("IDDestinatario = 'TMS9001' And RazonSocial = 'Tienda Norte SA' And CP = '64000'").Length)
+        Finally
+            DB.EjecutaQuery("Delete From ConfiguracionCompania Where IDCompania = 1")
+            DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
+        End Try
     End Sub
 End Class

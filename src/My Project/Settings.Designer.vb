@@ -31,7 +31,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8081/ActualizaBitacora.asmx")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8080/LORSANIX/stubs/ActualizaBitacora.asmx")>  _
         Public ReadOnly Property LORSANIX_TMS_ActualizaBitacora() As String
             Get
                 Return CType(Me("LORSANIX_TMS_ActualizaBitacora"),String)
