@@ -44,7 +44,10 @@ Module General_Module
         [Error] = 0
     End Enum
 
-    Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
+    ' kernel32's Sleep, which the host (Mono on Linux) lacks: the same pause through the framework.
+    Public Sub Sleep(ByVal dwMilliseconds As Long)
+        System.Threading.Thread.Sleep(CInt(dwMilliseconds))
+    End Sub
 
 
     ''' <summary>

@@ -5,7 +5,8 @@ Imports System.IO
 Imports Xunit
 
 ' Jobs that reach an outside system (HOSTS.md), each against its stand-in: the host system's
-' procedures (H3), the licensing database (H4), the TMS (H5), SMTP (H9), the EasyWMS FTP drop (H10).
+' procedures (H3), the licensing database (H4), the TMS (H5), SMTP (H9), the EasyWMS FTP drop (H10),
+' the label printers' spool folder (H12).
 Public Class ExternosTests
     Inherits PruebaEnSitio
 
@@ -174,5 +175,24 @@ Public Class ExternosTests
             DB.EjecutaQuery("Delete From ConfiguracionCompania Where IDCompania = 1")
             DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub EtiquetaEnLaCarpetaDeImpresion()
+        If EnOtroDominio() Then Return
+        ' A location label (ubi_EtiquetaUbicacion) for printer ZEBRA9: the file the spooler picks up.
+        Dim Carpeta As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
+        Directory.CreateDirectory(Carpeta)
+        For Each Viejo As String In Directory.GetFiles(Carpeta, "ZEBRA9ADMIN*")
+            File.Delete(Viejo)
+        Next
+        Dim Etiqueta As New GeneraEtiqueta_Class
+        Etiqueta.IDImpresora = "ZEBRA9"
+        Etiqueta.GeneraArchivo("ADMIN", 9001, GeneraEtiqueta_Class.TipoEtiqueta.Ubicacion, ".txt", "^XA^FDA-01-02^FS^XZ")
+        Assert.False(Etiqueta.Err, Etiqueta.ErrorStr)
+        Dim Archivos As String() = Directory.GetFiles(Carpeta, "ZEBRA9ADMIN*9001*.txt")
+        Assert.Single(Archivos)
+        Assert.StartsWith("^XA^FDA-01-02^FS^XZ" & vbCrLf, File.ReadAllText(Archivos(0)))
+        File.Delete(Archivos(0))
     End Sub
 End Class
