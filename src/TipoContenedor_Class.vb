@@ -385,6 +385,13 @@ Public Class TipoContenedor_Class
         SeleccionaLlave
     End Enum
 
+    ''' <summary>
+    ''' IDTipoContenedor of the pallet container type, as Ubica_Class compares it.
+    ''' </summary>
+    Public Enum TipoContenedorEnum
+        Pallet = 1
+    End Enum
+
     Public Sub Agrega()
         _Agrega()
     End Sub

@@ -7,7 +7,7 @@ Public Class Ubica_Class
 
     ''' <summary>
     ''' A Simple location takes a single pallet. It is accepted only when no pallet is stored there
-    ''' and none is on its way in a task, and it is then marked Llena at once.
+    ''' and none is on its way in a task, and it is then marked Ocupado at once.
     ''' </summary>
     Private Sub _RevisaSimple()
         Dim dConjunto As Double
@@ -19,7 +19,7 @@ Public Class Ubica_Class
                 If dConjunto = 0 Then
                     ' The location state is changed inside the caller's transaction. A later error
                     ' rolls this change back together with the pallet update.
-                    _ModificaEstadoUbicacion(UbicaComun_Class.EstadoUbicacion.Llena)
+                    _ModificaEstadoUbicacion(UbicaComun_Class.EstadoUbicacion.Ocupado)
                     If Not _Err Then _IDUbicacion = _Ubicacion.IDUbicacion
                 Else
                     _IDUbicacion = 0
@@ -78,11 +78,11 @@ Public Class Ubica_Class
                 _RevisaSimpleSurtidoFijo()
             Case UbicaComun_Class.TipoUbicacion.Fondo
                 _BuscaTipoUbicacionSurtidoFijo(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
-            Case UbicaComun_Class.TipoUbicacion.AltoLibre
+            Case UbicaComun_Class.TipoUbicacion.Fila
                 _BuscaTipoUbicacionSurtidoFijo(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
-            Case UbicaComun_Class.TipoUbicacion.Cajonera
+            Case UbicaComun_Class.TipoUbicacion.Multiple
                 _BuscaTipoUbicacionSurtidoFijo(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
-            Case UbicaComun_Class.TipoUbicacion.ComponenteDeKit
+            Case UbicaComun_Class.TipoUbicacion.Tunel
                 _BuscaTipoUbicacionSurtidoFijo(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
         End Select
     End Sub
@@ -147,11 +147,11 @@ Public Class Ubica_Class
                 _RevisaSimple()
             Case UbicaComun_Class.TipoUbicacion.Fondo
                 _BuscaTipoUbicacion(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
-            Case UbicaComun_Class.TipoUbicacion.AltoLibre
+            Case UbicaComun_Class.TipoUbicacion.Fila
                 _BuscaTipoUbicacion(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
-            Case UbicaComun_Class.TipoUbicacion.Cajonera
+            Case UbicaComun_Class.TipoUbicacion.Multiple
                 _BuscaTipoUbicacion(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
-            Case UbicaComun_Class.TipoUbicacion.ComponenteDeKit
+            Case UbicaComun_Class.TipoUbicacion.Tunel
                 _BuscaTipoUbicacion(_Ubicacion.IDTipoUbicacion, ArregloCriterioAlmacenaje)
         End Select
     End Sub
@@ -162,12 +162,12 @@ Public Class Ubica_Class
         ' Two limits apply. The count of all sets, of any product, must fit the location's own
         ' Capacidad, and the count for this product must fit the pick-aisle capacity.
         If iConjuntos <= _Ubicacion.Capacidad Then
-            ' Reaching Capacidad exactly marks the location Llena, so later searches that filter
-            ' on Disponible skip it.
+            ' Reaching Capacidad exactly marks the location Ocupado, so later searches that filter
+            ' on Libre skip it.
             If iConjuntos = _Ubicacion.Capacidad Then
-                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Llena
+                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Ocupado
             Else
-                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Disponible
+                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Libre
             End If
 
             ' Example: a pick-aisle capacity of 15 accepts up to 15 sets of this product. A 16th
@@ -190,12 +190,12 @@ Public Class Ubica_Class
         ' stored, 2 in tasks and 7 arriving give 15, which is accepted; 16 is rejected with
         ' _IDUbicacion 0.
         If iCantidadTotal <= dCapacidad Then
-            ' Both branches set Disponible, so a box or unit slot that reaches its capacity is not
-            ' marked Llena here.
+            ' Both branches set Libre, so a box or unit slot that reaches its capacity is not
+            ' marked Ocupado here.
             If iCantidadTotal = dCapacidad Then
-                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Disponible
+                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Libre
             Else
-                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Disponible
+                iEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Libre
             End If
 
             _ModificaEstadoUbicacion(iEstadoUbicacion)
@@ -206,7 +206,7 @@ Public Class Ubica_Class
     End Sub
 
     ''' <summary>
-    ''' Counts pending Rellenado and SurtidoFijo tasks whose final location is this one. Every task
+    ''' Counts pending PorConfirmarUbicacion and Traspaso tasks whose final location is this one. Every task
     ''' adds to iConjuntos, but only pallets of this product add to the product count, boxes and
     ''' units.
     ''' </summary>
@@ -224,7 +224,7 @@ Public Class Ubica_Class
         oConjuntoTarea.Comando = _Conjunto.Comando
         oConjuntoTarea.IDBodega = _Ubicacion.IDBodega
         oConjuntoTarea.IDUbicacionFinal = _Ubicacion.IDUbicacion
-        oConjuntoTarea.ListaTipoTarea = UbicaComun_Class.TipoTarea.Rellenado & "," & UbicaComun_Class.TipoTarea.SurtidoFijo
+        oConjuntoTarea.ListaTipoTarea = UbicaComun_Class.TipoTarea.PorConfirmarUbicacion & "," & UbicaComun_Class.TipoTarea.Traspaso
         oDsConjuntoTarea = oConjuntoTarea.Selecciona(ConjuntoTarea_Class.OpcionConsulta.PorUbicacion)
         If Not oConjuntoTarea.Err Then
             oDtConjuntoTarea = oDsConjuntoTarea.Tables(0)
@@ -372,12 +372,12 @@ Salir:
         Select Case iIDTipoReposicion
             Case UbicaComun_Class.TipoReposicion.Conjunto
                 _AsignaUbicacionSurtidoFijoConjunto(iConjutosUbicados, iConjutosUbicadosDelProducto, dCapacidad)
-            Case UbicaComun_Class.TipoReposicion.CajaUnidad
-                ' The new pallet's boxes are added only for this type. The Unidades type adds its
+            Case UbicaComun_Class.TipoReposicion.Caja
+                ' The new pallet's boxes are added only for this type. The Unidad type adds its
                 ' quantity below instead.
                 iCajasUbicadas = iCajasUbicadas + _CuentaCajas(_Conjunto.Cantidad, _Conjunto.UnidadXCaja)
                 _AsignaUbicacionSurtidoFijoCajaUnidad(iCajasUbicadas, dCapacidad)
-            Case UbicaComun_Class.TipoReposicion.Unidades
+            Case UbicaComun_Class.TipoReposicion.Unidad
                 iUnidadesUbicadas += _Conjunto.Cantidad
                 _AsignaUbicacionSurtidoFijoCajaUnidad(iUnidadesUbicadas, dCapacidad)
         End Select
@@ -412,7 +412,7 @@ Salir:
 
     ''' <summary>
     ''' Returns 0 when no pending task brings this product to the location. Any type other than
-    ''' CajaUnidad or Unidades also returns 0.
+    ''' Caja or Unidad also returns 0.
     ''' </summary>
     Private Function _CajasUnidadesConjuntoTareaEnDestino(ByVal iIDTipoReposicion As Int32) As Int32
         Dim iConjunto As Int32
@@ -425,9 +425,9 @@ Salir:
             _CantidadUnidadXCajaConjuntoTareaEnDestino(dCantidad, dUnidadXCaja)
             If _Err Then Exit Function
             Select Case iIDTipoReposicion
-                Case UbicaComun_Class.TipoReposicion.CajaUnidad
+                Case UbicaComun_Class.TipoReposicion.Caja
                     iCantidadUnidadXCaja = _CuentaCajas(dCantidad, dUnidadXCaja)
-                Case UbicaComun_Class.TipoReposicion.Unidades
+                Case UbicaComun_Class.TipoReposicion.Unidad
                     ' A Double assigned to an Int32 is rounded to the nearest whole number, with
                     ' halves going to the even number.
                     iCantidadUnidadXCaja = dCantidad
@@ -453,9 +453,9 @@ Salir:
             _CantidadUnidadXCajaConjuntoEnDestino(dCantidad, dUnidadXCaja)
             If _Err Then Exit Function
             Select Case iIDTipoReposicion
-                Case UbicaComun_Class.TipoReposicion.CajaUnidad
+                Case UbicaComun_Class.TipoReposicion.Caja
                     iCantidadUnidadXCaja = _CuentaCajas(dCantidad, dUnidadXCaja)
-                Case UbicaComun_Class.TipoReposicion.Unidades
+                Case UbicaComun_Class.TipoReposicion.Unidad
                     iCantidadUnidadXCaja = dCantidad
             End Select
             Return iCantidadUnidadXCaja
@@ -481,7 +481,7 @@ Salir:
         Select Case iIDTipoReposicion
             Case UbicaComun_Class.TipoReposicion.Conjunto
                 _RevisaSimple()
-            Case UbicaComun_Class.TipoReposicion.CajaUnidad
+            Case UbicaComun_Class.TipoReposicion.Caja
                 ' Example: a pallet of 7 boxes, 6 stored and 2 in tasks gives 15. A capacity of 15
                 ' accepts it.
                 iCantidadTotal = _CuentaCajas(_Conjunto.Cantidad, _Conjunto.UnidadXCaja)
@@ -493,7 +493,7 @@ Salir:
                 If _Err Then Exit Sub
                 iCantidadTotal = iCantidadTotal + iCantidadConjunto
                 _AsignaUbicacionSurtidoFijoCajaUnidad(iCantidadTotal, dCapacidadPasilloSurtido)
-            Case UbicaComun_Class.TipoReposicion.Unidades
+            Case UbicaComun_Class.TipoReposicion.Unidad
                 ' In units the new pallet counts with its raw Cantidad. Example: 120 units
                 ' arriving and 300 stored need a capacity of at least 420.
                 iCantidadTotal = _Conjunto.Cantidad
@@ -509,7 +509,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Walks every free, Disponible fixed-picking location of this product, in query order, until
+    ''' Walks every free, Libre fixed-picking location of this product, in query order, until
     ''' one is accepted or an error occurs.
     ''' </summary>
     Private Sub _UbicacionPasilloSurtido(ByVal ArregloCriterioAlmacenaje() As UbicaComun_Class.Criterio)
@@ -522,9 +522,9 @@ Salir:
         oUbicacion = New Ubicacion_Class
         oUbicacion.Comando = _Conjunto.Comando
         oUbicacion.IDBodega = _Conjunto.IDBodega
-        oUbicacion.IDBloqueo = UbicaComun_Class.Bloqueo.Libre
+        oUbicacion.IDBloqueo = UbicaComun_Class.Bloqueo.SinBloqueo
         oUbicacion.IDUsoUbicacion = UbicaComun_Class.UsoUbicacion.SurtidoFijo
-        oUbicacion.IDEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Disponible
+        oUbicacion.IDEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Libre
         oUbicacion.IDCompania = _Conjunto.IDCompania
         oUbicacion.IDProducto = _Conjunto.IDProducto
         oDsUbicacion = oUbicacion.Selecciona(Ubicacion_Class.OpcionConsulta.PasilloSurtido)
@@ -623,7 +623,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Searches free, Disponible locations of the current criterion's type and use inside the
+    ''' Searches free, Libre locations of the current criterion's type and use inside the
     ''' current range. It stops at the first location accepted by _RevisaUbicacion.
     ''' </summary>
     Private Sub _UbicacionEnRango(ByVal iIDUsoUbicacion As Int32, ByVal ArregloCriterioAlmacenaje() As UbicaComun_Class.Criterio)
@@ -641,10 +641,10 @@ Salir:
         oUbicacion.IDSector = _RangoUbicacion.IDSector
         oUbicacion.IDPasillo = _RangoUbicacion.IDPasillo
         oUbicacion.IDLado = _RangoUbicacion.IDLado
-        oUbicacion.IDBloqueo = UbicaComun_Class.Bloqueo.Libre
+        oUbicacion.IDBloqueo = UbicaComun_Class.Bloqueo.SinBloqueo
         oUbicacion.IDUsoUbicacion = iIDUsoUbicacion
         oUbicacion.IDTipoUbicacion = _CriterioAlmacenaProducto.IDTipoUbicacion
-        oUbicacion.IDEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Disponible
+        oUbicacion.IDEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Libre
         oUbicacion.PosXI = _RangoUbicacion.PosXI
         oUbicacion.PosXF = _RangoUbicacion.PosXF
         oUbicacion.PosYI = _RangoUbicacion.PosYI
@@ -982,7 +982,7 @@ Salir:
         Dim iIDRotacionABC As Int32
 
         Select Case iIDTipoRangoUbicacion
-            Case UbicaComun_Class.TipoRangoUbicacion.DefinicionAlmacenaje
+            Case UbicaComun_Class.TipoRangoUbicacion.CriterioAlmacenaje
                 _DatosProducto(iIDDefinicionAlmacenaje, iIDRotacionABC)
                 If _Err Then Exit Sub
                 _DatosRangoDefinicionAlmacenaje(iIDDefinicionAlmacenaje, ArregloRangoDefinicionAlmacenaje, iIDRotacionABC)
@@ -1048,10 +1048,10 @@ Salir:
         oUbicacion = New Ubicacion_Class
         oUbicacion.Comando = _Conjunto.Comando
         oUbicacion.IDBodega = _Conjunto.IDBodega
-        oUbicacion.IDBloqueo = UbicaComun_Class.Bloqueo.Libre
+        oUbicacion.IDBloqueo = UbicaComun_Class.Bloqueo.SinBloqueo
         oUbicacion.IDUsoUbicacion = iIDUsoUbicacion
         oUbicacion.IDTipoUbicacion = _CriterioAlmacenaProducto.IDTipoUbicacion
-        oUbicacion.IDEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Disponible
+        oUbicacion.IDEstadoUbicacion = UbicaComun_Class.EstadoUbicacion.Libre
         oUbicacion.IDCompania = _Conjunto.IDCompania
         oUbicacion.IDProducto = _Conjunto.IDProducto
         If iTipoRellenaFila = 0 Then
@@ -1103,7 +1103,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Row filling uses only AltoLibre criteria; other location types are left to the range search.
+    ''' Row filling uses only Fila criteria; other location types are left to the range search.
     ''' </summary>
     Private Sub _RellenaFila(ByVal iIDUsoUbicacion As Int32, ByVal iTipoRellenaFila As Int32)
         Dim ArregloCriterioAlmacenaje(0) As UbicaComun_Class.Criterio
@@ -1112,7 +1112,7 @@ Salir:
         _DatosCriterioAlmacenaje(iIDUsoUbicacion, ArregloCriterioAlmacenaje)
         If _Err Then Exit Sub
         For iCriterio = 0 To ArregloCriterioAlmacenaje.Length - 1
-            If ArregloCriterioAlmacenaje(iCriterio).IDTipoUbicacion = UbicaComun_Class.TipoUbicacion.AltoLibre Then
+            If ArregloCriterioAlmacenaje(iCriterio).IDTipoUbicacion = UbicaComun_Class.TipoUbicacion.Fila Then
                 _CriterioAlmacenaProducto.Reinicia()
                 _CriterioAlmacenaProducto.AsignaDeArreglo(ArregloCriterioAlmacenaje(iCriterio))
                 _UbicacionFilaCompleta(iIDUsoUbicacion, iTipoRellenaFila)
@@ -1206,14 +1206,14 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Armado is tried before Rellenado. If neither fits, the id may be a container, which is then
+    ''' PorAsignarUbicacion is tried before PorConfirmarUbicacion. If neither fits, the id may be a container, which is then
     ''' allowed with _Err cleared.
     ''' </summary>
     Private Sub _DatosConjunto()
 
         ' Pide la información del Conjunto
         _Conjunto.IDConjunto = IDConjunto
-        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Armado
+        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorAsignarUbicacion
         _Conjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
         If _Conjunto.Err = False Then
             _ArmadoConjunto()
@@ -1221,7 +1221,7 @@ Salir:
             _ErrorStr = Nothing
             Exit Sub
         End If
-        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Rellenado
+        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorConfirmarUbicacion
         _Conjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
         If _Conjunto.Err = False Then
             _ArmadoConjunto()
@@ -1279,7 +1279,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Reserves the pallet's task for the user. A pending or completed task moves to Armado,
+    ''' Reserves the pallet's task for the user. A pending or completed task moves to PorAsignarUbicacion,
     ''' EnProcesoUsuario; a task already held by the same user passes unchanged; a task held by
     ''' another user fails.
     ''' </summary>
@@ -1292,11 +1292,11 @@ Salir:
         oConjuntoTarea.IDConjunto = _Conjunto.IDConjunto
         oConjuntoTarea.SeleccionaProceso()
         If oConjuntoTarea.Err = False Then
-            If oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.Completada Or _
-                oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorRequerimiento Then
+            If oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorEjecutarPorUsuario Or _
+                oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorColaDePeticiones Then
                 ' The final location is written back as it is, so reserving never changes where
                 ' the task points.
-                _ModificaConjuntoTarea(oConjuntoTarea, UbicaComun_Class.TipoTarea.Armado, UbicaComun_Class.EstadoTarea.EnProcesoUsuario, IDUsuario, oConjuntoTarea.IDUbicacionFinal)
+                _ModificaConjuntoTarea(oConjuntoTarea, UbicaComun_Class.TipoTarea.PorAsignarUbicacion, UbicaComun_Class.EstadoTarea.EnProcesoUsuario, IDUsuario, oConjuntoTarea.IDUbicacionFinal)
             ElseIf oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.EnProcesoUsuario Then
                 If oConjuntoTarea.IDUsuario = IDUsuario Then
                     _Err = False
@@ -1340,7 +1340,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Same stages as _DatosConjuntoConsulta, for a pallet inside a container. Without a Rellenado
+    ''' Same stages as _DatosConjuntoConsulta, for a pallet inside a container. Without a PorConfirmarUbicacion
     ''' task, a stored location means the container is already placed.
     ''' </summary>
     Private Sub _DatosConjuntoEnContenedorConsulta(ByVal sIDConjunto As String)
@@ -1349,22 +1349,22 @@ Salir:
 
         oConjunto = New Conjunto_Class
         oConjunto.IDConjunto = sIDConjunto
-        oConjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Recepcion
+        oConjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorVerificarConjunto
         oConjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
-        ' A pallet still in Recepcion has not been verified and cannot be placed.
+        ' A pallet still in PorVerificarConjunto has not been verified and cannot be placed.
         If oConjunto.Err = False Then
             _Err = True
             _ErrorStr = "Falta el proceso de verificacion del pallet " & oConjunto.IDConjunto
         Else
-            oConjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Armado
+            oConjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorAsignarUbicacion
             oConjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
             If oConjunto.Err = False Then
                 _Err = False
-                ' An Armado pallet has no location yet, so 0 is returned without error.
+                ' A PorAsignarUbicacion pallet has no location yet, so 0 is returned without error.
                 _ErrorStr = Nothing
                 _IDUbicacion = 0
             Else
-                oConjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Rellenado
+                oConjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorConfirmarUbicacion
                 oConjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
                 If oConjunto.Err = False Then
                     If oConjunto.IDUbicacion > 0 Then
@@ -1470,25 +1470,25 @@ Salir:
         oUbicacion = Nothing
     End Sub
     ''' <summary>
-    ''' Result for a single pallet. Recepcion is an error, Armado returns location 0, and Rellenado
+    ''' Result for a single pallet. PorVerificarConjunto is an error, PorAsignarUbicacion returns location 0, and PorConfirmarUbicacion
     ''' returns the stored location's coordinates.
     ''' </summary>
     Private Sub _DatosConjuntoConsulta()
         ' Pide la información del Conjunto
-        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Recepcion
+        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorVerificarConjunto
         _Conjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
         If _Conjunto.Err = False Then
             _Err = True
             _ErrorStr = "Falta el proceso de verificacion del pallet " & _Conjunto.IDConjunto
         Else
-            _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Armado
+            _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorAsignarUbicacion
             _Conjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
             If _Conjunto.Err = False Then
                 _Err = False
                 _ErrorStr = Nothing
                 _IDUbicacion = 0
             Else
-                _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Rellenado
+                _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorConfirmarUbicacion
                 _Conjunto.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaTipoTarea)
                 If _Conjunto.Err = False Then
                     If _Conjunto.IDUbicacion > 0 Then
@@ -1568,7 +1568,7 @@ Salir:
         oDetalleTareaIngreso.IDBodega = _Conjunto.IDBodega
         oDetalleTareaIngreso.IDCompania = _Conjunto.IDCompania
         oDetalleTareaIngreso.IDTipoIngreso = IDTipoIngreso
-        oDetalleTareaIngreso.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorRequerimiento
+        oDetalleTareaIngreso.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorColaDePeticiones
         oDetalleTareaIngreso.IDUsuario = Nothing
         oDetalleTareaIngreso.IDEquipo = 0
         oDetalleTareaIngreso.IDUbicacionOrigen = 0
@@ -1607,12 +1607,12 @@ Salir:
             oTarea.Comando = _Conjunto.Comando
             oTarea.IDBodega = _Conjunto.IDBodega
             oTarea.IDCompania = _Conjunto.IDCompania
-            oTarea.IDTipoTarea = UbicaComun_Class.TipoTarea.Armado
+            oTarea.IDTipoTarea = UbicaComun_Class.TipoTarea.PorAsignarUbicacion
             oTarea.IDEstadoArmado = _IDEstadoArmado
             oTarea.IDEquipo = 0
             oTarea.FechaHora = Date.Now
             oTarea.Prioridad = 1
-            oTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorRequerimiento
+            oTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorColaDePeticiones
             oTarea.IDUsuario = Nothing
             oTarea.Agrega()
             If oTarea.Err = False Then
@@ -1632,7 +1632,7 @@ Salir:
 
     ''' <summary>
     ''' Only warehouses with ProcesadorEnArrastre "SI" and ProcesadorAsignaUbicacion "NO" get a
-    ''' follow-up. The pallet task reopens as Rellenado, pending, and a new Armado task is added.
+    ''' follow-up. The pallet task reopens as PorConfirmarUbicacion, pending, and a new PorAsignarUbicacion task is added.
     ''' </summary>
     Private Sub _ConfiguracionBodega()
 
@@ -1644,7 +1644,7 @@ Salir:
         If Not oConfiguracionBodega.Err Then
             If oConfiguracionBodega.ProcesadorEnArrastre = "SI" _
             AndAlso oConfiguracionBodega.ProcesadorAsignaUbicacion = "NO" Then
-                _DatosConjuntoTarea(UbicaComun_Class.EstadoTarea.PorProcesarPorRequerimiento)
+                _DatosConjuntoTarea(UbicaComun_Class.EstadoTarea.PorProcesarPorColaDePeticiones)
                 If Not _Err Then _AgregaTarea()
             End If
         Else
@@ -1655,7 +1655,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Sets the pallet task to Rellenado in the given state, pointing at _IDUbicacion, with the
+    ''' Sets the pallet task to PorConfirmarUbicacion in the given state, pointing at _IDUbicacion, with the
     ''' user cleared.
     ''' </summary>
     Private Sub _DatosConjuntoTarea(ByVal iEstadoTarea As Int32)
@@ -1668,7 +1668,7 @@ Salir:
         oConjuntoTarea.IDConjunto = _Conjunto.IDConjunto
         oConjuntoTarea.SeleccionaProceso()
         If oConjuntoTarea.Err = False Then
-            _ModificaConjuntoTarea(oConjuntoTarea, UbicaComun_Class.TipoTarea.Rellenado, iEstadoTarea, DBNull, _IDUbicacion)
+            _ModificaConjuntoTarea(oConjuntoTarea, UbicaComun_Class.TipoTarea.PorConfirmarUbicacion, iEstadoTarea, DBNull, _IDUbicacion)
         Else
             _Err = oConjuntoTarea.Err
             _ErrorStr = oConjuntoTarea.ErrorStr
@@ -1721,7 +1721,7 @@ Salir:
         If _Conjunto.Err = False Then
             _AgregaTransConjunto()
             If Not _Err Then
-                _DatosConjuntoTarea(UbicaComun_Class.EstadoTarea.Completada)
+                _DatosConjuntoTarea(UbicaComun_Class.EstadoTarea.PorEjecutarPorUsuario)
                 If Not _Err Then
                     _ConfiguracionBodega()
                 End If
@@ -1796,7 +1796,7 @@ Salir:
             .IDBodega = IDBodega
             .SeleccionaLlave()
             If Not (.Err) Then
-                _RecorreUsoUbicacion(UbicaComun_Class.UsoUbicacion.AlmacenGeneral, UbicaComun_Class.TipoRangoUbicacion.DefinicionAlmacenaje)
+                _RecorreUsoUbicacion(UbicaComun_Class.UsoUbicacion.AlmacenGeneral, UbicaComun_Class.TipoRangoUbicacion.CriterioAlmacenaje)
             End If
         End With
 
@@ -2018,7 +2018,7 @@ Salir:
         Dim oUbicaManual As UbicaManual_Class
 
         Contenedor = False
-        IDTipoTransaccion = UbicaComun_Class.TipoTransaccion.Asigna_Ubicacion
+        IDTipoTransaccion = UbicaComun_Class.TipoTransaccion.AsignaUbicacion
         If InicioTransaccion = "SI" Then TransaccionDB = TipoTransaccionDB("strConnSQL")
         _Conjunto.Comando = TransaccionDB.cmd
 
@@ -2063,7 +2063,7 @@ Salir:
     ''' </summary>
     Private Sub _AsignaUbicacion()
 
-        IDTipoTransaccion = UbicaComun_Class.TipoTransaccion.Asigna_Ubicacion
+        IDTipoTransaccion = UbicaComun_Class.TipoTransaccion.AsignaUbicacion
         If InicioTransaccion = "SI" Then TransaccionDB = TipoTransaccionDB("strConnSQL")
 
         If FinTransaccion = "NO" Then
@@ -2100,7 +2100,7 @@ Salir:
         Dim oGeneraEtiqueta As GeneraEtiqueta_Class
 
         oGeneraEtiqueta = New GeneraEtiqueta_Class
-        oGeneraEtiqueta.DocumentoIngreso(IDBodega, IDCompania, IDTipoIngreso, IDDocumentoIngreso, IDUsuario, UbicaComun_Class.ProcesoImpresion.Ubica, IDNivelImpresionEtiqueta)
+        oGeneraEtiqueta.DocumentoIngreso(IDBodega, IDCompania, IDTipoIngreso, IDDocumentoIngreso, IDUsuario, UbicaComun_Class.TipoTransaccion.AsignaUbicacion, IDNivelImpresionEtiqueta)
         If oGeneraEtiqueta.Err = False Then
             _Err = False
             _ErrorStr = Nothing
@@ -2115,7 +2115,7 @@ Salir:
         Dim oGeneraEtiqueta As GeneraEtiqueta_Class
 
         oGeneraEtiqueta = New GeneraEtiqueta_Class
-        oGeneraEtiqueta.DetalleIngreso(IDBodega, IDCompania, IDTipoIngreso, IDDocumentoIngreso, IDDetalleIngreso, IDUsuario, UbicaComun_Class.ProcesoImpresion.Ubica, IDNivelImpresionEtiqueta, Nothing)
+        oGeneraEtiqueta.DetalleIngreso(IDBodega, IDCompania, IDTipoIngreso, IDDocumentoIngreso, IDDetalleIngreso, IDUsuario, UbicaComun_Class.TipoTransaccion.AsignaUbicacion, IDNivelImpresionEtiqueta, Nothing)
         If oGeneraEtiqueta.Err = False Then
             _Err = False
             _ErrorStr = Nothing
@@ -2127,7 +2127,7 @@ Salir:
     End Sub
 
     ''' <summary>
-    ''' Places every Armado pallet of the document or detail, one after another. The first error
+    ''' Places every PorAsignarUbicacion pallet of the document or detail, one after another. The first error
     ''' stops the loop, leaving the pallets not yet processed unplaced.
     ''' </summary>
     Private Sub _Conjuntos(ByVal sDocumento As String)
@@ -2137,7 +2137,7 @@ Salir:
         Dim lFila As Int32 = 0
 
         _Conjunto.IDBodega = IDBodega
-        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.Armado
+        _Conjunto.IDTipoTarea = UbicaComun_Class.TipoTarea.PorAsignarUbicacion
         If sDocumento = "Documento" Then
             oDsConjuntos = _Conjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaTipoTareaDoctoIngreso)
         Else
@@ -2200,7 +2200,7 @@ Salir:
                 _ErrorStr = "Falta información en la entidad Conjunto para el IDConjunto " & _Conjunto.IDConjunto & _
                             " IDDocumentoIngreso " & IDDocumentoIngreso & _
                             " IDDetalleIngreso " & IDDetalleIngreso.ToString & _
-                            " o no se encuentra el conjunto en un tipo de tarea " & UbicaComun_Class.TipoTarea.Armado
+                            " o no se encuentra el conjunto en un tipo de tarea " & UbicaComun_Class.TipoTarea.PorAsignarUbicacion
             End If
         Else
             _Err = _Conjunto.Err
@@ -2224,11 +2224,11 @@ Salir:
     ''' </summary>
     Private Sub _AsignaUbicacionAutomatica(ByVal sDocumento As String)
 
-        IDTipoTransaccion = UbicaComun_Class.TipoTransaccion.Asigna_Ubicacion
+        IDTipoTransaccion = UbicaComun_Class.TipoTransaccion.AsignaUbicacion
         If InicioTransaccion = "SI" Then TransaccionDB = TipoTransaccionDB("strConnSQL")
 
         _Conjunto.Comando = TransaccionDB.cmd
-        _DatosDocumentoIngreso(UbicaComun_Class.TipoTarea.Armado)
+        _DatosDocumentoIngreso(UbicaComun_Class.TipoTarea.PorAsignarUbicacion)
         If Not _Err Then
             _DatosConfiguracionIngreso()
             If Not _Err Then
@@ -2278,7 +2278,7 @@ Salir:
 
     ''' <summary>
     ''' The reverse of _ApartaDatosConjuntoTarea. Only the holding user can release a task, back to
-    ''' Armado, pending, with no user. A task that is already pending or completed passes.
+    ''' PorAsignarUbicacion, pending, with no user. A task that is already pending or completed passes.
     ''' </summary>
     Private Sub _RechazaDatosConjuntoTarea()
 
@@ -2292,13 +2292,13 @@ Salir:
         If oConjuntoTarea.Err = False Then
             If oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.EnProcesoUsuario Then
                 If oConjuntoTarea.IDUsuario = IDUsuario Then
-                    _ModificaConjuntoTarea(oConjuntoTarea, UbicaComun_Class.TipoTarea.Armado, UbicaComun_Class.EstadoTarea.PorProcesarPorRequerimiento, DBNull, oConjuntoTarea.IDUbicacionFinal)
+                    _ModificaConjuntoTarea(oConjuntoTarea, UbicaComun_Class.TipoTarea.PorAsignarUbicacion, UbicaComun_Class.EstadoTarea.PorProcesarPorColaDePeticiones, DBNull, oConjuntoTarea.IDUbicacionFinal)
                 Else
                     _Err = True
                     _ErrorStr = "El conjunto " & _Conjunto.IDConjunto & " lo esta procesando el usuario " & oConjuntoTarea.IDUsuario
                 End If
-            ElseIf oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorRequerimiento Or _
-                oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.Completada Then
+            ElseIf oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorProcesarPorColaDePeticiones Or _
+                oConjuntoTarea.IDEstadoTarea = UbicaComun_Class.EstadoTarea.PorEjecutarPorUsuario Then
                 _Err = False
                 _ErrorStr = Nothing
             Else
@@ -2431,7 +2431,7 @@ Salir:
             Me.IDBodega = IDBodega
             InicioTransaccion = "SI"
             FinTransaccion = "SI"
-            _RecorreUsoUbicacion(UbicaComun_Class.UsoUbicacion.AlmacenGeneral, UbicaComun_Class.TipoRangoUbicacion.DefinicionAlmacenaje)
+            _RecorreUsoUbicacion(UbicaComun_Class.UsoUbicacion.AlmacenGeneral, UbicaComun_Class.TipoRangoUbicacion.CriterioAlmacenaje)
         End If
 
     End Sub
