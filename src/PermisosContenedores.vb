@@ -170,6 +170,7 @@ End Class
 ' Pages whose class name is also the name the other pages use for their ids.
 Partial Public Class Modulo
     Public Const Catalogos As Integer = 5
+    Public Const IDEnterprise As Integer = 1
     Public Const Documentacion As Integer = 1
     Public Const INV As Integer = 2
     Public Const Monitoreo As Integer = 1
@@ -222,6 +223,15 @@ Namespace Nomade.NBase.Enumeraciones
         Web = 1
     End Enum
 End Namespace
+
+Public Class LigaEmbarque
+    Public Const DoctoCruceAnden As Integer = 4
+    Public Const IDMenuEmbarque As Integer = 1
+End Class
+
+Public Class Operacion
+    Public Const Leer As Integer = 1
+End Class
 
 Public Class Rol_Class
     Public Enum TipoRol

@@ -25,6 +25,14 @@ Public Class mi_TraspasosAutomaticos
 
 #End Region
 
+    ''' <summary>
+    ''' State of the transfer tasks this page creates: ConjuntoTarea_Class._SeleccionaPorTraspasoAutomatico
+    ''' hands type-6 tasks in state 4 to the automatic transfer.
+    ''' </summary>
+    Private Enum EstadoTareas
+        Especificada = 4
+    End Enum
+
 #Region "Metodos..."
 
     Private Sub refreshGrid()

@@ -305,7 +305,7 @@ Public Class Permiso
 
 
         If Not objSeg.Valida(User.Identity.Name, Session("Rol"), _
-                             Sistema, _
+                             General_Module.Sistema, _
                              6, _
                              12) Then
             ' Response.Redirect ends the response here, so no event handler runs for a failed
