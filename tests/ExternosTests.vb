@@ -152,11 +152,7 @@ Public Class ExternosTests
         ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
         Dim DB As New DBNew_Class
         DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
-        DB.EjecutaQuery("Delete From ConfiguracionCompania Where IDCompania = 1")
-        DB.EjecutaQuery("Insert Into ConfiguracionCompania (IDCompania, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, " &
-                        "EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado, ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, MultipleEmpaque, EmpacaFraccion, " &
-                        "EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen, SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz) " &
-                        "Values (1, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 1, 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO')")
+        DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
         Try
             Dim Destino As New Destino_Class
             Destino.IDDestino = "TMS9001"
@@ -172,7 +168,7 @@ Public Class ExternosTests
             Tms.ReadXml("/tmp/lorsanix/tms/tms.xml")
             Assert.Equal(1, Tms.Tables("Destinatarios").Select("IDDestinatario = 'TMS9001' And RazonSocial = 'Tienda Norte SA' And CP = '64000'").Length)
         Finally
-            DB.EjecutaQuery("Delete From ConfiguracionCompania Where IDCompania = 1")
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'NO' Where IDCompania = 1")
             DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
         End Try
     End Sub
