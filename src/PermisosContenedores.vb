@@ -130,6 +130,17 @@ Public Class Operacion_class
     End Enum
 End Class
 
+' Shipment-area ids of the cross-dock page (doc_DoctoCruceAnden): the shipment module and the
+' shipment-building sub-module that the cross-dock feeds (sld_Embarques passes 1, 1, 4).
+Public Enum LigaEmbarque
+    IDMenuEmbarque = 1
+    DoctoCruceAnden = 4
+End Enum
+
+Public Enum Operacion
+    Leer = 1
+End Enum
+
 Public Class PermisoEspecialMenu_Class
     Public Enum ID
         IngresoPorDevolucionPermiso = 57
@@ -169,6 +180,7 @@ End Class
 
 ' Pages whose class name is also the name the other pages use for their ids.
 Partial Public Class Modulo
+    Public Const IDEnterprise As Integer = 1
     Public Const Catalogos As Integer = 5
     Public Const Documentacion As Integer = 1
     Public Const INV As Integer = 2
