@@ -1,6 +1,7 @@
 ' Stands in for ASP.NET's mobile controls (ObjectList, its items, commands and events), which Mono lacks.
 Imports System.Collections
 Imports System.ComponentModel
+Imports System.Collections.Generic
 Imports System.Collections.Specialized
 Imports System.Data
 Imports System.Web
@@ -98,17 +99,54 @@ Namespace System.Web.UI.MobileControls
         End Property
     End Class
 
+    ' A <Field> declared in an ObjectList's markup: the data column it shows (DataField), its caption (Title)
+    ' and the name the code reads it by (Name, else DataField).
+    Public Class ObjectListField
+        Inherits Control
+
+        Public Property DataField() As String
+        Public Property Title() As String
+
+        Private _name As String
+        Public Property Name() As String
+            Get
+                Return If(_name, DataField)
+            End Get
+            Set(ByVal value As String)
+                _name = value
+            End Set
+        End Property
+    End Class
+
+    Public Class ObjectListControlBuilder
+        Inherits ControlBuilder
+
+        Public Overrides Function GetChildControlType(ByVal tagName As String, ByVal attribs As IDictionary) As Type
+            If String.Equals(tagName, "Field", StringComparison.OrdinalIgnoreCase) Then Return GetType(ObjectListField)
+            Return MyBase.GetChildControlType(tagName, attribs)
+        End Function
+
+        Public Overrides Function AllowWhitespaceLiterals() As Boolean
+            Return False
+        End Function
+    End Class
+
     Public Delegate Sub ObjectListCommandEventHandler(ByVal sender As Object, ByVal e As ObjectListCommandEventArgs)
     Public Delegate Sub ObjectListShowCommandsEventHandler(ByVal sender As Object, ByVal e As ObjectListShowCommandsEventArgs)
 
     ' A list of data rows. Each row shows its LabelField (default the first field) as a button; choosing a row
     ' raises ShowItemCommands and shows the row's fields with the Commands, each raising ItemCommand.
+    ' The fields are the declared <Field>s in their order, then (AutoGenerateFields) the data's other columns.
+    <ControlBuilder(GetType(ObjectListControlBuilder))>
+    <ParseChildren(False)>
     Public Class ObjectList
         Inherits MobileControl
         Implements IPostBackDataHandler
 
         Private _commands As New ObjectListCommandCollection
         Private _fields As String() = New String() {}
+        Private _titles As String() = New String() {}
+        Private _declared As New List(Of ObjectListField)
         Private _rows As New ArrayList  ' of String()
         Private _posted As String
 
@@ -116,6 +154,16 @@ Namespace System.Web.UI.MobileControls
         Public Event ShowItemCommands As ObjectListShowCommandsEventHandler
 
         Public Property DataSource() As Object
+
+        Public Property AutoGenerateFields() As Boolean = True
+
+        Protected Overrides Sub AddParsedSubObject(ByVal obj As Object)
+            If TypeOf obj Is ObjectListField Then
+                _declared.Add(CType(obj, ObjectListField))
+            ElseIf Not TypeOf obj Is LiteralControl Then
+                MyBase.AddParsedSubObject(obj)
+            End If
+        End Sub
 
         Public ReadOnly Property Commands() As ObjectListCommandCollection
             Get
@@ -164,6 +212,29 @@ Namespace System.Web.UI.MobileControls
             Return New ObjectListItem(_fields, CType(_rows(i), String()))
         End Function
 
+        ' Sets the fields (names and titles) from the declared ones and the data's columns; returns each field's column.
+        Private Function FieldColumns(ByVal columns As String()) As String()
+            Dim cols As New List(Of String)
+            Dim names As New List(Of String)
+            Dim titles As New List(Of String)
+            For Each f As ObjectListField In _declared
+                cols.Add(f.DataField)
+                names.Add(f.Name)
+                titles.Add(If(f.Title, f.Name))
+            Next
+            If AutoGenerateFields Then
+                For Each c As String In columns
+                    If cols.Contains(c) Then Continue For
+                    cols.Add(c)
+                    names.Add(c)
+                    titles.Add(c)
+                Next
+            End If
+            _fields = names.ToArray()
+            _titles = titles.ToArray()
+            Return cols.ToArray()
+        End Function
+
         Protected Overrides Sub OnDataBinding(ByVal e As EventArgs)
             MyBase.OnDataBinding(e)
             _rows.Clear()
@@ -172,18 +243,19 @@ Namespace System.Web.UI.MobileControls
             If TypeOf src Is DataSet Then src = CType(src, DataSet).Tables(0)
             If TypeOf src Is DataTable Then
                 Dim t As DataTable = CType(src, DataTable)
-                _fields = (From c As DataColumn In t.Columns Select c.ColumnName).ToArray()
+                Dim cols As String() = FieldColumns((From c As DataColumn In t.Columns Select c.ColumnName).ToArray())
                 For Each r As DataRow In t.Rows
-                    _rows.Add((From v In r.ItemArray Select Convert.ToString(v)).ToArray())
+                    _rows.Add((From c In cols Select Convert.ToString(r(c))).ToArray())
                 Next
             ElseIf src IsNot Nothing Then
                 Dim props As PropertyDescriptorCollection = Nothing
+                Dim cols As String() = Nothing
                 For Each o As Object In CType(src, IEnumerable)
                     If props Is Nothing Then
                         props = TypeDescriptor.GetProperties(o)
-                        _fields = (From p As PropertyDescriptor In props Select p.Name).ToArray()
+                        cols = FieldColumns((From p As PropertyDescriptor In props Select p.Name).ToArray())
                     End If
-                    _rows.Add((From p As PropertyDescriptor In props Select Convert.ToString(p.GetValue(o))).ToArray())
+                    _rows.Add((From c In cols Select Convert.ToString(props(c).GetValue(o))).ToArray())
                 Next
             End If
         End Sub
@@ -212,13 +284,14 @@ Namespace System.Web.UI.MobileControls
         End Sub
 
         Protected Overrides Function SaveViewState() As Object
-            Return New Triplet(MyBase.SaveViewState(), _fields, _rows)
+            Return New Triplet(MyBase.SaveViewState(), New Pair(_fields, _titles), _rows)
         End Function
 
         Protected Overrides Sub LoadViewState(ByVal savedState As Object)
             Dim t As Triplet = CType(savedState, Triplet)
             MyBase.LoadViewState(t.First)
-            _fields = CType(t.Second, String())
+            _fields = CType(CType(t.Second, Pair).First, String())
+            _titles = CType(CType(t.Second, Pair).Second, String())
             _rows = CType(t.Third, ArrayList)
         End Sub
 
@@ -229,7 +302,7 @@ Namespace System.Web.UI.MobileControls
                 Dim values As String() = CType(_rows(sel), String())
                 writer.Write("<table>")
                 For f As Integer = 0 To _fields.Length - 1
-                    writer.Write("<tr><td>" & Encode(_fields(f)) & "</td><td>" & Encode(values(f)) & "</td></tr>")
+                    writer.Write("<tr><td>" & Encode(_titles(f)) & "</td><td>" & Encode(values(f)) & "</td></tr>")
                 Next
                 writer.Write("</table>")
                 For Each c As ObjectListCommand In _commands
