@@ -99,23 +99,11 @@ Namespace System.Web.UI.MobileControls
         End Property
     End Class
 
-    ' A <Field> declared in an ObjectList's markup: the data column it shows (DataField), its caption (Title)
-    ' and the name the code reads it by (Name, else DataField).
+    ' A <Field> declared in an ObjectList's markup: the data column it shows.
     Public Class ObjectListField
         Inherits Control
 
         Public Property DataField() As String
-        Public Property Title() As String
-
-        Private _name As String
-        Public Property Name() As String
-            Get
-                Return If(_name, DataField)
-            End Get
-            Set(ByVal value As String)
-                _name = value
-            End Set
-        End Property
     End Class
 
     Public Class ObjectListControlBuilder
@@ -145,7 +133,6 @@ Namespace System.Web.UI.MobileControls
 
         Private _commands As New ObjectListCommandCollection
         Private _fields As String() = New String() {}
-        Private _titles As String() = New String() {}
         Private _declared As New List(Of ObjectListField)
         Private _rows As New ArrayList  ' of String()
         Private _posted As String
@@ -212,27 +199,12 @@ Namespace System.Web.UI.MobileControls
             Return New ObjectListItem(_fields, CType(_rows(i), String()))
         End Function
 
-        ' Sets the fields (names and titles) from the declared ones and the data's columns; returns each field's column.
+        ' Sets the fields from the declared ones and (AutoGenerateFields) the data's other columns.
         Private Function FieldColumns(ByVal columns As String()) As String()
-            Dim cols As New List(Of String)
-            Dim names As New List(Of String)
-            Dim titles As New List(Of String)
-            For Each f As ObjectListField In _declared
-                cols.Add(f.DataField)
-                names.Add(f.Name)
-                titles.Add(If(f.Title, f.Name))
-            Next
-            If AutoGenerateFields Then
-                For Each c As String In columns
-                    If cols.Contains(c) Then Continue For
-                    cols.Add(c)
-                    names.Add(c)
-                    titles.Add(c)
-                Next
-            End If
-            _fields = names.ToArray()
-            _titles = titles.ToArray()
-            Return cols.ToArray()
+            Dim cols As List(Of String) = (From f As ObjectListField In _declared Select f.DataField).ToList()
+            If AutoGenerateFields Then cols.AddRange(From c In columns Where Not cols.Contains(c))
+            _fields = cols.ToArray()
+            Return _fields
         End Function
 
         Protected Overrides Sub OnDataBinding(ByVal e As EventArgs)
@@ -284,14 +256,13 @@ Namespace System.Web.UI.MobileControls
         End Sub
 
         Protected Overrides Function SaveViewState() As Object
-            Return New Triplet(MyBase.SaveViewState(), New Pair(_fields, _titles), _rows)
+            Return New Triplet(MyBase.SaveViewState(), _fields, _rows)
         End Function
 
         Protected Overrides Sub LoadViewState(ByVal savedState As Object)
             Dim t As Triplet = CType(savedState, Triplet)
             MyBase.LoadViewState(t.First)
-            _fields = CType(CType(t.Second, Pair).First, String())
-            _titles = CType(CType(t.Second, Pair).Second, String())
+            _fields = CType(t.Second, String())
             _rows = CType(t.Third, ArrayList)
         End Sub
 
@@ -302,7 +273,7 @@ Namespace System.Web.UI.MobileControls
                 Dim values As String() = CType(_rows(sel), String())
                 writer.Write("<table>")
                 For f As Integer = 0 To _fields.Length - 1
-                    writer.Write("<tr><td>" & Encode(_titles(f)) & "</td><td>" & Encode(values(f)) & "</td></tr>")
+                    writer.Write("<tr><td>" & Encode(_fields(f)) & "</td><td>" & Encode(values(f)) & "</td></tr>")
                 Next
                 writer.Write("</table>")
                 For Each c As ObjectListCommand In _commands
