@@ -209,6 +209,8 @@ INSERT INTO dbo.TipoIngreso (IDTipoIngreso, Nombre) VALUES (1, 'Tipo Ingreso 1')
 INSERT INTO dbo.TipoIngreso (IDTipoIngreso, Nombre) VALUES (2, 'Tipo Ingreso 2');
 INSERT INTO dbo.TipoIngreso (IDTipoIngreso, Nombre) VALUES (5, 'Tipo Ingreso 5');
 GO
+INSERT INTO dbo.TipoImpresion (IDTipoImpresion, Nombre) VALUES (1, 'Tipo Impresion 1');
+GO
 INSERT INTO dbo.TipoInventario (IDTipoInventario, Nombre) VALUES (1, 'Inicial');
 INSERT INTO dbo.TipoInventario (IDTipoInventario, Nombre) VALUES (2, 'Ciclico');
 GO

@@ -83,4 +83,62 @@ Public Class RadioTests
         Assert.False(Usuario.EstaFirmado("OPERADOR"))
         Assert.Contains("/LORSANIX/Radio/ra_Index2.aspx", N.Html)
     End Sub
+
+    ' RF receipt by document (RF receiving menu 3, option 1): the receipt types of the user's warehouse and company
+    ' are an ObjectList whose command reads the chosen type's id as field 1; choosing one moves to the document form.
+    <Fact>
+    Public Sub DocumentoIngresoRFEligeTipoDeIngresoYPideDocumento()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 2;" &
+            " Delete From TipoContenedor Where IDTipoContenedor = 9001; Delete From Etiqueta Where IDEtiqueta = 9001;" &
+            " Delete From NivelImpresionEtiqueta Where IDNivelImpresion = 9001"
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery("Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (9001, 'Tarima');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre) Values (9001, 'Etiqueta Ingreso');" &
+                " Insert Into NivelImpresionEtiqueta (IDNivelImpresion, Nombre) Values (9001, 'Pallet');" &
+                " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+                "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+                "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+                "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+                "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+                "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+                "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+                "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+                "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+                "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
+                "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+                "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+                "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+                "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+                "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+                "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+                "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+                "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+                "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+                " Values (1, 1, 2, 'A', 9001, 9001, 3, 9001, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', " &
+                "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+                "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+                "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+                "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')")
+            Dim N As Navegador = FirmaRF("Lorsanix2024")
+            N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "3").Clic(N.Nombre("cmdAceptaOpcionMain"))
+            N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "1").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Radio/Ingreso/ra_DocumentoIngreso.aspx", N.Pagina)
+            Assert.Contains("Tipo Ingreso 2", N.Texto)
+            N.Clic(N.Nombre("olTipoIngreso"), "s0")
+            Assert.Contains("Seleccionar", N.Texto)
+            N.Clic(N.Nombre("olTipoIngreso"), "c0:Seleccionar")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains(N.Nombre("txtIDDocumentoIngreso"), N.Html)
+            Dim Variables As New LORSANIX.VariablesRF_Class
+            Assert.Equal("2", Variables.ObtieneValor("OPERADOR", "IDTipoIngreso"))
+            Assert.Equal("3", Variables.ObtieneValor("OPERADOR", "IDCondicionIngreso"))
+            Assert.Equal("frmSolDocumentoIngreso", Variables.ObtieneValor("OPERADOR", "FormaActual"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
 End Class

@@ -4,7 +4,10 @@
 <mobile:Form id="frmSolTipoIngreso" runat="server">
   <mobile:Panel id="PanelSolTipoIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olTipoIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olTipoIngreso_command" />
+      <mobile:ObjectList id="olTipoIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olTipoIngreso_command" AutoGenerateFields="False">
+        <Field DataField="NombreTipoIngreso" />
+        <Field DataField="IDTipoIngreso" />
+      </mobile:ObjectList>
       <mobile:Command id="cmdCancelaTipoIngreso" runat="server" OnClick="cmdCancelaTipoIngreso_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
