@@ -23,7 +23,9 @@
 <mobile:Form id="frmDoctoIngreso" runat="server">
   <mobile:Panel id="PanelDoctoIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDoctosIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDoctosIngreso_command" />
+      <mobile:ObjectList id="olDoctosIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDoctosIngreso_command" AutoGenerateFields="False">
+        <Field DataField="Documento" />
+      </mobile:ObjectList>
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -13,14 +13,21 @@
 <mobile:Form id="frmSelClaseMotivoAjuste" runat="server">
   <mobile:Panel id="PanelSelClaseMotivoAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olClaseMotivoAjuste" runat="server" OnShowItemCommands="addCommandClase" OnItemCommand="olClaseMotivoAjuste_command" />
+      <mobile:ObjectList id="olClaseMotivoAjuste" runat="server" OnShowItemCommands="addCommandClase" OnItemCommand="olClaseMotivoAjuste_command" AutoGenerateFields="False">
+        <Field DataField="Nombre" />
+        <Field DataField="IDClaseMotivoAjuste" />
+        <Field DataField="IDTipoAjuste" />
+      </mobile:ObjectList>
       <mobile:Command id="cmdCancelarClaseMotivoAjuste" runat="server" OnClick="cmdCancelarClaseMotivoAjuste_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelarMotivoAjuste" runat="server" OnClick="cmdCancelarMotivoAjuste_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelMotivoAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olMotivoAjuste" runat="server" OnShowItemCommands="addCommandMotivo" OnItemCommand="olMotivoAjuste_command" />
+      <mobile:ObjectList id="olMotivoAjuste" runat="server" OnShowItemCommands="addCommandMotivo" OnItemCommand="olMotivoAjuste_command" AutoGenerateFields="False">
+        <Field DataField="Nombre" />
+        <Field DataField="IDMotivoAjuste" />
+      </mobile:ObjectList>
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
