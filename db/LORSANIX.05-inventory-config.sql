@@ -95,6 +95,7 @@ GO
 CREATE TABLE dbo.ClaseMotivoAjuste (
     IDClaseMotivoAjuste int NOT NULL,
     Nombre varchar(150),
+    IDTipoAjuste int,
     CONSTRAINT PK_ClaseMotivoAjuste PRIMARY KEY (IDClaseMotivoAjuste)
 )
 GO

@@ -6,8 +6,9 @@ INSERT INTO dbo.Bloqueo (IDBloqueo, Nombre) VALUES (3, 'Por Inventario');
 GO
 INSERT INTO dbo.ClaseDefinicionAlmacenaje (IDClaseDefinicionAlmacenaje, Nombre) VALUES (2, 'Clase Definicion Almacenaje 2');
 GO
-INSERT INTO dbo.ClaseMotivoAjuste (IDClaseMotivoAjuste, Nombre) VALUES (1, 'Ajuste');
-INSERT INTO dbo.ClaseMotivoAjuste (IDClaseMotivoAjuste, Nombre) VALUES (2, 'Consumo Interno');
+-- IDTipoAjuste as the RF adjustment screens read it: 1 to zero, 2 add, 3 remove.
+INSERT INTO dbo.ClaseMotivoAjuste (IDClaseMotivoAjuste, Nombre, IDTipoAjuste) VALUES (1, 'Ajuste', 2);
+INSERT INTO dbo.ClaseMotivoAjuste (IDClaseMotivoAjuste, Nombre, IDTipoAjuste) VALUES (2, 'Consumo Interno', 3);
 GO
 INSERT INTO dbo.ClaseTipoAnden (IDClaseTipoAnden, Nombre) VALUES (2, 'Clase Tipo Anden 2');
 GO
