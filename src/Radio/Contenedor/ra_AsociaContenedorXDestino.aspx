@@ -22,7 +22,13 @@
 <mobile:Form id="frmSelDestino" runat="server">
   <mobile:Panel id="PanelSelDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDestinos" runat="server" />
+      <mobile:ObjectList id="olDestinos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDestinos_command" AutoGenerateFields="False">
+        <Field DataField="NombreDestino" />
+        <Field DataField="IDDestino" />
+        <Field DataField="IDProducto" />
+        <Field DataField="NombreProducto" />
+        <Field DataField="Cantidad" />
+      </mobile:ObjectList>
       <mobile:Label id="lblIDProducto" runat="server" />
       <mobile:Label id="lblNombreProducto" runat="server" />
       <mobile:Command id="cmdCancelarDestino" runat="server" OnClick="cmdCancelarDestino_Click" Text="Cancelar" />

@@ -14,7 +14,18 @@
 <mobile:Form id="frmSolDocumentoIngreso" runat="server">
   <mobile:Panel id="PanelSolDocumentoIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDocumentoIngreso" runat="server" OnItemCommand="olDocumentoIngreso_command" OnShowItemCommands="addCommandDocumento" />
+      <mobile:ObjectList id="olDocumentoIngreso" runat="server" OnItemCommand="olDocumentoIngreso_command" OnShowItemCommands="addCommandDocumento" AutoGenerateFields="False">
+        <Field DataField="IDDocumentoIngreso" />
+        <Field DataField="IDRecepcionTransporte" />
+        <Field DataField="IDTipoIngreso" />
+        <Field DataField="IDBodega" />
+        <Field DataField="NombreBodega" />
+        <Field DataField="NombreCompania" />
+        <Field DataField="NombreTipoIngreso" />
+        <Field DataField="IDEstadoIngreso" />
+        <Field DataField="NombreEstadoIngreso" />
+        <Field DataField="IDCompania" />
+      </mobile:ObjectList>
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

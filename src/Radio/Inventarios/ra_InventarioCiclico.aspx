@@ -154,9 +154,8 @@
 <mobile:Form id="fmsSeleccionArmado" runat="server">
   <mobile:Panel id="PanelSeleccionArmado" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="listaArmados" runat="server" />
+      <mobile:ObjectList id="listaArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="listArmados_command" />
       <mobile:SelectionList id="Seleccion" runat="server" />
-      <mobile:ObjectList id="listArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="listArmados_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

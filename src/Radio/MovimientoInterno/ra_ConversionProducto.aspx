@@ -13,7 +13,15 @@
 <mobile:Form id="frmSelTipoConversion" runat="server">
   <mobile:Panel id="PanelTipoConversion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olTipoConversion" runat="server" OnItemCommand="olTipoConversion_command" OnShowItemCommands="addCommandTipoConversion" />
+      <mobile:ObjectList id="olTipoConversion" runat="server" OnItemCommand="olTipoConversion_command" OnShowItemCommands="addCommandTipoConversion" AutoGenerateFields="False">
+        <Field DataField="IDBodega" />
+        <Field DataField="IDProductoDestino" />
+        <Field DataField="IDCompania" />
+        <Field DataField="IDProductoOrigen" />
+        <Field DataField="Prioridad" />
+        <Field DataField="FactorConversion" />
+        <Field DataField="Cantidad" />
+      </mobile:ObjectList>
       <mobile:Command id="cmdCancelarTipoConversion" runat="server" OnClick="cmdCancelarTipoConversion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>

@@ -131,14 +131,14 @@
 <mobile:Form id="frmSeleccionaDestino" runat="server">
   <mobile:Panel id="PanelSeleccionaDestino" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olDestinos" runat="server" />
+      <mobile:ObjectList id="olDestinos" runat="server" OnShowItemCommands="addCommandDestinos" OnItemCommand="olDestinos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSelProductoAUbicar" runat="server">
   <mobile:Panel id="PanelSelProductoAUbicar" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP3" runat="server"><Choice><ContentTemplate>
-      <mobile:ObjectList id="olProductos" runat="server" />
+      <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommandProductos" OnItemCommand="olProductos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
