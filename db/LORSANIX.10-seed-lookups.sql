@@ -180,6 +180,9 @@ INSERT INTO dbo.TipoBackOrder (IDTipoBackOrder, Nombre) VALUES (2, 'Pedidos Abie
 INSERT INTO dbo.TipoBackOrder (IDTipoBackOrder, Nombre) VALUES (3, 'Pedidos Abiertos Con Backorder');
 INSERT INTO dbo.TipoBackOrder (IDTipoBackOrder, Nombre) VALUES (4, 'Partidas Completas Backorder');
 GO
+-- ra_ExtraccionProduccionAMP's first form lists the container types and fails on none.
+INSERT INTO dbo.TipoContenedor (IDTipoContenedor, Nombre) VALUES (1, 'Tarima');
+GO
 INSERT INTO dbo.TipoCubicacion (IDTipoCubicacion, Nombre) VALUES (1, 'Peso');
 INSERT INTO dbo.TipoCubicacion (IDTipoCubicacion, Nombre) VALUES (2, 'Volumen');
 INSERT INTO dbo.TipoCubicacion (IDTipoCubicacion, Nombre) VALUES (3, 'Peso Volumen');

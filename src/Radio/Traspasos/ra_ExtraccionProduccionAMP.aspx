@@ -6,7 +6,7 @@
   <asp:Panel id="pnlSolicitaTipoContenedor" runat="server">
     <asp:Label id="Label22" runat="server" />
     <asp:Label id="Label23" runat="server" />
-    <asp:DataList id="dlIDTipoContenedor" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlIDTipoContenedor" runat="server"><ItemTemplate><asp:LinkButton id="cmdTipoContenedor" runat="server" CommandArgument='<%# Eval("IDTipoContenedor") %>' Text='<%# Eval("Nombre") %>' /></ItemTemplate></asp:DataList>
     <asp:Button id="cmdCancelarTipoContenedor" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>

@@ -33,13 +33,6 @@
       <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olProductos_command" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
-  <mobile:Panel id="PanelSeleccionaEstacion" runat="server">
-    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtIDEstacion" runat="server" />
-      <mobile:Command id="cmdAceptaEstacion" runat="server" OnClick="cmdAceptaEstacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEstacion" runat="server" OnClick="cmdCancelaEstacion_Click" Text="Cancelar" />
-    </ContentTemplate></Choice></mobile:DeviceSpecific>
-  </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmConfirmaUbicacion" runat="server">
   <mobile:Panel id="PanelConfirmaUbicacion" runat="server">
@@ -68,6 +61,13 @@
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmEstacion" runat="server">
+  <mobile:Panel id="PanelSeleccionaEstacion" runat="server">
+    <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:TextBox id="txtIDEstacion" runat="server" />
+      <mobile:Command id="cmdAceptaEstacion" runat="server" OnClick="cmdAceptaEstacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEstacion" runat="server" OnClick="cmdCancelaEstacion_Click" Text="Cancelar" />
+    </ContentTemplate></Choice></mobile:DeviceSpecific>
+  </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
