@@ -526,7 +526,7 @@ Public Class ra_IngresoXCodigo
         Dim objVariablesRF As New VariablesRF_Class
         Dim res As Boolean = False
         ' Writes PermisoModulo SI or NO for the user whether access is granted or not.
-        If Not objSeguridad.Valida(Me.User.Identity.Name, Me.Session("Rol"), 1, 8, 14, Sistema.eTipoPermiso.Acceso) Then
+        If Not objSeguridad.Valida(Me.User.Identity.Name, Me.Session("Rol"), 1, 8, 14, enumOpcionesMenu.Acceso) Then
             lblMsgAcceso.Text = "No se tiene permiso para accesar a este modulo. "
             ' Page_Load passes True, so only the short message is shown there.
             If Not InicioProceso Then
