@@ -11,10 +11,13 @@ Namespace [LIB]
             PICKING_CONJUNTOS = 1
             PICKING_CAJAS = 2
             PICKING_PZAS = 3
+            ' ra_Surtido's device check asks for the full-unit movement.
+            Normal = 1
         End Enum
 
         Public Enum TipoTarea_Enum
             SurtidoSimple = 5
+            Traslado = 6
         End Enum
 
         Public Enum EstadoTareaArmado_Enum
@@ -27,6 +30,8 @@ Namespace [LIB]
 
         Public Enum EstadoTareaSurtido_Enum
             Programada = 1
+            ' SurteTarea_Class sets the detail to 8 once the quantity picked equals the quantity required.
+            SurtidoCompleto = 8
         End Enum
 
     End Class

@@ -10,6 +10,24 @@ Imports System.Web.UI.MobileControls
 ''' </summary>
 Module GeneralRF_Module
 
+    ' Permission ids (IDSistema, IDModulo, IDSubModulo, IDProceso) that ra_UbicaEnAnden passes to
+    ' ValidaPermisosRF under names; the numbers are those of the RF picking page ra_Surtido (1, 8, 21, 5).
+    Public Enum TareasaUnaBodegas
+        BODEGAS = 1
+    End Enum
+
+    Public Enum MenusaDosBodegas
+        ACCIONES_DEL_PRODUCTO = 8
+    End Enum
+
+    Public Enum MenusaTresBodegas
+        SURTIDO = 21
+    End Enum
+
+    Public Enum MenusaCuatroBodegas
+        UBICAR_PRODUCTO_EN_ANDEN = 5
+    End Enum
+
 #Region "Funciones Generales"
 
     Public Function usuarioBodegaRF(ByVal IDUsuario As String, _

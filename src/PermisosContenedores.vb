@@ -50,6 +50,11 @@ Public Module AplicacionRF_Module
     Public Enum SubGrupoSistema
         SistemaOperacion = 8
     End Enum
+
+    ' IDTipoReposicion of PasilloSurtido as Resurtido_Class reads it (1 pallets, 2 boxes, 3 pieces).
+    Public Enum TipoReposicion
+        Cajas = 2
+    End Enum
 End Module
 
 Public Class AplicacionesClass

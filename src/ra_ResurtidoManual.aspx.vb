@@ -45,6 +45,12 @@ Public Class ra_ResurtidoManual
     ''' _ObtieneDatosTarea, or _ActivafrmSolicitaResurtido.
     ''' </summary>
     Dim _DatosResurtir As DatosResurtir_Class
+    ''' <summary>
+    ''' IDTipoReposicion of PasilloSurtido as Resurtido_Class reads it: 1 is armados or pallets.
+    ''' </summary>
+    Private Enum enumTiposReposicion
+        TraspasoTarimas = 1
+    End Enum
 
 
 #Region " Funciones Privadas "

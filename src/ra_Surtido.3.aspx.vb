@@ -428,7 +428,7 @@ Partial Public Class ra_Surtido
         If Not ctDetalleTareaSurtido.Err Then
 
             ' When weight or volume does not apply to the warehouse, the label check is skipped.
-            If ctDetalleTareaSurtido.IDEstadoTarea = [Enum].EstadoTarea.SurtidoCompleto Then
+            If ctDetalleTareaSurtido.IDEstadoTarea = EstadoTareaSurtido_Enum.SurtidoCompleto Then
 
                 If ValidaVolumenOPesoBodega() Then
 
