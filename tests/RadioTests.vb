@@ -141,4 +141,31 @@ Public Class RadioTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+
+    ' Extraction to production by product/quantity (RF replenishment menu): its first form lists the container
+    ' types; choosing one stores the type and asks for the product.
+    <Fact>
+    Public Sub ExtraccionProduccionAMPEligeTipoDeContenedor()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        N.Abre("/LORSANIX/Radio/Traspasos/ra_ExtraccionProduccionAMP.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Tarima", N.Texto)
+        N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlIDTipoContenedor\$\w+\$cmdTipoContenedor").Value)
+        Assert.Equal("", N.ErrorServidor)
+        Dim Variables As New LORSANIX.VariablesRF_Class
+        Assert.Equal("1", Variables.ObtieneValor("OPERADOR", "IDTipoContenedor"))
+        Assert.Equal("frmSolicitaProducto", Variables.ObtieneValor("OPERADOR", "FormaActual"))
+    End Sub
+
+    ' Substitute replenishment (RF replenishment menu) starts by asking for the station.
+    <Fact>
+    Public Sub ResurtidoSustitutoPideLaEstacion()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        N.Abre("/LORSANIX/Radio/Traspasos/ra_ResurtidoSustituto.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(N.Nombre("txtIDEstacion"), N.Html)
+        Assert.Contains(N.Nombre("cmdAceptaEstacion"), N.Html)
+    End Sub
 End Class
