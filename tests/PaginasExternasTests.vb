@@ -47,4 +47,50 @@ Public Class PaginasExternasTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+    ' emp_EmpaqueXcontenedor2 (H13): closing a box of a DalnoDex company reads the weight from the
+    ' user's scale file in <strRutaFTP>Pendientes, stores it on the box label and moves the file to
+    ' Procesados.
+    <Fact>
+    Public Sub EmpaqueTomaElPesoDelArchivoDeLaBascula()
+        If EnOtroDominio() Then Return
+        Dim Ruta As String = ConfigurationSettings.AppSettings("strRutaFTP")
+        Dim Pagina As String = "/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx."
+        Dim DB As New DBNew_Class
+        Dim SubProyecto As String = Common_Class.ObtieneSubProyecto("1")
+        Dim Limpia As String = "Delete From Bascula Where IDBascula = 97; Delete From UsuarioBodegaBascula Where IDBascula = 97;" &
+            " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable Like '" & Pagina & "%';" &
+            " Delete From RegistroSurtido Where IDEmbarque = 'EMB9001'; Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'EE9001'"
+        DB.EjecutaQuery(Limpia)
+        Directory.CreateDirectory(Ruta & "Pendientes")
+        Directory.CreateDirectory(Ruta & "Procesados")
+        For Each Viejo As String In Directory.GetFiles(Ruta & "Procesados", "BA97*")
+            File.Delete(Viejo)
+        Next
+        File.WriteAllText(Ruta & "Pendientes/BA97_1.txt", "BASC97,ADMIN,20240101,3.1" & vbCrLf & "BASC97,ADMIN,20240101,12.5" & vbCrLf)
+        Try
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = 'DalnoDex' Where IDCompania = 1;" &
+                " Insert Into Bascula (IDBodega, IDBascula, Nombre, RegistraPesoCero) Values (1, 97, 'BASC97', 'NO');" &
+                " Insert Into UsuarioBodegaBascula (IDBascula, IDUsuario) Values (97, 'ADMIN');" &
+                " Insert Into VariablesPC (IDUsuario, NombreVariable, Valor) Values ('ADMIN', '" & Pagina & "IDEmbarque', 'EMB9001');" &
+                " Insert Into VariablesPC (IDUsuario, NombreVariable, Valor) Values ('ADMIN', '" & Pagina & "EtiquetaMaestraLista', 'EM9001');" &
+                " Insert Into VariablesPC (IDUsuario, NombreVariable, Valor) Values ('ADMIN', '" & Pagina & "EtiquetaEmpaque', 'EE9001');" &
+                " Insert Into RegistroSurtido (IDEmbarque, IDEstadoRegistroSurtido, EtiquetaMaestra, IDBodega, IDCompania) Values ('EMB9001', 2, 'EM9001', 1, 1);" &
+                " Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque) Values ('EE9001', 1, 'EMB9001')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx")
+            Assert.Contains("EE9001", N.Html)
+            N.Clic(N.Nombre("cmdEmpaque"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("12.5", DB.ObtienePrimerDato("Select Peso From EtiquetaEmpaque Where EtiquetaEmpaque = 'EE9001'"))
+            Assert.Empty(Directory.GetFiles(Ruta & "Pendientes", "*BA97*"))
+            Dim Procesados As String() = Directory.GetFiles(Ruta & "Procesados", "BA97*.txt")
+            Assert.Single(Procesados)
+            Assert.EndsWith("BASC97,ADMIN,20240101,12.5" & vbCrLf, File.ReadAllText(Procesados(0)))
+            File.Delete(Procesados(0))
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = '" & SubProyecto & "' Where IDCompania = 1")
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Ruta & "Pendientes/BA97_1.txt")
+        End Try
+    End Sub
 End Class
