@@ -1,0 +1,61 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ubi_EtiquetaUbicacion" %>
+<html>
+<head><title>ubi_EtiquetaUbicacion</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblSort" runat="server" />
+    <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
+    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
+    <asp:TextBox id="txtIDBodega" runat="server" />
+    <asp:TextBox id="txtNombreBodega" runat="server" />
+    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
+    <asp:TextBox id="txtNombreArea" runat="server" />
+    <asp:TextBox id="txtIDArea" runat="server" />
+    <input type="submit" value="cmdArea" id="cmdArea" runat="server" />
+    <asp:TextBox id="txtNombrePasillo" runat="server" />
+    <asp:TextBox id="txtIDPasillo" runat="server" />
+    <input type="submit" value="cmdPasillo" id="cmdPasillo" runat="server" />
+    <asp:TextBox id="txtNombreUso" runat="server" />
+    <asp:TextBox id="txtIDUsoUbicacion" runat="server" />
+    <input type="submit" value="cmdUso" id="cmdUso" runat="server" />
+    <input type="submit" value="cmdImprimir" id="cmdImprimir" runat="server" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <Columns>
+            <asp:BoundColumn DataField="IDBodega" HeaderText="Bodega" />
+            <asp:BoundColumn DataField="NombreBodega" HeaderText="Nombre" />
+            <asp:BoundColumn DataField="IDUbicacion" HeaderText="Ubicacion" SortExpression="IDUbicacion" />
+            <asp:BoundColumn DataField="NombreUbicacion" HeaderText="Nombre" />
+            <asp:BoundColumn DataField="IDNave" HeaderText="Nave" SortExpression="IDNave" />
+            <asp:BoundColumn DataField="IDArea" HeaderText="Area" SortExpression="IDArea" />
+            <asp:BoundColumn DataField="IDSector" HeaderText="Sector" SortExpression="IDSector" />
+            <asp:BoundColumn DataField="IDPasillo" HeaderText="Pasillo" SortExpression="IDPasillo" />
+            <asp:BoundColumn DataField="IDLado" HeaderText="Lado" SortExpression="IDLado" />
+            <asp:BoundColumn DataField="NombreEstado" HeaderText="Estado" />
+            <asp:BoundColumn DataField="IDUsoUbicacion" HeaderText="Uso" SortExpression="IDUsoUbicacion" />
+            <asp:BoundColumn DataField="NombreUso" HeaderText="Nombre" />
+            <asp:BoundColumn DataField="IDTipoUbicacion" HeaderText="Tipo" SortExpression="IDTipoUbicacion" />
+            <asp:BoundColumn DataField="NombreTipo" HeaderText="Nombre" />
+            <asp:TemplateColumn HeaderText="Imprimir">
+                <ItemTemplate> <asp:CheckBox id="chkImprime" runat="server" /></ItemTemplate>
+            </asp:TemplateColumn>
+        </Columns>
+    </asp:DataGrid>
+    <asp:TextBox id="txtIDUbicacion" runat="server" />
+    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
+    <asp:TextBox id="txtNombreTipo" runat="server" />
+    <asp:TextBox id="txtIDTipoUbicacion" runat="server" />
+    <input type="submit" value="cmdTipo" id="cmdTipo" runat="server" />
+    <asp:TextBox id="txtIDLado" runat="server" />
+    <asp:TextBox id="txtNombreSector" runat="server" />
+    <asp:TextBox id="txtIDSector" runat="server" />
+    <input type="submit" value="cmdSector" id="cmdSector" runat="server" />
+    <asp:TextBox id="txtNombreNave" runat="server" />
+    <asp:TextBox id="txtIDNave" runat="server" />
+    <input type="submit" value="cmdNave" id="cmdNave" runat="server" />
+    <asp:TextBox id="txtNombreCompania" runat="server" />
+    <asp:TextBox id="txtIDCompania" runat="server" />
+    <input type="submit" value="cmdLado" id="cmdLado" runat="server" />
+</form>
+</body>
+</html>
