@@ -93,4 +93,47 @@ Public Class PaginasExternasTests
             File.Delete(Ruta & "Pendientes/BA97_1.txt")
         End Try
     End Sub
+    ' ubi_EtiquetaUbicacion (H12): the ticked location's label, built from its use and type's
+    ' template, is written as a text file to strRutaEtiqueta for the outside spooler.
+    <Fact>
+    Public Sub EtiquetaUbicacionDejaElArchivoEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & "ADMINUbicacion00.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Nave Where IDBodega = 1 And IDNave = 9001; Delete From Area Where IDBodega = 1 And IDNave = 9001;" &
+            " Delete From Sector Where IDBodega = 1 And IDNave = 9001; Delete From Pasillo Where IDBodega = 1 And IDNave = 9001;" &
+            " Delete From Lado Where IDBodega = 1 And IDNave = 9001; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 9001;" &
+            " Delete From Volumen Where IDVolumen = 9001; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9001;" &
+            " Delete From ConfiguracionUbicacionEtiq Where IDBodega = 1 And IDUsoUbicacion = 1 And IDTipoUbicacion = 1;" &
+            " Delete From Etiqueta Where IDEtiqueta = 9001; Delete From DetalleEtiqueta Where IDEtiqueta = 9001"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery("Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9001, 'Nave Prueba');" &
+                " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9001, 1, 'Area Prueba');" &
+                " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9001, 1, 1, 'Sector Prueba');" &
+                " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9001, 1, 1, 'P1', 'Pasillo Prueba');" &
+                " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9001, 1, 1, 'P1', 1);" &
+                " Insert Into Volumen (IDVolumen, Volumen) Values (9001, 1);" &
+                " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9001, 'Grupo Prueba');" &
+                " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                " Values (1, 9001, 9001, 1, 1, 'P1', 1, 1, 9001, 9001, 1, 1, 1, 3, 4, 10, 'RACK-P1-03');" &
+                " Insert Into ConfiguracionUbicacionEtiq (IDBodega, IDUsoUbicacion, IDTipoUbicacion, IDEtiqueta) Values (1, 1, 1, 9001);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9001, 'Ubicacion Prueba', 5, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9001, 1, NULL, 'SI', '^XA');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9001, 2, 'NombreUbicacion', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9001, 3, 'IDUbicacion', 'SI', '^BC')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDUbicacion"), "9001").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("RACK-P1-03", N.Texto)
+            N.Llena(N.Nombre("chkImprime"), "on").Clic(N.Nombre("cmdImprimir"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^XA" & vbCrLf & "^FDRACK-P1-03" & vbCrLf & "^BC9001" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
