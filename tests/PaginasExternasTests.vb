@@ -93,4 +93,58 @@ Public Class PaginasExternasTests
             File.Delete(Ruta & "Pendientes/BA97_1.txt")
         End Try
     End Sub
+
+    ' doc_DoctosSalida (H5): with the company linked to the TMS, the chosen outbound document goes to
+    ' the TMS with AgregaDocumentos, its amount from the company's billing scheme (12 x tarifa 10),
+    ' and is marked exported.
+    <Fact>
+    Public Sub DocumentoSalidaSeExportaAlTms()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim Almacen As String = "/tmp/lorsanix/tms/tms.xml"
+        Dim Antes As String = If(File.Exists(Almacen), File.ReadAllText(Almacen), Nothing)
+        Dim DB As New DBNew_Class
+        Dim Vinculado As String = DB.ObtienePrimerDato("Select VinculadoTMS From ConfiguracionCompania Where IDCompania = 1")
+        Dim Limpia As String = "Delete From DetalleSalida Where IDDocumentoSalida = 'DS9002'; Delete From DocumentoSalida Where IDDocumentoSalida = 'DS9002';" &
+            " Delete From Destino Where IDDestino = 'TMS9002'; Delete From Producto Where IDCompania = 1 And IDProducto = 'P9002'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Dim Tms As New DataSet("TMS")
+            If Antes IsNot Nothing Then Tms.ReadXml(Almacen)
+            If Not Tms.Tables.Contains("Esquema") Then Tms.Tables.Add("Esquema")
+            For Each Columna As String In New String() {"IDClienteRemitente", "IDEsquema", "IDUnidadVenta", "InOut", "Tarifa"}
+                If Not Tms.Tables("Esquema").Columns.Contains(Columna) Then Tms.Tables("Esquema").Columns.Add(Columna)
+            Next
+            Tms.Tables("Esquema").Rows.Add("1", "3", "2", "0", "10")
+            Directory.CreateDirectory(Path.GetDirectoryName(Almacen))
+            Tms.WriteXml(Almacen)
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1;" &
+                " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('TMS9002', 1, 'Tienda Sur');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen) Values (1, 'P9002', 'Caja', 0.5);" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+                " Values ('DS9002', 1, 1, 1, 'TMS9002', 1, 'REF9002', '2024-03-05', '2024-03-05', '2024-03-06');" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida) Values ('DS9002', 1, 0, 1, 'P9002', 12)")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Documentos/doc_DoctosSalida.aspx")
+            Assert.Contains("DS9002", N.Texto)
+            N.Llena(N.Nombre("Ckb"), "on").Clic(N.Nombre("cmdExportaTMS"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Exito en la exportaci", N.Html)
+            Dim Recibido As New DataSet
+            Recibido.ReadXml(Almacen)
+            Dim Documentos As DataRow() = Recibido.Tables("Documentos").Select("Documento = 'DS9002' And IDClienteRemitente = '1'")
+            Assert.Single(Documentos)
+            Assert.Equal("120", Documentos(0)("totalFacturar"))
+            Assert.Equal("3", Documentos(0)("EsquemaFacturacion"))
+            Assert.Equal("TMS9002", Documentos(0)("IDDestinatario"))
+            Assert.Equal("REF9002", Documentos(0)("Delivery"))
+            Assert.Equal(1, Recibido.Tables("Detalles").Select("Documento = 'DS9002' And CantidadReal = '12' And VolumenM3 = '6'").Length)
+            Assert.Equal("Exportado a TMS", DB.ObtienePrimerDato("Select Nota2 From DocumentoSalida Where IDDocumentoSalida = 'DS9002'"))
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
+            DB.EjecutaQuery(Limpia)
+            If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
+        End Try
+    End Sub
 End Class
