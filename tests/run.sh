@@ -9,7 +9,7 @@ need=""
 command -v mono >/dev/null || need="$need mono-complete"
 command -v mariadbd >/dev/null || need="$need mariadb-server"
 if [ -n "$need" ]; then apt-get update -q && apt-get install -y -q $need || exit 1; fi
-mkdir -p /tmp/lorsanix/config
+mkdir -p /tmp/lorsanix/config /tmp/lorsanix/etiquetas /tmp/lorsanix/packinglist /tmp/lorsanix/easywms /tmp/lorsanix/basculas /tmp/lorsanix/adjuntos /tmp/lorsanix/temp /tmp/lorsanix/tarifas /tmp/lorsanix/xml ../src/PDF
 cp ../src/InterfazConfig.xml /tmp/lorsanix/config/InterfazConfig.xml
 bash ../stubs/SqlServer/start.sh || exit 1
 bash ../stubs/start-outside.sh || exit 1
