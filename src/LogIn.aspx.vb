@@ -396,7 +396,7 @@ Partial Class prs_LogIn
     ''' Session("IDSesion") and Session("IDUsuario") are set only when IniciaSesion reports no
     ''' error.
     ''' </summary>
-    Private Sub InsertaSesion(ByRef usuario As String)
+    Friend Shared Sub InsertaSesion(ByRef usuario As String)
         Dim oSesion As Sesion_Class = New Sesion_Class
         Dim oDB As New DBNew_Class
 

@@ -217,14 +217,9 @@ Public Class Secuencia_Class
         End If
         Return " ORDER BY " & CampoOrdena & " " & TipoOrdena
     End Function
-    ''' <summary>
-    ''' Rows of the company in IDCompania.
-    ''' </summary>
-    Private Function _Selecciona() As DataSet
+    Private Function _Consulta(ByVal strSQL As String) As DataSet
         Dim DB = TipoDB("strConnSQL")
         Dim DS As DataSet
-        Dim strSQL As String = _CadenaSelecciona() & " WHERE S.IDCompania = " & Me.IDCompania.ToString & _Orden()
-
         If _EsTransaccion Then
             DS = DB.SeleccionaDB(strSQL, _NombreTabla, Me.Comando)
         Else
@@ -234,22 +229,14 @@ Public Class Secuencia_Class
         _ErrorStr = DB.ErrorStr
         Return DS
     End Function
+    ''' <summary>
+    ''' Rows of the company in IDCompania.
+    ''' </summary>
+    Private Function _Selecciona() As DataSet
+        Return _Consulta(_CadenaSelecciona() & " WHERE S.IDCompania = " & Me.IDCompania.ToString & _Orden())
+    End Function
     Private Function _SeleccionaLlave() As DataSet
-        Dim DB = TipoDB("strConnSQL")
-        Dim DS As DataSet
-        Dim strSQL As String = _CadenaSelecciona()
-
-        strSQL = strSQL & " WHERE S.IDBodega = " & Me.IDBodega.ToString
-        strSQL = strSQL & " AND S.IDCompania = " & Me.IDCompania.ToString
-
-        If _EsTransaccion Then
-            DS = DB.SeleccionaDB(strSQL, _NombreTabla, Me.Comando)
-        Else
-            DS = DB.SeleccionaDB(strSQL, _NombreTabla)
-        End If
-        _Err = DB.Err
-        _ErrorStr = DB.ErrorStr
-        Return DS
+        Return _Consulta(_CadenaSelecciona() & " WHERE S.IDBodega = " & Me.IDBodega.ToString & " AND S.IDCompania = " & Me.IDCompania.ToString)
     End Function
     ''' <summary>
     ''' Rows of the company whose CampoBusca field (a ComboSeleccion name) matches ValorBusca: numbers
@@ -290,22 +277,11 @@ Public Class Secuencia_Class
         Return DS
     End Function
     Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
-        Dim DB = TipoDB("strConnSQL")
-        Dim DS As DataSet
-        Dim nRegistros As Double = 0
-        Dim strSQL As String = _CreaCuentaCondicion(OpcionCuenta, CadenaOuter())
-
-        If _EsTransaccion Then
-            DS = DB.SeleccionaDB(strSQL, _NombreTabla, Me.Comando)
-        Else
-            DS = DB.SeleccionaDB(strSQL, _NombreTabla)
-        End If
-        _Err = DB.Err
-        _ErrorStr = DB.ErrorStr
+        Dim DS As DataSet = _Consulta(_CreaCuentaCondicion(OpcionCuenta, CadenaOuter()))
         If Not _Err AndAlso DS.Tables(0).Rows.Count > 0 AndAlso Not DS.Tables(0).Rows(0).IsNull("nRegistros") Then
-            nRegistros = DS.Tables(0).Rows(0)("nRegistros")
+            Return DS.Tables(0).Rows(0)("nRegistros")
         End If
-        Return nRegistros
+        Return 0
     End Function
     ''' <summary>
     ''' Loads the row for IDBodega and IDCompania, including the display names. No row sets an error

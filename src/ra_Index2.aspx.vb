@@ -113,7 +113,9 @@ Inherits System.Web.UI.MobileControls.MobilePage
                         Else
                             Session("Rol") = ds2.Tables(0).Rows(0)("IDRol")
                             Session("RolDesc") = ds2.Tables(0).Rows(0)("NombreRol")
-                            InsertaSesion(usr.IDUsuario)
+                            ' The Sesion row that the pages' permission check and ra_LogOut use, as
+                            ' prs_LogIn's RF sign-in starts it.
+                            prs_LogIn.InsertaSesion(usr.IDUsuario)
                             estatus = True
                         End If
                         If Not ds2 Is Nothing Then
@@ -163,20 +165,6 @@ Inherits System.Web.UI.MobileControls.MobilePage
 
         Return estatus
     End Function
-
-    ' Starts the user's Sesion row, as the RF sign-in of prs_LogIn does: the pages' permission check
-    ' (Seguridad_Class) and ra_LogOut use Session("IDSesion").
-    Private Sub InsertaSesion(ByVal usuario As String)
-        Dim oSesion As New Sesion_Class
-        oSesion.IDUsuario = usuario
-        oSesion.IP = Request.ServerVariables("REMOTE_ADDR")
-        oSesion.IDRol = oSesion.RegresaIDRol(usuario)
-        oSesion.IniciaSesion()
-        If oSesion.err = False Then
-            Session("IDSesion") = oSesion.RegresaIDSesion
-            Session("IDUsuario") = usuario.Trim
-        End If
-    End Sub
 
     Public Sub cmdErrorAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         _errorResume()

@@ -54,25 +54,17 @@ Public Class ServicioPrueba
     End Sub
 
     Private Class PeticionSoap
-        Inherits SimpleWorkerRequest
+        Inherits SitioPrueba.Peticion
 
-        Private ReadOnly Cuerpo As Byte()
-        Private ReadOnly TipoPedido As String
         Private ReadOnly Accion As String
         Public ReadOnly Fin As New ManualResetEvent(False)
         Public Estado As Integer = 200
         Public Tipo As String = "text/xml; charset=utf-8"
 
         Public Sub New(ByVal Pagina As String, ByVal Salida As TextWriter, ByVal Cuerpo As Byte(), ByVal Tipo As String, ByVal Accion As String)
-            MyBase.New(Pagina, "", Salida)
-            Me.Cuerpo = Cuerpo
-            Me.TipoPedido = Tipo
+            MyBase.New(Pagina, "", Salida, "POST", Cuerpo, Tipo)
             Me.Accion = Accion
         End Sub
-
-        Public Overrides Function GetHttpVerbName() As String
-            Return "POST"
-        End Function
 
         Public Overrides Function GetFilePath() As String
             Return GetUriPath()
@@ -80,12 +72,6 @@ Public Class ServicioPrueba
 
         Public Overrides Function GetPathInfo() As String
             Return ""
-        End Function
-
-        Public Overrides Function GetKnownRequestHeader(ByVal index As Integer) As String
-            If index = HttpWorkerRequest.HeaderContentType Then Return TipoPedido
-            If index = HttpWorkerRequest.HeaderContentLength Then Return CStr(Cuerpo.Length)
-            Return MyBase.GetKnownRequestHeader(index)
         End Function
 
         Public Overrides Function GetUnknownRequestHeader(ByVal name As String) As String
@@ -108,17 +94,5 @@ Public Class ServicioPrueba
         Public Overrides Sub EndOfRequest()
             Fin.Set()
         End Sub
-
-        Public Overrides Function GetPreloadedEntityBody() As Byte()
-            Return Cuerpo
-        End Function
-
-        Public Overrides Function IsEntireEntityBodyIsPreloaded() As Boolean
-            Return True
-        End Function
-
-        Public Overrides Function GetTotalEntityBodyLength() As Integer
-            Return Cuerpo.Length
-        End Function
     End Class
 End Class

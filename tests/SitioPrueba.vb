@@ -103,7 +103,7 @@ Public Class SitioPrueba
     Public Function Procesa(ByVal IDCliente As String, ByVal Usuario As String, ByVal Verbo As String,
                             ByVal Pagina As String, ByVal Consulta As String, ByVal Cuerpo As String) As String()
         Dim Salida As New StringWriter
-        Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Cuerpo)
+        Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Text.Encoding.UTF8.GetBytes(If(Cuerpo, "")), "application/x-www-form-urlencoded")
         Dim Contexto As New HttpContext(Peticion)
         ' A visitor not signed in is the anonymous user, as the site's pipeline makes it.
         Contexto.User = New GenericPrincipal(New GenericIdentity(Usuario, If(Usuario <> "", "Forms", "")), New String() {})
@@ -140,16 +140,19 @@ Public Class SitioPrueba
         Return Nothing
     End Function
 
-    Private Class Peticion
+    ' A request with its verb and body (a form post, or the SOAP request of ServicioPrueba).
+    Friend Class Peticion
         Inherits SimpleWorkerRequest
 
         Private ReadOnly Verbo As String
         Private ReadOnly Cuerpo As Byte()
+        Private ReadOnly TipoContenido As String
 
-        Public Sub New(ByVal Pagina As String, ByVal Consulta As String, ByVal Salida As TextWriter, ByVal Verbo As String, ByVal Cuerpo As String)
+        Public Sub New(ByVal Pagina As String, ByVal Consulta As String, ByVal Salida As TextWriter, ByVal Verbo As String, ByVal Cuerpo As Byte(), ByVal TipoContenido As String)
             MyBase.New(Pagina, Consulta, Salida)
             Me.Verbo = Verbo
-            Me.Cuerpo = Text.Encoding.UTF8.GetBytes(If(Cuerpo, ""))
+            Me.Cuerpo = Cuerpo
+            Me.TipoContenido = TipoContenido
         End Sub
 
         Public Overrides Function GetHttpVerbName() As String
@@ -158,7 +161,7 @@ Public Class SitioPrueba
 
         Public Overrides Function GetKnownRequestHeader(ByVal index As Integer) As String
             If Verbo = "POST" Then
-                If index = HttpWorkerRequest.HeaderContentType Then Return "application/x-www-form-urlencoded"
+                If index = HttpWorkerRequest.HeaderContentType Then Return TipoContenido
                 If index = HttpWorkerRequest.HeaderContentLength Then Return CStr(Cuerpo.Length)
             End If
             Return MyBase.GetKnownRequestHeader(index)
