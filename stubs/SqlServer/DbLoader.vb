@@ -44,4 +44,28 @@ Public Module DbLoader
         be.Dispose()
         Console.WriteLine("db/ loaded into " & db & ": " & ok & " batches, " & failed & " failed")
     End Sub
+
+    ' Database <db> (made by db/) sees each table and view of the default database that it does not
+    ' hold itself through a view of the same name: on this install the interface database keeps only
+    ' its own tables and shares the rest with the main database.
+    Public Sub ShareTables(db As String, schema As SchemaCache)
+        Dim main = schema.MapDatabase(schema.DefaultDatabase)
+        Dim views As New List(Of String)
+        Using c As New MySqlConnection(schema.ConnString)
+            c.Open()
+            Using cmd As New MySqlCommand("SELECT TABLE_NAME FROM information_schema.TABLES WHERE TABLE_SCHEMA = @m AND TABLE_NAME NOT IN" &
+                " (SELECT TABLE_NAME FROM information_schema.TABLES WHERE TABLE_SCHEMA = @d AND TABLE_TYPE = 'BASE TABLE')", c)
+                cmd.Parameters.AddWithValue("@m", main)
+                cmd.Parameters.AddWithValue("@d", db)
+                Using r = cmd.ExecuteReader()
+                    While r.Read() : views.Add(r.GetString(0)) : End While
+                End Using
+            End Using
+            For Each v In views
+                Using cmd As New MySqlCommand("CREATE OR REPLACE VIEW `" & db & "`.`" & v & "` AS SELECT * FROM `" & main & "`.`" & v & "`", c) : cmd.ExecuteNonQuery() : End Using
+            Next
+        End Using
+        schema.Invalidate()
+        Console.WriteLine(db & " shares " & views.Count & " tables of " & main)
+    End Sub
 End Module

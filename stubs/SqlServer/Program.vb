@@ -1,5 +1,6 @@
 ' Stand-in for Microsoft SQL Server: entry point. Listens for TDS on 127.0.0.1:<port> and runs the
 ' T-SQL it receives, translated, on MariaDB; creates the databases from db/ when they are empty;
+' --share-tables <db> lets database <db> see the default database's tables it lacks;
 ' --check-corpus translates (and with --run runs) every statement of sql_corpus.jsonl.
 Module Program
     Function Main(args As String()) As Integer
@@ -9,6 +10,7 @@ Module Program
         Dim corpus As String = Nothing
         Dim runCorpus = False
         Dim schema As New SchemaCache()
+        Dim sharedDbs As New List(Of String)
         Dim i = 0
         While i < args.Length
             Select Case args(i)
@@ -21,6 +23,7 @@ Module Program
                     Dim kv = args(i).Split("="c)
                     schema.Aliases(kv(0)) = kv(1)
                 Case "--refuse-login" : i += 1 : schema.RefusedLogins.Add(args(i))
+                Case "--share-tables" : i += 1 : sharedDbs.Add(args(i))
                 Case "--check-corpus" : i += 1 : corpus = args(i)
                 Case "--run" : runCorpus = True
                 Case "--translate"
@@ -44,6 +47,9 @@ Module Program
             Using cmd As New MySqlConnector.MySqlCommand("CREATE DATABASE IF NOT EXISTS `" & schema.DefaultDatabase & "`", c) : cmd.ExecuteNonQuery() : End Using
         End Using
         If dbDir IsNot Nothing Then DbLoader.LoadIfEmpty(dbDir, schema)
+        For Each db In sharedDbs
+            DbLoader.ShareTables(db, schema)
+        Next
         If corpus IsNot Nothing Then Return CorpusCheck.Run(corpus, schema, mysql)
         Dim server As New TdsServer(port, Function() New Backend(mysql, schema))
         server.Run()

@@ -29,7 +29,7 @@ host_procedures() {
 if (echo > /dev/tcp/127.0.0.1/$PORT) 2>/dev/null; then echo "port $PORT already answers"; host_procedures; exit 0; fi
 "$HERE/start-mariadb.sh" "$DATADIR" "$MPORT"
 dotnet build "$HERE/SqlServer.vbproj" -nologo -v q -c Release -o "$HERE/bin/out" >/tmp/lorsanix-sqlserver-build.log 2>&1 || { cat /tmp/lorsanix-sqlserver-build.log; exit 1; }
-ARGS=(--port "$PORT" --mysql "Server=127.0.0.1;Port=$MPORT;User ID=root;Password=" --refuse-login Licencias)
+ARGS=(--port "$PORT" --mysql "Server=127.0.0.1;Port=$MPORT;User ID=root;Password=" --refuse-login Licencias --share-tables LORSANIXInterfaz)
 [ -d "$DBDIR" ] && ARGS+=(--db-dir "$DBDIR")
 nohup dotnet "$HERE/bin/out/SqlServerStandIn.dll" "${ARGS[@]}" >"$LOG" 2>&1 &
 echo $! > /tmp/lorsanix-sqlserver.pid
