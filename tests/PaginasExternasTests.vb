@@ -191,26 +191,31 @@ Public Class PaginasExternasTests
         End Try
     End Sub
 
-    ' mon_MonitoreoSorterGalvarel (H14): the sorter's rows of a shipment, in the interface database's
-    ' own Embarque table, are shown and cancelled there (state 5); the shipment of the same id in the
-    ' main database keeps its state.
+    ' MON-11 (H14): a GALVAREL company's shipment monitor offers the sorter's state; the sorter's rows
+    ' of the shipment, in the interface database's own Embarque table, are shown and cancelled there
+    ' (state 5); the shipment of the same id in the main database keeps its state.
     <Fact>
     Public Sub MonitorDelSorterCancelaElEmbarqueEnLaInterfaz()
         If EnOtroDominio() Then Return
         Dim DB As New DBNew_Class
         Dim Interfaz As New DBNew_Class
         Interfaz.TipoDB = "strConnInterfaz"
+        Dim SubProyecto As String = Common_Class.ObtieneSubProyecto("1")
         Dim Limpia As String = "Delete From Embarque Where IDEmbarque = 'EMB9003'"
         DB.EjecutaQuery(Limpia)
         Interfaz.EjecutaQuery(Limpia)
         Try
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = 'GALVAREL' Where IDCompania = 1")
             DB.EjecutaQuery("Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDEstadoInterfaz) Values ('EMB9003', 1, 1, 1)")
             Interfaz.EjecutaQuery("Insert Into Embarque (FechaHora, IDEmbarque, PrioridadEmbarque, IDAnden, CodigoDeBarras, CantidadRequerida, IDEstadoInterfaz, CantidadSurtida, CantidadSorter, CantidadConfirmada)" &
                 " Values (GETDATE(), 'EMB9003', 1, 2, '17501234567893', 12, 3, 8, 0, 0);" &
                 " Insert Into Embarque (FechaHora, IDEmbarque, PrioridadEmbarque, IDAnden, CodigoDeBarras, CantidadRequerida, IDEstadoInterfaz, CantidadSurtida, CantidadSorter, CantidadConfirmada)" &
                 " Values (GETDATE(), 'EMB9003', 1, 2, '17501234567894', 4, 1, 0, 0, 0)")
             Dim N As Navegador = Navegador.Firmado()
-            N.Abre("/LORSANIX/Monitoreo/mon_MonitoreoSorterGalvarel.aspx?IDEmbarque=EMB9003")
+            N.Abre("/LORSANIX/Monitoreo/mon_MonitoreoEmbarqueDetDocumento.aspx?IDBodega=1&IDEmbarque=EMB9003&IDDetalleEmbarque=1&IDEstadoEmbarque=1&IDEstadoSurtido=4")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("mon_MonitoreoSorterGalvarel.aspx?IDEmbarque=", N.Html)
+            N.Abre("mon_MonitoreoSorterGalvarel.aspx?IDEmbarque=EMB9003")
             Assert.Contains("17501234567893", N.Texto)
             Assert.Contains("17501234567894", N.Texto)
             N.Clic(N.Nombre("cmdCerrarEmbarque"))
@@ -219,6 +224,7 @@ Public Class PaginasExternasTests
             Assert.Equal("2", Interfaz.ObtienePrimerDato("Select Count(*) From Embarque Where IDEmbarque = 'EMB9003' And IDEstadoInterfaz = 5"))
             Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInterfaz From Embarque Where IDEmbarque = 'EMB9003'"))
         Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = '" & SubProyecto & "' Where IDCompania = 1")
             DB.EjecutaQuery(Limpia)
             Interfaz.EjecutaQuery(Limpia)
         End Try
