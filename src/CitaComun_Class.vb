@@ -5,7 +5,7 @@
 ''' </summary>
 Public Class CitaComun_Class
     Inherits ErrorGenerica_Class
-    Protected _CitaTransporte As CitaTransporte_Class
+    Protected _CitaTransporte As New CitaTransporte_Class
 
     Protected _IDUsuario As String
     Protected _IDUnidadTiempo As Integer

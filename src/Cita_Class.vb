@@ -14,7 +14,6 @@ Imports System.IO
 Public Class Cita_Class
     Inherits LORSANIX.CitaComun_Class
     'Objetos
-    Private _CitaTransporte As New CitaTransporte_Class
 
 
     '-----------FUNCIONES Y SUBRUTINAS PÚBLICOS------------
@@ -251,7 +250,9 @@ Public Class Cita_Class
                 If dt.Rows.Count > 0 Then
                     ' The file is only created once rows exist, so an empty result leaves no file
                     ' on disk and only sets _Err.
-                    writer = PdfWriter.GetInstance(document, New FileStream(strFileName, FileMode.Create, FileAccess.Write, FileShare.None))
+                    ' Document.Close leaves the stream open with this PDF library, so it is closed after it.
+                    Dim Flujo As New FileStream(strFileName, FileMode.Create, FileAccess.Write, FileShare.None)
+                    writer = PdfWriter.GetInstance(document, Flujo)
                     document.Open()
                     canvas = writer.DirectContent
                     document.NewPage()
@@ -350,6 +351,7 @@ Public Class Cita_Class
                     ' document.
                     writer.Flush()
                     document.Close()
+                    Flujo.Close()
                 Else
                     _Err = True
                     _ErrorStr = "No hay registros para generar el reporte."
@@ -398,7 +400,9 @@ Public Class Cita_Class
                 Dim dt As DataTable = ds.Tables(0)
                 Dim i As Integer = 0
                 If dt.Rows.Count > 0 Then
-                    writer = PdfWriter.GetInstance(document, New FileStream(strFileName, FileMode.Create, FileAccess.Write, FileShare.None))
+                    ' Document.Close leaves the stream open with this PDF library, so it is closed after it.
+                    Dim Flujo As New FileStream(strFileName, FileMode.Create, FileAccess.Write, FileShare.None)
+                    writer = PdfWriter.GetInstance(document, Flujo)
                     document.Open()
                     canvas = writer.DirectContent
                     document.NewPage()
@@ -469,6 +473,7 @@ Public Class Cita_Class
                     canvas.EndText()
                     writer.Flush()
                     document.Close()
+                    Flujo.Close()
                 Else
                     _Err = True
                     _ErrorStr = "No hay registros para generar el reporte."

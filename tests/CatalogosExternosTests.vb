@@ -127,4 +127,96 @@ Public Class CatalogosExternosTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+
+    ' PRD-18: the ticked product's label, built from the label its warehouse configuration names,
+    ' is written as a text file to strRutaEtiqueta for the outside spooler.
+    <Fact>
+    Public Sub EtiquetaProductoDejaElArchivoEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Producto Where IDCompania = 1 And IDProducto = 'A7P18';" &
+            " Delete From ConfiguracionProducto Where IDCompania = 1 And IDProducto = 'A7P18';" &
+            " Delete From TipoProducto Where IDTipoProducto = 9100; Delete From LineaVenta Where IDLineaVenta = 9100;" &
+            " Delete From UnidadProducto Where IDUnidadProducto = 9100; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9100;" &
+            " Delete From Caducidad Where IDCaducidad = 9100; Delete From Etiqueta Where IDEtiqueta = 9100; Delete From DetalleEtiqueta Where IDEtiqueta = 9100"
+        DB.EjecutaQuery(Limpia)
+        For Each Viejo As String In Directory.GetFiles(Carpeta, "ADMINProducto*")
+            File.Delete(Viejo)
+        Next
+        Try
+            DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9100, 'Tipo A7');" &
+                " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9100, 'Linea A7');" &
+                " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida) Values (9100, 1, 1);" &
+                " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9100, 'Definicion A7');" &
+                " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9100, 0, 0);" &
+                " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, EAN13, SeEmpaca, Etiqueta)" &
+                " Values (1, 'A7P18', 9100, 9100, 9100, 9100, 9100, 1, 'Galleta A7', '7501234567890', 'NO', 'SI');" &
+                " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta) Values (1, 1, 'A7P18', 9100);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9100, 'Producto A7', 6, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9100, 1, NULL, 'SI', '^XA');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9100, 2, 'NombreProducto', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9100, 3, 'EAN13', 'SI', '^BE')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Productividad/prod_EtiquetaProducto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDProducto"), "A7P18").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Galleta A7", N.Texto)
+            N.Llena(N.Nombre("txtGrid"), "1").Llena(N.Nombre("chkImprime"), "on").Clic(N.Nombre("cmdImprimir"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Dim Archivos As String() = Directory.GetFiles(Carpeta, "ADMINProducto*")
+            Assert.Single(Archivos)
+            Assert.Equal("^XA" & vbCrLf & "^FDGalleta A7" & vbCrLf & "^BE7501234567890" & vbCrLf & vbCrLf, File.ReadAllText(Archivos(0)))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            For Each Viejo As String In Directory.GetFiles(Carpeta, "ADMINProducto*")
+                File.Delete(Viejo)
+            Next
+        End Try
+    End Sub
+
+    ' CIT-01: "send mail" on an appointment builds its PDF in strRutaArchivoAdjunto and mails it to
+    ' the supplier through the SMTP server of ConfiguracionSistema; the PDF is deleted after.
+    <Fact>
+    Public Sub CitaSeMandaAlProveedorConSuPdf()
+        If EnOtroDominio() Then Return
+        Dim Adjunto As String = ConfigurationSettings.AppSettings("strRutaArchivoAdjunto") & "A7CITA.pdf"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From CitaTransporte Where IDCitaTransporte = 'A7CITA'; Delete From CitaDoctoIngreso Where IDCitaTransporte = 'A7CITA';" &
+            " Delete From Origen Where IDOrigen = 'A7ORI'; Delete From Producto Where IDCompania = 1 And IDProducto = 'A7PC';" &
+            " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'A7DI1'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'A7DI1';" &
+            " Delete From TipoRecepcion Where IDTipoRecepcion = 9100; Delete From ConfiguracionCita Where IDTipoRecepcion = 9100; Delete From Zona Where IDZona = 9100"
+        DB.EjecutaQuery(Limpia)
+        Directory.CreateDirectory(Path.GetDirectoryName(Adjunto))
+        Try
+            DB.EjecutaQuery("Insert Into Zona (IDZona, Nombre) Values (9100, 'Zona A7');" &
+                " Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre, RazonSocial, CorreoElectronico) Values ('A7ORI', 1, 1, 9100, 1, 'Proveedor A7', 'Proveedor A7 SA', 'a7proveedor@localhost');" &
+                " Insert Into CitaTransporte (IDCitaTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDEstadoCita, IDOrigen, FechaHoraInicio, FechaHoraFin)" &
+                " Values ('A7CITA', 1, 1, 9100, 1, 'A7ORI', '2030-03-05 09:00:00', '2030-03-05 10:00:00');" &
+                " Insert Into TipoRecepcion (IDTipoRecepcion, Nombre) Values (9100, 'Recepcion A7');" &
+                " Insert Into ConfiguracionCita (IDBodega, IDCompania, IDTipoRecepcion, AsignaAnden, AsociaDoctoIngreso, AsociaDoctoSalida, AsociaEmbarque, ModificaIncumplida, EliminaIncumplida)" &
+                " Values (1, 1, 9100, 'NO', 'SI', 'NO', 'NO', 'NO', 'NO');" &
+                " Insert Into CitaDoctoIngreso (IDCitaTransporte, IDDocumentoIngreso) Values ('A7CITA', 'A7DI1');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'A7PC', 'Caja A7');" &
+                " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDOrigen) Values ('A7DI1', 1, 1, 1, 'A7ORI');" &
+                " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida) Values ('A7DI1', 1, 1, 'A7PC', 24)")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Cita/cit_CitaTransporte_ABC.aspx?IDCitaTransporte=A7CITA&IDBodega=1&IDCompania=1&IDTipoRecepcion=9100")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("A7ORI", N.Html)
+            N.Clic(N.Nombre("cmdMandaMail"))
+            Dim Recibido As String = ""
+            For Each Archivo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
+                If File.ReadAllText(Archivo).Contains("Copia Folio Cita: A7CITA") Then Recibido = File.ReadAllText(Archivo)
+            Next
+            Assert.Contains("X-Envelope-To: a7proveedor@localhost, wms@localhost", Recibido)
+            Assert.Contains("filename=A7CITA.pdf", Recibido)
+            Assert.Contains("JVBERi0", Recibido)
+            Assert.False(File.Exists(Adjunto))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Adjunto)
+            File.Delete(Path.GetDirectoryName(Adjunto) & "/A7DI1.pdf")
+        End Try
+    End Sub
 End Class
