@@ -219,4 +219,33 @@ Public Class CatalogosExternosTests
             File.Delete(Path.GetDirectoryName(Adjunto) & "/A7DI1.pdf")
         End Try
     End Sub
+
+    ' PAR-02: with the company linked to the TMS, a destination added on Destino_ABC is sent to the
+    ' TMS (ActualizaBitacora) with its business name and postcode.
+    <Fact>
+    Public Sub DestinoNuevoSeExportaAlTms()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim DB As New DBNew_Class
+        Dim Vinculado As String = DB.ObtienePrimerDato("Select VinculadoTMS From ConfiguracionCompania Where IDCompania = 1")
+        DB.EjecutaQuery("Delete From Destino Where IDDestino = 'A7DES'")
+        Try
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Catalogos/Destino_ABC.aspx?IDDestino=0")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDDestino"), "A7DES").Llena(N.Nombre("txtIDTipoDestino"), "1").Llena(N.Nombre("txtIDPrioridad"), "1").Llena(N.Nombre("txtIDZona"), "9100")
+            N.Llena(N.Nombre("txtNombre"), "Tienda Norte").Llena(N.Nombre("txtRazonSocial"), "Tienda Norte SA").Llena(N.Nombre("txtCodigoPostal"), "64000")
+            N.Llena(N.Nombre("txtIDCompania"), "1").Llena(N.Nombre("txtDiasCaducidad"), "0").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Dim Tms As New DataSet
+            Tms.ReadXml("/tmp/lorsanix/tms/tms.xml")
+            Assert.Equal(1, Tms.Tables("Destinatarios").Select("IDDestinatario = 'A7DES' And RazonSocial = 'Tienda Norte SA' And CP = '64000'").Length)
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
+            DB.EjecutaQuery("Delete From Destino Where IDDestino = 'A7DES'")
+        End Try
+    End Sub
 End Class

@@ -145,35 +145,6 @@ Public Class ExternosTests
     End Sub
 
     <Fact>
-    Public Sub DestinoNuevoSeExportaAlTms()
-        If EnOtroDominio() Then Return
-        ' Destino_Class._Agrega sends the new destination to the TMS when the company is linked to it.
-        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
-        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
-        DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
-        Try
-            Dim Destino As New Destino_Class
-            Destino.IDDestino = "TMS9001"
-            Destino.IDTipoDestino = 1
-            Destino.IDPrioridad = 1
-            Destino.IDCompania = 1
-            Destino.Nombre = "Tienda Norte"
-            Destino.RazonSocial = "Tienda Norte SA"
-            Destino.CodigoPostal = "64000"
-            Destino.Agrega()
-            Assert.False(Destino.Err, Destino.ErrorStr)
-            Dim Tms As New DataSet
-            Tms.ReadXml("/tmp/lorsanix/tms/tms.xml")
-            Assert.Equal(1, Tms.Tables("Destinatarios").Select("IDDestinatario = 'TMS9001' And RazonSocial = 'Tienda Norte SA' And CP = '64000'").Length)
-        Finally
-            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'NO' Where IDCompania = 1")
-            DB.EjecutaQuery("Delete From Destino Where IDDestino = 'TMS9001'")
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub EtiquetaEnLaCarpetaDeImpresion()
         If EnOtroDominio() Then Return
         ' A location label (ubi_EtiquetaUbicacion) for printer ZEBRA9: the file the spooler picks up.
