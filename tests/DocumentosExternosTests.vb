@@ -8,6 +8,43 @@ Imports Xunit
 Public Class DocumentosExternosTests
     Inherits PruebaEnSitio
 
+    ' Receipt type 9207 of warehouse 1 / company 1 with the set-up the interface reads (ConfiguracionIngreso);
+    ' its rows are removed by LimpiaIngreso.
+    Private Const LimpiaIngreso As String = "Delete From ConfiguracionIngreso Where IDTipoIngreso = 9207; Delete From TipoIngreso Where IDTipoIngreso = 9207;" &
+        " Delete From TipoContenedor Where IDTipoContenedor = 9207; Delete From Etiqueta Where IDEtiqueta = 9207;" &
+        " Delete From NivelImpresionEtiqueta Where IDNivelImpresion = 9207"
+
+    Private Shared Sub AgregaTipoIngreso(ByVal DB As DBNew_Class)
+        DB.EjecutaQuery("Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9207, 'Ingreso B7');" &
+            " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (9207, 'Tarima B7');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre) Values (9207, 'Etiqueta B7');" &
+            " Insert Into NivelImpresionEtiqueta (IDNivelImpresion, Nombre) Values (9207, 'Pallet B7');" &
+            " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+            "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+            "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+            "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+            "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+            "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+            "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+            "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+            "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+            "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
+            "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+            "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+            "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+            "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+            "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+            "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+            "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+            "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+            "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+            " Values (1, 1, 9207, 'A', 9207, 9207, 3, 9207, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')")
+    End Sub
+
     ' DIA-06 bit_BitacoraWebService: the web-service call log is read from the interface database,
     ' the day's filter keeps the call of that day and leaves out the one before.
     <Fact>
@@ -27,6 +64,35 @@ Public Class DocumentosExternosTests
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("B7 orden 9201 recibida", N.Texto)
             Assert.DoesNotContain("B7 orden 9202", N.Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' DIA-07 ifz_BitacoraInterfazDocto: re-running the export of one inbound document writes it and
+    ' its received line to the interface tables (DocumentoIngresoExportacion, DetalleIngresoExportacion).
+    <Fact>
+    Public Sub InterfazDeUnDocumentoDeIngresoLoExporta()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DocumentoIngreso Where IDDocumentoIngreso = 'B7DI07'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'B7DI07';" &
+            " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso = 'B7DI07'; Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'B7DI07';" &
+            " Delete From DetalleIngresoExportacion Where IDDocumentoIngreso = 'B7DI07'; " & LimpiaIngreso
+        DB.EjecutaQuery(Limpia)
+        Try
+            AgregaTipoIngreso(DB)
+            DB.EjecutaQuery("Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+                " Values ('B7DI07', 1, 1, 9207, 'B7ORI', 1, 'FAC-B707', '2024-03-05');" &
+                " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadImportada, LoteProveedor, LoteFabricante)" &
+                " Values ('B7DI07', 1, 1, 'B7P07', 20, 20, 'LP7', 'LF7');" &
+                " Insert Into DetalleIngresoRecibido (IDDocumentoIngreso, IDDetalleIngreso, IDBodega, IDEstadoCalidad, CantidadRecibida, CantidadAduana) Values ('B7DI07', 1, 1, 'A', 18, 18)")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/WebServices/ifz_BitacoraInterfazDocto.aspx?IDTipoInterfaz=0")
+            N.Llena(N.Nombre("txtDocumento"), "B7DI07").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Interfaz ejecutada con exito", N.Html)
+            Assert.Equal("FAC-B707", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'B7DI07' And IDEstadoInterfaz = 1"))
+            Assert.Equal("B7P07 18 A", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRecibida, ' ', IDEstadoCalidad) From DetalleIngresoExportacion Where IDDocumentoIngreso = 'B7DI07'"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
