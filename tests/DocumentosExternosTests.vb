@@ -97,4 +97,39 @@ Public Class DocumentosExternosTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+
+    ' DOC-03 doc_CancelaDoctosEntrada: cancelling a pending inbound document closes its lines and queues
+    ' it to the interface tables marked CANCELADO.
+    <Fact>
+    Public Sub CancelaDocumentoDeEntradaLoMandaALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DocumentoIngreso Where IDDocumentoIngreso = 'B7DI03'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'B7DI03';" &
+            " Delete From TransDetalleIngreso Where IDDocumentoIngreso = 'B7DI03'; Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'B7DI03';" &
+            " Delete From DetalleIngresoExportacion Where IDDocumentoIngreso = 'B7DI03'; Delete From Origen Where IDOrigen = 'B7ORI';" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = 'B7P03'; " & LimpiaIngreso
+        DB.EjecutaQuery(Limpia)
+        Try
+            AgregaTipoIngreso(DB)
+            DB.EjecutaQuery("Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('B7ORI', 1, 'Proveedor B7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'B7P03', 'Caja B7');" &
+                " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+                " Values ('B7DI03', 1, 1, 9207, 1, 1, 'B7ORI', 1, 'FAC-B703', '2024-03-05');" &
+                " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, IDEstadoIngreso, CantidadPedida, CantidadImportada, CantidadAduana, LoteProveedor, LoteFabricante)" &
+                " Values ('B7DI03', 1, 1, 'B7P03', 1, 30, 30, 0, 'LP3', 'LF3')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx?BodegaID=1&FechaInicio=&FechaFin=&Opcion=1")
+            Assert.Equal("", N.ErrorServidor)
+            Dim Fila As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(N.Html, "B7DI03.*?name=""([^""]*chkCancela)""", Text.RegularExpressions.RegexOptions.Singleline)
+            Assert.True(Fila.Success, N.Texto)
+            N.Llena(Fila.Groups(1).Value, "on").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Cancelacion de documentos de entrada completado con exito", N.Html)
+            Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'B7DI03'"))
+            Assert.Equal("CANCELADO", DB.ObtienePrimerDato("Select Observacion From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'B7DI03' And IDEstadoInterfaz = 1"))
+            Assert.Equal("B7P03 30 CANCELADO", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadPedida, ' ', Observacion) From DetalleIngresoExportacion Where IDDocumentoIngreso = 'B7DI03'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
 End Class
