@@ -1,5 +1,7 @@
 Imports System.Configuration
 Imports System.IO
+Imports System.Text
+Imports System.Web
 Imports Xunit
 
 ' Document, diagnostic and web-service jobs that reach the interface database (H2, strConnInterfaz,
@@ -13,6 +15,18 @@ Public Class DocumentosExternosTests
     Private Const LimpiaIngreso As String = "Delete From ConfiguracionIngreso Where IDTipoIngreso = 9207; Delete From TipoIngreso Where IDTipoIngreso = 9207;" &
         " Delete From TipoContenedor Where IDTipoContenedor = 9207; Delete From Etiqueta Where IDEtiqueta = 9207;" &
         " Delete From NivelImpresionEtiqueta Where IDNivelImpresion = 9207"
+
+    ' Posts a SOAP request to one of the site's services, as the host system does, and returns the
+    ' response envelope.
+    Private Shared Function LlamaServicio(ByVal Servicio As String, ByVal Metodo As String, ByVal Cuerpo As String) As String
+        Dim Sobre As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+            "<" & Metodo & " xmlns=""http://tempuri.org/"">" & Cuerpo & "</" & Metodo & "></soap:Body></soap:Envelope>"
+        Dim Salida As New StringWriter
+        Dim Peticion As New ServicioPrueba.PeticionSoap(Servicio, Salida, Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """http://tempuri.org/" & Metodo & """")
+        HttpRuntime.ProcessRequest(Peticion)
+        Peticion.Fin.WaitOne(60000)
+        Return Salida.ToString()
+    End Function
 
     Private Shared Sub AgregaTipoIngreso(ByVal DB As DBNew_Class)
         DB.EjecutaQuery("Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9207, 'Ingreso B7');" &
@@ -128,6 +142,32 @@ Public Class DocumentosExternosTests
             Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'B7DI03'"))
             Assert.Equal("CANCELADO", DB.ObtienePrimerDato("Select Observacion From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'B7DI03' And IDEstadoInterfaz = 1"))
             Assert.Equal("B7P03 30 CANCELADO", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadPedida, ' ', Observacion) From DetalleIngresoExportacion Where IDDocumentoIngreso = 'B7DI03'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' WS-01 Interfaz.asmx AgregaDocumentoIngresoImportacion: the host's SOAP request adds the inbound
+    ' document with its line and the call is logged in the interface database's web-service log.
+    <Fact>
+    Public Sub InterfazImportaDocumentoDeIngresoPorSoap()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DocumentoIngreso Where IDDocumentoIngreso = 'B7WS01'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'B7WS01';" &
+            " Delete From BitacoraWebService Where Mensaje Like 'B7WS01%'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Dim Respuesta As String = LlamaServicio("WebServices/Interfaz.asmx", "AgregaDocumentoIngresoImportacion",
+                "<miListaDocumentoIngreso><DocumentoIngresoImport_Class><IDDocumentoIngreso>B7WS01</IDDocumentoIngreso><IDBodega>1</IDBodega>" &
+                "<IDCompania>1</IDCompania><IDTipoIngreso>1</IDTipoIngreso><IDEstadoIngreso>1</IDEstadoIngreso><IDProcedencia>1</IDProcedencia><IDOrigen>B7ORI</IDOrigen><IDCondicionIngreso>1</IDCondicionIngreso><DocumentoReferencia>OC-9201</DocumentoReferencia>" &
+                "<DetalleIngresoImportacion><DetalleIngresoImport_Class><IDDocumentoIngreso>B7WS01</IDDocumentoIngreso><IDDetalleIngreso>1</IDDetalleIngreso>" &
+                "<IDProducto>B7P01</IDProducto><IDEstadoIngreso>1</IDEstadoIngreso><CantidadImportada>40</CantidadImportada><CantidadPedida>40</CantidadPedida>" &
+                "<IDEstadoCalidad>A</IDEstadoCalidad></DetalleIngresoImport_Class></DetalleIngresoImportacion></DocumentoIngresoImport_Class></miListaDocumentoIngreso>")
+            Assert.Contains("<AgregaDocumentoIngresoImportacionResult>1</AgregaDocumentoIngresoImportacionResult>", Respuesta)
+            Assert.Equal("OC-9201 1", DB.ObtienePrimerDato("Select Concat(DocumentoReferencia, ' ', IDEstadoIngreso) From DocumentoIngreso Where IDDocumentoIngreso = 'B7WS01' And IDCompania = 1"))
+            Assert.Equal("B7P01 40", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadPedida) From DetalleIngreso Where IDDocumentoIngreso = 'B7WS01' And IDDetalleIngreso = 1"))
+            DB.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From BitacoraWebService Where Mensaje Like 'B7WS01 Importado%'"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try

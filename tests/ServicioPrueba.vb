@@ -53,7 +53,7 @@ Public Class ServicioPrueba
         Loop
     End Sub
 
-    Private Class PeticionSoap
+    Friend Class PeticionSoap
         Inherits SitioPrueba.Peticion
 
         Private ReadOnly Accion As String
