@@ -172,4 +172,29 @@ Public Class DocumentosExternosTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+
+    ' WS-02 Interfaz.asmx AgregaOrigenImportacion: the host's company code is translated through the
+    ' interface database's VALORREFERENCIA and the supplier is added to that company's catalogue.
+    <Fact>
+    Public Sub InterfazImportaOrigenConLaCompaniaDelHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Limpia As String = "Delete From VALORREFERENCIA Where CAMPO = 'IDCompania' And VALORINTERFAZ = 'B7EMP'"
+        DB.EjecutaQuery("Delete From Origen Where IDOrigen = 'B7PRV02'")
+        Interfaz.EjecutaQuery(Limpia)
+        Try
+            Interfaz.EjecutaQuery("Insert Into VALORREFERENCIA (VALORINTERFAZ, VALORWMS, IDCompania, CAMPO) Values ('B7EMP', '1', 1, 'IDCompania')")
+            Dim Respuesta As String = LlamaServicio("WebServices/Interfaz.asmx", "AgregaOrigenImportacion",
+                "<miListaOrigen><OrigenImportacion_ClassWS><IDCompania>B7EMP</IDCompania><IDOrigen>B7PRV02</IDOrigen><IDTipoOrigen>1</IDTipoOrigen>" &
+                "<Nombre>Proveedor Norte</Nombre><RazonSocial>Proveedor Norte SA</RazonSocial><RFC>PNO920101AB1</RFC><IDTipoAfectacion>A</IDTipoAfectacion>" &
+                "</OrigenImportacion_ClassWS></miListaOrigen>")
+            Assert.Contains("<AgregaOrigenImportacionResult>1</AgregaOrigenImportacionResult>", Respuesta)
+            Assert.Equal("1 Proveedor Norte PNO920101AB1", DB.ObtienePrimerDato("Select Concat(IDCompania, ' ', Nombre, ' ', RFC) From Origen Where IDOrigen = 'B7PRV02'"))
+        Finally
+            DB.EjecutaQuery("Delete From Origen Where IDOrigen = 'B7PRV02'")
+            Interfaz.EjecutaQuery(Limpia)
+        End Try
+    End Sub
 End Class
