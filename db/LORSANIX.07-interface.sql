@@ -305,7 +305,9 @@ CREATE TABLE dbo.DetalleSalidaImportacion (
     Nota2 varchar(500),
     FacturaCliente varchar(100),
     IDEstadoInterfaz int,
-    IDEstadoIngreso int
+    IDEstadoIngreso int,
+    DateTime datetime,
+    IDBodega bigint
 )
 GO
 CREATE TABLE dbo.DetalleSurtidoExportacion (
@@ -496,7 +498,8 @@ CREATE TABLE dbo.DocumentoSalidaImportacion (
     IDEstadoInterfaz int,
     IDRuta int,
     IDEstadoIngreso int,
-    IDProcedencia int
+    IDProcedencia int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaRemisionExportacion (

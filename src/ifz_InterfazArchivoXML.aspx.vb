@@ -601,7 +601,7 @@ Partial Class ifz_InterfazArchivoXML
             Dim file As String = Path.GetFileName(File1.PostedFile.FileName)
 
             'Obtenemos el path donde sera guardado en el server
-            Dim savePath As String = "D:/" & file
+            Dim savePath As String = System.Configuration.ConfigurationSettings.AppSettings("strRutaTemp") & file
 
             Try
                 'guardamos el archivo

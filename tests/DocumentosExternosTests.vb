@@ -197,4 +197,46 @@ Public Class DocumentosExternosTests
             Interfaz.EjecutaQuery(Limpia)
         End Try
     End Sub
+
+    ' DIA-09 ifz_InterfazArchivoXML: an outbound order uploaded as an XML file is read with the
+    ' company's XML layout (ConfiguracionInterfazXML) and written to the interface database's
+    ' DocumentoSalidaImportacion and DetalleSalidaImportacion, pending import.
+    <Fact>
+    Public Sub ArchivoXMLDejaElDocumentoDeSalidaEnLaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Limpia As String = "Delete From TipoSalida Where IDTipoSalida = 9209; Delete From ConfiguracionSurtido Where IDBodega = 1 And IDCompania = 1 And IDTipoSalida = 9209"
+        Dim LimpiaInterfaz As String = "Delete From ConfiguracionInterfazXML Where IDInterfaz In (3, 4) And Valor In ('B7Encabezado', '//B7Partida');" &
+            " Delete From DocumentoSalidaImportacion Where IDDocumentoSalida = 'B7XML09'; Delete From DetalleSalidaImportacion Where IDDocumentoSalida = 'B7XML09'"
+        DB.EjecutaQuery(Limpia)
+        Interfaz.EjecutaQuery(LimpiaInterfaz)
+        Try
+            DB.EjecutaQuery("Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9209, 'Pedido XML B7');" &
+                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDTipoSalidaImportacion) Values (1, 1, 9209, 1)")
+            Interfaz.EjecutaQuery("Insert Into ConfiguracionInterfazXML (IDInterfaz, IDBodega, IDCompania, Tabla, Posicion, Entidad, Nodo, Valor) Values" &
+                " (3, 1, 1, 'DocumentoSalidaImportacion', 0, 'IDDocumentoSalida', 'SI', 'B7Encabezado')," &
+                " (3, 1, 1, 'DocumentoSalidaImportacion', 1, 'IDDestino', 'SI', 'B7Encabezado')," &
+                " (3, 1, 1, 'DocumentoSalidaImportacion', 2, 'IDTipoSalida', 'SI', 'B7Encabezado')," &
+                " (4, 1, 1, 'DetalleSalidaImportacion', 0, 'IDDetalleSalida', 'SI', '//B7Partida')," &
+                " (4, 1, 1, 'DetalleSalidaImportacion', 1, 'IDProducto', 'SI', '//B7Partida')," &
+                " (4, 1, 1, 'DetalleSalidaImportacion', 2, 'CantidadRequerida', 'SI', '//B7Partida')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/WebServices/ifz_InterfazArchivoXML.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("DDLTipoDocumento"), "2").Evento(N.Nombre("txtIDBodega"))
+            Assert.Contains("Pedido XML B7", N.Texto)
+            N.Llena(N.Nombre("DDLTipoIngreso"), "9209").Sube(N.Nombre("cmdEjecuta"), N.Nombre("File1"), "B7XML09.xml",
+                "<?xml version=""1.0""?><B7Pedido><B7Encabezado><Folio>B7XML09</Folio><Tienda>B7DES09</Tienda><Tipo>1</Tipo></B7Encabezado>" &
+                "<B7Partidas><B7Partida><Linea>1</Linea><Producto>B7P09</Producto><Cantidad>24</Cantidad></B7Partida></B7Partidas></B7Pedido>")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("DOCUMENTO B7XML09 IMPORTADO CON EXITO.", N.Html)
+            Assert.Equal("B7DES09 9209 1", Interfaz.ObtienePrimerDato("Select Concat(IDDestino, ' ', IDTipoSalida, ' ', IDEstadoInterfaz) From DocumentoSalidaImportacion Where IDDocumentoSalida = 'B7XML09' And IDBodega = 1 And IDCompania = 1"))
+            Assert.Equal("1 B7P09 24", Interfaz.ObtienePrimerDato("Select Concat(IDDetalleSalida, ' ', IDProducto, ' ', CantidadRequerida) From DetalleSalidaImportacion Where IDDocumentoSalida = 'B7XML09'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            Interfaz.EjecutaQuery(LimpiaInterfaz)
+            File.Delete(ConfigurationSettings.AppSettings("strRutaTemp") & "B7XML09.xml")
+        End Try
+    End Sub
 End Class

@@ -101,6 +101,21 @@ Public Class Navegador
         Return Envia(Datos)
     End Function
 
+    ' Clicks a submit button of a form with a file field: the fields and the chosen file go as
+    ' multipart/form-data, as the browser sends a form with that enctype.
+    Public Function Sube(ByVal Boton As String, ByVal Campo As String, ByVal Archivo As String, ByVal Contenido As String) As Navegador
+        Dim Limite As String = "----Navegador" & Guid.NewGuid().ToString("N")
+        Dim Datos As New Dictionary(Of String, String)(Campos)
+        Datos(Boton) = "x"
+        Dim Cuerpo As New Text.StringBuilder
+        For Each Par In Datos
+            Cuerpo.Append("--" & Limite & vbCrLf & "Content-Disposition: form-data; name=""" & Par.Key & """" & vbCrLf & vbCrLf & Par.Value & vbCrLf)
+        Next
+        Cuerpo.Append("--" & Limite & vbCrLf & "Content-Disposition: form-data; name=""" & Campo & """; filename=""" & Archivo & """" & vbCrLf &
+                      "Content-Type: text/xml" & vbCrLf & vbCrLf & Contenido & vbCrLf & "--" & Limite & "--" & vbCrLf)
+        Return Pide("POST", "/LORSANIX/" & Pagina, Cuerpo.ToString(), "multipart/form-data; boundary=" & Limite)
+    End Function
+
     Private Function Envia(ByVal Datos As Dictionary(Of String, String)) As Navegador
         Dim Partes As New List(Of String)
         For Each Par In Datos
@@ -109,7 +124,7 @@ Public Class Navegador
         Return Pide("POST", "/LORSANIX/" & Pagina, String.Join("&", Partes))
     End Function
 
-    Private Function Pide(ByVal Verbo As String, ByVal Url As String, ByVal Cuerpo As String) As Navegador
+    Private Function Pide(ByVal Verbo As String, ByVal Url As String, ByVal Cuerpo As String, Optional ByVal TipoContenido As String = "application/x-www-form-urlencoded") As Navegador
         For Saltos As Integer = 1 To 10
             If Not Url.StartsWith("~") Then
                 Url = New Uri(New Uri("http://127.0.0.1/LORSANIX/" & Pagina), Url).PathAndQuery
@@ -120,7 +135,7 @@ Public Class Navegador
                 Consulta = Url.Substring(Url.IndexOf("?"c) + 1)
                 Url = Url.Substring(0, Url.IndexOf("?"c))
             End If
-            Dim R As String() = Sitio.Procesa(IDCliente, Usuario, Verbo, Url, Consulta, Cuerpo)
+            Dim R As String() = Sitio.Procesa(IDCliente, Usuario, Verbo, Url, Consulta, Cuerpo, TipoContenido)
             Pagina = Url & If(Consulta <> "", "?" & Consulta, "")
             Estado = CInt(R(0))
             Html = R(2)
@@ -128,7 +143,7 @@ Public Class Navegador
             ' A forms-authentication cookie set or cleared by the page signs the browser in or out.
             If R(4) IsNot Nothing Then Usuario = R(4)
             If (Estado = 301 OrElse Estado = 302) AndAlso R(1) <> "" Then
-                Url = R(1) : Verbo = "GET" : Cuerpo = ""
+                Url = R(1) : Verbo = "GET" : Cuerpo = "" : TipoContenido = "application/x-www-form-urlencoded"
             Else
                 Exit For
             End If

@@ -101,9 +101,10 @@ Public Class SitioPrueba
 
     ' Serves one request; returns status, location and the HTML written.
     Public Function Procesa(ByVal IDCliente As String, ByVal Usuario As String, ByVal Verbo As String,
-                            ByVal Pagina As String, ByVal Consulta As String, ByVal Cuerpo As String) As String()
+                            ByVal Pagina As String, ByVal Consulta As String, ByVal Cuerpo As String,
+                            Optional ByVal TipoContenido As String = "application/x-www-form-urlencoded") As String()
         Dim Salida As New StringWriter
-        Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Text.Encoding.UTF8.GetBytes(If(Cuerpo, "")), "application/x-www-form-urlencoded")
+        Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Text.Encoding.UTF8.GetBytes(If(Cuerpo, "")), TipoContenido)
         Dim Contexto As New HttpContext(Peticion)
         ' A visitor not signed in is the anonymous user, as the site's pipeline makes it.
         Contexto.User = New GenericPrincipal(New GenericIdentity(Usuario, If(Usuario <> "", "Forms", "")), New String() {})
