@@ -239,4 +239,76 @@ Public Class DocumentosExternosTests
             File.Delete(ConfigurationSettings.AppSettings("strRutaTemp") & "B7XML09.xml")
         End Try
     End Sub
+
+    ' DOC-08 doc_SalidaPalletXDestino: with the company linked to the TMS, the outbound document made
+    ' from the ticked container (and its shipment) goes to the TMS with AgregaDocumentos, then to its
+    ' log with GenerarBitacora; the document is marked exported.
+    <Fact>
+    Public Sub SalidaDePalletPorDestinoSeExportaAlTms()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim Almacen As String = "/tmp/lorsanix/tms/tms.xml"
+        Dim Antes As String = If(File.Exists(Almacen), File.ReadAllText(Almacen), Nothing)
+        Dim DB As New DBNew_Class
+        Dim Vinculado As String = DB.ObtienePrimerDato("Select VinculadoTMS From ConfiguracionCompania Where IDCompania = 1")
+        Dim Limpia As String = "Delete From Producto Where IDCompania = 1 And IDProducto = 'B7P08'; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 9208;" &
+            " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'B7DI08'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'B7DI08';" &
+            " Delete From Conjunto Where IDConjunto = 'B7C08'; Delete From Destino Where IDDestino = 'B7DES08'; Delete From ClienteDestino Where IDClienteDestino = 'B7CD08';" &
+            " Delete From TipoSalida Where IDTipoSalida = 9208; Delete From Etiqueta Where IDEtiqueta = 9208; Delete From TipoContenedor Where IDTipoContenedor = 9208; Delete From ConfiguracionSurtido Where IDBodega = 1 And IDCompania = 1 And IDTipoSalida = 9208;" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida = 'B7DS08'; Delete From DetalleSalida Where IDDocumentoSalida = 'B7DS08'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Dim Tms As New DataSet("TMS")
+            If Antes IsNot Nothing Then Tms.ReadXml(Almacen)
+            If Not Tms.Tables.Contains("Esquema") Then Tms.Tables.Add("Esquema")
+            For Each Columna As String In New String() {"IDClienteRemitente", "IDEsquema", "IDUnidadVenta", "InOut", "Tarifa"}
+                If Not Tms.Tables("Esquema").Columns.Contains(Columna) Then Tms.Tables("Esquema").Columns.Add(Columna)
+            Next
+            Tms.Tables("Esquema").Rows.Add("1", "3", "2", "0", "10")
+            Directory.CreateDirectory(Path.GetDirectoryName(Almacen))
+            Tms.WriteXml(Almacen)
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1;" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen) Values (1, 'B7P08', 'Caja B7', 0.5);" &
+                " Insert Into Ubicacion (IDBodega, IDUbicacion, IDSector, IDPasillo, IDLado, PosX, PosY, IDUsoUbicacion, NombreUbicacion) Values (1, 9208, 1, 'P8', 1, 1, 1, 1, 'B7-UB-08');" &
+                " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDOrigen, IDCondicionIngreso) Values ('B7DI08', 1, 1, 1, 3, 'B7ORI', 1);" &
+                " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida) Values ('B7DI08', 1, 1, 'B7P08', 12);" &
+                " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (9208, 'Tarima B7');" &
+                " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDDocumentoIngreso, IDDetalleIngreso, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida)" &
+                " Values ('B7C08', 'B7C08', 1, 1, 'B7P08', 'B7DI08', 1, 9208, 12, 'A', 'B7L08', 9208, 'PZA');" &
+                " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('B7DES08', 1, 'Tienda B7');" &
+                " Insert Into ClienteDestino (IDClienteDestino, IDCompania, Nombre) Values ('B7CD08', 1, 'Cliente B7');" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre, Fraccionar) Values (9208, 'Salida Pallet B7', 'NO');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9208, 'Salida B7', 5, '.txt');" &
+                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque, EnviarAlerta, AplicaModuloCitas, AplicaModuloPatios," &
+                " CreaDocumentoAutomatico, AsignaExistencias, ArmadoEmbarque, LiberacionEmbarque, SurtidoInterno, SurtidoEmbarque, VerificacionUbicacion, VerificacionSurtido, SeleccionaPrioridad," &
+                " CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico, LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida," &
+                " ForzarReabastoEnSurtido, Empaque, VerificaEquipo, EmpaqueMultipleEtiqueta, SolicitaDatosTransporteEmb)" &
+                " Values (1, 1, 9208, 'A', 2, 9208, 1, 'NO', 'NO', 'NO', 'SI', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), "B7C08").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("B7C08", N.Texto)
+            N.Llena(N.Nombre("Checkbox2"), "on").Llena(N.Nombre("txtIDTipoSalida"), "9208").Llena(N.Nombre("txtIDDestinoSalida"), "B7DES08")
+            N.Llena(N.Nombre("txtClienteDestinoID"), "B7CD08").Llena(N.Nombre("txtIDDocumentoSalida"), "B7DS08").Clic(N.Nombre("cmdGeneraSalida"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Exito en la exportaci", N.Html)
+            Dim Recibido As New DataSet
+            Recibido.ReadXml(Almacen)
+            Dim Documentos As DataRow() = Recibido.Tables("Documentos").Select("Documento = 'B7DS08' And IDClienteDestino = 'B7CD08'")
+            Assert.Single(Documentos)
+            Assert.Equal("B7DES08", Documentos(0)("IDDestinatario"))
+            Assert.Equal(1, Recibido.Tables("Detalles").Select("Documento = 'B7DS08' And CantidadReal = '12' And VolumenM3 = '6'").Length)
+            Assert.Single(Recibido.Tables("Bitacora").Select("Documento = 'B7DS08' And IDDocumento = '" & CStr(Documentos(0)("IDDocumento")) & "' And IDClienteRemitente = '1'"))
+            Assert.Equal("Exportado a TMS", DB.ObtienePrimerDato("Select Nota2 From DocumentoSalida Where IDDocumentoSalida = 'B7DS08'"))
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
+            ' The shipment takes its id from the warehouse's sequence; it is found through the document's line.
+            Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'B7DS08'")
+            If Embarque <> "" Then DB.EjecutaQuery("Delete From DetalleEmbarque Where IDEmbarque = '" & Embarque & "'; Delete From Embarque Where IDEmbarque = '" & Embarque & "'")
+            DB.EjecutaQuery(Limpia)
+            If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
+        End Try
+    End Sub
 End Class
