@@ -549,6 +549,7 @@ CREATE TABLE dbo.MovimientoInternoExportacion (
     IDTipoTransaccion int,
     Cantidad float,
     FechaHora datetime,
+    [DateTime] datetime,
     LoteProveedor varchar(50),
     LoteFabricante varchar(50),
     FechaCaducidad datetime,
