@@ -1,4 +1,6 @@
 Imports System.Configuration
+Imports System.Collections.Generic
+Imports System.Data
 Imports System.IO
 Imports Xunit
 
@@ -105,6 +107,34 @@ Public Class MovimientosExternosTests
             Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("9400", DB.ObtienePrimerDato("Select IDBodega From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
             Assert.Equal("D7P1 4 9400", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad, ' ', IDMotivoAjuste) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' MOV-06 mi_ModificaConjunto (H2): changing pallet D7T1's container type makes an internal movement
+    ' document whose lines (out of the old type, into the new one) are exported to the interface tables.
+    <Fact>
+    Public Sub CambioDeContenedorDeTarimaSeExportaALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From TipoContenedor Where IDTipoContenedor = 9400;" & BorraTarima()
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(Tarima() & " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (9400, 'Caja D7')")
+            Dim N As Navegador = Navegador.Firmado("D7ADMIN")
+            N.Abre("/LORSANIX/MovimientoInterno/mi_ModificaConjunto.aspx?IDBodega=9400")
+            Assert.Contains("D7T1", N.Texto)
+            N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDTipoContenedor"), "9400").Clic(N.Nombre("cmdEditar"))
+            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Edicion completado con exito", N.Html)
+            Assert.Equal("9400", DB.ObtienePrimerDato("Select IDTipoContenedor From Conjunto Where IDConjunto = 'D7T1'"))
+            Assert.Equal("Ajuste por edición de pallet: D7T1", DB.ObtienePrimerDato("Select Observacion From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
+            Dim Lineas As New List(Of String)
+            For Each Linea As DataRow In DB.ObtienConsulta("Select IDTipoTransaccion, Cantidad From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1' And IDProducto = 'D7P1' Order By IDTipoTransaccion").Tables(0).Rows
+                Lineas.Add(Linea(0) & " " & Linea(1))
+            Next
+            Assert.Equal("65 6, 69 6, 70 6", String.Join(", ", Lineas))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
