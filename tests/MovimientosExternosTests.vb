@@ -140,6 +140,32 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
+    ' MOV-02 mi_ControlCalidad (H2): putting pallet D7T1 in quarantine makes an internal movement
+    ' document exported to the interface tables with the pallet's 6 pieces and the new quality state.
+    <Fact>
+    Public Sub ControlCalidadSeExportaALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 9400;" & BorraTarima()
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(Tarima() & " Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (9400, 'Muestreo D7')")
+            Dim N As Navegador = Navegador.Firmado("D7ADMIN")
+            N.Abre("/LORSANIX/MovimientoInterno/mi_ControlCalidad.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "9400").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("D7T1", N.Texto)
+            N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDEstadoCalidad"), "Q").Llena(N.Nombre("txtIDMotivoControlCalidad"), "9400").Llena(N.Nombre("ddlNivelImpresion"), "1")
+            N.Clic(N.Nombre("cmdControlCalidad"))
+            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Control de calidad completado con exito con el (los) documento(s): D7M1", N.Html)
+            Assert.Equal("Q", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'D7T1'"))
+            Assert.Equal("9400", DB.ObtienePrimerDato("Select IDBodega From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1' And IDMotivoControlCalidad = 9400 And IDEstadoCalidad = 'Q' And Cantidad = 6"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' MOV-11 con_EtiquetaContenedor (H12): two new containers of warehouse 9400 take 'D7' numbers from
     ' the container sequence, are stored, and their labels go to the spool folder in one file.
     <Fact>

@@ -1,0 +1,62 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.mi_ControlCalidad" %>
+<html>
+<head><title>mi_ControlCalidad</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:TextBox id="txtIDBodega" runat="server" />
+    <asp:TextBox id="txtNombreBodega" runat="server" />
+    <asp:TextBox id="txtIDCompania" runat="server" />
+    <asp:TextBox id="txtNombreCompania" runat="server" />
+    <asp:TextBox id="txtIDConjunto" runat="server" />
+    <asp:TextBox id="txtDocumentoIngreso" runat="server" />
+    <asp:TextBox id="txtDocumentoReferencia" runat="server" />
+    <asp:TextBox id="txtIDProducto" runat="server" />
+    <asp:TextBox id="txtNombreProducto" runat="server" />
+    <asp:TextBox id="txtIDUbicacion" runat="server" />
+    <asp:TextBox id="txtLoteInterno" runat="server" />
+    <asp:TextBox id="txtObservacion" runat="server" />
+    <asp:CheckBox id="chkAsigAll" runat="server" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True">
+        <Columns>
+            <asp:BoundColumn DataField="IDConjunto" SortExpression="IDConjunto" />
+            <asp:BoundColumn DataField="IDProducto" SortExpression="IDProducto" />
+            <asp:BoundColumn DataField="NombreProducto" />
+            <asp:BoundColumn DataField="IDUbicacion" SortExpression="IDUbicacion" />
+            <asp:BoundColumn DataField="IDEstadoCalidad" SortExpression="IDEstadoCalidad" />
+            <asp:BoundColumn DataField="LoteInterno" SortExpression="LoteInterno" />
+            <asp:BoundColumn DataField="LoteFabricante" />
+            <asp:BoundColumn DataField="LoteProveedor" />
+            <asp:BoundColumn DataField="Cantidad" />
+            <asp:TemplateColumn><ItemTemplate> <asp:TextBox id="txtCantidadCalidad" runat="server" /></ItemTemplate></asp:TemplateColumn>
+            <asp:TemplateColumn><ItemTemplate> <asp:CheckBox id="chkAsig" runat="server" /></ItemTemplate></asp:TemplateColumn>
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" />
+    <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
+    <input type="submit" value="cmdConjunto" id="cmdConjunto" runat="server" />
+    <input type="submit" value="cmdDocumentoReferencia" id="cmdDocumentoReferencia" runat="server" />
+    <input type="submit" value="cmdProducto" id="cmdProducto" runat="server" />
+    <input type="submit" value="cmdUbicacion" id="cmdUbicacion" runat="server" />
+    <input type="submit" value="cmdLoteInterno" id="cmdLoteInterno" runat="server" />
+    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
+    <input type="submit" value="cmdObservacion" id="cmdObservacion" runat="server" />
+    <input type="submit" value="Button3" id="Button3" runat="server" />
+    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
+    <input type="submit" value="cmdControlCalidad" id="cmdControlCalidad" runat="server" />
+    <asp:TextBox id="txtNombreEstadoCalidad" runat="server" />
+    <asp:TextBox id="txtIDEstadoCalidad" runat="server" />
+    <input type="submit" value="cmdEstadoCalidad" id="cmdEstadoCalidad" runat="server" />
+    <asp:TextBox id="txtIDMotivoControlCalidad" runat="server" />
+    <asp:TextBox id="txtNombreMotivoControlCalidad" runat="server" />
+    <input type="submit" value="cmdMotivoControlCalidad" id="cmdMotivoControlCalidad" runat="server" />
+    <asp:TextBox id="txtConfirma" runat="server" />
+    <asp:DropDownList id="ddlNivelImpresion" runat="server" />
+    <input type="submit" value="cmdEdoCalidad" id="cmdEdoCalidad" runat="server" />
+    <asp:TextBox id="txtNombreEdoCalidad" runat="server" />
+    <asp:TextBox id="txtIDEdoCalidad" runat="server" />
+    <asp:TextBox id="txtLoteProveedor" runat="server" />
+    <asp:TextBox id="txtLoteFabricante" runat="server" />
+</form>
+</body>
+</html>
