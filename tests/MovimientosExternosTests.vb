@@ -2,6 +2,7 @@ Imports System.Configuration
 Imports System.Collections.Generic
 Imports System.Data
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' Movement, container and inventory jobs with an outside need (HOSTS.md H2 interface tables, H12 label
@@ -63,8 +64,9 @@ Public Class MovimientosExternosTests
             " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
             " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
             " Values (1, 'D7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', '1', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDOrigen, DocumentoReferencia, FechaDocumento)" &
-            " Values ('D7DI1', 9400, 1, 1, 3, NULL, 'REF-D7', '2024-01-01');" &
+            " Insert Into Origen (IDOrigen, IDCompania, Nombre, RazonSocial) Values ('D7O', 1, 'Proveedor D7', 'Proveedor D7');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+            " Values ('D7DI1', 9400, 1, 1, 3, 2, 'D7O', 1, 'REF-D7', '2024-01-01');" &
             " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
             " IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
             " Values ('D7T1', 1, 'D7P1', 9400, 9400, 'A', 1, 'PZA', 6, 2, 5, 'D7DI1', 1, 'D7L1', 'LP1', 'LF1', '2030-01-01', '2030-01-01', '2024-01-01', 1);" &
@@ -80,6 +82,7 @@ Public Class MovimientosExternosTests
             " Delete From TipoProducto Where IDTipoProducto = 9400; Delete From LineaVenta Where IDLineaVenta = 9400; Delete From UnidadProducto Where IDUnidadProducto = 'D7U';" &
             " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9400; Delete From Caducidad Where IDCaducidad = 9400;" &
             " Delete From Producto Where IDCompania = 1 And IDProducto = 'D7P1'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'D7P1'; Delete From DocumentoIngreso Where IDDocumentoIngreso = 'D7DI1';" &
+            " Delete From Origen Where IDOrigen = 'D7O';" &
             " Delete From Conjunto Where IDBodega = 9400; Delete From InventarioBodega Where IDBodega = 9400; Delete From SecuenciaMovimientoInterno Where IDBodega = 9400;" &
             " Delete From DocumentoMovimientoInterno Where IDBodega = 9400; Delete From MovimientoInternoExportacion Where IDBodega = 9400;" &
             " Delete From DoctoMovtoInternoExportacion Where IDBodega = 9400; Delete From TransConjunto Where IDBodega = 9400;" &
@@ -137,6 +140,60 @@ Public Class MovimientosExternosTests
             Assert.Equal("65 6, 69 6, 70 6", String.Join(", ", Lineas))
         Finally
             DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' Receipt type 1 of warehouse 9400 prints pallet labels (level 2, pallet) with template 9402:
+    ' pallet id, product and quantity.
+    Private Shared Function EtiquetaConjunto() As String
+        Return " " & "Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, IDCondicionIngreso, " &
+            "IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, " &
+            "SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, SolicitaFacturaOriginal, " &
+            "SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, " &
+            "VerificaLoteFabricante, VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, VerificaFechaCaducidad, UbicacionAutomatica, " &
+            "ConfirmacionAutomatica, PesarProducto, DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, DiasCaducidad, " &
+            "IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, " &
+            "VerificaCantidad, AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, FactorCaducidad, AplicaFactorCaducidad," &
+            " PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, " &
+            "SolicitaEstadoCalidadDetalle, SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, SolicitaPedimento, " &
+            "SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, " &
+            "IDTipoIngresoExportacion, ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, VerificaReciboPC, FactorIngreso, " &
+            "AplicaFactorIngreso) Values (9400, 1, 1, 'A', 1, 2, 3, 9402, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, " &
+            "'A', 'SI', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', " &
+            "0, 'NO', 0, 'NO');" &
+            Plantilla(9402, 8, "IDConjunto", "^FD", "IDProducto", "^FP", "Cantidad", "^FQ")
+    End Function
+
+    ' MOV-04 mi_DivisionConjunto (H12): splitting 2 pieces off pallet D7T1 makes pallet D7T2 and writes
+    ' its pallet label to the spool folder.
+    <Fact>
+    Public Sub DivisionDeTarimaDejaLaEtiquetaEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Archivo As String = Etiquetas & "D7ADMINConjunto94020.txt"
+        Dim Limpia As String = "Delete From ConfiguracionIngreso Where IDBodega = 9400; Delete From SecuenciaConjunto Where IDBodega = 9400;" &
+            " Delete From SecuenciaLote Where IDBodega = 9400; Delete From Lote Where IDLote Like 'D7%';" & BorraTarima()
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery(Tarima() & EtiquetaConjunto() &
+                " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9400, 1, 9400, 1, '2024-01-01', 'D7T', 0);" &
+                " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9400, 1, 9400, 0, '2024-01-01', 'D7N', 0)")
+            Dim N As Navegador = Navegador.Firmado("D7ADMIN")
+            N.Abre("/LORSANIX/MovimientoInterno/mi_DivisionConjunto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "9400").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("D7T1", N.Texto)
+            N.Clic(Regex.Match(N.Html, "name=""(DGDatos\$[^""]+)"" value=""Seleccionar""").Groups(1).Value, "Seleccionar")
+            N.Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlNivelImpresion"), "2").Clic(N.Nombre("cmdDividir"))
+            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Division de pallet completado con exito", N.Html)
+            Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T1'"))
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T2'"))
+            Assert.Equal("^FDD7T2" & vbCrLf & "^FPD7P1" & vbCrLf & "^FQ2" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
         End Try
     End Sub
 
