@@ -143,9 +143,9 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' Receipt type 1 of warehouse 9400 prints pallet labels (level 2, pallet) with template 9402:
-    ' pallet id, product and quantity.
-    Private Shared Function EtiquetaConjunto() As String
+    ' Receipt type 1 of warehouse 9400 prints pallet labels (level 2, pallet) with template 9402 (pairs
+    ' of field and prefix).
+    Private Shared Function EtiquetaConjunto(ByVal ParamArray Lineas As String()) As String
         Return " " & "Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, IDCondicionIngreso, " &
             "IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, " &
             "SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, SolicitaFacturaOriginal, " &
@@ -162,7 +162,7 @@ Public Class MovimientosExternosTests
             "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, " &
             "'A', 'SI', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', " &
             "0, 'NO', 0, 'NO');" &
-            Plantilla(9402, 8, "IDConjunto", "^FD", "IDProducto", "^FP", "Cantidad", "^FQ")
+            Plantilla(9402, 8, Lineas)
     End Function
 
     ' MOV-04 mi_DivisionConjunto (H12): splitting 2 pieces off pallet D7T1 makes pallet D7T2 and writes
@@ -177,7 +177,7 @@ Public Class MovimientosExternosTests
         DB.EjecutaQuery(Limpia)
         File.Delete(Archivo)
         Try
-            DB.EjecutaQuery(Tarima() & EtiquetaConjunto() &
+            DB.EjecutaQuery(Tarima() & EtiquetaConjunto("IDConjunto", "^FD", "IDProducto", "^FP", "Cantidad", "^FQ") &
                 " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9400, 1, 9400, 1, '2024-01-01', 'D7T', 0);" &
                 " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9400, 1, 9400, 0, '2024-01-01', 'D7N', 0)")
             Dim N As Navegador = Navegador.Firmado("D7ADMIN")
@@ -191,6 +191,36 @@ Public Class MovimientosExternosTests
             Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("2", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T2'"))
             Assert.Equal("^FDD7T2" & vbCrLf & "^FPD7P1" & vbCrLf & "^FQ2" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+
+    ' MOV-05 mi_ModificaArmado (H12): giving pallet D7T1 the product's build of 3 boxes of 4 stores it
+    ' and writes the pallet's new label to the spool folder.
+    <Fact>
+    Public Sub CambioDeArmadoDejaLaEtiquetaEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Archivo As String = Etiquetas & "D7ADMINConjunto94020.txt"
+        Dim Limpia As String = "Delete From ConfiguracionIngreso Where IDBodega = 9400; Delete From Armado Where IDArmado = 9400;" & BorraTarima()
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery(Tarima() & EtiquetaConjunto("IDConjunto", "^FD", "CajaXConjunto", "^FC", "UnidadXCaja", "^FU") &
+                " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto, PesoContenedor, LargoContenedor, AnchoContenedor, AltoContenedor, VolumenContenedor, TiempoCarga, TiempoDescarga)" &
+                " Values (9400, 1, 'D7P1', 3, 4, 1, 0, 0, 0, 0, 0, 0, 0)")
+            Dim N As Navegador = Navegador.Firmado("D7ADMIN")
+            N.Abre("/LORSANIX/MovimientoInterno/mi_ModificaArmado.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "9400").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("D7T1", N.Texto)
+            N.Clic(Regex.Match(N.Html, "name=""(DGDatos\$[^""]+)"" value=""Seleccionar""").Groups(1).Value, "Seleccionar")
+            N.Llena(N.Nombre("ddlNivelImpresion"), "2").Clic(N.Nombre("cmdModificar"))
+            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Modificacion de armado del pallet completado con exito", N.Html)
+            Assert.Equal("3 4", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, ' ', UnidadXCaja) From Conjunto Where IDConjunto = 'D7T1'"))
+            Assert.Equal("^FDD7T1" & vbCrLf & "^FC3" & vbCrLf & "^FU4" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Archivo)
