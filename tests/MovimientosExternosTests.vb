@@ -253,6 +253,36 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
+    ' INV-09 Rep_InventarioMecalux (H2): pallet D7T1, in shrinkage (ME) while an open outbound line
+    ' asks for 5 pieces of its product, is listed; accepting it returns it to approved stock with an
+    ' internal movement document exported to the interface tables.
+    <Fact>
+    Public Sub InventarioMecaluxRegresaCalidadYSeExportaALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DetalleSalida Where IDDocumentoSalida = 'D7DS1'; Delete From Armado Where IDArmado = 9401;" & BorraTarima()
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(Tarima() & " Update Conjunto Set IDEstadoCalidad = 'ME' Where IDConjunto = 'D7T1';" &
+                " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
+                " Values (9400, 1, 'D7P1', -1, 'ME', 'GENERICO', -1, -1, 0, 6);" &
+                " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad) Values ('D7T1', '2024-01-02', 'D7ADMIN', 1, 1, 'D7P1', 9400, 6, 'A');" &
+                " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (9401, 1, 'D7P1', 2, 5, 1);" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadImportada, CantidadRequerida) Values ('D7DS1', 1, 0, 1, 'D7P1', 5, 5)")
+            Dim N As Navegador = Navegador.Firmado("D7ADMIN")
+            N.Abre("/LORSANIX/Reportes/Rep_InventarioMecalux.aspx")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("D7T1", N.Texto)
+            N.Llena(Regex.Match(N.Html, "D7T1.*?name=""(DGDatos\$[^""]+\$chkAsig)""", RegexOptions.Singleline).Groups(1).Value, "on").Clic(N.Nombre("btnAceptar"))
+            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Traspaso Interno Estado de Calidad completado con éxito con el (los) documento(s): D7M1", N.Html)
+            Assert.Equal("A", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'D7T1'"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1' And IDEstadoCalidad = 'A' And Cantidad = 6"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' MOV-11 con_EtiquetaContenedor (H12): two new containers of warehouse 9400 take 'D7' numbers from
     ' the container sequence, are stored, and their labels go to the spool folder in one file.
     <Fact>
