@@ -105,7 +105,7 @@ Public Class MovimientosExternosTests
             Assert.Contains("D7T1", N.Texto)
             N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("rblTipoAjuste"), "1").Llena(N.Nombre("txtCantidad"), "4")
             N.Llena(N.Nombre("ddlClaseMotivoAjuste"), "1").Llena(N.Nombre("txtIDMotivoAjuste"), "9400").Clic(N.Nombre("cmdAjustar"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Ajuste completado con exito con el documento interno: D7M1", N.Html)
             Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("9400", DB.ObtienePrimerDato("Select IDBodega From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
@@ -129,7 +129,7 @@ Public Class MovimientosExternosTests
             N.Abre("/LORSANIX/MovimientoInterno/mi_ModificaConjunto.aspx?IDBodega=9400")
             Assert.Contains("D7T1", N.Texto)
             N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDTipoContenedor"), "9400").Clic(N.Nombre("cmdEditar"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Edicion completado con exito", N.Html)
             Assert.Equal("9400", DB.ObtienePrimerDato("Select IDTipoContenedor From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("Ajuste por edición de pallet: D7T1", DB.ObtienePrimerDato("Select Observacion From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
@@ -186,7 +186,7 @@ Public Class MovimientosExternosTests
             Assert.Contains("D7T1", N.Texto)
             N.Clic(Regex.Match(N.Html, "name=""(DGDatos\$[^""]+)"" value=""Seleccionar""").Groups(1).Value, "Seleccionar")
             N.Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlNivelImpresion"), "2").Clic(N.Nombre("cmdDividir"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Division de pallet completado con exito", N.Html)
             Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("2", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T2'"))
@@ -217,7 +217,7 @@ Public Class MovimientosExternosTests
             Assert.Contains("D7T1", N.Texto)
             N.Clic(Regex.Match(N.Html, "name=""(DGDatos\$[^""]+)"" value=""Seleccionar""").Groups(1).Value, "Seleccionar")
             N.Llena(N.Nombre("ddlNivelImpresion"), "2").Clic(N.Nombre("cmdModificar"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Modificacion de armado del pallet completado con exito", N.Html)
             Assert.Equal("3 4", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, ' ', UnidadXCaja) From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("^FDD7T1" & vbCrLf & "^FC3" & vbCrLf & "^FU4" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
@@ -243,7 +243,7 @@ Public Class MovimientosExternosTests
             Assert.Contains("D7T1", N.Texto)
             N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDEstadoCalidad"), "Q").Llena(N.Nombre("txtIDMotivoControlCalidad"), "9400").Llena(N.Nombre("ddlNivelImpresion"), "1")
             N.Clic(N.Nombre("cmdControlCalidad"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Control de calidad completado con exito con el (los) documento(s): D7M1", N.Html)
             Assert.Equal("Q", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("9400", DB.ObtienePrimerDato("Select IDBodega From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
@@ -274,10 +274,43 @@ Public Class MovimientosExternosTests
             N.Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Contains("D7T1", N.Texto)
             N.Llena(Regex.Match(N.Html, "D7T1.*?name=""(DGDatos\$[^""]+\$chkAsig)""", RegexOptions.Singleline).Groups(1).Value, "on").Clic(N.Nombre("btnAceptar"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Traspaso Interno Estado de Calidad completado con éxito con el (los) documento(s): D7M1", N.Html)
             Assert.Equal("A", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'D7T1'"))
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1' And IDEstadoCalidad = 'A' And Cantidad = 6"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' INV-02 inv_CierreInventarioCiclico (H2): closing the cyclic count of location 9400, where 4 pieces
+    ' of D7P1 were counted against 6 in the system, takes 2 pieces off pallet D7T1 with an internal
+    ' movement document exported to the interface tables.
+    <Fact>
+    Public Sub CierreInventarioCiclicoSeExportaALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From ConfiguracionIngreso Where IDBodega = 9400; Delete From UbicacionInventario Where IDBodega = 9400;" &
+            " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'D7P1';" &
+            " Delete From UbicacionProductoInventario Where IDBodega = 9400; Delete From UbicacionProductoInventarioSis Where IDBodega = 9400;" & BorraTarima()
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(Tarima() & EtiquetaConjunto("IDConjunto", "^FD") &
+                " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
+                " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'D7P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+                " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (9400, 9400, 10);" &
+                " Insert Into UbicacionProductoInventario (IDBodega, IDUbicacion, IDCompania, IDProducto, FechaCaducidad, LoteProveedor, LoteFabricante, IDEstadoInventario, Cantidad, CajaXConjunto, UnidadXCaja)" &
+                " Values (9400, 9400, 1, 'D7P1', '2030-01-01', 'LP1', 'LF1', 10, 4, '2', '5');" &
+                " Insert Into UbicacionProductoInventarioSis (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad, LoteProveedor, LoteFabricante, FechaCaducidad, CajaXConjunto, UnidadXCaja)" &
+                " Values (9400, 9400, 1, 'D7P1', 10, 6, 'LP1', 'LF1', '2030-01-01', 2, 5)")
+            Dim N As Navegador = Navegador.Firmado("D7ADMIN")
+            N.Abre("/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx?IDBodega=9400&IDTipoIngreso=1&IDOrigen=D7O")
+            Assert.Contains("Bodega D7", N.Texto)
+            N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Cierre de inventario ciclico completado con exito", N.Html)
+            Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'D7T1'"))
+            Assert.Equal("D7P1 2", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'D7M1'"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -301,7 +334,7 @@ Public Class MovimientosExternosTests
             Dim N As Navegador = Navegador.Firmado("D7ADMIN")
             N.Abre("/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx")
             N.Llena(N.Nombre("txtIDBodega"), "9400").Llena(N.Nombre("txtIDTipoContenedor"), "1").Llena(N.Nombre("txtNumeroEtiquetas"), "2").Clic(N.Nombre("cmdAceptar"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Generacion de etiqueta de contenedor completado con exito", N.Html)
             Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Contenedor Where IDBodega = 9400 And IDContenedor In ('D71', 'D72')"))
             Assert.Equal("^XA" & vbCrLf & "^FDD71" & vbCrLf & "^FTTarima" & vbCrLf & "^XA" & vbCrLf & "^FDD72" & vbCrLf & "^FTTarima" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
@@ -328,7 +361,7 @@ Public Class MovimientosExternosTests
             Dim N As Navegador = Navegador.Firmado("D7ADMIN")
             N.Abre("/LORSANIX/Inventario/inv_EtiquetaInventarioInicial.aspx")
             N.Llena(N.Nombre("txtIDBodega"), "9400").Llena(N.Nombre("txtNumeroEtiquetas"), "2").Clic(N.Nombre("cmdAceptar"))
-            File.WriteAllText("/tmp/d7_" & N.Pagina.Replace("/", "_") & ".html", N.Html & N.ErrorServidor) : Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Generacion de etiqueta de inventario inicial completado con exito", N.Html)
             Assert.Equal("^FDD741" & vbCrLf & "^FTInicial" & vbCrLf & "^FDD742" & vbCrLf & "^FTInicial" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
         Finally
