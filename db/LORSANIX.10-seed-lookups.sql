@@ -182,6 +182,7 @@ INSERT INTO dbo.TipoBackOrder (IDTipoBackOrder, Nombre) VALUES (4, 'Partidas Com
 GO
 -- ra_ExtraccionProduccionAMP's first form lists the container types and fails on none.
 INSERT INTO dbo.TipoContenedor (IDTipoContenedor, Nombre) VALUES (1, 'Tarima');
+-- Stock rows (InventarioBodega) of products without container criteria use the generic type -1 (Ajuste_Class TipoContenedor.Generico).
 INSERT INTO dbo.TipoContenedor (IDTipoContenedor, Nombre) VALUES (-1, 'Generico');
 GO
 INSERT INTO dbo.TipoCubicacion (IDTipoCubicacion, Nombre) VALUES (1, 'Peso');
