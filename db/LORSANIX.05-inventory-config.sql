@@ -573,6 +573,7 @@ CREATE TABLE dbo.InventarioInicial (
 )
 GO
 CREATE TABLE dbo.InventarioKardex (
+    IDCompania bigint,
     idproducto varchar(50)
 )
 GO

@@ -128,6 +128,35 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
+    ' PRD-19: the uploaded CSV is kept in strRutaTemp and applied: the old product's stock moves to
+    ' the new code, divided by the row's factor, and the old product is gone.
+    <Fact>
+    Public Sub CambioDeIDProductoAplicaElCsvSubido()
+        If EnOtroDominio() Then Return
+        Dim Subido As String = ConfigurationSettings.AppSettings("strRutaTemp") & "A7Cambio.csv"
+        Dim Linea As String = "1,A7VIEJO,A7NUEVO,Caja de seis,,,6,10,2,,2"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Producto Where IDCompania = 1 And IDProducto In ('A7VIEJO', 'A7NUEVO');" &
+            " Delete From UbicacionProductoInventario Where IDCompania = 1 And IDProducto In ('A7VIEJO', 'A7NUEVO')"
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery("Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'A7VIEJO', 'Pieza');" &
+                " Insert Into UbicacionProductoInventario (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad) Values (1, 9100, 1, 'A7VIEJO', 1, 12)")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Catalogos/CambiarIDProducto.aspx")
+            N.Sube(N.Nombre("cmdEjecuta"), N.Nombre("File1"), "A7Cambio.csv", Linea)
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("EXITO, 1 productos modificados.", N.Html)
+            Assert.Equal(Linea, File.ReadAllText(Subido))
+            Assert.Equal("Caja de seis", DB.ObtienePrimerDato("Select Nombre From Producto Where IDCompania = 1 And IDProducto = 'A7NUEVO'"))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Producto Where IDCompania = 1 And IDProducto = 'A7VIEJO'"))
+            Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From UbicacionProductoInventario Where IDCompania = 1 And IDProducto = 'A7NUEVO'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Subido)
+        End Try
+    End Sub
+
     ' PRD-18: the ticked product's label, built from the label its warehouse configuration names,
     ' is written as a text file to strRutaEtiqueta for the outside spooler.
     <Fact>
