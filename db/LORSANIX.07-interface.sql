@@ -129,7 +129,8 @@ GO
 CREATE TABLE dbo.DetalleCargaExportacion (
     IDCarga varchar(50),
     EtiquetaMaestra varchar(50),
-    IDEstadoInterfaz int
+    IDEstadoInterfaz int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DetalleImportacionXML (
