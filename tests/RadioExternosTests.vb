@@ -30,6 +30,40 @@ Public Class RadioExternosTests
         Return N.Clic(N.Nombre("cmdAceptaDatos"))
     End Function
 
+    ' One pallet G7C1 of 10 pieces of product G7P at location 9701 of warehouse 1 (company 1, approved).
+    Private Const QuitaPallet As String = "Delete From Nave Where IDBodega = 1 And IDNave = 9701; Delete From Area Where IDBodega = 1 And IDNave = 9701;" &
+        " Delete From Sector Where IDBodega = 1 And IDNave = 9701; Delete From Pasillo Where IDBodega = 1 And IDNave = 9701;" &
+        " Delete From Lado Where IDBodega = 1 And IDNave = 9701; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (9701, 9702);" &
+        " Delete From Volumen Where IDVolumen = 9701; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9701;" &
+        " Delete From Producto Where IDCompania = 1 And IDProducto = 'G7P'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'G7P';" &
+        " Delete From InventarioBodega Where IDProducto = 'G7P'; Delete From Conjunto Where IDProducto = 'G7P'; Delete From DocumentoIngreso Where IDDocumentoIngreso = 'G7DI1';" &
+        " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto = 'G7P');" &
+        " Delete From TransConjunto Where IDProducto = 'G7P'; Delete From HistTransConjunto Where IDProducto = 'G7P';" &
+        " Delete From ConjuntoTarea Where IDConjunto Like 'G7%'; Delete From MovimientoInternoExportacion Where IDProducto = 'G7P'"
+
+    Private Shared Sub CreaPallet()
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(QuitaPallet)
+        DB.EjecutaQuery("Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9701, 'Nave G7');" &
+            " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9701, 1, 'Area G7');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9701, 1, 1, 'Sector G7');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9701, 1, 1, 'G7', 'Pasillo G7');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9701, 1, 1, 'G7', 1);" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (9701, 1);" &
+            " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9701, 'Grupo G7');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9701, 9701, 1, 1, 'G7', 1, 1, 9701, 9701, 1, 1, 2, 1, 1, 10, 'G7-01-01');" &
+            " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen, Peso) Values (1, 'G7P', 'Jabon G7', 1, 1);" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio," &
+            " AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion, PorcentajeSurtidoAdicional, SurtidoConCajas," &
+            " SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+            " Values (1, 'G7P', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario) Values (1, 1, 'G7P', -1, 'A', 'GENERICO', -1, -1, 0, 10);" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso) Values ('G7DI1', 1, 1, 1);" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, IDUnidadMedida, LoteInterno, IDDocumentoIngreso, IDDetalleIngreso)" &
+            " Values ('G7C1', 1, 'G7P', 1, 9701, 'A', 10, 1, 1, 10, 'PZA', 'G7L1', 'G7DI1', 1)")
+    End Sub
+
     ' RF-24 ra_ConsultaEtiquetaEmpaque: the packing labels scanned for a shipment, on closing, go to the
     ' label spool folder as the shipment's packing list.
     <Fact>
@@ -88,6 +122,37 @@ Public Class RadioExternosTests
             Assert.Equal("G7CAR20", DB.ObtienePrimerDato("Select IDEmbarque From CargaEmbarque Where EtiquetaMaestra = 'G7EM20B' And IDEstadoCarga = 2 And IDUsuario = 'G7OPERADOR'"))
         Finally
             DB.EjecutaQuery(Limpia & ";" & QuitaOperador)
+        End Try
+    End Sub
+
+    ' RF-16 ra_SurtidoAjuste: a pick of 4 from a pallet at a location adjusts the pallet down and sends
+    ' the internal-movement document to the interface DB (H2) as a MovimientoInternoExportacion row.
+    <Fact>
+    Public Sub SurtidoAjusteExportaElMovimientoInterno()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Try
+            CreaPallet()
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/SalidaManual/ra_SurtidoAjuste.aspx")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("txtUbicacionID"), "9701").Clic(N.Nombre("cmdAceptaUbicacion"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Jabon G7", N.Texto)
+            N.Clic(N.Nombre("olProductos"), "s0")
+            N.Clic(N.Nombre("olProductos"), "c0:Surtir")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("G7C1", N.Texto)
+            N.Clic(N.Nombre("olConjuntos"), "s0")
+            N.Clic(N.Nombre("olConjuntos"), "c0:Registrar")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaSurtido"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Texto.Contains("Exito en el surtido del producto"), N.Texto)
+            Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'G7C1'"))
+            Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'G7P' And IDBodega = 1 And IDEstadoInterfaz = 1"))
+        Finally
+            DB.EjecutaQuery(QuitaPallet & ";" & QuitaOperador)
         End Try
     End Sub
 End Class

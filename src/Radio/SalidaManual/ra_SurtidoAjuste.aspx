@@ -5,9 +5,10 @@
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductos" runat="server" OnItemCommand="olProductos_command" OnShowItemCommands="addCommand" />
-      <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" OnShowItemCommands="addCommandRegistro" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsultaConjunto" runat="server">
   <mobile:Panel id="PanelConsultaTarima" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" OnShowItemCommands="addCommandRegistro" />
@@ -29,12 +30,8 @@
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaSurtido" runat="server" OnClick="cmdAceptaSurtido_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaSurtido" runat="server" OnClick="cmdCancelaSurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
-</mobile:Form>
-<mobile:Form id="frmConsultaConjunto" runat="server">
 </mobile:Form>
 <mobile:Form id="frmRegistraSurtido" runat="server">
   <mobile:Panel id="PanelRegistraSurtido" runat="server">
@@ -44,6 +41,8 @@
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
       <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Command id="cmdAceptaSurtido" runat="server" OnClick="cmdAceptaSurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaSurtido" runat="server" OnClick="cmdCancelaSurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
