@@ -155,4 +155,36 @@ Public Class RadioExternosTests
             DB.EjecutaQuery(QuitaPallet & ";" & QuitaOperador)
         End Try
     End Sub
+
+    ' RF-23 ra_EmpaqueSurtido: printing a packing label takes a new packing number, records it and leaves
+    ' the label, from the company's packing template, in the label spool folder.
+    <Fact>
+    Public Sub EmpaqueSurtidoImprimeLaEtiquetaDeEmpaque()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & "G7OPERADOREmpaque97230.txt"
+        Dim DB As New DBNew_Class
+        Dim Plantilla As String = DB.ObtienePrimerDato("Select IDEtiquetaEmpaque From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+        Dim Limpia As String = "Delete From Etiqueta Where IDEtiqueta = 9723; Delete From DetalleEtiqueta Where IDEtiqueta = 9723"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set IDEtiquetaEmpaque = 9723 Where IDBodega = 1 And IDCompania = 1;" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9723, 'Empaque G7', 3, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9723, 1, NULL, 'SI', '^XA');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9723, 2, 'EtiquetaMaestra', 'SI', '^FD')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido.aspx")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Clic(N.Nombre("cmdImprimeEtiEmpaque"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Dim Folio As String = System.Text.RegularExpressions.Regex.Match(File.ReadAllText(Archivo), "^\^XA\r\n\^FD(P\d+)\r\n\r\n$").Groups(1).Value
+            Assert.NotEqual("", Folio)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select IDBodega From EtiquetaEmpaque Where EtiquetaEmpaque = '" & Folio & "'"))
+            DB.EjecutaQuery("Delete From EtiquetaEmpaque Where EtiquetaEmpaque = '" & Folio & "'")
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set IDEtiquetaEmpaque = " & Plantilla & " Where IDBodega = 1 And IDCompania = 1")
+            DB.EjecutaQuery(Limpia & ";" & QuitaOperador)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
