@@ -187,4 +187,63 @@ Public Class RadioExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+
+    ' RF-13 ra_Surtido: a picker who left the picking task at the dock confirmation (the page resumes the
+    ' user's form) confirms the dock; the picked goods are placed there and the master label's picking
+    ' list goes to the label spool folder.
+    <Fact>
+    Public Sub SurtidoConfirmaAndenYDejaLaListaDeSurtido()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & "G7OPERADOREmpaque01.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From RegistroSurtido Where EtiquetaMaestra = 'G7EM13'; Delete From DetalleEmbarque Where IDEmbarque = 'G7EMB13';" &
+            " Delete From Embarque Where IDEmbarque = 'G7EMB13'; Delete From Anden Where IDBodega = 1 And IDAnden = 9713;" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida = 'G7DS13'; Delete From DetalleSalida Where IDDocumentoSalida = 'G7DS13'; Delete From Destino Where IDDestino = 'G7D13'; Delete From Zona Where IDZona = 9713;" &
+            " Delete From TipoSalida Where IDTipoSalida = 9713; Delete From ConfiguracionSurtido Where IDTipoSalida = 9713;" &
+            " Delete From TransConjunto Where IDDocumentoSalida = 'G7DS13'; Delete From CargaEmbarque Where EtiquetaMaestra = 'G7EM13';" &
+            " Delete From DetalleTareaSurtido Where IDTarea = 'G7T13'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            CreaPallet()
+            DB.EjecutaQuery("Insert Into Zona (IDZona, Nombre) Values (9713, 'Zona G7');" &
+                " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial) Values ('G7D13', 1, 4, 3, 9713, 'Tienda G7', 'Tienda G7');" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9713, 'Salida G7');" &
+                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, Empaque, ImprimirListaSurtido) Values (1, 1, 9713, 'SI', 'SI');" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('G7DS13', 1, 1, 9713, 'G7D13');" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, CantidadRequerida, CantidadSurtida) Values ('G7DS13', 1, 0, 1, 'G7P', 'G7EMB13', 1, 4, 4);" &
+                " Insert Into Anden (IDBodega, IDAnden, Nombre, IDEstadoAnden, IDBloqueo) Values (1, 9713, 'Anden G7', 1, 1);" &
+                " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania) Values ('G7EMB13', 1, 1);" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque, IDTipoAgrupacion, IDEstadoSurtido) Values ('G7EMB13', 1, 1, 9713, 4, 1, 1);" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDUsuario, IDEquipo, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDConjunto)" &
+                " Values ('G7DS13', 1, 0, 1, 'G7P', 'G7OPERADOR', 1, 'G7EMB13', 1, 1, 4, 1, 'G7EM13', 'G7C1');" &
+                " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDTipoMovimiento, IDEstadoTarea, IDProducto, IDEstadoCalidad, IDTipoContenedor, Lote, IDTipoLote, UnidadXCaja, CajaXConjunto, CantidadRequerida, CantidadPresurtida, CantidadSurtida," &
+                " IDUsuario, IDEquipo, IDDocumentoSalida, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, IDConjunto, IDUbicacionOrigen, IDUbicacionDestino, IDAnden, AplicaSurtidoConsolidado, EtiquetaMaestra)" &
+                " Values ('G7T13', 1, 1, 2, 5, 'G7P', 'A', 1, 'G7L1', 'L', 1, 10, 4, 0, 4, 'G7OPERADOR', 1, 'G7DS13', 'G7EMB13', 1, 1, 'G7C1', 9701, 9701, 9713, 'NO', 'G7EM13');" &
+                " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDDocumentoSalida, IDCompania, IDProducto, IDBodega, Cantidad) Values ('G7C1', Now(), 'G7OPERADOR', 5, 'G7DS13', 1, 'G7P', 1, 4)")
+            Dim N As Navegador = FirmaRF()
+            DB.EjecutaQuery("Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'URL', '/LORSANIX/Radio/TareaAutomatica/ra_Surtido.aspx');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'FormaActual', 'frmConfirmacionAnden');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDBodega', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDRol', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDEquipo', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'TipoDestino', 'Anden');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDAnden', '9713');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDTarea', 'G7T13');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'EtiquetaMaestra', 'G7EM13')")
+            N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_Surtido.aspx?tipoEmb=Doc")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("etiqueta maestra G7EM13", N.Texto)
+            N.Llena(N.Nombre("txtAndenConf"), "9713").Clic(N.Nombre("cmdConfirmaAnden"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("no hay tareas de surtido", N.Texto)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'G7EM13' And IDAnden = 9713"))
+            Dim Lista As String = File.ReadAllText(Archivo)
+            Assert.Contains("Cliente: G7D13 Tienda G7" & vbCrLf & "Etiqueta Maestra:    G7EM13" & vbCrLf & "Documento(s) Salida: G7DS13," & vbCrLf & "Usuario: G7OPERADOR" & vbCrLf & "Anden: 9713", Lista)
+            Assert.Contains("G7P".PadRight(14) & " " & "Jabon G7".PadRight(55) & " " & "4".PadLeft(6), Lista)
+        Finally
+            DB.EjecutaQuery(Limpia & ";" & QuitaPallet & ";" & QuitaOperador)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class

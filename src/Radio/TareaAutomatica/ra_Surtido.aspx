@@ -173,7 +173,7 @@
 <mobile:Form id="frmConfirmaSalirSurtido" runat="server">
   <mobile:Panel id="PanelConfirmaSalirSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
-      <mobile:Command id="cmdConfirmaAnden" runat="server" OnClick="cmdConfirmaAnden_Click" Text="ConfirmaAnden" />
+      <mobile:Command id="cmdAceptaSalirSurtido" runat="server" OnClick="cmdAceptaSalirSurtido_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -246,7 +246,7 @@
       <mobile:Label id="lblAndenUbicacion" runat="server" />
       <mobile:Label id="lblmsgConfAnden" runat="server" />
       <mobile:Label id="lblAndenUbicacionConf" runat="server" />
-      <mobile:Command id="cmdAceptaSalirSurtido" runat="server" OnClick="cmdAceptaSalirSurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdConfirmaAnden" runat="server" OnClick="cmdConfirmaAnden_Click" Text="ConfirmaAnden" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
