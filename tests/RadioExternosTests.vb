@@ -35,11 +35,16 @@ Public Class RadioExternosTests
         " Delete From Sector Where IDBodega = 1 And IDNave = 9701; Delete From Pasillo Where IDBodega = 1 And IDNave = 9701;" &
         " Delete From Lado Where IDBodega = 1 And IDNave = 9701; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (9701, 9702);" &
         " Delete From Volumen Where IDVolumen = 9701; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9701;" &
-        " Delete From Producto Where IDCompania = 1 And IDProducto = 'G7P'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'G7P';" &
+        " Delete From ConjuntoTarea Where IDConjunto In (Select IDConjunto From Conjunto Where IDProducto = 'G7P');" &
+        " Delete From Producto Where IDCompania = 1 And IDProducto = 'G7P'; Delete From TipoProducto Where IDTipoProducto = 9701;" &
+        " Delete From LineaVenta Where IDLineaVenta = 9701; Delete From UnidadProducto Where IDUnidadProducto = 9701;" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9701; Delete From Caducidad Where IDCaducidad = 9701;" &
+        " Delete From UnidadCubicacion Where IDUnidadCubicacion = 9701; Delete From Armado Where IDArmado = 9701; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'G7P';" &
         " Delete From InventarioBodega Where IDProducto = 'G7P'; Delete From Conjunto Where IDProducto = 'G7P'; Delete From DocumentoIngreso Where IDDocumentoIngreso = 'G7DI1';" &
         " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto = 'G7P');" &
         " Delete From TransConjunto Where IDProducto = 'G7P'; Delete From HistTransConjunto Where IDProducto = 'G7P';" &
-        " Delete From ConjuntoTarea Where IDConjunto Like 'G7%'; Delete From MovimientoInternoExportacion Where IDProducto = 'G7P'"
+        " Delete From ConjuntoTarea Where IDConjunto Like 'G7%'; Delete From MovimientoInternoExportacion Where IDProducto = 'G7P';" &
+        " Delete From Lote Where IDProducto = 'G7P'; Delete From TransDetalleIngreso Where IDProducto = 'G7P'"
 
     Private Shared Sub CreaPallet()
         Dim DB As New DBNew_Class
@@ -53,7 +58,15 @@ Public Class RadioExternosTests
             " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9701, 'Grupo G7');" &
             " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
             " Values (1, 9701, 9701, 1, 1, 'G7', 1, 1, 9701, 9701, 1, 1, 2, 1, 1, 10, 'G7-01-01');" &
-            " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen, Peso) Values (1, 'G7P', 'Jabon G7', 1, 1);" &
+            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (9701, 1, 'Tipo G7');" &
+            " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9701, 'Linea G7');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values (9701, 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (9701, 1, 'Almacenaje G7');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9701, 0, 0);" &
+            " Insert Into UnidadCubicacion (IDUnidadCubicacion, Nombre) Values (9701, 'Cubicacion G7');" &
+            " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen, Peso, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta, ProductoActivo)" &
+            " Values (1, 'G7P', 'Jabon G7', 1, 1, 9701, 9701, 9701, 9701, 9701, 9701, 'NO', 'NO', 'SI');" &
+            " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja) Values (9701, 1, 'G7P', 10, 1);" &
             " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio," &
             " AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion, PorcentajeSurtidoAdicional, SurtidoConCajas," &
             " SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
@@ -244,6 +257,80 @@ Public Class RadioExternosTests
         Finally
             DB.EjecutaQuery(Limpia & ";" & QuitaPallet & ";" & QuitaOperador)
             File.Delete(Archivo)
+        End Try
+    End Sub
+
+    ' RF-06 ra_IngresoDoctoIngreso: receiving a document's line at the dock (dock, document, line, data)
+    ' creates the pallet and, with the receipt type's print level, queues its label for the automatic
+    ' label printing (ImpresionEtiquetas, read by no code of the program).
+    <Fact>
+    Public Sub IngresoDoctoIngresoEncolaLaEtiquetaDelPallet()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Anden Where IDBodega = 1 And IDAnden = 9706; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9706;" &
+            " Delete From TipoTransporte Where IDTipoTransporte = 9706; Delete From ArmadoOrigen Where IDArmado = 9701; Delete From RecepcionTransporte Where IDRecepcionTransporte = 'G7RT6';" &
+            " Delete From RecepcionDoctoIngreso Where IDRecepcionTransporte = 'G7RT6'; Delete From TipoIngreso Where IDTipoIngreso = 9706;" &
+            " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9706; Delete From Origen Where IDOrigen = 'G7O6';" &
+            " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'G7DI6'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'G7DI6';" &
+            " Delete From ImpresionEtiquetas Where Referencia = 'G7DI6'; Delete From Etiqueta Where IDEtiqueta = 9706"
+        DB.EjecutaQuery(Limpia)
+        Try
+            CreaPallet()
+            DB.EjecutaQuery("Insert Into Anden (IDBodega, IDAnden, Nombre, IDEstadoAnden, IDBloqueo) Values (1, 9706, 'Anden G7', 1, 1);" &
+                " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, 9701, 9706);" &
+                " Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre) Values (9706, 2, 'Caja G7');" &
+                " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDSubtipoRecepcion, IDEstadoRecepcion, IDEstadoOperacion, IDTipoTransporte, IDAnden)" &
+                " Values ('G7RT6', 1, 1, 1, -1, 3, 2, 9706, 9706);" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('G7RT6', 'G7DI6');" &
+                " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9706, 'Ingreso G7');" &
+                " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('G7O6', 1, 'Proveedor G7');" &
+                " Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (9701, 'G7O6');" &
+                " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso) Values ('G7DI6', 1, 1, 9706, 1, 2, 'G7O6', 3);" &
+                " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida, IDEstadoIngreso) Values ('G7DI6', 1, 'G7P', 1, 10, 0, 1);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9706, 'Pallet G7', 2, '.txt')")
+            DB.EjecutaQuery("Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+                    "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+                    "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+                    "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+                    "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+                    "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+                    "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+                    "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+                    "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+                    "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
+                    "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+                    "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+                    "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+                    "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+                    "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+                    "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+                    "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+                    "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+                    "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+                    " Values (1, 1, 9706, 'A', 1, 2, 3, 9706, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', " &
+                    "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+                    "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+                    "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+                    "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Ingreso/ra_IngresoDoctoIngreso.aspx")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDAnden"), "9706").Clic(N.Nombre("cmdAceptaAnden"))
+            Assert.Contains("G7DI6", N.Texto)
+            N.Clic(N.Nombre("olDocumentoIngreso"), "s0")
+            N.Clic(N.Nombre("olDocumentoIngreso"), "c0:Seleccionar")
+            Assert.Contains("Jabon G7", N.Texto)
+            N.Clic(N.Nombre("olDetalleIngreso"), "s0")
+            N.Clic(N.Nombre("olDetalleIngreso"), "c0:Seleccionar")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtIDEstadoCalidad"), "A").Clic(N.Nombre("cmdAceptaDatos"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDProducto = 'G7P' And IDDocumentoIngreso = 'G7DI6' And Cantidad = 10")
+            Assert.NotNull(Pallet)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From ImpresionEtiquetas Where Referencia = 'G7DI6' And IDDetalleIngreso = 1 And Valor = '," & Pallet & "'" &
+                " And IDTipoEtiqueta = 2 And IDEstadoImpresion = 1 And IDUsuario = 'G7OPERADOR' And IDNivelImpresionEtiqueta = 2 And Cantidad = 10"))
+        Finally
+            DB.EjecutaQuery(Limpia & ";" & QuitaPallet & ";" & QuitaOperador)
         End Try
     End Sub
 End Class

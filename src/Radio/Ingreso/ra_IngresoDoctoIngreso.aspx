@@ -5,9 +5,8 @@
   <mobile:Panel id="PanelSolAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDAnden" runat="server" />
-      <mobile:Command id="cmdCancelaRecepcionPorCodigo" runat="server" OnClick="cmdCancelaRecepcionPorCodigo_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaDatos" runat="server" OnClick="cmdCancelaDatos_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -26,6 +25,7 @@
         <Field DataField="NombreEstadoIngreso" />
         <Field DataField="IDCompania" />
       </mobile:ObjectList>
+      <mobile:Command id="cmdCancelaDocumentoIngreso" runat="server" OnClick="cmdCancelaDocumentoIngreso_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -34,6 +34,8 @@
     <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDetalleProducto" runat="server" />
       <mobile:ObjectList id="olDetalleIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDetalleIngreso_command" />
+      <mobile:Command id="cmdRecepcionPorCodigo" runat="server" OnClick="cmdRecepcionPorCodigo_Click" Text="RecepcionPorCodigo" />
+      <mobile:Command id="cmdCancelaDetalleIngreso" runat="server" OnClick="cmdCancelaDetalleIngreso_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -43,6 +45,8 @@
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:TextBox id="txtCantidad" runat="server" />
       <mobile:TextBox id="txtCodigo" runat="server" />
+      <mobile:Command id="cmdAceptaRecepcionPorCodigo" runat="server" OnClick="cmdAceptaRecepcionPorCodigo_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaRecepcionPorCodigo" runat="server" OnClick="cmdCancelaRecepcionPorCodigo_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -51,6 +55,7 @@
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblProductoArmado" runat="server" />
       <mobile:ObjectList id="olArmados" runat="server" OnItemCommand="olArmados_command" OnShowItemCommands="addCommandArmados" />
+      <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -75,13 +80,8 @@
       <mobile:Label id="lblNota2" runat="server" />
       <mobile:Label id="lblProductoDatos" runat="server" />
       <mobile:Label id="lblCantidad" runat="server" />
-      <mobile:Command id="cmdAceptaRecepcionPorCodigo" runat="server" OnClick="cmdAceptaRecepcionPorCodigo_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaDatos" runat="server" OnClick="cmdAceptaDatos_Click" Text="Aceptar" />
-      <mobile:Command id="cmdRecepcionPorCodigo" runat="server" OnClick="cmdRecepcionPorCodigo_Click" Text="RecepcionPorCodigo" />
-      <mobile:Command id="cmdCancelaDetalleIngreso" runat="server" OnClick="cmdCancelaDetalleIngreso_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaDocumentoIngreso" runat="server" OnClick="cmdCancelaDocumentoIngreso_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaDatos" runat="server" OnClick="cmdCancelaDatos_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
