@@ -10,7 +10,6 @@ Public Class RadioExternosTests
     Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
     ' The tests' own RF user, a copy of the seeded OPERADOR (same role, warehouse and password), so that
     ' its RF variables are its own.
-    Private Const Operador As String = "G7OPERADOR"
     Private Const QuitaOperador As String = "Delete From Usuario Where IDUsuario = 'G7OPERADOR'; Delete From UsuarioRol Where IDUsuario = 'G7OPERADOR';" &
         " Delete From UsuarioBodegaCompania Where IDUsuario = 'G7OPERADOR'; Delete From PermisoBodega Where IDUsuario = 'G7OPERADOR';" &
         " Delete From VariablesRF Where IDUsuario = 'G7OPERADOR'; Delete From Sesion Where IDUsuario = 'G7OPERADOR'"
