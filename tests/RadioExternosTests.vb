@@ -259,6 +259,47 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
+    ' RF-13 ra_Surtido (H14): for a GALVAREL company the dock form offers the sorter's view; it lists
+    ' the sorter's rows of the dock's latest shipment, from the interface database's own Embarque,
+    ' by product (its DUN14 is the sorter's barcode).
+    <Fact>
+    Public Sub SurtidoMuestraLaVistaDelSorterDelAnden()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim SubProyecto As String = Common_Class.ObtieneSubProyecto("1")
+        Dim Limpia As String = "Delete From DetalleEmbarque Where IDEmbarque = 'EMB9004'; Delete From Embarque Where IDEmbarque = 'EMB9004';" &
+            " Delete From Anden Where IDBodega = 1 And IDAnden = 9004; Delete From Producto Where IDCompania = 1 And IDProducto = 'P9004'"
+        DB.EjecutaQuery(Limpia)
+        Interfaz.EjecutaQuery("Delete From Embarque Where IDEmbarque = 'EMB9004'")
+        Try
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = 'GALVAREL' Where IDCompania = 1;" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, DUN14) Values (1, 'P9004', 'Caja sorter', '17501234569004');" &
+                " Insert Into Anden (IDBodega, IDAnden, Nombre, IDEstadoAnden, IDBloqueo) Values (1, 9004, 'Anden sorter', 1, 1);" &
+                " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania) Values ('EMB9004', 1, 1);" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque, IDTipoAgrupacion, IDEstadoSurtido) Values ('EMB9004', 1, 1, 9004, 4, 1, 1)")
+            Interfaz.EjecutaQuery("Insert Into Embarque (FechaHora, IDEmbarque, PrioridadEmbarque, IDAnden, CodigoDeBarras, CantidadRequerida, IDEstadoInterfaz, CantidadSurtida, CantidadSorter, CantidadConfirmada)" &
+                " Values (GETDATE(), 'EMB9004', 1, 9004, '17501234569004', 12, 3, 8, 5, 2)")
+            Dim N As Navegador = FirmaRF()
+            DB.EjecutaQuery("Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'URL', '/LORSANIX/Radio/TareaAutomatica/ra_Surtido.aspx');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'FormaActual', 'frmSeleccionAnden');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDBodega', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDRol', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'IDEquipo', '1')")
+            N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_Surtido.aspx?tipoEmb=Doc")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtAndenID"), "9004").Clic(N.Nombre("cmdVistaSorter"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("P9004", N.Texto)
+            Assert.Equal("EMB9004", DB.ObtienePrimerDato("Select Valor From VariablesRF Where IDUsuario = 'G7OPERADOR' And NombreVariable = 'IDEmbarque'"))
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = '" & SubProyecto & "' Where IDCompania = 1")
+            DB.EjecutaQuery(Limpia & ";" & QuitaOperador)
+            Interfaz.EjecutaQuery("Delete From Embarque Where IDEmbarque = 'EMB9004'")
+        End Try
+    End Sub
+
     ' RF-06 ra_IngresoDoctoIngreso: receiving a document's line at the dock (dock, document, line, data)
     ' creates the pallet and, with the receipt type's print level, queues its label for the automatic
     ' label printing (ImpresionEtiquetas, read by no code of the program).
