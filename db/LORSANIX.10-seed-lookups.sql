@@ -157,6 +157,13 @@ INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (4, 'Moti
 INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (5, 'Por Tipo Backorder');
 INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (6, 'Por Cantidades Pequeñas');
 INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (10, 'Motivo Cancelacion 10');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (1, 'Ninguna');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (2, 'Conjunto');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (3, 'Cajas');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (4, 'Piezas');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (5, 'Conjunto Cajas');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (6, 'Conjunto Piezas');
+INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (7, 'Conjunto Cajas Piezas');
 GO
 INSERT INTO dbo.Prioridad (IDPrioridad, Nombre) VALUES (1, 'Muy Baja');
 INSERT INTO dbo.Prioridad (IDPrioridad, Nombre) VALUES (2, 'Baja');

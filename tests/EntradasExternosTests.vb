@@ -1,0 +1,103 @@
+Imports System.Configuration
+Imports System.IO
+Imports Xunit
+
+' Receiving jobs (ENT) with an outside need, each through its page: label files in the spool folder
+' (H12), mail through the SMTP stand-in (H9), PDFs (strRutaPDF / strRutaArchivoAdjunto) and the
+' interface tables (H2). They share one reception: document C7DI1 (receipt type 9300, product C7P1)
+' with pallet C7CJ1, in truck reception C7RT1 at dock 9300 of warehouse 1.
+Public Class EntradasExternosTests
+    Inherits PruebaEnSitio
+
+    Private Const Recepcion As String = "Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9300, 'Ingreso C7');" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9300, 'Pallet C7', 8, '.txt');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 1, NULL, 'SI', '^XA');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 2, 'IDConjunto', 'SI', '^FD');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 3, 'IDProducto', 'SI', '^FD');" &
+        " Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 9300, 'C7ZEBRA');" &
+        " Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9300, 'Terminado C7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9300, 'Linea C7');" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('C7U', 'PZA', 'PZA', 1, 1);" &
+        " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9300, 'Rack C7'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9300, 0, 0);" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
+        " Values (1, 'C7P1', 'Caja C7', 9300, 9300, 'C7U', 9300, 9300, 1, 'NO', 'NO');" &
+        " Insert Into Origen (IDOrigen, IDCompania, Nombre, CorreoElectronico) Values ('C7PROV', 1, 'Proveedor C7', 'proveedor.c7@prueba.local');" &
+        " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('C7DI1', 1, 1, 9300, 1, 2, 'C7PROV', 3, 'FAC-C7', '2024-03-05', '2024-03-05', '2024-03-06');" &
+        " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja)" &
+        " Values ('C7DI1', 1, 1, 'C7P1', 10, 10, 1, 'A', 1, 10);" &
+        " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+        " Values ('C7CJ1', 1, 'C7P1', 1, 'A', 10, 1, 'C7DI1', 1, 1, 10, 'PZA', 'C7L1');" &
+        " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+        "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+        "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+        "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+        "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+        "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+        "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+        "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+        "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+        "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
+        "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+        "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+        "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+        "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+        "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+        "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+        "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+        "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+        "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+        " Values (1, 1, 9300, 'A', 1, 2, 3, 9300, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+        "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+        "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+        "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+        "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
+
+    Private Const LimpiaRecepcion As String = "Delete From TipoIngreso Where IDTipoIngreso = 9300;" &
+        " Delete From Etiqueta Where IDEtiqueta = 9300; Delete From DetalleEtiqueta Where IDEtiqueta = 9300;" &
+        " Delete From Impresora Where IDBodega = 1 And IDImpresora = 9300;" &
+        " Delete From TipoProducto Where IDTipoProducto = 9300; Delete From LineaVenta Where IDLineaVenta = 9300; Delete From UnidadProducto Where IDUnidadProducto = 'C7U';" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9300; Delete From Caducidad Where IDCaducidad = 9300;" &
+        " Delete From Producto Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From Origen Where IDOrigen = 'C7PROV';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
+        " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300"
+
+    ' The shared reception's rows (after removing what an earlier broken run left).
+    Private Shared Function CreaRecepcion() As DBNew_Class
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(LimpiaRecepcion)
+        DB.EjecutaQuery(Recepcion)
+        Return DB
+    End Function
+
+    ' The text of the label file Nombre in the spool folder (removed after reading), "" when none.
+    Private Shared Function EtiquetaEnCola(ByVal Nombre As String) As String
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & Nombre
+        If Not File.Exists(Archivo) Then Return ""
+        Dim Texto As String = File.ReadAllText(Archivo)
+        File.Delete(Archivo)
+        Return Texto
+    End Function
+
+    ' ENT-11 ent_ReimpresionConjunto (H12): the ticked pallet's label, built from its receipt type's
+    ' template at the pallet level, goes to the spool folder under the chosen printer's name.
+    <Fact>
+    Public Sub ReimpresionConjuntoDejaLaEtiquetaDelPallet()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        EtiquetaEnCola("C7ZEBRAADMINConjunto00.txt")
+        Try
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx?IDBodega=1&IDConjuntoFiltro=C7CJ1")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7DI1", N.Texto)
+            N.Llena(N.Nombre("chkImprime"), "on").Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdImprimir"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^XA" & vbCrLf & "^FDC7CJ1" & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ZEBRAADMINConjunto00.txt"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+End Class
