@@ -516,7 +516,7 @@ Partial Public Class GeneraEtiqueta_Class
     ''' detail and weight are stored. _NumeroDeEtiquetas is not set here, so it keeps the value from
     ''' any earlier call on this instance.
     ''' </summary>
-    Public Sub Producto(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDProducto As String, ByRef sCadenaEtiqueta As String, ByRef sExtension As String, ByVal iDetalle As Integer, ByVal dIDPeso As Double)
+    Public Sub Producto(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal sIDProducto As String, ByRef sCadenaEtiqueta As String, ByVal iDetalle As Integer, ByVal dIDPeso As Double, ByRef sExtension As String)
         _Err = False
         _ErrorStr = Nothing
         _TipoDatos = 6

@@ -4,12 +4,38 @@ Imports Xunit
 
 ' Receiving jobs (ENT) with an outside need, each through its page: label files in the spool folder
 ' (H12), mail through the SMTP stand-in (H9), PDFs (strRutaPDF / strRutaArchivoAdjunto) and the
-' interface tables (H2). They share one reception: document C7DI1 (receipt type 9300, product C7P1)
-' with pallet C7CJ1, in truck reception C7RT1 at dock 9300 of warehouse 1.
+' interface tables (H2). They run as their own user C7ADMIN (role 1, warehouse 1) and share one
+' reception: document C7DI1 (receipt type 9300, product C7P1) with pallet C7CJ1.
 Public Class EntradasExternosTests
     Inherits PruebaEnSitio
 
-    Private Const Recepcion As String = "Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9300, 'Ingreso C7');" &
+    ' The receiving settings a receipt type and a product share (ConfiguracionIngreso, ConfiguracionProductoIngreso).
+    Private Const Configuracion As String = "IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+        "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+        "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+        "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+        "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+        "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+        "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+        "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+        "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+        "DiasCaducidad, IngresoConPesos, VerificacionConCajas"
+    Private Const ConfiguracionTipo As String = "LoteDeterminaConjunto, " &
+        "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+        "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+        "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+        "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+        "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+        "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+        "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+        "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+        "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso"
+
+    Private Const Recepcion As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+        " Values ('C7ADMIN', 1, 1, '20991231', '0B1E70FD850E54B20F79877B2361F7BF', 'Recibo', 'C7');" &
+        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('C7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('C7ADMIN', 1);" &
+        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('C7ADMIN', 1, 1, 'SI');" &
+        " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9300, 'Ingreso C7');" &
         " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9300, 'Pallet C7', 8, '.txt');" &
         " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 1, NULL, 'SI', '^XA');" &
         " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 2, 'IDConjunto', 'SI', '^FD');" &
@@ -27,40 +53,25 @@ Public Class EntradasExternosTests
         " Values ('C7DI1', 1, 1, 'C7P1', 10, 10, 1, 'A', 1, 10);" &
         " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
         " Values ('C7CJ1', 1, 'C7P1', 1, 'A', 10, 1, 'C7DI1', 1, 1, 10, 'PZA', 'C7L1');" &
-        " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
-        "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
-        "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
-        "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
-        "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
-        "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
-        "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
-        "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
-        "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
-        "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
-        "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
-        "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
-        "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
-        "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
-        "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
-        "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
-        "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
-        "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
-        "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+        " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, " & Configuracion & ", " & ConfiguracionTipo & ")" &
         " Values (1, 1, 9300, 'A', 1, 2, 3, 9300, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
         "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
         "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
         "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
         "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
 
-    Private Const LimpiaRecepcion As String = "Delete From TipoIngreso Where IDTipoIngreso = 9300;" &
-        " Delete From Etiqueta Where IDEtiqueta = 9300; Delete From DetalleEtiqueta Where IDEtiqueta = 9300;" &
+    Private Const LimpiaRecepcion As String = "Delete From Usuario Where IDUsuario = 'C7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'C7ADMIN';" &
+        " Delete From PermisoBodega Where IDUsuario = 'C7ADMIN'; Delete From UsuarioBodegaCompania Where IDUsuario = 'C7ADMIN'; Delete From Sesion Where IDUsuario = 'C7ADMIN';" &
+        " Delete From TipoIngreso Where IDTipoIngreso = 9300;" &
         " Delete From Impresora Where IDBodega = 1 And IDImpresora = 9300;" &
         " Delete From TipoProducto Where IDTipoProducto = 9300; Delete From LineaVenta Where IDLineaVenta = 9300; Delete From UnidadProducto Where IDUnidadProducto = 'C7U';" &
         " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9300; Delete From Caducidad Where IDCaducidad = 9300;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From Origen Where IDOrigen = 'C7PROV';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
-        " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300"
+        " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
+        " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like 'C7%';" &
+        " Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
 
     ' The shared reception's rows (after removing what an earlier broken run left).
     Private Shared Function CreaRecepcion() As DBNew_Class
@@ -85,9 +96,9 @@ Public Class EntradasExternosTests
     Public Sub ReimpresionConjuntoDejaLaEtiquetaDelPallet()
         If EnOtroDominio() Then Return
         Dim DB As DBNew_Class = CreaRecepcion()
-        EtiquetaEnCola("C7ZEBRAADMINConjunto00.txt")
+        EtiquetaEnCola("C7ZEBRAC7ADMINConjunto00.txt")
         Try
-            Dim N As Navegador = Navegador.Firmado()
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
             N.Abre("/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx?IDBodega=1&IDConjuntoFiltro=C7CJ1")
             N.Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Equal("", N.ErrorServidor)
@@ -95,7 +106,37 @@ Public Class EntradasExternosTests
             N.Llena(N.Nombre("chkImprime"), "on").Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdImprimir"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Impresión completada con exito", N.Html)
-            Assert.Equal("^XA" & vbCrLf & "^FDC7CJ1" & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ZEBRAADMINConjunto00.txt"))
+            Assert.Equal("^XA" & vbCrLf & "^FDC7CJ1" & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ZEBRAC7ADMINConjunto00.txt"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-10 ent_PesoProducto (H12): a weight accepted for a weighed product, with "print on accept"
+    ' ticked, goes to the spool folder as the product's label (line number and weight).
+    <Fact>
+    Public Sub PesoProductoImprimeLaEtiquetaDelPeso()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        EtiquetaEnCola("C7ADMINProducto93010.txt")
+        Try
+            DB.EjecutaQuery("Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
+                " AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido," &
+                " VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
+                " Values (1, 'C7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9301, 'Peso C7', 6, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 1, 'IDProducto', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 2, 'Detalle', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 3, 'Peso', 'SI', '^FD');" &
+                " Insert Into ConfiguracionProductoIngreso (IDBodega, IDCompania, IDProducto, " & Configuracion & ")" &
+                " Select IDBodega, IDCompania, 'C7P1', " & Configuracion.Replace("IDEtiqueta", "9301") & " From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_PesoProducto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtProductoID"), "C7P1").Llena(N.Nombre("txtPeso"), "12.5")
+            N.Llena(N.Nombre("chAceptarImprimir"), "on").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^FDC7P1" & vbCrLf & "^FD1" & vbCrLf & "^FD12.5" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ADMINProducto93010.txt"))
         Finally
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
