@@ -157,6 +157,7 @@ INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (4, 'Moti
 INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (5, 'Por Tipo Backorder');
 INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (6, 'Por Cantidades Pequeñas');
 INSERT INTO dbo.MotivoCancelacion (IDMotivoCancelacion, Nombre) VALUES (10, 'Motivo Cancelacion 10');
+GO
 INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (1, 'Ninguna');
 INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (2, 'Conjunto');
 INSERT INTO dbo.NivelImpresionEtiqueta (IDNivelImpresion, Nombre) VALUES (3, 'Cajas');
@@ -177,6 +178,10 @@ INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (3, 'Generacion En Ba
 INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (4, 'Generada En Division De Partidas');
 INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (5, 'Generada Por Asignación De Sustitutos');
 INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (16, 'Procedencia 16');
+GO
+INSERT INTO dbo.SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) VALUES (1, -1, 'Generica');
+INSERT INTO dbo.SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) VALUES (2, -1, 'Generica');
+INSERT INTO dbo.SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) VALUES (3, -1, 'Generica');
 GO
 INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (1, 'Secuencia');
 GO

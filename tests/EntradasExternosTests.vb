@@ -1,5 +1,7 @@
 Imports System.Configuration
 Imports System.IO
+Imports System.Text
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' Receiving jobs (ENT) with an outside need, each through its page: label files in the spool folder
@@ -46,9 +48,20 @@ Public Class EntradasExternosTests
         " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9300, 'Rack C7'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9300, 0, 0);" &
         " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
         " Values (1, 'C7P1', 'Caja C7', 9300, 9300, 'C7U', 9300, 9300, 1, 'NO', 'NO');" &
-        " Insert Into Origen (IDOrigen, IDCompania, Nombre, CorreoElectronico) Values ('C7PROV', 1, 'Proveedor C7', 'proveedor.c7@prueba.local');" &
+        " Insert Into Zona (IDZona, Nombre) Values (9300, 'Zona C7');" &
+        " Insert Into Origen (IDOrigen, IDCompania, IDTipoOrigen, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('C7PROV', 1, 1, 1, 9300, 'Proveedor C7', 'Proveedor C7 SA', 'proveedor.c7@prueba.local');" &
+        " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9300, 'Nave C7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9300, 1, 'Area C7');" &
+        " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9300, 1, 1, 'Sector C7');" &
+        " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9300, 1, 1, 'P1', 'Pasillo C7');" &
+        " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9300, 1, 1, 'P1', 1);" &
+        " Insert Into Volumen (IDVolumen, Volumen) Values (9300, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9300, 'Grupo C7');" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 9300, 9300, 1, 1, 'P1', 1, 1, 9300, 9300, 3, 2, 1, 1, 1, 100, 'ANDEN-C7');" &
+        " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, 9300, 9300);" &
+        " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (1, 9300, 4, 2, 1, 1, 'Anden C7', 'NO');" &
+        " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDCompania, IDAnden, IDTipoRecepcion, IDSubtipoRecepcion, IDEstadoRecepcion, IDEstadoOperacion) Values ('C7RT1', 1, 1, 9300, 1, -1, 1, 1);" &
         " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
-        " Values ('C7DI1', 1, 1, 9300, 1, 2, 'C7PROV', 3, 'FAC-C7', '2024-03-05', '2024-03-05', '2024-03-06');" &
+        " Values ('C7DI1', 1, 1, 9300, 1, 2, 'C7PROV', 3, 'FAC-C7', '2024-03-05', '2024-03-05', '2099-12-31');" &
         " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja)" &
         " Values ('C7DI1', 1, 1, 'C7P1', 10, 10, 1, 'A', 1, 10);" &
         " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
@@ -67,6 +80,12 @@ Public Class EntradasExternosTests
         " Delete From TipoProducto Where IDTipoProducto = 9300; Delete From LineaVenta Where IDLineaVenta = 9300; Delete From UnidadProducto Where IDUnidadProducto = 'C7U';" &
         " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9300; Delete From Caducidad Where IDCaducidad = 9300;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From Origen Where IDOrigen = 'C7PROV';" &
+        " Delete From Zona Where IDZona = 9300; Delete From Anden Where IDBodega = 1 And IDAnden = 9300; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9300;" &
+        " Delete From Nave Where IDBodega = 1 And IDNave = 9300; Delete From Area Where IDBodega = 1 And IDNave = 9300; Delete From Sector Where IDBodega = 1 And IDNave = 9300;" &
+        " Delete From Pasillo Where IDBodega = 1 And IDNave = 9300; Delete From Lado Where IDBodega = 1 And IDNave = 9300; Delete From Ubicacion Where IDBodega = 1 And IDNave = 9300;" &
+        " Delete From Volumen Where IDVolumen = 9300; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9300;" &
+        " Delete From RecepcionTransporte Where IDRecepcionTransporte Like 'C7%' Or (IDBodega = 1 And IDAnden = 9300);" &
+        " Delete From RecepcionDoctoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From RecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
@@ -88,6 +107,17 @@ Public Class EntradasExternosTests
         Dim Texto As String = File.ReadAllText(Archivo)
         File.Delete(Archivo)
         Return Texto
+    End Function
+
+    ' The mail the SMTP stand-in wrote with subject Asunto: its headers, then its body decoded; "" when none.
+    Private Shared Function Correo(ByVal Asunto As String) As String
+        For Each Archivo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
+            Dim Partes As String() = Regex.Split(File.ReadAllText(Archivo), "\r?\n\r?\n")
+            If Partes(0).Contains("Subject: " & Asunto) Then
+                Return Partes(0) & vbCrLf & Encoding.UTF8.GetString(Convert.FromBase64String(Partes(1)))
+            End If
+        Next
+        Return ""
     End Function
 
     ' ENT-11 ent_ReimpresionConjunto (H12): the ticked pallet's label, built from its receipt type's
@@ -137,6 +167,35 @@ Public Class EntradasExternosTests
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Impresión completada con exito", N.Html)
             Assert.Equal("^FDC7P1" & vbCrLf & "^FD1" & vbCrLf & "^FD12.5" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ADMINProducto93010.txt"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-03 ent_DoctosEntEnAnden (H9): associating a pending document with the truck at dock 9300,
+    ' with the receipt type's EnviarAlerta on, e-mails the supplier the reception and the lines to verify.
+    <Fact>
+    Public Sub DoctosEnAndenAvisaAlProveedor()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Asunto As String = "Documento C7DI1 Por Verificarse. By receive and verify"
+        For Each Viejo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
+            If File.ReadAllText(Viejo).Contains("Subject: " & Asunto) Then File.Delete(Viejo)
+        Next
+        Try
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set EnviarAlerta = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_DoctosEntEnAnden.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "9300").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7DI1", N.Texto)
+            N.Llena(N.Nombre("chkAsocia"), "on").Clic(N.Nombre("cmdAsocia"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("C7RT1", DB.ObtienePrimerDato("Select IDRecepcionTransporte From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'C7DI1'"))
+            Dim Recibido As String = Correo(Asunto)
+            Assert.Contains("To: proveedor.c7@prueba.local", Recibido)
+            Assert.Contains("No. De recepción: <b>C7RT1</b>", Recibido)
+            Assert.Contains("<td>C7P1</td><td>Caja C7</td>", Recibido)
         Finally
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try

@@ -116,19 +116,27 @@ Public Class Backend
             w.Done(finalTok, 2, 0, 0)
             Return "translate: " & ex.Message
         End Try
-        For Each u In units
-            Try
-                RunUnit(u, w, doneTok)
-            Catch ex As MySqlException
-                w.ErrorToken(MapError(ex), MapMessage(ex), 16)
-                w.Done(finalTok, 2, 0, 0)
-                Return "mariadb " & ex.Number & ": " & ex.Message
-            Catch ex As Exception
-                w.ErrorToken(50000, ex.Message, 16)
-                w.Done(finalTok, 2, 0, 0)
-                Return "run: " & ex.Message
-            End Try
-        Next
+        ' A table read WITH (NOLOCK) sees rows that other transactions have not committed yet, as on
+        ' SQL Server: such a batch runs at READ UNCOMMITTED (unless it is inside a transaction).
+        Dim sucio As Boolean = Not _inTran AndAlso RegularExpressions.Regex.IsMatch(sql, "\(\s*NOLOCK\s*\)", RegularExpressions.RegexOptions.IgnoreCase)
+        If sucio Then Exec("SET SESSION TRANSACTION ISOLATION LEVEL READ UNCOMMITTED")
+        Try
+            For Each u In units
+                Try
+                    RunUnit(u, w, doneTok)
+                Catch ex As MySqlException
+                    w.ErrorToken(MapError(ex), MapMessage(ex), 16)
+                    w.Done(finalTok, 2, 0, 0)
+                    Return "mariadb " & ex.Number & ": " & ex.Message
+                Catch ex As Exception
+                    w.ErrorToken(50000, ex.Message, 16)
+                    w.Done(finalTok, 2, 0, 0)
+                    Return "run: " & ex.Message
+                End Try
+            Next
+        Finally
+            If sucio Then Exec("SET SESSION TRANSACTION ISOLATION LEVEL REPEATABLE READ")
+        End Try
         w.Done(finalTok, 0, 0, 0)
         Return Nothing
     End Function
