@@ -86,6 +86,7 @@ Public Class EntradasExternosTests
         " Delete From Volumen Where IDVolumen = 9300; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9300;" &
         " Delete From RecepcionTransporte Where IDRecepcionTransporte Like 'C7%' Or (IDBodega = 1 And IDAnden = 9300);" &
         " Delete From RecepcionDoctoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From RecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
@@ -198,6 +199,41 @@ Public Class EntradasExternosTests
             Assert.Contains("<td>C7P1</td><td>Caja C7</td>", Recibido)
         Finally
             DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-06 ent_ReporteAcuseReciboXRecepcion (PDF): the reprint link of a closed reception (PDF=true)
+    ' writes the acknowledgement PDF to strRutaPDF (relative to src/, where start.sh runs the site)
+    ' and sends the browser to it: reception, supplier, document line, observation.
+    <Fact>
+    Public Sub ReimpresionAcuseReciboGeneraElPdf()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Web.HttpRuntime.AppDomainAppPath
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Pdf As String = Path.GetFullPath(ConfigurationSettings.AppSettings("strRutaPDF") & "C7RT1.pdf")
+        File.Delete(Pdf)
+        Try
+            DB.EjecutaQuery("Update DetalleIngreso Set CantidadAduana = 10, Nota2 = '2' Where IDDocumentoIngreso = 'C7DI1';" &
+                " Insert Into HistRecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('C7RT1', 'C7DI1', 1, 10, 10, 10);" &
+                " Insert Into HistTransRecepcionTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDRecepcionTransporte, IDBodega, IDCompania, Nota1, Observacion) Values ('2024-03-05 10:00:00', 'C7ADMIN', 40, 'C7RT1', 1, 1, '4', 'Sin danos')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_ReporteAcuseReciboXRecepcion.aspx?IDRecepcion=C7RT1&Tipo=1&PDF=true&TipoReporte=General")
+            Assert.Equal("PDF/C7RT1.pdf", N.Pagina)
+            ' iTextSharp.LGPLv2.Core's Document.Close leaves the page's FileStream open until it is finalized.
+            GC.Collect() : GC.WaitForPendingFinalizers()
+            Dim Lector As New iTextSharp.text.pdf.PdfReader(Pdf)
+            Dim Contenido As String = Encoding.Default.GetString(Lector.GetPageContent(1))
+            Lector.Close()
+            Assert.Contains("(RECEPCION: C7RT1)", Contenido)
+            Assert.Contains("(PROVEEDOR C7 SA)", Contenido)
+            Assert.Contains("(C7DI1)", Contenido)
+            Assert.Contains("(C7P1  Caja C7)", Contenido)
+            Assert.Contains("(SIN DANOS)", Contenido)
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+            File.Delete(Pdf)
+            Environment.CurrentDirectory = Carpeta
         End Try
     End Sub
 End Class
