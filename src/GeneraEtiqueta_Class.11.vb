@@ -710,7 +710,7 @@ Partial Public Class GeneraEtiqueta_Class
     Public Sub Conjunto(ByVal lIDBodega As Long, ByVal lIDCompania As Long, ByVal iIDTipoIngreso As Integer, ByVal sIDConjunto As String, ByVal sIDUsuario As String, ByVal iIDNivelImpresionEtiqueta As Integer, ByRef sCadenaEtiqueta As String, ByRef sExtension As String, Optional ByVal bPreingreso As Boolean = False)
         _Err = False
         _ErrorStr = Nothing
-        _TipoDatos = 8
+        _TipoDatos = If(bPreingreso, 2, 8)
 
         If lIDBodega = 0 Then
             _Err = True

@@ -86,7 +86,7 @@ Public Class EntradasExternosTests
         " Delete From Volumen Where IDVolumen = 9300; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9300;" &
         " Delete From RecepcionTransporte Where IDRecepcionTransporte Like 'C7%' Or (IDBodega = 1 And IDAnden = 9300);" &
         " Delete From RecepcionDoctoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From RecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%';" &
-        " Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
+        " Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
@@ -234,6 +234,37 @@ Public Class EntradasExternosTests
             DB.EjecutaQuery(LimpiaRecepcion)
             File.Delete(Pdf)
             Environment.CurrentDirectory = Carpeta
+        End Try
+    End Sub
+
+    ' ENT-04 ent_PreingresoDoctoIngreso (H12): pre-receiving 2 units of a line of a document at a dock
+    ' takes 2 folios and prints one pallet label per folio (receipt type 1, as the page asks for it).
+    <Fact>
+    Public Sub PreingresoImprimeUnaEtiquetaPorFolio()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Archivo As String = "C7ZEBRAC7ADMINConjunto00.txt"
+        EtiquetaEnCola(Archivo)
+        Dim TipoUno As Boolean = DB.ObtienePrimerDato("Select Count(*) From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1") = "0"
+        Try
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set PreIngreso = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
+                " Update DetalleIngreso Set CantidadImportada = 10 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+            If TipoUno Then DB.EjecutaQuery("Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, " & Configuracion & ", " & ConfiguracionTipo & ")" &
+                " Select IDBodega, IDCompania, 1, " & Configuracion & ", " & ConfiguracionTipo & " From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_PreingresoDoctoIngreso.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtBusqueda"), "C7DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("1 C7P1 Caja C7", N.Texto)
+            N.Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Folio As Long = CLng(DB.ObtienePrimerDato("Select Min(Folio) From Preingreso Where IDDocumentoIngreso = 'C7DI1'"))
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Preingreso Where IDDocumentoIngreso = 'C7DI1' And IDDetalleIngreso = 1"))
+            Assert.Equal("^XA" & vbCrLf & "^FD" & Folio & vbCrLf & "^FDC7P1" & vbCrLf & "^XA" & vbCrLf & "^FD" & (Folio + 1) & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola(Archivo))
+        Finally
+            If TipoUno Then DB.EjecutaQuery("Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1")
+            DB.EjecutaQuery(LimpiaRecepcion)
         End Try
     End Sub
 End Class
