@@ -62,9 +62,10 @@ Partial Public Class ReportePDF_Class
                     File.Delete(ArchivoPDF)
                 End If
 
-                ' FileShare.None locks the file while it is being written. Closing the document
-                ' also closes this stream, which releases the lock.
-                O_PdfWriter = PdfWriter.GetInstance(O_Doc, New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None))
+                ' FileShare.None locks the file while it is being written. The writer does not close
+                ' the stream it is given: the file is released below.
+                Dim Archivo As New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None)
+                O_PdfWriter = PdfWriter.GetInstance(O_Doc, Archivo)
 
                 O_Doc.Open()
                 O_PdfContent = O_PdfWriter.DirectContent
@@ -199,6 +200,7 @@ Partial Public Class ReportePDF_Class
                 '*********************************************
                 O_PdfWriter.Flush()
                 O_Doc.Close()
+                Archivo.Close()
             End If
 
             '*********************************************

@@ -214,7 +214,9 @@ Partial Public Class ReportePDF_Class
                 'ELIMINANDO EL ARCHIVO 
                 If File.Exists(ArchivoPDF) Then File.Delete(ArchivoPDF)
                 'CREANDO EL ARCHIVO 
-                PDFWriter = PdfWriter.GetInstance(Doc, New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None))
+                ' The writer does not close the stream it is given: the file is released below.
+                Dim Archivo As New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None)
+                PDFWriter = PdfWriter.GetInstance(Doc, Archivo)
                 'ABRIENDO EL ARCHIVO 
                 Doc.Open()
                 'ASIGNANDO ESPACIOS AL DOCUMENTO
@@ -328,6 +330,7 @@ Partial Public Class ReportePDF_Class
                 PDFWriter.Flush()
 
                 Doc.Close()
+                Archivo.Close()
 
             End If
 

@@ -625,7 +625,7 @@ Public Class ent_AcuseRecibo
             ' The whole line is one If. The statements after Then run only when the sixth cell is
             ' not 1, and the Else belongs to the inner If. A document that fails validation sets
             ' _Verificado to False and stops the loop, so later rows are not checked.
-            If (DGDatos.Items(i).Cells(5).Text <> 1) Then _Partidas = True : If ValidaVerificacion(_IDDocumentoIngreso) Then _Verificado = True Else : _Verificado = False : Exit For
+            If (DGDatos.Items(i).Cells(5).Text <> 1) Then _Partidas = True : If ValidaVerificacion(_IDDocumentoIngreso) Then _Verificado = True Else _Verificado = False : Exit For
         Next
 
         ' _Verificado is True here only if every validated document passed, because a failure
@@ -668,7 +668,7 @@ Public Class ent_AcuseRecibo
             ' Same single-line If as in cmdAcuse. A document is emailed as soon as it validates,
             ' so documents before a failing one are already notified when the loop stops.
             ' txtIDBodega is converted implicitly to Long and must be numeric.
-            If (DesgloseFactura <> 1) Then _Partidas = True : If ValidaVerificacion(_IDDocumentoIngreso) Then Me._MandarNotificacion(_IDDocumentoIngreso, Me.txtIDBodega.Text.Trim) : _Verificado = True Else : _Verificado = False : Exit For
+            If (DesgloseFactura <> 1) Then _Partidas = True : If ValidaVerificacion(_IDDocumentoIngreso) Then Me._MandarNotificacion(_IDDocumentoIngreso, Me.txtIDBodega.Text.Trim) : _Verificado = True Else _Verificado = False : Exit For
 
         Next
 

@@ -86,7 +86,8 @@ Public Class EntradasExternosTests
         " Delete From Volumen Where IDVolumen = 9300; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9300;" &
         " Delete From RecepcionTransporte Where IDRecepcionTransporte Like 'C7%' Or (IDBodega = 1 And IDAnden = 9300);" &
         " Delete From RecepcionDoctoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From RecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%';" &
-        " Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
+        " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From VariablesPC Where IDUsuario = 'C7ADMIN'; Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
@@ -110,16 +111,23 @@ Public Class EntradasExternosTests
         Return Texto
     End Function
 
-    ' The mail the SMTP stand-in wrote with subject Asunto: its headers, then its body decoded; "" when none.
+    ' The mail the SMTP stand-in wrote with subject Asunto: its headers and parts, each base64 part
+    ' decoded; "" when none.
     Private Shared Function Correo(ByVal Asunto As String) As String
         For Each Archivo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
-            Dim Partes As String() = Regex.Split(File.ReadAllText(Archivo), "\r?\n\r?\n")
-            If Partes(0).Contains("Subject: " & Asunto) Then
-                Return Partes(0) & vbCrLf & Encoding.UTF8.GetString(Convert.FromBase64String(Partes(1)))
-            End If
+            Dim Texto As String = File.ReadAllText(Archivo)
+            If Not Regex.IsMatch(Texto, "^Subject: " & Regex.Escape(Asunto) & "\r?$", RegexOptions.Multiline) Then Continue For
+            Return Regex.Replace(Texto, "(?<=\n\r?\n)[A-Za-z0-9+/=\r\n]{16,}", Function(M) Encoding.UTF8.GetString(Convert.FromBase64String(M.Value)))
         Next
         Return ""
     End Function
+
+    ' Removes the mails with subject Asunto that earlier runs left.
+    Private Shared Sub BorraCorreo(ByVal Asunto As String)
+        For Each Archivo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
+            If Regex.IsMatch(File.ReadAllText(Archivo), "^Subject: " & Regex.Escape(Asunto) & "\r?$", RegexOptions.Multiline) Then File.Delete(Archivo)
+        Next
+    End Sub
 
     ' ENT-11 ent_ReimpresionConjunto (H12): the ticked pallet's label, built from its receipt type's
     ' template at the pallet level, goes to the spool folder under the chosen printer's name.
@@ -180,9 +188,7 @@ Public Class EntradasExternosTests
         If EnOtroDominio() Then Return
         Dim DB As DBNew_Class = CreaRecepcion()
         Dim Asunto As String = "Documento C7DI1 Por Verificarse. By receive and verify"
-        For Each Viejo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
-            If File.ReadAllText(Viejo).Contains("Subject: " & Asunto) Then File.Delete(Viejo)
-        Next
+        BorraCorreo(Asunto)
         Try
             DB.EjecutaQuery("Update ConfiguracionIngreso Set EnviarAlerta = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
             Dim N As Navegador = Navegador.Firmado("C7ADMIN")
@@ -220,8 +226,6 @@ Public Class EntradasExternosTests
             Dim N As Navegador = Navegador.Firmado("C7ADMIN")
             N.Abre("/LORSANIX/Entradas/ent_ReporteAcuseReciboXRecepcion.aspx?IDRecepcion=C7RT1&Tipo=1&PDF=true&TipoReporte=General")
             Assert.Equal("PDF/C7RT1.pdf", N.Pagina)
-            ' iTextSharp.LGPLv2.Core's Document.Close leaves the page's FileStream open until it is finalized.
-            GC.Collect() : GC.WaitForPendingFinalizers()
             Dim Lector As New iTextSharp.text.pdf.PdfReader(Pdf)
             Dim Contenido As String = Encoding.Default.GetString(Lector.GetPageContent(1))
             Lector.Close()
@@ -264,6 +268,41 @@ Public Class EntradasExternosTests
             Assert.Equal("^XA" & vbCrLf & "^FD" & Folio & vbCrLf & "^FDC7P1" & vbCrLf & "^XA" & vbCrLf & "^FD" & (Folio + 1) & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola(Archivo))
         Finally
             If TipoUno Then DB.EjecutaQuery("Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1")
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-05 ent_AcuseRecibo (H9, H2, PDF): releasing the dock of a received document, with the receipt
+    ' type's EnviarAlerta on, mails the supplier the acknowledgement with its PDF (built in
+    ' strRutaArchivoAdjunto, removed after sending) and writes the document to the interface table.
+    <Fact>
+    Public Sub AcuseReciboAvisaAlProveedorYExporta()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Asunto As String = "Documento C7DI1 Recibido. Received and Verified"
+        BorraCorreo(Asunto)
+        Try
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set EnviarAlerta = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
+                " Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update RecepcionTransporte Set IDEstadoRecepcion = 3 Where IDRecepcionTransporte = 'C7RT1';" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1');" &
+                " Insert Into RecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('C7RT1', 'C7DI1', 1, 10, 10, 10)")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_AcuseRecibo.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "9300").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7DI1", N.Texto)
+            N.Llena(N.Nombre("txtLibera"), "SI").Clic(N.Nombre("cmdLiberaAnden"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Recibido As String = Correo(Asunto)
+            Assert.Contains("To: proveedor.c7@prueba.local", Recibido)
+            Assert.Contains("No. De recepción: <b>C7RT1</b>", Recibido)
+            Assert.Contains("name=AcuseRecibo_C7DI1_1.pdf", Recibido)
+            Assert.Contains("%PDF", Recibido)
+            Assert.False(File.Exists(ConfigurationSettings.AppSettings("strRutaArchivoAdjunto") & "AcuseRecibo_C7DI1_1.pdf"))
+            Assert.Equal("1 C7PROV FAC-C7", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'C7DI1'"))
+        Finally
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
     End Sub
