@@ -44,10 +44,10 @@ Public Class EntradasExternosTests
         " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 3, 'IDProducto', 'SI', '^FD');" &
         " Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 9300, 'C7ZEBRA');" &
         " Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9300, 'Terminado C7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9300, 'Linea C7');" &
-        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('C7U', 'PZA', 'PZA', 1, 1);" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('9300', 'PZA', 'PZA', 1, 1);" &
         " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9300, 'Rack C7'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9300, 0, 0);" &
         " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
-        " Values (1, 'C7P1', 'Caja C7', 9300, 9300, 'C7U', 9300, 9300, 1, 'NO', 'NO');" &
+        " Values (1, 'C7P1', 'Caja C7', 9300, 9300, '9300', 9300, 9300, 1, 'NO', 'NO');" &
         " Insert Into Zona (IDZona, Nombre) Values (9300, 'Zona C7');" &
         " Insert Into Origen (IDOrigen, IDCompania, IDTipoOrigen, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('C7PROV', 1, 1, 1, 9300, 'Proveedor C7', 'Proveedor C7 SA', 'proveedor.c7@prueba.local');" &
         " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9300, 'Nave C7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9300, 1, 'Area C7');" &
@@ -77,7 +77,7 @@ Public Class EntradasExternosTests
         " Delete From PermisoBodega Where IDUsuario = 'C7ADMIN'; Delete From UsuarioBodegaCompania Where IDUsuario = 'C7ADMIN'; Delete From Sesion Where IDUsuario = 'C7ADMIN';" &
         " Delete From TipoIngreso Where IDTipoIngreso = 9300;" &
         " Delete From Impresora Where IDBodega = 1 And IDImpresora = 9300;" &
-        " Delete From TipoProducto Where IDTipoProducto = 9300; Delete From LineaVenta Where IDLineaVenta = 9300; Delete From UnidadProducto Where IDUnidadProducto = 'C7U';" &
+        " Delete From TipoProducto Where IDTipoProducto = 9300; Delete From LineaVenta Where IDLineaVenta = 9300; Delete From UnidadProducto Where IDUnidadProducto = '9300';" &
         " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9300; Delete From Caducidad Where IDCaducidad = 9300;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From Origen Where IDOrigen = 'C7PROV';" &
         " Delete From Zona Where IDZona = 9300; Delete From Anden Where IDBodega = 1 And IDAnden = 9300; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9300;" &
@@ -89,10 +89,21 @@ Public Class EntradasExternosTests
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From VariablesPC Where IDUsuario = 'C7ADMIN'; Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
-        " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%';" &
+        " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%' Or (IDCompania = 1 And IDProducto = 'C7P1');" &
+        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
+        " Delete From DocumentoIngreso Where IDOrigen = 'C7PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From DocumentoIngresoExportacion Where IDOrigen = 'C7PROV'; Delete From DetalleIngresoExportacion Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From TransConjunto Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From Lote Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From InventarioBodega Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
         " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like 'C7%';" &
         " Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
+
+    ' The product's picking criteria (a weighed product).
+    Private Const Criterio As String = "Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
+        " AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido," &
+        " VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
+        " Values (1, 'C7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO');"
 
     ' The shared reception's rows (after removing what an earlier broken run left).
     Private Shared Function CreaRecepcion() As DBNew_Class
@@ -159,10 +170,7 @@ Public Class EntradasExternosTests
         Dim DB As DBNew_Class = CreaRecepcion()
         EtiquetaEnCola("C7ADMINProducto93010.txt")
         Try
-            DB.EjecutaQuery("Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
-                " AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido," &
-                " VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
-                " Values (1, 'C7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO');" &
+            DB.EjecutaQuery(Criterio &
                 " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9301, 'Peso C7', 6, '.txt');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 1, 'IDProducto', 'SI', '^FD');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 2, 'Detalle', 'SI', '^FD');" &
@@ -302,6 +310,34 @@ Public Class EntradasExternosTests
             Assert.Contains("%PDF", Recibido)
             Assert.False(File.Exists(ConfigurationSettings.AppSettings("strRutaArchivoAdjunto") & "AcuseRecibo_C7DI1_1.pdf"))
             Assert.Equal("1 C7PROV FAC-C7", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'C7DI1'"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-09 ent_IngresoUbicacionRecepcionPartida (H2, H12): entering 10 units of C7P1 straight into
+    ' storage location 9301, with "interface" ticked, creates the receipt document, its pallet and
+    ' its label, and writes the document to the interface table.
+    <Fact>
+    Public Sub IngresoUbicacionExportaYEtiqueta()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        EtiquetaEnCola("C7ADMINIngreso93000.txt")
+        Try
+            DB.EjecutaQuery(Criterio &
+                " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                " Values (1, 9301, 9300, 1, 1, 'P1', 1, 1, 9300, 9300, 1, 2, 1, 2, 1, 100, 'RACK-C7');" &
+                " Insert Into VariablesPC (IDUsuario, NombreVariable, Valor) Values ('C7ADMIN', 'IDProducto', 'C7P1')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_IngresoUbicacionRecepcionPartida.aspx?IDBodega=1&IDCompania=1&IDUbicacion=9301&IDTipoIngreso=9300&IDOrigen=C7PROV&Cantidad=10&IDDestino=&IDClaseMotivoAjuste=&IDMotivoAjuste=")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10").Llena(N.Nombre("ChkInterfazar"), "on").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoIngreso From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1' And IDDocumentoIngreso <> 'C7DI1'")
+            Assert.NotEqual("", Documento)
+            Assert.Equal("1 C7PROV", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen) From DocumentoIngresoExportacion Where IDDocumentoIngreso = '" & Documento & "'"))
+            Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = '" & Documento & "' And IDUbicacion = 9301")
+            Assert.Equal("^XA" & vbCrLf & "^FD" & Pallet & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ADMINIngreso93000.txt"))
         Finally
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try

@@ -1,0 +1,69 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ent_IngresoUbicacionRecepcionPartida" %>
+<html>
+<head><title>ent_IngresoUbicacionRecepcionPartida</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:TextBox id="txtIDCompania" runat="server" />
+    <asp:TextBox id="txtIDBodega" runat="server" />
+    <asp:TextBox id="txtIDTipoContenedor" runat="server" />
+    <asp:TextBox id="txtIDUbicacion" runat="server" />
+    <asp:TextBox id="txtIDTipoIngreso" runat="server" />
+    <asp:TextBox id="txtIDOrigen" runat="server" />
+    <asp:TextBox id="txtSolicitaEstadoCalidad" runat="server" />
+    <asp:TextBox id="txtSolicitaTipoContenedor" runat="server" />
+    <asp:TextBox id="txtSolicitaArmado" runat="server" />
+    <asp:TextBox id="txtSolicitaLoteFabricante" runat="server" />
+    <asp:TextBox id="txtSolicitaLoteProveedor" runat="server" />
+    <asp:TextBox id="txtSolicitaFacturaOriginal" runat="server" />
+    <asp:TextBox id="txtSolicitaFechaCaducidad" runat="server" />
+    <asp:TextBox id="txtPorcentajeReciboAdicional" runat="server" />
+    <asp:TextBox id="txtSolicitaObservacion" runat="server" />
+    <asp:TextBox id="txtPesarProducto" runat="server" />
+    <asp:TextBox id="txtProductoID" runat="server" />
+    <asp:TextBox id="txtProductoDesc" runat="server" />
+    <asp:TextBox id="txtPesar" runat="server" />
+    <asp:Label id="lblEstadoCalidad" runat="server" />
+    <asp:DropDownList id="ddlEstadoCalidad" runat="server" />
+    <asp:TextBox id="txtIDEstadoCalidad" runat="server" />
+    <asp:Label id="lblTipoContenedor" runat="server" />
+    <asp:DropDownList id="ddlTipoContenedor" runat="server" />
+    <asp:Label id="lblArmado" runat="server" />
+    <asp:DropDownList id="ddlArmado" runat="server" />
+    <asp:TextBox id="txtIDArmado" runat="server" />
+    <asp:Label id="lblLoteFabricante" runat="server" />
+    <asp:TextBox id="txtLoteFabricante" runat="server" />
+    <asp:Label id="lblLoteProveedor" runat="server" />
+    <asp:TextBox id="txtLoteProveedor" runat="server" />
+    <asp:Label id="lblFacturaOriginal" runat="server" />
+    <asp:TextBox id="txtFacturaOriginal" runat="server" />
+    <asp:Label id="lblNumeroPartidaOriginal" runat="server" />
+    <asp:TextBox id="txtNumeroPartidaOriginal" runat="server" />
+    <asp:Label id="lblFechaCaducidad" runat="server" />
+    <asp:TextBox id="txtFechaCaducidad" runat="server" />
+    <asp:Label id="lblObservacion" runat="server" />
+    <asp:TextBox id="txtObservacion" runat="server" />
+    <asp:TextBox id="txtCantidad" runat="server" />
+    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
+    <asp:TextBox id="txtCantidadDetalle" runat="server" />
+    <asp:DropDownList id="ddlNivelImpresion" runat="server" />
+    <asp:TextBox id="txtIDNivelImpresionEtiqueta" runat="server" />
+    <asp:TextBox id="txtSolicitaFechaFactura" runat="server" />
+    <asp:TextBox id="txtFechaFactura" runat="server" />
+    <asp:Label id="lblFechaFactura" runat="server" />
+    <asp:TextBox id="txtEsSupervisor" runat="server" />
+    <asp:TextBox id="txtIDDestino" runat="server" />
+    <asp:TextBox id="txtVerificacionConCajas" runat="server" />
+    <asp:TextBox id="txtUnidadXCaja" runat="server" />
+    <asp:TextBox id="txtCajaXConjunto" runat="server" />
+    <asp:TextBox id="txtUnidadProducto" runat="server" />
+    <asp:TextBox id="txtFactorSalidaAlmacen" runat="server" />
+    <asp:TextBox id="txtIDClaseMotivoAjuste" runat="server" />
+    <asp:TextBox id="txtIDMotivoAjuste" runat="server" />
+    <asp:TextBox id="txtAplicaMotivoAjuste" runat="server" />
+    <asp:CheckBox id="ChkAgrupar" runat="server" AutoPostBack="True" />
+    <asp:CheckBox id="ChkInterfazar" runat="server" />
+    <asp:TextBox id="txtValidaMes" runat="server" />
+</form>
+</body>
+</html>
