@@ -1,0 +1,345 @@
+Imports System.Configuration
+Imports System.IO
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Receiving jobs (ENT) with an outside need, each through its page: label files in the spool folder
+' (H12), mail through the SMTP stand-in (H9), PDFs (strRutaPDF / strRutaArchivoAdjunto) and the
+' interface tables (H2). They run as their own user C7ADMIN (role 1, warehouse 1) and share one
+' reception: document C7DI1 (receipt type 9300, product C7P1) with pallet C7CJ1.
+Public Class EntradasExternosTests
+    Inherits PruebaEnSitio
+
+    ' The receiving settings a receipt type and a product share (ConfiguracionIngreso, ConfiguracionProductoIngreso).
+    Private Const Configuracion As String = "IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+        "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+        "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+        "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+        "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+        "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+        "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+        "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+        "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+        "DiasCaducidad, IngresoConPesos, VerificacionConCajas"
+    Private Const ConfiguracionTipo As String = "LoteDeterminaConjunto, " &
+        "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+        "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+        "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+        "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+        "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+        "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+        "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+        "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+        "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso"
+
+    Private Const Recepcion As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+        " Values ('C7ADMIN', 1, 1, '20991231', '0B1E70FD850E54B20F79877B2361F7BF', 'Recibo', 'C7');" &
+        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('C7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('C7ADMIN', 1);" &
+        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('C7ADMIN', 1, 1, 'SI');" &
+        " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9300, 'Ingreso C7');" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9300, 'Pallet C7', 8, '.txt');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 1, NULL, 'SI', '^XA');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 2, 'IDConjunto', 'SI', '^FD');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9300, 3, 'IDProducto', 'SI', '^FD');" &
+        " Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 9300, 'C7ZEBRA');" &
+        " Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9300, 'Terminado C7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9300, 'Linea C7');" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('9300', 'PZA', 'PZA', 1, 1);" &
+        " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9300, 'Rack C7'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9300, 0, 0);" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
+        " Values (1, 'C7P1', 'Caja C7', 9300, 9300, '9300', 9300, 9300, 1, 'NO', 'NO');" &
+        " Insert Into Zona (IDZona, Nombre) Values (9300, 'Zona C7');" &
+        " Insert Into Origen (IDOrigen, IDCompania, IDTipoOrigen, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('C7PROV', 1, 1, 1, 9300, 'Proveedor C7', 'Proveedor C7 SA', 'proveedor.c7@prueba.local');" &
+        " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9300, 'Nave C7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9300, 1, 'Area C7');" &
+        " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9300, 1, 1, 'Sector C7');" &
+        " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9300, 1, 1, 'P1', 'Pasillo C7');" &
+        " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9300, 1, 1, 'P1', 1);" &
+        " Insert Into Volumen (IDVolumen, Volumen) Values (9300, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9300, 'Grupo C7');" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 9300, 9300, 1, 1, 'P1', 1, 1, 9300, 9300, 3, 2, 1, 1, 1, 100, 'ANDEN-C7');" &
+        " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, 9300, 9300);" &
+        " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (1, 9300, 4, 2, 1, 1, 'Anden C7', 'NO');" &
+        " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDCompania, IDAnden, IDTipoRecepcion, IDSubtipoRecepcion, IDEstadoRecepcion, IDEstadoOperacion) Values ('C7RT1', 1, 1, 9300, 1, -1, 1, 1);" &
+        " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('C7DI1', 1, 1, 9300, 1, 2, 'C7PROV', 3, 'FAC-C7', '2024-03-05', '2024-03-05', '2099-12-31');" &
+        " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja)" &
+        " Values ('C7DI1', 1, 1, 'C7P1', 10, 10, 1, 'A', 1, 10);" &
+        " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+        " Values ('C7CJ1', 1, 'C7P1', 1, 'A', 10, 1, 'C7DI1', 1, 1, 10, 'PZA', 'C7L1');" &
+        " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, " & Configuracion & ", " & ConfiguracionTipo & ")" &
+        " Values (1, 1, 9300, 'A', 1, 2, 3, 9300, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+        "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+        "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+        "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+        "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
+
+    Private Const LimpiaRecepcion As String = "Delete From Usuario Where IDUsuario = 'C7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'C7ADMIN';" &
+        " Delete From PermisoBodega Where IDUsuario = 'C7ADMIN'; Delete From UsuarioBodegaCompania Where IDUsuario = 'C7ADMIN'; Delete From Sesion Where IDUsuario = 'C7ADMIN';" &
+        " Delete From TipoIngreso Where IDTipoIngreso = 9300;" &
+        " Delete From Impresora Where IDBodega = 1 And IDImpresora = 9300;" &
+        " Delete From TipoProducto Where IDTipoProducto = 9300; Delete From LineaVenta Where IDLineaVenta = 9300; Delete From UnidadProducto Where IDUnidadProducto = '9300';" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9300; Delete From Caducidad Where IDCaducidad = 9300;" &
+        " Delete From Producto Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From Origen Where IDOrigen = 'C7PROV';" &
+        " Delete From Zona Where IDZona = 9300; Delete From Anden Where IDBodega = 1 And IDAnden = 9300; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9300;" &
+        " Delete From Nave Where IDBodega = 1 And IDNave = 9300; Delete From Area Where IDBodega = 1 And IDNave = 9300; Delete From Sector Where IDBodega = 1 And IDNave = 9300;" &
+        " Delete From Pasillo Where IDBodega = 1 And IDNave = 9300; Delete From Lado Where IDBodega = 1 And IDNave = 9300; Delete From Ubicacion Where IDBodega = 1 And IDNave = 9300;" &
+        " Delete From Volumen Where IDVolumen = 9300; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9300;" &
+        " Delete From RecepcionTransporte Where IDRecepcionTransporte Like 'C7%' Or (IDBodega = 1 And IDAnden = 9300);" &
+        " Delete From RecepcionDoctoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From RecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From VariablesPC Where IDUsuario = 'C7ADMIN'; Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%' Or (IDCompania = 1 And IDProducto = 'C7P1');" &
+        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
+        " Delete From DocumentoIngreso Where IDOrigen = 'C7PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From DocumentoIngresoExportacion Where IDOrigen = 'C7PROV'; Delete From DetalleIngresoExportacion Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From TransConjunto Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From Lote Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From InventarioBodega Where IDCompania = 1 And IDProducto = 'C7P1';" &
+        " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
+        " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like 'C7%';" &
+        " Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
+
+    ' The product's picking criteria (a weighed product).
+    Private Const Criterio As String = "Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
+        " AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido," &
+        " VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
+        " Values (1, 'C7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO');"
+
+    ' The shared reception's rows (after removing what an earlier broken run left).
+    Private Shared Function CreaRecepcion() As DBNew_Class
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(LimpiaRecepcion)
+        DB.EjecutaQuery(Recepcion)
+        Return DB
+    End Function
+
+    ' The text of the label file Nombre in the spool folder (removed after reading), "" when none.
+    Private Shared Function EtiquetaEnCola(ByVal Nombre As String) As String
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & Nombre
+        If Not File.Exists(Archivo) Then Return ""
+        Dim Texto As String = File.ReadAllText(Archivo)
+        File.Delete(Archivo)
+        Return Texto
+    End Function
+
+    ' The mail the SMTP stand-in wrote with subject Asunto: its headers and parts, each base64 part
+    ' decoded; "" when none.
+    Private Shared Function Correo(ByVal Asunto As String) As String
+        For Each Archivo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
+            Dim Texto As String = File.ReadAllText(Archivo)
+            If Not Regex.IsMatch(Texto, "^Subject: " & Regex.Escape(Asunto) & "\r?$", RegexOptions.Multiline) Then Continue For
+            Return Regex.Replace(Texto, "(?<=\n\r?\n)[A-Za-z0-9+/=\r\n]{16,}", Function(M) Encoding.UTF8.GetString(Convert.FromBase64String(M.Value)))
+        Next
+        Return ""
+    End Function
+
+    ' Removes the mails with subject Asunto that earlier runs left.
+    Private Shared Sub BorraCorreo(ByVal Asunto As String)
+        For Each Archivo As String In Directory.GetFiles("/tmp/lorsanix/mail", "*.eml")
+            If Regex.IsMatch(File.ReadAllText(Archivo), "^Subject: " & Regex.Escape(Asunto) & "\r?$", RegexOptions.Multiline) Then File.Delete(Archivo)
+        Next
+    End Sub
+
+    ' ENT-11 ent_ReimpresionConjunto (H12): the ticked pallet's label, built from its receipt type's
+    ' template at the pallet level, goes to the spool folder under the chosen printer's name.
+    <Fact>
+    Public Sub ReimpresionConjuntoDejaLaEtiquetaDelPallet()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        EtiquetaEnCola("C7ZEBRAC7ADMINConjunto00.txt")
+        Try
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx?IDBodega=1&IDConjuntoFiltro=C7CJ1")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7DI1", N.Texto)
+            N.Llena(N.Nombre("chkImprime"), "on").Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdImprimir"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^XA" & vbCrLf & "^FDC7CJ1" & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ZEBRAC7ADMINConjunto00.txt"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-10 ent_PesoProducto (H12): a weight accepted for a weighed product, with "print on accept"
+    ' ticked, goes to the spool folder as the product's label (line number and weight).
+    <Fact>
+    Public Sub PesoProductoImprimeLaEtiquetaDelPeso()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        EtiquetaEnCola("C7ADMINProducto93010.txt")
+        Try
+            DB.EjecutaQuery(Criterio &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9301, 'Peso C7', 6, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 1, 'IDProducto', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 2, 'Detalle', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9301, 3, 'Peso', 'SI', '^FD');" &
+                " Insert Into ConfiguracionProductoIngreso (IDBodega, IDCompania, IDProducto, " & Configuracion & ")" &
+                " Select IDBodega, IDCompania, 'C7P1', " & Configuracion.Replace("IDEtiqueta", "9301") & " From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_PesoProducto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtProductoID"), "C7P1").Llena(N.Nombre("txtPeso"), "12.5")
+            N.Llena(N.Nombre("chAceptarImprimir"), "on").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^FDC7P1" & vbCrLf & "^FD1" & vbCrLf & "^FD12.5" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ADMINProducto93010.txt"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-03 ent_DoctosEntEnAnden (H9): associating a pending document with the truck at dock 9300,
+    ' with the receipt type's EnviarAlerta on, e-mails the supplier the reception and the lines to verify.
+    <Fact>
+    Public Sub DoctosEnAndenAvisaAlProveedor()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Asunto As String = "Documento C7DI1 Por Verificarse. By receive and verify"
+        BorraCorreo(Asunto)
+        Try
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set EnviarAlerta = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_DoctosEntEnAnden.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "9300").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7DI1", N.Texto)
+            N.Llena(N.Nombre("chkAsocia"), "on").Clic(N.Nombre("cmdAsocia"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("C7RT1", DB.ObtienePrimerDato("Select IDRecepcionTransporte From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'C7DI1'"))
+            Dim Recibido As String = Correo(Asunto)
+            Assert.Contains("To: proveedor.c7@prueba.local", Recibido)
+            Assert.Contains("No. De recepción: <b>C7RT1</b>", Recibido)
+            Assert.Contains("<td>C7P1</td><td>Caja C7</td>", Recibido)
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-06 ent_ReporteAcuseReciboXRecepcion (PDF): the reprint link of a closed reception (PDF=true)
+    ' writes the acknowledgement PDF to strRutaPDF (relative to src/, where start.sh runs the site)
+    ' and sends the browser to it: reception, supplier, document line, observation.
+    <Fact>
+    Public Sub ReimpresionAcuseReciboGeneraElPdf()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Web.HttpRuntime.AppDomainAppPath
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Pdf As String = Path.GetFullPath(ConfigurationSettings.AppSettings("strRutaPDF") & "C7RT1.pdf")
+        File.Delete(Pdf)
+        Try
+            DB.EjecutaQuery("Update DetalleIngreso Set CantidadAduana = 10, Nota2 = '2' Where IDDocumentoIngreso = 'C7DI1';" &
+                " Insert Into HistRecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('C7RT1', 'C7DI1', 1, 10, 10, 10);" &
+                " Insert Into HistTransRecepcionTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDRecepcionTransporte, IDBodega, IDCompania, Nota1, Observacion) Values ('2024-03-05 10:00:00', 'C7ADMIN', 40, 'C7RT1', 1, 1, '4', 'Sin danos')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_ReporteAcuseReciboXRecepcion.aspx?IDRecepcion=C7RT1&Tipo=1&PDF=true&TipoReporte=General")
+            Assert.Equal("PDF/C7RT1.pdf", N.Pagina)
+            Dim Lector As New iTextSharp.text.pdf.PdfReader(Pdf)
+            Dim Contenido As String = Encoding.Default.GetString(Lector.GetPageContent(1))
+            Lector.Close()
+            Assert.Contains("(RECEPCION: C7RT1)", Contenido)
+            Assert.Contains("(PROVEEDOR C7 SA)", Contenido)
+            Assert.Contains("(C7DI1)", Contenido)
+            Assert.Contains("(C7P1  Caja C7)", Contenido)
+            Assert.Contains("(SIN DANOS)", Contenido)
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+            File.Delete(Pdf)
+            Environment.CurrentDirectory = Carpeta
+        End Try
+    End Sub
+
+    ' ENT-04 ent_PreingresoDoctoIngreso (H12): pre-receiving 2 units of a line of a document at a dock
+    ' takes 2 folios and prints one pallet label per folio (receipt type 1, as the page asks for it).
+    <Fact>
+    Public Sub PreingresoImprimeUnaEtiquetaPorFolio()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Archivo As String = "C7ZEBRAC7ADMINConjunto00.txt"
+        EtiquetaEnCola(Archivo)
+        Dim TipoUno As Boolean = DB.ObtienePrimerDato("Select Count(*) From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1") = "0"
+        Try
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set PreIngreso = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
+                " Update DetalleIngreso Set CantidadImportada = 10 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+            If TipoUno Then DB.EjecutaQuery("Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, " & Configuracion & ", " & ConfiguracionTipo & ")" &
+                " Select IDBodega, IDCompania, 1, " & Configuracion & ", " & ConfiguracionTipo & " From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_PreingresoDoctoIngreso.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtBusqueda"), "C7DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("1 C7P1 Caja C7", N.Texto)
+            N.Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Folio As Long = CLng(DB.ObtienePrimerDato("Select Min(Folio) From Preingreso Where IDDocumentoIngreso = 'C7DI1'"))
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Preingreso Where IDDocumentoIngreso = 'C7DI1' And IDDetalleIngreso = 1"))
+            Assert.Equal("^XA" & vbCrLf & "^FD" & Folio & vbCrLf & "^FDC7P1" & vbCrLf & "^XA" & vbCrLf & "^FD" & (Folio + 1) & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola(Archivo))
+        Finally
+            If TipoUno Then DB.EjecutaQuery("Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1")
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-05 ent_AcuseRecibo (H9, H2, PDF): releasing the dock of a received document, with the receipt
+    ' type's EnviarAlerta on, mails the supplier the acknowledgement with its PDF (built in
+    ' strRutaArchivoAdjunto, removed after sending) and writes the document to the interface table.
+    <Fact>
+    Public Sub AcuseReciboAvisaAlProveedorYExporta()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Asunto As String = "Documento C7DI1 Recibido. Received and Verified"
+        BorraCorreo(Asunto)
+        Try
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set EnviarAlerta = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
+                " Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update RecepcionTransporte Set IDEstadoRecepcion = 3 Where IDRecepcionTransporte = 'C7RT1';" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1');" &
+                " Insert Into RecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('C7RT1', 'C7DI1', 1, 10, 10, 10)")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_AcuseRecibo.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "9300").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7DI1", N.Texto)
+            N.Llena(N.Nombre("txtLibera"), "SI").Clic(N.Nombre("cmdLiberaAnden"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Recibido As String = Correo(Asunto)
+            Assert.Contains("To: proveedor.c7@prueba.local", Recibido)
+            Assert.Contains("No. De recepción: <b>C7RT1</b>", Recibido)
+            Assert.Contains("name=AcuseRecibo_C7DI1_1.pdf", Recibido)
+            Assert.Contains("%PDF", Recibido)
+            Assert.False(File.Exists(ConfigurationSettings.AppSettings("strRutaArchivoAdjunto") & "AcuseRecibo_C7DI1_1.pdf"))
+            Assert.Equal("1 C7PROV FAC-C7", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'C7DI1'"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-09 ent_IngresoUbicacionRecepcionPartida (H2, H12): entering 10 units of C7P1 straight into
+    ' storage location 9301, with "interface" ticked, creates the receipt document, its pallet and
+    ' its label, and writes the document to the interface table.
+    <Fact>
+    Public Sub IngresoUbicacionExportaYEtiqueta()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        EtiquetaEnCola("C7ADMINIngreso93000.txt")
+        Try
+            DB.EjecutaQuery(Criterio &
+                " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                " Values (1, 9301, 9300, 1, 1, 'P1', 1, 1, 9300, 9300, 1, 2, 1, 2, 1, 100, 'RACK-C7');" &
+                " Insert Into VariablesPC (IDUsuario, NombreVariable, Valor) Values ('C7ADMIN', 'IDProducto', 'C7P1')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_IngresoUbicacionRecepcionPartida.aspx?IDBodega=1&IDCompania=1&IDUbicacion=9301&IDTipoIngreso=9300&IDOrigen=C7PROV&Cantidad=10&IDDestino=&IDClaseMotivoAjuste=&IDMotivoAjuste=")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10").Llena(N.Nombre("ChkInterfazar"), "on").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoIngreso From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1' And IDDocumentoIngreso <> 'C7DI1'")
+            Assert.NotEqual("", Documento)
+            Assert.Equal("1 C7PROV", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen) From DocumentoIngresoExportacion Where IDDocumentoIngreso = '" & Documento & "'"))
+            Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = '" & Documento & "' And IDUbicacion = 9301")
+            Assert.Equal("^XA" & vbCrLf & "^FD" & Pallet & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ADMINIngreso93000.txt"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+End Class
