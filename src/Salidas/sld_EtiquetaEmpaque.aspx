@@ -1,0 +1,18 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.sld_EtiquetaEmpaque" %>
+<html>
+<head><title>sld_EtiquetaEmpaque</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:TextBox id="txtIDBodega" runat="server" />
+    <asp:TextBox id="txtNombreBodega" runat="server" />
+    <asp:TextBox id="txtIDCompania" runat="server" />
+    <asp:TextBox id="txtNombreCompania" runat="server" />
+    <asp:TextBox id="txtNumeroEtiquetas" runat="server" />
+    <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
+    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
+    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
+</form>
+</body>
+</html>

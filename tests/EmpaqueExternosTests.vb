@@ -1,0 +1,62 @@
+Imports System.Configuration
+Imports System.IO
+Imports Xunit
+
+' Label, packing, PDF and caller-side jobs with an outside side (HOSTS.md H5, H10, H12, H13): each
+' test runs its page (or its service as the caller reaches it) with its own rows, and checks the
+' label spool folder, the PDF folder, the EasyWMS folder or the rows the caller's request left.
+Public Class EmpaqueExternosTests
+    Inherits PruebaEnSitio
+
+    Private Shared ReadOnly Spool As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
+
+    ' SAL-14: blank truck-load labels and blank packing labels for warehouse 9600, each batch one file
+    ' in the spool holding every new number of the warehouse's sequences.
+    <Fact>
+    Public Sub EtiquetasEnBlancoCargaCamionYEmpaque()
+        If EnOtroDominio() Then Return
+        Dim Carga As String = Spool & "ADMINCargaCamion96000.txt"
+        Dim Empaque As String = Spool & "ADMINEmpaque96010.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Bodega Where IDBodega = 9600; Delete From ConfiguracionBodega Where IDBodega = 9600;" &
+            " Delete From PrioridadReabasto Where IDPrioridadReabasto = 9600;" &
+            " Delete From ConfiguracionBodegaCompania Where IDBodega = 9600; Delete From SecuenciaEtiquetaMaestra Where IDBodega = 9600;" &
+            " Delete From SecuenciaEmpaque Where IDBodega = 9600; Delete From EtiquetaMaestra Where IDBodega = 9600;" &
+            " Delete From EtiquetaEmpaque Where IDBodega = 9600; Delete From Etiqueta Where IDEtiqueta In (9600, 9601);" &
+            " Delete From DetalleEtiqueta Where IDEtiqueta In (9600, 9601)"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Carga) : File.Delete(Empaque)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (9600, 'Bodega F7', 'Bodega F7');" &
+                " Insert Into ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtirPorEstacion, ProcesadorEnArrastre, ProcesadorAsignaUbicacion, ReabastecerPorEstacion, UtilizarContenedorReabasto, ModoUbicarReabasto, SurtidoConsConEtiqMtra, ValidaVolumenEnEtiqMtra, ValidaPesoEnEtiqMtra)" &
+                " Values (9600, 9600, 9600, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+                " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre) Values (9600, 'Prioridad F7');" &
+                " Insert Into ConfiguracionBodegaCompania Select 9600, 1, IDSurtidoSeleccion, 9601, ProductoConversionTipoIngreso, 9601, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+                " Insert Into SecuenciaEtiquetaMaestra (IDBodega, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9600, 1, 0, '2024-01-01', 'F7M', 0);" &
+                " Insert Into SecuenciaEmpaque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9600, 1, 1, 0, '2024-01-01', 'F7E', 0);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9600, 'Carga F7', 4, '.txt');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9601, 'Empaque F7', 3, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9600, 1, 'IDConjunto', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9600, 2, 'NombreBodega', 'SI', '^FB');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9601, 1, 'EtiquetaMaestra', 'SI', '^FE')"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "9600").Llena(N.Nombre("txtNumeroEtiquetas"), "2").Llena(N.Nombre("txtIDTipoEtiquetaMaestra"), "1")
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Generacion de etiqueta maestra completado con exito", N.Html)
+            Dim Maestras As DataTable = DB.ObtienConsulta("Select EtiquetaMaestra From EtiquetaMaestra Where IDBodega = 9600 And IDTipoEtiquetaMaestra = 1 Order By EtiquetaMaestra").Tables(0)
+            Assert.Equal(2, Maestras.Rows.Count)
+            Assert.Contains("^FD" & CStr(Maestras.Rows(0)(0)) & vbCrLf & "^FBBodega F7" & vbCrLf & "^FD" & CStr(Maestras.Rows(1)(0)) & vbCrLf, File.ReadAllText(Carga))
+            N.Abre("/LORSANIX/Salidas/sld_EtiquetaEmpaque.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "9600").Llena(N.Nombre("txtNumeroEtiquetas"), "1").Clic(N.Nombre("cmdAceptar"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Generacion de etiqueta empaque completado con exito", N.Html)
+            Dim Caja As String = DB.ObtienePrimerDato("Select EtiquetaEmpaque From EtiquetaEmpaque Where IDBodega = 9600")
+            Assert.StartsWith("^FE" & Caja & vbCrLf, File.ReadAllText(Empaque))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Carga) : File.Delete(Empaque)
+        End Try
+    End Sub
+End Class
