@@ -20,13 +20,16 @@ Partial Public Class ReportePDF_Class
         Dim dblCantidadT As Double = 0.0
         Dim dblPesoT As Double = 0.0
         Dim strEtiqueta As String = vbNullString
+        ' iTextSharp.LGPLv2.Core leaves the output stream open when the document closes.
+        Dim oArchivo As FileStream = Nothing
         Try
             dtLista = ObtieneDatosListaEmpaque(IDEmbarque).Tables(0)
 
             If (dtLista.Rows.Count > 0) Then
                 If File.Exists(ArchivoPDF) Then File.Delete(ArchivoPDF)
 
-                oPDFWriter = PdfWriter.GetInstance(oDocumento, New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None))
+                oArchivo = New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None)
+                oPDFWriter = PdfWriter.GetInstance(oDocumento, oArchivo)
                 oDocumento.Open()
                 oContent = oPDFWriter.DirectContent
                 oFuenteB = FontFactory.GetFont(FontFactory.HELVETICA_BOLD, 12, Font.NORMAL).BaseFont
@@ -81,10 +84,12 @@ Partial Public Class ReportePDF_Class
                 If oDocumento.IsOpen Then
                     oDocumento.Close()
                 End If
+                If oArchivo IsNot Nothing Then oArchivo.Dispose()
                 File.Delete(ArchivoPDF)
             End If
             Throw New Exception("Error al generar archivo PDF (" + ex.Message + ")")
         Finally
+            If oArchivo IsNot Nothing Then oArchivo.Dispose()
             oContent = Nothing
             oPDFWriter = Nothing
             oDocumento = Nothing

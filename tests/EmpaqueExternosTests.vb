@@ -59,4 +59,69 @@ Public Class EmpaqueExternosTests
             File.Delete(Carga) : File.Delete(Empaque)
         End Try
     End Sub
+    ' EMP-06: the packed shipment listed by emp_ImpresionEmpXContenedor opens ImpresionEmpaquePDF, which
+    ' writes its packing list PDF to strRutaPDF and sends the browser to it under /LORSANIX/PDF/
+    ' (strRutaPDF is relative to the folder the site runs in, src/, as start.sh starts it).
+    <Fact>
+    Public Sub ListaDeEmpaqueEnPdf()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Web.HttpRuntime.AppDomainAppPath
+        Dim Pdf As String = Path.GetFullPath(ConfigurationSettings.AppSettings("strRutaPDF") & "F7EMB1.pdf")
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Embarque Where IDEmbarque = 'F7EMB1'; Delete From RegistroSurtido Where IDEmbarque = 'F7EMB1';" &
+            " Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'F7EE1'; Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS1';" &
+            " Delete From DetalleSalida Where IDDocumentoSalida = 'F7DS1'; Delete From ConfiguracionSurtido Where IDTipoSalida = 9600;" &
+            " Delete From Destino Where IDDestino = 'F7D1'; Delete From Zona Where IDZona = 9600; Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P1'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Pdf)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque, FechaSurtido) Values ('F7EMB1', 1, 1, 1, '2024-03-05');" &
+                " Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque, Peso, CantidadEmpaque) Values ('F7EE1', 1, 'F7EMB1', 7.5, 2);" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, EtiquetaEmpaque, IDTipoContenedor)" &
+                " Values ('F7DS1', 1, 0, 1, 'F7P1', 'F7EMB1', 1, 6, 3, 'F7EE1', 'F7EE1', 1);" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, Observacion) Values ('F7DS1', 1, 1, 9600, 'F7D1', 'Fragil');" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, CantidadSurtida, IDEmbarque) Values ('F7DS1', 1, 0, 1, 'F7P1', 6, 6, 'F7EMB1');" &
+                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, AgrupaEmpaque) Values (1, 1, 9600, '1');" &
+                " Insert Into Zona (IDZona, Nombre, Nmonico) Values (9600, 'Zona F7', 'F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, IDZona, Nombre) Values ('F7D1', 1, 9600, 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, EAN13, Especie, Variedad) Values (1, 'F7P1', 'Libro F7', '7500000009601', 'Autor F7', 'Titulo F7')"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/emp_ImpresionEmpXContenedor.aspx")
+            N.Llena(N.Nombre("txtFiltro"), "F7EMB").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Dim Liga As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDDoctoSalida=F7EMB1)""")
+            Assert.True(Liga.Success, N.Texto)
+            N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
+            Assert.Equal("PDF/F7EMB1.pdf", N.Pagina)
+            Dim Lector As New iTextSharp.text.pdf.PdfReader(Pdf)
+            Dim Pagina As String = Text.Encoding.Default.GetString(Lector.GetPageContent(1))
+            Lector.Close()
+            For Each Dato As String In New String() {"(EMBARQUE: F7EMB1)", "(TIENDA F7)", "(F7EE1)", "(F7DS1)", "(7500000009601)", "(TITULO F7 AUTOR F7)", "(6)", "(7.5)", "(OBSERVACION: FRAGIL)"}
+                Assert.Contains(Dato, Pagina)
+            Next
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Pdf)
+            Environment.CurrentDirectory = Carpeta
+        End Try
+    End Sub
+
+    ' EMP-08: the carrier's label PDF dropped under Etiquetas/EtiquetaFedex is where
+    ' ImpresionEtiquetaEnvioPDF sends the browser for its tracking number.
+    <Fact>
+    Public Sub EtiquetaDeEnvioPorGuia()
+        If EnOtroDominio() Then Return
+        Dim Pdf As String = Path.Combine(Web.HttpRuntime.AppDomainAppPath, "Etiquetas", "EtiquetaFedex", "F7G9601.pdf")
+        Directory.CreateDirectory(Path.GetDirectoryName(Pdf))
+        File.WriteAllText(Pdf, "%PDF-1.4 guia F7G9601")
+        Try
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/ImpresionEtiquetaEnvioPDF.aspx?Guia=F7G9601")
+            Assert.Equal("Etiquetas/EtiquetaFedex/F7G9601.pdf", N.Pagina)
+            Assert.Equal("%PDF-1.4 guia F7G9601", File.ReadAllText(Path.Combine(Web.HttpRuntime.AppDomainAppPath, N.Pagina)))
+        Finally
+            File.Delete(Pdf)
+        End Try
+    End Sub
 End Class

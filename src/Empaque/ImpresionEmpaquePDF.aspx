@@ -1,0 +1,9 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ImpresionEmpaquePDF" %>
+<html>
+<head><title>ImpresionEmpaquePDF</title></head>
+<body>
+<form id="form1" runat="server">
+
+</form>
+</body>
+</html>
