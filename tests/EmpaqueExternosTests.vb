@@ -124,4 +124,61 @@ Public Class EmpaqueExternosTests
             File.Delete(Pdf)
         End Try
     End Sub
+    ' The SOAP request a caller sends to one of the site's services at /LORSANIX/WebServices/ (served
+    ' by ServicioPrueba); gives back the response.
+    Private Shared Function LlamaServicio(ByVal Servicio As String, ByVal Metodo As String, ByVal Espacio As String, ByVal Parametros As String) As String
+        Dim Prefijo As String = "http://127.0.0.1:9696/LORSANIX/WebServices/"
+        ServicioPrueba.Inicia(Prefijo)
+        Dim Cliente As New Net.WebClient
+        Cliente.Encoding = Text.Encoding.UTF8
+        Cliente.Headers.Add("Content-Type", "text/xml; charset=utf-8")
+        Cliente.Headers.Add("SOAPAction", """" & Espacio & Metodo & """")
+        Return Cliente.UploadString(Prefijo & Servicio, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+            "<" & Metodo & " xmlns=""" & Espacio & """>" & Parametros & "</" & Metodo & "></soap:Body></soap:Envelope>")
+    End Function
+
+    ' WS-03: the TMS posts its outbound orders to ImportaTMS.asmx AgregaEmbarque; a shipment with the
+    ' warehouse's next folio and the TMS's remark is made and the orders' lines join it.
+    <Fact>
+    Public Sub TmsCreaEmbarqueConSusOrdenes()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Bodega Where IDBodega = 9600; Delete From Embarque Where IDBodega = 9600; Delete From DetalleEmbarque Where IDBodega = 9600;" &
+            " Delete From SecuenciaEmbarque Where IDBodega = 9600; Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS3';" &
+            " Delete From DetalleSalida Where IDDocumentoSalida = 'F7DS3'; Delete From ConfiguracionSurtido Where IDTipoSalida = 9600;" &
+            " Delete From TipoSalida Where IDTipoSalida = 9600; Delete From Destino Where IDDestino = 'F7D3'; Delete From Zona Where IDZona = 9600;" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P3'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (9600, 'Bodega F7', 'Bodega F7');" &
+                " Insert Into SecuenciaEmbarque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9600, 1, 1, 0, '2024-01-01', 'F7E', 0);" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9600, 'Venta F7');" &
+                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDTipoSurtido, ArmadoEmbarque, SurtidoInterno, AsignaExistencias) Values (9600, 1, 9600, 2, 'SI', 'NO', 'NO');" &
+                " Insert Into Zona (IDZona, Nombre, Nmonico) Values (9600, 'Zona F7', 'F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, IDZona, Nombre) Values ('F7D3', 1, 9600, 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'F7P3', 'Caja F7');" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('F7DS3', 9600, 1, 9600, 'F7D3');" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida) Values ('F7DS3', 1, 0, 1, 'F7P3', 4);" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida) Values ('F7DS3', 2, 0, 1, 'F7P3', 8)"))
+            Dim Respuesta As String = LlamaServicio("ImportaTMS.asmx", "AgregaEmbarque", "http://tempuri.org/",
+                "<_ListaDocumentoSalida><DocumentoSalida_Class><IDDocumentoSalida>F7DS3</IDDocumentoSalida><IDBodega>9600</IDBodega><IDCompania>1</IDCompania></DocumentoSalida_Class></_ListaDocumentoSalida>" &
+                "<_observacion>Ruta TMS F7</_observacion>")
+            Assert.Contains("<AgregaEmbarqueResult>1</AgregaEmbarqueResult>", Respuesta)
+            Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From Embarque Where IDBodega = 9600 And Observacion = 'Ruta TMS F7'")
+            Assert.StartsWith("F7E", Embarque)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From DetalleSalida Where IDDocumentoSalida = 'F7DS3' And IDEmbarque = '" & Embarque & "' And IDDetalleEmbarque = 1"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' WS-04: the TMS's destination look-up MuestraDestino on ImportTMS.asmx answers with no
+    ' destination (the method holds no code).
+    <Fact>
+    Public Sub TmsConsultaDestino()
+        If EnOtroDominio() Then Return
+        Dim Respuesta As String = LlamaServicio("ImportTMS.asmx", "MuestraDestino", "http://tempuri.org/", "")
+        Assert.Contains("<MuestraDestinoResponse xmlns=""http://tempuri.org/"" />", Respuesta)
+    End Sub
 End Class

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Collections.Generic
 Imports System.Net
 Imports System.Threading
 Imports System.Web
@@ -8,12 +9,16 @@ Imports System.Web.Hosting
 ' site, e.g. the TMS at /LORSANIX/stubs/ActualizaBitacora.asmx): inside the site's domain, listens
 ' where the settings point (as nginx does for the running site) and hands each SOAP request to the
 ' site (HttpRuntime), as the running site's host does. When the port is taken (the site is running), that one serves.
+' One listener per prefix asked for (the TMS stand-in's, the site's own services' for their callers).
 Public Class ServicioPrueba
 
-    Private Shared Escucha As HttpListener
+    Private Shared ReadOnly Prefijos As New List(Of String)
 
     Public Shared Sub Inicia(ByVal Prefijo As String)
-        If Escucha IsNot Nothing Then Return
+        SyncLock Prefijos
+            If Prefijos.Contains(Prefijo) Then Return
+            Prefijos.Add(Prefijo)
+        End SyncLock
         Dim L As New HttpListener
         L.Prefixes.Add(Prefijo)
         Try
@@ -21,13 +26,12 @@ Public Class ServicioPrueba
         Catch ex As Exception
             Return
         End Try
-        Escucha = L
-        Dim Hilo As New Thread(AddressOf Atiende)
+        Dim Hilo As New Thread(Sub() Atiende(L))
         Hilo.IsBackground = True
         Hilo.Start()
     End Sub
 
-    Private Shared Sub Atiende()
+    Private Shared Sub Atiende(ByVal Escucha As HttpListener)
         Do
             Dim Ctx As HttpListenerContext = Escucha.GetContext()
             Try
