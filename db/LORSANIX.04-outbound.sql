@@ -607,8 +607,7 @@ CREATE TABLE dbo.EtiquetaEmpaque (
     IDBascula int,
     CantidadEmpaque float,
     IDTipoEmpaque int,
-    Volumen float,
-    etiquetamaestra varchar(50)
+    Volumen float
 )
 GO
 CREATE TABLE dbo.HistEtiquetaEmpaque (

@@ -181,4 +181,44 @@ Public Class EmpaqueExternosTests
         Dim Respuesta As String = LlamaServicio("ImportTMS.asmx", "MuestraDestino", "http://tempuri.org/", "")
         Assert.Contains("<MuestraDestinoResponse xmlns=""http://tempuri.org/"" />", Respuesta)
     End Sub
+    ' EMP-07: the ticked weighed box of shipment F7EMB7 is reprinted as one ZPL job in the spool, under
+    ' the printer chosen on the page, with its contents, weight and barcode.
+    <Fact>
+    Public Sub ReimprimeEtiquetaEmpaqueEnZpl()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Spool & "F7ZEBRAEmpaque00.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Impresora Where IDBodega = 1 And IDImpresora = 9600; Delete From RegistroSurtido Where IDEmbarque = 'F7EMB7';" &
+            " Delete From DetalleEmbarque Where IDEmbarque = 'F7EMB7';" &
+            " Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'F7EE7'; Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS7';" &
+            " Delete From Destino Where IDDestino = 'F7D7'; Delete From Zona Where IDZona = 9600; Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P7'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 9600, 'F7ZEBRA');" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega) Values ('F7EMB7', 1, 6, 1);" &
+                " Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque, Peso, CantidadEmpaque) Values ('F7EE7', 1, 'F7EMB7', 3.2, 1);" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDTipoContenedor)" &
+                " Values ('F7DS7', 1, 0, 1, 'F7P7', 'F7EMB7', 1, 5, 7, 'F7EE7', 1);" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('F7DS7', 1, 1, 1, 'F7D7');" &
+                " Insert Into Zona (IDZona, Nombre, Nmonico) Values (9600, 'Zona F7', 'F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, IDZona, Nombre) Values ('F7D7', 1, 9600, 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, EAN13, Especie, Variedad) Values (1, 'F7P7', 'Libro F7', '7500000009607', 'Autor F7', 'Titulo F7')"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/emp_ReimprimirEtiquetaEmpaqueXContenedor.aspx")
+            N.Llena(N.Nombre("txtEtiquetaEmpaque"), "F7EMB7").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("F7EE7", N.Texto)
+            N.Llena(N.Nombre("ddlIDImpresora"), "F7ZEBRA").Llena(N.Nombre("chkReimprime"), "on").Clic(N.Nombre("cmdReimprimeEtiquetas"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Exito en el proceso de Reimpresion de Etiqueta Empaque", N.Html)
+            Dim Zpl As String = File.ReadAllText(Archivo)
+            Assert.Contains("^FT12,501^A0N,20,19^FH\^FD7500000009607  ^FS", Zpl)
+            Assert.Contains("^FT466,298^A0N,39,40^FH\^FD3.2^FS", Zpl)
+            Assert.Contains("^FD>:EV>F7EE7>69^FS", Zpl)
+            Assert.EndsWith("^PQ1,0,1,Y^XZ" & vbCrLf, Zpl)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
