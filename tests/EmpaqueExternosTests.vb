@@ -221,4 +221,55 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+    ' EMP-05: for box F7EE5, emp_ImpresionEmpaque prints its packing label with the chosen reprint
+    ' template and its packing list (products, units per box, boxes) to the spool.
+    <Fact>
+    Public Sub EtiquetaYListaDeEmpaque()
+        If EnOtroDominio() Then Return
+        Dim Etiqueta As String = Spool & "ADMINEmpaqueF7EE5.txt"
+        Dim Lista As String = Spool & "ADMINEmpaque01.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From RegistroSurtido Where IDEmbarque = 'F7EMB5'; Delete From DetalleEmbarque Where IDEmbarque = 'F7EMB5';" &
+            " Delete From DetalleTareaSurtido Where IDEmbarque = 'F7EMB5'; Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'F7EE5';" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS5'; Delete From DetalleSalida Where IDDocumentoSalida = 'F7DS5';" &
+            " Delete From Conjunto Where IDConjunto = 'F7C5'; Delete From TipoSalida Where IDTipoSalida = 9600; Delete From Destino Where IDDestino = 'F7D5';" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P5'; Delete From Etiqueta Where IDEtiqueta = 9602; Delete From DetalleEtiqueta Where IDEtiqueta = 9602"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Etiqueta) : File.Delete(Lista)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque, Peso) Values ('F7EE5', 1, 'F7EMB5', 9.5);" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, EtiquetaEmpaque, IDConjunto, FechaHoraSurtido)" &
+                " Values ('F7DS5', 1, 0, 1, 'F7P5', 'F7EMB5', 1, 1, 24, 3, 'F7EE5', 'F7EE5', 'F7C5', '2024-03-05 10:00:00');" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, IDAnden) Values ('F7EMB5', 1, 5, 1, 3);" &
+                " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDEstadoTarea, IDEmbarque, IDDetalleEmbarque) Values (9600, 1, 1, 8, 'F7EMB5', 1);" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('F7DS5', 1, 1, 9600, 'F7D5');" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, Observacion) Values ('F7DS5', 1, 0, 1, 'F7P5', 24, 'Fragil');" &
+                " Insert Into Conjunto (IDConjunto, IDBodega, IDCompania, IDProducto, UnidadXCaja) Values ('F7C5', 1, 1, 'F7P5', 6);" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9600, 'Venta F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('F7D5', 1, 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, EAN13, Peso) Values (1, 'F7P5', 'Libro F7', '7500000009605', 0.5);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9602, 'Reimpresion F7', 3, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9602, 1, 'EtiquetaEmpaque', 'SI', '^FE');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9602, 2, 'NombreDestino', 'SI', '^FN');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9602, 3, 'PesoBascula', 'SI', '^FP')"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/emp_ImpresionEmpaque.aspx")
+            N.Llena(N.Nombre("txtEtiquetaEmpaque"), "F7EE5").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Tienda F7", N.Texto)
+            N.Llena(N.Nombre("txtGrid"), "1").Llena(N.Nombre("txtIDEtiquetaEmpaqueReimpresion"), "9602").Clic(N.Nombre("cmdImprimir"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Generacion de etiqueta empaque completado con exito", N.Html)
+            Assert.Equal("^FEF7EE5" & vbCrLf & "^FNTienda F7" & vbCrLf & "^FP9.5" & vbCrLf & vbCrLf, File.ReadAllText(Etiqueta))
+            N.Llena(N.Nombre("txtGrid"), "1").Clic(N.Nombre("cmdImprimirListaEmpaque"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Dim Texto As String = File.ReadAllText(Lista, Text.Encoding.Default)
+            Assert.Contains("Empaque:   F7EE5", Texto)
+            Assert.Contains("Documento de Salida: F7DS5", Texto)
+            Assert.Contains(vbCrLf & "F7P5        7500000009605Libro F7                      24      6         4" & vbCrLf, Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Etiqueta) : File.Delete(Lista)
+        End Try
+    End Sub
 End Class
