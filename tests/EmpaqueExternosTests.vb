@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.IO
+Imports System.Linq
 Imports Xunit
 
 ' Label, packing, PDF and caller-side jobs with an outside side (HOSTS.md H5, H10, H12, H13): each
@@ -270,6 +271,64 @@ Public Class EmpaqueExternosTests
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Etiqueta) : File.Delete(Lista)
+        End Try
+    End Sub
+    ' The picking configuration of company 1, warehouse 1 for outbound type 9600 with label IDEtiqueta
+    ' (every flag the configuration reads set to NO).
+    Private Shared Function ConfiguracionSurtidoF7(ByVal IDEtiqueta As Integer) As String
+        Dim Banderas As String = "AplicaModuloCitas, AplicaModuloPatios, CreaDocumentoAutomatico, AsignaExistencias, ArmadoEmbarque, LiberacionEmbarque, SurtidoInterno," &
+            " SurtidoEmbarque, VerificacionUbicacion, VerificacionSurtido, SeleccionaPrioridad, CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico," &
+            " LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida, ForzarReabastoEnSurtido, Empaque, VerificaEquipo," &
+            " EmpaqueMultipleEtiqueta, EnviarAlerta, SolicitaDatosTransporteEmb"
+        Return "Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque, " & Banderas & ")" &
+            " Values (1, 1, 9600, 'A', 2, " & IDEtiqueta & ", 2" & String.Concat(Enumerable.Repeat(", 'NO'", Banderas.Split(","c).Length)) & ")"
+    End Function
+
+    ' SAL-13: from the closed outbound documents of warehouse 1, F7DS13's page prints its retail
+    ' shipping label (purchase order, invoice, packages, destination) to the spool.
+    <Fact>
+    Public Sub EtiquetaDeSalidaDelDocumento()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Spool & "ADMINSalida96030.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS13'; Delete From DetalleSalida Where IDDocumentoSalida = 'F7DS13';" &
+            " Delete From DetalleEmbarque Where IDEmbarque = 'F7EMB13'; Delete From ConfiguracionSurtido Where IDTipoSalida = 9600; Delete From TipoSalida Where IDTipoSalida = 9600;" &
+            " Delete From Destino Where IDDestino = 'F7D13'; Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P13';" &
+            " Delete From Etiqueta Where IDEtiqueta = 9603; Delete From DetalleEtiqueta Where IDEtiqueta = 9603;" &
+            " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable Like '/LORSANIX/Salidas/sld_EtiquetaSalida%'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery(ConfiguracionSurtidoF7(9603) & ";" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, FechaDocumento, FechaInicio, FechaFin) Values ('F7DS13', 1, 1, 9600, 'F7D13', 1, '2024-03-05', '2024-03-05', '2024-03-06');" &
+                " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, IDEmbarque, IDDetalleEmbarque) Values ('F7DS13', 1, 0, 1, 'F7P13', 10, 'F7EMB13', 1);" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega) Values ('F7EMB13', 1, 7, 1);" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9600, 'Venta F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('F7D13', 1, 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'F7P13', 'Caja F7');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9603, 'Salida F7', 9, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9603, 1, 'OrdenCompra1', 'SI', '^FO');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9603, 2, 'Factura', 'SI', '^FF');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9603, 3, 'Bultos', 'SI', '^FB');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9603, 4, 'Destino', 'SI', '^FD')"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Salidas/sld_EtiquetaSalida.aspx")
+            N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Dim Liga As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDDocumentoSalida=F7DS13)""")
+            Assert.True(Liga.Success, N.Texto)
+            N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("F7P13", N.Texto)
+            N.Llena(N.Nombre("txtOrdenCompra1"), "OC-961").Llena(N.Nombre("txtFactura"), "FAC-961").Llena(N.Nombre("txtBultos"), "3")
+            N.Llena(N.Nombre("txtPallet"), "1").Llena(N.Nombre("txtDestino"), "Sucursal Norte").Llena(N.Nombre("txtFecha"), "05/03/2024").Clic(N.Nombre("cmdAceptar"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^FOOC-961" & vbCrLf & "^FFFAC-961" & vbCrLf & "^FB3" & vbCrLf & "^FDSucursal Norte" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
+            Assert.Equal("FAC-961", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoSalida Where IDDocumentoSalida = 'F7DS13'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
         End Try
     End Sub
 End Class
