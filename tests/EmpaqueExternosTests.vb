@@ -11,6 +11,17 @@ Public Class EmpaqueExternosTests
 
     Private Shared ReadOnly Spool As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
 
+    ' Warehouse 9600 with its configuration and its truck-load label 9600 (master label, warehouse name).
+    Private Const BodegaF7 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (9600, 'Bodega F7', 'Bodega F7');" &
+        " Insert Into ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtirPorEstacion, ProcesadorEnArrastre, ProcesadorAsignaUbicacion, ReabastecerPorEstacion, UtilizarContenedorReabasto, ModoUbicarReabasto, SurtidoConsConEtiqMtra, ValidaVolumenEnEtiqMtra, ValidaPesoEnEtiqMtra)" &
+        " Values (9600, 9600, 9600, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+        " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre) Values (9600, 'Prioridad F7');" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9600, 'Carga F7', 4, '.txt');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9600, 1, 'IDConjunto', 'SI', '^FD');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9600, 2, 'NombreBodega', 'SI', '^FB')"
+    Private Const LimpiaBodegaF7 As String = "Delete From Bodega Where IDBodega = 9600; Delete From ConfiguracionBodega Where IDBodega = 9600;" &
+        " Delete From PrioridadReabasto Where IDPrioridadReabasto = 9600; Delete From Etiqueta Where IDEtiqueta = 9600; Delete From DetalleEtiqueta Where IDEtiqueta = 9600"
+
     ' SAL-14: blank truck-load labels and blank packing labels for warehouse 9600, each batch one file
     ' in the spool holding every new number of the warehouse's sequences.
     <Fact>
@@ -19,26 +30,17 @@ Public Class EmpaqueExternosTests
         Dim Carga As String = Spool & "ADMINCargaCamion96000.txt"
         Dim Empaque As String = Spool & "ADMINEmpaque96010.txt"
         Dim DB As New DBNew_Class
-        Dim Limpia As String = "Delete From Bodega Where IDBodega = 9600; Delete From ConfiguracionBodega Where IDBodega = 9600;" &
-            " Delete From PrioridadReabasto Where IDPrioridadReabasto = 9600;" &
-            " Delete From ConfiguracionBodegaCompania Where IDBodega = 9600; Delete From SecuenciaEtiquetaMaestra Where IDBodega = 9600;" &
+        Dim Limpia As String = LimpiaBodegaF7 & "; Delete From ConfiguracionBodegaCompania Where IDBodega = 9600; Delete From SecuenciaEtiquetaMaestra Where IDBodega = 9600;" &
             " Delete From SecuenciaEmpaque Where IDBodega = 9600; Delete From EtiquetaMaestra Where IDBodega = 9600;" &
-            " Delete From EtiquetaEmpaque Where IDBodega = 9600; Delete From Etiqueta Where IDEtiqueta In (9600, 9601);" &
-            " Delete From DetalleEtiqueta Where IDEtiqueta In (9600, 9601)"
+            " Delete From EtiquetaEmpaque Where IDBodega = 9600; Delete From Etiqueta Where IDEtiqueta = 9601; Delete From DetalleEtiqueta Where IDEtiqueta = 9601"
         DB.EjecutaQuery(Limpia)
         File.Delete(Carga) : File.Delete(Empaque)
         Try
-            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (9600, 'Bodega F7', 'Bodega F7');" &
-                " Insert Into ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtirPorEstacion, ProcesadorEnArrastre, ProcesadorAsignaUbicacion, ReabastecerPorEstacion, UtilizarContenedorReabasto, ModoUbicarReabasto, SurtidoConsConEtiqMtra, ValidaVolumenEnEtiqMtra, ValidaPesoEnEtiqMtra)" &
-                " Values (9600, 9600, 9600, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-                " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre) Values (9600, 'Prioridad F7');" &
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery(BodegaF7 & ";" &
                 " Insert Into ConfiguracionBodegaCompania Select 9600, 1, IDSurtidoSeleccion, 9601, ProductoConversionTipoIngreso, 9601, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
                 " Insert Into SecuenciaEtiquetaMaestra (IDBodega, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9600, 1, 0, '2024-01-01', 'F7M', 0);" &
                 " Insert Into SecuenciaEmpaque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9600, 1, 1, 0, '2024-01-01', 'F7E', 0);" &
-                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9600, 'Carga F7', 4, '.txt');" &
                 " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9601, 'Empaque F7', 3, '.txt');" &
-                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9600, 1, 'IDConjunto', 'SI', '^FD');" &
-                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9600, 2, 'NombreBodega', 'SI', '^FB');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9601, 1, 'EtiquetaMaestra', 'SI', '^FE')"))
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx")
@@ -326,6 +328,45 @@ Public Class EmpaqueExternosTests
             Assert.Contains("Impresión completada con exito", N.Html)
             Assert.Equal("^FOOC-961" & vbCrLf & "^FFFAC-961" & vbCrLf & "^FB3" & vbCrLf & "^FDSucursal Norte" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
             Assert.Equal("FAC-961", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoSalida Where IDDocumentoSalida = 'F7DS13'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+    ' SAL-15: the master labels of shipment F7EMB15 at dock 1 of warehouse 9600, ticked on its detail
+    ' page, go to the spool as one truck-load label file.
+    <Fact>
+    Public Sub EtiquetasMaestrasDelEmbarque()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Spool & "ADMINCargaCamion00.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaBodegaF7 & "; Delete From Anden Where IDBodega = 9600; Delete From Embarque Where IDEmbarque = 'F7EMB15';" &
+            " Delete From DetalleEmbarque Where IDEmbarque = 'F7EMB15'; Delete From DetalleTareaSurtido Where IDEmbarque = 'F7EMB15';" &
+            " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable Like '/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque%'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery(BodegaF7 & ";" &
+                " Insert Into Anden (IDBodega, IDAnden, Nombre) Values (9600, 1, 'Anden F7');" &
+                " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('F7EMB15', 9600, 1, 1);" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado) Values ('F7EMB15', 1, 4, 1, 9600, 1, 'SI');" &
+                " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDEmbarque, IDDetalleEmbarque, EtiquetaMaestra, SecuenciaCarga) Values (9601, 9600, 1, 'F7EMB15', 1, 'F7M151', 1);" &
+                " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDEmbarque, IDDetalleEmbarque, EtiquetaMaestra, SecuenciaCarga) Values (9602, 9600, 1, 'F7EMB15', 1, 'F7M152', 1)"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx?IDBodega=9600")
+            N.Llena(N.Nombre("txtIDAnden"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Dim Liga As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDEmbarque=F7EMB15[^""]*)""")
+            Assert.True(Liga.Success, N.Texto)
+            N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            For Each Casilla As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(N.Html, "name=""([^""]*chkImprime)""")
+                N.Llena(Casilla.Groups(1).Value, "on")
+            Next
+            N.Clic(N.Nombre("cmdImprimirEtiqueta"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Exito en el proceso", N.Html)
+            Assert.Equal("^FDF7M151" & vbCrLf & "^FBBodega F7" & vbCrLf & "^FDF7M152" & vbCrLf & "^FBBodega F7" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Archivo)
