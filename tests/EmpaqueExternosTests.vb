@@ -372,4 +372,50 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+    ' EMP-02: box F7EE2 is weighed on scale 9600 (its reading in table Bascula); the weight goes on the
+    ' box and its picking rows, and the box's detail label with that weight goes to the spool.
+    <Fact>
+    Public Sub EmpaqueConPesoDeLaBascula()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Spool & "ADMINEmpaqueDetalleF7EE2.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Bascula Where IDBodega = 1 And IDBascula = 9600; Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'F7EE2';" &
+            " Delete From RegistroSurtido Where IDEmbarque = 'F7EMB2'; Delete From DetalleEmbarque Where IDEmbarque = 'F7EMB2';" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS2'; Delete From TipoSalida Where IDTipoSalida = 9600; Delete From Destino Where IDDestino = 'F7D2';" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P2'; Delete From Etiqueta Where IDEtiqueta = 9604; Delete From DetalleEtiqueta Where IDEtiqueta = 9604;" &
+            " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable = 'IDBascula'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into Bascula (IDBodega, IDBascula, Nombre, Peso, RegistraPesoCero) Values (1, 9600, 'BASC F7', 14.25, 'NO');" &
+                " Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque) Values ('F7EE2', 1, 'F7EMB2');" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, EtiquetaEmpaque)" &
+                " Values ('F7DS2', 1, 0, 1, 'F7P2', 'F7EMB2', 1, 1, 6, 4, 'F7EE2', 'F7EE2');" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, CargaCamion) Values ('F7EMB2', 1, 5, 1, 'NO');" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('F7DS2', 1, 1, 9600, 'F7D2');" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9600, 'Venta F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('F7D2', 1, 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'F7P2', 'Caja F7');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (9604, 'Detalle F7', 12, '.txt', 5);" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9604, 1, 'EtiquetaMaestra', 'SI', '^FE');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9604, 2, 'PesoE', 'SI', '^FP');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9604, 3, 'NombreBascula', 'SI', '^FB');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor, Detalle, DetalleNum) Values (9604, 4, 'IDProducto', 'NO', '^FX', 'SI', 1)"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/emp_EmpaqueBascula.aspx")
+            N.Clic(N.Nombre("cmdBasculas"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("ddlBascula"), "9600").Llena(N.Nombre("ddlTipoEtiqueta"), "Etiqueta Detalle").Llena(N.Nombre("ddlIDEtiquetaEmpaqueDetalle"), "9604")
+            N.Llena(N.Nombre("txtEtiquetaEmpaque"), "F7EE2").Clic(N.Nombre("cmdEmpaque"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Impresión de etiqueta detalle realizado correctamente.", N.Html)
+            Assert.Contains("value=""14.25KG""", N.Html)
+            Assert.Equal("14.25", DB.ObtienePrimerDato("Select Peso From EtiquetaEmpaque Where EtiquetaEmpaque = 'F7EE2'"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'F7EE2'"))
+            Assert.Equal("^FEF7EE2" & vbCrLf & "^FP14.25" & vbCrLf & "^FBBASC F7" & vbCrLf & "^FXF7P2" & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
