@@ -418,4 +418,47 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+    ' EMP-03: the picked line of master label F7M3 is packed into box F7EE3 of its outbound document,
+    ' and the box's packing list goes to the spool.
+    <Fact>
+    Public Sub EmpaqueDeLoSurtidoConListaDeEmpaque()
+        If EnOtroDominio() Then Return
+        Dim Lista As String = Spool & "ADMINEmpaque01.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'F7EE3'; Delete From RegistroSurtido Where IDEmbarque = 'F7EMB3';" &
+            " Delete From Conjunto Where IDConjunto = 'F7C3'; Delete From DetalleEmbarque Where IDEmbarque = 'F7EMB3'; Delete From TransConjunto Where IDConjunto = 'F7M3';" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida = 'F7DS3B'; Delete From TipoSalida Where IDTipoSalida = 9600; Delete From Destino Where IDDestino = 'F7D3B'; Delete From Zona Where IDZona = 9600;" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = 'F7P3B'"
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Lista)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega) Values ('F7EE3', 1);" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDConjunto)" &
+                " Values ('F7DS3B', 1, 0, '2024-03-05 10:00:00', 1, 'F7P3B', 'F7EMB3', 1, 1, 12, 2, 'F7M3', 'F7C3');" &
+                " Insert Into Conjunto (IDConjunto, IDBodega, IDCompania, IDProducto, UnidadXCaja) Values ('F7C3', 1, 1, 'F7P3B', 6);" &
+                " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, CargaCamion) Values ('F7EMB3', 1, 5, 1, 'NO');" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('F7DS3B', 1, 1, 9600, 'F7D3B');" &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre, Fraccionar) Values (9600, 'Venta F7', 'NO');" &
+                " Insert Into Zona (IDZona, Nombre, Nmonico) Values (9600, 'Zona F7', 'F7');" &
+                " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial) Values ('F7D3B', 1, 1, 1, 9600, 'Tienda F7', 'Tienda F7');" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre, EAN13) Values (1, 'F7P3B', 'Libro F7', '7500000009603')"))
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Empaque/emp_EmpaqueSurtido.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtEtiquetaMaestra"), "F7M3").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Libro F7", N.Texto)
+            Assert.Contains("Tienda F7", N.Html)
+            N.Llena(N.Nombre("txtEtiquetaEmpaque"), "F7EE3").Llena(N.Nombre("Checkbox2"), "on").Clic(N.Nombre("cmdEmpaque"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Producto empacado con exito", N.Html)
+            Assert.Equal("F7M3/7", DB.ObtienePrimerDato("Select Concat(EtiquetaEmpaque, '/', IDEstadoRegistroSurtido) From RegistroSurtido Where EtiquetaMaestra = 'F7EE3'"))
+            Dim Texto As String = File.ReadAllText(Lista, Text.Encoding.Default)
+            Assert.Contains("Empaque:   F7EE3", Texto)
+            Assert.Contains("Documento de Salida: F7DS3B", Texto)
+            Assert.Contains(vbCrLf & "F7P3B       7500000009603Libro F7                      12      6         2" & vbCrLf, Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Lista)
+        End Try
+    End Sub
 End Class
