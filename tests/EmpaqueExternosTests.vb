@@ -461,4 +461,35 @@ Public Class EmpaqueExternosTests
             File.Delete(Lista)
         End Try
     End Sub
+    ' WS-06: EasyWMS drops an error file (EIM) and an order confirmation (SOR) in strRutaArchivosWebS
+    ' and calls InterfazEasyWMS.asmx: LeeMensaje reads each one, ProcesaDocumento files the error
+    ' under ConError and the confirmation under Procesados.
+    <Fact>
+    Public Sub EasyWmsConfirmaYReportaErrores()
+        If EnOtroDominio() Then Return
+        Dim Ruta As String = ConfigurationSettings.AppSettings("strRutaArchivosWebS")
+        Dim Espacio As String = "http://microsoft.com/webservices/"
+        Dim Archivos As String() = {"EIMF79601.txt", "SORF79601.txt"}
+        Directory.CreateDirectory(Ruta & "Procesados")
+        For Each Archivo As String In Archivos
+            File.Delete(Ruta & "ConError/" & Archivo) : File.Delete(Ruta & "Procesados/" & Archivo)
+        Next
+        File.WriteAllText(Ruta & Archivos(0), "F7DS9601".PadRight(520) & "E00042" & "Producto sin existencia".PadRight(255))
+        File.WriteAllText(Ruta & Archivos(1), New String(" "c, 1890) & "00009601F7".PadRight(50))
+        Try
+            Dim Respuesta As String = LlamaServicio("InterfazEasyWMS.asmx", "LeeMensaje", Espacio, "<_Mensaje>" & Archivos(0) & "</_Mensaje><_NombreDocumento />")
+            Assert.Contains("<LeeMensajeResult>Error en documento F7DS9601 E00042 Producto sin existencia</LeeMensajeResult>", Respuesta)
+            Assert.Contains("<_NombreDocumento>F7DS9601</_NombreDocumento>", Respuesta)
+            Assert.Contains("<ProcesaDocumentoResult>1</ProcesaDocumentoResult>", LlamaServicio("InterfazEasyWMS.asmx", "ProcesaDocumento", Espacio, "<_file>" & Archivos(0) & "</_file>"))
+            Assert.True(File.Exists(Ruta & "ConError/" & Archivos(0)))
+            Assert.Contains("<LeeMensajeResult>P9601F7</LeeMensajeResult>", LlamaServicio("InterfazEasyWMS.asmx", "LeeMensaje", Espacio, "<_Mensaje>" & Archivos(1) & "</_Mensaje><_NombreDocumento />"))
+            Assert.Contains("<ProcesaDocumentoResult>1</ProcesaDocumentoResult>", LlamaServicio("InterfazEasyWMS.asmx", "ProcesaDocumento", Espacio, "<_file>" & Archivos(1) & "</_file>"))
+            Assert.EndsWith("00009601F7".PadRight(50), File.ReadAllText(Ruta & "Procesados/" & Archivos(1)))
+            Assert.False(File.Exists(Ruta & Archivos(0)) OrElse File.Exists(Ruta & Archivos(1)))
+        Finally
+            For Each Archivo As String In Archivos
+                File.Delete(Ruta & Archivo) : File.Delete(Ruta & "ConError/" & Archivo) : File.Delete(Ruta & "Procesados/" & Archivo)
+            Next
+        End Try
+    End Sub
 End Class
