@@ -105,6 +105,9 @@ Public Class SitioPrueba
         Dim Salida As New StringWriter
         Dim Peticion As New Peticion(Pagina.TrimStart("/"c), Consulta, Salida, Verbo, Text.Encoding.UTF8.GetBytes(If(Cuerpo, "")), "application/x-www-form-urlencoded")
         Dim Contexto As New HttpContext(Peticion)
+        ' An application instance, as the site's pipeline gives each request (the build of a folder
+        ' that also holds .asmx services reads it).
+        Contexto.ApplicationInstance = New HttpApplication()
         ' A visitor not signed in is the anonymous user, as the site's pipeline makes it.
         Contexto.User = New GenericPrincipal(New GenericIdentity(Usuario, If(Usuario <> "", "Forms", "")), New String() {})
         Dim Contenedor As New HttpSessionStateContainer(IDCliente, ObtenSesion(IDCliente), New HttpStaticObjectsCollection(),
