@@ -154,7 +154,7 @@ Public Class EtiquetaEmpaque_Class
         Dim DBEtiquetaEmpaque As Object = TipoDB("strConnSQL")
 
         Dim strSQL As String = "DELETE FROM EtiquetaEmpaque"
-        strSQL &= " WHERE EtiquetaEmpaque = '" & Replace(EtiquetaEmpaque.ToString, "'", "''") & "'"
+        strSQL &= " WHERE EtiquetaMaestra = '" & Replace(EtiquetaEmpaque.ToString, "'", "''") & "'"
 
 
         If _EsTransaccion = True Then
