@@ -1,0 +1,103 @@
+Imports System.Configuration
+Imports System.IO
+Imports Xunit
+
+' RF jobs whose work reaches an outside system (HOSTS.md): label files in the spool folder
+' strRutaEtiqueta (H12) and rows of the interface database strConnInterfaz (H2). Each test signs in
+' as the RF user, drives the hand-held forms, and checks what the outside side received.
+Public Class RadioMovimientosExternosTests
+    Inherits PruebaEnSitio
+
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+
+    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
+    Private Shared Function FirmaRF() As Navegador
+        Dim Usuario As New LORSANIX.Usuario_Class
+        Usuario.LogOut("OPERADOR")
+        Dim Variables As New LORSANIX.VariablesRF_Class
+        Variables.IDUsuario = "OPERADOR"
+        Variables.Elimina(LORSANIX.VariablesRF_Class.TipoEliminacion.PorUsuario)
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), "operador").Llena(N.Nombre("txtPassword"), "Lorsanix2024")
+        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
+    ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues,
+    ' locations 9801 (general storage) and 9802 in nave 9801, and pallet H7C1 of 10 pieces in 9801.
+    Private Const LimpiaTarima As String = "Delete From Conjunto Where IDConjunto Like 'H7%' Or IDProducto Like 'H7%';" &
+        " Delete From InventarioBodega Where IDProducto Like 'H7%'; Delete From Producto Where IDProducto Like 'H7%';" &
+        " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801;" &
+        " Delete From UnidadProducto Where IDUnidadProducto = 'H7U'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9801;" &
+        " Delete From Caducidad Where IDCaducidad = 9801; Delete From UnidadCubicacion Where IDUnidadCubicacion = 9801;" &
+        " Delete From Nave Where IDNave = 9801; Delete From Area Where IDNave = 9801; Delete From Sector Where IDNave = 9801;" &
+        " Delete From Pasillo Where IDNave = 9801; Delete From Lado Where IDNave = 9801; Delete From Ubicacion Where IDUbicacion In (9801, 9802);" &
+        " Delete From Volumen Where IDVolumen = 9801; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9801"
+
+    Private Shared Sub CreaTarima(ByVal DB As DBNew_Class)
+        DB.EjecutaQuery(LimpiaTarima)
+        DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9801, 'Terminado');" &
+            " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9801, 'Linea H7');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('H7U', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9801, 'Rack');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9801, 0, 0);" &
+            " Insert Into UnidadCubicacion (IDUnidadCubicacion, Nombre) Values (9801, 'Caja');" &
+            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+            " Values (1, 'H7P1', 9801, 9801, 'H7U', 9801, 9801, 9801, 'Jabon H7', 1, 1, 'NO', 'NO');" &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9801, 'Nave H7');" &
+            " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9801, 1, 'Area H7');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9801, 1, 1, 'Sector H7');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9801, 1, 1, 'H7', 'Pasillo H7');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9801, 1, 1, 'H7', 1);" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (9801, 1);" &
+            " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9801, 'Grupo H7');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9801, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 2, 1, 1, 10, 'H7-01');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9802, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 1, 2, 1, 10, 'H7-02');" &
+            " Insert Into Conjunto (IDConjunto, Contador, Peso, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, LoteInterno, IDUnidadMedida, FechaCaducidad)" &
+            " Values ('H7C1', 1, 10, 1, 'H7P1', 1, 9801, 'A', 10, 1, 1, 10, 'H7L1', 'PZA', '2030-01-31');" &
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
+            " Values (1, 1, 'H7P1', 1, 'A', 'H7L1', 10, 1, 0, 10)")
+    End Sub
+
+    ' The page ran without a server error (the error's whole text in the failure).
+    Private Shared Sub SinError(ByVal N As Navegador)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    Private Shared Function Etiqueta(ByVal Archivo As String) As String
+        Return ConfigurationSettings.AppSettings("strRutaEtiqueta") & Archivo
+    End Function
+
+    ' RF-41 ra_EtiquetaProducto (H12): the product's label, from its product configuration's template,
+    ' goes to the spool folder with as many copies as the user asked for.
+    <Fact>
+    Public Sub EtiquetaProductoDejaLasCopiasEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Etiqueta("OPERADORProducto98410.txt")
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From ConfiguracionProducto Where IDProducto = 'H7P1';" &
+            " Delete From Etiqueta Where IDEtiqueta = 9841; Delete From DetalleEtiqueta Where IDEtiqueta = 9841"
+        File.Delete(Archivo)
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery("Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta) Values (1, 1, 'H7P1', 9841);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9841, 'Producto H7', 6, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9841, 1, 'IDProducto', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9841, 2, 'NombreProducto', 'NO', '^FN')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Utilerias/ra_EtiquetaProducto.aspx")
+            N.Llena(N.Nombre("txtProductoID"), "H7P1").Clic(N.Nombre("cmdAceptaProducto"))
+            SinError(N)
+            Assert.Contains("Jabon H7", N.Texto)
+            N.Llena(N.Nombre("txtEtiquetas"), "2").Clic(N.Nombre("cmdAceptaEtiquetas"))
+            SinError(N)
+            Assert.Contains("Impresion de etiqueta terminada con exito", N.Texto)
+            Assert.Equal("^FDH7P1" & vbCrLf & "^FNJabon H7" & vbCrLf & "^FDH7P1" & vbCrLf & "^FNJabon H7" & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+End Class
