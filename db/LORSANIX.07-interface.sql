@@ -374,7 +374,8 @@ CREATE TABLE dbo.DoctoMovtoInternoExportacion (
     Observacion varchar(500),
     Nota1 varchar(500),
     Nota2 varchar(500),
-    IDEstadoInterfaz int
+    IDEstadoInterfaz int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoIngresoExportacion (
@@ -554,7 +555,8 @@ CREATE TABLE dbo.MovimientoInternoExportacion (
     FechaCaducidad datetime,
     iddocumentosalida varchar(50),
     idestadocalidadentra int,
-    idestadocalidadsale int
+    idestadocalidadsale int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.OrigenImportacion (

@@ -24,9 +24,16 @@ Public Class RadioMovimientosExternosTests
     End Function
 
     ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues,
-    ' locations 9801 (general storage) and 9802 in nave 9801, and pallet H7C1 of 10 pieces in 9801.
-    Private Const LimpiaTarima As String = "Delete From Conjunto Where IDConjunto Like 'H7%' Or IDProducto Like 'H7%';" &
+    ' locations 9801 (general storage) and 9802 in nave 9801, and pallet H7C1 of 10 pieces in 9801
+    ' received with document H7DI1.
+    Private Const LimpiaTarima As String = "Delete From MovimientoInternoExportacion Where IDProducto Like 'H7%';" &
+        " Delete From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
+        " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
+        " Delete From TransConjunto Where IDProducto Like 'H7%'; Delete From HistTransConjunto Where IDProducto Like 'H7%';" &
+        " Delete From Conjunto Where IDConjunto Like 'H7%' Or IDProducto Like 'H7%';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'H7DI1';" &
         " Delete From InventarioBodega Where IDProducto Like 'H7%'; Delete From Producto Where IDProducto Like 'H7%';" &
+        " Delete From CriterioSurtido Where IDProducto Like 'H7%';" &
         " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801;" &
         " Delete From UnidadProducto Where IDUnidadProducto = 'H7U'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9801;" &
         " Delete From Caducidad Where IDCaducidad = 9801; Delete From UnidadCubicacion Where IDUnidadCubicacion = 9801;" &
@@ -44,6 +51,10 @@ Public Class RadioMovimientosExternosTests
             " Insert Into UnidadCubicacion (IDUnidadCubicacion, Nombre) Values (9801, 'Caja');" &
             " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
             " Values (1, 'H7P1', 9801, 9801, 'H7U', 9801, 9801, 9801, 'Jabon H7', 1, 1, 'NO', 'NO');" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote," &
+            " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
+            " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+            " Values (1, 'H7P1', 'SI', 'NO', 'NO', 'NO', 'SI', 'NO', 'LoteInterno', 'SI', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
             " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9801, 'Nave H7');" &
             " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9801, 1, 'Area H7');" &
             " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9801, 1, 1, 'Sector H7');" &
@@ -55,8 +66,9 @@ Public Class RadioMovimientosExternosTests
             " Values (1, 9801, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 2, 1, 1, 10, 'H7-01');" &
             " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
             " Values (1, 9802, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 1, 2, 1, 10, 'H7-02');" &
-            " Insert Into Conjunto (IDConjunto, Contador, Peso, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, LoteInterno, IDUnidadMedida, FechaCaducidad)" &
-            " Values ('H7C1', 1, 10, 1, 'H7P1', 1, 9801, 'A', 10, 1, 1, 10, 'H7L1', 'PZA', '2030-01-31');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, FechaDocumento) Values ('H7DI1', 1, 1, 1, 3, '2026-01-05');" &
+            " Insert Into Conjunto (IDConjunto, Contador, Peso, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, LoteInterno, IDUnidadMedida, FechaCaducidad, IDDocumentoIngreso, IDDetalleIngreso)" &
+            " Values ('H7C1', 1, 10, 1, 'H7P1', 1, 9801, 'A', 10, 1, 1, 10, 'H7L1', 'PZA', '2030-01-31', 'H7DI1', 1);" &
             " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
             " Values (1, 1, 'H7P1', 1, 'A', 'H7L1', 10, 1, 0, 10)")
     End Sub
@@ -64,6 +76,11 @@ Public Class RadioMovimientosExternosTests
     ' The page ran without a server error (the error's whole text in the failure).
     Private Shared Sub SinError(ByVal N As Navegador)
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' The page shows Texto (the whole page text in the failure).
+    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Assert.True(N.Texto.Contains(Texto), N.Texto)
     End Sub
 
     Private Shared Function Etiqueta(ByVal Archivo As String) As String
@@ -90,14 +107,45 @@ Public Class RadioMovimientosExternosTests
             N.Abre("/LORSANIX/Radio/Utilerias/ra_EtiquetaProducto.aspx")
             N.Llena(N.Nombre("txtProductoID"), "H7P1").Clic(N.Nombre("cmdAceptaProducto"))
             SinError(N)
-            Assert.Contains("Jabon H7", N.Texto)
+            Muestra(N, "Jabon H7")
             N.Llena(N.Nombre("txtEtiquetas"), "2").Clic(N.Nombre("cmdAceptaEtiquetas"))
             SinError(N)
-            Assert.Contains("Impresion de etiqueta terminada con exito", N.Texto)
+            Muestra(N, "Impresion de etiqueta terminada con exito")
             Assert.Equal("^FDH7P1" & vbCrLf & "^FNJabon H7" & vbCrLf & "^FDH7P1" & vbCrLf & "^FNJabon H7" & vbCrLf, File.ReadAllText(Archivo))
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Archivo)
+        End Try
+    End Sub
+    ' RF-32 ra_ControlCalidad (H2): moving 4 of the pallet's 10 pieces to quarantine writes the internal
+    ' movement document, and the interface exports it to MovimientoInternoExportacion with a log entry.
+    <Fact>
+    Public Sub ControlCalidadExportaElMovimientoALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 9832"
+        Dim Bitacora As String = DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz")
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery("Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (9832, 'Muestreo H7')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/MovimientoInterno/ra_ControlCalidad.aspx")
+            N.Llena("txtConjunto", "H7C1").Clic("cmdAceptarConjunto")
+            Muestra(N, "Jabon H7")
+            N.Llena("txtCantidad", "4").Clic("cmdAceptarCantidad")
+            N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlEstadoCalidad\$\w+\$cmdEstadoCalidad(?=[^>]*>Q )").Value)
+            N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlMotivoCalidad\$\w+\$cmdMotivoCalidad(?=[^>]*>Muestreo H7)").Value)
+            Muestra(N, "la cantidad de 4 del pallet H7C1")
+            N.Clic("cmdAceptarConfirma")
+            SinError(N)
+            Muestra(N, "Control de calidad completado con exito")
+            Dim Documento As String = DB.ObtienePrimerDato("Select Max(IDDocumentoMovimientoInterno) From MovimientoInternoExportacion Where IDProducto = 'H7P1'")
+            Muestra(N, Documento)
+            Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'H7P1' And IDEstadoCalidad = 'Q'"))
+            Assert.Equal("9832", DB.ObtienePrimerDato("Select IDMotivoControlCalidad From MovimientoInternoExportacion Where IDProducto = 'H7P1' And IDEstadoCalidad = 'Q'"))
+            Assert.True(CInt(DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz")) > CInt(Bitacora))
+        Finally
+            DB.EjecutaQuery(Limpia)
         End Try
     End Sub
 End Class

@@ -35,7 +35,7 @@
     <asp:Label id="Label4" runat="server" />
     <asp:Label id="Label5" runat="server" />
     <asp:Label id="Label6" runat="server" />
-    <asp:DataList id="dlEstadoCalidad" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlEstadoCalidad" runat="server"><ItemTemplate><asp:LinkButton id="cmdEstadoCalidad" runat="server" CommandArgument='<%# Eval("IDEstadoCalidad") %>' Text='<%# Eval("EstadoCalidad") %>' /></ItemTemplate></asp:DataList>
     <asp:Button id="cmdCancelarEstadoCalidad" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
@@ -44,7 +44,7 @@
     <asp:Label id="Label25" runat="server" />
     <asp:Label id="Label26" runat="server" />
     <asp:Label id="Label27" runat="server" />
-    <asp:DataList id="dlMotivoCalidad" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlMotivoCalidad" runat="server"><ItemTemplate><asp:LinkButton id="cmdMotivoCalidad" runat="server" CommandArgument='<%# Eval("IDMotivoControlCalidad") %>' Text='<%# Eval("Nombre") %>' /></ItemTemplate></asp:DataList>
     <asp:Button id="cmdCancelarMotivoCalidad" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
