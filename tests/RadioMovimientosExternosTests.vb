@@ -80,7 +80,7 @@ Public Class RadioMovimientosExternosTests
 
     ' The page shows Texto (the whole page text in the failure).
     Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
-        Assert.True(N.Texto.Contains(Texto), N.Texto)
+        Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
     End Sub
 
     Private Shared Function Etiqueta(ByVal Archivo As String) As String
@@ -144,6 +144,37 @@ Public Class RadioMovimientosExternosTests
             Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'H7P1' And IDEstadoCalidad = 'Q'"))
             Assert.Equal("9832", DB.ObtienePrimerDato("Select IDMotivoControlCalidad From MovimientoInternoExportacion Where IDProducto = 'H7P1' And IDEstadoCalidad = 'Q'"))
             Assert.True(CInt(DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz")) > CInt(Bitacora))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+    ' RF-31 ra_AjusteDePallet (H2): taking 3 pieces off the pallet with a reason writes the internal
+    ' movement document, and the interface exports it to the host's tables with the reason and quantity.
+    <Fact>
+    Public Sub AjusteDePalletExportaElMovimientoALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From MotivoAjuste Where IDMotivoAjuste = 9831"
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery("Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (9831, 1, 'Merma H7')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/MovimientoInterno/ra_AjusteDePallet.aspx")
+            N.Llena("txtPallet", "H7C1").Clic("cmdAceptarPallet")
+            Muestra(N, "Ajuste a Menos")
+            N.Abre(System.Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDTipoAjuste=3)""").Groups(1).Value)
+            Muestra(N, "Jabon H7")
+            N.Llena("txtCantidad", "3").Clic("cmdAceptarCantidad")
+            N.Abre(System.Web.HttpUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDMotivoAjuste=9831)""").Groups(1).Value))
+            Muestra(N, "a menos 3 dando como cantidad resultante 7")
+            N.Clic("cmdAceptarConfirma")
+            SinError(N)
+            Muestra(N, "Ajuste completado con exito con el documento interno")
+            Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoMovimientoInterno From MovimientoInternoExportacion Where IDProducto = 'H7P1'")
+            Muestra(N, Documento)
+            Assert.Equal("3", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'H7P1'"))
+            Assert.Equal("9831", DB.ObtienePrimerDato("Select IDMotivoAjuste From MovimientoInternoExportacion Where IDProducto = 'H7P1'"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'H7C1'"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try

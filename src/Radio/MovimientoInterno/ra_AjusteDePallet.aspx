@@ -16,7 +16,7 @@
   <asp:Panel id="PnlSolicitaTipoAjuste" runat="server">
     <asp:Label id="Label4" runat="server" />
     <asp:Label id="Label6" runat="server" />
-    <asp:DataList id="dlTipoAjuste" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlTipoAjuste" runat="server"><ItemTemplate><asp:HyperLink id="lnkTipoAjuste" runat="server" NavigateUrl='<%# "/LORSANIX/Radio/MovimientoInterno/ra_AjusteDePallet.aspx?IDTipoAjuste=" + Eval("ID") %>' Text='<%# Eval("Tipo") %>' /></ItemTemplate></asp:DataList>
     <asp:Button id="cmdCancelarTipoAjuste" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
@@ -54,7 +54,7 @@
     <asp:Label id="Label8" runat="server" />
     <asp:Label id="LblTipoAjuste2" runat="server" />
     <asp:Label id="Label13" runat="server" />
-    <asp:DataList id="dlMotivoAjuste" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlMotivoAjuste" runat="server"><ItemTemplate><asp:HyperLink id="lnkMotivoAjuste" runat="server" NavigateUrl='<%# "/LORSANIX/Radio/MovimientoInterno/ra_AjusteDePallet.aspx?IDTipoAjuste=" + Request.QueryString["IDTipoAjuste"] + "&IDMotivoAjuste=" + Eval("IDMotivoAjuste") %>' Text='<%# Eval("Nombre") %>' /></ItemTemplate></asp:DataList>
     <asp:Button id="cmdCancelarMotivoAjuste" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
