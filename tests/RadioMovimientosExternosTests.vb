@@ -25,15 +25,17 @@ Public Class RadioMovimientosExternosTests
 
     ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues,
     ' locations 9801 (general storage) and 9802 in nave 9801, and pallet H7C1 of 10 pieces in 9801
-    ' received with document H7DI1.
+    ' received with document H7DI1, whose receipt type 9801 prints pallet labels with template 9801.
     Private Const LimpiaTarima As String = "Delete From MovimientoInternoExportacion Where IDProducto Like 'H7%';" &
         " Delete From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
         " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
         " Delete From TransConjunto Where IDProducto Like 'H7%'; Delete From HistTransConjunto Where IDProducto Like 'H7%';" &
         " Delete From Conjunto Where IDConjunto Like 'H7%' Or IDProducto Like 'H7%';" &
-        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'H7DI1';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'H7DI1'; Delete From Origen Where IDOrigen = 'H7O1'; Delete From TipoIngreso Where IDTipoIngreso = 9801;" &
+        " Delete From ConfiguracionIngreso Where IDTipoIngreso = 9801; Delete From ConfiguracionUbicacion Where IDTipoIngreso = 9801; Delete From Etiqueta Where IDEtiqueta = 9801; Delete From DetalleEtiqueta Where IDEtiqueta = 9801;" &
         " Delete From InventarioBodega Where IDProducto Like 'H7%'; Delete From Producto Where IDProducto Like 'H7%';" &
-        " Delete From CriterioSurtido Where IDProducto Like 'H7%';" &
+        " Delete From CriterioSurtido Where IDProducto Like 'H7%'; Delete From CriterioAlmacenaje Where IDProducto Like 'H7%';" &
+        " Delete From RangoDefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9801;" &
         " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801;" &
         " Delete From UnidadProducto Where IDUnidadProducto = 'H7U'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9801;" &
         " Delete From Caducidad Where IDCaducidad = 9801; Delete From UnidadCubicacion Where IDUnidadCubicacion = 9801;" &
@@ -55,6 +57,10 @@ Public Class RadioMovimientosExternosTests
             " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
             " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
             " Values (1, 'H7P1', 'SI', 'NO', 'NO', 'NO', 'SI', 'NO', 'LoteInterno', 'SI', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+            " Values (1, 1, 1, 2, 'H7P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+            " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+            " Values (1, 1, 9801, 'A', 9801, 1, 1, 'H7', 1, 1, 2, 1, 1, 1);" &
             " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9801, 'Nave H7');" &
             " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9801, 1, 'Area H7');" &
             " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9801, 1, 1, 'Sector H7');" &
@@ -63,10 +69,42 @@ Public Class RadioMovimientosExternosTests
             " Insert Into Volumen (IDVolumen, Volumen) Values (9801, 1);" &
             " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9801, 'Grupo H7');" &
             " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
-            " Values (1, 9801, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 2, 1, 1, 10, 'H7-01');" &
+            " Values (1, 9801, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 1, 1, 1, 10, 'H7-01');" &
             " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
             " Values (1, 9802, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 1, 2, 1, 10, 'H7-02');" &
-            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, FechaDocumento) Values ('H7DI1', 1, 1, 1, 3, '2026-01-05');" &
+            " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9801, 'Ingreso H7');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9801, 'Pallet H7', 8, '.txt');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9801, 1, 'IDConjunto', 'SI', '^FD');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9801, 2, 'Cantidad', 'NO', '^FQ');" &
+            " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+            "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+            "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+            "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+            "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+            "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+            "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+            "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+            "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+            "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
+            "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+            "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+            "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+            "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+            "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+            "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+            "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+            "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+            "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+            " Values (1, 1, 9801, 'A', 1, 2, 3, 9801, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO');" &
+            " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+            " Values (1, 1, 9801, 1, 1, 'A', 1, 1, 1), (1, 1, 9801, 1, 2, 'A', 1, 1, 1);" &
+            " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('H7O1', 1, 'Proveedor H7');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, FechaDocumento)" &
+            " Values ('H7DI1', 1, 1, 9801, 3, 2, 'H7O1', 3, '2026-01-05');" &
             " Insert Into Conjunto (IDConjunto, Contador, Peso, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, LoteInterno, IDUnidadMedida, FechaCaducidad, IDDocumentoIngreso, IDDetalleIngreso)" &
             " Values ('H7C1', 1, 10, 1, 'H7P1', 1, 9801, 'A', 10, 1, 1, 10, 'H7L1', 'PZA', '2030-01-31', 'H7DI1', 1);" &
             " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
@@ -177,6 +215,33 @@ Public Class RadioMovimientosExternosTests
             Assert.Equal("7", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'H7C1'"))
         Finally
             DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+    ' RF-29 ra_TraspasosPiezaCalidad (H2): moving the location's 10 pieces to another location in
+    ' quarantine moves the pallet and runs the interface for its quality movement document, which logs
+    ' it in BitacoraInterfaz. (The page runs the interface before it commits the movement, so the export
+    ' finds no rows yet.)
+    <Fact>
+    Public Sub TraspasoPiezaCalidadCorreLaInterfazDelMovimiento()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Try
+            CreaTarima(DB)
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Traspasos/ra_TraspasosPiezaCalidad.aspx")
+            N.Llena("txtIDUbicacion", "9801").Clic("cmdAceptarUbicacion")
+            N.Llena("txtProducto", "H7P1").Clic("cmdAceptarProducto")
+            N.Llena("txtCantidad", "10").Clic("cmdAceptarCantidad")
+            N.Llena("txtIDEstadoCalidad", "Q").Clic("cmdAceptaCalidad")
+            N.Llena("txtIDUbicacionDestino", "9802").Clic("cmdAcptarUbicacionDestino")
+            SinError(N)
+            Muestra(N, "Traspaso")
+            Assert.Equal("9802", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'H7C1'"))
+            Assert.Equal("Q", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'H7C1'"))
+            Dim Documento As String = DB.ObtienePrimerDato("Select Max(IDDocumentoMovimientoInterno) From TransConjunto Where IDConjunto = 'H7C1'")
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz Where IDTipoInterfaz = 4 And Mensaje = '---> Documento Movimiento Interno: " & Documento & "'"))
+        Finally
+            DB.EjecutaQuery(LimpiaTarima)
         End Try
     End Sub
 End Class

@@ -144,16 +144,32 @@ Public Class SitioPrueba
     Friend Class Peticion
         Inherits SimpleWorkerRequest
 
+        Private ReadOnly Pagina As String
         Private ReadOnly Verbo As String
         Private ReadOnly Cuerpo As Byte()
         Private ReadOnly TipoContenido As String
 
         Public Sub New(ByVal Pagina As String, ByVal Consulta As String, ByVal Salida As TextWriter, ByVal Verbo As String, ByVal Cuerpo As Byte(), ByVal TipoContenido As String)
             MyBase.New(Pagina, Consulta, Salida)
+            Me.Pagina = Pagina
             Me.Verbo = Verbo
             Me.Cuerpo = Cuerpo
             Me.TipoContenido = TipoContenido
         End Sub
+
+        ' Mono's SimpleWorkerRequest takes what follows the page's first folder as path info; the page's
+        ' path is all of it (relative links and redirects resolve against its folder).
+        Public Overrides Function GetFilePath() As String
+            Return GetAppPath().TrimEnd("/"c) & "/" & Pagina
+        End Function
+
+        Public Overrides Function GetUriPath() As String
+            Return GetFilePath()
+        End Function
+
+        Public Overrides Function GetPathInfo() As String
+            Return ""
+        End Function
 
         Public Overrides Function GetHttpVerbName() As String
             Return Verbo
