@@ -244,4 +244,44 @@ Public Class RadioMovimientosExternosTests
             DB.EjecutaQuery(LimpiaTarima)
         End Try
     End Sub
+    ' RF-27 ra_ExtraccionProduccionAMP (H12): the pallet collected for production goes to the container
+    ' type's start location; distributing it creates a container whose label, from the container type's
+    ' template, goes to the spool folder.
+    <Fact>
+    Public Sub ExtraccionProduccionImprimeLaEtiquetaDelContenedor()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Etiqueta("OPERADORContenedor98270.txt")
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From TipoContenedor Where IDTipoContenedor = 9827; Delete From ConfiguracionContenedor Where IDTipoContenedor = 9827;" &
+            " Delete From Contenedor Where IDTipoContenedor = 9827; Delete From Etiqueta Where IDEtiqueta = 9827; Delete From DetalleEtiqueta Where IDEtiqueta = 9827"
+        File.Delete(Archivo)
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery(Limpia.Substring(LimpiaTarima.Length + 2))
+            DB.EjecutaQuery("Insert Into TipoContenedor (IDTipoContenedor, Nombre, UnidadPorCaja, CajaXContenedor, IDUbicacionInicial, IDUbicacionFinal, IDMotivoAjuste, IDClaseMotivoAjuste, IDTipoIngreso, IDOrigen, IDProducto, IDEstadoCalidad)" &
+                " Values (9827, 'Caja H7', 1, 10, 9802, 9802, 1, 1, 9801, 'H7O1', 'H7P1', 'A');" &
+                " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 9827, 9827, 'SI', 'SI', 'SI', 'SI');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9827, 'Contenedor H7', 7, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9827, 1, 'IDContenedor', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9827, 2, 'NombreTipoContenedor', 'NO', '^FT')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Traspasos/ra_ExtraccionProduccionAMP.aspx")
+            N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlIDTipoContenedor\$\w+\$cmdTipoContenedor(?=[^>]*>Caja H7<)").Value)
+            N.Llena("txtProducto", "H7P1").Clic("cmdAceptarProducto")
+            N.Llena("txtCantidad", "10").Clic("cmdAceptarCantidad")
+            Muestra(N, "9801")
+            N.Llena("txtIDUbicacion", "9801").Clic("cmdAceptarUbicacion")
+            N.Llena("TxtPallet", "H7C1").Clic("cmdAceptarPallet")
+            Muestra(N, "Poductos recolectados")
+            N.Clic("cmdAceptarMensaje")
+            N.Clic("cmdDistribuir")
+            SinError(N)
+            Assert.Equal("9802", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'H7C1'"))
+            Dim Contenedor As String = DB.ObtienePrimerDato("Select IDContenedor From Contenedor Where IDTipoContenedor = 9827")
+            Assert.Equal("^FD" & Contenedor & vbCrLf & "^FTCaja H7" & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
