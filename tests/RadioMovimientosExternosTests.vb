@@ -23,8 +23,8 @@ Public Class RadioMovimientosExternosTests
         Return N.Clic(N.Nombre("cmdAceptaDatos"))
     End Function
 
-    ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues,
-    ' locations 9801 (general storage) and 9802 in nave 9801, and pallet H7C1 of 10 pieces in 9801
+    ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues and
+    ' storage criteria, free locations 9801 and 9802 (general storage) in nave 9801, and pallet H7C1 of 10 pieces in 9801
     ' received with document H7DI1, whose receipt type 9801 prints pallet labels with template 9801.
     Private Const LimpiaTarima As String = "Delete From MovimientoInternoExportacion Where IDProducto Like 'H7%';" &
         " Delete From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
@@ -252,12 +252,12 @@ Public Class RadioMovimientosExternosTests
         If EnOtroDominio() Then Return
         Dim Archivo As String = Etiqueta("OPERADORContenedor98270.txt")
         Dim DB As New DBNew_Class
-        Dim Limpia As String = LimpiaTarima & "; Delete From TipoContenedor Where IDTipoContenedor = 9827; Delete From ConfiguracionContenedor Where IDTipoContenedor = 9827;" &
+        Dim Limpia As String = "Delete From TipoContenedor Where IDTipoContenedor = 9827; Delete From ConfiguracionContenedor Where IDTipoContenedor = 9827;" &
             " Delete From Contenedor Where IDTipoContenedor = 9827; Delete From Etiqueta Where IDEtiqueta = 9827; Delete From DetalleEtiqueta Where IDEtiqueta = 9827"
         File.Delete(Archivo)
         Try
             CreaTarima(DB)
-            DB.EjecutaQuery(Limpia.Substring(LimpiaTarima.Length + 2))
+            DB.EjecutaQuery(Limpia)
             DB.EjecutaQuery("Insert Into TipoContenedor (IDTipoContenedor, Nombre, UnidadPorCaja, CajaXContenedor, IDUbicacionInicial, IDUbicacionFinal, IDMotivoAjuste, IDClaseMotivoAjuste, IDTipoIngreso, IDOrigen, IDProducto, IDEstadoCalidad)" &
                 " Values (9827, 'Caja H7', 1, 10, 9802, 9802, 1, 1, 9801, 'H7O1', 'H7P1', 'A');" &
                 " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 9827, 9827, 'SI', 'SI', 'SI', 'SI');" &
@@ -280,6 +280,7 @@ Public Class RadioMovimientosExternosTests
             Dim Contenedor As String = DB.ObtienePrimerDato("Select IDContenedor From Contenedor Where IDTipoContenedor = 9827")
             Assert.Equal("^FD" & Contenedor & vbCrLf & "^FTCaja H7" & vbCrLf, File.ReadAllText(Archivo))
         Finally
+            DB.EjecutaQuery(LimpiaTarima)
             DB.EjecutaQuery(Limpia)
             File.Delete(Archivo)
         End Try
