@@ -24,8 +24,9 @@ Public Class RadioMovimientosExternosTests
     End Function
 
     ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues and
-    ' storage criteria, free locations 9801 and 9802 (general storage) in nave 9801, and pallet H7C1 of 10 pieces in 9801
-    ' received with document H7DI1, whose receipt type 9801 prints pallet labels with template 9801.
+    ' storage criteria, free locations 9801 and 9802 (general storage) in nave 9801, and pallet H7C1
+    ' of 10 pieces in 9801 received with document H7DI1, whose receipt type 9801 prints pallet labels
+    ' with template 9801.
     Private Const LimpiaTarima As String = "Delete From MovimientoInternoExportacion Where IDProducto Like 'H7%';" &
         " Delete From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
         " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
