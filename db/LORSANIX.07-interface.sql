@@ -377,7 +377,7 @@ CREATE TABLE dbo.DoctoMovtoInternoExportacion (
     Nota1 varchar(500),
     Nota2 varchar(500),
     IDEstadoInterfaz int,
-    DateTime datetime
+    [DateTime] datetime
 )
 GO
 CREATE TABLE dbo.DocumentoIngresoExportacion (
@@ -559,8 +559,7 @@ CREATE TABLE dbo.MovimientoInternoExportacion (
     FechaCaducidad datetime,
     iddocumentosalida varchar(50),
     idestadocalidadentra int,
-    idestadocalidadsale int,
-    DateTime datetime
+    idestadocalidadsale int
 )
 GO
 CREATE TABLE dbo.OrigenImportacion (
