@@ -165,7 +165,7 @@ Public Class SitioPrueba
         End Function
 
         Public Overrides Function GetUriPath() As String
-            Return GetFilePath()
+            Return GetAppPath().TrimEnd("/"c) & "/" & Pagina
         End Function
 
         Public Overrides Function GetPathInfo() As String
