@@ -377,7 +377,8 @@ CREATE TABLE dbo.DoctoMovtoInternoExportacion (
     Observacion varchar(500),
     Nota1 varchar(500),
     Nota2 varchar(500),
-    IDEstadoInterfaz int
+    IDEstadoInterfaz int,
+    [DateTime] datetime
 )
 GO
 CREATE TABLE dbo.DocumentoIngresoExportacion (

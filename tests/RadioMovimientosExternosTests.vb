@@ -1,0 +1,289 @@
+Imports System.Configuration
+Imports System.IO
+Imports Xunit
+
+' RF jobs whose work reaches an outside system (HOSTS.md): label files in the spool folder
+' strRutaEtiqueta (H12) and rows of the interface database strConnInterfaz (H2). Each test signs in
+' as the RF user, drives the hand-held forms, and checks what the outside side received.
+Public Class RadioMovimientosExternosTests
+    Inherits PruebaEnSitio
+
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+
+    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
+    Private Shared Function FirmaRF() As Navegador
+        Dim Usuario As New LORSANIX.Usuario_Class
+        Usuario.LogOut("OPERADOR")
+        Dim Variables As New LORSANIX.VariablesRF_Class
+        Variables.IDUsuario = "OPERADOR"
+        Variables.Elimina(LORSANIX.VariablesRF_Class.TipoEliminacion.PorUsuario)
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), "operador").Llena(N.Nombre("txtPassword"), "Lorsanix2024")
+        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
+    ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues and
+    ' storage criteria, free locations 9801 and 9802 (general storage) in nave 9801, and pallet H7C1
+    ' of 10 pieces in 9801 received with document H7DI1, whose receipt type 9801 prints pallet labels
+    ' with template 9801.
+    Private Const LimpiaTarima As String = "Delete From MovimientoInternoExportacion Where IDProducto Like 'H7%';" &
+        " Delete From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
+        " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDProducto Like 'H7%');" &
+        " Delete From TransConjunto Where IDProducto Like 'H7%'; Delete From HistTransConjunto Where IDProducto Like 'H7%';" &
+        " Delete From Conjunto Where IDConjunto Like 'H7%' Or IDProducto Like 'H7%';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'H7DI1'; Delete From Origen Where IDOrigen = 'H7O1'; Delete From TipoIngreso Where IDTipoIngreso = 9801;" &
+        " Delete From ConfiguracionIngreso Where IDTipoIngreso = 9801; Delete From ConfiguracionUbicacion Where IDTipoIngreso = 9801; Delete From Etiqueta Where IDEtiqueta = 9801; Delete From DetalleEtiqueta Where IDEtiqueta = 9801;" &
+        " Delete From InventarioBodega Where IDProducto Like 'H7%'; Delete From Producto Where IDProducto Like 'H7%';" &
+        " Delete From CriterioSurtido Where IDProducto Like 'H7%'; Delete From CriterioAlmacenaje Where IDProducto Like 'H7%';" &
+        " Delete From RangoDefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9801;" &
+        " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801;" &
+        " Delete From UnidadProducto Where IDUnidadProducto = 'H7U'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9801;" &
+        " Delete From Caducidad Where IDCaducidad = 9801; Delete From UnidadCubicacion Where IDUnidadCubicacion = 9801;" &
+        " Delete From Nave Where IDNave = 9801; Delete From Area Where IDNave = 9801; Delete From Sector Where IDNave = 9801;" &
+        " Delete From Pasillo Where IDNave = 9801; Delete From Lado Where IDNave = 9801; Delete From Ubicacion Where IDUbicacion In (9801, 9802);" &
+        " Delete From Volumen Where IDVolumen = 9801; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9801"
+
+    Private Shared Sub CreaTarima(ByVal DB As DBNew_Class)
+        DB.EjecutaQuery(LimpiaTarima)
+        DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9801, 'Terminado');" &
+            " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9801, 'Linea H7');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('H7U', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (9801, 'Rack');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9801, 0, 0);" &
+            " Insert Into UnidadCubicacion (IDUnidadCubicacion, Nombre) Values (9801, 'Caja');" &
+            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+            " Values (1, 'H7P1', 9801, 9801, 'H7U', 9801, 9801, 9801, 'Jabon H7', 1, 1, 'NO', 'NO');" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote," &
+            " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
+            " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+            " Values (1, 'H7P1', 'SI', 'NO', 'NO', 'NO', 'SI', 'NO', 'LoteInterno', 'SI', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+            " Values (1, 1, 1, 2, 'H7P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+            " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+            " Values (1, 1, 9801, 'A', 9801, 1, 1, 'H7', 1, 1, 2, 1, 1, 1);" &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9801, 'Nave H7');" &
+            " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9801, 1, 'Area H7');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9801, 1, 1, 'Sector H7');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9801, 1, 1, 'H7', 'Pasillo H7');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9801, 1, 1, 'H7', 1);" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (9801, 1);" &
+            " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9801, 'Grupo H7');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9801, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 1, 1, 1, 10, 'H7-01');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9802, 9801, 1, 1, 'H7', 1, 1, 9801, 9801, 1, 2, 1, 2, 1, 10, 'H7-02');" &
+            " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9801, 'Ingreso H7');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9801, 'Pallet H7', 8, '.txt');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9801, 1, 'IDConjunto', 'SI', '^FD');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9801, 2, 'Cantidad', 'NO', '^FQ');" &
+            " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
+            "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
+            "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
+            "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
+            "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
+            "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
+            "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
+            "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
+            "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
+            "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
+            "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
+            "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
+            "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
+            "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
+            "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
+            "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
+            "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
+            "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
+            "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
+            " Values (1, 1, 9801, 'A', 1, 2, 3, 9801, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
+            "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
+            "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO');" &
+            " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+            " Values (1, 1, 9801, 1, 1, 'A', 1, 1, 1), (1, 1, 9801, 1, 2, 'A', 1, 1, 1);" &
+            " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('H7O1', 1, 'Proveedor H7');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, FechaDocumento)" &
+            " Values ('H7DI1', 1, 1, 9801, 3, 2, 'H7O1', 3, '2026-01-05');" &
+            " Insert Into Conjunto (IDConjunto, Contador, Peso, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, LoteInterno, IDUnidadMedida, FechaCaducidad, IDDocumentoIngreso, IDDetalleIngreso)" &
+            " Values ('H7C1', 1, 10, 1, 'H7P1', 1, 9801, 'A', 10, 1, 1, 10, 'H7L1', 'PZA', '2030-01-31', 'H7DI1', 1);" &
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
+            " Values (1, 1, 'H7P1', 1, 'A', 'H7L1', 10, 1, 0, 10)")
+    End Sub
+
+    ' The page ran without a server error (the error's whole text in the failure).
+    Private Shared Sub SinError(ByVal N As Navegador)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' The page shows Texto (the whole page text in the failure).
+    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
+    End Sub
+
+    Private Shared Function Etiqueta(ByVal Archivo As String) As String
+        Return ConfigurationSettings.AppSettings("strRutaEtiqueta") & Archivo
+    End Function
+
+    ' RF-41 ra_EtiquetaProducto (H12): the product's label, from its product configuration's template,
+    ' goes to the spool folder with as many copies as the user asked for.
+    <Fact>
+    Public Sub EtiquetaProductoDejaLasCopiasEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Etiqueta("OPERADORProducto98410.txt")
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From ConfiguracionProducto Where IDProducto = 'H7P1';" &
+            " Delete From Etiqueta Where IDEtiqueta = 9841; Delete From DetalleEtiqueta Where IDEtiqueta = 9841"
+        File.Delete(Archivo)
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery("Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta) Values (1, 1, 'H7P1', 9841);" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9841, 'Producto H7', 6, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9841, 1, 'IDProducto', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9841, 2, 'NombreProducto', 'NO', '^FN')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Utilerias/ra_EtiquetaProducto.aspx")
+            N.Llena(N.Nombre("txtProductoID"), "H7P1").Clic(N.Nombre("cmdAceptaProducto"))
+            SinError(N)
+            Muestra(N, "Jabon H7")
+            N.Llena(N.Nombre("txtEtiquetas"), "2").Clic(N.Nombre("cmdAceptaEtiquetas"))
+            SinError(N)
+            Muestra(N, "Impresion de etiqueta terminada con exito")
+            Assert.Equal("^FDH7P1" & vbCrLf & "^FNJabon H7" & vbCrLf & "^FDH7P1" & vbCrLf & "^FNJabon H7" & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+    ' RF-32 ra_ControlCalidad (H2): moving 4 of the pallet's 10 pieces to quarantine writes the internal
+    ' movement document, and the interface exports it to MovimientoInternoExportacion with a log entry.
+    <Fact>
+    Public Sub ControlCalidadExportaElMovimientoALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 9832"
+        Dim Bitacora As String = DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz")
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery("Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (9832, 'Muestreo H7')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/MovimientoInterno/ra_ControlCalidad.aspx")
+            N.Llena("txtConjunto", "H7C1").Clic("cmdAceptarConjunto")
+            Muestra(N, "Jabon H7")
+            N.Llena("txtCantidad", "4").Clic("cmdAceptarCantidad")
+            N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlEstadoCalidad\$\w+\$cmdEstadoCalidad(?=[^>]*>Q )").Value)
+            N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlMotivoCalidad\$\w+\$cmdMotivoCalidad(?=[^>]*>Muestreo H7)").Value)
+            Muestra(N, "la cantidad de 4 del pallet H7C1")
+            N.Clic("cmdAceptarConfirma")
+            SinError(N)
+            Muestra(N, "Control de calidad completado con exito")
+            Dim Documento As String = DB.ObtienePrimerDato("Select Max(IDDocumentoMovimientoInterno) From MovimientoInternoExportacion Where IDProducto = 'H7P1'")
+            Muestra(N, Documento)
+            Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'H7P1' And IDEstadoCalidad = 'Q'"))
+            Assert.Equal("9832", DB.ObtienePrimerDato("Select IDMotivoControlCalidad From MovimientoInternoExportacion Where IDProducto = 'H7P1' And IDEstadoCalidad = 'Q'"))
+            Assert.True(CInt(DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz")) > CInt(Bitacora))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+    ' RF-31 ra_AjusteDePallet (H2): taking 3 pieces off the pallet with a reason writes the internal
+    ' movement document, and the interface exports it to the host's tables with the reason and quantity.
+    <Fact>
+    Public Sub AjusteDePalletExportaElMovimientoALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = LimpiaTarima & "; Delete From MotivoAjuste Where IDMotivoAjuste = 9831"
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery("Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (9831, 1, 'Merma H7')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/MovimientoInterno/ra_AjusteDePallet.aspx")
+            N.Llena("txtPallet", "H7C1").Clic("cmdAceptarPallet")
+            Muestra(N, "Ajuste a Menos")
+            N.Abre(System.Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDTipoAjuste=3)""").Groups(1).Value)
+            Muestra(N, "Jabon H7")
+            N.Llena("txtCantidad", "3").Clic("cmdAceptarCantidad")
+            N.Abre(System.Web.HttpUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*IDMotivoAjuste=9831)""").Groups(1).Value))
+            Muestra(N, "a menos 3 dando como cantidad resultante 7")
+            N.Clic("cmdAceptarConfirma")
+            SinError(N)
+            Muestra(N, "Ajuste completado con exito con el documento interno")
+            Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoMovimientoInterno From MovimientoInternoExportacion Where IDProducto = 'H7P1'")
+            Muestra(N, Documento)
+            Assert.Equal("3", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'H7P1'"))
+            Assert.Equal("9831", DB.ObtienePrimerDato("Select IDMotivoAjuste From MovimientoInternoExportacion Where IDProducto = 'H7P1'"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'H7C1'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+    ' RF-29 ra_TraspasosPiezaCalidad (H2): moving the location's 10 pieces to another location in
+    ' quarantine moves the pallet and runs the interface for its quality movement document, which logs
+    ' it in BitacoraInterfaz. (The page runs the interface before it commits the movement, so the export
+    ' finds no rows yet.)
+    <Fact>
+    Public Sub TraspasoPiezaCalidadCorreLaInterfazDelMovimiento()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Try
+            CreaTarima(DB)
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Traspasos/ra_TraspasosPiezaCalidad.aspx")
+            N.Llena("txtIDUbicacion", "9801").Clic("cmdAceptarUbicacion")
+            N.Llena("txtProducto", "H7P1").Clic("cmdAceptarProducto")
+            N.Llena("txtCantidad", "10").Clic("cmdAceptarCantidad")
+            N.Llena("txtIDEstadoCalidad", "Q").Clic("cmdAceptaCalidad")
+            N.Llena("txtIDUbicacionDestino", "9802").Clic("cmdAcptarUbicacionDestino")
+            SinError(N)
+            Muestra(N, "Traspaso")
+            Assert.Equal("9802", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'H7C1'"))
+            Assert.Equal("Q", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'H7C1'"))
+            Dim Documento As String = DB.ObtienePrimerDato("Select Max(IDDocumentoMovimientoInterno) From TransConjunto Where IDConjunto = 'H7C1'")
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From BitacoraInterfaz Where IDTipoInterfaz = 4 And Mensaje = '---> Documento Movimiento Interno: " & Documento & "'"))
+        Finally
+            DB.EjecutaQuery(LimpiaTarima)
+        End Try
+    End Sub
+    ' RF-27 ra_ExtraccionProduccionAMP (H12): the pallet collected for production goes to the container
+    ' type's start location; distributing it creates a container whose label, from the container type's
+    ' template, goes to the spool folder.
+    <Fact>
+    Public Sub ExtraccionProduccionImprimeLaEtiquetaDelContenedor()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Etiqueta("OPERADORContenedor98270.txt")
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From TipoContenedor Where IDTipoContenedor = 9827; Delete From ConfiguracionContenedor Where IDTipoContenedor = 9827;" &
+            " Delete From Contenedor Where IDTipoContenedor = 9827; Delete From Etiqueta Where IDEtiqueta = 9827; Delete From DetalleEtiqueta Where IDEtiqueta = 9827"
+        File.Delete(Archivo)
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery("Insert Into TipoContenedor (IDTipoContenedor, Nombre, UnidadPorCaja, CajaXContenedor, IDUbicacionInicial, IDUbicacionFinal, IDMotivoAjuste, IDClaseMotivoAjuste, IDTipoIngreso, IDOrigen, IDProducto, IDEstadoCalidad)" &
+                " Values (9827, 'Caja H7', 1, 10, 9802, 9802, 1, 1, 9801, 'H7O1', 'H7P1', 'A');" &
+                " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 9827, 9827, 'SI', 'SI', 'SI', 'SI');" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9827, 'Contenedor H7', 7, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9827, 1, 'IDContenedor', 'SI', '^FD');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9827, 2, 'NombreTipoContenedor', 'NO', '^FT')")
+            Dim N As Navegador = FirmaRF()
+            N.Abre("/LORSANIX/Radio/Traspasos/ra_ExtraccionProduccionAMP.aspx")
+            N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlIDTipoContenedor\$\w+\$cmdTipoContenedor(?=[^>]*>Caja H7<)").Value)
+            N.Llena("txtProducto", "H7P1").Clic("cmdAceptarProducto")
+            N.Llena("txtCantidad", "10").Clic("cmdAceptarCantidad")
+            Muestra(N, "9801")
+            N.Llena("txtIDUbicacion", "9801").Clic("cmdAceptarUbicacion")
+            N.Llena("TxtPallet", "H7C1").Clic("cmdAceptarPallet")
+            Muestra(N, "Poductos recolectados")
+            N.Clic("cmdAceptarMensaje")
+            N.Clic("cmdDistribuir")
+            SinError(N)
+            Assert.Equal("9802", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'H7C1'"))
+            Dim Contenedor As String = DB.ObtienePrimerDato("Select IDContenedor From Contenedor Where IDTipoContenedor = 9827")
+            Assert.Equal("^FD" & Contenedor & vbCrLf & "^FTCaja H7" & vbCrLf, File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(LimpiaTarima)
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+End Class
