@@ -171,7 +171,8 @@ INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (4, 'Generada En Divi
 INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (5, 'Generada Por Asignación De Sustitutos');
 INSERT INTO dbo.Procedencia (IDProcedencia, Nombre) VALUES (16, 'Procedencia 16');
 GO
-INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (1, 'Secuencia');
+INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (1, 'Consolidado');
+INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (2, 'Secuencia');
 GO
 INSERT INTO dbo.TipoAnden (IDTipoAnden, Nombre) VALUES (4, 'Tipo Anden 4');
 GO
