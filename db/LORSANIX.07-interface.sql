@@ -249,7 +249,8 @@ CREATE TABLE dbo.DetalleSalidaExportacion (
     CantidadCargada float,
     Observacion varchar(500),
     Nota1 varchar(500),
-    Nota2 varchar(500)
+    Nota2 varchar(500),
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DetalleSalidaExportacionHist (
@@ -277,7 +278,8 @@ CREATE TABLE dbo.DetalleSalidaExportacionHist (
     Observacion varchar(500),
     Nota1 varchar(500),
     Nota2 varchar(500),
-    IDOpcionExportacion int
+    IDOpcionExportacion int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DetalleSalidaImportacion (
@@ -336,7 +338,8 @@ CREATE TABLE dbo.DetalleSurtidoExportacion (
     IDTipoContenedor int,
     Precio float,
     Nota1 varchar(500),
-    Nota2 varchar(500)
+    Nota2 varchar(500),
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DistribucionIngresoExportacion (
@@ -445,7 +448,8 @@ CREATE TABLE dbo.DocumentoSalidaExportacion (
     Nota2 varchar(500),
     IDEstatusPedido int,
     IDRuta int,
-    IDTipoIngreso int
+    IDTipoIngreso int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaExportacionHist (
@@ -470,7 +474,8 @@ CREATE TABLE dbo.DocumentoSalidaExportacionHist (
     Nota1 varchar(500),
     Nota2 varchar(500),
     IDOpcionExportacion int,
-    IDEstatusPedido int
+    IDEstatusPedido int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaImportacion (

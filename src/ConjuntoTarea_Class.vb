@@ -232,8 +232,8 @@ Public Class ConjuntoTarea_Class
         strComando &= IIf(IDUbicacionFinal = 0, "NULL", IDUbicacionFinal.ToString) & ","
         strComando &= IIf(IDEquipo = 0, "NULL", IDEquipo.ToString) & ","
         strComando &= IDEstadoTarea.ToString & ","
-        ' A zero quantity is written as 0 here, while the full _Modifica writes it as NULL.
-        strComando &= CantidadTransito.ToString & ","
+        ' A zero quantity is written as NULL, as the full _Modifica does and the picking search expects.
+        strComando &= IIf(CantidadTransito = 0, "NULL", CantidadTransito.ToString) & ","
         ' In VB, a string compared "= Nothing" is also true for "", so an empty user or task id is
         ' stored as NULL.
         strComando &= IIf(IDUsuario = Nothing, "NULL", "'" & Replace(IDUsuario, "'", "''") & "'") & ","

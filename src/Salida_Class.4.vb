@@ -246,7 +246,7 @@ Partial Public Class Salida_Class
         TotalRegistros = DetalleTareaSurtido.CuentaPorCondicion(DetalleTareaSurtido_Class.OpcionCuenta.CuentaDetalleTareaPorSurtirPorEmbarqueB)
 
         If Not DetalleTareaSurtido.Err Then
-            If TotalRegistros > 0 Then
+            If TotalRegistros = 0 Then
                 BEjecutaProcesador = False      ' No hay acciones
             Else
                 BEjecutaProcesador = True       ' Si se ejecuta el procesador automatico
@@ -275,7 +275,7 @@ Partial Public Class Salida_Class
         ' Validamos si el procesador se puede ejecutar 
         ProcesadorEjecutado = _ValidaEjecutaProcesadorAutomatico()
 
-        ' The processor runs only when no detail tasks are left to pick for this shipment.
+        ' The processor runs only when detail tasks are left to pick for this shipment.
         If ProcesadorEjecutado Then
             ' Up to 60 attempts to set the semaphore, with no wait between them. The first success
             ' runs the processor and leaves the loop.

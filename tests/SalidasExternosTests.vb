@@ -1,7 +1,9 @@
+Imports System.Collections.Generic
 Imports System.Configuration
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
+Imports System.Xml
 Imports Xunit
 
 ' Shipment jobs (SAL) with an outside need, through their pages: each test turns the switch on with
@@ -19,14 +21,24 @@ Public Class SalidasExternosTests
         "Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
         " Delete From TipoSalida Where IDTipoSalida = 9500; Delete From ConfiguracionSurtido Where IDTipoSalida = 9500; Delete From Etiqueta Where IDEtiqueta = 9500;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto = 'E7P'; Delete From Armado Where IDArmado = 9500;" &
+        " Delete From TipoProducto Where IDTipoProducto = 9500; Delete From LineaVenta Where IDLineaVenta = 9500; Delete From UnidadProducto Where IDUnidadProducto = '9500';" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9500; Delete From Caducidad Where IDCaducidad = 9500;" &
         " Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'E7P';" &
-        " Delete From DocumentoSalida Where IDDocumentoSalida = 'E7DS'; Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS';" &
+        " Delete From DocumentoSalida Where IDDocumentoSalida = 'E7DS';" &
         " Delete From DetalleAsignaExistencia Where IDDocumentoSalida = 'E7DS';" &
         " Delete From Embarque Where IDEmbarque = 'E7EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'E7EMB';" &
         " Delete From Anden Where IDBodega = 1 And IDAnden = 9500; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9500;" &
-        " Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (9500, 9501); Delete From Conjunto Where IDConjunto = 'E7C1';" &
+        " Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (9500, 9501); Delete From Nave Where IDBodega = 1 And IDNave = 9500;" &
+        " Delete From Area Where IDBodega = 1 And IDNave = 9500; Delete From Sector Where IDBodega = 1 And IDNave = 9500; Delete From Pasillo Where IDBodega = 1 And IDNave = 9500;" &
+        " Delete From Lado Where IDBodega = 1 And IDNave = 9500; Delete From Volumen Where IDVolumen = 9500; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9500;" &
+        " Delete From InventarioBodega Where IDBodega = 1 And IDProducto = 'E7P'; Delete From TransConjunto Where IDConjunto = 'E7C1'; Delete From HistTransConjunto Where IDConjunto = 'E7C1';" &
+        " Delete From RegistroSurtido Where IDEmbarque = 'E7EMB'; Delete From HistRegistroSurtido Where IDEmbarque = 'E7EMB'; Delete From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS'; Delete From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS';" &
+        " Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From DetalleSalida Where IDDocumentoSalida = 'E7DS');" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'E7DI'; Delete From Conjunto Where IDConjunto = 'E7C1'; Delete From ConjuntoTarea Where IDConjunto = 'E7C1';" &
+        " Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From DetalleTareaSurtido Where IDEmbarque = 'E7EMB');" &
         " Delete From Tarea Where IDTarea In (Select IDTarea From DetalleTareaSurtido Where IDEmbarque = 'E7EMB');" &
-        " Delete From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'E7DS'; Delete From DetalleTareaSurtido Where IDEmbarque = 'E7EMB'"
+        " Delete From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'E7DS'; Delete From DetalleTareaSurtido Where IDEmbarque = 'E7EMB';" &
+        " Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS'"
 
     ' The shipment E7EMB/1 ready for release at dock 9500: document E7DS (destination E7D, mail
     ' cliente@localhost, output type 9500 with alerts on) asks 10 of E7P, all assigned from pallet E7C1
@@ -42,9 +54,16 @@ Public Class SalidasExternosTests
             " CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico, LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida," &
             " ForzarReabastoEnSurtido, Empaque, VerificaEquipo, EmpaqueMultipleEtiqueta, SolicitaDatosTransporteEmb)" &
             " Values (1, 1, 9500, 'A', 2, 9500, 1, 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-            " Insert Into Producto (IDCompania, IDProducto, Nombre, Peso, Volumen, ProductoActivo) Values (1, 'E7P', 'Aceite', 1, 0.5, 'ACTIVO');" &
+            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (9500, 1, 'Tipo E7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9500, 'Linea E7');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('9500', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (9500, 1, 'Almacenaje E7');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9500, 30, 60);" &
+            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta, ProductoActivo)" &
+            " Values (1, 'E7P', 9500, 9500, '9500', 9500, 9500, 2, 'Aceite', 1, 0.5, 'NO', 'NO', 'ACTIVO');" &
             " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja) Values (9500, 1, 'E7P', 2, 5);" &
-            " Insert Into CriterioSurtido (IDCompania, IDProducto, Pesar, GeneraMovPiezas, SurtidoConCajas) Values (1, 'E7P', 'NO', 'NO', 'NO');" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, Pesar, GeneraMovPiezas, SurtidoConCajas, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad," &
+            " EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, VerificaProductoSurtido, VerificaProductoCarga," &
+            " SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido) Values (1, 'E7P', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
             " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
             " Values ('E7DS', 1, 1, 9500, 'E7D', 1, 'E7REF', '2024-03-05', '2024-03-05', '2024-03-06');" &
             " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada)" &
@@ -52,12 +71,21 @@ Public Class SalidasExternosTests
             " Insert Into DetalleAsignaExistencia (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDDetalleAsignaExistencia, IDBodega, IDCompania, IDProducto, IDEstadoCalidad, UnidadXCaja, CajaXConjunto, CantidadAsignada)" &
             " Values ('E7DS', 1, 0, 1, 1, 1, 'E7P', 'A', 5, 2, 10);" &
             " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('E7EMB', 1, 1, 1);" &
-            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado) Values ('E7EMB', 1, 2, 1, 1, 9500, 'NO');" &
-            " Insert Into Anden (IDBodega, IDAnden, IDEstadoAnden, Nombre) Values (1, 9500, 1, 'Anden E7');" &
-            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, NombreUbicacion)" &
-            " Values (1, 9500, 1, 1, 1, 'AN', 1, 1, 1, 1, 1, 'ANDEN-E7'), (1, 9501, 1, 1, 1, 'E7', 1, 1, 1, 1, 1, 'RACK-E7-01');" &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado, CargaCamion) Values ('E7EMB', 1, 2, 1, 1, 9500, 'NO', 'NO');" &
+            " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (1, 9500, 4, 1, 2, 1, 'Anden E7', 1000, 1000, 'NO');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9500, 9500, 1, 1, 'AN', 1, 1, 9500, 9500, 1, 1, 1, 1, 1, 10, 'ANDEN-E7'), (1, 9501, 9500, 1, 1, 'E7', 1, 1, 9500, 9500, 1, 1, 1, 3, 4, 10, 'RACK-E7-01');" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (9500, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9500, 'Grupo E7');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9500, 1, 1, 'E7', 1), (1, 9500, 1, 1, 'AN', 1);" &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9500, 'Nave E7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9500, 1, 'Area E7');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9500, 1, 1, 'Sector E7');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9500, 1, 1, 'E7', 'Pasillo E7'), (1, 9500, 1, 1, 'AN', 'Andenes E7');" &
             " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, 9500, 9500);" &
-            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, UnidadXCaja, CajaXConjunto) Values ('E7C1', 1, 'E7P', 1, 9501, 'A', 10, 5, 2)")
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario) Values (1, 1, 'E7P', -1, 'A', 'GENERICO', -1, -1, 10, 10);" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, DocumentoReferencia, FechaDocumento) Values ('E7DI', 1, 1, 1, 3, 'REF-E7', '2024-01-01');" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso," &
+            " LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
+            " Values ('E7C1', 1, 'E7P', 1, 9501, 'A', 1, 'PZA', 10, 5, 2, 'E7DI', 1, 'E7L', 'E7LP', 'E7LF', '2030-01-01', '2030-01-01', '2024-01-01', 1)")
     End Sub
 
     ' The message the SMTP stand-in wrote whose text holds Texto, "" when none; its base64 parts
@@ -73,6 +101,44 @@ Public Class SalidasExternosTests
         Return ""
     End Function
 
+    ' The outbound export reads these InterfazConfig keys (src/InterfazConfig.xml holds them; the
+    ' shared copy may come from another checkout): adds those missing, returns the ones added.
+    Private Shared Function ClavesSalida() As List(Of String)
+        Dim Config As String = ConfigurationSettings.AppSettings("InterfazConfig")
+        Dim Doc As New XmlDocument
+        Doc.Load(Config)
+        Dim Nodo As XmlNode = Doc.SelectSingleNode("//appSettings")
+        Dim Puestas As New List(Of String)
+        For Each Clave As String() In New String()() {New String() {"NoInterfazS", ""}, New String() {"TipoSalOrigen", ""}, New String() {"TipoSalDestino", ""},
+                                                      New String() {"AplicaFactorConversionSE", "NO"}, New String() {"HistoricoDS", "NO"}, New String() {"SurtidoDS", "NO"}}
+            If Nodo.SelectSingleNode("add[@key='" & Clave(0) & "']") Is Nothing Then
+                Dim Nuevo As XmlElement = Doc.CreateElement("add")
+                Nuevo.SetAttribute("key", Clave(0))
+                Nuevo.SetAttribute("value", Clave(1))
+                Nodo.AppendChild(Nuevo)
+                Puestas.Add(Clave(0))
+            End If
+        Next
+        Doc.Save(Config)
+        Return Puestas
+    End Function
+
+    Private Shared Sub QuitaClaves(ByVal Puestas As List(Of String))
+        Dim Config As String = ConfigurationSettings.AppSettings("InterfazConfig")
+        Dim Doc As New XmlDocument
+        Doc.Load(Config)
+        For Each Clave As String In Puestas
+            Dim Nodo As XmlNode = Doc.SelectSingleNode("//appSettings/add[@key='" & Clave & "']")
+            If Nodo IsNot Nothing Then Nodo.ParentNode.RemoveChild(Nodo)
+        Next
+        Doc.Save(Config)
+    End Sub
+
+    ' The last message the page shows (its errors come this way).
+    Private Shared Function Aviso(ByVal N As Navegador) As String
+        Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
+    End Function
+
     ' Releases the shipment on sld_LiberacionSurtido as the user does, checking the page's answer.
     Private Shared Function Libera() As Navegador
         Dim N As Navegador = Navegador.Firmado()
@@ -81,7 +147,7 @@ Public Class SalidasExternosTests
         Assert.Contains("E7P", N.Texto)
         N.Clic(N.Nombre("cmdGenerarSurtido"))
         Assert.Equal("", N.ErrorServidor)
-        Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), System.Text.RegularExpressions.Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", System.Text.RegularExpressions.RegexOptions.RightToLeft).Value) 'DEBUG
+        Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
         Return N
     End Function
 
@@ -101,6 +167,38 @@ Public Class SalidasExternosTests
             Assert.Contains("E7REF", Recibido)
             Assert.Contains("<td>E7P</td><td>Aceite</td>", Recibido)
         Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SAL-06 sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
+    ' picking and closing on in the output type's settings, accepting picks the pallet, closes the
+    ' shipment and queues the document for the host in the interface tables.
+    <Fact>
+    Public Sub SurtidoDeDocumentoExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
+            Libera()
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=E7DS")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7EMB", N.Html)
+            Puestas = ClavesSalida()
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'E7C1'"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+        Finally
+            QuitaClaves(Puestas)
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
