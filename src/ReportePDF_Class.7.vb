@@ -15,6 +15,7 @@ Partial Public Class ReportePDF_Class
         ' top.
         Dim elDocumento As iTextSharp.text.Document = New iTextSharp.text.Document(iTextSharp.text.PageSize.LETTER, 0, 0, 0, 0)
         Dim elEscritor As iTextSharp.text.pdf.PdfWriter
+        Dim elArchivo As FileStream = Nothing
         Dim elContenedor As iTextSharp.text.pdf.PdfContentByte
         Dim fuente As iTextSharp.text.pdf.BaseFont
         Dim x As Integer = 100
@@ -43,7 +44,8 @@ Partial Public Class ReportePDF_Class
                 End If
 
                 ' FileShare.None keeps the file locked until the document is closed.
-                elEscritor = iTextSharp.text.pdf.PdfWriter.GetInstance(elDocumento, New FileStream(strNombreArchivo, FileMode.Create, FileAccess.Write, FileShare.None))
+                elArchivo = New FileStream(strNombreArchivo, FileMode.Create, FileAccess.Write, FileShare.None)
+                elEscritor = iTextSharp.text.pdf.PdfWriter.GetInstance(elDocumento, elArchivo)
 
                 elDocumento.Open()
 
@@ -153,6 +155,8 @@ Partial Public Class ReportePDF_Class
             If elDocumento.IsOpen Then
                 elDocumento.Close()
             End If
+            ' The PDF library leaves the file stream open on Close, so the file is released here.
+            If elArchivo IsNot Nothing Then elArchivo.Close()
             elContenedor = Nothing
             elEscritor = Nothing
             elDocumento = Nothing

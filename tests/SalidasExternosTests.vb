@@ -13,12 +13,13 @@ Public Class SalidasExternosTests
     Inherits PruebaEnSitio
 
     Private Const Correo As String = "/tmp/lorsanix/mail"
-    Private Const Embarque As String = "E7EMB"
-    Private Const Documento As String = "E7DS"
+    Private Const Usuario As String = "E7ADMIN"
     Private Const Liberacion As String = "/LORSANIX/Salidas/sld_LiberacionSurtido.aspx?embarqueID=E7EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1"
 
     Private Shared ReadOnly Limpia As String =
-        "Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
+        "Delete From Usuario Where IDUsuario = 'E7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'E7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'E7ADMIN';" &
+        " Delete From UsuarioBodegaCompania Where IDUsuario = 'E7ADMIN'; Delete From Sesion Where IDUsuario = 'E7ADMIN'; Delete From VariablesPC Where IDUsuario = 'E7ADMIN';" &
+        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
         " Delete From TipoSalida Where IDTipoSalida = 9500; Delete From ConfiguracionSurtido Where IDTipoSalida = 9500; Delete From Etiqueta Where IDEtiqueta = 9500;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto = 'E7P'; Delete From Armado Where IDArmado = 9500;" &
         " Delete From TipoProducto Where IDTipoProducto = 9500; Delete From LineaVenta Where IDLineaVenta = 9500; Delete From UnidadProducto Where IDUnidadProducto = '9500';" &
@@ -40,12 +41,16 @@ Public Class SalidasExternosTests
         " Delete From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'E7DS'; Delete From DetalleTareaSurtido Where IDEmbarque = 'E7EMB';" &
         " Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS'"
 
-    ' The shipment E7EMB/1 ready for release at dock 9500: document E7DS (destination E7D, mail
+    ' User E7ADMIN (a copy of ADMIN) and the shipment E7EMB/1 ready for release at dock 9500: document E7DS (destination E7D, mail
     ' cliente@localhost, output type 9500 with alerts on) asks 10 of E7P, all assigned from pallet E7C1
     ' (2 boxes of 5) in location 9501.
     Private Shared Sub CreaEmbarque(ByVal DB As DBNew_Class)
         DB.EjecutaQuery(Limpia)
-        DB.EjecutaQuery("Insert Into Zona (IDZona, Nombre) Values (9500, 'Zona E7');" &
+        DB.EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+            " Select 'E7ADMIN', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
+            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('E7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('E7ADMIN', 1);" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('E7ADMIN', 1, 1, 'SI');" &
+            " Insert Into Zona (IDZona, Nombre) Values (9500, 'Zona E7');" &
             " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('E7D', 1, 4, 3, 9500, 'Tienda Norte', 'Tienda Norte SA', 'cliente@localhost');" &
             " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9500, 'Salida E7');" &
             " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9500, 'Salida E7', 5, '.txt');" &
@@ -93,7 +98,7 @@ Public Class SalidasExternosTests
     Private Shared Function MensajeCon(ByVal Texto As String) As String
         For Each Archivo As String In Directory.GetFiles(Correo, "*.eml")
             Dim Contenido As String = File.ReadAllText(Archivo)
-            For Each Parte As Match In Regex.Matches(Contenido, "Content-Transfer-Encoding: base64\r\n(?:[^\r\n]+\r\n)*\r\n([A-Za-z0-9+/=\r\n]+)")
+            For Each Parte As Match In Regex.Matches(Contenido, "Content-Transfer-Encoding: base64\r\n(?:[^\r\n]+\r\n)*\r\n([A-Za-z0-9+/=\r\n]+)", RegexOptions.IgnoreCase)
                 Contenido &= vbCrLf & Encoding.UTF8.GetString(Convert.FromBase64String(Parte.Groups(1).Value))
             Next
             If Contenido.Contains(Texto) Then Return Contenido
@@ -141,7 +146,7 @@ Public Class SalidasExternosTests
 
     ' Releases the shipment on sld_LiberacionSurtido as the user does, checking the page's answer.
     Private Shared Function Libera() As Navegador
-        Dim N As Navegador = Navegador.Firmado()
+        Dim N As Navegador = Navegador.Firmado(Usuario)
         N.Abre(Liberacion)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("E7P", N.Texto)
@@ -171,6 +176,19 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
+    ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
+    ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
+    Private Shared Sub Surte(ByVal Antes As Action)
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=E7DS")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("E7EMB", N.Html)
+        Antes()
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+    End Sub
+
     ' SAL-06 sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
     ' picking and closing on in the output type's settings, accepting picks the pallet, closes the
     ' shipment and queues the document for the host in the interface tables.
@@ -183,14 +201,7 @@ Public Class SalidasExternosTests
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
             Libera()
-            Dim N As Navegador = Navegador.Firmado()
-            N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=E7DS")
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("E7EMB", N.Html)
-            Puestas = ClavesSalida()
-            N.Clic(N.Nombre("cmdAceptar"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+            Surte(Sub() Puestas = ClavesSalida())
             Assert.Equal("0", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'E7C1'"))
             Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             Dim Interfaz As New DBNew_Class
@@ -200,6 +211,54 @@ Public Class SalidasExternosTests
         Finally
             QuitaClaves(Puestas)
             DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SAL-08 sld_CierreSurtido (H9, H2, H5): closing the picked shipment mails the destination the
+    ' delivery receipt PDF, queues the document in the interface tables and, with the company linked
+    ' to the TMS, sends the TMS the picked quantity and volume of the line.
+    <Fact>
+    Public Sub CierreDeEmbarqueAvisaExportaYActualizaElTms()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim Almacen As String = "/tmp/lorsanix/tms/tms.xml"
+        Dim Antes As String = If(File.Exists(Almacen), File.ReadAllText(Almacen), Nothing)
+        Dim DB As New DBNew_Class
+        Dim Vinculado As String = DB.ObtienePrimerDato("Select VinculadoTMS From ConfiguracionCompania Where IDCompania = 1")
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Return)
+            Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7DS", N.Texto)
+            Puestas = ClavesSalida()
+            N.Clic(N.Nombre("cmdCierre"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Dim Recibido As String = MensajeCon("Documento E7DS Surtido. Supplied")
+            Assert.Contains("X-Envelope-To: cliente@localhost", Recibido)
+            Assert.Contains("AcuseRecibo_E7DS_1.pdf", Recibido)
+            Assert.Contains("%PDF-", Recibido)
+            Assert.Contains("<td>E7P</td><td>Aceite</td>", Recibido)
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS'"))
+            Dim Tms As New DataSet
+            Tms.ReadXml(Almacen)
+            Assert.Equal(1, Tms.Tables("Detalles").Select("Documento = 'E7DS' And IDDetalleDocumento = '1' And CantidadReal = '10' And VolumenM3 = '5'").Length)
+        Finally
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
+            DB.EjecutaQuery(Limpia)
+            If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
         End Try
     End Sub
 End Class
