@@ -16,6 +16,7 @@ Partial Public Class ReportePDF_Class
         ' top.
         Dim oDocumento As New Document(PageSize.LETTER, 0, 0, 0, 0)
         Dim oPDFWriter As PdfWriter
+        Dim oArchivo As FileStream = Nothing
         Dim oContent As PdfContentByte
         Dim oFuente As BaseFont
 
@@ -35,7 +36,8 @@ Partial Public Class ReportePDF_Class
             If (dtAcuse.Rows.Count > 0) Then
                 If File.Exists(ArchivoPDF) Then File.Delete(ArchivoPDF)
 
-                oPDFWriter = PdfWriter.GetInstance(oDocumento, New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None))
+                oArchivo = New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None)
+                oPDFWriter = PdfWriter.GetInstance(oDocumento, oArchivo)
                 oDocumento.Open()
                 oContent = oPDFWriter.DirectContent
 
@@ -159,19 +161,22 @@ Partial Public Class ReportePDF_Class
             End If
 
         Catch ex As Exception
-            ' Close releases the FileStream so the partial file can be deleted. A file already at
+            ' Close and the stream's own Close release the file so the partial file can be deleted. A file already at
             ' this path is also removed when the failure happens before writing starts, as in
             ' ObtieneDatosAcuseSalida.
             If File.Exists(ArchivoPDF) Then
                 If oDocumento.IsOpen Then
                     oDocumento.Close()
                 End If
+                If oArchivo IsNot Nothing Then oArchivo.Close()
 
                 File.Delete(ArchivoPDF)
             End If
             ' Only the original message is carried into the new exception.
             Throw New Exception("Error al generar archivo PDF (" + ex.Message + ")")
         Finally
+            ' The PDF library leaves the file stream open on Close, so the file is released here.
+            If oArchivo IsNot Nothing Then oArchivo.Close()
             oContent = Nothing
             oPDFWriter = Nothing
             oDocumento = Nothing

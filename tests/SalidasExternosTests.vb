@@ -261,4 +261,30 @@ Public Class SalidasExternosTests
             If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
         End Try
     End Sub
+
+    ' SAL-11 sld_ReporteGuiaEmbarqueXConjunto (PDF): asked for the PDF dispatch receipt, the page
+    ' writes the shipment's receipt, built from the pallets loaded on it, into strRutaPDF.
+    <Fact>
+    Public Sub GuiaDeEmbarqueEnPdf()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaPDF") & "E7EMB.pdf"
+        Dim DB As New DBNew_Class
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update Embarque Set FechaSurtido = '2024-03-05' Where IDEmbarque = 'E7EMB';" &
+                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDDocumentoIngreso, IDDetalleIngreso)" &
+                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 10, 'E7DI', 1)")
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Archivo)))
+            File.Delete(Archivo)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=General")
+            Assert.Contains("PDF/E7EMB.pdf", N.Pagina)
+            Dim Pdf As Byte() = File.ReadAllBytes(Archivo)
+            Assert.Equal("%PDF-", Encoding.ASCII.GetString(Pdf, 0, 5))
+            Assert.True(Pdf.Length > 1000)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
