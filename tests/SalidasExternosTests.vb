@@ -41,11 +41,15 @@ Public Class SalidasExternosTests
         " Delete From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'E7DS'; Delete From DetalleTareaSurtido Where IDEmbarque = 'E7EMB';" &
         " Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS'"
 
-    ' User E7ADMIN (a copy of ADMIN) and the shipment E7EMB/1 ready for release at dock 9500: document E7DS (destination E7D, mail
-    ' cliente@localhost, output type 9500 with alerts on) asks 10 of E7P, all assigned from pallet E7C1
-    ' (2 boxes of 5) in location 9501.
+    ' User E7ADMIN (a copy of ADMIN) and the shipment E7EMB/1 ready for release at dock 9500:
+    ' document E7DS (destination E7D, mail cliente@localhost, output type 9500 with alerts on) asks
+    ' 10 of E7P, all assigned from pallet E7C1 (2 boxes of 5) in storage location 9501. Earlier
+    ' mails about E7DS are removed.
     Private Shared Sub CreaEmbarque(ByVal DB As DBNew_Class)
         DB.EjecutaQuery(Limpia)
+        For Each Archivo As String In Directory.GetFiles(Correo, "*.eml")
+            If File.ReadAllText(Archivo).Contains("Subject: Documento E7DS ") Then File.Delete(Archivo)
+        Next
         DB.EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
             " Select 'E7ADMIN', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
             " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('E7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('E7ADMIN', 1);" &
