@@ -250,7 +250,8 @@ CREATE TABLE dbo.DetalleSalidaExportacion (
     CantidadCargada float,
     Observacion varchar(500),
     Nota1 varchar(500),
-    Nota2 varchar(500)
+    Nota2 varchar(500),
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DetalleSalidaExportacionHist (
@@ -278,7 +279,8 @@ CREATE TABLE dbo.DetalleSalidaExportacionHist (
     Observacion varchar(500),
     Nota1 varchar(500),
     Nota2 varchar(500),
-    IDOpcionExportacion int
+    IDOpcionExportacion int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DetalleSalidaImportacion (
@@ -339,7 +341,8 @@ CREATE TABLE dbo.DetalleSurtidoExportacion (
     IDTipoContenedor int,
     Precio float,
     Nota1 varchar(500),
-    Nota2 varchar(500)
+    Nota2 varchar(500),
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DistribucionIngresoExportacion (
@@ -449,7 +452,8 @@ CREATE TABLE dbo.DocumentoSalidaExportacion (
     Nota2 varchar(500),
     IDEstatusPedido int,
     IDRuta int,
-    IDTipoIngreso int
+    IDTipoIngreso int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaExportacionHist (
@@ -474,7 +478,8 @@ CREATE TABLE dbo.DocumentoSalidaExportacionHist (
     Nota1 varchar(500),
     Nota2 varchar(500),
     IDOpcionExportacion int,
-    IDEstatusPedido int
+    IDEstatusPedido int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaImportacion (

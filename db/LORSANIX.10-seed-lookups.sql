@@ -183,7 +183,8 @@ INSERT INTO dbo.SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) V
 INSERT INTO dbo.SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) VALUES (2, -1, 'Generica');
 INSERT INTO dbo.SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) VALUES (3, -1, 'Generica');
 GO
-INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (1, 'Secuencia');
+INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (1, 'Consolidado');
+INSERT INTO dbo.TipoAgrupacion (IDTipoAgrupacion, Nombre) VALUES (2, 'Secuencia');
 GO
 INSERT INTO dbo.TipoAnden (IDTipoAnden, Nombre) VALUES (4, 'Tipo Anden 4');
 GO

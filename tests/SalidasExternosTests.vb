@@ -1,0 +1,294 @@
+Imports System.Collections.Generic
+Imports System.Configuration
+Imports System.IO
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Xml
+Imports Xunit
+
+' Shipment jobs (SAL) with an outside need, through their pages: each test turns the switch on with
+' its own rows or settings, restores them after, and checks what the stand-in received. They share
+' one small shipment: one outbound document of one product, one pallet in a location, one dock.
+Public Class SalidasExternosTests
+    Inherits PruebaEnSitio
+
+    Private Const Correo As String = "/tmp/lorsanix/mail"
+    Private Const Usuario As String = "E7ADMIN"
+    Private Const Liberacion As String = "/LORSANIX/Salidas/sld_LiberacionSurtido.aspx?embarqueID=E7EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1"
+
+    Private Shared ReadOnly Limpia As String =
+        "Delete From Usuario Where IDUsuario = 'E7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'E7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'E7ADMIN';" &
+        " Delete From UsuarioBodegaCompania Where IDUsuario = 'E7ADMIN'; Delete From Sesion Where IDUsuario = 'E7ADMIN'; Delete From VariablesPC Where IDUsuario = 'E7ADMIN';" &
+        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
+        " Delete From TipoSalida Where IDTipoSalida = 9500; Delete From ConfiguracionSurtido Where IDTipoSalida = 9500; Delete From Etiqueta Where IDEtiqueta = 9500;" &
+        " Delete From Producto Where IDCompania = 1 And IDProducto = 'E7P'; Delete From Armado Where IDArmado = 9500;" &
+        " Delete From TipoProducto Where IDTipoProducto = 9500; Delete From LineaVenta Where IDLineaVenta = 9500; Delete From UnidadProducto Where IDUnidadProducto = '9500';" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9500; Delete From Caducidad Where IDCaducidad = 9500;" &
+        " Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'E7P';" &
+        " Delete From DocumentoSalida Where IDDocumentoSalida = 'E7DS';" &
+        " Delete From DetalleAsignaExistencia Where IDDocumentoSalida = 'E7DS';" &
+        " Delete From Embarque Where IDEmbarque = 'E7EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'E7EMB';" &
+        " Delete From Anden Where IDBodega = 1 And IDAnden = 9500; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9500;" &
+        " Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (9500, 9501); Delete From Nave Where IDBodega = 1 And IDNave = 9500;" &
+        " Delete From Area Where IDBodega = 1 And IDNave = 9500; Delete From Sector Where IDBodega = 1 And IDNave = 9500; Delete From Pasillo Where IDBodega = 1 And IDNave = 9500;" &
+        " Delete From Lado Where IDBodega = 1 And IDNave = 9500; Delete From Volumen Where IDVolumen = 9500; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9500;" &
+        " Delete From InventarioBodega Where IDBodega = 1 And IDProducto = 'E7P'; Delete From TransConjunto Where IDConjunto = 'E7C1'; Delete From HistTransConjunto Where IDConjunto = 'E7C1';" &
+        " Delete From RegistroSurtido Where IDEmbarque = 'E7EMB'; Delete From HistRegistroSurtido Where IDEmbarque = 'E7EMB'; Delete From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS'; Delete From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS';" &
+        " Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From DetalleSalida Where IDDocumentoSalida = 'E7DS');" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'E7DI'; Delete From Conjunto Where IDConjunto = 'E7C1'; Delete From ConjuntoTarea Where IDConjunto = 'E7C1';" &
+        " Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From DetalleTareaSurtido Where IDEmbarque = 'E7EMB');" &
+        " Delete From Tarea Where IDTarea In (Select IDTarea From DetalleTareaSurtido Where IDEmbarque = 'E7EMB');" &
+        " Delete From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'E7DS'; Delete From DetalleTareaSurtido Where IDEmbarque = 'E7EMB';" &
+        " Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS'"
+
+    ' User E7ADMIN (a copy of ADMIN) and the shipment E7EMB/1 ready for release at dock 9500:
+    ' document E7DS (destination E7D, mail cliente@localhost, output type 9500 with alerts on) asks
+    ' 10 of E7P, all assigned from pallet E7C1 (2 boxes of 5) in storage location 9501. Earlier
+    ' mails about E7DS are removed.
+    Private Shared Sub CreaEmbarque(ByVal DB As DBNew_Class)
+        DB.EjecutaQuery(Limpia)
+        For Each Archivo As String In Directory.GetFiles(Correo, "*.eml")
+            If File.ReadAllText(Archivo).Contains("Subject: Documento E7DS ") Then File.Delete(Archivo)
+        Next
+        DB.EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+            " Select 'E7ADMIN', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
+            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('E7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('E7ADMIN', 1);" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('E7ADMIN', 1, 1, 'SI');" &
+            " Insert Into Zona (IDZona, Nombre) Values (9500, 'Zona E7');" &
+            " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('E7D', 1, 4, 3, 9500, 'Tienda Norte', 'Tienda Norte SA', 'cliente@localhost');" &
+            " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9500, 'Salida E7');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9500, 'Salida E7', 5, '.txt');" &
+            " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque, EnviarAlerta, AplicaModuloCitas, AplicaModuloPatios," &
+            " CreaDocumentoAutomatico, AsignaExistencias, ArmadoEmbarque, LiberacionEmbarque, SurtidoInterno, SurtidoEmbarque, VerificacionUbicacion, VerificacionSurtido, SeleccionaPrioridad," &
+            " CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico, LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida," &
+            " ForzarReabastoEnSurtido, Empaque, VerificaEquipo, EmpaqueMultipleEtiqueta, SolicitaDatosTransporteEmb)" &
+            " Values (1, 1, 9500, 'A', 2, 9500, 1, 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (9500, 1, 'Tipo E7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9500, 'Linea E7');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('9500', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (9500, 1, 'Almacenaje E7');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9500, 30, 60);" &
+            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta, ProductoActivo)" &
+            " Values (1, 'E7P', 9500, 9500, '9500', 9500, 9500, 2, 'Aceite', 1, 0.5, 'NO', 'NO', 'ACTIVO');" &
+            " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja) Values (9500, 1, 'E7P', 2, 5);" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, Pesar, GeneraMovPiezas, SurtidoConCajas, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad," &
+            " EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, VerificaProductoSurtido, VerificaProductoCarga," &
+            " SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido) Values (1, 'E7P', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+            " Values ('E7DS', 1, 1, 9500, 'E7D', 1, 'E7REF', '2024-03-05', '2024-03-05', '2024-03-06');" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada)" &
+            " Values ('E7DS', 1, 0, 1, 'E7P', 'A', 2, 5, 2, 'E7EMB', 1, 1, 10, 10);" &
+            " Insert Into DetalleAsignaExistencia (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDDetalleAsignaExistencia, IDBodega, IDCompania, IDProducto, IDEstadoCalidad, UnidadXCaja, CajaXConjunto, CantidadAsignada)" &
+            " Values ('E7DS', 1, 0, 1, 1, 1, 'E7P', 'A', 5, 2, 10);" &
+            " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('E7EMB', 1, 1, 1);" &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado, CargaCamion) Values ('E7EMB', 1, 2, 1, 1, 9500, 'NO', 'NO');" &
+            " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (1, 9500, 4, 1, 2, 1, 'Anden E7', 1000, 1000, 'NO');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 9500, 9500, 1, 1, 'AN', 1, 1, 9500, 9500, 1, 1, 1, 1, 1, 10, 'ANDEN-E7'), (1, 9501, 9500, 1, 1, 'E7', 1, 1, 9500, 9500, 1, 1, 1, 3, 4, 10, 'RACK-E7-01');" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (9500, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9500, 'Grupo E7');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9500, 1, 1, 'E7', 1), (1, 9500, 1, 1, 'AN', 1);" &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9500, 'Nave E7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9500, 1, 'Area E7');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9500, 1, 1, 'Sector E7');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9500, 1, 1, 'E7', 'Pasillo E7'), (1, 9500, 1, 1, 'AN', 'Andenes E7');" &
+            " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, 9500, 9500);" &
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario) Values (1, 1, 'E7P', -1, 'A', 'GENERICO', -1, -1, 10, 10);" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, DocumentoReferencia, FechaDocumento) Values ('E7DI', 1, 1, 1, 3, 'REF-E7', '2024-01-01');" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso," &
+            " LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
+            " Values ('E7C1', 1, 'E7P', 1, 9501, 'A', 1, 'PZA', 10, 5, 2, 'E7DI', 1, 'E7L', 'E7LP', 'E7LF', '2030-01-01', '2030-01-01', '2024-01-01', 1)")
+    End Sub
+
+    ' The message the SMTP stand-in wrote whose text holds Texto, "" when none; its base64 parts
+    ' follow it decoded.
+    Private Shared Function MensajeCon(ByVal Texto As String) As String
+        For Each Archivo As String In Directory.GetFiles(Correo, "*.eml")
+            Dim Contenido As String = File.ReadAllText(Archivo)
+            For Each Parte As Match In Regex.Matches(Contenido, "Content-Transfer-Encoding: base64\r\n(?:[^\r\n]+\r\n)*\r\n([A-Za-z0-9+/=\r\n]+)", RegexOptions.IgnoreCase)
+                Contenido &= vbCrLf & Encoding.UTF8.GetString(Convert.FromBase64String(Parte.Groups(1).Value))
+            Next
+            If Contenido.Contains(Texto) Then Return Contenido
+        Next
+        Return ""
+    End Function
+
+    ' The outbound export reads these InterfazConfig keys (src/InterfazConfig.xml holds them; the
+    ' shared copy may come from another checkout): adds those missing, returns the ones added.
+    Private Shared Function ClavesSalida() As List(Of String)
+        Dim Config As String = ConfigurationSettings.AppSettings("InterfazConfig")
+        Dim Doc As New XmlDocument
+        Doc.Load(Config)
+        Dim Nodo As XmlNode = Doc.SelectSingleNode("//appSettings")
+        Dim Puestas As New List(Of String)
+        For Each Clave As String() In New String()() {New String() {"NoInterfazS", ""}, New String() {"TipoSalOrigen", ""}, New String() {"TipoSalDestino", ""},
+                                                      New String() {"AplicaFactorConversionSE", "NO"}, New String() {"HistoricoDS", "NO"}, New String() {"SurtidoDS", "NO"}}
+            If Nodo.SelectSingleNode("add[@key='" & Clave(0) & "']") Is Nothing Then
+                Dim Nuevo As XmlElement = Doc.CreateElement("add")
+                Nuevo.SetAttribute("key", Clave(0))
+                Nuevo.SetAttribute("value", Clave(1))
+                Nodo.AppendChild(Nuevo)
+                Puestas.Add(Clave(0))
+            End If
+        Next
+        Doc.Save(Config)
+        Return Puestas
+    End Function
+
+    Private Shared Sub QuitaClaves(ByVal Puestas As List(Of String))
+        Dim Config As String = ConfigurationSettings.AppSettings("InterfazConfig")
+        Dim Doc As New XmlDocument
+        Doc.Load(Config)
+        For Each Clave As String In Puestas
+            Dim Nodo As XmlNode = Doc.SelectSingleNode("//appSettings/add[@key='" & Clave & "']")
+            If Nodo IsNot Nothing Then Nodo.ParentNode.RemoveChild(Nodo)
+        Next
+        Doc.Save(Config)
+    End Sub
+
+    ' The last message the page shows (its errors come this way).
+    Private Shared Function Aviso(ByVal N As Navegador) As String
+        Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
+    End Function
+
+    ' Releases the shipment on sld_LiberacionSurtido as the user does, checking the page's answer.
+    Private Shared Function Libera() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre(Liberacion)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("E7P", N.Texto)
+        N.Clic(N.Nombre("cmdGenerarSurtido"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
+        Return N
+    End Function
+
+    ' SAL-03 sld_LiberacionSurtido (H9): releasing the shipment makes its picking task and, with
+    ' alerts on for the output type, mails the destination the document's lines to be picked.
+    <Fact>
+    Public Sub LiberacionAvisaAlClientePorCorreo()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Try
+            CreaEmbarque(DB)
+            Libera()
+            Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(CantidadRequerida) From DetalleTareaSurtido Where IDEmbarque = 'E7EMB'"))
+            Dim Recibido As String = MensajeCon("Documento E7DS Por Surtir")
+            Assert.Contains("X-Envelope-To: cliente@localhost", Recibido)
+            Assert.Contains("E7REF", Recibido)
+            Assert.Contains("<td>E7P</td><td>Aceite</td>", Recibido)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
+    ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
+    Private Shared Sub Surte(ByVal Antes As Action)
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=E7DS")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("E7EMB", N.Html)
+        Antes()
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+    End Sub
+
+    ' SAL-06 sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
+    ' picking and closing on in the output type's settings, accepting picks the pallet, closes the
+    ' shipment and queues the document for the host in the interface tables.
+    <Fact>
+    Public Sub SurtidoDeDocumentoExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Puestas = ClavesSalida())
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'E7C1'"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+        Finally
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SAL-08 sld_CierreSurtido (H9, H2, H5): closing the picked shipment mails the destination the
+    ' delivery receipt PDF, queues the document in the interface tables and, with the company linked
+    ' to the TMS, sends the TMS the picked quantity and volume of the line.
+    <Fact>
+    Public Sub CierreDeEmbarqueAvisaExportaYActualizaElTms()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim Almacen As String = "/tmp/lorsanix/tms/tms.xml"
+        Dim Antes As String = If(File.Exists(Almacen), File.ReadAllText(Almacen), Nothing)
+        Dim DB As New DBNew_Class
+        Dim Vinculado As String = DB.ObtienePrimerDato("Select VinculadoTMS From ConfiguracionCompania Where IDCompania = 1")
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Return)
+            Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7DS", N.Texto)
+            Puestas = ClavesSalida()
+            N.Clic(N.Nombre("cmdCierre"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Dim Recibido As String = MensajeCon("Documento E7DS Surtido. Supplied")
+            Assert.Contains("X-Envelope-To: cliente@localhost", Recibido)
+            Assert.Contains("AcuseRecibo_E7DS_1.pdf", Recibido)
+            Assert.Contains("%PDF-", Recibido)
+            Assert.Contains("<td>E7P</td><td>Aceite</td>", Recibido)
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS'"))
+            Dim Tms As New DataSet
+            Tms.ReadXml(Almacen)
+            Assert.Equal(1, Tms.Tables("Detalles").Select("Documento = 'E7DS' And IDDetalleDocumento = '1' And CantidadReal = '10' And VolumenM3 = '5'").Length)
+        Finally
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
+            DB.EjecutaQuery(Limpia)
+            If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
+        End Try
+    End Sub
+
+    ' SAL-11 sld_ReporteGuiaEmbarqueXConjunto (PDF): asked for the PDF dispatch receipt, the page
+    ' writes the shipment's receipt, built from the pallets loaded on it, into strRutaPDF.
+    <Fact>
+    Public Sub GuiaDeEmbarqueEnPdf()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaPDF") & "E7EMB.pdf"
+        Dim DB As New DBNew_Class
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update Embarque Set FechaSurtido = '2024-03-05' Where IDEmbarque = 'E7EMB';" &
+                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDDocumentoIngreso, IDDetalleIngreso)" &
+                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 10, 'E7DI', 1)")
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Archivo)))
+            File.Delete(Archivo)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=General")
+            Assert.Contains("PDF/E7EMB.pdf", N.Pagina)
+            Dim Pdf As Byte() = File.ReadAllBytes(Archivo)
+            Assert.Equal("%PDF-", Encoding.ASCII.GetString(Pdf, 0, 5))
+            Assert.True(Pdf.Length > 1000)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+End Class
