@@ -180,6 +180,34 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
+    ' SAL-03 sld_LiberacionSurtido (H14): for a GALVAREL company the release sends the sorter one row
+    ' per dock and DUN14 of the products picked from sector 1, in the interface database's own
+    ' Embarque; a second release of the shipment is refused.
+    <Fact>
+    Public Sub LiberacionMandaElEmbarqueAlSorter()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim SubProyecto As String = Common_Class.ObtieneSubProyecto("1")
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = 'GALVAREL' Where IDCompania = 1;" &
+                " Update Producto Set DUN14 = '17501234569500' Where IDCompania = 1 And IDProducto = 'E7P';" &
+                " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto) Values (1, 9501, 1, 'E7P')")
+            Dim N As Navegador = Libera()
+            Assert.Equal("9500|10|1|0", Interfaz.ObtienePrimerDato("Select Concat(IDAnden, '|', CantidadRequerida, '|', IDEstadoInterfaz, '|', CantidadSurtida) From Embarque" &
+                " Where IDEmbarque = 'E7EMB' And CodigoDeBarras = '17501234569500'"))
+            N.Clic(N.Nombre("cmdGenerarSurtido"))
+            Assert.Contains("no puede ser liberado por segunda vez", N.Html)
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = '" & SubProyecto & "' Where IDCompania = 1;" &
+                " Delete From PasilloSurtido Where IDBodega = 1 And IDUbicacion = 9501 And IDProducto = 'E7P'")
+            Interfaz.EjecutaQuery("Delete From Embarque Where IDEmbarque = 'E7EMB'")
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
     ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
     Private Shared Sub Surte(ByVal Antes As Action)
