@@ -342,4 +342,32 @@ Public Class EntradasExternosTests
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
     End Sub
+
+    ' ENT-01 ent_RecepcionPartida (H12): receiving the 10 units of line 1 of the document at dock 9300
+    ' makes its pallet and prints its label (pallet level) to the spool folder under the chosen printer.
+    <Fact>
+    Public Sub RecepcionPartidaImprimeLaEtiquetaDelPallet()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Archivo As String = "C7ZEBRAC7ADMINConjunto00.txt"
+        EtiquetaEnCola(Archivo)
+        Try
+            DB.EjecutaQuery("Update DetalleIngreso Set CantidadRecibida = 0 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Delete From Conjunto Where IDConjunto = 'C7CJ1';" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_RecepcionPartida.aspx?IDDocto=C7DI1&IDDetalleIngreso=1&Pesar=NO")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7P1", N.Html)
+            N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
+            N.Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Ingreso de producto terminado con exito", N.Html)
+            Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'C7DI1' And IDDetalleIngreso = 1 And Cantidad = 10")
+            Assert.NotEqual("", Pallet)
+            Assert.Equal("^XA" & vbCrLf & "^FD" & Pallet & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola(Archivo))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
 End Class
