@@ -97,7 +97,7 @@ Public Class EntradasExternosTests
         " Delete From Lote Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From InventarioBodega Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
         " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like 'C7%';" &
-        " Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
+        " Delete From ImpresionEtiquetas Where Referencia Like 'C7%'; Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
 
     ' The product's picking criteria (a weighed product).
     Private Const Criterio As String = "Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
@@ -344,28 +344,24 @@ Public Class EntradasExternosTests
     End Sub
 
     ' ENT-01 ent_RecepcionPartida (H12): receiving the 10 units of line 1 of the document at dock 9300
-    ' makes its pallet and prints its label (pallet level) to the spool folder under the chosen printer.
+    ' makes its pallet and queues its label (pallet level) for automatic printing on the chosen printer.
     <Fact>
-    Public Sub RecepcionPartidaImprimeLaEtiquetaDelPallet()
+    Public Sub RecepcionPartidaEncolaLaEtiquetaDelPallet()
         If EnOtroDominio() Then Return
         Dim DB As DBNew_Class = CreaRecepcion()
-        Dim Archivo As String = "C7ZEBRAC7ADMINConjunto00.txt"
-        EtiquetaEnCola(Archivo)
         Try
-            DB.EjecutaQuery("Update DetalleIngreso Set CantidadRecibida = 0 Where IDDocumentoIngreso = 'C7DI1';" &
-                " Delete From Conjunto Where IDConjunto = 'C7CJ1';" &
+            DB.EjecutaQuery("Update DetalleIngreso Set CantidadRecibida = 0 Where IDDocumentoIngreso = 'C7DI1'; Delete From Conjunto Where IDConjunto = 'C7CJ1';" &
                 " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
             Dim N As Navegador = Navegador.Firmado("C7ADMIN")
             N.Abre("/LORSANIX/Entradas/ent_RecepcionPartida.aspx?IDDocto=C7DI1&IDDetalleIngreso=1&Pesar=NO")
             Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("C7P1", N.Html)
             N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
             N.Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Ingreso de producto terminado con exito", N.Html)
             Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'C7DI1' And IDDetalleIngreso = 1 And Cantidad = 10")
-            Assert.NotEqual("", Pallet)
-            Assert.Equal("^XA" & vbCrLf & "^FD" & Pallet & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola(Archivo))
+            Assert.Equal("," & Pallet & " C7ZEBRA C7ADMIN 2 10", DB.ObtienePrimerDato("Select Concat(Valor, ' ', Impresora, ' ', IDUsuario, ' ', IDNivelImpresionEtiqueta, ' ', Cantidad)" &
+                " From ImpresionEtiquetas Where Referencia = 'C7DI1' And IDDetalleIngreso = 1 And IDTipoEtiqueta = 2 And IDEstadoImpresion = 1"))
         Finally
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
