@@ -89,6 +89,7 @@ Public Class EntradasExternosTests
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From VariablesPC Where IDUsuario = 'C7ADMIN'; Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From ConjuntoTarea Where IDConjunto Like 'C7%' Or (IDBodega = 1 And IDUbicacionActual = 9300);" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%' Or (IDCompania = 1 And IDProducto = 'C7P1');" &
         " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
         " Delete From DocumentoIngreso Where IDOrigen = 'C7PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
@@ -362,6 +363,36 @@ Public Class EntradasExternosTests
             Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'C7DI1' And IDDetalleIngreso = 1 And Cantidad = 10")
             Assert.Equal("," & Pallet & " C7ZEBRA C7ADMIN 2 10", DB.ObtienePrimerDato("Select Concat(Valor, ' ', Impresora, ' ', IDUsuario, ' ', IDNivelImpresionEtiqueta, ' ', Cantidad)" &
                 " From ImpresionEtiquetas Where Referencia = 'C7DI1' And IDDetalleIngreso = 1 And IDTipoEtiqueta = 2 And IDEstadoImpresion = 1"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-13 ent_VerificacionProducto, ent_VerificaConjunto (H2): verifying the document's pallet waiting
+    ' for verification, then releasing its dock, writes the document to the interface table.
+    <Fact>
+    Public Sub VerificacionLiberaAndenYExporta()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Try
+            DB.EjecutaQuery("Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update Conjunto Set IDUbicacion = 9300, IDRecepcionTransporte = 'C7RT1' Where IDConjunto = 'C7CJ1';" &
+                " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('C7CJ1', 1, 1, 9300, 4, 0);" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_VerificacionProducto.aspx?Preverificacion=NO")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "C7DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7CJ1", N.Texto)
+            N.Clic(N.Nombre("cmdVerifica"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Verificacion de producto terminado con exito", N.Html)
+            N.Abre("/LORSANIX/Recepcion/ent_VerificaConjunto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "C7DI1").Clic(N.Nombre("cmdLiberaAnden"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Exito en el cierre del documento", N.Html)
+            Assert.Equal("1 C7PROV FAC-C7", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'C7DI1'"))
         Finally
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
