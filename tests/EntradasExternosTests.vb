@@ -374,10 +374,14 @@ Public Class EntradasExternosTests
     Public Sub VerificacionLiberaAndenYExporta()
         If EnOtroDominio() Then Return
         Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Bodega As String = DB.ObtienePrimerDato("Select Concat('IDEtiquetaCargaCamion = ', IDEtiquetaCargaCamion, ', IDPrioridadReabasto = ', IDPrioridadReabasto) From ConfiguracionBodega Where IDBodega = 1")
         Try
-            DB.EjecutaQuery("Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+            DB.EjecutaQuery(Criterio & " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9350, 'Carga C8', 3, '.txt');" &
+                " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre) Values (9350, 'Reabasto C8');" &
+                " Update ConfiguracionBodega Set IDEtiquetaCargaCamion = 9350, IDPrioridadReabasto = 9350 Where IDBodega = 1;" &
+                " Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
                 " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
-                " Update Conjunto Set IDUbicacion = 9300, IDRecepcionTransporte = 'C7RT1' Where IDConjunto = 'C7CJ1';" &
+                " Update Conjunto Set IDUbicacion = 9300, IDRecepcionTransporte = 'C7RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'C7CJ1';" &
                 " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('C7CJ1', 1, 1, 9300, 4, 0);" &
                 " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
             Dim N As Navegador = Navegador.Firmado("C7ADMIN")
@@ -394,6 +398,7 @@ Public Class EntradasExternosTests
             Assert.Contains("Exito en el cierre del documento", N.Html)
             Assert.Equal("1 C7PROV FAC-C7", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'C7DI1'"))
         Finally
+            DB.EjecutaQuery("Update ConfiguracionBodega Set " & Bodega & " Where IDBodega = 1; Delete From PrioridadReabasto Where IDPrioridadReabasto = 9350")
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
     End Sub
