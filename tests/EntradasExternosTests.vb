@@ -91,7 +91,7 @@ Public Class EntradasExternosTests
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From ConjuntoTarea Where IDConjunto Like 'C7%' Or (IDBodega = 1 And IDUbicacionActual = 9300);" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%' Or (IDCompania = 1 And IDProducto = 'C7P1');" &
-        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
+        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'C7%' Or IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
         " Delete From DocumentoIngreso Where IDOrigen = 'C7PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From DocumentoIngresoExportacion Where IDOrigen = 'C7PROV'; Delete From DetalleIngresoExportacion Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From TransConjunto Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
