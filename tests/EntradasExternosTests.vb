@@ -89,15 +89,16 @@ Public Class EntradasExternosTests
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'C7%';" &
         " Delete From VariablesPC Where IDUsuario = 'C7ADMIN'; Delete From Preingreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'C7%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'C7%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'C7%';" &
+        " Delete From ConjuntoTarea Where IDConjunto Like 'C7%' Or (IDBodega = 1 And IDUbicacionActual = 9300);" &
         " Delete From Conjunto Where IDConjunto Like 'C7%' Or IDDocumentoIngreso Like 'C7%' Or (IDCompania = 1 And IDProducto = 'C7P1');" &
-        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
+        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'C7%' Or IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = 'C7PROV');" &
         " Delete From DocumentoIngreso Where IDOrigen = 'C7PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From DocumentoIngresoExportacion Where IDOrigen = 'C7PROV'; Delete From DetalleIngresoExportacion Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From TransConjunto Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From Lote Where IDCompania = 1 And IDProducto = 'C7P1'; Delete From InventarioBodega Where IDCompania = 1 And IDProducto = 'C7P1';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 9300;" &
         " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like 'C7%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like 'C7%';" &
-        " Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
+        " Delete From ImpresionEtiquetas Where Referencia Like 'C7%'; Delete From Etiqueta Where IDEtiqueta Between 9300 And 9399; Delete From DetalleEtiqueta Where IDEtiqueta Between 9300 And 9399"
 
     ' The product's picking criteria (a weighed product).
     Private Const Criterio As String = "Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
@@ -339,6 +340,65 @@ Public Class EntradasExternosTests
             Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = '" & Documento & "' And IDUbicacion = 9301")
             Assert.Equal("^XA" & vbCrLf & "^FD" & Pallet & vbCrLf & "^FDC7P1" & vbCrLf & vbCrLf, EtiquetaEnCola("C7ADMINIngreso93000.txt"))
         Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-01 ent_RecepcionPartida (H12): receiving the 10 units of line 1 of the document at dock 9300
+    ' makes its pallet and queues its label (pallet level) for automatic printing on the chosen printer.
+    <Fact>
+    Public Sub RecepcionPartidaEncolaLaEtiquetaDelPallet()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Try
+            DB.EjecutaQuery("Update DetalleIngreso Set CantidadRecibida = 0 Where IDDocumentoIngreso = 'C7DI1'; Delete From Conjunto Where IDConjunto = 'C7CJ1';" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_RecepcionPartida.aspx?IDDocto=C7DI1&IDDetalleIngreso=1&Pesar=NO")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
+            N.Llena(N.Nombre("ddlIDImpresora"), "C7ZEBRA").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Ingreso de producto terminado con exito", N.Html)
+            Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'C7DI1' And IDDetalleIngreso = 1 And Cantidad = 10")
+            Assert.Equal("," & Pallet & " C7ZEBRA C7ADMIN 2 10", DB.ObtienePrimerDato("Select Concat(Valor, ' ', Impresora, ' ', IDUsuario, ' ', IDNivelImpresionEtiqueta, ' ', Cantidad)" &
+                " From ImpresionEtiquetas Where Referencia = 'C7DI1' And IDDetalleIngreso = 1 And IDTipoEtiqueta = 2 And IDEstadoImpresion = 1"))
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+        End Try
+    End Sub
+
+    ' ENT-13 ent_VerificacionProducto, ent_VerificaConjunto (H2): verifying the document's pallet waiting
+    ' for verification, then releasing its dock, writes the document to the interface table.
+    <Fact>
+    Public Sub VerificacionLiberaAndenYExporta()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Bodega As String = DB.ObtienePrimerDato("Select Concat('IDEtiquetaCargaCamion = ', IDEtiquetaCargaCamion, ', IDPrioridadReabasto = ', IDPrioridadReabasto) From ConfiguracionBodega Where IDBodega = 1")
+        Try
+            DB.EjecutaQuery(Criterio & " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9350, 'Carga C8', 3, '.txt');" &
+                " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre) Values (9350, 'Reabasto C8');" &
+                " Update ConfiguracionBodega Set IDEtiquetaCargaCamion = 9350, IDPrioridadReabasto = 9350 Where IDBodega = 1;" &
+                " Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
+                " Update Conjunto Set IDUbicacion = 9300, IDRecepcionTransporte = 'C7RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'C7CJ1';" &
+                " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('C7CJ1', 1, 1, 9300, 4, 0);" &
+                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_VerificacionProducto.aspx?Preverificacion=NO")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "C7DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("C7CJ1", N.Texto)
+            N.Clic(N.Nombre("cmdVerifica"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Verificacion de producto terminado con exito", N.Html)
+            N.Abre("/LORSANIX/Recepcion/ent_VerificaConjunto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "C7DI1").Clic(N.Nombre("cmdLiberaAnden"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Exito en el cierre del documento", N.Html)
+            Assert.Equal("1 C7PROV FAC-C7", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'C7DI1'"))
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionBodega Set " & Bodega & " Where IDBodega = 1; Delete From PrioridadReabasto Where IDPrioridadReabasto = 9350")
             DB.EjecutaQuery(LimpiaRecepcion)
         End Try
     End Sub
