@@ -858,7 +858,22 @@ CREATE TABLE dbo.TransConjunto (
     Precio float,
     FacturaOriginal varchar(100),
     idUnidadMedidaAux int,
-    CantidadAux float
+    CantidadAux float,
+    Peso float,
+    FechaFabricacion datetime,
+    Pedimento varchar(100),
+    FechaPedimento datetime,
+    IDEstadoInterfaz int,
+    IDEstadoInterfaz2 int,
+    IDEstadoInterfaz3 int,
+    IDEstadoInterfaz4 int,
+    IDEstadoInterfaz5 int,
+    IDEstadoInterfaz6 int,
+    IDEstadoInterfaz7 int,
+    IDEstadoInterfaz8 int,
+    IDEstadoInterfaz9 int,
+    IDEstadoInterfaz10 int,
+    IDEstadoInterfaz11 int
 )
 GO
 CREATE TABLE dbo.TransDetalleIngreso (
