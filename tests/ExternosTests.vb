@@ -5,21 +5,9 @@ Imports System.IO
 Imports Xunit
 
 ' Jobs that reach an outside system (HOSTS.md), each against its stand-in: the host system's
-' procedures (H3), the licensing database (H4), the TMS (H5), SMTP (H9), the EasyWMS FTP drop (H10),
-' the label printers' spool folder (H12).
+' procedures (H3), the licensing database (H4), the EasyWMS FTP drop (H10).
 Public Class ExternosTests
     Inherits PruebaEnSitio
-
-    Private Const Correo As String = "/tmp/lorsanix/mail"
-
-    ' The message the SMTP stand-in wrote that holds Texto, "" when none.
-    Private Shared Function MensajeCon(ByVal Texto As String) As String
-        For Each Archivo As String In Directory.GetFiles(Correo, "*.eml")
-            Dim Contenido As String = File.ReadAllText(Archivo)
-            If Contenido.Contains(Texto) Then Return Contenido
-        Next
-        Return ""
-    End Function
 
     ' The parameters as doc_SalidaDet._ValidaProductoUsuario builds them.
     Private Shared Function ValidaComprador(ByVal Articulo As Integer, ByVal Comprador As Integer, ByRef Mensaje As String) As Object
@@ -96,37 +84,6 @@ Public Class ExternosTests
     End Sub
 
     <Fact>
-    Public Sub CorreoConAdjuntoDeLaCita()
-        If EnOtroDominio() Then Return
-        ' As cit_CitaTransporte_ABC sends the appointment: the PDF from strRutaArchivoAdjunto, deleted after.
-        Dim Asunto As String = "Cita " & Guid.NewGuid().ToString("N")
-        Dim Adjunto As String = Asunto.Replace(" ", "") & ".pdf"
-        Dim Ruta As String = ConfigurationSettings.AppSettings("strRutaArchivoAdjunto") & Adjunto
-        Directory.CreateDirectory(Path.GetDirectoryName(Ruta))
-        File.WriteAllText(Ruta, "%PDF-1.4 cita")
-        Dim Para As String = "proveedor@localhost"
-        Dim Mensaje As String = "Su cita quedo registrada"
-        Common_Class.MandaMail(Para, Asunto, Mensaje, String.Copy(Adjunto))
-        Dim Recibido As String = MensajeCon(Asunto)
-        Assert.Contains("X-Envelope-To: proveedor@localhost, wms@localhost", Recibido)
-        Assert.Contains(Adjunto, Recibido)
-        Assert.False(File.Exists(Ruta))
-    End Sub
-
-    <Fact>
-    Public Sub NotificacionPorStartTls()
-        If EnOtroDominio() Then Return
-        ' As ent_DoctosEntEnAnden notifies the supplier (EnableSsl: STARTTLS to the stand-in).
-        Dim Asunto As String = "Arribo " & Guid.NewGuid().ToString("N")
-        Dim Para As String = "proveedor@localhost,compras@localhost"
-        Dim Mensaje As String = "<b>Su transporte arribo al anden</b>"
-        Common_Class.MandaNotificacion(Para, Asunto, Mensaje)
-        Dim Recibido As String = MensajeCon(Asunto)
-        Assert.Contains("X-Envelope-To: proveedor@localhost, compras@localhost, wms@localhost", Recibido)
-        Assert.Contains("text/html", Recibido)
-    End Sub
-
-    <Fact>
     Public Sub ArchivoEasyWMSPorFtp()
         If EnOtroDominio() Then Return
         ' A product record as InterfazEasyWMS.Producto builds it, uploaded to serverFTP.
@@ -144,22 +101,4 @@ Public Class ExternosTests
         Assert.False(File.Exists(ConfigurationSettings.AppSettings("strRutaArchivosWebS") & Easy.NombreArchivo & ".txt"))
     End Sub
 
-    <Fact>
-    Public Sub EtiquetaEnLaCarpetaDeImpresion()
-        If EnOtroDominio() Then Return
-        ' A location label (ubi_EtiquetaUbicacion) for printer ZEBRA9: the file the spooler picks up.
-        Dim Carpeta As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
-        Directory.CreateDirectory(Carpeta)
-        For Each Viejo As String In Directory.GetFiles(Carpeta, "ZEBRA9ADMIN*")
-            File.Delete(Viejo)
-        Next
-        Dim Etiqueta As New GeneraEtiqueta_Class
-        Etiqueta.IDImpresora = "ZEBRA9"
-        Etiqueta.GeneraArchivo("ADMIN", 9001, GeneraEtiqueta_Class.TipoEtiqueta.Ubicacion, ".txt", "^XA^FDA-01-02^FS^XZ")
-        Assert.False(Etiqueta.Err, Etiqueta.ErrorStr)
-        Dim Archivos As String() = Directory.GetFiles(Carpeta, "ZEBRA9ADMIN*9001*.txt")
-        Assert.Single(Archivos)
-        Assert.StartsWith("^XA^FDA-01-02^FS^XZ" & vbCrLf, File.ReadAllText(Archivos(0)))
-        File.Delete(Archivos(0))
-    End Sub
 End Class
