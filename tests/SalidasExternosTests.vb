@@ -143,6 +143,25 @@ Public Class SalidasExternosTests
         Doc.Save(Config)
     End Sub
 
+    ' Puts Valor in the site's appSetting Clave for this run, in the application's collection and in
+    ' the copies the web configuration keeps per page (each is read-only: its flag is cleared first);
+    ' returns the value it had.
+    Private Shared Function Ajuste(ByVal Clave As String, ByVal Valor As String) As String
+        Dim Antes As String = ConfigurationSettings.AppSettings(Clave)
+        Dim Privado As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic
+        Dim Cache As Object = GetType(Web.Configuration.WebConfigurationManager).GetField("sectionCache", Privado).GetValue(Nothing)
+        Dim Copias As New List(Of Object)(CType(Cache.GetType().GetField("list", Privado).GetValue(Cache), IEnumerable).Cast(Of Object))
+        Copias.Add(ConfigurationManager.AppSettings)
+        For Each Ajustes As Specialized.NameValueCollection In Copias.OfType(Of Specialized.NameValueCollection)
+            If Ajustes(Clave) Is Nothing Then Continue For
+            For Each Campo As Reflection.FieldInfo In GetType(Specialized.NameObjectCollectionBase).GetFields(Privado)
+                If Campo.FieldType Is GetType(Boolean) AndAlso Campo.Name.ToLower.Contains("readonly") Then Campo.SetValue(Ajustes, False)
+            Next
+            Ajustes(Clave) = Valor
+        Next
+        Return Antes
+    End Function
+
     ' The last message the page shows (its errors come this way).
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
@@ -291,6 +310,40 @@ Public Class SalidasExternosTests
             DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
             DB.EjecutaQuery(Limpia)
             If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
+        End Try
+    End Sub
+
+    ' SAL-08 sld_CierreSurtido (H3): with the output type in ListaDoctosNoCarga, closing the picked
+    ' shipment first has the host close its truck remission (t_4U_Termina_Remision_Camion on BDHost).
+    <Fact>
+    Public Sub CierreDeEmbarqueTerminaLaRemisionEnElHost()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim DB As New DBNew_Class
+        Dim Lista As String = Nothing
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB';" &
+                " Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Return)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
+            Assert.Equal("", N.ErrorServidor)
+            Lista = Ajuste("ListaDoctosNoCarga", "9500")
+            Puestas = ClavesSalida()
+            N.Clic(N.Nombre("cmdCierre"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From t_remision_camion Where idembarque = 'E7EMB' And fechatermino Is Not Null"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+        Finally
+            If Lista IsNot Nothing Then Ajuste("ListaDoctosNoCarga", Lista)
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB'")
+            DB.EjecutaQuery(Limpia)
         End Try
     End Sub
 
