@@ -514,7 +514,8 @@ CREATE TABLE dbo.DocumentoSalidaRemisionExportacion (
     IDBodega bigint,
     IDCompania bigint,
     IDEstadoInterfaz int,
-    IDEmbarque varchar(50)
+    IDEmbarque varchar(50),
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.InventarioBodegaExportacion (

@@ -347,6 +347,38 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
+    ' SAL-09 sld_CierreSurtidoRemisionII (H2): with the output type in TipoSalida, closing the picked
+    ' remission shipment detaches its document, removes the shipment and queues the document with the
+    ' shipment in the interface's DocumentoSalidaRemisionExportacion.
+    <Fact>
+    Public Sub CierreDeRemisionExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Tipo As String = Nothing
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Return)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtidoRemisionII"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7DS", N.Texto)
+            Tipo = Ajuste("TipoSalida", "9500")
+            N.Clic(N.Nombre("cmdCierre"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("sld_CierraEmbarqueRemision.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleEmbarque Where IDEmbarque = 'E7EMB'"))
+            Assert.Equal("1|1|1|E7EMB", Interfaz.ObtienePrimerDato("Select Concat(IDBodega, '|', IDCompania, '|', IDEstadoInterfaz, '|', IDEmbarque) From DocumentoSalidaRemisionExportacion Where IDDocumentoSalida = 'E7DS'"))
+        Finally
+            If Tipo IsNot Nothing Then Ajuste("TipoSalida", Tipo)
+            Interfaz.EjecutaQuery("Delete From DocumentoSalidaRemisionExportacion Where IDDocumentoSalida = 'E7DS'")
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' SAL-11 sld_ReporteGuiaEmbarqueXConjunto (PDF): asked for the PDF dispatch receipt, the page
     ' writes the shipment's receipt, built from the pallets loaded on it, into strRutaPDF.
     <Fact>
