@@ -265,6 +265,43 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
+    ' SAL-07 sld_SurtidoProductoSeleccionadoDet (H2): for the released shipment of the document, with
+    ' equipment 9500 chosen for it and picking and closing on, accepting the checked line picks it,
+    ' closes the shipment and queues the document for the host in the interface tables.
+    <Fact>
+    Public Sub SurtidoDeProductoSeleccionadoExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500;" &
+                " Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500;" &
+                " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre) Values (9500, 1, 1, 'Montacargas E8');" &
+                " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (9500, 'E7DS')")
+            Libera()
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Salidas/sld_SurtidoProductoSeleccionadoDet.aspx?IDDocumentoSalida=E7DS")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7EMB", N.Html)
+            Puestas = ClavesSalida()
+            N.Llena(N.Nombre("ckbSurtir"), "on")
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From EquipoDoctoSalida Where IDEquipo = 9500"))
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+        Finally
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery("Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500")
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' SAL-08 sld_CierreSurtido (H9, H2, H5): closing the picked shipment mails the destination the
     ' delivery receipt PDF, queues the document in the interface tables and, with the company linked
     ' to the TMS, sends the TMS the picked quantity and volume of the line.
