@@ -227,6 +227,46 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
+    ' SAL-05 sld_SurtidoListaSurtido (H2): once the automatic processor has given the released shipment's
+    ' task its location, registering the checked task on the web picks it, takes it to the dock and,
+    ' with closing on for the output type, closes the shipment and queues the document for the host.
+    <Fact>
+    Public Sub SurtidoPorListaExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Puestas As New List(Of String)
+        Dim EquipoWeb As Boolean = DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = -1") = "0"
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = 9500; Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Web E8')")
+            If EquipoWeb Then DB.EjecutaQuery("Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (-1, 9500, 1, 'LORSANIX', 1)")
+            Libera()
+            Dim Procesador As New Salida_Class(Salida_Class.TipoConstructor.ProcesadorAutomatico)
+            Procesador.ProcesadorAutomatico("E7EMB", 1)
+            Assert.False(Procesador.Err, Procesador.ErrorStr)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_SurtidoListaSurtido"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("<td>9501</td>", N.Html)
+            Puestas = ClavesSalida()
+            N.Llena(N.Nombre("chkSelect"), "on")
+            N.Clic(N.Nombre("cmdRegistraSurtido"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Surtido de producto completado con exito"), Aviso(N))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+        Finally
+            QuitaClaves(Puestas)
+            If EquipoWeb Then DB.EjecutaQuery("Delete From Equipo Where IDEquipo = -1")
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = 9500")
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
     ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
     Private Shared Sub Surte(ByVal Antes As Action)
