@@ -227,9 +227,10 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-05 sld_SurtidoListaSurtido (H2): once the automatic processor has given the released shipment's
-    ' task its location, registering the checked task on the web picks it, takes it to the dock and,
-    ' with closing on for the output type, closes the shipment and queues the document for the host.
+    ' SAL-05 sld_SurtidoEmbarquesLS -> sld_SurtidoListaSurtido (H2): once the automatic processor has
+    ' given the released shipment's task its location, registering the checked task on the web picks it,
+    ' takes it to the dock and, with closing on for the output type, closes the shipment and queues the
+    ' document for the host.
     <Fact>
     Public Sub SurtidoPorListaExportaAlHost()
         If EnOtroDominio() Then Return
@@ -246,7 +247,9 @@ Public Class SalidasExternosTests
             Procesador.ProcesadorAutomatico("E7EMB", 1)
             Assert.False(Procesador.Err, Procesador.ErrorStr)
             Dim N As Navegador = Navegador.Firmado(Usuario)
-            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_SurtidoListaSurtido"))
+            N.Abre("/LORSANIX/Salidas/sld_SurtidoEmbarquesLS.aspx?BodegaID=1")
+            Assert.Equal("", N.ErrorServidor)
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*sld_SurtidoListaSurtido\.aspx\?embarqueID=E7EMB&[^""]*)""").Groups(1).Value))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("<td>9501</td>", N.Html)
             Puestas = ClavesSalida()
