@@ -308,9 +308,9 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-07 sld_SurtidoProductoSeleccionadoDet (H2): for the released shipment of the document, with
-    ' equipment 9500 chosen for it and picking and closing on, accepting the checked line picks it,
-    ' closes the shipment and queues the document for the host in the interface tables.
+    ' SAL-07 sld_SurtidoProductoSeleccionado -> Det (H2): the document assigned to equipment 9500 is
+    ' listed for it; with picking and closing on, accepting its checked line picks it, closes the released
+    ' shipment, frees the equipment and queues the document for the host in the interface tables.
     <Fact>
     Public Sub SurtidoDeProductoSeleccionadoExportaAlHost()
         If EnOtroDominio() Then Return
@@ -319,14 +319,20 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500;" &
-                " Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500;" &
-                " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre) Values (9500, 1, 1, 'Montacargas E8');" &
+                " Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500; Delete From TipoEquipo Where IDTipoEquipo = 9500;" &
+                " Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Montacargas E8');" &
+                " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (9500, 9500, 1, 'Montacargas E8', 1);" &
                 " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (9500, 'E7DS')")
             Libera()
             Dim N As Navegador = Navegador.Firmado(Usuario)
-            N.Abre("/LORSANIX/Salidas/sld_SurtidoProductoSeleccionadoDet.aspx?IDDocumentoSalida=E7DS")
+            N.Abre("/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtBodegaID"), "1").Llena(N.Nombre("txtIDEquipo"), "9500").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*sld_SurtidoProductoSeleccionadoDet\.aspx\?IDDocumentoSalida=E7DS)""").Groups(1).Value))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("E7EMB", N.Html)
+            Assert.Contains("Montacargas E8", N.Html)
             Puestas = ClavesSalida()
             N.Llena(N.Nombre("ckbSurtir"), "on")
             N.Clic(N.Nombre("cmdAceptar"))
@@ -340,7 +346,7 @@ Public Class SalidasExternosTests
             Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
         Finally
             QuitaClaves(Puestas)
-            DB.EjecutaQuery("Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500")
+            DB.EjecutaQuery("Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500; Delete From TipoEquipo Where IDTipoEquipo = 9500")
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
