@@ -143,6 +143,25 @@ Public Class SalidasExternosTests
         Doc.Save(Config)
     End Sub
 
+    ' Puts Valor in the site's appSetting Clave for this run, in the application's collection and in
+    ' the copies the web configuration keeps per page (each is read-only: its flag is cleared first);
+    ' returns the value it had.
+    Private Shared Function Ajuste(ByVal Clave As String, ByVal Valor As String) As String
+        Dim Antes As String = ConfigurationSettings.AppSettings(Clave)
+        Dim Privado As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic
+        Dim Cache As Object = GetType(Web.Configuration.WebConfigurationManager).GetField("sectionCache", Privado).GetValue(Nothing)
+        Dim Copias As New List(Of Object)(CType(Cache.GetType().GetField("list", Privado).GetValue(Cache), IEnumerable).Cast(Of Object))
+        Copias.Add(ConfigurationManager.AppSettings)
+        For Each Ajustes As Specialized.NameValueCollection In Copias.OfType(Of Specialized.NameValueCollection)
+            If Ajustes(Clave) Is Nothing Then Continue For
+            For Each Campo As Reflection.FieldInfo In GetType(Specialized.NameObjectCollectionBase).GetFields(Privado)
+                If Campo.FieldType Is GetType(Boolean) AndAlso Campo.Name.ToLower.Contains("readonly") Then Campo.SetValue(Ajustes, False)
+            Next
+            Ajustes(Clave) = Valor
+        Next
+        Return Antes
+    End Function
+
     ' The last message the page shows (its errors come this way).
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
@@ -208,6 +227,49 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
+    ' SAL-05 sld_SurtidoEmbarquesLS -> sld_SurtidoListaSurtido (H2): once the automatic processor has
+    ' given the released shipment's task its location, registering the checked task on the web picks it,
+    ' takes it to the dock and, with closing on for the output type, closes the shipment and queues the
+    ' document for the host.
+    <Fact>
+    Public Sub SurtidoPorListaExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Puestas As New List(Of String)
+        Dim EquipoWeb As Boolean = DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = -1") = "0"
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = 9500; Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Web E8')")
+            If EquipoWeb Then DB.EjecutaQuery("Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (-1, 9500, 1, 'LORSANIX', 1)")
+            Libera()
+            Dim Procesador As New Salida_Class(Salida_Class.TipoConstructor.ProcesadorAutomatico)
+            Procesador.ProcesadorAutomatico("E7EMB", 1)
+            Assert.False(Procesador.Err, Procesador.ErrorStr)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Salidas/sld_SurtidoEmbarquesLS.aspx?BodegaID=1")
+            Assert.Equal("", N.ErrorServidor)
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*sld_SurtidoListaSurtido\.aspx\?embarqueID=E7EMB&[^""]*)""").Groups(1).Value))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("<td>9501</td>", N.Html)
+            Puestas = ClavesSalida()
+            N.Llena(N.Nombre("chkSelect"), "on")
+            N.Clic(N.Nombre("cmdRegistraSurtido"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Surtido de producto completado con exito"), Aviso(N))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+        Finally
+            QuitaClaves(Puestas)
+            If EquipoWeb Then DB.EjecutaQuery("Delete From Equipo Where IDEquipo = -1")
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = 9500")
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
     ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
     Private Shared Sub Surte(ByVal Antes As Action)
@@ -242,6 +304,49 @@ Public Class SalidasExternosTests
             Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
         Finally
             QuitaClaves(Puestas)
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SAL-07 sld_SurtidoProductoSeleccionado -> Det (H2): the document assigned to equipment 9500 is
+    ' listed for it; with picking and closing on, accepting its checked line picks it, closes the released
+    ' shipment, frees the equipment and queues the document for the host in the interface tables.
+    <Fact>
+    Public Sub SurtidoDeProductoSeleccionadoExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500;" &
+                " Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500; Delete From TipoEquipo Where IDTipoEquipo = 9500;" &
+                " Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Montacargas E8');" &
+                " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (9500, 9500, 1, 'Montacargas E8', 1);" &
+                " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (9500, 'E7DS')")
+            Libera()
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtBodegaID"), "1").Llena(N.Nombre("txtIDEquipo"), "9500").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*sld_SurtidoProductoSeleccionadoDet\.aspx\?IDDocumentoSalida=E7DS)""").Groups(1).Value))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7EMB", N.Html)
+            Assert.Contains("Montacargas E8", N.Html)
+            Puestas = ClavesSalida()
+            N.Llena(N.Nombre("ckbSurtir"), "on")
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From EquipoDoctoSalida Where IDEquipo = 9500"))
+            Dim Interfaz As New DBNew_Class
+            Interfaz.TipoDB = "strConnInterfaz"
+            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+        Finally
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery("Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500; Delete From TipoEquipo Where IDTipoEquipo = 9500")
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
@@ -291,6 +396,72 @@ Public Class SalidasExternosTests
             DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = '" & Vinculado & "' Where IDCompania = 1")
             DB.EjecutaQuery(Limpia)
             If Antes Is Nothing Then File.Delete(Almacen) Else File.WriteAllText(Almacen, Antes)
+        End Try
+    End Sub
+
+    ' SAL-08 sld_CierreSurtido (H3): with the output type in ListaDoctosNoCarga, closing the picked
+    ' shipment first has the host close its truck remission (t_4U_Termina_Remision_Camion on BDHost).
+    <Fact>
+    Public Sub CierreDeEmbarqueTerminaLaRemisionEnElHost()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim DB As New DBNew_Class
+        Dim Lista As String = Nothing
+        Dim Puestas As New List(Of String)
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB';" &
+                " Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Return)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
+            Assert.Equal("", N.ErrorServidor)
+            Lista = Ajuste("ListaDoctosNoCarga", "9500")
+            Puestas = ClavesSalida()
+            N.Clic(N.Nombre("cmdCierre"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From t_remision_camion Where idembarque = 'E7EMB' And fechatermino Is Not Null"))
+            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+        Finally
+            If Lista IsNot Nothing Then Ajuste("ListaDoctosNoCarga", Lista)
+            QuitaClaves(Puestas)
+            DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB'")
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SAL-09 sld_CierreSurtidoRemisionII (H2): with the output type in TipoSalida, closing the picked
+    ' remission shipment detaches its document, removes the shipment and queues the document with the
+    ' shipment in the interface's DocumentoSalidaRemisionExportacion.
+    <Fact>
+    Public Sub CierreDeRemisionExportaAlHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Tipo As String = Nothing
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
+            Libera()
+            Surte(Sub() Return)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtidoRemisionII"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("E7DS", N.Texto)
+            Tipo = Ajuste("TipoSalida", "9500")
+            N.Clic(N.Nombre("cmdCierre"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("sld_CierraEmbarqueRemision.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleEmbarque Where IDEmbarque = 'E7EMB'"))
+            Assert.Equal("1|1|1|E7EMB", Interfaz.ObtienePrimerDato("Select Concat(IDBodega, '|', IDCompania, '|', IDEstadoInterfaz, '|', IDEmbarque) From DocumentoSalidaRemisionExportacion Where IDDocumentoSalida = 'E7DS'"))
+        Finally
+            If Tipo IsNot Nothing Then Ajuste("TipoSalida", Tipo)
+            Interfaz.EjecutaQuery("Delete From DocumentoSalidaRemisionExportacion Where IDDocumentoSalida = 'E7DS'")
+            DB.EjecutaQuery(Limpia)
         End Try
     End Sub
 
