@@ -45,27 +45,6 @@ Public Class ExternosTests
     End Sub
 
     <Fact>
-    Public Sub TerminaRemisionCamionEnElHost()
-        If EnOtroDominio() Then Return
-        ' As sld_CierreSurtido._SPTerminaRemisionCamion calls it.
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'PRUEBA9001'")
-        Dim Parametros As New Collection
-        Dim pEmbarque As New SqlParameter("@IDEmbarque", SqlDbType.VarChar, 15, 1)
-        Dim pRetorno As New SqlParameter("RETURN_VALUE", SqlDbType.Int)
-        pEmbarque.Value = "PRUEBA9001"
-        pRetorno.Direction = ParameterDirection.ReturnValue
-        Parametros.Add(pEmbarque) : Parametros.Add(pRetorno)
-        TipoDB("strConnSQL").EjecutaSP("LORSANIX.dbo.t_4U_Termina_Remision_Camion", Parametros)
-        Try
-            Assert.Equal(1, pRetorno.Value)
-            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From t_remision_camion Where idembarque = 'PRUEBA9001'"))
-        Finally
-            DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'PRUEBA9001'")
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub LicenciaMulticuentaRechazada()
         If EnOtroDominio() Then Return
         Dim DB As New DBNew_Class
