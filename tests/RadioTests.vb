@@ -98,30 +98,7 @@ Public Class RadioTests
             DB.EjecutaQuery("Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (9001, 'Tarima');" &
                 " Insert Into Etiqueta (IDEtiqueta, Nombre) Values (9001, 'Etiqueta Ingreso');" &
                 " Insert Into NivelImpresionEtiqueta (IDNivelImpresion, Nombre) Values (9001, 'Pallet');" &
-                " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
-                "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
-                "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
-                "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
-                "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
-                "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
-                "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
-                "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
-                "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
-                "DiasCaducidad, IngresoConPesos, VerificacionConCajas, LoteDeterminaConjunto, " &
-                "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
-                "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
-                "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
-                "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
-                "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
-                "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
-                "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
-                "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
-                "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
-                " Values (1, 1, 2, 'A', 9001, 9001, 3, 9001, 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', " &
-                "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
-                "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', " &
-                "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
-                "'NO', 0, 0, 'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')")
+                DatosPrueba.ConfiguracionIngreso(2, 9001, 9001, 9001))
             Dim N As Navegador = FirmaRF("Lorsanix2024")
             N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "3").Clic(N.Nombre("cmdAceptaOpcionMain"))
             N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "1").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
