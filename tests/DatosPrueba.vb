@@ -1,3 +1,6 @@
+Imports System.Data
+Imports System.IO
+
 ' Rows the receiving tests share (their own ids), in the form the program reads them.
 Friend Module DatosPrueba
 
@@ -31,4 +34,18 @@ Friend Module DatosPrueba
             "'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 0, " &
             "'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
     End Function
+
+    ' The TMS stand-in's store (Almacen; Antes, its text before the test, or Nothing) with company 1's
+    ' billing scheme 3: 10 a unit.
+    Public Sub EsquemaTms(ByVal Almacen As String, ByVal Antes As String)
+        Dim Tms As New DataSet("TMS")
+        If Antes IsNot Nothing Then Tms.ReadXml(Almacen)
+        If Not Tms.Tables.Contains("Esquema") Then Tms.Tables.Add("Esquema")
+        For Each Columna As String In New String() {"IDClienteRemitente", "IDEsquema", "IDUnidadVenta", "InOut", "Tarifa"}
+            If Not Tms.Tables("Esquema").Columns.Contains(Columna) Then Tms.Tables("Esquema").Columns.Add(Columna)
+        Next
+        Tms.Tables("Esquema").Rows.Add("1", "3", "2", "0", "10")
+        Directory.CreateDirectory(Path.GetDirectoryName(Almacen))
+        Tms.WriteXml(Almacen)
+    End Sub
 End Module

@@ -236,15 +236,7 @@ Public Class DocumentosExternosTests
             " Delete From DocumentoSalida Where IDDocumentoSalida = 'B7DS08'; Delete From DetalleSalida Where IDDocumentoSalida = 'B7DS08'"
         DB.EjecutaQuery(Limpia)
         Try
-            Dim Tms As New DataSet("TMS")
-            If Antes IsNot Nothing Then Tms.ReadXml(Almacen)
-            If Not Tms.Tables.Contains("Esquema") Then Tms.Tables.Add("Esquema")
-            For Each Columna As String In New String() {"IDClienteRemitente", "IDEsquema", "IDUnidadVenta", "InOut", "Tarifa"}
-                If Not Tms.Tables("Esquema").Columns.Contains(Columna) Then Tms.Tables("Esquema").Columns.Add(Columna)
-            Next
-            Tms.Tables("Esquema").Rows.Add("1", "3", "2", "0", "10")
-            Directory.CreateDirectory(Path.GetDirectoryName(Almacen))
-            Tms.WriteXml(Almacen)
+            DatosPrueba.EsquemaTms(Almacen, Antes)
             DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1;" &
                 " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen) Values (1, 'B7P08', 'Caja B7', 0.5);" &
                 " Insert Into Ubicacion (IDBodega, IDUbicacion, IDSector, IDPasillo, IDLado, PosX, PosY, IDUsoUbicacion, NombreUbicacion) Values (1, 9208, 1, 'P8', 1, 1, 1, 1, 'B7-UB-08');" &

@@ -153,15 +153,7 @@ Public Class PaginasExternasTests
             " Delete From Destino Where IDDestino = 'TMS9002'; Delete From Producto Where IDCompania = 1 And IDProducto = 'P9002'"
         DB.EjecutaQuery(Limpia)
         Try
-            Dim Tms As New DataSet("TMS")
-            If Antes IsNot Nothing Then Tms.ReadXml(Almacen)
-            If Not Tms.Tables.Contains("Esquema") Then Tms.Tables.Add("Esquema")
-            For Each Columna As String In New String() {"IDClienteRemitente", "IDEsquema", "IDUnidadVenta", "InOut", "Tarifa"}
-                If Not Tms.Tables("Esquema").Columns.Contains(Columna) Then Tms.Tables("Esquema").Columns.Add(Columna)
-            Next
-            Tms.Tables("Esquema").Rows.Add("1", "3", "2", "0", "10")
-            Directory.CreateDirectory(Path.GetDirectoryName(Almacen))
-            Tms.WriteXml(Almacen)
+            DatosPrueba.EsquemaTms(Almacen, Antes)
             DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1;" &
                 " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('TMS9002', 1, 'Tienda Sur');" &
                 " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen) Values (1, 'P9002', 'Caja', 0.5);" &
