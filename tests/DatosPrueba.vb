@@ -1,7 +1,9 @@
+Imports System.Collections.Generic
+Imports System.Configuration
 Imports System.Data
 Imports System.IO
 
-' Rows the receiving tests share (their own ids), in the form the program reads them.
+' Rows the tests share (their own ids), in the form the program reads them, and the setting switch.
 Friend Module DatosPrueba
 
     ' The receipt configuration of warehouse 1 and company 1 for a receipt type: every option off but
@@ -48,4 +50,23 @@ Friend Module DatosPrueba
         Directory.CreateDirectory(Path.GetDirectoryName(Almacen))
         Tms.WriteXml(Almacen)
     End Sub
+
+    ' Puts Valor in the site's appSetting Clave for this run, in the application's collection and in
+    ' the copies the web configuration keeps per page (each is read-only: its flag is cleared first);
+    ' returns the value it had. Called once the site has opened a page (the copies exist from then on).
+    Public Function Ajuste(ByVal Clave As String, ByVal Valor As String) As String
+        Dim Antes As String = ConfigurationSettings.AppSettings(Clave)
+        Dim Privado As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic
+        Dim Cache As Object = GetType(Web.Configuration.WebConfigurationManager).GetField("sectionCache", Privado).GetValue(Nothing)
+        Dim Copias As New List(Of Object)(CType(Cache.GetType().GetField("list", Privado).GetValue(Cache), IEnumerable).Cast(Of Object))
+        Copias.Add(ConfigurationManager.AppSettings)
+        For Each Ajustes As Specialized.NameValueCollection In Copias.OfType(Of Specialized.NameValueCollection)
+            If Ajustes(Clave) Is Nothing Then Continue For
+            For Each Campo As Reflection.FieldInfo In GetType(Specialized.NameObjectCollectionBase).GetFields(Privado)
+                If Campo.FieldType Is GetType(Boolean) AndAlso Campo.Name.ToLower.Contains("readonly") Then Campo.SetValue(Ajustes, False)
+            Next
+            Ajustes(Clave) = Valor
+        Next
+        Return Antes
+    End Function
 End Module

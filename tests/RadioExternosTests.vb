@@ -200,6 +200,46 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
+    ' RF-23 ra_EmpaqueSurtido2 (H12): with the packing-list module on (ModuloPackingList), closing the
+    ' user's pending packing label sends its packing list to the packing-list printer's folder.
+    <Fact>
+    Public Sub EmpaqueSurtidoCierraLaEtiquetaEnLaListaDeEmpaque()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strPrintPackingList") & "G7OPERADOREmpaque01.txt"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From RegistroSurtido Where EtiquetaMaestra = 'G8EE50'; Delete From CargaEmbarque Where EtiquetaMaestra = 'G8EE50';" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida = 'G8DS50'; Delete From Destino Where IDDestino = 'G8D50';" &
+            " Delete From Conjunto Where IDConjunto = 'G8C50'; Delete From Producto Where IDCompania = 1 And IDProducto = 'G8P'"
+        Dim Modulo As String = Nothing
+        DB.EjecutaQuery(Limpia)
+        File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery("Insert Into Producto (IDCompania, IDProducto, Nombre, EAN13, Peso) Values (1, 'G8P', 'Jabon G8', '7501234567501', 1);" &
+                " Insert Into Destino (IDDestino, IDCompania, Nombre, RazonSocial) Values ('G8D50', 1, 'Tienda G8', 'Tienda G8');" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDDestino) Values ('G8DS50', 1, 1, 'G8D50');" &
+                " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, Cantidad, UnidadXCaja, CajaXConjunto) Values ('G8C50', 1, 'G8P', 1, 6, 2, 3);" &
+                " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDUsuario, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDConjunto, FechaHoraSurtido)" &
+                " Values ('G8DS50', 1, 0, 1, 'G8P', 'G7OPERADOR', 'G8EMB50', 1, 1, 6, 3, 'G8EE50', 'G8C50', Now())")
+            Dim N As Navegador = FirmaRF()
+            DB.EjecutaQuery("Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('G7OPERADOR', 'FormaActual', 'frmSolicitaCantidadProducto')")
+            N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido2.aspx")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("G8EE50", N.Texto)
+            Modulo = DatosPrueba.Ajuste("ModuloPackingList", "SI")
+            N.Clic(N.Nombre("cmdCerrarEtiqueta"))
+            Assert.Equal("", N.ErrorServidor)
+            Dim Lista As String = File.ReadAllText(Archivo)
+            Assert.Contains("*********LISTA DE EMPAQUE / PACKING LIST *************", Lista)
+            Assert.Contains("Destino:   Tienda G8" & vbCrLf & "Empaque:   G8EE50" & vbCrLf & "Usuario:   G7OPERADOR", Lista)
+            Assert.Contains("Documento de Salida: G8DS50", Lista)
+            Assert.Contains("G8P".PadRight(12) & "7501234567501" & "Jabon G8".PadRight(24) & "6".PadLeft(8) & "2".PadLeft(7) & "3".PadLeft(10), Lista)
+        Finally
+            If Modulo IsNot Nothing Then DatosPrueba.Ajuste("ModuloPackingList", Modulo)
+            DB.EjecutaQuery(Limpia & ";" & QuitaOperador)
+            File.Delete(Archivo)
+        End Try
+    End Sub
+
     ' RF-13 ra_Surtido: a picker who left the picking task at the dock confirmation (the page resumes the
     ' user's form) confirms the dock; the picked goods are placed there and the master label's picking
     ' list goes to the label spool folder.

@@ -143,25 +143,6 @@ Public Class SalidasExternosTests
         Doc.Save(Config)
     End Sub
 
-    ' Puts Valor in the site's appSetting Clave for this run, in the application's collection and in
-    ' the copies the web configuration keeps per page (each is read-only: its flag is cleared first);
-    ' returns the value it had.
-    Private Shared Function Ajuste(ByVal Clave As String, ByVal Valor As String) As String
-        Dim Antes As String = ConfigurationSettings.AppSettings(Clave)
-        Dim Privado As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic
-        Dim Cache As Object = GetType(Web.Configuration.WebConfigurationManager).GetField("sectionCache", Privado).GetValue(Nothing)
-        Dim Copias As New List(Of Object)(CType(Cache.GetType().GetField("list", Privado).GetValue(Cache), IEnumerable).Cast(Of Object))
-        Copias.Add(ConfigurationManager.AppSettings)
-        For Each Ajustes As Specialized.NameValueCollection In Copias.OfType(Of Specialized.NameValueCollection)
-            If Ajustes(Clave) Is Nothing Then Continue For
-            For Each Campo As Reflection.FieldInfo In GetType(Specialized.NameObjectCollectionBase).GetFields(Privado)
-                If Campo.FieldType Is GetType(Boolean) AndAlso Campo.Name.ToLower.Contains("readonly") Then Campo.SetValue(Ajustes, False)
-            Next
-            Ajustes(Clave) = Valor
-        Next
-        Return Antes
-    End Function
-
     ' The last message the page shows (its errors come this way).
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
@@ -418,7 +399,7 @@ Public Class SalidasExternosTests
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
             Assert.Equal("", N.ErrorServidor)
-            Lista = Ajuste("ListaDoctosNoCarga", "9500")
+            Lista = DatosPrueba.Ajuste("ListaDoctosNoCarga", "9500")
             Puestas = ClavesSalida()
             N.Clic(N.Nombre("cmdCierre"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
@@ -426,7 +407,7 @@ Public Class SalidasExternosTests
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From t_remision_camion Where idembarque = 'E7EMB' And fechatermino Is Not Null"))
             Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
         Finally
-            If Lista IsNot Nothing Then Ajuste("ListaDoctosNoCarga", Lista)
+            If Lista IsNot Nothing Then DatosPrueba.Ajuste("ListaDoctosNoCarga", Lista)
             QuitaClaves(Puestas)
             DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB'")
             DB.EjecutaQuery(Limpia)
@@ -452,14 +433,14 @@ Public Class SalidasExternosTests
             N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtidoRemisionII"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("E7DS", N.Texto)
-            Tipo = Ajuste("TipoSalida", "9500")
+            Tipo = DatosPrueba.Ajuste("TipoSalida", "9500")
             N.Clic(N.Nombre("cmdCierre"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("sld_CierraEmbarqueRemision.aspx", N.Pagina)
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleEmbarque Where IDEmbarque = 'E7EMB'"))
             Assert.Equal("1|1|1|E7EMB", Interfaz.ObtienePrimerDato("Select Concat(IDBodega, '|', IDCompania, '|', IDEstadoInterfaz, '|', IDEmbarque) From DocumentoSalidaRemisionExportacion Where IDDocumentoSalida = 'E7DS'"))
         Finally
-            If Tipo IsNot Nothing Then Ajuste("TipoSalida", Tipo)
+            If Tipo IsNot Nothing Then DatosPrueba.Ajuste("TipoSalida", Tipo)
             Interfaz.EjecutaQuery("Delete From DocumentoSalidaRemisionExportacion Where IDDocumentoSalida = 'E7DS'")
             DB.EjecutaQuery(Limpia)
         End Try
