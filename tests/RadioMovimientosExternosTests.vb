@@ -263,4 +263,59 @@ Public Class RadioMovimientosExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+    ' RF-26 ra_ResurtidoSustituto (H2): the user, resumed at the destination of the replenishment of
+    ' product H8P1, confirms pallet H7C1 of its substitute H7P1; the page receives the converted quantity
+    ' of H8P1 there and exports the receipt document, then the adjustment of H7C1 to zero.
+    <Fact>
+    Public Sub ResurtidoSustitutoExportaElIngresoYElAjusteALaInterfaz()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim TipoIngreso As String = DB.ObtienePrimerDato("Select ProductoConversionTipoIngreso From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+        Dim Limpia As String = "Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DetalleIngreso Where IDProducto = 'H8P1');" &
+            " Delete From DetalleIngresoExportacion Where IDProducto = 'H8P1'; Delete From DocumentoIngreso Where IDDocumentoIngreso In (Select IDDocumentoIngreso From DetalleIngreso Where IDProducto = 'H8P1');" &
+            " Delete From DetalleIngreso Where IDProducto = 'H8P1'; Delete From TransConjunto Where IDProducto = 'H8P1'; Delete From Conjunto Where IDProducto = 'H8P1';" &
+            " Delete From InventarioBodega Where IDProducto = 'H8P1'; Delete From CriterioAlmacenaje Where IDProducto = 'H8P1'; Delete From CriterioSurtido Where IDProducto = 'H8P1'; Delete From Producto Where IDProducto = 'H8P1'; Delete From UnidadProducto Where IDUnidadProducto = '9850'; Delete From Armado Where IDArmado = 9850;" &
+            " Delete From ProductoConversion Where IDProductoDestino = 'H8P1'; Delete From ConjuntoTarea Where IDConjunto = 'H7C1'; Delete From VariablesRF Where IDUsuario = 'OPERADOR';" &
+            " Delete From VariablesPC Where IDUsuario = 'OPERADOR' And NombreVariable = 'Documento'"
+        Try
+            CreaTarima(DB)
+            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery("Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+                " Values (1, 'H8P1', 9801, 9801, '9850', 9801, 9801, 9801, 'Jabon H8', 1, 1, 'NO', 'NO');" &
+                " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('9850', 'PZA', 'PZA', 1, 1);" &
+                " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (9850, 1, 'H8P1', 20, 1, 1);" &
+                " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote," &
+                " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
+                " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+                " Values (1, 'H8P1', 'SI', 'NO', 'NO', 'NO', 'SI', 'NO', 'LoteInterno', 'SI', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+                " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+                " Values (1, 1, 1, 2, 'H8P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+                " Insert Into ProductoConversion (IDCompania, IDBodega, IDProductoOrigen, IDProductoDestino, FactorConversion, Cantidad) Values (1, 1, 'H7P1', 'H8P1', '*', 2);" &
+                " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito, IDUsuario) Values ('H7C1', 6, 1, 9801, 9802, 4, 0, 'OPERADOR');" &
+                " Update ConfiguracionBodegaCompania Set ProductoConversionTipoIngreso = 9801 Where IDBodega = 1 And IDCompania = 1")
+            Dim N As Navegador = FirmaRF()
+            DB.EjecutaQuery("Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'URL', '/LORSANIX/Radio/Traspasos/ra_ResurtidoSustituto.aspx');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'FormaActual', 'frmConfirmaUbicacion');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'IDBodega', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'IDRol', '1');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'ArregloProductoSustituto', '0,9802,H8P1|');" &
+                " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'ArregloPalletSustituto', 'H7C1')")
+            N.Abre("/LORSANIX/Radio/Traspasos/ra_ResurtidoSustituto.aspx")
+            Muestra(N, "H7-02")
+            N.Llena(N.Nombre("txtLocalidadConfirma2"), "9802").Clic(N.Nombre("cmdAceptaUbicacionFinal"))
+            Muestra(N, "Jabon H7")
+            N.Clic(N.Nombre("cmdAConfirmaPalletF"))
+            SinError(N)
+            Muestra(N, "Proceso terminado correctamente.")
+            Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoIngreso From DetalleIngreso Where IDProducto = 'H8P1'")
+            Assert.Equal("9801", DB.ObtienePrimerDato("Select IDTipoIngreso From DocumentoIngresoExportacion Where IDDocumentoIngreso = '" & Documento & "'"))
+            Assert.Equal("H7O1", DB.ObtienePrimerDato("Select IDOrigen From DocumentoIngresoExportacion Where IDDocumentoIngreso = '" & Documento & "'"))
+            Assert.Equal("20", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngresoExportacion Where IDDocumentoIngreso = '" & Documento & "' And IDProducto = 'H8P1'"))
+            Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From MovimientoInternoExportacion Where IDProducto = 'H7P1'"))
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set ProductoConversionTipoIngreso = " & If(TipoIngreso = "", "Null", TipoIngreso) & " Where IDBodega = 1 And IDCompania = 1")
+            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery(LimpiaTarima)
+        End Try
+    End Sub
 End Class
