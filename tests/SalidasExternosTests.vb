@@ -143,6 +143,15 @@ Public Class SalidasExternosTests
         Doc.Save(Config)
     End Sub
 
+    ' The shipment closed (state 7) and its document queued for the host in the interface tables.
+    Private Shared Sub CerradoYExportado(ByVal DB As DBNew_Class)
+        Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
+        Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+    End Sub
+
     ' The last message the page shows (its errors come this way).
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
@@ -238,11 +247,7 @@ Public Class SalidasExternosTests
             N.Clic(N.Nombre("cmdRegistraSurtido"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.True(N.Html.Contains("Surtido de producto completado con exito"), Aviso(N))
-            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
-            Dim Interfaz As New DBNew_Class
-            Interfaz.TipoDB = "strConnInterfaz"
-            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
-            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+            CerradoYExportado(DB)
         Finally
             QuitaClaves(Puestas)
             If EquipoWeb Then DB.EjecutaQuery("Delete From Equipo Where IDEquipo = -1")
@@ -278,11 +283,7 @@ Public Class SalidasExternosTests
             Libera()
             Surte(Sub() Puestas = ClavesSalida())
             Assert.Equal("0", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'E7C1'"))
-            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
-            Dim Interfaz As New DBNew_Class
-            Interfaz.TipoDB = "strConnInterfaz"
-            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
-            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+            CerradoYExportado(DB)
         Finally
             QuitaClaves(Puestas)
             DB.EjecutaQuery(Limpia)
@@ -319,12 +320,8 @@ Public Class SalidasExternosTests
             N.Clic(N.Nombre("cmdAceptar"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
-            Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From EquipoDoctoSalida Where IDEquipo = 9500"))
-            Dim Interfaz As New DBNew_Class
-            Interfaz.TipoDB = "strConnInterfaz"
-            Assert.Equal("1", Interfaz.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDTipoSalida = 9500 And IDDestino = 'E7D'"))
-            Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
+            CerradoYExportado(DB)
         Finally
             QuitaClaves(Puestas)
             DB.EjecutaQuery("Delete From Equipo Where IDEquipo = 9500; Delete From EquipoDoctoSalida Where IDEquipo = 9500; Delete From TipoEquipo Where IDTipoEquipo = 9500")
