@@ -8,7 +8,7 @@
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <asp:ImageButton id="Imagebutton1" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx">Equipment per warehouse-company</a></li>
+        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx">Equipos por bodega y compañía</a></li>
         <li><a href="/LORSANIX/Catalogos/Equipo.aspx">Equipment / lift trucks</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoEquipo.aspx">Equipment types</a></li>
         <li><a href="/LORSANIX/Catalogos/NoAccesoTipoEquipo.aspx">Places an equipment type may not enter</a></li>
