@@ -244,18 +244,23 @@ Public Class BodegaCompaniaEquipo_Class : Inherits EntidadGenerica_Class
         If Direccion <> "ASC" AndAlso Direccion <> "DESC" Then
             Return OrdenDefecto
         End If
-        ' Each dotted part is stripped of its brackets and then rewrapped, with any ] doubled,
-        ' so "BC.IDBodega" becomes "[BC].[IDBodega]". An empty part, as in "BC.", falls back
-        ' to the default order.
-        Dim Partes() As String = CStr(Me.CampoOrdena).Trim().Split("."c)
-        For i As Integer = 0 To Partes.Length - 1
-            Dim Parte As String = Partes(i).Trim().TrimStart("["c).TrimEnd("]"c)
-            If Parte.Length = 0 Then
-                Return OrdenDefecto
-            End If
-            Partes(i) = "[" & Parte.Replace("]", "]]") & "]"
+        ' Each field of the comma-separated list, and each dotted part of it, is stripped of its
+        ' brackets and then rewrapped, with any ] doubled, so "BC.IDBodega, BC.IDEquipo" becomes
+        ' "[BC].[IDBodega], [BC].[IDEquipo]". An empty part, as in "BC.", falls back to the
+        ' default order.
+        Dim Campos() As String = CStr(Me.CampoOrdena).Split(","c)
+        For c As Integer = 0 To Campos.Length - 1
+            Dim Partes() As String = Campos(c).Trim().Split("."c)
+            For i As Integer = 0 To Partes.Length - 1
+                Dim Parte As String = Partes(i).Trim().TrimStart("["c).TrimEnd("]"c)
+                If Parte.Length = 0 Then
+                    Return OrdenDefecto
+                End If
+                Partes(i) = "[" & Parte.Replace("]", "]]") & "]"
+            Next
+            Campos(c) = String.Join(".", Partes)
         Next
-        Return " ORDER BY " & String.Join(".", Partes) & " " & Direccion
+        Return " ORDER BY " & String.Join(", ", Campos) & " " & Direccion
     End Function
     Private Function _ComboSeleccion(ByVal Seleccion As Integer) As String
         Select Case Seleccion

@@ -159,4 +159,51 @@ Public Class CatalogosNaveTests
             Limpia(LimpiaPatioQ6)
         End Try
     End Sub
+
+    ' Equipment 7600 to 7611 of the test, all but the last given to warehouse 1 and company 1.
+    Private Shared Function EquiposQ6() As String
+        Dim Sql As String = ""
+        For Equipo As Integer = 7600 To 7611
+            Sql &= "Insert Into Equipo (IDEquipo, Nombre) Values (" & Equipo & ", 'Equipo Q6 " & Equipo & "');"
+            If Equipo < 7611 Then Sql &= " Insert Into BodegaCompaniaEquipo (IDBodega, IDCompania, IDEquipo) Values (1, 1, " & Equipo & ");"
+        Next
+        Return Sql
+    End Function
+    Private Const LimpiaEquiposQ6 As String = "Delete From BodegaCompaniaEquipo Where IDEquipo Between 7600 And 7699; Delete From Equipo Where IDEquipo Between 7600 And 7699"
+
+    ' CAT-09: equipment of warehouse 1 for company 1, from the equipment menu: listed, paged,
+    ' searched by name and sorted; equipment 7611 added through Alta and then deleted; equipment
+    ' already given is not given twice.
+    <Fact>
+    Public Sub EquiposPorBodegaCompaniaSeListanAgreganYBorran()
+        If EnOtroDominio() Then Return
+        Prepara(LimpiaEquiposQ6, EquiposQ6())
+        Try
+            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipos por bodega y compañía")
+            ListaPaginaBuscaYOrdena(N, "Equipo", "Equipo Q6", 11, "IDEquipo", "IDEquipo=7600""", "IDEquipo=7610""")
+
+            Dim Alta As String = Destino(N, "cmdAlta")
+            N.Abre(Alta)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEquipo"), "7611").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDBodega = 1 And IDCompania = 1 And IDEquipo = 7611"))
+
+            N.Abre(Alta)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEquipo"), "7611").Clic(N.Nombre("cmdAceptar"))
+            Assert.Contains("El registro que intenta agregar ya existe en el sistema.", N.Html)
+            Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
+
+            Dim Edita As String = "BodegaCompaniaEquipo_ABC.aspx?IDBodega=1&IDCompania=1&IDEquipo=7611"
+            N.Abre("/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx")
+            Assert.Contains(Edita.Replace("&", "&amp;"), N.Html)
+            N.Abre(Edita)
+            Assert.Equal("Equipo Q6 7611", Valor(N, "txtNombreEquipo"))
+            N.Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("Catalogos/BodegaCompaniaEquipo.aspx", N.Pagina)
+            Assert.Equal("0", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
+        Finally
+            Limpia(LimpiaEquiposQ6)
+        End Try
+    End Sub
 End Class
