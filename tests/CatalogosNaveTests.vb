@@ -81,6 +81,14 @@ Public Class CatalogosNaveTests
         Assert.True(N.Html.IndexOf(Ultimo) < N.Html.IndexOf(Primero), Columna & " DESC")
     End Sub
 
+    ' The list Lista shows the Modificar link to Edita; the link is followed.
+    Private Shared Sub SigueModificar(ByVal N As Navegador, ByVal Lista As String, ByVal Edita As String)
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        Assert.Contains(Edita.Replace("&", "&amp;"), N.Html)
+        N.Abre(Edita)
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
     Private Shared Function Cuenta(ByVal Sql As String) As String
         Return New DBNew_Class().ObtienePrimerDato("Select Count(*) " & Sql)
     End Function
@@ -116,9 +124,7 @@ Public Class CatalogosNaveTests
             Assert.Equal("5", DB.ObtienePrimerDato("Select Prioridad From BodegaCompaniaCajon Where IDCompania = 1 And IDAreaCajon = 7600 And IDCajon = 12"))
 
             Dim Edita As String = "BodegaCompaniaCajon_ABC.aspx?IDBodega=1&IDCompania=1&IDAreaCajon=7600&IDPasilloCajon=Q6P&IDLadoCajon=1&IDCajon=12"
-            N.Abre("/LORSANIX/Catalogos/BodegaCompaniaCajon.aspx")
-            Assert.Contains(Edita.Replace("&", "&amp;"), N.Html)
-            N.Abre(Edita)
+            SigueModificar(N, "BodegaCompaniaCajon", Edita)
             Assert.Equal("5", Valor(N, "txtPrioridad"))
             N.Llena(N.Nombre("txtPrioridad"), "7").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
@@ -194,10 +200,7 @@ Public Class CatalogosNaveTests
             Assert.Contains("El registro que intenta agregar ya existe en el sistema.", N.Html)
             Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
 
-            Dim Edita As String = "BodegaCompaniaEquipo_ABC.aspx?IDBodega=1&IDCompania=1&IDEquipo=7611"
-            N.Abre("/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx")
-            Assert.Contains(Edita.Replace("&", "&amp;"), N.Html)
-            N.Abre(Edita)
+            SigueModificar(N, "BodegaCompaniaEquipo", "BodegaCompaniaEquipo_ABC.aspx?IDBodega=1&IDCompania=1&IDEquipo=7611")
             Assert.Equal("Equipo Q6 7611", Valor(N, "txtNombreEquipo"))
             N.Clic(N.Nombre("cmdBorrar"))
             Assert.Equal("Catalogos/BodegaCompaniaEquipo.aspx", N.Pagina)
@@ -205,5 +208,124 @@ Public Class CatalogosNaveTests
         Finally
             Limpia(LimpiaEquiposQ6)
         End Try
+    End Sub
+
+    ' Warehouse 1's building 7600 and, under it, rows 7600 to 7610 (aisles Q6P00 to Q6P10) at the
+    ' level Nivel (0 buildings, 1 areas, 2 sectors, 3 aisles, 4 sides), each level above holding one.
+    Private Shared Function NaveQ6(ByVal Nivel As Integer) As String
+        Dim Sql As String = ""
+        For n As Integer = 7600 To If(Nivel = 0, 7610, 7600)
+            Sql &= "Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, " & n & ", 'Nave Q6 " & n & "');"
+        Next
+        For n As Integer = 7600 To If(Nivel = 1, 7610, 7600)
+            If Nivel >= 1 Then Sql &= "Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7600, " & n & ", 'Area Q6 " & n & "');"
+        Next
+        For n As Integer = 7600 To If(Nivel = 2, 7610, 7600)
+            If Nivel >= 2 Then Sql &= "Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7600, 7600, " & n & ", 'Sector Q6 " & n & "');"
+        Next
+        For n As Integer = 0 To If(Nivel = 3, 10, 0)
+            If Nivel >= 3 Then Sql &= "Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7600, 7600, 7600, 'Q6P" & n.ToString("00") & "', 'Pasillo Q6 " & n & "');"
+        Next
+        For n As Integer = 7600 To If(Nivel = 4, 7610, 7600)
+            If Nivel >= 4 Then Sql &= "Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 7600, 7600, 7600, 'Q6P00', " & n & ");"
+        Next
+        Return Sql
+    End Function
+    Private Const LimpiaNaveQ6 As String = "Delete From Lado Where IDBodega = 1 And IDNave Between 7600 And 7699; Delete From Pasillo Where IDBodega = 1 And IDNave Between 7600 And 7699;" &
+        " Delete From Sector Where IDBodega = 1 And IDNave Between 7600 And 7699; Delete From Area Where IDBodega = 1 And IDNave Between 7600 And 7699;" &
+        " Delete From Nave Where IDBodega = 1 And IDNave Between 7600 And 7699"
+
+    ' A layout catalogue (Lista, the menu's Texto) on the rows of NaveQ6(Nivel): listed, paged,
+    ' searched on Campo = Valor (11 rows) and sorted on Orden (Primero ... Ultimo); the row of
+    ' Campos (pairs of field and value) added through Alta, and not a second time (its key's error
+    ' shown); renamed to NombreNuevo through its Modificar link (stored without the apostrophe) when
+    ' one is given, and deleted. Fila: the From ... Where of the added row.
+    Private Shared Sub RecorreCatalogoQ6(ByVal Nivel As Integer, ByVal Texto As String, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                         ByVal Orden As String, ByVal Primero As String, ByVal Ultimo As String, ByVal Campos As String(),
+                                         ByVal Edita As String, ByVal Fila As String, ByVal NombreNuevo As String)
+        Prepara(LimpiaNaveQ6, NaveQ6(Nivel))
+        Try
+            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", Texto)
+            ListaPaginaBuscaYOrdena(N, Campo, Valor, 11, Orden, Primero, Ultimo)
+            Dim Alta As String = Destino(N, "cmdAlta")
+            For Vez As Integer = 1 To 2
+                N.Abre(Alta)
+                Assert.Equal("", N.ErrorServidor)
+                For i As Integer = 0 To Campos.Length - 1 Step 2
+                    N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+                Next
+                N.Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains(If(Vez = 1, "Información agregada", "El registro que intenta agregar ya existe en el sistema."), N.Html)
+                Assert.Equal("1", Cuenta(Fila))
+            Next
+            If NombreNuevo IsNot Nothing Then
+                SigueModificar(N, Lista, Edita)
+                N.Llena(N.Nombre("txtNombre"), NombreNuevo).Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+                Assert.Equal(NombreNuevo.Replace("'", "").Trim(), New DBNew_Class().ObtienePrimerDato("Select Nombre " & Fila))
+            End If
+            SigueModificar(N, Lista, Edita)
+            N.Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+            Assert.Equal("0", Cuenta(Fila))
+        Finally
+            Limpia(LimpiaNaveQ6)
+        End Try
+    End Sub
+
+    ' CAT-10: buildings of warehouse 1 from the catalogue menu; building 7611 added, not added
+    ' twice, renamed and deleted.
+    <Fact>
+    Public Sub NavesSeListanAgreganModificanYBorran()
+        If EnOtroDominio() Then Return
+        RecorreCatalogoQ6(0, "Naves", "Nave", "Nombre", "Nave Q6", "IDNave", "IDNave=7600""", "IDNave=7610""",
+                          {"txtIDBodega", "1", "txtIDNave", "7611", "txtNombre", "Nave Q6 nueva"},
+                          "Nave_ABC.aspx?IDBodega=1&IDNave=7611", "From Nave Where IDBodega = 1 And IDNave = 7611", " Nave Q6 d'Sur ")
+    End Sub
+
+    ' CAT-11: areas of building 7600 from the catalogue menu; area 7611 added, not added twice,
+    ' renamed and deleted.
+    <Fact>
+    Public Sub AreasSeListanAgreganModificanYBorran()
+        If EnOtroDominio() Then Return
+        RecorreCatalogoQ6(1, "Áreas", "Area", "Nombre", "Area Q6", "IDArea", "IDArea=7600""", "IDArea=7610""",
+                          {"txtIDBodega", "1", "txtIDNave", "7600", "txtIDArea", "7611", "txtNombre", "Area Q6 nueva"},
+                          "Area_ABC.aspx?IDBodega=1&IDNave=7600&IDArea=7611", "From Area Where IDBodega = 1 And IDNave = 7600 And IDArea = 7611", "Area Q6 d'Sur")
+    End Sub
+
+    ' CAT-12: sectors of area 7600 from the catalogue menu; sector 7611 added, not added twice,
+    ' renamed and deleted.
+    <Fact>
+    Public Sub SectoresSeListanAgreganModificanYBorran()
+        If EnOtroDominio() Then Return
+        RecorreCatalogoQ6(2, "Sectores", "Sector", "Nombre", "Sector Q6", "IDSector", "IDSector=7600""", "IDSector=7610""",
+                          {"txtIDBodega", "1", "txtIDNave", "7600", "txtIDArea", "7600", "txtIDSector", "7611", "txtNombre", "Sector Q6 nuevo"},
+                          "Sector_ABC.aspx?IDBodega=1&IDNave=7600&IDArea=7600&IDSector=7611",
+                          "From Sector Where IDBodega = 1 And IDNave = 7600 And IDArea = 7600 And IDSector = 7611", "Sector Q6 d'Sur")
+    End Sub
+
+    ' CAT-13: aisles of sector 7600 from the catalogue menu; aisle Q6P11 added, not added twice,
+    ' renamed and deleted.
+    <Fact>
+    Public Sub PasillosSeListanAgreganModificanYBorran()
+        If EnOtroDominio() Then Return
+        RecorreCatalogoQ6(3, "Pasillos", "Pasillo", "Nombre", "Pasillo Q6", "IDPasillo", "IDPasillo=Q6P00""", "IDPasillo=Q6P10""",
+                          {"txtIDBodega", "1", "txtIDNave", "7600", "txtIDArea", "7600", "txtIDSector", "7600", "txtIDPasillo", "Q6P11", "txtNombre", "Pasillo Q6 nuevo"},
+                          "Pasillo_ABC.aspx?IDBodega=1&IDNave=7600&IDArea=7600&IDSector=7600&IDPasillo=Q6P11",
+                          "From Pasillo Where IDBodega = 1 And IDNave = 7600 And IDSector = 7600 And IDPasillo = 'Q6P11'", "Pasillo Q6 d'Sur")
+    End Sub
+
+    ' CAT-14: sides of aisle Q6P00 from the catalogue menu (searched by aisle); side 7611 added,
+    ' not added twice and deleted (a side has no field to change).
+    <Fact>
+    Public Sub LadosSeListanAgreganYBorran()
+        If EnOtroDominio() Then Return
+        RecorreCatalogoQ6(4, "Lados de pasillo", "Lado", "IDPasillo", "Q6P00", "IDLado", "IDLado=7600""", "IDLado=7610""",
+                          {"txtIDBodega", "1", "txtIDNave", "7600", "txtIDArea", "7600", "txtIDSector", "7600", "txtIDPasillo", "Q6P00", "txtIDLado", "7611"},
+                          "Lado_ABC.aspx?IDBodega=1&IDNave=7600&IDArea=7600&IDSector=7600&IDPasillo=Q6P00&IDLado=7611",
+                          "From Lado Where IDBodega = 1 And IDNave = 7600 And IDPasillo = 'Q6P00' And IDLado = 7611", Nothing)
     End Sub
 End Class
