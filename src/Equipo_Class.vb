@@ -16,11 +16,11 @@ Public Class Equipo_Class
 
     Private Enum TipoBusqueda
         IDEquipo
+        Nombre
         IDTipoEquipo
         TipoEquipo
         IDEstadoEquipo
         EstadoEquipo
-        Nombre
     End Enum
 
 #End Region
@@ -680,8 +680,8 @@ Public Class Equipo_Class
     ' ///  Genera el valor en string que indica el campo usado para Seleccionar un objeto por Proceso
     ' /// </summary>
     Private Function _ComboSeleccion(ByVal Seleccion As Integer) As String
-        ' The TipoBusqueda values follow declaration order, IDEquipo = 0 through Nombre = 5, so
-        ' reordering the enum changes what each number selects. Any other number returns Nothing.
+        ' The TipoBusqueda values follow declaration order, the order ComboBusqueda lists them in
+        ' (IDEquipo = 0, Nombre = 1 ... EstadoEquipo = 5). Any other number returns Nothing.
         Select Case Seleccion
             Case TipoBusqueda.IDEquipo : Return TipoBusqueda.IDEquipo.ToString
             Case TipoBusqueda.IDTipoEquipo : Return TipoBusqueda.IDTipoEquipo.ToString

@@ -490,11 +490,11 @@ Public Class TipoEquipo_Class
             Case 0
                 _ComboSeleccion = "IDTipoEquipo"
             Case 1
-                _ComboSeleccion = "IDTipoCapacidadEquipo"
-            Case 2
-                _ComboSeleccion = "TipoCapacidadEquipo"
-            Case 3
                 _ComboSeleccion = "Nombre"
+            Case 2
+                _ComboSeleccion = "IDTipoCapacidadEquipo"
+            Case 3
+                _ComboSeleccion = "TipoCapacidadEquipo"
             Case 4
                 _ComboSeleccion = "MaximoTarimas"
             Case 5

@@ -8,9 +8,22 @@ Imports Xunit
 Public Class CatalogosEquipoTests
     Inherits PruebaEnSitio
 
+    ' The tests' own user, a copy of ADMIN (same password and role), so that other runs signing in as
+    ' ADMIN do not end its session (one open session a user); SinUsuario removes it and its traces.
+    Private Const ConUsuario As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
+        " Select 'Q8USR', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, 'Usuario', 'Q8' From Usuario Where IDUsuario = 'ADMIN';" &
+        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q8USR', 1);" &
+        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q8USR', 1, 1, 'SI')"
+    Private Const SinUsuario As String = "Delete From UsuarioBodegaCompania Where IDUsuario = 'Q8USR'; Delete From UsuarioRol Where IDUsuario = 'Q8USR';" &
+        " Delete From Sesion Where IDUsuario = 'Q8USR'; Delete From VariablesPC Where IDUsuario = 'Q8USR'; Delete From Usuario Where IDUsuario = 'Q8USR'"
+
+    Private Shared Function Firmado() As Navegador
+        Return Navegador.Firmado("Q8USR")
+    End Function
+
     ' The list page of Pagina as the user reaches it: the area menu's link to it, followed.
     Private Shared Function DesdeMenu(ByVal Menu As String, ByVal Pagina As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado()
+        Dim N As Navegador = Firmado()
         N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
         Dim Enlace As Match = Regex.Match(N.Html, "href=""(/LORSANIX/Catalogos/" & Pagina & "\.aspx)""")
         Assert.True(Enlace.Success, Pagina & " no está en " & Menu)
@@ -49,43 +62,36 @@ Public Class CatalogosEquipoTests
     ' The list run as a user runs it, on the test's own rows (Filas, 11 or more, in ascending order of
     ' the column Columna, each shown as its own word): a search by CampoBusca for Filas(0) shows it
     ' alone; the column header sorts one way and, clicked again, the other; paging shows ten rows and
-    ' the rest on page 2. The user's saved search and paging are cleared afterwards.
+    ' the rest on page 2.
     Private Shared Sub RecorreLista(ByVal Menu As String, ByVal Pagina As String, ByVal CampoBusca As String, ByVal ValorBusca As String,
                                     ByVal Columna As String, ByVal Filas As String())
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable Like '/LORSANIX/Catalogos/" & Pagina & ".aspx.%'"
-        DB.EjecutaQuery(Limpia)
-        Try
-            Dim N As Navegador = DesdeMenu(Menu, Pagina)
-            Assert.Equal(Filas.Length, Orden(N, Filas).Count)
+        Dim N As Navegador = DesdeMenu(Menu, Pagina)
+        Assert.Equal(Filas.Length, Orden(N, Filas).Count)
 
-            N.Llena(N.Nombre("ddlBusqueda"), CampoBusca).Llena(N.Nombre("txtBusqueda"), ValorBusca).Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains(" " & Filas(0) & " ", N.Texto)
-            Assert.DoesNotContain(" " & Filas(1) & " ", N.Texto)
-            N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Llena(N.Nombre("ddlBusqueda"), CampoBusca).Llena(N.Nombre("txtBusqueda"), ValorBusca).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(" " & Filas(0) & " ", N.Texto)
+        Assert.DoesNotContain(" " & Filas(1) & " ", N.Texto)
+        N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
 
-            N.Evento(Enlace(N, Columna))
-            Assert.Equal("", N.ErrorServidor)
-            Dim Primero As List(Of String) = Orden(N, Filas)
-            N.Evento(Enlace(N, Columna))
-            Dim Segundo As List(Of String) = Orden(N, Filas)
-            Primero.Reverse()
-            Assert.Equal(Primero, Segundo)
-            Assert.True(Segundo(0) = Filas(0) OrElse Segundo(0) = Filas(Filas.Length - 1), "No ordena por " & Columna)
+        N.Evento(Enlace(N, Columna))
+        Assert.Equal("", N.ErrorServidor)
+        Dim Primero As List(Of String) = Orden(N, Filas)
+        N.Evento(Enlace(N, Columna))
+        Dim Segundo As List(Of String) = Orden(N, Filas)
+        Primero.Reverse()
+        Assert.Equal(Primero, Segundo)
+        Assert.True(Segundo(0) = Filas(0) OrElse Segundo(0) = Filas(Filas.Length - 1), "No ordena por " & Columna)
 
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("Registros: 10", N.Texto)
-            Dim Pagina1 As Integer = Filas.Count(Function(F) N.Texto.Contains(" " & F & " "))
-            Assert.True(Pagina1 <= 10)
-            N.Evento(Enlace(N, "&gt;"))
-            Assert.Equal("", N.ErrorServidor)
-            Dim Pagina2 As Integer = Filas.Count(Function(F) N.Texto.Contains(" " & F & " "))
-            Assert.Equal(Filas.Length, Pagina1 + Pagina2)
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Registros: 10", N.Texto)
+        Dim Pagina1 As Integer = Filas.Count(Function(F) N.Texto.Contains(" " & F & " "))
+        Assert.True(Pagina1 <= 10)
+        N.Evento(Enlace(N, "&gt;"))
+        Assert.Equal("", N.ErrorServidor)
+        Dim Pagina2 As Integer = Filas.Count(Function(F) N.Texto.Contains(" " & F & " "))
+        Assert.Equal(Filas.Length, Pagina1 + Pagina2)
     End Sub
 
     ' The value the page shows in its text box Id.
@@ -104,16 +110,17 @@ Public Class CatalogosEquipoTests
     Public Sub VolumenSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
         Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899"
+        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899; " & SinUsuario
         DB.EjecutaQuery(Limpia)
         Try
+            DB.EjecutaQuery(ConUsuario)
             Dim Filas As New List(Of String)
             For I As Integer = 0 To 11
                 DB.EjecutaQuery("Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (" & (7800 + I) & ", 1.5, 2, 3, 9)")
                 Filas.Add(CStr(7800 + I))
             Next
             RecorreLista("men_IndexCatalogo", "Volumen", "IDVolumen", "7800", "IDVolumen", Filas.ToArray())
-            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery("Delete From Volumen Where IDVolumen Between 7800 And 7899")
 
             Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Volumen")
             Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=0")
@@ -146,10 +153,11 @@ Public Class CatalogosEquipoTests
     Public Sub VolumenSinMedidaOConLlaveRepetidaNoSeGuarda()
         If EnOtroDominio() Then Return
         Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899"
+        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899; " & SinUsuario
         DB.EjecutaQuery(Limpia)
         Try
-            Dim N As Navegador = Navegador.Firmado()
+            DB.EjecutaQuery(ConUsuario)
+            Dim N As Navegador = Firmado()
             N.Abre("/LORSANIX/Catalogos/Volumen_ABC.aspx?IDVolumen=0")
             N.Llena(N.Nombre("txtID"), "7851").Llena(N.Nombre("txtAltura"), "2").Llena(N.Nombre("txtProfundidad"), "3")
             N.Llena(N.Nombre("txtVolumen"), "6").Clic(N.Nombre("cmdAceptar"))
@@ -163,6 +171,145 @@ Public Class CatalogosEquipoTests
             Assert.Equal("", N.ErrorServidor)
             Assert.NotEqual("", MensajeError(N))
             Assert.Equal("1", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7852"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+    ' CAT-24: equipment types from the equipment menu: listed, searched by name, sorted and paged; one
+    ' added on TipoEquipo_ABC with its capacity type picked from the list, edited and deleted.
+    <Fact>
+    Public Sub TipoEquipoSeListaAgregaModificaYBorra()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
+            Dim Filas As New List(Of String)
+            For I As Integer = 0 To 11
+                DB.EjecutaQuery("Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (" & (7800 + I) & ", 7899, 'Q8T" & I.ToString("00") & "', 'NO')")
+                Filas.Add(CStr(7800 + I))
+            Next
+            RecorreLista("men_IndexEquipo", "TipoEquipo", "Nombre", "Q8T00", "IDTipoEquipo", Filas.ToArray())
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899")
+
+            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "TipoEquipo")
+            Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=0")
+            Assert.Contains(">Capacidad Q8</option>", N.Html)
+            N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Montacargas Q8")
+            N.Llena(N.Nombre("txtMaximoTarimas"), "2").Llena(N.Nombre("ddlSurtePaquetes"), "SI").Llena(N.Nombre("txtPaquetesPorViaje"), "8").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("Montacargas Q8|SI|8|7899", DB.ObtienePrimerDato("Select Concat(Nombre, '|', SurtePaquetes, '|', PaquetesPorViaje, '|', IDTipoCapacidadEquipo) From TipoEquipo Where IDTipoEquipo = 7850"))
+
+            N = DesdeMenu("men_IndexEquipo", "TipoEquipo")
+            Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850")
+            Assert.Equal("Montacargas Q8", Campo(N, "txtNombre"))
+            N.Llena(N.Nombre("txtNombre"), "Patín Q8").Llena(N.Nombre("txtMaximoTarimas"), "1").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("Catalogos/TipoEquipo.aspx", N.Pagina)
+            Assert.Equal("Patín Q8|1", DB.ObtienePrimerDato("Select Concat(Nombre, '|', MaximoTarimas) From TipoEquipo Where IDTipoEquipo = 7850"))
+
+            Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850")
+            N.Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("Catalogos/TipoEquipo.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From TipoEquipo Where IDTipoEquipo = 7850"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-24: a type whose key is taken is refused by the database and the stored one keeps its name.
+    <Fact>
+    Public Sub TipoEquipoConLlaveRepetidaNoSeGuarda()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
+                " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7851, 7899, 'Original Q8', 'NO')")
+            Dim N As Navegador = Firmado()
+            N.Abre("/LORSANIX/Catalogos/TipoEquipo_ABC.aspx?IDTipoEquipo=0")
+            N.Llena(N.Nombre("txtID"), "7851").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Otro Q8").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.NotEqual("", MensajeError(N))
+            Assert.Equal("Original Q8", DB.ObtienePrimerDato("Select Nombre From TipoEquipo Where IDTipoEquipo = 7851"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-23: equipment from the equipment menu: listed, searched by name, sorted and paged; a lift
+    ' truck added on Equipo_ABC with its type, state and dates, edited from its row and deleted.
+    <Fact>
+    Public Sub EquipoSeListaAgregaModificaYBorra()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From Equipo Where IDEquipo Between 7800 And 7899; Delete From TipoEquipo Where IDTipoEquipo = 7898; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
+                " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7898, 7899, 'Montacargas Q8', 'NO')")
+            Dim Filas As New List(Of String)
+            For I As Integer = 0 To 11
+                DB.EjecutaQuery("Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (" & (7800 + I) & ", 7898, 1, 'Q8E" & I.ToString("00") & "', 1)")
+                Filas.Add(CStr(7800 + I))
+            Next
+            RecorreLista("men_IndexEquipo", "Equipo", "Nombre", "Q8E00", "IDEquipo", Filas.ToArray())
+            DB.EjecutaQuery("Delete From Equipo Where IDEquipo Between 7800 And 7899")
+
+            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipo")
+            Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=0")
+            N.Llena(N.Nombre("txtIDEquipo"), "7850").Llena(N.Nombre("txtIDTipoEquipo"), "7898").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
+            N.Llena(N.Nombre("txtNombre"), "Montacargas Q8 uno").Llena(N.Nombre("txtFechaServicioAnterior"), "10/01/2025")
+            N.Llena(N.Nombre("txtFechaServicioSiguiente"), "10/07/2025").Llena(N.Nombre("txtNumeroSerie"), "SQ8").Llena(N.Nombre("txtNumeroContenedores"), "2")
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("Montacargas Q8 uno|2025-07-10|2", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Date(FechaServicioSiguiente), '|', NumeroContenedores) From Equipo Where IDEquipo = 7850"))
+
+            N = DesdeMenu("men_IndexEquipo", "Equipo")
+            Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=7850")
+            Assert.Equal("Montacargas Q8", Campo(N, "txtNombreTipoEquipo"))
+            Assert.Equal("10/7/2025", Campo(N, "txtFechaServicioSiguiente"))
+            N.Llena(N.Nombre("txtIDEstadoEquipo"), "2").Llena(N.Nombre("txtIDUsuario"), "OPERADOR").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("Catalogos/Equipo.aspx", N.Pagina)
+            Assert.Equal("2|OPERADOR", DB.ObtienePrimerDato("Select Concat(IDEstadoEquipo, '|', IDUsuario) From Equipo Where IDEquipo = 7850"))
+
+            Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=7850")
+            N.Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("Catalogos/Equipo.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = 7850"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-23: a date not in day/month/year form, or a previous service after the next one, is refused
+    ' with its message and nothing is stored.
+    <Fact>
+    Public Sub EquipoConFechasInvalidasNoSeGuarda()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From Equipo Where IDEquipo Between 7800 And 7899; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            For Each Caso As String() In New String()() {
+                    New String() {"31-01-2025", "10/07/2025", "El formato de la fecha de servicio anterior es incorrecto"},
+                    New String() {"10/07/2025", "10/01/2025", "La fecha de servicio anterior debe ser menor o igual a la fecha de servicio siguiente"}}
+                Dim N As Navegador = Firmado()
+                N.Abre("/LORSANIX/Catalogos/Equipo_ABC.aspx?IDEquipo=0")
+                N.Llena(N.Nombre("txtIDEquipo"), "7851").Llena(N.Nombre("txtIDTipoEquipo"), "1").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
+                N.Llena(N.Nombre("txtFechaServicioAnterior"), Caso(0)).Llena(N.Nombre("txtFechaServicioSiguiente"), Caso(1))
+                N.Llena(N.Nombre("txtNumeroContenedores"), "1").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal(Caso(2), MensajeError(N))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = 7851"))
+            Next
         Finally
             DB.EjecutaQuery(Limpia)
         End Try

@@ -9,8 +9,8 @@
     <asp:ImageButton id="Imagebutton1" runat="server" />
     <ul class="menu">
         <li><a href="/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx">Equipment per warehouse-company</a></li>
-        <li><a href="/LORSANIX/Catalogos/Equipo.aspx">Equipment / lift trucks</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoEquipo.aspx">Equipment types</a></li>
+        <li><a href="/LORSANIX/Catalogos/Equipo.aspx">Equipos</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoEquipo.aspx">Tipos de equipo</a></li>
         <li><a href="/LORSANIX/Catalogos/NoAccesoTipoEquipo.aspx">Places an equipment type may not enter</a></li>
         <li><a href="/LORSANIX/Catalogos/EquipoUbicacion.aspx">Equipment to location assignment</a></li>
     </ul>
