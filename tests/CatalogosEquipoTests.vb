@@ -94,6 +94,40 @@ Public Class CatalogosEquipoTests
         Assert.Equal(Filas.Length, Pagina1 + Pagina2)
     End Sub
 
+    ' Twelve rows of the test's own (ids 7800 to 7811) made by Insercion, where {0} is the id and {1}
+    ' its two-digit number; the ids, as the list shows them.
+    Private Shared Function InsertaFilas(ByVal DB As LORSANIX.DBNew_Class, ByVal Insercion As String) As String()
+        Dim Filas As New List(Of String)
+        For I As Integer = 0 To 11
+            DB.EjecutaQuery(String.Format(Insercion, 7800 + I, I.ToString("00")))
+            Filas.Add(CStr(7800 + I))
+        Next
+        Return Filas.ToArray()
+    End Function
+
+    ' Saves the new row the _ABC form N shows: the page stays, with its message.
+    Private Shared Sub Agrega(ByVal N As Navegador)
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Información agregada", N.Html)
+    End Sub
+
+    ' Saves the edit the _ABC form N shows: back on the list page Pagina.
+    Private Shared Sub Modifica(ByVal N As Navegador, ByVal Pagina As String)
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Pagina & ".aspx", N.Pagina)
+    End Sub
+
+    ' From the list page Pagina that N shows, the row's _ABC page (Patron) and its delete: back on the
+    ' list, and Cuenta counts no row.
+    Private Shared Sub Borra(ByVal N As Navegador, ByVal Pagina As String, ByVal Patron As String, ByVal Cuenta As String)
+        Sigue(N, Patron)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal("Catalogos/" & Pagina & ".aspx", N.Pagina)
+        Assert.Equal("0", New LORSANIX.DBNew_Class().ObtienePrimerDato(Cuenta))
+    End Sub
+
     ' The value the page shows in its text box Id.
     Private Shared Function Campo(ByVal N As Navegador, ByVal Id As String) As String
         Return Regex.Match(N.Html, "<input\b[^>]*\bid=""([^""]*_)?" & Id & """[^>]*>").Value.Split({"value="""}, StringSplitOptions.None).Skip(1).DefaultIfEmpty("""").First().Split(""""c)(0)
@@ -114,34 +148,25 @@ Public Class CatalogosEquipoTests
         DB.EjecutaQuery(Limpia)
         Try
             DB.EjecutaQuery(ConUsuario)
-            Dim Filas As New List(Of String)
-            For I As Integer = 0 To 11
-                DB.EjecutaQuery("Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (" & (7800 + I) & ", 1.5, 2, 3, 9)")
-                Filas.Add(CStr(7800 + I))
-            Next
-            RecorreLista("men_IndexCatalogo", "Volumen", "IDVolumen", "7800", "IDVolumen", Filas.ToArray())
+            RecorreLista("men_IndexCatalogo", "Volumen", "IDVolumen", "7800", "IDVolumen", InsertaFilas(DB, "Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values ({0}, 1.5, 2, 3, 9)"))
             DB.EjecutaQuery("Delete From Volumen Where IDVolumen Between 7800 And 7899")
 
             Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Volumen")
             Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=0")
             N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("txtLadoFrontal"), "1.25").Llena(N.Nombre("txtAltura"), "2")
-            N.Llena(N.Nombre("txtProfundidad"), "3").Llena(N.Nombre("txtVolumen"), "7.5").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("Información agregada", N.Html)
+            N.Llena(N.Nombre("txtProfundidad"), "3").Llena(N.Nombre("txtVolumen"), "7.5")
+            Agrega(N)
             Assert.Equal("7.5", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7850"))
 
             N = DesdeMenu("men_IndexCatalogo", "Volumen")
             Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=7850")
             Assert.Equal("1.25", Campo(N, "txtLadoFrontal"))
-            N.Llena(N.Nombre("txtAltura"), "4").Llena(N.Nombre("txtVolumen"), "15").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("Catalogos/Volumen.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtAltura"), "4").Llena(N.Nombre("txtVolumen"), "15")
+            Modifica(N, "Volumen")
             Assert.Equal("15", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7850"))
             Assert.Equal("4", DB.ObtienePrimerDato("Select Altura From Volumen Where IDVolumen = 7850"))
 
-            Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=7850")
-            N.Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/Volumen.aspx", N.Pagina)
-            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Volumen Where IDVolumen = 7850"))
+            Borra(N, "Volumen", "Volumen_ABC\.aspx\?IDVolumen=7850", "Select Count(*) From Volumen Where IDVolumen = 7850")
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -186,34 +211,25 @@ Public Class CatalogosEquipoTests
         Try
             DB.EjecutaQuery(ConUsuario)
             DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
-            Dim Filas As New List(Of String)
-            For I As Integer = 0 To 11
-                DB.EjecutaQuery("Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (" & (7800 + I) & ", 7899, 'Q8T" & I.ToString("00") & "', 'NO')")
-                Filas.Add(CStr(7800 + I))
-            Next
-            RecorreLista("men_IndexEquipo", "TipoEquipo", "Nombre", "Q8T00", "IDTipoEquipo", Filas.ToArray())
+            RecorreLista("men_IndexEquipo", "TipoEquipo", "Nombre", "Q8T00", "IDTipoEquipo", InsertaFilas(DB, "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values ({0}, 7899, 'Q8T{1}', 'NO')"))
             DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899")
 
             Dim N As Navegador = DesdeMenu("men_IndexEquipo", "TipoEquipo")
             Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=0")
             Assert.Contains(">Capacidad Q8</option>", N.Html)
             N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Montacargas Q8")
-            N.Llena(N.Nombre("txtMaximoTarimas"), "2").Llena(N.Nombre("ddlSurtePaquetes"), "SI").Llena(N.Nombre("txtPaquetesPorViaje"), "8").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("Información agregada", N.Html)
+            N.Llena(N.Nombre("txtMaximoTarimas"), "2").Llena(N.Nombre("ddlSurtePaquetes"), "SI").Llena(N.Nombre("txtPaquetesPorViaje"), "8")
+            Agrega(N)
             Assert.Equal("Montacargas Q8|SI|8|7899", DB.ObtienePrimerDato("Select Concat(Nombre, '|', SurtePaquetes, '|', PaquetesPorViaje, '|', IDTipoCapacidadEquipo) From TipoEquipo Where IDTipoEquipo = 7850"))
 
             N = DesdeMenu("men_IndexEquipo", "TipoEquipo")
             Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850")
             Assert.Equal("Montacargas Q8", Campo(N, "txtNombre"))
-            N.Llena(N.Nombre("txtNombre"), "Patín Q8").Llena(N.Nombre("txtMaximoTarimas"), "1").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("Catalogos/TipoEquipo.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtNombre"), "Patín Q8").Llena(N.Nombre("txtMaximoTarimas"), "1")
+            Modifica(N, "TipoEquipo")
             Assert.Equal("Patín Q8|1", DB.ObtienePrimerDato("Select Concat(Nombre, '|', MaximoTarimas) From TipoEquipo Where IDTipoEquipo = 7850"))
 
-            Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850")
-            N.Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/TipoEquipo.aspx", N.Pagina)
-            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From TipoEquipo Where IDTipoEquipo = 7850"))
+            Borra(N, "TipoEquipo", "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850", "Select Count(*) From TipoEquipo Where IDTipoEquipo = 7850")
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -253,12 +269,7 @@ Public Class CatalogosEquipoTests
             DB.EjecutaQuery(ConUsuario)
             DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
                 " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7898, 7899, 'Montacargas Q8', 'NO')")
-            Dim Filas As New List(Of String)
-            For I As Integer = 0 To 11
-                DB.EjecutaQuery("Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (" & (7800 + I) & ", 7898, 1, 'Q8E" & I.ToString("00") & "', 1)")
-                Filas.Add(CStr(7800 + I))
-            Next
-            RecorreLista("men_IndexEquipo", "Equipo", "Nombre", "Q8E00", "IDEquipo", Filas.ToArray())
+            RecorreLista("men_IndexEquipo", "Equipo", "Nombre", "Q8E00", "IDEquipo", InsertaFilas(DB, "Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values ({0}, 7898, 1, 'Q8E{1}', 1)"))
             DB.EjecutaQuery("Delete From Equipo Where IDEquipo Between 7800 And 7899")
 
             Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipo")
@@ -266,23 +277,18 @@ Public Class CatalogosEquipoTests
             N.Llena(N.Nombre("txtIDEquipo"), "7850").Llena(N.Nombre("txtIDTipoEquipo"), "7898").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
             N.Llena(N.Nombre("txtNombre"), "Montacargas Q8 uno").Llena(N.Nombre("txtFechaServicioAnterior"), "10/01/2025")
             N.Llena(N.Nombre("txtFechaServicioSiguiente"), "10/07/2025").Llena(N.Nombre("txtNumeroSerie"), "SQ8").Llena(N.Nombre("txtNumeroContenedores"), "2")
-            N.Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("Información agregada", N.Html)
+            Agrega(N)
             Assert.Equal("Montacargas Q8 uno|2025-07-10|2", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Date(FechaServicioSiguiente), '|', NumeroContenedores) From Equipo Where IDEquipo = 7850"))
 
             N = DesdeMenu("men_IndexEquipo", "Equipo")
             Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=7850")
             Assert.Equal("Montacargas Q8", Campo(N, "txtNombreTipoEquipo"))
             Assert.Equal("10/7/2025", Campo(N, "txtFechaServicioSiguiente"))
-            N.Llena(N.Nombre("txtIDEstadoEquipo"), "2").Llena(N.Nombre("txtIDUsuario"), "OPERADOR").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("Catalogos/Equipo.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDEstadoEquipo"), "2").Llena(N.Nombre("txtIDUsuario"), "OPERADOR")
+            Modifica(N, "Equipo")
             Assert.Equal("2|OPERADOR", DB.ObtienePrimerDato("Select Concat(IDEstadoEquipo, '|', IDUsuario) From Equipo Where IDEquipo = 7850"))
 
-            Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=7850")
-            N.Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/Equipo.aspx", N.Pagina)
-            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = 7850"))
+            Borra(N, "Equipo", "Equipo_ABC\.aspx\?IDEquipo=7850", "Select Count(*) From Equipo Where IDEquipo = 7850")
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -310,6 +316,88 @@ Public Class CatalogosEquipoTests
                 Assert.Equal(Caso(2), MensajeError(N))
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = 7851"))
             Next
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+    ' CAT-25: the places each equipment type may not enter, from the equipment menu: listed with the
+    ' type's and the warehouse's names, searched by type name, sorted and paged (its add/edit page is
+    ' not in the sources).
+    <Fact>
+    Public Sub NoAccesoTipoEquipoSeListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From NoAccesoTipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899;" &
+            " Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; Delete From Pasillo Where IDBodega = 1 And IDNave = 7890;" &
+            " Delete From Sector Where IDBodega = 1 And IDNave = 7890; Delete From Area Where IDBodega = 1 And IDNave = 7890; Delete From Nave Where IDBodega = 1 And IDNave = 7890; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            DB.EjecutaQuery("Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 7890, 'Nave Q8'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7890, 7890, 'Area Q8');" &
+                " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7890, 7890, 7890, 'Sector Q8');" &
+                " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7890, 7890, 7890, 'Q8P', 'Pasillo Q8');" &
+                " Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
+            RecorreLista("men_IndexEquipo", "NoAccesoTipoEquipo", "TipoEquipo", "Q8N00", "IDTipoEquipo", InsertaFilas(DB, "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values ({0}, 7899, 'Q8N{1}', 'NO');" &
+                    " Insert Into NoAccesoTipoEquipo (IDTipoEquipo, IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF) Values ({0}, 1, 7890, 7890, 7890, 'Q8P', 1, 1, 4, 1, 3)"))
+            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "NoAccesoTipoEquipo")
+            Assert.Contains(" 7805 Q8N05 1 Bodega 1 7890 7890 7890 Q8P 1 1 4 1 3 ", N.Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-27: work stations from the catalogue menu: listed, searched by name, sorted and paged; one
+    ' added on Estacion_ABC in warehouse 1, renamed from its row's link and deleted.
+    <Fact>
+    Public Sub EstacionSeListaAgregaModificaYBorra()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From Estacion Where IDEstacion Between 7800 And 7899; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            RecorreLista("men_IndexCatalogo", "Estacion", "Nombre", "Q8S00", "IDEstacion", InsertaFilas(DB, "Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, {0}, 'Q8S{1}')"))
+            DB.EjecutaQuery("Delete From Estacion Where IDEstacion Between 7800 And 7899")
+
+            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Estacion")
+            Sigue(N, "Estacion_ABC\.aspx\?IDBodega=0&IDEstacion=0")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "7850").Llena(N.Nombre("txtNombre"), "Empaque Q8")
+            Agrega(N)
+            Assert.Equal("Empaque Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7850"))
+
+            N = DesdeMenu("men_IndexCatalogo", "Estacion")
+            Sigue(N, "Estacion_ABC\.aspx\?IDBodega=1&IDEstacion=7850")
+            Assert.Equal("Bodega 1", Campo(N, "txtNombreBodega"))
+            N.Llena(N.Nombre("txtNombre"), "Embarque Q8")
+            Modifica(N, "Estacion")
+            Assert.Equal("Embarque Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7850"))
+            Borra(N, "Estacion", "Estacion_ABC\.aspx\?IDBodega=1&IDEstacion=7850", "Select Count(*) From Estacion Where IDEstacion = 7850")
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-27: a station added with no number takes the one after the highest; one whose number is taken
+    ' in the warehouse is refused by the database, the stored one untouched.
+    <Fact>
+    Public Sub EstacionSinNumeroTomaElSiguienteYRepetidaNoSeGuarda()
+        If EnOtroDominio() Then Return
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = "Delete From Estacion Where IDEstacion Between 7800 And 7899; " & SinUsuario
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario)
+            DB.EjecutaQuery("Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, 7860, 'Original Q8')")
+            Dim N As Navegador = Firmado()
+            N.Abre("/LORSANIX/Catalogos/Estacion_ABC.aspx?IDBodega=0&IDEstacion=0")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "").Llena(N.Nombre("txtNombre"), "Siguiente Q8")
+            Agrega(N)
+            Assert.Equal("Siguiente Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7861"))
+
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "7860").Llena(N.Nombre("txtNombre"), "Otra Q8").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.NotEqual("", MensajeError(N))
+            Assert.Equal("Original Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7860"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try

@@ -11,7 +11,7 @@
         <li><a href="/LORSANIX/Catalogos/BodegaCompaniaEquipo.aspx">Equipment per warehouse-company</a></li>
         <li><a href="/LORSANIX/Catalogos/Equipo.aspx">Equipos</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoEquipo.aspx">Tipos de equipo</a></li>
-        <li><a href="/LORSANIX/Catalogos/NoAccesoTipoEquipo.aspx">Places an equipment type may not enter</a></li>
+        <li><a href="/LORSANIX/Catalogos/NoAccesoTipoEquipo.aspx">No acceso por tipo de equipo</a></li>
         <li><a href="/LORSANIX/Catalogos/EquipoUbicacion.aspx">Equipment to location assignment</a></li>
     </ul>
 </form>
