@@ -62,16 +62,11 @@ Public Class CatalogosNaveTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' List, page, search and sort of a list page that shows more than ten rows of the test:
-    ' with paging on, the first page shows ten and the pager leads to the rest; the search on
-    ' Campo = Valor leaves Quedan rows; sorting twice on Columna puts Ultimo before Primero.
+    ' Search, sort and page of a list page that shows more than ten rows of the test: the search on
+    ' Campo = Valor leaves Quedan rows; sorting twice on Columna puts Ultimo before Primero; with
+    ' paging on, the first page shows ten and the pager leads to the rest.
     Private Shared Sub ListaPaginaBuscaYOrdena(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Quedan As Integer,
                                                ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String)
-        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Registros: 10", N.Texto)
-        EnlaceDelGrid(N, "&gt;")
-        Assert.DoesNotContain("Registros: 10", N.Texto)
         N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Registros: " & Quedan, N.Texto)
@@ -79,6 +74,13 @@ Public Class CatalogosNaveTests
         Assert.True(N.Html.IndexOf(Primero) < N.Html.IndexOf(Ultimo), Columna & " ASC")
         EnlaceDelGrid(N, Columna)
         Assert.True(N.Html.IndexOf(Ultimo) < N.Html.IndexOf(Primero), Columna & " DESC")
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Registros: 10", N.Texto)
+        EnlaceDelGrid(N, "&gt;")
+        Assert.DoesNotContain("Registros: 10", N.Texto)
+        ' Paging off again (the page keeps the choice for the user's next visit).
+        N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
     End Sub
 
     ' The list Lista shows the Modificar link to Edita; the link is followed.
