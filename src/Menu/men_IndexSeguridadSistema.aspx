@@ -11,9 +11,9 @@
         <li><a href="/LORSANIX/Catalogos/UsuarioRol.aspx">User roles</a></li>
         <li><a href="/LORSANIX/Catalogos/UsuarioBodegaCompania.aspx">User access to warehouse/company</a></li>
         <li><a href="/LORSANIX/Catalogos/PermisoBodega.aspx">Warehouse permissions per user</a></li>
-        <li><a href="/LORSANIX/Catalogos/PermisoNave.aspx">Building</a></li>
-        <li><a href="/LORSANIX/Catalogos/Permiso.aspx">Role permissions</a></li>
-        <li><a href="/LORSANIX/Catalogos/Modulo.aspx">Menu/permission structure browser</a></li>
+        <li><a href="/LORSANIX/Catalogos/PermisoNave.aspx">Permisos por nave</a></li>
+        <li><a href="/LORSANIX/Catalogos/Permiso.aspx">Permisos a rol</a></li>
+        <li><a href="/LORSANIX/Catalogos/Modulo.aspx">Módulos</a></li>
     </ul>
 </form>
 </body>
