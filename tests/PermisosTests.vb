@@ -1,3 +1,5 @@
+Imports System.Collections.Generic
+Imports System.Linq
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -16,7 +18,11 @@ Public Class PermisosTests
         " Delete From UsuarioRol Where IDUsuario Like 'Q2%';" &
         " Delete From Sesion Where IDUsuario Like 'Q2%';" &
         " Delete From VariablesPC Where IDUsuario Like 'Q2%';" &
-        " Delete From Usuario Where IDUsuario Like 'Q2%'"
+        " Delete From Usuario Where IDUsuario Like 'Q2%';" &
+        " Delete From Permiso Where IDRol Between 7200 And 7299;" &
+        " Delete From Rol Where IDRol Between 7200 And 7299;" &
+        " Delete From ProcesoSubModulo Where IDSistema = 1 And IDModulo = 5 And IDSubModulo Between 7200 And 7299;" &
+        " Delete From SubModulo Where IDSistema = 1 And IDModulo = 5 And IDSubModulo Between 7200 And 7299"
 
     ' Signs in as a role-1 user of the tests' own (Q2USR, ADMIN's password), so that no other
     ' test's sign-in as ADMIN closes this session.
@@ -46,19 +52,51 @@ Public Class PermisosTests
         Return Regex.Match(Etiqueta, "location\.href='([^']*)'").Groups(1).Value
     End Function
 
-    ' The postback target of the grid link (header or pager) whose text is Texto.
-    Private Shared Function Liga(ByVal N As Navegador, ByVal Texto As String) As String
+    ' The postback target of Grid's link (header or pager) whose text is Texto.
+    Private Shared Function Liga(ByVal N As Navegador, ByVal Texto As String, Optional ByVal Grid As String = "DGDatos") As String
         For Each M As Match In Regex.Matches(N.Html, "<a\b[^>]*href=""javascript:__doPostBack\(([^)]*)\)""[^>]*>([^<]*)</a>")
-            If Web.HttpUtility.HtmlDecode(M.Groups(2).Value).Trim() = Texto Then
-                Return Regex.Match(Web.HttpUtility.HtmlDecode(M.Groups(1).Value), "'([^']*)'").Groups(1).Value
-            End If
+            Dim Destino As String = Regex.Match(Web.HttpUtility.HtmlDecode(M.Groups(1).Value), "'([^']*)'").Groups(1).Value
+            If Web.HttpUtility.HtmlDecode(M.Groups(2).Value).Trim() = Texto AndAlso Destino.StartsWith(Grid & "$") Then Return Destino
         Next
         Throw New Xunit.Sdk.XunitException("Sin liga " & Texto & " en " & N.Pagina)
     End Function
 
-    ' Text of the grid rows in order, as shown.
+    ' Where Texto is shown on the page.
     Private Shared Function Posicion(ByVal N As Navegador, ByVal Texto As String) As Integer
         Return N.Texto.IndexOf(Texto)
+    End Function
+
+    ' The HTML of one grid.
+    Private Shared Function Tabla(ByVal N As Navegador, ByVal Grid As String) As String
+        Return Regex.Match(N.Html, "<table\b[^>]*id=""" & Grid & """.*?</table>", RegexOptions.Singleline).Value
+    End Function
+
+    ' The posted name of the check box in the row of Grid whose cells Celda hold Valores.
+    Private Shared Function Casilla(ByVal N As Navegador, ByVal Grid As String, ByVal Celdas As Integer(), ByVal Valores As String()) As String
+        For Each Fila As Match In Regex.Matches(Tabla(N, Grid), "<tr\b.*?</tr>", RegexOptions.Singleline)
+            Dim Textos As New List(Of String)
+            For Each Celda As Match In Regex.Matches(Fila.Value, "<td\b[^>]*>(.*?)</td>", RegexOptions.Singleline)
+                Textos.Add(Regex.Replace(Celda.Groups(1).Value, "<[^>]+>", "").Trim())
+            Next
+            Dim Coincide As Boolean = Textos.Count > Celdas.Max()
+            For i As Integer = 0 To Celdas.Length - 1
+                Coincide = Coincide AndAlso Textos(Celdas(i)) = Valores(i)
+            Next
+            If Coincide Then Return Regex.Match(Fila.Value, "<input\b[^>]*type=""checkbox""[^>]*name=""([^""]*)""|<input\b[^>]*name=""([^""]*)""[^>]*type=""checkbox""").Groups.Cast(Of Group)().Skip(1).First(Function(G) G.Success).Value
+        Next
+        Throw New Xunit.Sdk.XunitException("Sin fila " & String.Join(",", Valores) & " en " & Grid)
+    End Function
+
+    ' Role 7200 of the tests' own, and sub-module 5.7200 (processes 1-3) with its child 5.7201
+    ' (processes 1-2).
+    Private Shared Function PreparaEstructura(ByVal DB As DBNew_Class) As Navegador
+        Dim N As Navegador = Firmado(DB)
+        DB.EjecutaQuery("Insert Into Rol (IDRol, Nombre) Values (7200, 'Rol Q2')")
+        DB.EjecutaQuery("Insert Into SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) Values" &
+                        " (1, 5, 7200, 'Submodulo Q2', Null, Null, Null, 1, 'Submodulo Q2'), (1, 5, 7201, 'Submodulo Q2 hijo', 1, 5, 7200, 1, 'Submodulo Q2 hijo')")
+        DB.EjecutaQuery("Insert Into ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) Values" &
+                        " (1, 1, 5, 7200, 1), (2, 1, 5, 7200, 1), (3, 1, 5, 7200, 1), (1, 1, 5, 7201, 1), (2, 1, 5, 7201, 2)")
+        Return N
     End Function
 
 #Region "SEC-05"
@@ -166,6 +204,92 @@ Public Class PermisosTests
     Public Sub PermisoNaveDuplicadoSeRechaza()
         If EnOtroDominio() Then Return
         SegundoPermisoNaveSeRechaza("Q2ADM", 7200, "showErrorScript('Error'")
+    End Sub
+#End Region
+
+#Region "SEC-06"
+    ' The check box of a process of sub-module 5.7200 in one of the role's grids.
+    Private Shared Function CasillaProceso(ByVal N As Navegador, ByVal Grid As String, ByVal IDProceso As Integer) As String
+        Return Casilla(N, Grid, New Integer() {0, 2, 4}, New String() {"5", "7200", CStr(IDProceso)})
+    End Function
+
+    ' Picks the role on Permiso.aspx (Aceptar loads both lists).
+    Private Shared Function AceptaRol(ByVal N As Navegador, ByVal IDRol As Integer) As Navegador
+        N.Llena(N.Nombre("txtRol"), CStr(IDRol)).Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    Private Shared Function PermisosDelRol(ByVal DB As DBNew_Class) As String
+        Dim Procesos As New List(Of String)
+        For IDProceso As Integer = 1 To 3
+            If DB.ObtienePrimerDato("Select Count(*) From Permiso Where IDRol = 7200 And IDSistema = 1 And IDModulo = 5 And IDSubModulo = 7200 And IDProceso = " & IDProceso) = "1" Then Procesos.Add(CStr(IDProceso))
+        Next
+        Return String.Join(",", Procesos)
+    End Function
+
+    ' SEC-06: from the menu, role 7200 is picked; the available processes are searched by
+    ' sub-module, two are granted, the granted list sorts by process both ways, and one is
+    ' revoked.
+    <Fact>
+    Public Sub PermisosARolSeOtorganOrdenanYRevocan()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            AceptaRol(DesdeElMenu(N, "Permiso.aspx"), 7200)
+            Assert.Contains("value=""Rol Q2""", N.Html)
+            N.Llena(N.Nombre("ddlBusqueda"), "IDSubmodulo").Llena(N.Nombre("txtBusqueda"), "7200").Clic(N.Nombre("cmdFiltro"))
+            Assert.Equal(4, Regex.Matches(Tabla(N, "DGDatos"), "<tr\b").Count)
+            N.Llena(CasillaProceso(N, "DGDatos", 1), "on").Llena(CasillaProceso(N, "DGDatos", 3), "on").Clic(N.Nombre("cmdAgrega"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("1,3", PermisosDelRol(DB))
+            Assert.Contains("Modificacion", Tabla(N, "DGDatos1"))
+            Assert.DoesNotContain("Modificacion", Tabla(N, "DGDatos"))
+
+            N.Evento(Liga(N, "IDProceso", "DGDatos1"))
+            N.Evento(Liga(N, "IDProceso", "DGDatos1"))
+            Dim Otorgados As String = Tabla(N, "DGDatos1")
+            Assert.True(Otorgados.IndexOf("Modificacion") < Otorgados.IndexOf("Consulta"))
+
+            N.Llena(CasillaProceso(N, "DGDatos1", 3), "on").Clic(N.Nombre("cmdElimina"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("1", PermisosDelRol(DB))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Permiso Where IDRol = 1 And IDSubModulo = 7200"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SEC-06: granting or revoking with no process ticked only asks to tick one.
+    <Fact>
+    Public Sub OtorgarSinSeleccionPideUnPermiso()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            AceptaRol(N.Abre("/LORSANIX/Catalogos/Permiso.aspx"), 7200).Clic(N.Nombre("cmdAgrega"))
+            Assert.Contains("Seleccionar al menos un permiso", N.Html)
+            Assert.Equal("", PermisosDelRol(DB))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SEC-06: a role that does not exist is refused and neither list is loaded.
+    <Fact>
+    Public Sub RolInexistenteNoCargaProcesos()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            AceptaRol(N.Abre("/LORSANIX/Catalogos/Permiso.aspx"), 7299)
+            Assert.Contains("showErrorScript('Error'", N.Html)
+            Assert.Equal("", Tabla(N, "DGDatos"))
+            Assert.Equal("", Tabla(N, "DGDatos1"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
     End Sub
 #End Region
 End Class
