@@ -139,8 +139,9 @@ Public Class ProcesoSubModulo_Class
     End Function
     ''' <summary>
     ''' CampoOrdena and TipoOrdena are pasted straight into ORDER BY, so they are checked first. The
-    ''' field must be one identifier, optionally bracketed and optionally qualified once, as in
-    ''' "PSM.IDProceso" or "[P].[Nombre]". The direction must be empty, ASC or DESC in any case.
+    ''' field must be one identifier or a comma-separated list of them, each optionally bracketed
+    ''' and optionally qualified once, as in "PSM.IDProceso" or "PSM.IDSistema, [P].[Nombre]". The
+    ''' direction must be empty, ASC or DESC in any case.
     ''' </summary>
     Private Function _OrdenValido() As Boolean
         ' Joining with "" turns a Nothing value into an empty string before Trim and matching.
@@ -148,7 +149,8 @@ Public Class ProcesoSubModulo_Class
         Dim Tipo As String = Trim("" & TipoOrdena)
         ' An empty field never matches, so an unset CampoOrdena makes every ordered query fail. \z
         ' rather than $ makes a value with a trailing newline fail too.
-        Return Regex.IsMatch(Campo, "^\[?[A-Za-z_][A-Za-z0-9_]*\]?(\.\[?[A-Za-z_][A-Za-z0-9_]*\]?)?\z") _
+        Dim Columna As String = "\[?[A-Za-z_][A-Za-z0-9_]*\]?(\.\[?[A-Za-z_][A-Za-z0-9_]*\]?)?"
+        Return Regex.IsMatch(Campo, "^" & Columna & "(\s*,\s*" & Columna & ")*\z") _
             AndAlso Regex.IsMatch(Tipo, "^(?i:ASC|DESC)?\z")
     End Function
     Private Function _Selecciona() As DataSet
@@ -323,7 +325,7 @@ Public Class ProcesoSubModulo_Class
         End If
         Select Case CampoBusca
             Case "IDProceso"
-                Consulta += " AND SM.IDProceso = " & Val(ValorBusca)
+                Consulta += " AND PSM.IDProceso = " & Val(ValorBusca)
             Case "Proceso"
                 Consulta += " AND P.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDSistema"

@@ -92,7 +92,7 @@ Public Class ProcesoSubmodulo
         pProcesoSubModulo.IDSistema = txtIDSistema.Text
         pProcesoSubModulo.IDModulo = txtIDModulo.Text
         pProcesoSubModulo.IDSubModulo = txtIDSubmodulo.Text
-        DataSet = pProcesoSubModulo.SeleccionaBuscaGeneral()
+        DataSet = pProcesoSubModulo.SeleccionaBuscaGeneral(True)
         If pProcesoSubModulo.Err Then
             DisplayError(Me, pProcesoSubModulo.ErrorStr, False)
         Else

@@ -292,4 +292,88 @@ Public Class PermisosTests
         End Try
     End Sub
 #End Region
+
+#Region "SEC-07"
+    ' The href of the page's link whose address starts with Inicio (HTML-decoded).
+    Private Shared Function Enlace(ByVal N As Navegador, ByVal Inicio As String) As String
+        Return Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""(" & Regex.Escape(Inicio) & "[^""]*)""").Groups(1).Value)
+    End Function
+
+    ' Where Regresar of ProcesoSubmodulo goes: the address kept in txtUrl.
+    Private Shared Function Regreso(ByVal N As Navegador) As String
+        Dim Campo As String = Regex.Match(N.Html, "<input\b[^>]*\bid=""txtUrl""[^>]*>").Value
+        Return Web.HttpUtility.HtmlDecode(Regex.Match(Campo, "\bvalue=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ' SEC-07: from the menu, the modules are searched and sorted by name; the sub-modules list
+    ' finds 5.7200, drills down to its child 5.7201 and on to the child's processes, which sort by
+    ' process; Regresar goes back to the child list.
+    <Fact>
+    Public Sub EstructuraBajaDeModuloAProcesos()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            DesdeElMenu(N, "Modulo.aspx")
+            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Modulo 5").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Registros: 1", N.Texto)
+            N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Evento(Liga(N, "Nombre"))
+            N.Evento(Liga(N, "Nombre"))
+            Assert.True(Posicion(N, "Modulo 8") < Posicion(N, "Modulo 1"))
+
+            N.Abre(Enlace(N, "SubModulo.aspx"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+            Assert.Contains("Registros: 10", N.Texto)
+            Dim Primera As String = Tabla(N, "DGDatos")
+            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(Liga(N, ">"))
+            Assert.Contains("Registros: 10", N.Texto)
+            Assert.NotEqual(Primera, Tabla(N, "DGDatos"))
+            N.Llena(N.Nombre("ddlBusqueda"), "IDSubModulo").Llena(N.Nombre("txtBusqueda"), "7200").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Submodulo Q2", N.Texto)
+            Assert.DoesNotContain("Submodulo Q2 hijo", N.Texto)
+
+            N.Abre(Enlace(N, "SubModuloHijo.aspx?IDSistemaHijo=1&amp;IDModuloHijo=5&amp;IDSubmoduloHijo=7200&amp;"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("value=""Submodulo Q2""", N.Html)
+            Assert.Contains("Submodulo Q2 hijo", N.Texto)
+
+            N.Abre(Enlace(N, "ProcesoSubmodulo.aspx?IDSistema=1&amp;IDModulo=5&amp;IDSubmodulo=7201&amp;"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("value=""Submodulo Q2 hijo""", N.Html)
+            N.Evento(Liga(N, "IDProceso"))
+            N.Evento(Liga(N, "IDProceso"))
+            Assert.True(Posicion(N, "Alta") < Posicion(N, "Consulta"), N.Texto)
+            N.Llena(N.Nombre("ddlBusqueda"), "IDProceso").Llena(N.Nombre("txtBusqueda"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Consulta", Tabla(N, "DGDatos"))
+            Assert.DoesNotContain("Alta", Tabla(N, "DGDatos"))
+
+            N.Abre(Regreso(N))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.StartsWith("Catalogos/SubModuloHijo.aspx?IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1", N.Pagina)
+            Assert.Contains("Submodulo Q2 hijo", N.Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' SEC-07: the processes page keeps only a local return address; one on another site is
+    ' dropped and Regresar keeps only the child list's keys.
+    <Fact>
+    Public Sub RegresoAOtroSitioSeDescarta()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            N.Abre("/LORSANIX/Catalogos/ProcesoSubmodulo.aspx?IDSistema=1&IDModulo=5&IDSubmodulo=7200&Url=http://otro.example/x.aspx" &
+                   "&IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Consulta", Tabla(N, "DGDatos"))
+            Assert.Equal("?IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0", Regreso(N))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+#End Region
 End Class
