@@ -69,17 +69,82 @@ Public Class BusquedasTests
         Assert.Empty(Filas(N))
     End Sub
 
+    ' COM-02: the documents-at-dock page opens the dock look-up on the trucks' (occupied) unloading
+    ' docks of its warehouse, the radio list turns it to the free ones; the free-dock look-ups by
+    ' transport type and without it list only the docks of that use and state; the yard-bay
+    ' look-ups page the bays of the warehouse chosen; each row hands back its keys.
+    <Fact>
+    Public Sub AndenYCajonListanLosLibresYDevuelvenElElegido()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Anden Where IDBodega = 1 And IDAnden Between 7301 And 7303;" &
+            " Delete From BodegaCompaniaAnden Where IDBodega = 1 And IDAnden Between 7301 And 7303;" &
+            " Delete From TipoTransporteAnden Where IDBodega = 1 And IDAnden Between 7301 And 7303;" &
+            " Delete From Cajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From BodegaCompaniaCajon Where IDBodega = 1 And IDAreaCajon = 7301;" &
+            " Delete From TipoTransporteCajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From LadoCajon Where IDBodega = 1 And IDAreaCajon = 7301;" &
+            " Delete From PasilloCajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From AreaCajon Where IDBodega = 1 And IDAreaCajon = 7301"
+        DB.EjecutaQuery(Limpia)
+        Try
+            ' Dock 7301 free for unloading, 7302 occupied for unloading, 7303 free for loading.
+            DB.EjecutaQuery("Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre) Values" &
+                " (1, 7301, 4, 1, 1, 1, 'Q3 Anden Libre'), (1, 7302, 4, 2, 1, 1, 'Q3 Anden Ocupado'), (1, 7303, 4, 1, 2, 1, 'Q3 Anden Carga');" &
+                " Insert Into BodegaCompaniaAnden (IDBodega, IDCompania, IDAnden) Values (1, 1, 7301), (1, 1, 7302), (1, 1, 7303);" &
+                " Insert Into TipoTransporteAnden (IDTipoTransporte, IDBodega, IDAnden) Values (1, 1, 7301), (1, 1, 7302), (1, 1, 7303);" &
+                " Insert Into AreaCajon (IDBodega, IDAreaCajon, Nombre) Values (1, 7301, 'Q3 Patio');" &
+                " Insert Into PasilloCajon (IDBodega, IDAreaCajon, IDPasilloCajon, Nombre) Values (1, 7301, 'Q3P', 'Q3 Pasillo');" &
+                " Insert Into LadoCajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon) Values (1, 7301, 'Q3P', 1)")
+            For I As Integer = 1 To 11
+                DB.EjecutaQuery("Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, IDEstadoCajon, IDBloqueo) Values (1, 7301, 'Q3P', 1, " & I & ", 1, 1)")
+                If I <= 10 Then
+                    DB.EjecutaQuery("Insert Into BodegaCompaniaCajon (IDBodega, IDCompania, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (1, 1, 7301, 'Q3P', 1, " & I & ");" &
+                        " Insert Into TipoTransporteCajon (IDTipoTransporte, IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (1, 1, 7301, 'Q3P', 1, " & I & ")")
+                End If
+            Next
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Entradas/ent_DoctosEntEnAnden.aspx")
+            Dim Url As String = UrlDelBoton(N, "cmdAnden", "txtIDBodega", "1")
+            Assert.Equal("/LORSANIX/Catalogos/comm_AndenSP.aspx?BodegaID=1&EstadoAndenID=2&UsoAndenID=1", Url)
+            N.Abre(Url)
+            Assert.Contains("7302|Q3 Anden Ocupado", Filas(N))
+            Assert.DoesNotContain("7301|Q3 Anden Libre", Filas(N))
+            N.Llena(N.Nombre("rdblConsulta"), "1").Evento(N.Nombre("rdblConsulta") & "$0")
+            Assert.Contains("7301|Q3 Anden Libre", Filas(N))
+            Assert.DoesNotContain("7302|Q3 Anden Ocupado", Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_Anden.aspx?BodegaID=1&TipoTransporteID=1&UsoAndenID=1")
+            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"7301|Q3 Anden Libre"}, Filas(N))
+            N.Abre("/LORSANIX/Catalogos/comm_AndenSTT.aspx?BodegaID=1&EstadoAndenID=1&UsoAndenID=2")
+            Assert.Contains("7303|Q3 Anden Carga", Filas(N))
+            Assert.DoesNotContain("7301|Q3 Anden Libre", Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_Cajon.aspx?IDBodega=1")
+            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|1", Filas(N))
+            Enlace(N, ">")
+            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|11", Filas(N))
+            ' The free bays for a transport type are those of the company linked to that type (1 to 10).
+            N.Abre("/LORSANIX/Catalogos/comm_CajonCTT.aspx?IDBodega=1&IDTipoTransporte=1")
+            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|10", Filas(N))
+            Assert.DoesNotContain("7301|Q3 Patio|Q3P|Q3 Pasillo|1|11", Filas(N))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' The address a caller's button opens: the first argument of its window.open, with the values
-    ' its fields hold in the page shown (document.Form1.<campo>.value).
-    Private Shared Function UrlDelBoton(ByVal N As Navegador, ByVal Boton As String) As String
+    ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
+    ' else those of the page shown.
+    Private Shared Function UrlDelBoton(ByVal N As Navegador, ByVal Boton As String, ByVal ParamArray Tecleado As String()) As String
         Dim Etiqueta As Match = Regex.Match(N.Html, "<input\b[^>]*\bid=""" & Boton & """[^>]*>")
-        Assert.True(Etiqueta.Success, Boton & " no está en la página")
+        Assert.True(Etiqueta.Success, Boton & " no está en la página " & N.Estado & " " & Left(N.ErrorServidor & N.Html, 3000))
         Dim Clic As String = HttpUtility.HtmlDecode(Regex.Match(Etiqueta.Value, "onclick=""([^""]*)""").Groups(1).Value)
         Dim Argumento As String = Regex.Match(Clic, "window\.open\((.*?),\s*'[^']*',\s*'[^']*'\)").Groups(1).Value
         Dim Url As String = ""
         For Each Parte As Match In Regex.Matches(Argumento, "'([^']*)'|document\.Form1\.(\w+)\.value")
             If Parte.Groups(1).Success Then
                 Url &= Parte.Groups(1).Value
+            ElseIf Array.IndexOf(Tecleado, Parte.Groups(2).Value) >= 0 Then
+                Url &= Tecleado(Array.IndexOf(Tecleado, Parte.Groups(2).Value) + 1)
             Else
                 Dim Campo As Match = Regex.Match(N.Html, "<input\b[^>]*\bname=""" & Parte.Groups(2).Value & """[^>]*>")
                 Url &= HttpUtility.HtmlDecode(Regex.Match(Campo.Value, "value=""([^""]*)""").Groups(1).Value)

@@ -1,18 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.comm_EntidadIDNom" %>
 <html>
 <head><title>Selección</title>
-<script type="text/javascript">
-// Hands the chosen row back to the page that opened this window: its txtID<Entidad> field
-// (and txtNombre<Entidad> where it has one), then closes.
-function Selecciona(id, nombre) {
-    var Entidad = document.getElementById('txtNombreTabla').value;
-    var f = window.opener.document.Form1;
-    if (f['txtID' + Entidad]) f['txtID' + Entidad].value = id;
-    if (f['txtNombre' + Entidad]) f['txtNombre' + Entidad].value = nombre;
-    window.close();
-    return false;
-}
-</script>
+<script type="text/javascript" src="/LORSANIX/Catalogos/comm_Selecciona.js"></script>
 </head>
 <body>
 <form id="Form1" runat="server">
@@ -37,5 +26,6 @@ function Selecciona(id, nombre) {
         </Columns>
     </asp:DataGrid>
 </form>
+<script type="text/javascript">var Entidad = document.getElementById('txtNombreTabla').value; var Campos = ['txtID' + Entidad, 'txtNombre' + Entidad];</script>
 </body>
 </html>

@@ -12,7 +12,7 @@
     <asp:TextBox id="txtNombreBodega" runat="server" />
     <asp:TextBox id="txtNombreAnden" runat="server" />
     <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
-    <input type="submit" value="cmdAnden" id="cmdAnden" runat="server" />
+    <input type="button" value="Anden" id="cmdAnden" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_AndenSP.aspx?BodegaID=' + document.Form1.txtIDBodega.value + '&EstadoAndenID=2&UsoAndenID=1', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
         <Columns>
             <asp:BoundColumn DataField="IDDocumentoIngreso" HeaderText="Documento" SortExpression="IDDocumentoIngreso" />
