@@ -131,6 +131,45 @@ Public Class BusquedasTests
         End Try
     End Sub
 
+    ' COM-03: the cyclic-count closing page opens the location look-up on its warehouse; choosing
+    ' the test building narrows the lists below it and the grid to its locations, which page; the
+    ' row hands back the location and its coordinates.
+    <Fact>
+    Public Sub UbicacionDatosFiltraPorJerarquiaYDevuelveLaUbicacion()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Ubicacion Where IDBodega = 1 And IDNave = 7301; Delete From Lado Where IDBodega = 1 And IDNave = 7301;" &
+            " Delete From Pasillo Where IDBodega = 1 And IDNave = 7301; Delete From Sector Where IDBodega = 1 And IDNave = 7301;" &
+            " Delete From Area Where IDBodega = 1 And IDNave = 7301; Delete From Nave Where IDBodega = 1 And IDNave = 7301;" &
+            " Delete From Volumen Where IDVolumen = 7301; Delete From GrupoUbicacion Where IDGrupoUbicacion = 7301"
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery("Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 7301, 'Q3 Nave');" &
+                " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7301, 1, 'Q3 Area');" &
+                " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7301, 1, 1, 'Q3 Sector');" &
+                " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7301, 1, 1, 'Q3P', 'Q3 Pasillo');" &
+                " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 7301, 1, 1, 'Q3P', 1);" &
+                " Insert Into Volumen (IDVolumen, Volumen) Values (7301, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (7301, 'Q3 Grupo')")
+            For I As Integer = 1 To 11
+                DB.EjecutaQuery("Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                    " Values (1, " & (7300 + I) & ", 7301, 1, 1, 'Q3P', 1, 1, 7301, 7301, 1, 1, 1, " & I & ", 2, 10, 'Q3-" & I & "')")
+            Next
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx?IDBodega=1&IDTipoIngreso=1&IDOrigen=Q3")
+            Dim Url As String = UrlDelBoton(N, "cmdUbicacion")
+            Assert.Equal("/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=1&IDNave=&IDArea=&IDSector=&IDPasillo=&IDLado=", Url)
+            N.Abre(Url)
+            N.Llena(N.Nombre("ddlNave"), "7301").Evento(N.Nombre("ddlNave"))
+            Assert.Contains("<option selected=""selected"" value=""Q3P"">", N.Html)
+            Assert.Equal(10, Filas(N).Count)
+            Assert.Equal("7301|7301|1|1|Q3P|1|1|2|10", Filas(N)(0))
+            Enlace(N, ">")
+            Assert.Equal({"7311|7301|1|1|Q3P|1|11|2|10"}, Filas(N))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' The address a caller's button opens: the first argument of its window.open, with the values
     ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
     ' else those of the page shown.

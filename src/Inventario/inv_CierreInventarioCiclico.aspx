@@ -46,7 +46,7 @@
     <input type="submit" value="cmdSector" id="cmdSector" runat="server" />
     <input type="submit" value="cmdPasillo" id="cmdPasillo" runat="server" />
     <input type="submit" value="cmdLado" id="cmdLado" runat="server" />
-    <input type="submit" value="cmdUbicacion" id="cmdUbicacion" runat="server" />
+    <input type="button" value="Ubicación" id="cmdUbicacion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=' + document.Form1.txtIDBodega.value + '&IDNave=' + document.Form1.txtIDNave.value + '&IDArea=' + document.Form1.txtIDArea.value + '&IDSector=' + document.Form1.txtIDSector.value + '&IDPasillo=' + document.Form1.txtIDPasillo.value + '&IDLado=' + document.Form1.txtIDLado.value, 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
     <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
     <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
