@@ -170,6 +170,80 @@ Public Class BusquedasTests
         End Try
     End Sub
 
+    ' COM-04: the pallet-exit page opens the product look-up (searched by name, paged, sorted) and
+    ' the quality-state one; the product page opens the product-unit one; the pallet-build look-up
+    ' of a product and the volume look-up; each row hands back its key (and name).
+    <Fact>
+    Public Sub ProductoYSusCatalogosBuscanYDevuelvenElElegido()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Armado Where IDArmado Between 7301 And 7302; Delete From Producto Where IDCompania = 1 And IDProducto Like 'Q3P%';" &
+            " Delete From TipoProducto Where IDTipoProducto = 7301; Delete From LineaVenta Where IDLineaVenta = 7301;" &
+            " Delete From UnidadProducto Where IDUnidadProducto = 'Q3U'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 7301;" &
+            " Delete From Caducidad Where IDCaducidad = 7301; Delete From Volumen Where IDVolumen = 7301"
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (7301, 'Q3 Tipo'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (7301, 'Q3 Linea');" &
+                " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('Q3U', 'PZA', 'PZA', 1, 1);" &
+                " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (7301, 'Q3 Definicion'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (7301, 0, 0);" &
+                " Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (7301, 1, 2, 3, 6);" &
+                " Insert Into Armado (IDArmado, IDCompania, IDProducto, IDUnidadTiempo, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (7301, 1, 'Q3P01', 1, 10, 1, 2), (7302, 1, 'Q3P01', 1, 20, 1, 4)")
+            For I As Integer = 1 To 11
+                DB.EjecutaQuery("Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion)" &
+                    " Values (1, 'Q3P" & I.ToString("00") & "', 'Q3 Producto " & I.ToString("00") & "', 7301, 7301, 'Q3U', 7301, 7301, 1)")
+            Next
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx")
+            Dim Calidad As String = UrlDelBoton(N, "cmdEdoCalidad")
+            N.Abre(UrlDelBoton(N, "cmdProducto"))
+            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3 Producto").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal(10, Filas(N).Count)
+            Assert.Equal("Q3P01|Q3 Producto 01", Filas(N)(0))
+            Enlace(N, ">")
+            Assert.Equal({"Q3P11|Q3 Producto 11"}, Filas(N))
+            Enlace(N, "Nombre")
+            Enlace(N, "Nombre")
+            Assert.Equal({"Q3P01|Q3 Producto 01"}, Filas(N))
+
+            N.Abre(Calidad)
+            ' The class's search reads no filter: the text typed leaves every state listed.
+            N.Llena(N.Nombre("txtEstadoCalidad"), "Q").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Q|Cuarentena", Filas(N))
+            Assert.Contains("A|Aprobado", Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/Producto_ABC.aspx?IDCompania=0&IDProducto=0")
+            N.Abre(UrlDelBoton(N, "cmdUnidad"))
+            N.Llena(N.Nombre("ddlBusqueda"), "IDUnidadProducto").Llena(N.Nombre("txtBusqueda"), "Q3U").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"Q3U"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_Armado.aspx?CompaniaID=1&CompaniaDesc=Compania%201&ProductoID=Q3P01&ProductoDesc=Q3%20Producto%2001")
+            Assert.Contains("Q3 Producto 01", N.Texto)
+            Assert.Equal({"7302", "7301"}, Filas(N))
+            N.Abre("/LORSANIX/Catalogos/comm_Volumen.aspx")
+            N.Llena(N.Nombre("ddlBusqueda"), "IDVolumen").Llena(N.Nombre("txtBusqueda"), "7301").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"7301|6"}, Filas(N))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' COM-02, COM-04: a dock look-up opened without its warehouse lists no dock (the missing key reads
+    ' as warehouse 0); a pallet-build look-up opened without its company stops with the error page; a
+    ' product search that matches nothing leaves the grid empty.
+    <Fact>
+    Public Sub BusquedasSinLlaveOSinCoincidencias()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Catalogos/comm_Anden.aspx?UsoAndenID=1")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Empty(Filas(N))
+        N.Abre("/LORSANIX/Catalogos/comm_Armado.aspx?ProductoID=Q3P01")
+        Assert.Contains("InvalidCastException", N.ErrorServidor)
+        N.Abre("/LORSANIX/Catalogos/comm_Producto.aspx")
+        N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3 Ninguno").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Empty(Filas(N))
+    End Sub
+
     ' The address a caller's button opens: the first argument of its window.open, with the values
     ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
     ' else those of the page shown.

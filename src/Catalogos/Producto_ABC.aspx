@@ -30,7 +30,7 @@
     <asp:TextBox id="txtIDCaducidad" runat="server" />
     <asp:TextBox id="txtDiasReanalisis" runat="server" />
     <asp:TextBox id="txtDiasCaducidad" runat="server" />
-    <input type="submit" value="cmdUnidad" id="cmdUnidad" runat="server" />
+    <input type="button" value="Unidad" id="cmdUnidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_UnidadProducto.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <input type="submit" value="cmdCaducidad" id="cmdCaducidad" runat="server" />
     <asp:TextBox id="txtIDRotacionABC" runat="server" />
     <asp:TextBox id="txtNombreRotacionABC" runat="server" />

@@ -41,7 +41,7 @@
     <input type="button" value="..." id="cmdConjunto" runat="server" />
     <asp:TextBox id="txtNombreProducto" runat="server" />
     <asp:TextBox id="txtIDProducto" runat="server" />
-    <input type="button" value="..." id="cmdProducto" runat="server" />
+    <input type="button" value="..." id="cmdProducto" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Producto.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtIDContenedor" runat="server" />
     <input type="button" value="..." id="cmdContenedor" runat="server" />
     <asp:TextBox id="txtIDUbicacion" runat="server" />
@@ -54,7 +54,7 @@
     <input type="button" value="..." id="cmdDocumentoReferencia" runat="server" />
     <asp:TextBox id="txtNombreEdoCalidad" runat="server" />
     <asp:TextBox id="txtIDEdoCalidad" runat="server" />
-    <input type="button" value="..." id="cmdEdoCalidad" runat="server" />
+    <input type="button" value="..." id="cmdEdoCalidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EstadoCalidad.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombreDestinoSalida" runat="server" />
     <asp:TextBox id="txtIDDestinoSalida" runat="server" />
     <input type="button" value="..." id="cmdDestinoSalida" runat="server" />
