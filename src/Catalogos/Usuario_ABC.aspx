@@ -1,34 +1,32 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.Usuario_ABC" %>
 <html>
-<head><title>Usuario_ABC</title></head>
+<head><title>Usuario</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtNombre" runat="server" />
-    <asp:TextBox id="txtCorreoElectronico" runat="server" />
-    <asp:TextBox id="txtObservacion" runat="server" />
     <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="cmdBorrar" id="cmdBorrar" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <asp:TextBox id="txtIDUsuario" runat="server" />
-    <asp:TextBox id="txtIDEstadoUsuario" runat="server" />
-    <asp:TextBox id="txtApellidoPaterno" runat="server" />
-    <asp:TextBox id="txtIDTipoUsuario" runat="server" />
-    <asp:TextBox id="txtNombreEstado" runat="server" />
-    <asp:TextBox id="txtNombreTipo" runat="server" />
-    <asp:TextBox id="txtCURP" runat="server" />
-    <asp:TextBox id="txtApellidoMaterno" runat="server" />
-    <asp:TextBox id="txtFechaNacimiento" runat="server" />
-    <asp:TextBox id="txtRFC" runat="server" />
-    <asp:TextBox id="txtFechaCaducidad" runat="server" />
-    <input type="submit" value="cmdFechaCaducidad" id="cmdFechaCaducidad" runat="server" />
-    <input type="submit" value="cmdFechaNacimiento" id="cmdFechaNacimiento" runat="server" />
-    <asp:DropDownList id="ddlSexo" runat="server" />
-    <input type="submit" value="cmdEstado" id="cmdEstado" runat="server" />
-    <input type="submit" value="cmdTipo" id="cmdTipo" runat="server" />
-    <asp:TextBox id="txtIDEdoUsuario" runat="server" />
-    <asp:CheckBox id="chkUsuarioBodegaCompania" runat="server" AutoPostBack="True" />
+    Usuario <asp:TextBox id="txtIDUsuario" runat="server" />
+    Estado <asp:TextBox id="txtIDEstadoUsuario" runat="server" /> <asp:TextBox id="txtNombreEstado" runat="server" />
+    <input type="button" value="..." id="cmdEstado" runat="server" onclick="window.open('comm_EntidadIDNom.aspx?Entidad=EstadoUsuario')" />
+    <asp:TextBox id="txtIDEdoUsuario" runat="server" style="display:none" />
+    Tipo <asp:TextBox id="txtIDTipoUsuario" runat="server" /> <asp:TextBox id="txtNombreTipo" runat="server" />
+    <input type="button" value="..." id="cmdTipo" runat="server" onclick="window.open('comm_EntidadIDNom.aspx?Entidad=TipoUsuario')" />
+    Fecha Caducidad <asp:TextBox id="txtFechaCaducidad" runat="server" />
+    <input type="button" value="Fecha Caducidad" id="cmdFechaCaducidad" runat="server" />
+    Nombre <asp:TextBox id="txtNombre" runat="server" />
+    Apellido Paterno <asp:TextBox id="txtApellidoPaterno" runat="server" />
+    Apellido Materno <asp:TextBox id="txtApellidoMaterno" runat="server" />
+    Sexo <asp:DropDownList id="ddlSexo" runat="server" />
+    Fecha Nacimiento <asp:TextBox id="txtFechaNacimiento" runat="server" />
+    <input type="button" value="Fecha Nacimiento" id="cmdFechaNacimiento" runat="server" />
+    RFC <asp:TextBox id="txtRFC" runat="server" />
+    CURP <asp:TextBox id="txtCURP" runat="server" />
+    Correo Electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
+    Observación <asp:TextBox id="txtObservacion" runat="server" />
+    <asp:CheckBox id="chkUsuarioBodegaCompania" runat="server" Text="Usuario Bodega Compañía" AutoPostBack="True" Enabled="False" />
+    <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='Usuario.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='Usuario.aspx'" />
 </form>
 </body>
 </html>

@@ -7,10 +7,10 @@
     <asp:ImageButton id="ImgRegresar" runat="server" />
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Catalogos/Usuario.aspx">Users</a></li>
-        <li><a href="/LORSANIX/Catalogos/UsuarioRol.aspx">User roles</a></li>
-        <li><a href="/LORSANIX/Catalogos/UsuarioBodegaCompania.aspx">User access to warehouse/company</a></li>
-        <li><a href="/LORSANIX/Catalogos/PermisoBodega.aspx">Warehouse permissions per user</a></li>
+        <li><a href="/LORSANIX/Catalogos/Usuario.aspx">Usuarios</a></li>
+        <li><a href="/LORSANIX/Catalogos/UsuarioRol.aspx">Roles de usuario</a></li>
+        <li><a href="/LORSANIX/Catalogos/UsuarioBodegaCompania.aspx">Usuario Bodega Compañía</a></li>
+        <li><a href="/LORSANIX/Catalogos/PermisoBodega.aspx">Permisos de bodega</a></li>
         <li><a href="/LORSANIX/Catalogos/PermisoNave.aspx">Building</a></li>
         <li><a href="/LORSANIX/Catalogos/Permiso.aspx">Role permissions</a></li>
         <li><a href="/LORSANIX/Catalogos/Modulo.aspx">Menu/permission structure browser</a></li>
