@@ -412,9 +412,8 @@ Public Class UsuarioRol_Class
     End Function
 
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
-        ' Only these four fields are offered, although _SeleccionaBusca also accepts both
-        ' surnames.
-        _ComboBusqueda("IDUsuario, NombreUsuario, IDRol, NombreRol", ddlBusqueda)
+        ' In the order of TipoBusqueda: the page maps the chosen position through ComboSeleccion.
+        _ComboBusqueda("IDUsuario, NombreUsuario, ApellidoPaterno, ApellidoMaterno, IDRol, NombreRol", ddlBusqueda)
     End Sub
 
     Public Function ComboSeleccion(ByVal Seleccion As Integer) As String

@@ -79,7 +79,7 @@ Public Class SeguridadTests
             N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
             Assert.Contains("Registros: 10", N.Texto)
             N.Evento(Enlace(N, "2"))
-            Assert.Contains("Registros: 1", N.Texto)
+            Assert.Contains("Registros: 1 ", N.Texto)
             SigueLiga(N, "Usuario_ABC.aspx?IDUsuario=Q1U11")
             Assert.Contains("value=""Usuario Q1 11""", N.Html)
             N.Llena(N.Nombre("txtNombre"), "Usuario Q1 cambiado").Clic(N.Nombre("cmdAceptar"))
@@ -174,6 +174,87 @@ Public Class SeguridadTests
             Assert.Equal("True", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable = '/LORSANIX/Catalogos/Usuario_ABC.aspx.URLDestino'"))
             N.Abre("/LORSANIX/Catalogos/Usuario_ABC.aspx?IDUsuario=0")
             Assert.Matches("<input[^>]*id=""chkUsuarioBodegaCompania""[^>]*checked", N.Html)
+        Finally
+            Limpia(DB)
+        End Try
+    End Sub
+
+    ' A role of the tests (ids 7100-7199).
+    Private Shared Sub RolDePrueba(ByVal DB As DBNew_Class, ByVal IDRol As Integer)
+        DB.EjecutaQuery("Insert Into Rol (IDRol, Nombre) Values (" & IDRol & ", 'Rol Q1 " & IDRol & "')")
+    End Sub
+
+    ' Adds the role IDRol to the user through UsuarioRol_ABC.
+    Private Shared Sub AgregaRol(ByVal N As Navegador, ByVal IDUsuario As String, ByVal IDRol As Integer)
+        N.Abre("/LORSANIX/Catalogos/UsuarioRol_ABC.aspx?IDUsuario=0&IDRol=0")
+        N.Llena(N.Nombre("txtIDUsuario"), IDUsuario).Llena(N.Nombre("txtIDRol"), CStr(IDRol)).Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' SEC-02: from the security menu the user-role list searches (by user and by role), sorts and
+    ' pages; a role added on its page shows in the list, opens from it and is deleted there.
+    <Fact>
+    Public Sub RolesDeUsuarioSeBuscanOrdenanPaginanAgreganYBorran()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(DB)
+        Try
+            RolDePrueba(DB, 7100)
+            For i As Integer = 1 To 11
+                UsuarioDePrueba(DB, "Q1R" & i.ToString("00"), "Usuario Q1 " & i.ToString("00"))
+                DB.EjecutaQuery("Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q1R" & i.ToString("00") & "', 7100)")
+            Next
+            UsuarioDePrueba(DB, "Q1R12", "Usuario Q1 12")
+            Dim N As Navegador = Navegador.Firmado()
+            AgregaRol(N, "Q1R12", 7100)
+            Assert.Contains("Informaci", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R12' And IDRol = 7100"))
+            DesdeMenu(N, "Roles de usuario")
+            Assert.Contains("OPERADOR", N.Texto)
+            N.Llena(N.Nombre("ddlBusqueda"), "IDRol").Llena(N.Nombre("txtBusqueda"), "7100").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.DoesNotContain("OPERADOR", N.Texto)
+            Assert.Contains("Registros: 12", N.Texto)
+            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q1R").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Registros: 12", N.Texto)
+            N.Evento(Enlace(N, "Nombre Usuario"))
+            N.Evento(Enlace(N, "Nombre Usuario"))
+            Assert.True(N.Texto.IndexOf("Q1R12") < N.Texto.IndexOf("Q1R01"), "Nombre descendente")
+            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+            Assert.Contains("Registros: 10", N.Texto)
+            N.Evento(Enlace(N, "2"))
+            Assert.Contains("Registros: 2 ", N.Texto)
+            SigueLiga(N, "UsuarioRol_ABC.aspx?IDUsuario=Q1R12&amp;IDRol=7100")
+            Assert.Contains("value=""Rol Q1 7100""", N.Html)
+            N.Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("Catalogos/UsuarioRol.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R12'"))
+        Finally
+            Limpia(DB)
+        End Try
+    End Sub
+
+    ' SEC-02: an operative user holds one role only; an administrative one takes a second role but
+    ' not the same role twice (the duplicate key is refused and shown).
+    <Fact>
+    Public Sub RolDeUsuarioOperativoEsUnoYNoSeRepite()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(DB)
+        Try
+            RolDePrueba(DB, 7100)
+            RolDePrueba(DB, 7101)
+            UsuarioDePrueba(DB, "Q1R20", "Usuario Q1 operativo")
+            UsuarioDePrueba(DB, "Q1R21", "Usuario Q1 administrativo", IDTipo:=1)
+            DB.EjecutaQuery("Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q1R20', 7100), ('Q1R21', 7100)")
+            Dim N As Navegador = Navegador.Firmado()
+            AgregaRol(N, "Q1R20", 7101)
+            Assert.Contains("El usuario es de tipo operativo no puede tener m", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R20'"))
+            AgregaRol(N, "Q1R21", 7101)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R21'"))
+            AgregaRol(N, "Q1R21", 7101)
+            Assert.Contains("showErrorScript('Error'", N.Html)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R21'"))
         Finally
             Limpia(DB)
         End Try
