@@ -36,6 +36,23 @@ Public Class SeguridadTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
+    ' On a list page: searches Campo = Valor (Total rows, the seeded OPERADOR not among them), sorts
+    ' twice by the column headed Columna (descending: Primero shows before Ultimo), ticks paging and
+    ' goes to page 2 (PorPagina rows on the first page, the rest on the second).
+    Private Shared Sub BuscaOrdenaPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Total As Integer,
+                                         ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String, ByVal PorPagina As Integer)
+        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.DoesNotContain("OPERADOR", N.Texto)
+        Assert.Matches("Registros: " & Total & "(?!\d)", N.Texto)
+        N.Evento(Enlace(N, Columna))
+        N.Evento(Enlace(N, Columna))
+        Assert.True(N.Texto.IndexOf(Primero) < N.Texto.IndexOf(Ultimo), Columna & " descendente")
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Matches("Registros: " & PorPagina & "(?!\d)", N.Texto)
+        N.Evento(Enlace(N, "2"))
+        Assert.Matches("Registros: " & (Total - PorPagina) & "(?!\d)", N.Texto)
+    End Sub
+
     ' A user of the tests, active (not connected) and operative unless told.
     Private Shared Sub UsuarioDePrueba(ByVal DB As DBNew_Class, ByVal IDUsuario As String, ByVal Nombre As String,
                                        Optional ByVal IDEstado As Integer = 1, Optional ByVal IDTipo As Integer = 2)
@@ -70,16 +87,7 @@ Public Class SeguridadTests
             Dim N As Navegador = Navegador.Firmado()
             DesdeMenu(N, "Usuarios")
             Assert.Contains("OPERADOR", N.Texto)
-            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q1U").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.DoesNotContain("OPERADOR", N.Texto)
-            Assert.Contains("Registros: 11", N.Texto)
-            N.Evento(Enlace(N, "Nombre"))
-            N.Evento(Enlace(N, "Nombre"))
-            Assert.True(N.Texto.IndexOf("Q1U11") < N.Texto.IndexOf("Q1U01"), "Nombre descendente")
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-            Assert.Contains("Registros: 10", N.Texto)
-            N.Evento(Enlace(N, "2"))
-            Assert.Contains("Registros: 1 ", N.Texto)
+            BuscaOrdenaPagina(N, "IDUsuario", "Q1U", 11, "Nombre", "Q1U11", "Q1U01", 10)
             SigueLiga(N, "Usuario_ABC.aspx?IDUsuario=Q1U11")
             Assert.Contains("value=""Usuario Q1 11""", N.Html)
             N.Llena(N.Nombre("txtNombre"), "Usuario Q1 cambiado").Clic(N.Nombre("cmdAceptar"))
@@ -213,16 +221,8 @@ Public Class SeguridadTests
             Assert.Contains("OPERADOR", N.Texto)
             N.Llena(N.Nombre("ddlBusqueda"), "IDRol").Llena(N.Nombre("txtBusqueda"), "7100").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.DoesNotContain("OPERADOR", N.Texto)
-            Assert.Contains("Registros: 12", N.Texto)
-            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q1R").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Contains("Registros: 12", N.Texto)
-            N.Evento(Enlace(N, "Nombre Usuario"))
-            N.Evento(Enlace(N, "Nombre Usuario"))
-            Assert.True(N.Texto.IndexOf("Q1R12") < N.Texto.IndexOf("Q1R01"), "Nombre descendente")
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-            Assert.Contains("Registros: 10", N.Texto)
-            N.Evento(Enlace(N, "2"))
-            Assert.Contains("Registros: 2 ", N.Texto)
+            Assert.Matches("Registros: 12(?!\d)", N.Texto)
+            BuscaOrdenaPagina(N, "IDUsuario", "Q1R", 12, "Nombre Usuario", "Q1R12", "Q1R01", 10)
             SigueLiga(N, "UsuarioRol_ABC.aspx?IDUsuario=Q1R12&amp;IDRol=7100")
             Assert.Contains("value=""Rol Q1 7100""", N.Html)
             N.Clic(N.Nombre("cmdBorrar"))
@@ -255,6 +255,135 @@ Public Class SeguridadTests
             AgregaRol(N, "Q1R21", 7101)
             Assert.Contains("showErrorScript('Error'", N.Html)
             Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R21'"))
+        Finally
+            Limpia(DB)
+        End Try
+    End Sub
+
+    ' Adds the user's access to warehouse 1 / company 1 through UsuarioBodegaCompania_ABC.
+    Private Shared Sub AgregaAcceso(ByVal N As Navegador, ByVal IDUsuario As String)
+        N.Abre("/LORSANIX/Catalogos/UsuarioBodegaCompania_ABC.aspx?IDUsuario=0&IDBodega=0&IDCompania=0")
+        N.Llena(N.Nombre("txtIDUsuario"), IDUsuario).Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDCompania"), "1")
+        N.Llena(N.Nombre("ddlEsSupervisor"), "SI").Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' SEC-03: from the security menu the warehouse/company access list of the session's company
+    ' searches, sorts and pages; an access added on its page opens from the list, is changed and
+    ' deleted there.
+    <Fact>
+    Public Sub AccesosABodegaCompaniaSeBuscanOrdenanPaginanAgreganModificanYBorran()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(DB)
+        Try
+            For i As Integer = 1 To 22
+                UsuarioDePrueba(DB, "Q1B" & i.ToString("00"), "Usuario Q1 " & i.ToString("00"))
+                If i < 22 Then DB.EjecutaQuery("Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q1B" & i.ToString("00") & "', 1, 1, 'NO')")
+            Next
+            Dim N As Navegador = Navegador.Firmado()
+            AgregaAcceso(N, "Q1B22")
+            Assert.Equal("SI", DB.ObtienePrimerDato("Select EsSupervisor From UsuarioBodegaCompania Where IDUsuario = 'Q1B22' And IDBodega = 1 And IDCompania = 1"))
+            DesdeMenu(N, "Usuario Bodega Compañía")
+            Assert.Contains("OPERADOR", N.Texto)
+            BuscaOrdenaPagina(N, "IDUsuario", "Q1B", 22, "Nombre Usuario", "Q1B22", "Q1B01", 20)
+            SigueLiga(N, "UsuarioBodegaCompania_ABC.aspx?IDUsuario=Q1B22&amp;IDBodega=1&amp;IDCompania=1")
+            Assert.Contains("value=""Usuario Q1 22 Prueba", N.Html)
+            N.Llena(N.Nombre("ddlEsSupervisor"), "NO").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Catalogos/UsuarioBodegaCompania.aspx", N.Pagina)
+            Assert.Equal("NO", DB.ObtienePrimerDato("Select EsSupervisor From UsuarioBodegaCompania Where IDUsuario = 'Q1B22'"))
+            N.Abre("/LORSANIX/Catalogos/UsuarioBodegaCompania_ABC.aspx?IDUsuario=Q1B22&IDBodega=1&IDCompania=1").Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("Catalogos/UsuarioBodegaCompania.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UsuarioBodegaCompania Where IDUsuario = 'Q1B22'"))
+        Finally
+            Limpia(DB)
+        End Try
+    End Sub
+
+    ' SEC-03: the same access added twice is refused (duplicate key) and shown; one row stays.
+    <Fact>
+    Public Sub AccesoABodegaCompaniaNoSeRepite()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(DB)
+        Try
+            UsuarioDePrueba(DB, "Q1B30", "Usuario Q1 30")
+            Dim N As Navegador = Navegador.Firmado()
+            AgregaAcceso(N, "Q1B30")
+            AgregaAcceso(N, "Q1B30")
+            Assert.Contains("showErrorScript('Error'", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UsuarioBodegaCompania Where IDUsuario = 'Q1B30'"))
+        Finally
+            Limpia(DB)
+        End Try
+    End Sub
+
+    ' Adds the user's permission on warehouse 1 through PermisoBodega_ABC, with printer Impresora
+    ' chosen from the warehouse's printers the page loads once the warehouse is typed.
+    Private Shared Sub AgregaPermiso(ByVal N As Navegador, ByVal IDUsuario As String, ByVal Impresora As String)
+        N.Abre("/LORSANIX/Catalogos/PermisoBodega_ABC.aspx?IDUsuario=0&IDBodega=0")
+        N.Llena(N.Nombre("txtIDUsuario"), IDUsuario).Llena(N.Nombre("txtIDBodega"), "1").Evento(N.Nombre("txtIDBodega"))
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("ddlIDImpresora"), Impresora).Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' SEC-04: from the security menu the warehouse permission list searches, sorts and pages; a
+    ' permission added on its page with the user's printer opens from the list, changes printer,
+    ' and its delete takes the user's building permissions and warehouse/company access with it.
+    <Fact>
+    Public Sub PermisosDeBodegaSeBuscanOrdenanPaginanAgreganYBorran()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(DB)
+        Try
+            DB.EjecutaQuery("Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 7100, 'Impresora Q1 A'), (1, 7101, 'Impresora Q1 B')")
+            For i As Integer = 1 To 12
+                UsuarioDePrueba(DB, "Q1P" & i.ToString("00"), "Usuario Q1 " & i.ToString("00"), IDTipo:=1)
+                If i < 12 Then DB.EjecutaQuery("Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('Q1P" & i.ToString("00") & "', 1)")
+            Next
+            Dim N As Navegador = Navegador.Firmado()
+            AgregaPermiso(N, "Q1P12", "7100")
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From PermisoBodega Where IDUsuario = 'Q1P12' And IDBodega = 1"))
+            Assert.Equal("7100", DB.ObtienePrimerDato("Select IDImpresora From UsuarioImpresora Where IDUsuario = 'Q1P12' And IDBodega = 1"))
+            DesdeMenu(N, "Permisos de bodega")
+            Assert.Contains("OPERADOR", N.Texto)
+            BuscaOrdenaPagina(N, "IDUsuario", "Q1P", 12, "Nombre Usuario", "Q1P12", "Q1P01", 10)
+            SigueLiga(N, "PermisoBodega_ABC.aspx?IDUsuario=Q1P12&amp;IDBodega=1")
+            Assert.Matches("<option[^>]*selected[^>]*value=""7100""|<option[^>]*value=""7100""[^>]*selected", N.Html)
+            N.Llena(N.Nombre("ddlIDImpresora"), "7101").Clic(N.Nombre("cmdActualizaImpresora"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("7101", DB.ObtienePrimerDato("Select group_concat(IDImpresora) From UsuarioImpresora Where IDUsuario = 'Q1P12'"))
+            DB.EjecutaQuery("Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('Q1P12', 1, 7100);" &
+                            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q1P12', 1, 1, 'NO')")
+            N.Clic(N.Nombre("cmdBorrar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Catalogos/PermisoBodega.aspx", N.Pagina)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select (Select Count(*) From PermisoBodega Where IDUsuario = 'Q1P12') + (Select Count(*) From PermisoNave Where IDUsuario = 'Q1P12') + (Select Count(*) From UsuarioBodegaCompania Where IDUsuario = 'Q1P12')"))
+        Finally
+            Limpia(DB)
+        End Try
+    End Sub
+
+    ' SEC-04: an operative user has one warehouse only; an administrative one cannot have the same
+    ' warehouse twice (the duplicate key is refused and shown).
+    <Fact>
+    Public Sub PermisoDeBodegaOperativoEsUnoYNoSeRepite()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(DB)
+        Try
+            DB.EjecutaQuery("Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 7100, 'Impresora Q1 A')")
+            UsuarioDePrueba(DB, "Q1P20", "Usuario Q1 operativo")
+            UsuarioDePrueba(DB, "Q1P21", "Usuario Q1 administrativo", IDTipo:=1)
+            DB.EjecutaQuery("Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('Q1P20', 1), ('Q1P21', 1)")
+            Dim N As Navegador = Navegador.Firmado()
+            AgregaPermiso(N, "Q1P20", "7100")
+            Assert.Contains("El usuario es de tipo operativo no puede tener permiso a m", N.Html)
+            AgregaPermiso(N, "Q1P21", "7100")
+            Assert.Contains("showErrorScript('Error'", N.Html)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From PermisoBodega Where IDUsuario In ('Q1P20', 'Q1P21')"))
         Finally
             Limpia(DB)
         End Try
