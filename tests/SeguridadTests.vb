@@ -6,12 +6,6 @@ Imports Xunit
 Public Class SeguridadTests
     Inherits PruebaEnSitio
 
-    ' The site's culture (web.config globalization es-MX), which the test host does not set on the
-    ' request's thread: the pages read dates as dd/mm/yyyy.
-    Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-MX")
-    End Sub
-
     ' Opens the security menu and follows its link whose text is Texto.
     Private Shared Sub DesdeMenu(ByVal N As Navegador, ByVal Texto As String)
         N.Abre("/LORSANIX/Menu/men_IndexSeguridadSistema.aspx")

@@ -115,6 +115,10 @@ Public Class SitioPrueba
                                                          20, False, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
         SessionStateUtility.AddHttpSessionStateToContext(Contexto, Contenedor)
         HttpContext.Current = Contexto
+        ' The culture of the site's globalization section, as the site's pipeline sets it per request.
+        Dim Cultura As System.Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+        Dim Globalizacion = CType(Configuration.WebConfigurationManager.GetSection("system.web/globalization"), Configuration.GlobalizationSection)
+        Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(Globalizacion.Culture)
         Dim Error_ As String = ""
         Try
             Dim Objeto As IHttpHandler = CType(BuildManager.CreateInstanceFromVirtualPath("~/" & Pagina.TrimStart("/"c), GetType(Page)), IHttpHandler)
@@ -130,6 +134,7 @@ Public Class SitioPrueba
         End Try
         Dim UsuarioFirmado As String = UsuarioDeCookie(Contexto)
         HttpContext.Current = Nothing
+        Thread.CurrentThread.CurrentCulture = Cultura
         Return New String() {CStr(Contexto.Response.StatusCode), If(Contexto.Response.RedirectLocation, ""), Salida.ToString(), Error_, UsuarioFirmado}
     End Function
 
