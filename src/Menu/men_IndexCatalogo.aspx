@@ -8,13 +8,13 @@
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <asp:ImageButton id="Imagebutton1" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Catalogos/Anden.aspx">Docks</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoAnden.aspx">Dock types</a></li>
-        <li><a href="/LORSANIX/Catalogos/UbicacionAnden.aspx">Dock staging locations</a></li>
-        <li><a href="/LORSANIX/Catalogos/Bodega.aspx">Warehouses</a></li>
-        <li><a href="/LORSANIX/Catalogos/Compania.aspx">Companies</a></li>
-        <li><a href="/LORSANIX/Catalogos/BodegaCompania.aspx">Warehouse-company links</a></li>
-        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaAnden.aspx">Docks per warehouse-company</a></li>
+        <li><a href="/LORSANIX/Catalogos/Anden.aspx">Andenes</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoAnden.aspx">Tipos de andén</a></li>
+        <li><a href="/LORSANIX/Catalogos/UbicacionAnden.aspx">Ubicaciones de andén</a></li>
+        <li><a href="/LORSANIX/Catalogos/Bodega.aspx">Bodegas</a></li>
+        <li><a href="/LORSANIX/Catalogos/Compania.aspx">Compañías</a></li>
+        <li><a href="/LORSANIX/Catalogos/BodegaCompania.aspx">Bodegas por compañía</a></li>
+        <li><a href="/LORSANIX/Catalogos/BodegaCompaniaAnden.aspx">Andenes por bodega compañía</a></li>
         <li><a href="/LORSANIX/Catalogos/BodegaCompaniaCajon.aspx">Yard bays per warehouse-company</a></li>
         <li><a href="/LORSANIX/Catalogos/Nave.aspx">Buildings</a></li>
         <li><a href="/LORSANIX/Catalogos/Area.aspx">Areas</a></li>

@@ -1,0 +1,213 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' CAT jobs of the warehouse layout: docks, dock types, dock locations, warehouses, companies and
+' their links, each from its line in the catalogue menu, through its list and its _ABC page.
+Public Class CatalogosBodegaTests
+    Inherits PruebaEnSitio
+
+    ' The search and paging each list page keeps for the user (VariablesPC).
+    Private Shared ReadOnly GuardadoDeListas As String = String.Join(", ", (From Lista In {"Anden", "TipoAnden", "UbicacionAnden", "Bodega", "Compania", "BodegaCompania", "BodegaCompaniaAnden"}
+        From Variable In {".CampoBusqueda", ".Busqueda", ".Paginacion"} Select "'/LORSANIX/Catalogos/" & Lista & ".aspx" & Variable & "'"))
+
+    ' Warehouse 7500 and its dock type, the rows the dock pages join.
+    Private Const BodegaQ5 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (7500, 'Bodega Q5', 'Bodega Q5');" &
+        " Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (7500, 'Clase Q5');" &
+        " Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (7500, 7500, 'Tipo Q5')"
+    Private Shared ReadOnly LimpiaBodegaQ5 As String = "Delete From Bodega Where IDBodega = 7500; Delete From Anden Where IDBodega = 7500;" &
+        " Delete From ClaseTipoAnden Where IDClaseTipoAnden = 7500; Delete From TipoAnden Where IDTipoAnden = 7500;" &
+        " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable In (" & GuardadoDeListas & ")"
+
+    ' A dock of warehouse 7500 (type 7500, free, no block) with the given use.
+    Private Shared Function AndenQ5(ByVal IDAnden As Integer, ByVal Nombre As String, Optional ByVal IDUsoAnden As Integer = 1) As String
+        Return "Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso)" &
+            " Values (7500, " & IDAnden & ", 7500, 1, " & IDUsoAnden & ", 1, '" & Nombre & "', 'SI');"
+    End Function
+
+    ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it.
+    Private Shared Function DesdeElMenu(ByVal Texto As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
+        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Liga.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Follows the page's link whose address holds Destino.
+    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
+        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Clicks the button whose onclick goes to another page (cmdAlta: the _ABC page in add mode).
+    Private Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
+        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
+        Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
+        Assert.True(Destino.Success, N.Texto)
+        N.Abre(Destino.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
+    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
+        Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Evento(Liga.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Searches the list by the field Campo of "Buscar por".
+    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
+        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
+    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
+    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+        Busca(N, Campo, Valor)
+        Assert.Contains("Registros: 11", N.Texto)
+        ClicEnGrid(N, Columna)
+        ClicEnGrid(N, Columna)
+        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Contains(Prefijo & "10", N.Texto)
+        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        ClicEnGrid(N, "2")
+        Assert.Contains(Prefijo & "11", N.Texto)
+        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+    End Sub
+
+    ' Runs a test on its own rows: Limpia before and after, Alta before.
+    Private Shared Sub ConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        Try
+            If Alta <> "" Then DB.EjecutaQuery(Alta)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-01: from the menu, the dock list searches warehouse 7500, sorts by name both ways and pages
+    ' by ten; a dock is added, edited and deleted through Anden_ABC.
+    <Fact>
+    Public Sub AndenesListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Docks As String = BodegaQ5 & ";"
+        For i As Integer = 1 To 11
+            Docks &= AndenQ5(i, "Anden Q5 " & i.ToString("00"))
+        Next
+        ConDatos(LimpiaBodegaQ5, Docks,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Andenes")
+                Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
+                BuscaOrdenaYPagina(N, "IDBodega", "7500", "Nombre", "Anden Q5 ")
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0", N.Pagina)
+                N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDAnden"), "20").Llena(N.Nombre("txtNombre"), "Anden Q5 Nuevo")
+                N.Llena(N.Nombre("txtIDTipoAnden"), "7500").Llena(N.Nombre("txtIDUsoAnden"), "2").Llena(N.Nombre("txtPesoMaximo"), "1500").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("Anden Q5 Nuevo|2|1|1|1500", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDUsoAnden, '|', IDEstadoAnden, '|', IDBloqueo, '|', Cast(PesoMaximo As Int)) From Anden Where IDBodega = 7500 And IDAnden = 20"))
+
+                N.Abre("/LORSANIX/Catalogos/Anden.aspx")
+                Busca(N, "IDAnden", "20")
+                SigueLiga(N, "Anden_ABC.aspx?IDBodega=7500&amp;IDAnden=20")
+                Assert.Contains("Anden Q5 Nuevo", N.Html)
+                N.Llena(N.Nombre("txtNombre"), "Anden Q5 Cambiado").Llena(N.Nombre("txtIDEstadoAnden"), "3").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
+                Assert.Equal("Anden Q5 Cambiado|3", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDEstadoAnden) From Anden Where IDBodega = 7500 And IDAnden = 20"))
+
+                SigueLiga(N, "Anden_ABC.aspx?IDBodega=7500&amp;IDAnden=20")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Anden Where IDBodega = 7500 And IDAnden = 20"))
+            End Sub)
+    End Sub
+
+    ' CAT-01: a dock added with no number takes the next one of its warehouse (Maximo + 1).
+    <Fact>
+    Public Sub AndenSinNumeroTomaElSiguiente()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(7, "Anden Q5 07"),
+            Sub(DB)
+                Dim N As Navegador = AltaDeAnden("", "Anden Q5 Sin Numero")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Anden Q5 Sin Numero", DB.ObtienePrimerDato("Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 8"))
+            End Sub)
+    End Sub
+
+    ' CAT-01: a dock number already in the warehouse is refused by the database and shown; the
+    ' stored dock keeps its name.
+    <Fact>
+    Public Sub AndenRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(3, "Anden Q5 03"),
+            Sub(DB)
+                Dim N As Navegador = AltaDeAnden("3", "Anden Q5 Otro")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("showErrorScript('Error'", N.Html)
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("Anden Q5 03", DB.ObtienePrimerDato("Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 3"))
+            End Sub)
+    End Sub
+
+    ' Adds a receiving dock of type 7500 to warehouse 7500 through Anden_ABC.
+    Private Shared Function AltaDeAnden(ByVal IDAnden As String, ByVal Nombre As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0")
+        N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDAnden"), IDAnden).Llena(N.Nombre("txtNombre"), Nombre)
+        Return N.Llena(N.Nombre("txtIDTipoAnden"), "7500").Llena(N.Nombre("txtIDUsoAnden"), "1").Clic(N.Nombre("cmdAceptar"))
+    End Function
+
+    ' CAT-01: a dock's state may change to free or blocked, never to occupied.
+    <Fact>
+    Public Sub AndenNoPasaAOcupado()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(4, "Anden Q5 04"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado()
+                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=4")
+                N.Llena(N.Nombre("txtIDEstadoAnden"), "2").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("No se puede modificar el estado a ocupado", N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoAnden From Anden Where IDBodega = 7500 And IDAnden = 4"))
+            End Sub)
+    End Sub
+
+    ' CAT-01: a receiving dock a truck reception still names is neither deleted nor changed in use.
+    <Fact>
+    Public Sub AndenEnUsoDeReciboNoSeBorraNiCambiaDeUso()
+        If EnOtroDominio() Then Return
+        AndenEnUsoNoSeBorraNiCambiaDeUso(1, "Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDAnden) Values ('Q5RT', 7500, 5)", "usandose en recibo")
+    End Sub
+
+    ' CAT-01: a shipping dock that a shipment in picking (state 3 to 6) still names is neither
+    ' deleted nor changed in use.
+    <Fact>
+    Public Sub AndenEnUsoDeSurtidoNoSeBorraNiCambiaDeUso()
+        If EnOtroDominio() Then Return
+        AndenEnUsoNoSeBorraNiCambiaDeUso(2, "Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque) Values ('Q5EMB', 1, 7500, 5, 4)", "usandose en surtido")
+    End Sub
+
+    Private Shared Sub AndenEnUsoNoSeBorraNiCambiaDeUso(ByVal IDUsoAnden As Integer, ByVal Uso As String, ByVal Mensaje As String)
+        ConDatos(LimpiaBodegaQ5 & "; Delete From RecepcionTransporte Where IDRecepcionTransporte = 'Q5RT'; Delete From DetalleEmbarque Where IDEmbarque = 'Q5EMB'",
+            BodegaQ5 & ";" & AndenQ5(5, "Anden Q5 05", IDUsoAnden) & Uso,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado()
+                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=5")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Contains(Mensaje, N.Html)
+                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=5")
+                N.Llena(N.Nombre("txtIDUsoAnden"), "3").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains(Mensaje, N.Html)
+                Assert.Equal(IDUsoAnden.ToString() & "|1", DB.ObtienePrimerDato("Select Concat(IDUsoAnden, '|', Count(*)) From Anden Where IDBodega = 7500 And IDAnden = 5 Group By IDUsoAnden"))
+            End Sub)
+    End Sub
+End Class
