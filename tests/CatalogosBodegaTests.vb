@@ -210,4 +210,22 @@ Public Class CatalogosBodegaTests
                 Assert.Equal(IDUsoAnden.ToString() & "|1", DB.ObtienePrimerDato("Select Concat(IDUsoAnden, '|', Count(*)) From Anden Where IDBodega = 7500 And IDAnden = 5 Group By IDUsoAnden"))
             End Sub)
     End Sub
+    ' CAT-02: from the menu, the dock-type list searches its class, sorts by name both ways and pages
+    ' by ten. Its add page (TipoAnden_ABC) is not in the sources: the add button goes nowhere.
+    <Fact>
+    Public Sub TiposDeAndenListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        Dim Tipos As String = "Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (7500, 'Clase Q5');"
+        For i As Integer = 1 To 11
+            Tipos &= " Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (" & (7500 + i) & ", 7500, 'Tipo Q5 " & i.ToString("00") & "');"
+        Next
+        ConDatos(LimpiaBodegaQ5 & "; Delete From TipoAnden Where IDTipoAnden Between 7500 And 7599", Tipos,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Tipos de andén")
+                Assert.Equal("Catalogos/TipoAnden.aspx", N.Pagina)
+                BuscaOrdenaYPagina(N, "IDClaseTipoAnden", "7500", "Nombre", "Tipo Q5 ")
+                Assert.Contains("Clase Q5", N.Texto)
+                Assert.DoesNotContain("TipoAnden_ABC", N.Html)
+            End Sub)
+    End Sub
 End Class
