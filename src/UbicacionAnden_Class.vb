@@ -196,10 +196,13 @@ Public Class UbicacionAnden_Class
     End Function
     'Arma la clausula ORDER BY con la columna y la direccion del Grid
     Private Function _Ordenamiento() As String
-        ' Each dot-separated part is bracketed, so a grid column name can only be used as a quoted
-        ' identifier. Example: "UA.IDBodega" becomes "[UA].[IDBodega]", and "[B].[Nombre]" keeps
-        ' its brackets and is not bracketed twice.
-        Dim Partes() As String = CStr(CampoOrdena).Split("."c)
+        ' Each comma-separated field and each dot-separated part of it is bracketed, so a grid column
+        ' name can only be used as a quoted identifier. Example: "UA.IDBodega, UA.IDAnden" becomes
+        ' "[UA].[IDBodega], [UA].[IDAnden]", and "[B].[Nombre]" keeps its brackets and is not
+        ' bracketed twice.
+        Dim Campos() As String = CStr(CampoOrdena).Split(","c)
+        For c As Integer = 0 To Campos.Length - 1
+        Dim Partes() As String = Campos(c).Split("."c)
         For i As Integer = 0 To Partes.Length - 1
             Dim Parte As String = Partes(i).Trim()
             If Parte.Length >= 2 AndAlso Parte.StartsWith("[") AndAlso Parte.EndsWith("]") Then
@@ -210,10 +213,12 @@ Public Class UbicacionAnden_Class
             End If
             Partes(i) = "[" & Parte.Replace("]", "]]") & "]"
         Next
+        Campos(c) = String.Join(".", Partes)
+        Next
         ' Only "DESC" in any case, with spaces allowed around it, sorts descending. Any other
         ' value, including a typo, falls back to ASC.
         Dim Direccion As String = If(String.Equals(CStr(TipoOrdena).Trim(), "DESC", StringComparison.OrdinalIgnoreCase), "DESC", "ASC")
-        Return " ORDER BY " & String.Join(".", Partes) & " " & Direccion
+        Return " ORDER BY " & String.Join(", ", Campos) & " " & Direccion
     End Function
     'Crea la condicion SQL para la transacción respectiva regresa la cadena formateada con la condicion
     Private Function _CreaCondicion(ByVal OpcionConsulta As OpcionConsulta) As String

@@ -15,6 +15,9 @@ Public Class CatalogosBodegaTests
         " Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (7500, 'Clase Q5');" &
         " Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (7500, 7500, 'Tipo Q5')"
     Private Shared ReadOnly LimpiaBodegaQ5 As String = "Delete From Bodega Where IDBodega = 7500; Delete From Anden Where IDBodega = 7500;" &
+        " Delete From Nave Where IDBodega = 7500; Delete From Area Where IDBodega = 7500; Delete From Sector Where IDBodega = 7500;" &
+        " Delete From Pasillo Where IDBodega = 7500; Delete From Lado Where IDBodega = 7500; Delete From Ubicacion Where IDBodega = 7500;" &
+        " Delete From Volumen Where IDVolumen = 7500; Delete From GrupoUbicacion Where IDGrupoUbicacion = 7500; Delete From UbicacionAnden Where IDBodega = 7500;" &
         " Delete From ClaseTipoAnden Where IDClaseTipoAnden = 7500; Delete From TipoAnden Where IDTipoAnden = 7500;" &
         " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable In (" & GuardadoDeListas & ")"
 
@@ -70,7 +73,7 @@ Public Class CatalogosBodegaTests
     ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
     Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
         Busca(N, Campo, Valor)
-        Assert.Contains("Registros: 11", N.Texto)
+        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
         ClicEnGrid(N, Columna)
         ClicEnGrid(N, Columna)
         Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
@@ -81,6 +84,21 @@ Public Class CatalogosBodegaTests
         Assert.Contains(Prefijo & "11", N.Texto)
         Assert.DoesNotContain(Prefijo & "10", N.Texto)
     End Sub
+
+    ' Locations 7501 to 7512 of warehouse 7500 (one aisle side of building 7500), all of dock use
+    ' (3) but 7512, of general storage (1).
+    Private Shared Function UbicacionesQ5() As String
+        Dim Alta As String = " Insert Into Nave (IDBodega, IDNave, Nombre) Values (7500, 7500, 'Nave Q5'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (7500, 7500, 1, 'Area Q5');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (7500, 7500, 1, 1, 'Sector Q5');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (7500, 7500, 1, 1, 'P1', 'Pasillo Q5');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (7500, 7500, 1, 1, 'P1', 1);" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (7500, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (7500, 'Grupo Q5');"
+        For IDUbicacion As Integer = 7501 To 7512
+            Alta &= " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                " Values (7500, " & IDUbicacion & ", 7500, 1, 1, 'P1', 1, 1, 7500, 7500, " & If(IDUbicacion = 7512, 1, 3) & ", 1, 1, 1, " & (IDUbicacion - 7500) & ", 100, 'Q5-" & IDUbicacion & "');"
+        Next
+        Return Alta
+    End Function
 
     ' Runs a test on its own rows: Limpia before and after, Alta before.
     Private Shared Sub ConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
@@ -226,6 +244,60 @@ Public Class CatalogosBodegaTests
                 BuscaOrdenaYPagina(N, "IDClaseTipoAnden", "7500", "Nombre", "Tipo Q5 ")
                 Assert.Contains("Clase Q5", N.Texto)
                 Assert.DoesNotContain("TipoAnden_ABC", N.Html)
+            End Sub)
+    End Sub
+    ' CAT-03: from the menu, the dock-location list searches warehouse 7500, sorts by dock both ways
+    ' and pages by ten; a dock-use location is tied to a dock through UbicacionAnden_ABC, opened from
+    ' the list (where the link cannot be changed) and deleted.
+    <Fact>
+    Public Sub UbicacionesDeAndenListaAltaYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = BodegaQ5 & ";" & UbicacionesQ5()
+        For i As Integer = 1 To 12
+            Alta &= AndenQ5(i, "Anden Q5 " & i.ToString("00"))
+            If i <= 11 Then Alta &= " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (7500, " & (7500 + i) & ", " & i & ");"
+        Next
+        ConDatos(LimpiaBodegaQ5, Alta,
+            Sub(DB)
+                DB.EjecutaQuery("Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 7500 And IDUbicacion = 7512")
+                Dim N As Navegador = DesdeElMenu("Ubicaciones de andén")
+                Assert.Equal("Catalogos/UbicacionAnden.aspx", N.Pagina)
+                BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDAnden", "Anden Q5 ")
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/UbicacionAnden_ABC.aspx?IDBodega=0&IDUbicacion=0&IDAnden=0", N.Pagina)
+                N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDUbicacion"), "7512").Llena(N.Nombre("txtIDAnden"), "12").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("12", DB.ObtienePrimerDato("Select IDAnden From UbicacionAnden Where IDBodega = 7500 And IDUbicacion = 7512"))
+
+                N.Abre("/LORSANIX/Catalogos/UbicacionAnden.aspx")
+                Busca(N, "IDUbicacion", "7512")
+                SigueLiga(N, "UbicacionAnden_ABC.aspx?IDBodega=7500&amp;IDUbicacion=7512&amp;IDAnden=12")
+                Assert.Contains("Anden Q5 12", N.Html)
+                Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/UbicacionAnden.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionAnden Where IDBodega = 7500 And IDUbicacion = 7512"))
+            End Sub)
+    End Sub
+
+    ' CAT-03: only a location of dock use is tied to a dock, and only to one: a storage location and
+    ' a location another dock holds are refused.
+    <Fact>
+    Public Sub UbicacionAjenaOYaTomadaNoSeLigaAlAnden()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & UbicacionesQ5() & AndenQ5(1, "Anden Q5 01") & AndenQ5(2, "Anden Q5 02") &
+            " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (7500, 7501, 1)",
+            Sub(DB)
+                For Each Caso As String() In {New String() {"7512", "no es de uso anden"}, New String() {"7501", "ya pertenece a otro anden"}}
+                    Dim N As Navegador = Navegador.Firmado()
+                    N.Abre("/LORSANIX/Catalogos/UbicacionAnden_ABC.aspx?IDBodega=0&IDUbicacion=0&IDAnden=0")
+                    N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDUbicacion"), Caso(0)).Llena(N.Nombre("txtIDAnden"), "2").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(1), N.Html)
+                Next
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionAnden Where IDBodega = 7500 And IDAnden = 2"))
             End Sub)
     End Sub
 End Class
