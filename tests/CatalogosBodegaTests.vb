@@ -300,4 +300,39 @@ Public Class CatalogosBodegaTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionAnden Where IDBodega = 7500 And IDAnden = 2"))
             End Sub)
     End Sub
+    ' CAT-04: from the menu, the warehouse list searches by name, sorts by name both ways and pages
+    ' by ten; its add button opens Bodega_ABC with the next number (adding stops at the licence:
+    ' CatalogosExternosTests.BodegaNuevaSeDetieneEnLaLicencia); a warehouse is edited and deleted.
+    <Fact>
+    Public Sub BodegasListaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Bodegas As String = ""
+        For i As Integer = 1 To 11
+            Bodegas &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (7500 + i) & ", 'Bodega Q5 " & i.ToString("00") & "', 'Razon Q5');"
+        Next
+        ConDatos("Delete From Bodega Where IDBodega Between 7500 And 7599", Bodegas,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Bodegas")
+                Assert.Equal("Catalogos/Bodega.aspx", N.Pagina)
+                BuscaOrdenaYPagina(N, "Nombre", "Bodega Q5", "Nombre", "Bodega Q5 ")
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/Bodega_ABC.aspx?IDBodega=0", N.Pagina)
+                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDBodega) + 1 From Bodega"), Regex.Match(N.Html, "id=""txtIDBodega""[^>]*value=""([^""]*)""|value=""([^""]*)""[^>]*id=""txtIDBodega""").Result("$1$2"))
+
+                N.Abre("/LORSANIX/Catalogos/Bodega.aspx")
+                Busca(N, "IDBodega", "7505")
+                SigueLiga(N, "Bodega_ABC.aspx?IDBodega=7505")
+                Assert.Contains("Bodega Q5 05", N.Html)
+                N.Llena(N.Nombre("txtRazonSocial"), "Razon Q5 Cambiada").Llena(N.Nombre("txtRFC"), "QCI750101AAA").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("Catalogos/Bodega.aspx", N.Pagina)
+                Assert.Equal("Bodega Q5 05|Razon Q5 Cambiada|QCI750101AAA", DB.ObtienePrimerDato("Select Concat(Nombre, '|', RazonSocial, '|', RFC) From Bodega Where IDBodega = 7505"))
+
+                SigueLiga(N, "Bodega_ABC.aspx?IDBodega=7505")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/Bodega.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Bodega Where IDBodega = 7505"))
+                Assert.Equal("Bodega 1", DB.ObtienePrimerDato("Select Nombre From Bodega Where IDBodega = 1"))
+            End Sub)
+    End Sub
 End Class

@@ -1,38 +1,38 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.Bodega_ABC" %>
 <html>
-<head><title>Bodega_ABC</title></head>
+<head><title>Bodega</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtNombre" runat="server" />
-    <asp:TextBox id="txtRazonSocial" runat="server" />
-    <asp:TextBox id="txtRFC" runat="server" />
-    <asp:TextBox id="txtCalleNumero" runat="server" />
-    <asp:TextBox id="txtColoniaPoblacion" runat="server" />
-    <asp:TextBox id="txtDelegacionMunicipio" runat="server" />
-    <asp:TextBox id="txtEstadoFederativo" runat="server" />
-    <asp:TextBox id="txtPais" runat="server" />
-    <asp:TextBox id="txtCodigoPostal" runat="server" />
-    <asp:TextBox id="txtLada" runat="server" />
-    <asp:TextBox id="txtTelefono1" runat="server" />
-    <asp:TextBox id="txtTelefono2" runat="server" />
-    <asp:TextBox id="txtFax" runat="server" />
-    <asp:TextBox id="txtCorreoElectronico" runat="server" />
-    <asp:TextBox id="txtObservacion" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="cmdBorrar" id="cmdBorrar" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <asp:TextBox id="txtIDBodega" runat="server" />
-    <asp:TextBox id="txtNmonico" runat="server" />
-    <asp:TextBox id="txtContacto" runat="server" />
-    <asp:TextBox id="txtNota1" runat="server" />
-    <asp:TextBox id="txtNota2" runat="server" />
-    <input type="submit" value="cmdAceptar1" id="cmdAceptar1" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <input type="submit" value="cmdBorrar1" id="cmdBorrar1" runat="server" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="Aceptar" id="cmdAceptar1" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar1" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/Bodega.aspx'" />
+    Bodega <asp:TextBox id="txtIDBodega" runat="server" />
+    Nombre <asp:TextBox id="txtNombre" runat="server" />
+    Razón social <asp:TextBox id="txtRazonSocial" runat="server" />
+    RFC <asp:TextBox id="txtRFC" runat="server" />
+    Nemónico <asp:TextBox id="txtNmonico" runat="server" />
+    Calle y número <asp:TextBox id="txtCalleNumero" runat="server" />
+    Colonia o población <asp:TextBox id="txtColoniaPoblacion" runat="server" />
+    Delegación o municipio <asp:TextBox id="txtDelegacionMunicipio" runat="server" />
+    Estado <asp:TextBox id="txtEstadoFederativo" runat="server" />
+    País <asp:TextBox id="txtPais" runat="server" />
+    Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
+    Lada <asp:TextBox id="txtLada" runat="server" />
+    Teléfono 1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Teléfono 2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Fax <asp:TextBox id="txtFax" runat="server" />
+    Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
+    Contacto <asp:TextBox id="txtContacto" runat="server" />
+    Observación <asp:TextBox id="txtObservacion" runat="server" TextMode="MultiLine" />
+    Nota 1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota 2 <asp:TextBox id="txtNota2" runat="server" />
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
     <asp:Label id="Label3" runat="server" />
+    <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/Bodega.aspx'" />
 </form>
 </body>
 </html>
