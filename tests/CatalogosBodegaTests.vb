@@ -6,20 +6,24 @@ Imports Xunit
 Public Class CatalogosBodegaTests
     Inherits PruebaEnSitio
 
-    ' The search and paging each list page keeps for the user (VariablesPC).
-    Private Shared ReadOnly GuardadoDeListas As String = String.Join(", ", (From Lista In {"Anden", "TipoAnden", "UbicacionAnden", "Bodega", "Compania", "BodegaCompania", "BodegaCompaniaAnden"}
-        From Variable In {".CampoBusqueda", ".Busqueda", ".Paginacion"} Select "'/LORSANIX/Catalogos/" & Lista & ".aspx" & Variable & "'"))
+    ' The tests sign in as their own user Q5USR (ADMIN's role, password and warehouse-company), so
+    ' that a sign-in as ADMIN elsewhere does not close their session; its saved searches go with it.
+    Private Const UsuarioQ5 As String = "Q5USR"
+    Private Const AltaUsuarioQ5 As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
+        " Select 'Q5USR', 1, IDTipoUsuario, Password, FechaCaducidad, 'Usuario Q5', ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
+        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q5USR', 1); Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q5USR', 1, 1, 'SI');"
+    Private Const LimpiaUsuarioQ5 As String = "Delete From Usuario Where IDUsuario = 'Q5USR'; Delete From UsuarioRol Where IDUsuario = 'Q5USR';" &
+        " Delete From UsuarioBodegaCompania Where IDUsuario = 'Q5USR'; Delete From Sesion Where IDUsuario = 'Q5USR'; Delete From VariablesPC Where IDUsuario = 'Q5USR';"
 
     ' Warehouse 7500 and its dock type, the rows the dock pages join.
     Private Const BodegaQ5 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (7500, 'Bodega Q5', 'Bodega Q5');" &
         " Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (7500, 'Clase Q5');" &
         " Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (7500, 7500, 'Tipo Q5')"
-    Private Shared ReadOnly LimpiaBodegaQ5 As String = "Delete From Bodega Where IDBodega = 7500; Delete From Anden Where IDBodega = 7500;" &
+    Private Const LimpiaBodegaQ5 As String = "Delete From Bodega Where IDBodega = 7500; Delete From Anden Where IDBodega = 7500;" &
         " Delete From Nave Where IDBodega = 7500; Delete From Area Where IDBodega = 7500; Delete From Sector Where IDBodega = 7500;" &
         " Delete From Pasillo Where IDBodega = 7500; Delete From Lado Where IDBodega = 7500; Delete From Ubicacion Where IDBodega = 7500;" &
         " Delete From Volumen Where IDVolumen = 7500; Delete From GrupoUbicacion Where IDGrupoUbicacion = 7500; Delete From UbicacionAnden Where IDBodega = 7500;" &
-        " Delete From ClaseTipoAnden Where IDClaseTipoAnden = 7500; Delete From TipoAnden Where IDTipoAnden = 7500;" &
-        " Delete From VariablesPC Where IDUsuario = 'ADMIN' And NombreVariable In (" & GuardadoDeListas & ")"
+        " Delete From ClaseTipoAnden Where IDClaseTipoAnden = 7500; Delete From TipoAnden Where IDTipoAnden = 7500"
 
     ' A dock of warehouse 7500 (type 7500, free, no block) with the given use.
     Private Shared Function AndenQ5(ByVal IDAnden As Integer, ByVal Nombre As String, Optional ByVal IDUsoAnden As Integer = 1) As String
@@ -29,7 +33,7 @@ Public Class CatalogosBodegaTests
 
     ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it.
     Private Shared Function DesdeElMenu(ByVal Texto As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado()
+        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
         N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
         Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
@@ -100,15 +104,37 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
-    ' Runs a test on its own rows: Limpia before and after, Alta before.
+    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
+    ' showing Muestra), saves Cambios (field id, value, ...) with cmdAceptar and is sent back to the
+    ' list, where Consulta reads Guardado; then opens the link again and deletes the row with cmdBorrar
+    ' (Consulta then finds nothing).
+    Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                    ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        Busca(N, Campo, Valor)
+        SigueLiga(N, Liga)
+        Assert.Contains(Muestra, N.Html)
+        For i As Integer = 0 To Cambios.Length - 1 Step 2
+            N.Llena(N.Nombre(Cambios(i)), Cambios(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+        SigueLiga(N, Liga)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+    End Sub
+
+    ' Runs a test on its own rows and user: Limpia before and after, Alta before.
     Private Shared Sub ConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
         Dim DB As New DBNew_Class
-        DB.EjecutaQuery(Limpia)
+        DB.EjecutaQuery(LimpiaUsuarioQ5 & Limpia)
         Try
-            If Alta <> "" Then DB.EjecutaQuery(Alta)
+            DB.EjecutaQuery(AltaUsuarioQ5 & Alta)
             Prueba(DB)
         Finally
-            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery(LimpiaUsuarioQ5 & Limpia)
         End Try
     End Sub
 
@@ -135,18 +161,9 @@ Public Class CatalogosBodegaTests
                 Assert.Contains("Información agregada", N.Html)
                 Assert.Equal("Anden Q5 Nuevo|2|1|1|1500", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDUsoAnden, '|', IDEstadoAnden, '|', IDBloqueo, '|', Cast(PesoMaximo As Int)) From Anden Where IDBodega = 7500 And IDAnden = 20"))
 
-                N.Abre("/LORSANIX/Catalogos/Anden.aspx")
-                Busca(N, "IDAnden", "20")
-                SigueLiga(N, "Anden_ABC.aspx?IDBodega=7500&amp;IDAnden=20")
-                Assert.Contains("Anden Q5 Nuevo", N.Html)
-                N.Llena(N.Nombre("txtNombre"), "Anden Q5 Cambiado").Llena(N.Nombre("txtIDEstadoAnden"), "3").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
-                Assert.Equal("Anden Q5 Cambiado|3", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDEstadoAnden) From Anden Where IDBodega = 7500 And IDAnden = 20"))
-
-                SigueLiga(N, "Anden_ABC.aspx?IDBodega=7500&amp;IDAnden=20")
-                N.Clic(N.Nombre("cmdBorrar"))
-                Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
-                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Anden Where IDBodega = 7500 And IDAnden = 20"))
+                CambiaYBorra(DB, N, "Anden", "IDAnden", "20", "Anden_ABC.aspx?IDBodega=7500&amp;IDAnden=20", "Anden Q5 Nuevo",
+                    "Select Concat(Nombre, '|', IDEstadoAnden) From Anden Where IDBodega = 7500 And IDAnden = 20", "Anden Q5 Cambiado|3",
+                    "txtNombre", "Anden Q5 Cambiado", "txtIDEstadoAnden", "3")
             End Sub)
     End Sub
 
@@ -179,7 +196,7 @@ Public Class CatalogosBodegaTests
 
     ' Adds a receiving dock of type 7500 to warehouse 7500 through Anden_ABC.
     Private Shared Function AltaDeAnden(ByVal IDAnden As String, ByVal Nombre As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado()
+        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
         N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0")
         N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDAnden"), IDAnden).Llena(N.Nombre("txtNombre"), Nombre)
         Return N.Llena(N.Nombre("txtIDTipoAnden"), "7500").Llena(N.Nombre("txtIDUsoAnden"), "1").Clic(N.Nombre("cmdAceptar"))
@@ -191,7 +208,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(4, "Anden Q5 04"),
             Sub(DB)
-                Dim N As Navegador = Navegador.Firmado()
+                Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
                 N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=4")
                 N.Llena(N.Nombre("txtIDEstadoAnden"), "2").Clic(N.Nombre("cmdAceptar"))
                 Assert.Contains("No se puede modificar el estado a ocupado", N.Html)
@@ -218,7 +235,7 @@ Public Class CatalogosBodegaTests
         ConDatos(LimpiaBodegaQ5 & "; Delete From RecepcionTransporte Where IDRecepcionTransporte = 'Q5RT'; Delete From DetalleEmbarque Where IDEmbarque = 'Q5EMB'",
             BodegaQ5 & ";" & AndenQ5(5, "Anden Q5 05", IDUsoAnden) & Uso,
             Sub(DB)
-                Dim N As Navegador = Navegador.Firmado()
+                Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
                 N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=5")
                 N.Clic(N.Nombre("cmdBorrar"))
                 Assert.Contains(Mensaje, N.Html)
@@ -291,7 +308,7 @@ Public Class CatalogosBodegaTests
             " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (7500, 7501, 1)",
             Sub(DB)
                 For Each Caso As String() In {New String() {"7512", "no es de uso anden"}, New String() {"7501", "ya pertenece a otro anden"}}
-                    Dim N As Navegador = Navegador.Firmado()
+                    Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
                     N.Abre("/LORSANIX/Catalogos/UbicacionAnden_ABC.aspx?IDBodega=0&IDUbicacion=0&IDAnden=0")
                     N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDUbicacion"), Caso(0)).Llena(N.Nombre("txtIDAnden"), "2").Clic(N.Nombre("cmdAceptar"))
                     Assert.Equal("", N.ErrorServidor)
@@ -320,18 +337,9 @@ Public Class CatalogosBodegaTests
                 Assert.Equal("Catalogos/Bodega_ABC.aspx?IDBodega=0", N.Pagina)
                 Assert.Equal(DB.ObtienePrimerDato("Select Max(IDBodega) + 1 From Bodega"), Regex.Match(N.Html, "id=""txtIDBodega""[^>]*value=""([^""]*)""|value=""([^""]*)""[^>]*id=""txtIDBodega""").Result("$1$2"))
 
-                N.Abre("/LORSANIX/Catalogos/Bodega.aspx")
-                Busca(N, "IDBodega", "7505")
-                SigueLiga(N, "Bodega_ABC.aspx?IDBodega=7505")
-                Assert.Contains("Bodega Q5 05", N.Html)
-                N.Llena(N.Nombre("txtRazonSocial"), "Razon Q5 Cambiada").Llena(N.Nombre("txtRFC"), "QCI750101AAA").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("Catalogos/Bodega.aspx", N.Pagina)
-                Assert.Equal("Bodega Q5 05|Razon Q5 Cambiada|QCI750101AAA", DB.ObtienePrimerDato("Select Concat(Nombre, '|', RazonSocial, '|', RFC) From Bodega Where IDBodega = 7505"))
-
-                SigueLiga(N, "Bodega_ABC.aspx?IDBodega=7505")
-                N.Clic(N.Nombre("cmdBorrar"))
-                Assert.Equal("Catalogos/Bodega.aspx", N.Pagina)
-                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Bodega Where IDBodega = 7505"))
+                CambiaYBorra(DB, N, "Bodega", "IDBodega", "7505", "Bodega_ABC.aspx?IDBodega=7505", "Bodega Q5 05",
+                    "Select Concat(Nombre, '|', RazonSocial, '|', RFC) From Bodega Where IDBodega = 7505", "Bodega Q5 05|Razon Q5 Cambiada|QCI750101AAA",
+                    "txtRazonSocial", "Razon Q5 Cambiada", "txtRFC", "QCI750101AAA")
                 Assert.Equal("Bodega 1", DB.ObtienePrimerDato("Select Nombre From Bodega Where IDBodega = 1"))
             End Sub)
     End Sub
