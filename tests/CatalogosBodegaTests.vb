@@ -67,6 +67,11 @@ Public Class CatalogosBodegaTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
+    ' The value the page shows in its text box Id.
+    Private Shared Function ValorDe(ByVal N As Navegador, ByVal Id As String) As String
+        Return Regex.Match(Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*>").Value, "value=""([^""]*)""").Groups(1).Value
+    End Function
+
     ' Searches the list by the field Campo of "Buscar por".
     Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
         N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
@@ -335,12 +340,66 @@ Public Class CatalogosBodegaTests
 
                 SigueBoton(N, "cmdAlta")
                 Assert.Equal("Catalogos/Bodega_ABC.aspx?IDBodega=0", N.Pagina)
-                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDBodega) + 1 From Bodega"), Regex.Match(N.Html, "id=""txtIDBodega""[^>]*value=""([^""]*)""|value=""([^""]*)""[^>]*id=""txtIDBodega""").Result("$1$2"))
+                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDBodega) + 1 From Bodega"), ValorDe(N, "txtIDBodega"))
 
                 CambiaYBorra(DB, N, "Bodega", "IDBodega", "7505", "Bodega_ABC.aspx?IDBodega=7505", "Bodega Q5 05",
                     "Select Concat(Nombre, '|', RazonSocial, '|', RFC) From Bodega Where IDBodega = 7505", "Bodega Q5 05|Razon Q5 Cambiada|QCI750101AAA",
                     "txtRazonSocial", "Razon Q5 Cambiada", "txtRFC", "QCI750101AAA")
                 Assert.Equal("Bodega 1", DB.ObtienePrimerDato("Select Nombre From Bodega Where IDBodega = 1"))
+            End Sub)
+    End Sub
+    ' Companies 7501 to 7511, named Compania Q5 01 to 11.
+    Private Shared Function CompaniasQ5() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Compania (IDCompania, Nombre, RazonSocial) Values (" & (7500 + i) & ", 'Compania Q5 " & i.ToString("00") & "', 'Razon Q5');"
+        Next
+        Return Alta
+    End Function
+
+    Private Const LimpiaCompaniasQ5 As String = "Delete From Compania Where IDCompania Between 7500 And 7599"
+
+    ' CAT-05: from the menu, the company list searches by name, sorts by name both ways and pages by
+    ' ten; a company is added through Compania_ABC (which proposes the next number), edited and deleted.
+    <Fact>
+    Public Sub CompaniasListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Compañías")
+                Assert.Equal("Catalogos/Compania.aspx", N.Pagina)
+                BuscaOrdenaYPagina(N, "Nombre", "Compania Q5", "Nombre", "Compania Q5 ")
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/Compania_ABC.aspx?IDCompania=0", N.Pagina)
+                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDCompania) + 1 From Compania"), ValorDe(N, "txtIDCompania"))
+                N.Llena(N.Nombre("txtIDCompania"), "7520").Llena(N.Nombre("txtNombre"), "Compania Q5 Nueva").Llena(N.Nombre("txtRazonSocial"), "Razon Q5 Nueva")
+                N.Llena(N.Nombre("txtDestinatarioWMS"), "wms.q5@prueba.local").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("Razon Q5 Nueva|wms.q5@prueba.local", DB.ObtienePrimerDato("Select Concat(RazonSocial, '|', DestinatarioWMS) From Compania Where IDCompania = 7520"))
+
+                CambiaYBorra(DB, N, "Compania", "IDCompania", "7520", "Compania_ABC.aspx?IDCompania=7520", "Compania Q5 Nueva",
+                    "Select Concat(Nombre, '|', RFC) From Compania Where IDCompania = 7520", "Compania Q5 Cambiada|QCO750101AAA",
+                    "txtNombre", "Compania Q5 Cambiada", "txtRFC", "QCO750101AAA")
+                Assert.Equal("Compania 1", DB.ObtienePrimerDato("Select Nombre From Compania Where IDCompania = 1"))
+            End Sub)
+    End Sub
+
+    ' CAT-05: a company number already taken is refused by the database and shown; the stored
+    ' company keeps its name.
+    <Fact>
+    Public Sub CompaniaRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
+                N.Abre("/LORSANIX/Catalogos/Compania_ABC.aspx?IDCompania=0")
+                N.Llena(N.Nombre("txtIDCompania"), "7503").Llena(N.Nombre("txtNombre"), "Compania Q5 Otra").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("showErrorScript('Error'", N.Html)
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("Compania Q5 03", DB.ObtienePrimerDato("Select Nombre From Compania Where IDCompania = 7503"))
             End Sub)
     End Sub
 End Class
