@@ -31,14 +31,16 @@ Public Class CatalogosBodegaTests
             " Values (7500, " & IDAnden & ", 7500, 1, " & IDUsoAnden & ", 1, '" & Nombre & "', 'SI');"
     End Function
 
-    ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it.
-    Private Shared Function DesdeElMenu(ByVal Texto As String) As Navegador
+    ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it, to the
+    ' list page Lista.
+    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
         Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
         N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
         Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
         N.Abre(Liga.Groups(1).Value)
         Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Return N
     End Function
 
@@ -109,6 +111,39 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
+    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
+    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAceptar"))
+    End Sub
+
+    ' From a list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are filled
+    ' and added ("Información agregada").
+    Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
+        SigueBoton(N, "cmdAlta")
+        Assert.Equal("Catalogos/" & Pagina, N.Pagina)
+        LlenaYAcepta(N, Campos)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Información agregada", N.Html)
+    End Sub
+
+    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
+    ' showing Muestra, where the link's keys cannot be changed: Aceptar is disabled) and deletes the
+    ' row with Borrar, back to the list; Consulta then finds nothing.
+    Private Shared Sub BorraLiga(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                 ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String)
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        Busca(N, Campo, Valor)
+        SigueLiga(N, Liga)
+        Assert.Contains(Muestra, N.Html)
+        Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+    End Sub
+
     ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
     ' showing Muestra), saves Cambios (field id, value, ...) with cmdAceptar and is sent back to the
     ' list, where Consulta reads Guardado; then opens the link again and deletes the row with cmdBorrar
@@ -119,10 +154,7 @@ Public Class CatalogosBodegaTests
         Busca(N, Campo, Valor)
         SigueLiga(N, Liga)
         Assert.Contains(Muestra, N.Html)
-        For i As Integer = 0 To Cambios.Length - 1 Step 2
-            N.Llena(N.Nombre(Cambios(i)), Cambios(i + 1))
-        Next
-        N.Clic(N.Nombre("cmdAceptar"))
+        LlenaYAcepta(N, Cambios)
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
         SigueLiga(N, Liga)
@@ -154,16 +186,11 @@ Public Class CatalogosBodegaTests
         Next
         ConDatos(LimpiaBodegaQ5, Docks,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Andenes")
-                Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
+                Dim N As Navegador = DesdeElMenu("Andenes", "Anden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "Nombre", "Anden Q5 ")
 
-                SigueBoton(N, "cmdAlta")
-                Assert.Equal("Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0", N.Pagina)
-                N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDAnden"), "20").Llena(N.Nombre("txtNombre"), "Anden Q5 Nuevo")
-                N.Llena(N.Nombre("txtIDTipoAnden"), "7500").Llena(N.Nombre("txtIDUsoAnden"), "2").Llena(N.Nombre("txtPesoMaximo"), "1500").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("Información agregada", N.Html)
+                AltaDesdeLista(N, "Anden_ABC.aspx?IDBodega=0&IDAnden=0", "txtIDBodega", "7500", "txtIDAnden", "20", "txtNombre", "Anden Q5 Nuevo",
+                    "txtIDTipoAnden", "7500", "txtIDUsoAnden", "2", "txtPesoMaximo", "1500")
                 Assert.Equal("Anden Q5 Nuevo|2|1|1|1500", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDUsoAnden, '|', IDEstadoAnden, '|', IDBloqueo, '|', Cast(PesoMaximo As Int)) From Anden Where IDBodega = 7500 And IDAnden = 20"))
 
                 CambiaYBorra(DB, N, "Anden", "IDAnden", "20", "Anden_ABC.aspx?IDBodega=7500&amp;IDAnden=20", "Anden Q5 Nuevo",
@@ -178,7 +205,9 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(7, "Anden Q5 07"),
             Sub(DB)
-                Dim N As Navegador = AltaDeAnden("", "Anden Q5 Sin Numero")
+                Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
+                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0")
+                LlenaYAcepta(N, {"txtIDBodega", "7500", "txtNombre", "Anden Q5 Sin Numero", "txtIDTipoAnden", "7500", "txtIDUsoAnden", "1"})
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Equal("Anden Q5 Sin Numero", DB.ObtienePrimerDato("Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 8"))
             End Sub)
@@ -191,21 +220,23 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(3, "Anden Q5 03"),
             Sub(DB)
-                Dim N As Navegador = AltaDeAnden("3", "Anden Q5 Otro")
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("showErrorScript('Error'", N.Html)
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.Equal("Anden Q5 03", DB.ObtienePrimerDato("Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 3"))
+                RepetidoNoSeAgrega(DB, "Anden_ABC.aspx?IDBodega=0&IDAnden=0", "Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 3", "Anden Q5 03",
+                    "txtIDBodega", "7500", "txtIDAnden", "3", "txtNombre", "Anden Q5 Otro", "txtIDTipoAnden", "7500", "txtIDUsoAnden", "1")
             End Sub)
     End Sub
 
-    ' Adds a receiving dock of type 7500 to warehouse 7500 through Anden_ABC.
-    Private Shared Function AltaDeAnden(ByVal IDAnden As String, ByVal Nombre As String) As Navegador
+    ' Adds on the _ABC page Pagina (in add mode) the fields Campos (id, value, ...) of a row whose key
+    ' is taken: the database refuses it, the page shows the error and no "Información agregada", and
+    ' Consulta still reads Guardado.
+    Private Shared Sub RepetidoNoSeAgrega(ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
         Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
-        N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0")
-        N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDAnden"), IDAnden).Llena(N.Nombre("txtNombre"), Nombre)
-        Return N.Llena(N.Nombre("txtIDTipoAnden"), "7500").Llena(N.Nombre("txtIDUsoAnden"), "1").Clic(N.Nombre("cmdAceptar"))
-    End Function
+        N.Abre("/LORSANIX/Catalogos/" & Pagina)
+        LlenaYAcepta(N, Campos)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("showErrorScript('Error'", N.Html)
+        Assert.DoesNotContain("Información agregada", N.Html)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+    End Sub
 
     ' CAT-01: a dock's state may change to free or blocked, never to occupied.
     <Fact>
@@ -261,8 +292,7 @@ Public Class CatalogosBodegaTests
         Next
         ConDatos(LimpiaBodegaQ5 & "; Delete From TipoAnden Where IDTipoAnden Between 7500 And 7599", Tipos,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Tipos de andén")
-                Assert.Equal("Catalogos/TipoAnden.aspx", N.Pagina)
+                Dim N As Navegador = DesdeElMenu("Tipos de andén", "TipoAnden")
                 BuscaOrdenaYPagina(N, "IDClaseTipoAnden", "7500", "Nombre", "Tipo Q5 ")
                 Assert.Contains("Clase Q5", N.Texto)
                 Assert.DoesNotContain("TipoAnden_ABC", N.Html)
@@ -282,25 +312,13 @@ Public Class CatalogosBodegaTests
         ConDatos(LimpiaBodegaQ5, Alta,
             Sub(DB)
                 DB.EjecutaQuery("Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 7500 And IDUbicacion = 7512")
-                Dim N As Navegador = DesdeElMenu("Ubicaciones de andén")
-                Assert.Equal("Catalogos/UbicacionAnden.aspx", N.Pagina)
+                Dim N As Navegador = DesdeElMenu("Ubicaciones de andén", "UbicacionAnden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDAnden", "Anden Q5 ")
 
-                SigueBoton(N, "cmdAlta")
-                Assert.Equal("Catalogos/UbicacionAnden_ABC.aspx?IDBodega=0&IDUbicacion=0&IDAnden=0", N.Pagina)
-                N.Llena(N.Nombre("txtIDBodega"), "7500").Llena(N.Nombre("txtIDUbicacion"), "7512").Llena(N.Nombre("txtIDAnden"), "12").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("Información agregada", N.Html)
-                Assert.Equal("12", DB.ObtienePrimerDato("Select IDAnden From UbicacionAnden Where IDBodega = 7500 And IDUbicacion = 7512"))
-
-                N.Abre("/LORSANIX/Catalogos/UbicacionAnden.aspx")
-                Busca(N, "IDUbicacion", "7512")
-                SigueLiga(N, "UbicacionAnden_ABC.aspx?IDBodega=7500&amp;IDUbicacion=7512&amp;IDAnden=12")
-                Assert.Contains("Anden Q5 12", N.Html)
-                Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
-                N.Clic(N.Nombre("cmdBorrar"))
-                Assert.Equal("Catalogos/UbicacionAnden.aspx", N.Pagina)
-                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionAnden Where IDBodega = 7500 And IDUbicacion = 7512"))
+                AltaDesdeLista(N, "UbicacionAnden_ABC.aspx?IDBodega=0&IDUbicacion=0&IDAnden=0", "txtIDBodega", "7500", "txtIDUbicacion", "7512", "txtIDAnden", "12")
+                Dim Liga As String = "Select IDAnden From UbicacionAnden Where IDBodega = 7500 And IDUbicacion = 7512"
+                Assert.Equal("12", DB.ObtienePrimerDato(Liga))
+                BorraLiga(DB, N, "UbicacionAnden", "IDUbicacion", "7512", "UbicacionAnden_ABC.aspx?IDBodega=7500&amp;IDUbicacion=7512&amp;IDAnden=12", "Anden Q5 12", Liga)
             End Sub)
     End Sub
 
@@ -334,8 +352,7 @@ Public Class CatalogosBodegaTests
         Next
         ConDatos("Delete From Bodega Where IDBodega Between 7500 And 7599", Bodegas,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Bodegas")
-                Assert.Equal("Catalogos/Bodega.aspx", N.Pagina)
+                Dim N As Navegador = DesdeElMenu("Bodegas", "Bodega")
                 BuscaOrdenaYPagina(N, "Nombre", "Bodega Q5", "Nombre", "Bodega Q5 ")
 
                 SigueBoton(N, "cmdAlta")
@@ -360,23 +377,18 @@ Public Class CatalogosBodegaTests
     Private Const LimpiaCompaniasQ5 As String = "Delete From Compania Where IDCompania Between 7500 And 7599"
 
     ' CAT-05: from the menu, the company list searches by name, sorts by name both ways and pages by
-    ' ten; a company is added through Compania_ABC (which proposes the next number), edited and deleted.
+    ' ten; a company is added through Compania_ABC (which then proposes the next number), edited and deleted.
     <Fact>
     Public Sub CompaniasListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
         ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Compañías")
-                Assert.Equal("Catalogos/Compania.aspx", N.Pagina)
+                Dim N As Navegador = DesdeElMenu("Compañías", "Compania")
                 BuscaOrdenaYPagina(N, "Nombre", "Compania Q5", "Nombre", "Compania Q5 ")
 
-                SigueBoton(N, "cmdAlta")
-                Assert.Equal("Catalogos/Compania_ABC.aspx?IDCompania=0", N.Pagina)
+                AltaDesdeLista(N, "Compania_ABC.aspx?IDCompania=0", "txtIDCompania", "7520", "txtNombre", "Compania Q5 Nueva", "txtRazonSocial", "Razon Q5 Nueva",
+                    "txtDestinatarioWMS", "wms.q5@prueba.local")
                 Assert.Equal(DB.ObtienePrimerDato("Select Max(IDCompania) + 1 From Compania"), ValorDe(N, "txtIDCompania"))
-                N.Llena(N.Nombre("txtIDCompania"), "7520").Llena(N.Nombre("txtNombre"), "Compania Q5 Nueva").Llena(N.Nombre("txtRazonSocial"), "Razon Q5 Nueva")
-                N.Llena(N.Nombre("txtDestinatarioWMS"), "wms.q5@prueba.local").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("Información agregada", N.Html)
                 Assert.Equal("Razon Q5 Nueva|wms.q5@prueba.local", DB.ObtienePrimerDato("Select Concat(RazonSocial, '|', DestinatarioWMS) From Compania Where IDCompania = 7520"))
 
                 CambiaYBorra(DB, N, "Compania", "IDCompania", "7520", "Compania_ABC.aspx?IDCompania=7520", "Compania Q5 Nueva",
@@ -393,13 +405,48 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
             Sub(DB)
-                Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
-                N.Abre("/LORSANIX/Catalogos/Compania_ABC.aspx?IDCompania=0")
-                N.Llena(N.Nombre("txtIDCompania"), "7503").Llena(N.Nombre("txtNombre"), "Compania Q5 Otra").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("showErrorScript('Error'", N.Html)
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.Equal("Compania Q5 03", DB.ObtienePrimerDato("Select Nombre From Compania Where IDCompania = 7503"))
+                RepetidoNoSeAgrega(DB, "Compania_ABC.aspx?IDCompania=0", "Select Nombre From Compania Where IDCompania = 7503", "Compania Q5 03",
+                    "txtIDCompania", "7503", "txtNombre", "Compania Q5 Otra")
+            End Sub)
+    End Sub
+    ' Warehouse 7500 tied to companies 7501 to 7511; company 7512 is not tied yet.
+    Private Shared Function BodegaCompaniasQ5() As String
+        Dim Alta As String = BodegaQ5 & ";" & CompaniasQ5() & " Insert Into Compania (IDCompania, Nombre, RazonSocial) Values (7512, 'Compania Q5 12', 'Razon Q5');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into BodegaCompania (IDBodega, IDCompania) Values (7500, " & (7500 + i) & ");"
+        Next
+        Return Alta
+    End Function
+
+    Private Const LimpiaBodegaCompaniasQ5 As String = LimpiaBodegaQ5 & "; " & LimpiaCompaniasQ5 & "; Delete From BodegaCompania Where IDBodega = 7500"
+
+    ' CAT-06: from the menu, the warehouse-company list searches warehouse 7500, sorts by company both
+    ' ways and pages by ten; company 7512 is tied to it through BodegaCompania_ABC, then opened from
+    ' the list (where the link cannot be changed) and untied.
+    <Fact>
+    Public Sub BodegasPorCompaniaListaAltaYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Bodegas por compañía", "BodegaCompania")
+                BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDCompania", "Compania Q5 ")
+
+                AltaDesdeLista(N, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "txtIDBodega", "7500", "txtIDCompania", "7512")
+                Dim Liga As String = "Select IDCompania From BodegaCompania Where IDBodega = 7500 And IDCompania = 7512"
+                Assert.Equal("7512", DB.ObtienePrimerDato(Liga))
+                BorraLiga(DB, N, "BodegaCompania", "IDCompania", "7512", "BodegaCompania_ABC.aspx?IDBodega=7500&amp;IDCompania=7512", "Compania Q5 12", Liga)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From BodegaCompania Where IDBodega = 1 And IDCompania = 1"))
+            End Sub)
+    End Sub
+
+    ' CAT-06: a warehouse already tied to the company is refused by the database and shown.
+    <Fact>
+    Public Sub BodegaCompaniaRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
+            Sub(DB)
+                RepetidoNoSeAgrega(DB, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "Select Count(*) From BodegaCompania Where IDBodega = 7500 And IDCompania = 7503", "1",
+                    "txtIDBodega", "7500", "txtIDCompania", "7503")
             End Sub)
     End Sub
 End Class
