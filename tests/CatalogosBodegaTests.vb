@@ -23,6 +23,7 @@ Public Class CatalogosBodegaTests
         " Delete From Nave Where IDBodega = 7500; Delete From Area Where IDBodega = 7500; Delete From Sector Where IDBodega = 7500;" &
         " Delete From Pasillo Where IDBodega = 7500; Delete From Lado Where IDBodega = 7500; Delete From Ubicacion Where IDBodega = 7500;" &
         " Delete From Volumen Where IDVolumen = 7500; Delete From GrupoUbicacion Where IDGrupoUbicacion = 7500; Delete From UbicacionAnden Where IDBodega = 7500;" &
+        " Delete From BodegaCompaniaAnden Where IDBodega = 7500;" &
         " Delete From ClaseTipoAnden Where IDClaseTipoAnden = 7500; Delete From TipoAnden Where IDTipoAnden = 7500"
 
     ' A dock of warehouse 7500 (type 7500, free, no block) with the given use.
@@ -447,6 +448,49 @@ Public Class CatalogosBodegaTests
             Sub(DB)
                 RepetidoNoSeAgrega(DB, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "Select Count(*) From BodegaCompania Where IDBodega = 7500 And IDCompania = 7503", "1",
                     "txtIDBodega", "7500", "txtIDCompania", "7503")
+            End Sub)
+    End Sub
+    ' Docks 1 to 12 of warehouse 7500; 1 to 11 given to company 1 (the user's) with their number as
+    ' priority.
+    Private Shared Function AndenesDeCompaniaQ5() As String
+        Dim Alta As String = BodegaQ5 & ";"
+        For i As Integer = 1 To 12
+            Alta &= AndenQ5(i, "Anden Q5 " & i.ToString("00"))
+            If i <= 11 Then Alta &= " Insert Into BodegaCompaniaAnden (IDBodega, IDCompania, IDAnden, Prioridad) Values (7500, 1, " & i & ", " & i & ");"
+        Next
+        Return Alta
+    End Function
+
+    ' CAT-07: from the menu, the list of the docks of the user's company searches warehouse 7500, sorts
+    ' by dock both ways and pages by ten; dock 12 is given to the company through
+    ' BodegaCompaniaAnden_ABC, its priority changed and the dock taken back.
+    <Fact>
+    Public Sub AndenesPorBodegaCompaniaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Andenes por bodega compañía", "BodegaCompaniaAnden")
+                BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDAnden", "Anden Q5 ")
+
+                AltaDesdeLista(N, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0", "txtIDBodega", "7500", "txtIDAnden", "12", "txtPrioridad", "5")
+                Assert.Equal("1", ValorDe(N, "txtIDCompania"))
+                Dim Prioridad As String = "Select Prioridad From BodegaCompaniaAnden Where IDBodega = 7500 And IDCompania = 1 And IDAnden = 12"
+                Assert.Equal("5", DB.ObtienePrimerDato(Prioridad))
+
+                CambiaYBorra(DB, N, "BodegaCompaniaAnden", "IDAnden", "12", "BodegaCompaniaAnden_ABC.aspx?IDBodega=7500&amp;IDCompania=1&amp;IDAnden=12", "Anden Q5 12",
+                    Prioridad, "9", "txtPrioridad", "9")
+            End Sub)
+    End Sub
+
+    ' CAT-07: a dock the company already has is refused by the database and shown; its priority stays.
+    <Fact>
+    Public Sub AndenDeCompaniaRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
+            Sub(DB)
+                RepetidoNoSeAgrega(DB, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0",
+                    "Select Prioridad From BodegaCompaniaAnden Where IDBodega = 7500 And IDCompania = 1 And IDAnden = 3", "3",
+                    "txtIDBodega", "7500", "txtIDAnden", "3", "txtPrioridad", "8")
             End Sub)
     End Sub
 End Class
