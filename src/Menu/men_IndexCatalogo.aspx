@@ -21,7 +21,7 @@
         <li><a href="/LORSANIX/Catalogos/Sector.aspx">Sectors</a></li>
         <li><a href="/LORSANIX/Catalogos/Pasillo.aspx">Aisles</a></li>
         <li><a href="/LORSANIX/Catalogos/Lado.aspx">Aisle sides</a></li>
-        <li><a href="/LORSANIX/Catalogos/Zona_ABC.aspx">Zones</a></li>
+        <li><a href="/LORSANIX/Catalogos/Zona.aspx">Zonas</a></li>
         <li><a href="/LORSANIX/Catalogos/Ubicacion.aspx">Storage locations</a></li>
         <li><a href="/LORSANIX/Catalogos/alm_Ubicacion.aspx">Location finder</a></li>
         <li><a href="/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx">Location labels</a></li>
