@@ -239,10 +239,16 @@ Public Class Ubicacion_ABCBloque
                 Case TipoOperacion.Agrega
                     If _FinTransaccion = "NO" Then
                         _Ubicacion.IDBodega = CType(txtIDBodega.Text, Long)
-                        ' Each added position gets a fresh id from Maximo. Maximo also writes that
-                        ' id to txtIDUbicacion, so after a block the form shows the last id
-                        ' assigned.
-                        _Ubicacion.IDUbicacion = Maximo()
+                        ' The first position gets its id from Maximo, which also writes it to
+                        ' txtIDUbicacion; Maximo reads outside the block's transaction and does not
+                        ' see its rows, so each later position takes the previous id plus one. After
+                        ' a block the form shows the last id assigned.
+                        If _InicioTransaccion = "SI" Then
+                            _Ubicacion.IDUbicacion = Maximo()
+                        Else
+                            txtIDUbicacion.Text = CType(txtIDUbicacion.Text, Long) + 1
+                            _Ubicacion.IDUbicacion = CType(txtIDUbicacion.Text, Long)
+                        End If
                     End If
                 Case TipoOperacion.Modifica
                     If _FinTransaccion = "NO" Then

@@ -29,6 +29,32 @@ Public Class CatalogosUbicacionTests
         DB.EjecutaQuery(Sql & "; " & LimpiaUsuario)
     End Sub
 
+    ' A layout of the tests' own in warehouse 1 (building, area, sector 7700, aisle Q7A with sides 1
+    ' and 2) and the volume and location group 7700 a location names; Trazo is deleted with it.
+    Private Const Trazo As String = "Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 7700, 'Q7 Nave');" &
+        " Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7700, 7700, 'Q7 Area');" &
+        " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7700, 7700, 7700, 'Q7 Sector');" &
+        " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7700, 7700, 7700, 'Q7A', 'Q7 Pasillo');" &
+        " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 7700, 7700, 7700, 'Q7A', 1);" &
+        " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 7700, 7700, 7700, 'Q7A', 2);" &
+        " Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (7700, 1, 1, 1, 1);" &
+        " Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (7700, 'Q7 Grupo')"
+    Private Const LimpiaTrazo As String = "Delete From Ubicacion Where IDBodega = 1 And (IDNave = 7700 Or IDUbicacion Between 7700 And 7799);" &
+        " Delete From Lado Where IDBodega = 1 And IDNave = 7700; Delete From Pasillo Where IDBodega = 1 And IDNave = 7700;" &
+        " Delete From Sector Where IDBodega = 1 And IDNave = 7700; Delete From Area Where IDBodega = 1 And IDNave = 7700;" &
+        " Delete From Nave Where IDBodega = 1 And IDNave = 7700; Delete From Volumen Where IDVolumen = 7700;" &
+        " Delete From GrupoUbicacion Where IDGrupoUbicacion = 7700"
+
+    ' Fills a location form (Ubicacion_ABC or Ubicacion_ABCBloque) with the test layout's keys.
+    Private Shared Sub LlenaTrazo(ByVal N As Navegador, ByVal Lado As String)
+        For Each Par As String() In {New String() {"txtIDBodega", "1"}, New String() {"txtIDNave", "7700"}, New String() {"txtIDArea", "7700"},
+                                     New String() {"txtIDSector", "7700"}, New String() {"txtIDPasillo", "q7a"}, New String() {"txtIDLado", Lado},
+                                     New String() {"txtCapacidad", "1"}, New String() {"txtIDVolumen", "7700"}, New String() {"txtIDGrupoUbicacion", "7700"},
+                                     New String() {"txtIDUsoUbicacion", "1"}, New String() {"txtIDTipoUbicacion", "1"}}
+            N.Llena(N.Nombre(Par(0)), Par(1))
+        Next
+    End Sub
+
     ' A signed-in browser that opens the catalogue menu and follows the link whose text is Texto.
     Private Shared Function DesdeMenu(ByVal Texto As String) As Navegador
         Dim N As Navegador = Firmado()
@@ -54,6 +80,29 @@ Public Class CatalogosUbicacionTests
         Return System.Web.HttpUtility.HtmlDecode(Regex.Match(Campo, "\bvalue=""([^""]*)""").Groups(1).Value)
     End Function
 
+    ' Sorts the list by the column whose header is Columna twice: ascending (Primero before
+    ' Segundo), then descending.
+    Private Shared Sub Ordena(ByVal N As Navegador, ByVal Columna As String, ByVal Primero As String, ByVal Segundo As String)
+        N.Evento(Enlace(N, Columna))
+        Assert.Matches(Regex.Escape(Primero) & ".*" & Regex.Escape(Segundo), N.Texto)
+        N.Evento(Enlace(N, Columna))
+        Assert.Matches(Regex.Escape(Segundo) & ".*" & Regex.Escape(Primero), N.Texto)
+    End Sub
+
+    ' On the edit page Edicion: changes the field Campo to Nuevo and accepts (back on the list
+    ' Lista, Consulta gives Esperado), then opens it again and deletes it (Cuenta gives 0).
+    Private Shared Sub CambiaYBorra(ByVal N As Navegador, ByVal Edicion As String, ByVal Lista As String, ByVal Campo As String, ByVal Nuevo As String,
+                                    ByVal Consulta As String, ByVal Esperado As String, ByVal Cuenta As String)
+        Dim DB As New DBNew_Class
+        N.Abre(Edicion)
+        N.Llena(N.Nombre(Campo), Nuevo).Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal(Lista, N.Pagina)
+        Assert.Equal(Esperado, DB.ObtienePrimerDato(Consulta))
+        N.Abre(Edicion).Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal(Lista, N.Pagina)
+        Assert.Equal("0", DB.ObtienePrimerDato(Cuenta))
+    End Sub
+
     ' CAT-15: zones from the menu: add two through Zona_ABC, find them by name on the list, sort by
     ' name both ways, page them, edit one from its link and delete it.
     <Fact>
@@ -76,10 +125,7 @@ Public Class CatalogosUbicacionTests
             N.Abre("/LORSANIX/Catalogos/Zona.aspx")
             N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q7 Zona").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Matches("Q7 Zona Norte.*Q7 Zona Sur.*Registros: 2", N.Texto)
-            N.Evento(Enlace(N, "Nombre"))
-            Assert.Matches("Q7 Zona Norte.*Q7 Zona Sur", N.Texto)
-            N.Evento(Enlace(N, "Nombre"))
-            Assert.Matches("Q7 Zona Sur.*Q7 Zona Norte", N.Texto)
+            Ordena(N, "Nombre", "Q7 Zona Norte", "Q7 Zona Sur")
 
             Dim Editar As String = Regex.Match(N.Html, "href=""(Zona_ABC.aspx\?IDZona=7702)""").Groups(1).Value
             For IDZona As Integer = 7710 To 7719
@@ -93,13 +139,8 @@ Public Class CatalogosUbicacionTests
 
             N.Abre(Editar)
             Assert.Equal("Q7 Zona Sur", Valor(N, "txtNombre"))
-            N.Llena(N.Nombre("txtNombre"), "Q7 Zona Poniente").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("Catalogos/Zona.aspx", N.Pagina)
-            Assert.Equal("Q7 Zona Poniente", DB.ObtienePrimerDato("Select Nombre From Zona Where IDZona = 7702"))
-
-            N.Abre("/LORSANIX/Catalogos/Zona_ABC.aspx?IDZona=7702").Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/Zona.aspx", N.Pagina)
-            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Zona Where IDZona = 7702"))
+            CambiaYBorra(N, "/LORSANIX/Catalogos/Zona_ABC.aspx?IDZona=7702", "Catalogos/Zona.aspx", "txtNombre", "Q7 Zona Poniente",
+                         "Select Nombre From Zona Where IDZona = 7702", "Q7 Zona Poniente", "Select Count(*) From Zona Where IDZona = 7702")
         Finally
             Limpia(Zonas)
         End Try
@@ -123,6 +164,92 @@ Public Class CatalogosUbicacionTests
             Assert.Equal("Q7 Zona Centro", DB.ObtienePrimerDato("Select Nombre From Zona Where IDZona = 7703"))
         Finally
             Limpia(Zonas)
+        End Try
+    End Sub
+
+    ' CAT-16: storage locations from the menu: add one through Ubicacion_ABC (its name is built from
+    ' its coordinates), find it, sort, open its detail read-only, edit it and delete it.
+    <Fact>
+    Public Sub UbicacionAltaBusquedaDetalleCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaTrazo)
+        Try
+            DB.EjecutaQuery(Trazo)
+            Dim N As Navegador = DesdeMenu("Ubicaciones")
+            Assert.Equal("Catalogos/Ubicacion.aspx", N.Pagina)
+            Assert.Contains("Ubicacion_ABC.aspx?IDBodega=0&amp;IDUbicacion=0", N.Html)
+            N.Abre("/LORSANIX/Catalogos/Ubicacion_ABC.aspx?IDBodega=0&IDUbicacion=0")
+            Assert.Equal("Sin Bloqueo", Valor(N, "txtNombreBloqueo"))
+            Assert.Equal("Libre", Valor(N, "txtNombreEstado"))
+            LlenaTrazo(N, "1")
+            N.Llena(N.Nombre("txtIDUbicacion"), "7701").Llena(N.Nombre("txtPosX"), "3").Llena(N.Nombre("txtPosY"), "2").Llena(N.Nombre("txtPrioridadPS"), "0").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("7700-Q7A-1-3-2", DB.ObtienePrimerDato("Select NombreUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701"))
+            DB.EjecutaQuery("Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, PrioridadPS, NombreUbicacion)" &
+                " Values (1, 7702, 7700, 7700, 7700, 'Q7A', 2, 1, 7700, 7700, 1, 1, 1, 1, 1, 1, 0, '7700-Q7A-2-1-1')")
+
+            N.Abre("/LORSANIX/Catalogos/Ubicacion.aspx")
+            N.Llena(N.Nombre("ddlBusqueda"), "IDPasillo").Llena(N.Nombre("txtBusqueda"), "Q7A").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Matches("7700-Q7A-1-3-2.*7700-Q7A-2-1-1.*Registros: 2", N.Texto)
+            Ordena(N, "Nombre", "7700-Q7A-1-3-2", "7700-Q7A-2-1-1")
+
+            N.Abre("/LORSANIX/Catalogos/" & System.Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""(Ubicacion_ABC.aspx\?IDBodega=1&amp;IDUbicacion=7701&amp;Detalle=SI)""").Groups(1).Value))
+            Assert.Equal("Q7 Nave", Valor(N, "txtNombreNave"))
+            Assert.DoesNotContain("cmdAceptar", N.Html)
+            CambiaYBorra(N, "/LORSANIX/Catalogos/Ubicacion_ABC.aspx?IDBodega=1&IDUbicacion=7701", "Catalogos/Ubicacion.aspx", "txtPosX", "4",
+                         "Select NombreUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701", "7700-Q7A-1-4-2",
+                         "Select Count(*) From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701")
+        Finally
+            Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
+    ' CAT-16: a block of locations by coordinate ranges: X 1 to 3 by Y 1 to 2 on side 2 of the test
+    ' aisle makes six locations, each named by its coordinates, in one transaction.
+    <Fact>
+    Public Sub UbicacionesPorBloque()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaTrazo)
+        Try
+            DB.EjecutaQuery(Trazo)
+            Dim N As Navegador = DesdeMenu("Ubicaciones")
+            N.Abre(System.Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<a href=""([^""]+)"">Alta por bloque</a>").Groups(1).Value))
+            Assert.Equal("Catalogos/Ubicacion_ABCBloque.aspx?IDBodega=0&IDUbicacion=0", N.Pagina)
+            LlenaTrazo(N, "2")
+            N.Llena(N.Nombre("txtPosXi"), "1").Llena(N.Nombre("txtPosXf"), "3").Llena(N.Nombre("txtPosYi"), "1").Llena(N.Nombre("txtPosYf"), "2").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("6", DB.ObtienePrimerDato("Select Count(Distinct IDUbicacion) From Ubicacion Where IDBodega = 1 And IDNave = 7700 And IDLado = 2 And IDEstadoUbicacion = 1"))
+        Finally
+            Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
+    ' CAT-16: a location key already used in the warehouse is refused (the first one keeps its
+    ' coordinates); a location added with its key left blank takes the warehouse's next number.
+    <Fact>
+    Public Sub UbicacionConLlaveRepetidaOEnBlanco()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaTrazo)
+        Try
+            DB.EjecutaQuery(Trazo)
+            Dim N As Navegador = Firmado()
+            For Each Alta As String() In {New String() {"7701", "1", "Información agregada"}, New String() {"7701", "2", "Cannot insert duplicate key"}, New String() {"", "9", "Información agregada"}}
+                N.Abre("/LORSANIX/Catalogos/Ubicacion_ABC.aspx?IDBodega=0&IDUbicacion=0")
+                LlenaTrazo(N, "1")
+                N.Llena(N.Nombre("txtIDUbicacion"), Alta(0)).Llena(N.Nombre("txtPosX"), Alta(1)).Llena(N.Nombre("txtPosY"), "1").Llena(N.Nombre("txtPrioridadPS"), "0").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains(Alta(2), N.Html)
+            Next
+            Assert.Equal("7700-Q7A-1-1-1", DB.ObtienePrimerDato("Select NombreUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Ubicacion Where IDBodega = 1 And IDNave = 7700 And PosX = 1"))
+            Dim Siguiente As String = DB.ObtienePrimerDato("Select IDUbicacion From Ubicacion Where IDBodega = 1 And NombreUbicacion = '7700-Q7A-1-9-1'")
+            Assert.True(CLng(Siguiente) > 7701, "La ubicación sin llave quedó con " & Siguiente)
+        Finally
+            Limpia(LimpiaTrazo)
         End Try
     End Sub
 End Class
