@@ -45,6 +45,12 @@ Public Class CatalogosUbicacionTests
         " Delete From Nave Where IDBodega = 1 And IDNave = 7700; Delete From Volumen Where IDVolumen = 7700;" &
         " Delete From GrupoUbicacion Where IDGrupoUbicacion = 7700"
 
+    ' The insert of a free location of the test layout, on aisle Q7A, named as the program names it.
+    Private Shared Function Ubicacion(ByVal IDUbicacion As Integer, ByVal Lado As Integer, ByVal PosX As Integer, ByVal PosY As Integer) As String
+        Return "Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, PrioridadPS, NombreUbicacion)" &
+            String.Format(" Values (1, {0}, 7700, 7700, 7700, 'Q7A', {1}, 1, 7700, 7700, 1, 1, 1, {2}, {3}, 1, 0, '7700-Q7A-{1}-{2}-{3}')", IDUbicacion, Lado, PosX, PosY)
+    End Function
+
     ' Fills a location form (Ubicacion_ABC or Ubicacion_ABCBloque) with the test layout's keys.
     Private Shared Sub LlenaTrazo(ByVal N As Navegador, ByVal Lado As String)
         For Each Par As String() In {New String() {"txtIDBodega", "1"}, New String() {"txtIDNave", "7700"}, New String() {"txtIDArea", "7700"},
@@ -187,8 +193,7 @@ Public Class CatalogosUbicacionTests
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Información agregada", N.Html)
             Assert.Equal("7700-Q7A-1-3-2", DB.ObtienePrimerDato("Select NombreUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701"))
-            DB.EjecutaQuery("Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, PrioridadPS, NombreUbicacion)" &
-                " Values (1, 7702, 7700, 7700, 7700, 'Q7A', 2, 1, 7700, 7700, 1, 1, 1, 1, 1, 1, 0, '7700-Q7A-2-1-1')")
+            DB.EjecutaQuery(Ubicacion(7702, 2, 1, 1))
 
             N.Abre("/LORSANIX/Catalogos/Ubicacion.aspx")
             N.Llena(N.Nombre("ddlBusqueda"), "IDPasillo").Llena(N.Nombre("txtBusqueda"), "Q7A").Clic(N.Nombre("cmdAplicaFiltro"))
@@ -250,6 +255,55 @@ Public Class CatalogosUbicacionTests
             Assert.True(CLng(Siguiente) > 7701, "La ubicación sin llave quedó con " & Siguiente)
         Finally
             Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
+    ' CAT-17: the location finder from the menu: filtered by warehouse, building, aisle and side it
+    ' shows only that side's location, with the names of the filters and without warehouse columns.
+    <Fact>
+    Public Sub ConsultaDeUbicacionesFiltra()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaTrazo)
+        Try
+            DB.EjecutaQuery(Trazo & "; " & Ubicacion(7701, 1, 1, 1) & "; " & Ubicacion(7702, 2, 1, 1))
+            Dim N As Navegador = DesdeMenu("Consulta de ubicaciones")
+            Assert.Equal("Catalogos/alm_Ubicacion.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDNave"), "7700").Llena(N.Nombre("txtIDPasillo"), "Q7A").Llena(N.Nombre("txtIDLado"), "2")
+            N.Llena(N.Nombre("txtIDEstadoUbicacion"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Q7 Nave", Valor(N, "txtNombreNave"))
+            Assert.Equal("Q7 Pasillo", Valor(N, "txtNombrePasillo"))
+            Assert.Equal("Libre", Valor(N, "txtNombreEstadoUbicacion"))
+            Assert.Contains("7700-Q7A-2-1-1", N.Texto)
+            Assert.DoesNotContain("7700-Q7A-1-1-1", N.Texto)
+            Assert.DoesNotContain("Nombre bodega", N.Texto)
+        Finally
+            Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
+    ' CAT-17: a building filter without a warehouse, and a warehouse the user may not see, each
+    ' stop the search with their message and an empty list.
+    <Fact>
+    Public Sub ConsultaDeUbicacionesSinBodegaOSinPermiso()
+        If EnOtroDominio() Then Return
+        Const Bodega As String = "Delete From Bodega Where IDBodega = 7700"
+        Limpia(Bodega)
+        Try
+            Dim DB As New DBNew_Class
+            DB.EjecutaQuery("Insert Into Bodega (IDBodega, NMonico, Nombre, RazonSocial, CalleNumero, DelegacionMunicipio, CodigoPostal, Telefono1, Fax, ColoniaPoblacion," &
+                " EstadoFederativo, Pais, Lada, Contacto, CorreoElectronico, RFC, Telefono2, Observacion, Nota1, Nota2)" &
+                " Values (7700, 'Q7', 'Q7 Bodega', 'Q7', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '')")
+            Dim N As Navegador = Firmado()
+            For Each Filtro As String() In {New String() {"", "7700", "se debe especificar una bodega"}, New String() {"7700", "", "El usuario no tiene permisos para la bodega indicada"}}
+                N.Abre("/LORSANIX/Catalogos/alm_Ubicacion.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), Filtro(0)).Llena(N.Nombre("txtIDNave"), Filtro(1)).Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Contains(Filtro(2), N.Html)
+                Assert.DoesNotContain("Registros:", N.Texto)
+            Next
+        Finally
+            Limpia(Bodega)
         End Try
     End Sub
 End Class

@@ -23,7 +23,7 @@
         <li><a href="/LORSANIX/Catalogos/Lado.aspx">Aisle sides</a></li>
         <li><a href="/LORSANIX/Catalogos/Zona.aspx">Zonas</a></li>
         <li><a href="/LORSANIX/Catalogos/Ubicacion.aspx">Ubicaciones</a></li>
-        <li><a href="/LORSANIX/Catalogos/alm_Ubicacion.aspx">Location finder</a></li>
+        <li><a href="/LORSANIX/Catalogos/alm_Ubicacion.aspx">Consulta de ubicaciones</a></li>
         <li><a href="/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx">Location labels</a></li>
         <li><a href="/LORSANIX/Catalogos/AreaCajon.aspx">Yard areas</a></li>
         <li><a href="/LORSANIX/Catalogos/Cajon.aspx">Yard bays</a></li>
