@@ -306,4 +306,68 @@ Public Class CatalogosUbicacionTests
             Limpia(Bodega)
         End Try
     End Sub
+
+    ' The label of the test's locations: use and type 2 in warehouse 1 print label 7700 (name and
+    ' number); the two test locations are set to that use and type.
+    Private Const EtiquetaUbicacion As String = "Update Ubicacion Set IDUsoUbicacion = 2, IDTipoUbicacion = 2 Where IDBodega = 1 And IDNave = 7700;" &
+        " Insert Into ConfiguracionUbicacionEtiq (IDBodega, IDUsoUbicacion, IDTipoUbicacion, IDEtiqueta) Values (1, 2, 2, 7700);" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (7700, 'Q7 Ubicacion', 5, '.txt');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (7700, 1, 'NombreUbicacion', 'SI', '^FD');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (7700, 2, 'IDUbicacion', 'SI', '^BC')"
+    Private Const LimpiaEtiqueta As String = "Delete From ConfiguracionUbicacionEtiq Where IDBodega = 1 And IDUsoUbicacion = 2 And IDTipoUbicacion = 2;" &
+        " Delete From Etiqueta Where IDEtiqueta = 7700; Delete From DetalleEtiqueta Where IDEtiqueta = 7700; " & LimpiaTrazo
+
+    ' The label page filtered on the test aisle of warehouse 1, building 7700.
+    Private Shared Function FiltraEtiquetas(ByVal N As Navegador) As Navegador
+        Return N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDNave"), "7700").Llena(N.Nombre("txtIDPasillo"), "Q7A").Clic(N.Nombre("cmdAplicaFiltro"))
+    End Function
+
+    ' CAT-18: location labels from the menu: filter the test aisle, sort by location both ways, tick
+    ' only the first row (7702) and print: its label alone goes to the label queue.
+    <Fact>
+    Public Sub EtiquetasDeUbicacionFiltraOrdenaEImprimeLaMarcada()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = System.Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & "Q7ADMINUbicacion00.txt"
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaEtiqueta)
+        System.IO.File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery(Trazo & "; " & Ubicacion(7701, 1, 1, 1) & "; " & Ubicacion(7702, 2, 1, 1) & "; " & EtiquetaUbicacion)
+            Dim N As Navegador = FiltraEtiquetas(DesdeMenu("Etiquetas de ubicación"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Q7 Nave", Valor(N, "txtNombreNave"))
+            Assert.Matches("7700-Q7A-1-1-1.*7700-Q7A-2-1-1.*Registros: 2", N.Texto)
+            Ordena(N, "Ubicacion", "7700-Q7A-1-1-1", "7700-Q7A-2-1-1")
+            Dim Casilla As String = Regex.Match(N.Html, "name=""([^""]*\$chkImprime)""").Groups(1).Value
+            N.Llena(Casilla, "on").Clic(N.Nombre("cmdImprimir"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Impresión completada con exito", N.Html)
+            Assert.Equal("^FD7700-Q7A-2-1-1" & vbCrLf & "^BC7702" & vbCrLf & vbCrLf, System.IO.File.ReadAllText(Archivo))
+        Finally
+            Limpia(LimpiaEtiqueta)
+            System.IO.File.Delete(Archivo)
+        End Try
+    End Sub
+
+    ' CAT-18: printing with no row ticked asks for one; a ticked location whose use and type have no
+    ' label configured shows the error and writes no label file.
+    <Fact>
+    Public Sub EtiquetasDeUbicacionSinMarcaOSinConfiguracion()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = System.Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & "Q7ADMINUbicacion00.txt"
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaTrazo)
+        System.IO.File.Delete(Archivo)
+        Try
+            DB.EjecutaQuery(Trazo & "; " & Ubicacion(7701, 1, 1, 1) & "; Update Ubicacion Set IDUsoUbicacion = 3, IDTipoUbicacion = 3 Where IDBodega = 1 And IDNave = 7700")
+            Dim N As Navegador = FiltraEtiquetas(Firmado().Abre("/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx"))
+            N.Clic(N.Nombre("cmdImprimir"))
+            Assert.Contains("Seleccionar al menos una ubicacion", N.Html)
+            N.Llena(N.Nombre("chkImprime"), "on").Clic(N.Nombre("cmdImprimir"))
+            Assert.Contains("Falta información en la entidad ConfiguracionUbicacionEtiq para el IDBodega,IDUsoUbicacion,IDTipoUbicacion 1,3,3", N.Html)
+            Assert.False(System.IO.File.Exists(Archivo))
+        Finally
+            Limpia(LimpiaTrazo)
+        End Try
+    End Sub
 End Class

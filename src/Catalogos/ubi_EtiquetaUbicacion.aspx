@@ -1,25 +1,25 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ubi_EtiquetaUbicacion" %>
 <html>
-<head><title>ubi_EtiquetaUbicacion</title></head>
+<head><title>Etiquetas de ubicación</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:Label id="lblSort" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <asp:TextBox id="txtIDBodega" runat="server" />
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    Usuario: <asp:Label id="lblUsuario" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexCatalogo.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexCatalogo.aspx'" />
+    Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
+    <input type="button" value="Bodega" id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombreArea" runat="server" />
-    <asp:TextBox id="txtIDArea" runat="server" />
-    <input type="submit" value="cmdArea" id="cmdArea" runat="server" />
+    Area <asp:TextBox id="txtIDArea" runat="server" />
+    <input type="button" value="Area" id="cmdArea" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Area&IDBodega=' + document.Form1.txtIDBodega.value + '&IDNave=' + document.Form1.txtIDNave.value, 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombrePasillo" runat="server" />
-    <asp:TextBox id="txtIDPasillo" runat="server" />
-    <input type="submit" value="cmdPasillo" id="cmdPasillo" runat="server" />
+    Pasillo <asp:TextBox id="txtIDPasillo" runat="server" />
+    <input type="button" value="Pasillo" id="cmdPasillo" runat="server" />
     <asp:TextBox id="txtNombreUso" runat="server" />
-    <asp:TextBox id="txtIDUsoUbicacion" runat="server" />
-    <input type="submit" value="cmdUso" id="cmdUso" runat="server" />
-    <input type="submit" value="cmdImprimir" id="cmdImprimir" runat="server" />
+    Uso <asp:TextBox id="txtIDUsoUbicacion" runat="server" />
+    <input type="button" value="Uso" id="cmdUso" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=UsoUbicacion', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="submit" value="Imprimir" id="cmdImprimir" runat="server" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
         <Columns>
             <asp:BoundColumn DataField="IDBodega" HeaderText="Bodega" />
@@ -41,21 +41,21 @@
             </asp:TemplateColumn>
         </Columns>
     </asp:DataGrid>
-    <asp:TextBox id="txtIDUbicacion" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
+    Ubicacion <asp:TextBox id="txtIDUbicacion" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
     <asp:TextBox id="txtNombreTipo" runat="server" />
-    <asp:TextBox id="txtIDTipoUbicacion" runat="server" />
-    <input type="submit" value="cmdTipo" id="cmdTipo" runat="server" />
-    <asp:TextBox id="txtIDLado" runat="server" />
+    Tipo <asp:TextBox id="txtIDTipoUbicacion" runat="server" />
+    <input type="button" value="Tipo" id="cmdTipo" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoUbicacion', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Lado <asp:TextBox id="txtIDLado" runat="server" />
     <asp:TextBox id="txtNombreSector" runat="server" />
-    <asp:TextBox id="txtIDSector" runat="server" />
-    <input type="submit" value="cmdSector" id="cmdSector" runat="server" />
+    Sector <asp:TextBox id="txtIDSector" runat="server" />
+    <input type="button" value="Sector" id="cmdSector" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Sector&IDBodega=' + document.Form1.txtIDBodega.value + '&IDNave=' + document.Form1.txtIDNave.value + '&IDArea=' + document.Form1.txtIDArea.value, 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombreNave" runat="server" />
-    <asp:TextBox id="txtIDNave" runat="server" />
-    <input type="submit" value="cmdNave" id="cmdNave" runat="server" />
+    Nave <asp:TextBox id="txtIDNave" runat="server" />
+    <input type="button" value="Nave" id="cmdNave" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Nave&IDBodega=' + document.Form1.txtIDBodega.value, 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
-    <input type="submit" value="cmdLado" id="cmdLado" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
+    <input type="button" value="Lado" id="cmdLado" runat="server" />
 </form>
 </body>
 </html>

@@ -24,7 +24,7 @@
         <li><a href="/LORSANIX/Catalogos/Zona.aspx">Zonas</a></li>
         <li><a href="/LORSANIX/Catalogos/Ubicacion.aspx">Ubicaciones</a></li>
         <li><a href="/LORSANIX/Catalogos/alm_Ubicacion.aspx">Consulta de ubicaciones</a></li>
-        <li><a href="/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx">Location labels</a></li>
+        <li><a href="/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx">Etiquetas de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/AreaCajon.aspx">Yard areas</a></li>
         <li><a href="/LORSANIX/Catalogos/Cajon.aspx">Yard bays</a></li>
         <li><a href="/LORSANIX/Catalogos/PasilloCajon.aspx">Yard aisles</a></li>
