@@ -86,6 +86,13 @@ Public Class CatalogosUbicacionTests
         Return System.Web.HttpUtility.HtmlDecode(Regex.Match(Campo, "\bvalue=""([^""]*)""").Groups(1).Value)
     End Function
 
+    ' Opens the list page Lista and searches Valor in its field Campo; the text shown matches Esperado.
+    Private Shared Sub Busca(ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String, ByVal Esperado As String)
+        N.Abre(Lista)
+        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Matches(Esperado, N.Texto)
+    End Sub
+
     ' Sorts the list by the column whose header is Columna twice: ascending (Primero before
     ' Segundo), then descending.
     Private Shared Sub Ordena(ByVal N As Navegador, ByVal Columna As String, ByVal Primero As String, ByVal Segundo As String)
@@ -128,9 +135,7 @@ Public Class CatalogosUbicacionTests
             Next
             Assert.Equal("Q7 Zona Sur", DB.ObtienePrimerDato("Select Nombre From Zona Where IDZona = 7702"))
 
-            N.Abre("/LORSANIX/Catalogos/Zona.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q7 Zona").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Matches("Q7 Zona Norte.*Q7 Zona Sur.*Registros: 2", N.Texto)
+            Busca(N, "/LORSANIX/Catalogos/Zona.aspx", "Nombre", "Q7 Zona", "Q7 Zona Norte.*Q7 Zona Sur.*Registros: 2")
             Ordena(N, "Nombre", "Q7 Zona Norte", "Q7 Zona Sur")
 
             Dim Editar As String = Regex.Match(N.Html, "href=""(Zona_ABC.aspx\?IDZona=7702)""").Groups(1).Value
@@ -195,9 +200,7 @@ Public Class CatalogosUbicacionTests
             Assert.Equal("7700-Q7A-1-3-2", DB.ObtienePrimerDato("Select NombreUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701"))
             DB.EjecutaQuery(Ubicacion(7702, 2, 1, 1))
 
-            N.Abre("/LORSANIX/Catalogos/Ubicacion.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "IDPasillo").Llena(N.Nombre("txtBusqueda"), "Q7A").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Matches("7700-Q7A-1-3-2.*7700-Q7A-2-1-1.*Registros: 2", N.Texto)
+            Busca(N, "/LORSANIX/Catalogos/Ubicacion.aspx", "IDPasillo", "Q7A", "7700-Q7A-1-3-2.*7700-Q7A-2-1-1.*Registros: 2")
             Ordena(N, "Nombre", "7700-Q7A-1-3-2", "7700-Q7A-2-1-1")
 
             N.Abre("/LORSANIX/Catalogos/" & System.Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""(Ubicacion_ABC.aspx\?IDBodega=1&amp;IDUbicacion=7701&amp;Detalle=SI)""").Groups(1).Value))
@@ -368,6 +371,133 @@ Public Class CatalogosUbicacionTests
             Assert.False(System.IO.File.Exists(Archivo))
         Finally
             Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
+    ' The yard of the tests' own in warehouse 1: area 7700 with aisle Q7P and its side 1.
+    Private Const Patio As String = "Insert Into AreaCajon (IDBodega, IDAreaCajon, Nombre) Values (1, 7700, 'Q7 Patio');" &
+        " Insert Into PasilloCajon (IDBodega, IDAreaCajon, IDPasilloCajon, Nombre) Values (1, 7700, 'Q7P', 'Q7 Pasillo patio');" &
+        " Insert Into LadoCajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon) Values (1, 7700, 'Q7P', 1)"
+    Private Const LimpiaPatio As String = "Delete From Cajon Where IDBodega = 1 And IDAreaCajon Between 7700 And 7799;" &
+        " Delete From LadoCajon Where IDBodega = 1 And IDAreaCajon Between 7700 And 7799;" &
+        " Delete From PasilloCajon Where IDBodega = 1 And IDAreaCajon Between 7700 And 7799;" &
+        " Delete From AreaCajon Where IDBodega = 1 And IDAreaCajon Between 7700 And 7799"
+
+    ' Adds rows through the add page Alta: each row gives the values of the fields Campos, in order.
+    Private Shared Sub Agrega(ByVal N As Navegador, ByVal Alta As String, ByVal Campos As String(), ParamArray Filas As String()())
+        For Each Fila As String() In Filas
+            N.Abre(Alta)
+            For I As Integer = 0 To Campos.Length - 1
+                N.Llena(N.Nombre(Campos(I)), Fila(I))
+            Next
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+        Next
+    End Sub
+
+    ' CAT-19: yard areas from the menu: add two, find them by name, sort both ways, edit one from its
+    ' link and delete it.
+    <Fact>
+    Public Sub AreasDeCajonAltaBusquedaOrdenCambioYBaja()
+        If EnOtroDominio() Then Return
+        Limpia(LimpiaPatio)
+        Try
+            Dim N As Navegador = DesdeMenu("Áreas de cajón")
+            Assert.Equal("Catalogos/AreaCajon.aspx", N.Pagina)
+            Assert.Contains("AreaCajon_ABC.aspx?IDBodega=0&amp;IDAreaCajon=0", N.Html)
+            Agrega(N, "/LORSANIX/Catalogos/AreaCajon_ABC.aspx?IDBodega=0&IDAreaCajon=0", {"txtIDBodega", "txtIDAreaCajon", "txtNombre"},
+                   {"1", "7701", "Q7 Patio Norte"}, {"1", "7702", "Q7 Patio Sur"})
+            Busca(N, "/LORSANIX/Catalogos/AreaCajon.aspx", "Nombre", "Q7 Patio", "Q7 Patio Norte.*Q7 Patio Sur.*Registros: 2")
+            Ordena(N, "Nombre", "Q7 Patio Norte", "Q7 Patio Sur")
+            Assert.Contains("AreaCajon_ABC.aspx?IDBodega=1&amp;IDAreaCajon=7702", N.Html)
+            CambiaYBorra(N, "/LORSANIX/Catalogos/AreaCajon_ABC.aspx?IDBodega=1&IDAreaCajon=7702", "Catalogos/AreaCajon.aspx", "txtNombre", "Q7 Patio Oriente",
+                         "Select Nombre From AreaCajon Where IDBodega = 1 And IDAreaCajon = 7702", "Q7 Patio Oriente",
+                         "Select Count(*) From AreaCajon Where IDBodega = 1 And IDAreaCajon = 7702")
+        Finally
+            Limpia(LimpiaPatio)
+        End Try
+    End Sub
+
+    ' CAT-21: yard aisles from the menu: add two in the test area, find them by area, sort by name
+    ' both ways, edit one from its link and delete it.
+    <Fact>
+    Public Sub PasillosDeCajonAltaBusquedaOrdenCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaPatio)
+        Try
+            DB.EjecutaQuery("Insert Into AreaCajon (IDBodega, IDAreaCajon, Nombre) Values (1, 7700, 'Q7 Patio')")
+            Dim N As Navegador = DesdeMenu("Pasillos de cajón")
+            Assert.Equal("Catalogos/PasilloCajon.aspx", N.Pagina)
+            Agrega(N, "/LORSANIX/Catalogos/PasilloCajon_ABC.aspx?IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0", {"txtIDBodega", "txtIDAreaCajon", "txtIDPasilloCajon", "txtNombre"},
+                   {"1", "7700", "Q7A", "Q7 Pasillo Uno"}, {"1", "7700", "Q7B", "Q7 Pasillo Dos"})
+            Busca(N, "/LORSANIX/Catalogos/PasilloCajon.aspx", "IDAreaCajon", "7700", "Q7 Pasillo Uno.*Q7 Pasillo Dos.*Registros: 2")
+            Ordena(N, "Nombre", "Q7 Pasillo Dos", "Q7 Pasillo Uno")
+            Assert.Contains("PasilloCajon_ABC.aspx?IDBodega=1&amp;IDAreaCajon=7700&amp;IDPasilloCajon=Q7B", N.Html)
+            CambiaYBorra(N, "/LORSANIX/Catalogos/PasilloCajon_ABC.aspx?IDBodega=1&IDAreaCajon=7700&IDPasilloCajon=Q7B", "Catalogos/PasilloCajon.aspx", "txtNombre", "Q7 Pasillo Tres",
+                         "Select Nombre From PasilloCajon Where IDBodega = 1 And IDAreaCajon = 7700 And IDPasilloCajon = 'Q7B'", "Q7 Pasillo Tres",
+                         "Select Count(*) From PasilloCajon Where IDBodega = 1 And IDAreaCajon = 7700 And IDPasilloCajon = 'Q7B'")
+        Finally
+            Limpia(LimpiaPatio)
+        End Try
+    End Sub
+
+    ' CAT-20: yard bays from the menu: add two on the test aisle side (state and lock start as
+    ' free and unlocked), find them by aisle, sort by bay both ways, open one's detail read-only,
+    ' lock it from the edit page and delete it.
+    <Fact>
+    Public Sub CajonesAltaBusquedaDetalleCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaPatio)
+        Try
+            DB.EjecutaQuery(Patio)
+            Dim N As Navegador = DesdeMenu("Cajones")
+            Assert.Equal("Catalogos/Cajon.aspx", N.Pagina)
+            Const Alta As String = "/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0&IDLadoCajon=0&IDCajon=0"
+            N.Abre(Alta)
+            Assert.Equal("Libre", Valor(N, "txtNombreEstadoCajon"))
+            Assert.Equal("Sin Bloqueo", Valor(N, "txtNombreBloqueo"))
+            Agrega(N, Alta, {"txtIDBodega", "txtIDAreaCajon", "txtIDPasilloCajon", "txtIDLadoCajon", "txtIDCajon"},
+                   {"1", "7700", "Q7P", "1", "7701"}, {"1", "7700", "Q7P", "1", "7702"})
+            Busca(N, "/LORSANIX/Catalogos/Cajon.aspx", "IDPasilloCajon", "Q7P", "7701.*7702.*Registros: 2")
+            Ordena(N, "Cajón", "7701", "7702")
+            N.Abre("/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=1&IDAreaCajon=7700&IDPasilloCajon=Q7P&IDLadoCajon=1&IDCajon=7702&Detalle=SI")
+            Assert.Equal("Q7 Pasillo patio", Valor(N, "txtNombrePasilloCajon"))
+            Assert.DoesNotContain("cmdAceptar", N.Html)
+            CambiaYBorra(N, "/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=1&IDAreaCajon=7700&IDPasilloCajon=Q7P&IDLadoCajon=1&IDCajon=7702", "Catalogos/Cajon.aspx", "txtIDBloqueo", "2",
+                         "Select IDBloqueo From Cajon Where IDBodega = 1 And IDAreaCajon = 7700 And IDCajon = 7702", "2",
+                         "Select Count(*) From Cajon Where IDBodega = 1 And IDAreaCajon = 7700 And IDCajon = 7702")
+        Finally
+            Limpia(LimpiaPatio)
+        End Try
+    End Sub
+
+    ' CAT-19, CAT-21, CAT-20: a yard area, aisle or bay whose key is already used is refused; each
+    ' page shows the error and the row stays alone.
+    <Fact>
+    Public Sub PatioConLlaveRepetidaMuestraElError()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaPatio)
+        Try
+            DB.EjecutaQuery(Patio & "; Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, IDEstadoCajon, IDBloqueo) Values (1, 7700, 'Q7P', 1, 7701, 1, 1)")
+            Dim N As Navegador = Firmado()
+            For Each Caso As String() In {New String() {"AreaCajon", "IDBodega=0&IDAreaCajon=0", "txtIDBodega,txtIDAreaCajon,txtNombre", "1,7700,Q7 Otro"},
+                                          New String() {"PasilloCajon", "IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0", "txtIDBodega,txtIDAreaCajon,txtIDPasilloCajon,txtNombre", "1,7700,Q7P,Q7 Otro"},
+                                          New String() {"Cajon", "IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0&IDLadoCajon=0&IDCajon=0", "txtIDBodega,txtIDAreaCajon,txtIDPasilloCajon,txtIDLadoCajon,txtIDCajon", "1,7700,Q7P,1,7701"}}
+                N.Abre("/LORSANIX/Catalogos/" & Caso(0) & "_ABC.aspx?" & Caso(1))
+                Dim Campos As String() = Caso(2).Split(","c)
+                For I As Integer = 0 To Campos.Length - 1
+                    N.Llena(N.Nombre(Campos(I)), Caso(3).Split(","c)(I))
+                Next
+                N.Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("Cannot insert duplicate key", N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From " & Caso(0) & " Where IDBodega = 1 And IDAreaCajon = 7700"))
+            Next
+        Finally
+            Limpia(LimpiaPatio)
         End Try
     End Sub
 End Class

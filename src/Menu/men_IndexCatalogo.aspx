@@ -25,9 +25,9 @@
         <li><a href="/LORSANIX/Catalogos/Ubicacion.aspx">Ubicaciones</a></li>
         <li><a href="/LORSANIX/Catalogos/alm_Ubicacion.aspx">Consulta de ubicaciones</a></li>
         <li><a href="/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx">Etiquetas de ubicación</a></li>
-        <li><a href="/LORSANIX/Catalogos/AreaCajon.aspx">Yard areas</a></li>
-        <li><a href="/LORSANIX/Catalogos/Cajon.aspx">Yard bays</a></li>
-        <li><a href="/LORSANIX/Catalogos/PasilloCajon.aspx">Yard aisles</a></li>
+        <li><a href="/LORSANIX/Catalogos/AreaCajon.aspx">Áreas de cajón</a></li>
+        <li><a href="/LORSANIX/Catalogos/Cajon.aspx">Cajones</a></li>
+        <li><a href="/LORSANIX/Catalogos/PasilloCajon.aspx">Pasillos de cajón</a></li>
         <li><a href="/LORSANIX/Catalogos/Volumen.aspx">Volumes</a></li>
         <li><a href="/LORSANIX/Catalogos/Estacion.aspx">Work stations</a></li>
         <li><a href="/LORSANIX/Catalogos/EstacionUbicacion.aspx">Station to location assignment</a></li>
