@@ -94,13 +94,13 @@ Public Class CatalogosEquipoTests
         Assert.Equal(Filas.Length, Pagina1 + Pagina2)
     End Sub
 
-    ' Twelve rows of the test's own (ids 7800 to 7811) made by Insercion, where {0} is the id and {1}
-    ' its two-digit number; the ids, as the list shows them.
-    Private Shared Function InsertaFilas(ByVal DB As LORSANIX.DBNew_Class, ByVal Insercion As String) As String()
+    ' Twelve rows of the test's own (ids Desde to Desde + 11) made by Insercion, where {0} is the id and
+    ' {1} its two-digit number; the ids, as the list shows them.
+    Private Shared Function InsertaFilas(ByVal DB As LORSANIX.DBNew_Class, ByVal Insercion As String, Optional ByVal Desde As Integer = 7800) As String()
         Dim Filas As New List(Of String)
         For I As Integer = 0 To 11
-            DB.EjecutaQuery(String.Format(Insercion, 7800 + I, I.ToString("00")))
-            Filas.Add(CStr(7800 + I))
+            DB.EjecutaQuery(String.Format(Insercion, Desde + I, I.ToString("00")))
+            Filas.Add(CStr(Desde + I))
         Next
         Return Filas.ToArray()
     End Function
@@ -401,5 +401,116 @@ Public Class CatalogosEquipoTests
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
+    End Sub
+
+    ' The layout of warehouse 1 the location tests stand on: building, area, sector 7880, aisle Q8U,
+    ' side 1, volume and location group 7880; SinTrazo removes it with the locations 7850 to 7899.
+    Private Const ConTrazo As String = "Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 7880, 'Nave Q8U'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7880, 7880, 'Area Q8U');" &
+        " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7880, 7880, 7880, 'Sector Q8U');" &
+        " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7880, 7880, 7880, 'Q8U', 'Pasillo Q8U');" &
+        " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 7880, 7880, 7880, 'Q8U', 1);" &
+        " Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (7880, 1, 1, 1, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (7880, 'Grupo Q8U')"
+    Private Const SinTrazo As String = "Delete From Ubicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899; Delete From Lado Where IDBodega = 1 And IDNave = 7880;" &
+        " Delete From Pasillo Where IDBodega = 1 And IDNave = 7880; Delete From Sector Where IDBodega = 1 And IDNave = 7880; Delete From Area Where IDBodega = 1 And IDNave = 7880;" &
+        " Delete From Nave Where IDBodega = 1 And IDNave = 7880; Delete From Volumen Where IDVolumen = 7880; Delete From GrupoUbicacion Where IDGrupoUbicacion = 7880"
+    ' A general-storage location {0} of that layout, at position X {1}.
+    Private Const UbicacionQ8 As String = "Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion," &
+        " IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad) Values (1, {0}, 7880, 7880, 7880, 'Q8U', 1, 1, 7880, 7880, 1, 1, 1, {1}, 2, 10)"
+
+    ' CAT-26, CAT-28: the assignments of Tabla (EquipoUbicacion, EstacionUbicacion, also its pages'
+    ' name), keyed by Llave, of the holder ID named Nombre (Entidad in the look-up), in warehouse 1:
+    ' the locations 7850 to 7861, all the holder's, listed, searched, sorted and paged; location 7850
+    ' assigned on the _ABC page (its look-ups list the holder and, its building picked, the
+    ' location), shown from its row's link with its layout and the holder's name, keys locked and
+    ' saving off, and, back on the list, deleted from its row.
+    Private Shared Sub RecorreAsignacion(ByVal DB As LORSANIX.DBNew_Class, ByVal Menu As String, ByVal Tabla As String, ByVal Llave As String,
+                                         ByVal ID As String, ByVal Nombre As String, ByVal Entidad As String)
+        RecorreLista(Menu, Tabla, "IDUbicacion", "7850", "IDUbicacion", InsertaFilas(DB, UbicacionQ8 & "; Insert Into " & Tabla & " (IDBodega, " & Llave & ", IDUbicacion) Values (1, " & ID & ", {0})", 7850))
+        DB.EjecutaQuery("Delete From " & Tabla & " Where IDBodega = 1 And IDUbicacion Between 7850 And 7899")
+
+        Dim N As Navegador = DesdeMenu(Menu, Tabla)
+        Dim Alta As String = Tabla & "_ABC.aspx?IDBodega=0&" & Llave & "=0&IDUbicacion=0"
+        Sigue(N, Regex.Escape(Alta))
+        Dim Html As String = Web.HttpUtility.HtmlDecode(N.Html)
+        Dim Emergente As Match = Regex.Match(Html, "window\.open\('(/LORSANIX/Catalogos/comm_EntidadIDNom\.aspx\?Entidad=" & Entidad & "[^']*)'")
+        Assert.True(Emergente.Success, "No abre la selección de " & Entidad)
+        Assert.Contains("window.open('/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=' + document.getElementById('txtIDBodega').value)", Html)
+        N.Abre(Emergente.Groups(1).Value & If(Emergente.Groups(1).Value.EndsWith("IDBodega="), "1", ""))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(" " & Nombre & " ", N.Texto)
+        N.Abre("/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=1").Llena(N.Nombre("ddlNave"), "7880").Evento(N.Nombre("ddlNave"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(" 7850 ", N.Texto)
+
+        N.Abre("/LORSANIX/Catalogos/" & Alta)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre(Llave.Replace("ID", "txtID")), ID).Llena(N.Nombre("txtIDUbicacion"), "7850")
+        Agrega(N)
+        Dim Cuenta As String = "Select Count(*) From " & Tabla & " Where IDBodega = 1 And " & Llave & " = " & ID & " And IDUbicacion = 7850"
+        Assert.Equal("1", DB.ObtienePrimerDato(Cuenta))
+
+        N = DesdeMenu(Menu, Tabla)
+        Dim Fila As String = Tabla & "_ABC\.aspx\?IDBodega=1&" & Llave & "=" & ID & "&IDUbicacion=7850"
+        Sigue(N, Fila)
+        Assert.Equal(Nombre, Campo(N, "txtNombre" & Entidad))
+        Assert.Equal("Q8U|7880|10", Campo(N, "txtIDPasillo") & "|" & Campo(N, "txtIDSector") & "|" & Campo(N, "txtCapacidad"))
+        Assert.Matches("<input\b[^>]*\bvalue=""Modificar""[^>]*\bdisabled", Regex.Match(N.Html, "<input\b[^>]*\bid=""cmdAceptar""[^>]*>").Value)
+        Sigue(N, Tabla & "\.aspx")
+        Borra(N, Tabla, Fila, Cuenta)
+    End Sub
+
+    ' CAT-26, CAT-28 rules: on Tabla's _ABC page, warehouse 1's location 7850 (held by the holder
+    ' Otro) is refused to the holder ID with MensajeOcupada, 7851 because docks use it, and 7889
+    ' because it is not in the layout; nothing is stored.
+    Private Shared Sub RechazaUbicaciones(ByVal DB As LORSANIX.DBNew_Class, ByVal Tabla As String, ByVal Llave As String, ByVal ID As String, ByVal Otro As String, ByVal MensajeOcupada As String)
+        DB.EjecutaQuery(String.Format(UbicacionQ8, 7850, 1) & "; " & String.Format(UbicacionQ8, 7851, 2) & "; Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 1 And IDUbicacion = 7851;" &
+            " Insert Into " & Tabla & " (IDBodega, " & Llave & ", IDUbicacion) Values (1, " & Otro & ", 7850)")
+        For Each Caso As String() In New String()() {
+                New String() {"7850", MensajeOcupada},
+                New String() {"7851", "No se puede agregar la ubicacion al anden porque es de uso anden"},
+                New String() {"7889", "Falta información en la entidad Ubicacion para el IDBodega 1 IDUbicacion 7889"}}
+            Dim N As Navegador = Firmado()
+            N.Abre("/LORSANIX/Catalogos/" & Tabla & "_ABC.aspx?IDBodega=0&" & Llave & "=0&IDUbicacion=0")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre(Llave.Replace("ID", "txtID")), ID).Llena(N.Nombre("txtIDUbicacion"), Caso(0)).Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal(Caso(1), MensajeError(N))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From " & Tabla & " Where IDBodega = 1 And " & Llave & " = " & ID))
+        Next
+    End Sub
+
+    ' The holders of the CAT-26 and CAT-28 tests, equipment 7870 and 7871 (and their type) or stations
+    ' 7870 and 7871 of warehouse 1, and what those tests leave: their assignments, holders, the
+    ' layout and the user.
+    Private Const Equipos As String = "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7880, 7880, 'Tipo Q8U', 'NO');" &
+        " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (7870, 7880, 1, 'MontacargasQ8U', 1), (7871, 7880, 1, 'OtroQ8U', 1)"
+    Private Const SinEquipoUbicacion As String = "Delete From EquipoUbicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899;" &
+        " Delete From Equipo Where IDEquipo Between 7870 And 7879; Delete From TipoEquipo Where IDTipoEquipo = 7880; " & SinTrazo & "; " & SinUsuario
+
+    ' Runs Prueba with the user, the layout and the holders (Titulares) in place; Limpia removes them
+    ' before and after.
+    Private Shared Sub ConTitulares(ByVal Titulares As String, ByVal Limpia As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+        Dim DB As New LORSANIX.DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(ConUsuario & "; " & ConTrazo & "; " & Titulares)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' CAT-26: equipment locations from the equipment menu: listed, searched, sorted and paged; one
+    ' assigned on EquipoUbicacion_ABC, shown from its row and deleted there.
+    <Fact>
+    Public Sub EquipoUbicacionSeListaAgregaMuestraYBorra()
+        If EnOtroDominio() Then Return
+        ConTitulares(Equipos, SinEquipoUbicacion, Sub(DB) RecorreAsignacion(DB, "men_IndexEquipo", "EquipoUbicacion", "IDEquipo", "7870", "MontacargasQ8U", "Equipo"))
+    End Sub
+
+    ' CAT-26: a location another equipment holds, one docks use, or one not in the layout is refused.
+    <Fact>
+    Public Sub EquipoUbicacionOcupadaDeAndenOInexistenteNoSeGuarda()
+        If EnOtroDominio() Then Return
+        ConTitulares(Equipos, SinEquipoUbicacion, Sub(DB) RechazaUbicaciones(DB, "EquipoUbicacion", "IDEquipo", "7870", "7871",
+                                                                         "No se puede agregar o modificar porque la ubicacion ya pertenece a otra Equipo"))
     End Sub
 End Class

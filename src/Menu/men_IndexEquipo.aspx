@@ -12,7 +12,7 @@
         <li><a href="/LORSANIX/Catalogos/Equipo.aspx">Equipos</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoEquipo.aspx">Tipos de equipo</a></li>
         <li><a href="/LORSANIX/Catalogos/NoAccesoTipoEquipo.aspx">No acceso por tipo de equipo</a></li>
-        <li><a href="/LORSANIX/Catalogos/EquipoUbicacion.aspx">Equipment to location assignment</a></li>
+        <li><a href="/LORSANIX/Catalogos/EquipoUbicacion.aspx">Ubicaciones de equipo</a></li>
     </ul>
 </form>
 </body>
