@@ -484,6 +484,9 @@ Public Class CatalogosEquipoTests
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (7870, 7880, 1, 'MontacargasQ8U', 1), (7871, 7880, 1, 'OtroQ8U', 1)"
     Private Const SinEquipoUbicacion As String = "Delete From EquipoUbicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899;" &
         " Delete From Equipo Where IDEquipo Between 7870 And 7879; Delete From TipoEquipo Where IDTipoEquipo = 7880; " & SinTrazo & "; " & SinUsuario
+    Private Const Estaciones As String = "Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, 7870, 'EmpaqueQ8U'), (1, 7871, 'OtraQ8U')"
+    Private Const SinEstacionUbicacion As String = "Delete From EstacionUbicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899;" &
+        " Delete From Estacion Where IDEstacion Between 7870 And 7879; " & SinTrazo & "; " & SinUsuario
 
     ' Runs Prueba with the user, the layout and the holders (Titulares) in place; Limpia removes them
     ' before and after.
@@ -512,5 +515,21 @@ Public Class CatalogosEquipoTests
         If EnOtroDominio() Then Return
         ConTitulares(Equipos, SinEquipoUbicacion, Sub(DB) RechazaUbicaciones(DB, "EquipoUbicacion", "IDEquipo", "7870", "7871",
                                                                          "No se puede agregar o modificar porque la ubicacion ya pertenece a otra Equipo"))
+    End Sub
+
+    ' CAT-28: station locations from the catalogue menu: listed, searched, sorted and paged; one
+    ' assigned on EstacionUbicacion_ABC, shown from its row and deleted there.
+    <Fact>
+    Public Sub EstacionUbicacionSeListaAgregaMuestraYBorra()
+        If EnOtroDominio() Then Return
+        ConTitulares(Estaciones, SinEstacionUbicacion, Sub(DB) RecorreAsignacion(DB, "men_IndexCatalogo", "EstacionUbicacion", "IDEstacion", "7870", "EmpaqueQ8U", "Estacion"))
+    End Sub
+
+    ' CAT-28: a location another station holds, one docks use, or one not in the layout is refused.
+    <Fact>
+    Public Sub EstacionUbicacionOcupadaDeAndenOInexistenteNoSeGuarda()
+        If EnOtroDominio() Then Return
+        ConTitulares(Estaciones, SinEstacionUbicacion, Sub(DB) RechazaUbicaciones(DB, "EstacionUbicacion", "IDEstacion", "7870", "7871",
+                                                                              "No se puede agregar o modificar porque la ubicacion ya pertenece a otra estacion"))
     End Sub
 End Class

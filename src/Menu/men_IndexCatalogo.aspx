@@ -30,7 +30,7 @@
         <li><a href="/LORSANIX/Catalogos/PasilloCajon.aspx">Yard aisles</a></li>
         <li><a href="/LORSANIX/Catalogos/Volumen.aspx">Volúmenes</a></li>
         <li><a href="/LORSANIX/Catalogos/Estacion.aspx">Estaciones</a></li>
-        <li><a href="/LORSANIX/Catalogos/EstacionUbicacion.aspx">Station to location assignment</a></li>
+        <li><a href="/LORSANIX/Catalogos/EstacionUbicacion.aspx">Ubicaciones de estación</a></li>
         <li><a href="/LORSANIX/Catalogos/Impresora.aspx">Printers</a></li>
         <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Containers</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoContenedor.aspx">Container types</a></li>
