@@ -23,6 +23,7 @@ Public Class Impresora_ABC
 
     Private Sub Elimina()
         Dim Objeto As New Impresora_Class
+        Objeto.IDBodega = Me.Page.Request.QueryString.Get("IDBodega")
         Objeto.IDImpresora = Me.Page.Request.QueryString.Get("IDImpresora")
         Objeto.Elimina()
         If Objeto.Err Then
@@ -38,6 +39,7 @@ Public Class Impresora_ABC
         Objeto.Nombre = General_Module.BuscaEliminaCadena("'", txtNombre.Text.Trim)
         Objeto.Puerto = Trim(txtPuerto.Text)
         Objeto.DireccionIP = Trim(txtDireccionIP.Text)
+        Objeto.IDBodega = Me.Page.Request.QueryString.Get("IDBodega")
         If Me.Page.Request.QueryString.Get("IDImpresora") = "0" Then
             Objeto.IDImpresora = txtID.Text
             Objeto.Agrega()
@@ -75,6 +77,7 @@ Public Class Impresora_ABC
     End Sub
     Private Sub refreshCampos()
         Dim Objeto As New Impresora_Class
+        Objeto.IDBodega = Me.Page.Request.QueryString.Get("IDBodega")
         Objeto.IDImpresora = Me.Page.Request.QueryString.Get("IDImpresora")
         Objeto.SeleccionaProceso()
         If Objeto.Err Then

@@ -31,7 +31,7 @@
         <li><a href="/LORSANIX/Catalogos/Volumen.aspx">Volumes</a></li>
         <li><a href="/LORSANIX/Catalogos/Estacion.aspx">Work stations</a></li>
         <li><a href="/LORSANIX/Catalogos/EstacionUbicacion.aspx">Station to location assignment</a></li>
-        <li><a href="/LORSANIX/Catalogos/Impresora.aspx">Printers</a></li>
+        <li><a href="/LORSANIX/Catalogos/Impresora.aspx">Impresoras</a></li>
         <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Containers</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoContenedor.aspx">Container types</a></li>
         <li><a href="/LORSANIX/Catalogos/DefinicionAlmacenaje.aspx">Storage definitions</a></li>
