@@ -68,15 +68,16 @@ Public Class Contenedor_Class : Inherits EntidadGenerica_Class
     End Enum
 
     ''' <summary>
-    ''' Ordinals used by ComboSeleccion to turn a combo index into a field name.
+    ''' Ordinals used by ComboSeleccion to turn a combo index into a field name, in the order
+    ''' ComboBusqueda lists them.
     ''' </summary>
     Private Enum TipoBusqueda
         IDContenedor
         Nombre
-        IDBodega
-        Bodega
         IDTipoContenedor
         TipoContenedor
+        IDBodega
+        Bodega
     End Enum
 
     Public Property Comando() As Object
@@ -967,8 +968,7 @@ Public Class Contenedor_Class : Inherits EntidadGenerica_Class
 
     ''' <summary>
     ''' Maps a TipoBusqueda ordinal to its field name, counting from IDContenedor = 0 to
-    ''' TipoContenedor = 5. Ordinal 4 (IDTipoContenedor) and any value outside the list return
-    ''' Nothing.
+    ''' Bodega = 5. Any value outside the list returns Nothing.
     ''' </summary>
     Private Function _ComboSeleccion(ByVal Seleccion As Integer) As String
 
@@ -981,6 +981,8 @@ Public Class Contenedor_Class : Inherits EntidadGenerica_Class
                 Return "IDBodega"
             Case TipoBusqueda.Bodega
                 Return "Bodega"
+            Case TipoBusqueda.IDTipoContenedor
+                Return "IDTipoContenedor"
             Case TipoBusqueda.TipoContenedor
                 Return "TipoContenedor"
         End Select

@@ -32,7 +32,7 @@
         <li><a href="/LORSANIX/Catalogos/Estacion.aspx">Work stations</a></li>
         <li><a href="/LORSANIX/Catalogos/EstacionUbicacion.aspx">Station to location assignment</a></li>
         <li><a href="/LORSANIX/Catalogos/Impresora.aspx">Impresoras</a></li>
-        <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Containers</a></li>
+        <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Contenedores</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoContenedor.aspx">Container types</a></li>
         <li><a href="/LORSANIX/Catalogos/DefinicionAlmacenaje.aspx">Storage definitions</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Generic numeric-key catalogues chosen by ?Entidad=</a></li>
