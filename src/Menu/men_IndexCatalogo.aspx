@@ -34,7 +34,7 @@
         <li><a href="/LORSANIX/Catalogos/Impresora.aspx">Impresoras</a></li>
         <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Contenedores</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoContenedor.aspx">Tipos de contenedor</a></li>
-        <li><a href="/LORSANIX/Catalogos/DefinicionAlmacenaje.aspx">Storage definitions</a></li>
+        <li><a href="/LORSANIX/Catalogos/DefinicionAlmacenaje.aspx">Definiciones de almacenaje</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Generic numeric-key catalogues chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx">Generic string-key catalogues chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
