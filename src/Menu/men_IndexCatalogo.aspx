@@ -35,8 +35,23 @@
         <li><a href="/LORSANIX/Catalogos/Contenedor.aspx">Contenedores</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoContenedor.aspx">Tipos de contenedor</a></li>
         <li><a href="/LORSANIX/Catalogos/DefinicionAlmacenaje.aspx">Definiciones de almacenaje</a></li>
-        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Generic numeric-key catalogues chosen by ?Entidad=</a></li>
-        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx">Generic string-key catalogues chosen by ?Entidad=</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Bloqueo">Bloqueos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=ClaseDefinicionAlmacenaje">Clases de definición de almacenaje</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=DivisionProducto">Divisiones de producto</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=FamiliaProducto">Familia de productos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=GrupoProducto">Grupo de productos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=GrupoUbicacion">Grupo de ubicaciones</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=LineaVenta">Línea Venta</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=MotivoCancelacion">Motivo de cancelación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=MotivoControlCalidad">Motivo de control de calidad</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoContenedor">Tipo de contenedores</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoDestino">Tipos de destino</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoIngreso">Tipos de ingreso</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoOrigen">Tipos de origen</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoRuta">Tipos de ruta</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=EstadoCalidad">Estados Calidad</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=CentroCosto">Centros de Costo</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=Filial">Filiales</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/Producto.aspx">Products</a></li>
         <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje_ABC.aspx">Storage criteria per product</a></li>

@@ -14,6 +14,7 @@
         <li><a href="/LORSANIX/Catalogos/PermisoNave.aspx">Building</a></li>
         <li><a href="/LORSANIX/Catalogos/Permiso.aspx">Role permissions</a></li>
         <li><a href="/LORSANIX/Catalogos/Modulo.aspx">Menu/permission structure browser</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Rol">Roles</a></li>
     </ul>
 </form>
 </body>

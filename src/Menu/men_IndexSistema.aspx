@@ -65,6 +65,11 @@
         <li><a href="/LORSANIX/WebServices/ifz_ExportacionArchivoXML.aspx">Export documents to XML files and upload them by FTP.</a></li>
         <li><a href="/LORSANIX/WebServices/ifz_InterfazArchivoXML.aspx">Import outbound documents from an XML file.</a></li>
         <li><a href="/LORSANIX/WebServices/ifz_ProcesadorManual.aspx">Manual interface processor</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=DirectorioArchivo">Directorios de archivo</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Proceso">Procesos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Servidor">Servidores</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Sistema">Sistemas</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoReporte">Tipos de reporte</a></li>
     </ul>
 </form>
 </body>
