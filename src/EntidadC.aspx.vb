@@ -111,9 +111,8 @@ Public Class EntidadC
             dsCampos = objEntidadC.Selecciona(True)
         Else
             ' SelectedIndex indexes ComboSeleccion directly. The dropdown must therefore keep the
-            ' order ComboBusqueda gave it in IniciaCamposGrid. Only the first search slot, index
-            ' 0, is filled.
-            objEntidadC.CampoBusca(0) = objEntidadC.ComboSeleccion(ddlBusqueda.SelectedIndex)
+            ' order ComboBusqueda gave it in IniciaCamposGrid.
+            objEntidadC.CampoBusca = objEntidadC.ComboSeleccion(ddlBusqueda.SelectedIndex)
             objEntidadC.ValorBusca = Trim(txtBusqueda.Text)
             dsCampos = objEntidadC.SeleccionaBusca(True)
         End If
@@ -178,7 +177,7 @@ Public Class EntidadC
         If Trim(txtBusqueda.Text) = Nothing Then
             dsCampos = objEntidadC.Selecciona(True)
         Else
-            objEntidadC.CampoBusca(0) = objEntidadC.ComboSeleccion(ddlBusqueda.SelectedIndex)
+            objEntidadC.CampoBusca = objEntidadC.ComboSeleccion(ddlBusqueda.SelectedIndex)
             objEntidadC.ValorBusca = Trim(txtBusqueda.Text)
             dsCampos = objEntidadC.SeleccionaBusca(True)
         End If

@@ -52,7 +52,6 @@
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=EstadoCalidad">Estados Calidad</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=CentroCosto">Centros de Costo</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=Filial">Filiales</a></li>
-        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/Producto.aspx">Products</a></li>
         <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje_ABC.aspx">Storage criteria per product</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Product configuration per warehouse/company</a></li>

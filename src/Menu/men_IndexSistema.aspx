@@ -70,6 +70,61 @@
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Servidor">Servidores</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Sistema">Sistemas</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=TipoReporte">Tipos de reporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClaseMotivoAjuste">Clases de motivos de ajustes</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClasePeriodoSecuencia">Clases de periodos de secuencia</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClaseTipoAnden">Clase de tipos de anden</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClaseTipoProducto">Clase de tipos de productos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClaseTipoTransaccion">Clase de tipos de transacción</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClaseTipoTransporte">Clase de tipos de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=ClaseUnidadTransporte">Clases de unidades de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=CondicionIngreso">Condiciones de ingreso</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=CriterioFechaInventario">Criterio de fecha para inventario</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoAnden">Estados de anden</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoArmado">Estados de armado</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoAsignacion">Estados de asignación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoCajon">Estados de cajones</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoCarga">Estados de carga</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoCita">Estados de citas</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoEmbarque">Estados de embarque</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoEmpaque">Estados de empaque</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoEquipo">Estados de equipos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoIngreso">Estados de ingresos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoInventario">Estados de inventario</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoOperacion">Estados de operación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoPresurtido">Estados de presurtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoRegistroSurtido">Estados de registro de surtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoRecepcion">Estados de recepción</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoSeguridad">Estados de seguridad</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoSurtido">Estados de surtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoTarea">Estados de tarea</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoUbicacion">Estados de ubicación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoUnidadTransporte">Estados de unidad  de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=EstadoUsuario">Estados de usuario</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=NivelImpresionEtiqueta">Nivel de impresión de etiqueta</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=Procedencia">Procedencia</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoAgrupacion">Tipos de agrupación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoCargaCamion">Tipos de Carga de Camión</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoEmbarque">Tipos de embarque</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoCubicacion">Tipos de cubicación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoBackOrder">Tipos de backorder</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoInventario">Tipos de inventario</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoMovimiento">Tipos de movimiento</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoUbicacion">Tipos de ubicación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoSurtido">Tipos de surtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoCapacidadEquipo">Tipos de capacidad de equipo</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoTarea">Tipos de tarea</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoSecuenciaCarga">Tipos de secuencia de carga</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoRecepcion">Tipos de recepción</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoReposicion">Tipos de reposición</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoRangoUbicacion">Tipos de rango de ubicación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoUsuario">Tipos de usuarios</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoEtiqueta">Tipos de etiquetas</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoSecuencia">Tipos de secuencias</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=TipoSecuenciaB">Tipos de secuenciasb</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=UnidadCubicacion">Unidades de cubicación</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=UnidadTiempo">Unidades de tiempo</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=UsoAnden">Uso de anden</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx?Entidad=UsoUbicacion">Uso de ubicación</a></li>
     </ul>
 </form>
 </body>
