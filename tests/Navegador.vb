@@ -160,6 +160,8 @@ Public Class Navegador
             If Nombre = "" OrElse Tipo = "submit" OrElse Tipo = "button" OrElse Tipo = "image" Then Continue For
             If (Tipo = "checkbox" OrElse Tipo = "radio") AndAlso Not Regex.IsMatch(M.Value, "\bchecked\b", RegexOptions.IgnoreCase) Then Continue For
             Campos(Nombre) = HttpUtility.HtmlDecode(Atributo(M.Value, "value"))
+            ' A ticked box with no value of its own posts "on", as the browser sends it.
+            If (Tipo = "checkbox" OrElse Tipo = "radio") AndAlso Campos(Nombre) = "" Then Campos(Nombre) = "on"
         Next
         For Each M As Match In Regex.Matches(Html, "<select\b([^>]*)>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim Nombre As String = Atributo(M.Groups(1).Value, "name")
