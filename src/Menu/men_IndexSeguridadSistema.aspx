@@ -14,6 +14,7 @@
         <li><a href="/LORSANIX/Catalogos/PermisoNave.aspx">Permisos por nave</a></li>
         <li><a href="/LORSANIX/Catalogos/Permiso.aspx">Permisos a rol</a></li>
         <li><a href="/LORSANIX/Catalogos/Modulo.aspx">Módulos</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Rol">Roles</a></li>
     </ul>
 </form>
 </body>
