@@ -37,6 +37,24 @@ Friend Module DatosPrueba
             "'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
     End Function
 
+    ' A user of the test's own, IDUsuario, with ADMIN's password, role 1 and warehouse 1/company 1:
+    ' signing in as it leaves ADMIN's session (one open session a user) to the other tests.
+    Public Sub CreaUsuario(ByVal IDUsuario As String)
+        BorraUsuario(IDUsuario)
+        Call New LORSANIX.DBNew_Class().EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
+            " Select '" & IDUsuario & "', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
+            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('" & IDUsuario & "', 1);" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & IDUsuario & "', 1, 1, 'SI')")
+    End Sub
+
+    ' Removes the user of CreaUsuario with its sessions and saved page choices.
+    Public Sub BorraUsuario(ByVal IDUsuario As String)
+        Dim DB As New LORSANIX.DBNew_Class
+        For Each Tabla As String In New String() {"UsuarioBodegaCompania", "UsuarioRol", "Usuario", "Sesion", "VariablesPC"}
+            DB.EjecutaQuery("Delete From " & Tabla & " Where IDUsuario = '" & IDUsuario & "'")
+        Next
+    End Sub
+
     ' The TMS stand-in's store (Almacen; Antes, its text before the test, or Nothing) with company 1's
     ' billing scheme 3: 10 a unit.
     Public Sub EsquemaTms(ByVal Almacen As String, ByVal Antes As String)
