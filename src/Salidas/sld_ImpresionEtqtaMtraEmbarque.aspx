@@ -26,7 +26,7 @@
     <asp:Label id="lblUsuario" runat="server" />
     <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
     <input type="submit" value="cmdAnden" id="cmdAnden" runat="server" />
-    <input type="submit" value="cmdEmbarque" id="cmdEmbarque" runat="server" />
+    <input type="button" value="Embarque" id="cmdEmbarque" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Embarque.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
     <input type="submit" value="cmdImprimir1" id="cmdImprimir1" runat="server" />
     <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />

@@ -1,0 +1,117 @@
+Imports System.Collections.Generic
+Imports System.Text.RegularExpressions
+Imports System.Web
+Imports Xunit
+
+' Jobs COM-05 to COM-07: the document, type and user look-ups and the helper pop-ups, opened as their
+' calling page opens them (the window.open of its button, with the values of its fields), searched,
+' sorted and paged, and what they hand back to the opener (the Selecciona call of the chosen row,
+' or the value written into the opener's field).
+Public Class VentanasAyudaTests
+    Inherits PruebaEnSitio
+
+    ' COM-05: from the master-label page the shipment look-up finds the test shipments by the start
+    ' of their id, pages and sorts them and hands back the one chosen; the internal-movement and
+    ' outbound document look-ups find theirs by reference and hand back reference and id.
+    <Fact>
+    Public Sub DocumentosYEmbarquesBuscanPaginanYDevuelvenElElegido()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Embarque Where IDEmbarque Like 'Q4E%'; Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno Like 'Q4M%';" &
+            " Delete From DocumentoSalida Where IDDocumentoSalida Like 'Q4S%'; Delete From Destino Where IDDestino = 'Q4D'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            For I As Integer = 1 To 11
+                DB.EjecutaQuery("Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque, Observacion) Values ('Q4E" & I.ToString("00") & "', 1, 1, 1, 'Q4')")
+            Next
+            DB.EjecutaQuery("Insert Into DocumentoMovimientoInterno (IDDocumentoMovimientoInterno, IDBodega, IDCompania, DocumentoReferencia) Values ('Q4M1', 1, 1, 'Q4 Ajuste 1'), ('Q4M2', 1, 1, 'Q4 Ajuste 2');" &
+                " Insert Into Destino (IDDestino, Nombre) Values ('Q4D', 'Q4 Destino');" &
+                " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia) Values ('Q4S1', 1, 1, 1, 'Q4D', 1, 'Q4 Pedido 1')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx")
+            Dim Url As String = UrlDelBoton(N, "cmdEmbarque")
+            Assert.Equal("/LORSANIX/Catalogos/comm_Embarque.aspx", Url)
+            N.Abre(Url)
+            Assert.Contains("Selección de embarques", N.Texto)
+            N.Llena(N.Nombre("txtIDEmbarque"), "Q4E").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal(10, Filas(N).Count)
+            Assert.Equal("Q4E01", Filas(N)(0))
+            Enlace(N, ">")
+            Assert.Equal({"Q4E11"}, Filas(N))
+            ' The first click on the id header (the order already shown) sorts descending and keeps
+            ' the page: page 2 then holds the lowest id.
+            Enlace(N, "IDEmbarque")
+            Assert.Equal({"Q4E01"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_DocumentoReferenciaDMI.aspx")
+            Assert.Empty(Filas(N))
+            N.Llena(N.Nombre("txtDocumentoReferencia"), "Q4 Ajuste").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"Q4 Ajuste 1|Q4M1", "Q4 Ajuste 2|Q4M2"}, Filas(N))
+            Enlace(N, "DocumentoReferencia")
+            Enlace(N, "DocumentoReferencia")
+            Assert.Equal({"Q4 Ajuste 2|Q4M2", "Q4 Ajuste 1|Q4M1"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_DocumentoReferenciaDS.aspx")
+            N.Llena(N.Nombre("txtDocumentoReferencia"), "Q4 Pedido").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"Q4 Pedido 1|Q4S1"}, Filas(N))
+            Assert.Contains("Q4 Destino", N.Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' COM-05: a search that matches nothing leaves each document look-up's grid empty.
+    <Fact>
+    Public Sub DocumentosYEmbarquesSinCoincidencias()
+        Dim N As Navegador = Navegador.Firmado()
+        For Each Pagina As String In {"comm_Embarque.aspx|txtIDEmbarque", "comm_DocumentoReferenciaDMI.aspx|txtDocumentoReferencia", "comm_DocumentoReferenciaDS.aspx|txtDocumentoReferencia"}
+            Dim Partes As String() = Pagina.Split("|"c)
+            N.Abre("/LORSANIX/Catalogos/" & Partes(0))
+            N.Llena(N.Nombre(Partes(1)), "Q4 Ninguno").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Empty(Filas(N))
+        Next
+    End Sub
+
+    ' The address a caller's button opens: the first argument of its window.open, with the values
+    ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
+    ' else those of the page shown.
+    Private Shared Function UrlDelBoton(ByVal N As Navegador, ByVal Boton As String, ByVal ParamArray Tecleado As String()) As String
+        Dim Etiqueta As Match = Regex.Match(N.Html, "<input\b[^>]*\bid=""" & Boton & """[^>]*>")
+        Assert.True(Etiqueta.Success, Boton & " no está en la página " & N.Estado & " " & Left(N.ErrorServidor & N.Html, 3000))
+        Dim Clic As String = HttpUtility.HtmlDecode(Regex.Match(Etiqueta.Value, "onclick=""([^""]*)""").Groups(1).Value)
+        Dim Argumento As String = Regex.Match(Clic, "window\.open\((.*?),\s*'[^']*',\s*'[^']*'\)").Groups(1).Value
+        Dim Url As String = ""
+        For Each Parte As Match In Regex.Matches(Argumento, "'([^']*)'|(?:encodeURIComponent\()?document\.Form1\.(\w+)\.value\)?")
+            If Parte.Groups(1).Success Then
+                Url &= Parte.Groups(1).Value
+            ElseIf Array.IndexOf(Tecleado, Parte.Groups(2).Value) >= 0 Then
+                Url &= HttpUtility.UrlEncode(Tecleado(Array.IndexOf(Tecleado, Parte.Groups(2).Value) + 1))
+            Else
+                Dim Campo As Match = Regex.Match(N.Html, "<input\b[^>]*\bname=""" & Parte.Groups(2).Value & """[^>]*>")
+                Url &= HttpUtility.UrlEncode(HttpUtility.HtmlDecode(Regex.Match(Campo.Value, "value=""([^""]*)""").Groups(1).Value))
+            End If
+        Next
+        Return Url
+    End Function
+
+    ' The rows the pop-up offers, as "<valor>|<valor>..." from each row's Selecciona call.
+    Private Shared Function Filas(ByVal N As Navegador) As List(Of String)
+        Dim Lista As New List(Of String)
+        For Each M As Match In Regex.Matches(HttpUtility.HtmlDecode(N.Html), "return Selecciona\(((?:""(?:[^""\\]|\\.)*""(?:,\s*)?)+)\)")
+            Dim Valores As New List(Of String)
+            For Each V As Match In Regex.Matches(M.Groups(1).Value, """((?:[^""\\]|\\.)*)""")
+                Valores.Add(Regex.Unescape(V.Groups(1).Value))
+            Next
+            Lista.Add(String.Join("|", Valores))
+        Next
+        Return Lista
+    End Function
+
+    ' Follows a grid link that posts back (a header to sort by, a page number).
+    Private Shared Sub Enlace(ByVal N As Navegador, ByVal Texto As String)
+        Dim M As Match = Regex.Match(HttpUtility.HtmlDecode(N.Html), "__doPostBack\('([^']*)','([^']*)'\)""[^>]*>" & Regex.Escape(Texto) & "</a>")
+        Assert.True(M.Success, "No hay enlace " & Texto)
+        N.Evento(M.Groups(1).Value, M.Groups(2).Value)
+    End Sub
+End Class
