@@ -455,7 +455,7 @@ Public Class UnidadTransporte_Class
 		Select Case CampoBusca
 			Case "IDUnidadTransporte"
 				strSQL = strSQL & " AND UT.IDUnidadTransporte = " & Val(ValorBusca)
-			Case "UnidadTransporte"
+			Case "UnidadTransporte", "Nombre"
 				strSQL = strSQL & " AND UT.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
 		End Select
 		If CampoOrdena = Nothing Or TipoOrdena = Nothing Then

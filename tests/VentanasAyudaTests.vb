@@ -73,6 +73,117 @@ Public Class VentanasAyudaTests
         Next
     End Sub
 
+    ' COM-06: the appointment page opens the free transport-unit look-up of the transport type typed
+    ' (paged, searched by name, an assigned unit left out); the transaction-type look-up lists the
+    ' classes asked for, the exit/transaction one and the user one find theirs, the reception
+    ' sub-type one lists those of its reception type; each row hands back its key and name. The
+    ' report-view pop-up of the shipment guide saves the columns left ticked for the user.
+    <Fact>
+    Public Sub TiposYUsuariosBuscanYDevuelvenElElegido()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Reporte As String = "/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx"
+        Dim Limpia As String = "Delete From UnidadTransporte Where IDTipoTransporte = 7400; Delete From TipoTransporte Where IDTipoTransporte = 7400; Delete From ClaseTipoTransporte Where IDClaseTipoTransporte = 7400;" &
+            " Delete From LineaTransporte Where IDLineaTransporte = 7400; Delete From ClaseUnidadTransporte Where IDClaseUnidadTransporte = 7400;" &
+            " Delete From SalidaTransaccion Where IDTipoTransaccion Between 7400 And 7401; Delete From TipoTransaccion Where IDTipoTransaccion Between 7400 And 7401;" &
+            " Delete From ClaseTipoTransaccion Where IDClaseTipoTransaccion = 7400; Delete From SubtipoRecepcion Where IDTipoRecepcion = 7400;" &
+            " Delete From TipoRecepcion Where IDTipoRecepcion = 7400; Delete From Usuario Where IDUsuario = 'Q4USR'; Delete From VistaReporte Where IDUsuario = 'Q4USR'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery("Insert Into ClaseTipoTransporte (IDClaseTipoTransporte, Nombre) Values (7400, 'Q4 Clase'); Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre) Values (7400, 7400, 'Q4 Tipo transporte');" &
+                " Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (7400, 'Q4 Linea'); Insert Into ClaseUnidadTransporte (IDClaseUnidadTransporte, Nombre) Values (7400, 'Q4 Clase');" &
+                " Insert Into ClaseTipoTransaccion (IDClaseTipoTransaccion, Nombre) Values (7400, 'Q4 Clase');" &
+                " Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values (7400, 7400, 'Q4 Transaccion A'), (7401, 7400, 'Q4 Transaccion B');" &
+                " Insert Into SalidaTransaccion (IDTipoSalida, IDTipoTransaccion) Values (1, 7400);" &
+                " Insert Into TipoRecepcion (IDTipoRecepcion, Nombre) Values (7400, 'Q4 Recepcion');" &
+                " Insert Into SubtipoRecepcion (IDTipoRecepcion, IDSubtipoRecepcion, Nombre) Values (7400, 1, 'Q4 Subtipo B'), (7400, 2, 'Q4 Subtipo A');" &
+                " Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Nombre, ApellidoPaterno) Values ('Q4USR', 1, 1, 'Q4 Usuario', 'Q4')")
+            ' Units 7401 to 7411 free, 7412 assigned.
+            For I As Integer = 1 To 12
+                DB.EjecutaQuery("Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre)" &
+                    " Values (" & (7400 + I) & ", 7400, " & If(I = 12, 2, 1) & ", 7400, 7400, 'Q4 Unidad " & I.ToString("00") & "')")
+            Next
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Cita/cit_CitaTransporte_ABC.aspx?IDCitaTransporte=0&IDBodega=1&IDCompania=1&IDTipoRecepcion=1")
+            Dim Url As String = UrlDelBoton(N, "cmdUnidadTransporte", "txtIDTipoTransporte", "7400")
+            Assert.Equal("/LORSANIX/Catalogos/comm_UnidadTransporte.aspx?TipoTransporteID=7400", Url)
+            N.Abre(Url)
+            Assert.Contains("Q4 Tipo transporte", N.Texto)
+            Assert.Equal(10, Filas(N).Count)
+            Assert.Equal("7401|Q4 Unidad 01", Filas(N)(0))
+            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q4 Unidad 03").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"7403|Q4 Unidad 03"}, Filas(N))
+            N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+            Enlace(N, ">")
+            Assert.Equal({"7411|Q4 Unidad 11"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_TipoTransaccion.aspx?ListaClaseTipoTransaccion=7400")
+            Assert.Equal({"7400|Q4 Transaccion A", "7401|Q4 Transaccion B"}, Filas(N))
+            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q4 Transaccion B").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"7401|Q4 Transaccion B"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_SalidaTransaccion.aspx")
+            N.Llena(N.Nombre("ddlBusqueda"), "NombreTipoTransaccion").Llena(N.Nombre("txtBusqueda"), "Q4").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"1|General|7400|Q4 Transaccion A"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_SubtipoRecepcion.aspx?IDTipoRecepcion=7400")
+            Assert.Contains("Q4 Recepcion", N.Texto)
+            Assert.Equal({"1|Q4 Subtipo B", "2|Q4 Subtipo A"}, Filas(N))
+            Enlace(N, "Nombre")
+            Assert.Equal({"2|Q4 Subtipo A", "1|Q4 Subtipo B"}, Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_Usuario.aspx")
+            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q4").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal({"Q4USR|Q4 Usuario"}, Filas(N))
+
+            ' The guide hands its report name and the positions and headers of its columns.
+            N.Abre("/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=Q4USR&NombreReporte=" & Reporte & "&Posiciones=0,1,2&NombreColumnas=Conjunto,Documento,Referencia")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal(3, Regex.Matches(N.Html, "chkVisible""[^>]*checked").Count)
+            ' The box of position 1 cleared, the others left ticked as the browser posts them.
+            Dim Casillas = Regex.Matches(N.Html, "name=""([^""]*chkVisible)""")
+            N.Llena(Casillas(0).Groups(1).Value, "on").Llena(Casillas(1).Groups(1).Value, "").Llena(Casillas(2).Groups(1).Value, "on").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("completado con exito", N.Html)
+            Assert.Equal("NO", DB.ObtienePrimerDato("Select Visible From VistaReporte Where IDUsuario = 'Q4USR' And NombreReporte = '" & Reporte & "' And Posicion = 1"))
+            Assert.Equal(2, Regex.Matches(N.Html, "chkVisible""[^>]*checked").Count)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' COM-06: the transport-unit and reception sub-type look-ups opened without their type stop with
+    ' the error page; a user search that matches nothing leaves the grid empty; the report view with
+    ' every box cleared asks for at least one column (the columns are already stored hidden then).
+    <Fact>
+    Public Sub TiposSinLlaveSinCoincidenciasYVistaSinColumnas()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From VistaReporte Where IDUsuario = 'Q4VISTA'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/Catalogos/comm_UnidadTransporte.aspx")
+            Assert.Contains("InvalidCastException", N.ErrorServidor)
+            N.Abre("/LORSANIX/Catalogos/comm_SubtipoRecepcion.aspx")
+            Assert.Contains("InvalidCastException", N.ErrorServidor)
+            N.Abre("/LORSANIX/Catalogos/comm_Usuario.aspx")
+            Assert.NotEmpty(Filas(N))
+            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q4 Ninguno").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Empty(Filas(N))
+
+            N.Abre("/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=Q4VISTA&NombreReporte=Q4&Posiciones=0,1&NombreColumnas=Conjunto,Documento")
+            For Each Casilla As Match In Regex.Matches(N.Html, "name=""([^""]*chkVisible)""")
+                N.Llena(Casilla.Groups(1).Value, "")
+            Next
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Seleccionar al menos una columna", N.Html)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From VistaReporte Where IDUsuario = 'Q4VISTA' And Visible = 'NO'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' The address a caller's button opens: the first argument of its window.open, with the values
     ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
     ' else those of the page shown.

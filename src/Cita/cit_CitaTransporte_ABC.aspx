@@ -76,7 +76,7 @@
     <input type="submit" value="cmdTipoRecepcion" id="cmdTipoRecepcion" runat="server" />
     <input type="submit" value="cmdFechaCita" id="cmdFechaCita" runat="server" />
     <input type="submit" value="cmdTipoTransporte" id="cmdTipoTransporte" runat="server" />
-    <input type="submit" value="cmdUnidadTransporte" id="cmdUnidadTransporte" runat="server" />
+    <input type="button" value="Unidad de transporte" id="cmdUnidadTransporte" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_UnidadTransporte.aspx?TipoTransporteID=' + document.Form1.txtIDTipoTransporte.value, 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <input type="submit" value="cmdOrigen" id="cmdOrigen" runat="server" />
     <input type="submit" value="cmdDestino" id="cmdDestino" runat="server" />
     <input type="submit" value="cmdDoctoEntrada" id="cmdDoctoEntrada" runat="server" />

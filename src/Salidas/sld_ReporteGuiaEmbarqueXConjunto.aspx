@@ -58,7 +58,7 @@
         </Columns>
     </asp:DataGrid>
     <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdConfiguracion" id="cmdConfiguracion" runat="server" />
+    <input type="button" value="Configuración" id="cmdConfiguracion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=' + encodeURIComponent(document.getElementById('lblUsuario').innerHTML) + '&NombreReporte=' + encodeURIComponent(document.Form1.txtNombreReporte.value) + '&Posiciones=' + encodeURIComponent(document.Form1.txtPosiciones.value) + '&NombreColumnas=' + encodeURIComponent(document.Form1.txtNombreColumnas.value), 'Configuracion', 'width=500,height=500,scrollbars=yes')" />
     <input type="submit" value="cmdImprimir" id="cmdImprimir" runat="server" />
     <input type="submit" value="cmdCerrar" id="cmdCerrar" runat="server" />
     <input type="submit" value="cmdCerrar2" id="cmdCerrar2" runat="server" />
