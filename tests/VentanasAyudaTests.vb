@@ -184,6 +184,65 @@ Public Class VentanasAyudaTests
         End Try
     End Sub
 
+    ' COM-07: the adjustments page opens the long-text editor on its observation with the text typed
+    ' and the calendar on its start and end dates; the editor titles the field and hands its text
+    ' back to the opener's field it names; the calendar lays out the month chosen from its first
+    ' weekday and hands back the day clicked into the field it was opened for.
+    <Fact>
+    Public Sub TextoYCalendarioDesdeLosAjustes()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/MovimientoInterno/mi_Ajustes.aspx")
+        Dim Texto As String = UrlDelBoton(N, "cmdObservacion", "txtObservacion", "Q4 revisar tarima")
+        Dim Inicio As String = UrlDelBoton(N, "cmdFechaInicio")
+        Assert.Equal("/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFinal", UrlDelBoton(N, "cmdFechaFin"))
+        N.Abre(Texto)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Matches("<h3><span id=""lblTitulo"">Observación</span></h3>", N.Html)
+        Assert.Contains("Observación:", N.Texto)
+        Assert.Matches("<textarea[^>]*>\s*Q4 revisar tarima</textarea>", N.Html)
+        Assert.Matches("id=""lblCampo""[^>]*>txtObservacion<", N.Html)
+        Assert.Contains("onclick=""return Acepta()""", N.Html)
+
+        N.Abre(Inicio)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Campo=txtFechaInicial", Inicio)
+        ' March 2030 begins on a Friday and has 31 days.
+        N.Llena(N.Nombre("ddlAno"), "2030").Evento(N.Nombre("ddlAno"))
+        N.Llena(N.Nombre("ddlMeses"), "Marzo").Evento(N.Nombre("ddlMeses"))
+        Assert.Equal({"", "", "", "", "", "1", "2"}, Dias(N).GetRange(0, 7))
+        Assert.Equal("31", Dias(N)(35))
+        Assert.Equal("", Dias(N)(36))
+        Assert.Contains("onclick=""return Dia(this)""><span id=""Label6"">1</span>", N.Html)
+        ' A leap February ends on the 29th, the next year's on the 28th.
+        N.Llena(N.Nombre("ddlAno"), "2028").Llena(N.Nombre("ddlMeses"), "Febrero").Evento(N.Nombre("ddlMeses"))
+        Assert.Contains("29", Dias(N))
+        N.Llena(N.Nombre("ddlAno"), "2029").Evento(N.Nombre("ddlAno"))
+        Assert.Contains("28", Dias(N))
+        Assert.DoesNotContain("29", Dias(N))
+    End Sub
+
+    ' COM-07: the editor opened for a field it does not title (Nota2 titled, a name it does not know
+    ' left blank) still hands its text back to that field.
+    <Fact>
+    Public Sub TextoSoloTitulaSusCampos()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Catalogos/comm_Texto.aspx?campoID=txtNota2&campoDesc=Q4")
+        Assert.Contains("Nota2 txtNota2 Nota2: Q4", N.Texto)
+        N.Abre("/LORSANIX/Catalogos/comm_Texto.aspx?campoID=txtQ4&campoDesc=Q4")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Matches("<h3><span id=""lblTitulo""></span></h3>", N.Html)
+        Assert.Matches("id=""lblCampo""[^>]*>txtQ4<", N.Html)
+    End Sub
+
+    ' The calendar's 42 day cells in order (Label1 to Label42), "" where blank.
+    Private Shared Function Dias(ByVal N As Navegador) As List(Of String)
+        Dim Lista As New List(Of String)
+        For I As Integer = 1 To 42
+            Lista.Add(Regex.Match(N.Html, "<span id=""Label" & I & """>([^<]*)</span>").Groups(1).Value)
+        Next
+        Return Lista
+    End Function
+
     ' The address a caller's button opens: the first argument of its window.open, with the values
     ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
     ' else those of the page shown.

@@ -58,7 +58,7 @@
     <asp:TextBox id="txtIDDestino" runat="server" />
     <input type="submit" value="cmdDestino" id="cmdDestino" runat="server" />
     <asp:TextBox id="txtObservacion" runat="server" />
-    <input type="submit" value="cmdObservacion" id="cmdObservacion" runat="server" />
+    <input type="button" value="Observación" id="cmdObservacion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Texto.aspx?campoID=txtObservacion&campoDesc=' + encodeURIComponent(document.Form1.txtObservacion.value), 'Texto', 'width=500,height=400')" />
     <asp:TextBox id="txtIDMotivoAjuste" runat="server" />
     <asp:TextBox id="txtNombreMotivoAjuste" runat="server" />
     <input type="submit" value="cmdMotivoAjuste" id="cmdMotivoAjuste" runat="server" />
@@ -72,8 +72,8 @@
     <input type="submit" value="cmdFilial" id="cmdFilial" runat="server" />
     <asp:TextBox id="txtFechaInicial" runat="server" />
     <asp:TextBox id="txtFechaFinal" runat="server" />
-    <input type="submit" value="cmdFechaInicio" id="cmdFechaInicio" runat="server" />
-    <input type="submit" value="cmdFechaFin" id="cmdFechaFin" runat="server" />
+    <input type="button" value="Fecha inicio" id="cmdFechaInicio" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaInicial', 'Calendario', 'width=400,height=300')" />
+    <input type="button" value="Fecha fin" id="cmdFechaFin" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFinal', 'Calendario', 'width=400,height=300')" />
     <asp:TextBox id="txtLoteProveedor" runat="server" />
     <asp:TextBox id="txtLoteFabricante" runat="server" />
 </form>
