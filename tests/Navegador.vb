@@ -73,6 +73,43 @@ Public Class Navegador
         Return M.Groups(1).Value & Id
     End Function
 
+    ' Opens the area menu Menu (e.g. "men_IndexCatalogo") and follows its link whose text is Texto.
+    Public Function DesdeMenu(ByVal Menu As String, ByVal Texto As String) As Navegador
+        Abre("/LORSANIX/Menu/" & Menu & ".aspx")
+        Dim M As Match = Regex.Match(Html, "<a href=""([^""]+)"">" & Regex.Escape(Texto) & "</a>")
+        If Not M.Success Then Throw New Exception("El menú " & Menu & " no tiene la liga " & Texto)
+        Return Abre(HttpUtility.HtmlDecode(M.Groups(1).Value))
+    End Function
+
+    ' Where a button without a server handler goes: its onclick's location.href, with location.search
+    ' the query of this page.
+    Public Function Destino(ByVal Id As String) As String
+        Dim Boton As String = HttpUtility.HtmlDecode(Regex.Match(Html, "<input\b[^>]*\bid=""" & Id & """[^>]*>").Value)
+        Dim M As Match = Regex.Match(Boton, "location\.href='([^""]*)'")
+        If Not M.Success Then Throw New Exception("El botón " & Id & " no lleva a otra página")
+        Return M.Groups(1).Value.Replace("' + location.search + '", If(Pagina.Contains("?"), Pagina.Substring(Pagina.IndexOf("?"c)), ""))
+    End Function
+
+    ' The value the text field Id shows.
+    Public Function Valor(ByVal Id As String) As String
+        Dim Campo As String = Regex.Match(Html, "<input\b[^>]*\bname=""" & Regex.Escape(Nombre(Id)) & """[^>]*>").Value
+        Return HttpUtility.HtmlDecode(Regex.Match(Campo, "\bvalue=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ' Raises the link of grid Grid (a sortable header or the pager) whose text is Texto.
+    Public Function LigaDelGrid(ByVal Texto As String, Optional ByVal Grid As String = "DGDatos") As Navegador
+        For Each M As Match In Regex.Matches(Html, "<a\b[^>]*href=""javascript:__doPostBack\(([^)]*)\)""[^>]*>([^<]*)</a>")
+            Dim Control As String = Regex.Match(HttpUtility.HtmlDecode(M.Groups(1).Value), "'([^']*)'").Groups(1).Value
+            If HttpUtility.HtmlDecode(M.Groups(2).Value).Trim() = Texto AndAlso Control.StartsWith(Grid & "$") Then Return Evento(Control)
+        Next
+        Throw New Exception("El grid " & Grid & " no tiene la liga " & Texto)
+    End Function
+
+    ' Searches a list page: its "Buscar por" field Campo, the text Valor, Aplicar filtro.
+    Public Function Busca(ByVal Campo As String, ByVal Valor As String) As Navegador
+        Return Llena(Nombre("ddlBusqueda"), Campo).Llena(Nombre("txtBusqueda"), Valor).Clic(Nombre("cmdAplicaFiltro"))
+    End Function
+
     Public Function Llena(ByVal Nombre As String, ByVal Valor As String) As Navegador
         Campos(Nombre) = Valor
         Return Me

@@ -17,11 +17,11 @@
     Nombre: <asp:TextBox id="txtNombre" runat="server" /><br />
     Garantía: <asp:TextBox id="txtGarantia" runat="server" /><br />
     Fecha vence garantía: <asp:TextBox id="txtFechaVenceGarantia" runat="server" />
-    <input type="button" value="Fecha vence garantía" id="cmdFechaVenceGarantia" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.ascx')" /><br />
+    <input type="button" value="Fecha vence garantía" id="cmdFechaVenceGarantia" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaVenceGarantia', 'Calendario', 'width=400,height=300')" /><br />
     Fecha servicio anterior: <asp:TextBox id="txtFechaServicioAnterior" runat="server" />
-    <input type="button" value="Fecha servicio anterior" id="cmdFechaSevicioAnterior" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.ascx')" /><br />
+    <input type="button" value="Fecha servicio anterior" id="cmdFechaSevicioAnterior" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaServicioAnterior', 'Calendario', 'width=400,height=300')" /><br />
     Fecha servicio siguiente: <asp:TextBox id="txtFechaServicioSiguiente" runat="server" />
-    <input type="button" value="Fecha servicio siguiente" id="cmdFechaServicioSiguiente" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.ascx')" /><br />
+    <input type="button" value="Fecha servicio siguiente" id="cmdFechaServicioSiguiente" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaServicioSiguiente', 'Calendario', 'width=400,height=300')" /><br />
     Número serie: <asp:TextBox id="txtNumeroSerie" runat="server" /><br />
     Número económico: <asp:TextBox id="txtNumeroEconomico" runat="server" /><br />
     Número contenedores: <asp:TextBox id="txtNumeroContenedores" runat="server" /><br />
