@@ -83,14 +83,8 @@ Public Class comm_Calendario
         Dim contador As Integer = 1
         Dim dias As Integer
 
-        Try
-            inicio = "12/31/2000"
-            ' The month-first text is tried first. If it does not parse under the current culture,
-            ' the catch retries with the day first.
-            inicio = CDate(CStr(Mes) & "/1/" & CStr(Ano))
-        Catch ex As Exception
-            inicio = CDate("1/" & CStr(Mes) & "/" & CStr(Ano))
-        End Try
+        ' The first day of the month, whatever the culture's date order.
+        inicio = DateSerial(CInt(Ano), Mes, 1)
 
         ' With the default first day of week (Sunday), x is 1 for Sunday through 7 for Saturday,
         ' matching Label1 to Label7. Each block below blanks the cells before day 1 and ends with
@@ -102,8 +96,8 @@ Public Class comm_Calendario
             Case 1, 3, 5, 7, 8, 10, 12
                 dias = 31
             Case 2
-                ' February gets 29 days only when February 29 of that year is accepted as a date.
-                If IsDate("#2/29/" & Ano & "#") Then
+                ' February gets 29 days in a leap year.
+                If Date.IsLeapYear(CInt(Ano)) Then
                     dias = 29
                 Else
                     dias = 28
