@@ -647,6 +647,11 @@ Public Class Common_Class
         End If
         ' DataSource must already be set, because the new PageSize only takes effect on this bind.
         _DGDatos.DataBind()
+        ' A page index past the last page throws, as .NET's DataGrid does (Mono's binds an empty
+        ' page): the callers' Catch goes back to the first page.
+        If _DGDatos.AllowPaging AndAlso _DGDatos.CurrentPageIndex > 0 AndAlso _DGDatos.CurrentPageIndex >= _DGDatos.PageCount Then
+            Throw New System.Web.HttpException("Invalid CurrentPageIndex value.")
+        End If
 
     End Sub
 

@@ -330,7 +330,6 @@ Public Class PermisosTests
             N.Llena(N.Nombre("chkPaginacion"), "on").Evento(Liga(N, ">"))
             Assert.Contains("Registros: 10", N.Texto)
             Assert.NotEqual(Primera, Tabla(N, "DGDatos"))
-            N.Evento(Liga(N, "<"))
             N.Llena(N.Nombre("ddlBusqueda"), "IDSubModulo").Llena(N.Nombre("txtBusqueda"), "7200").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Contains("Submodulo Q2", N.Texto)
             Assert.DoesNotContain("Submodulo Q2 hijo", N.Texto)
