@@ -21,7 +21,7 @@ Partial Class RotacionSector_ABC
 
 #Region " Elimina "
     Private Sub Elimina()
-        Dim RotacionABC As New RotacionABC_Class
+        Dim RotacionABC As New RotacionSector_Class
         ' The record to delete is taken from the URL, not from the form.
         RotacionABC.IDRotacionABC = Me.Page.Request.QueryString.Get("IDRotacionABC")
         RotacionABC.Elimina()

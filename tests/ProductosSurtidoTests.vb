@@ -90,4 +90,47 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
+#Region "PRD-16 Rotación por sector"
+
+    ' Warehouse 8300 with building 8300, area 1 and sector 1, and the ABC classes 8301 to 8312.
+    Private Shared Function BodegaR3() As String
+        Dim Alta As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8300, 'Bodega R3', 'Bodega R3');" &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (8300, 8300, 'Nave R3'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (8300, 8300, 1, 'Area R3');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (8300, 8300, 1, 1, 'Sector R3');"
+        For i As Integer = 1 To 12
+            Alta &= RotacionR3(8300 + i, "R3 Rotacion " & i.ToString("00"))
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaBodegaR3 As String = LimpiaRotacionR3 & "; Delete From RotacionSector Where IDBodega = 8300; Delete From Bodega Where IDBodega = 8300;" &
+        " Delete From Nave Where IDBodega = 8300; Delete From Area Where IDBodega = 8300; Delete From Sector Where IDBodega = 8300"
+
+    ' PRD-16: from the menu, the rotation-per-sector list searches warehouse 8300, sorts by capacity
+    ' both ways and pages by ten; a class's sector is added, edited and deleted through
+    ' RotacionSector_ABC, and deleting it leaves the ABC class in place.
+    <Fact>
+    Public Sub RotacionPorSectorListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = BodegaR3()
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into RotacionSector (IDRotacionABC, IDBodega, IDNave, IDArea, IDSector, Capacidad, Prioridad) Values (" & (8300 + i) & ", 8300, 8300, 1, 1, '" & (8300 + i) & "', '1');"
+        Next
+        ConDatos(LimpiaBodegaR3, Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Rotación por sector", "RotacionSector", UsuarioR3)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8300", "Capacidad", "83")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "RotacionSector_ABC.aspx?IDRotacionABC=0", "txtIDRotacionABC", "8312", "txtIDBodega", "8300",
+                    "txtIDNave", "8300", "txtIDArea", "1", "txtIDSector", "1", "txtCapacidad", "50", "txtPrioridad", "2")
+                Assert.Equal("8300|50|2", DB.ObtienePrimerDato("Select Concat(IDBodega, '|', Capacidad, '|', Prioridad) From RotacionSector Where IDRotacionABC = 8312"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "RotacionSector", "IDRotacionABC", "8312", "RotacionSector_ABC.aspx?IDRotacionABC=8312", "Sector R3",
+                    "Select Concat(Capacidad, '|', Prioridad) From RotacionSector Where IDRotacionABC = 8312", "70|3",
+                    "txtCapacidad", "70", "txtPrioridad", "3")
+                Assert.Equal("R3 Rotacion 12", DB.ObtienePrimerDato("Select Nombre From RotacionABC Where IDRotacionABC = 8312"))
+            End Sub)
+    End Sub
+
+#End Region
+
 End Class
