@@ -132,7 +132,7 @@ Public Class CriterioEmpaque_Class
         strSQL = "INSERT INTO CriterioEmpaque(IDTipoEmpaque, IDCompania, IDTipoUbicacion,"
         strSQL = strSQL & "IDProducto, MezclarProducto, MezclarLote, MezclarEstadoCalidad)"
         strSQL = strSQL & " VALUES (" & IDTipoEmpaque.ToString & ","
-        strSQL = strSQL & IDCompania.ToString & ",'"
+        strSQL = strSQL & IDCompania.ToString & "," & _IDTipoUbicacion.ToString & ",'"
         ' Single quotes are doubled so the value stays one SQL text literal, for example A'B
         ' becomes 'A''B'.
         strSQL = strSQL & Replace(IDProducto, "'", "''") & "','"

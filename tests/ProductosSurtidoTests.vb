@@ -133,4 +133,60 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
+#Region "PRD-14 Criterios de empaque"
+
+    ' Packaging type 8300 and the products R3P01 to R3P12 of company 1.
+    Private Shared Function EmpaqueR3() As String
+        Dim Alta As String = "Insert Into TipoEmpaque (IDTipoEmpaque, Nombre) Values (8300, 'Empaque R3');"
+        For i As Integer = 1 To 12
+            Alta &= " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R3P" & i.ToString("00") & "', 'Producto R3 " & i.ToString("00") & "');"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaEmpaqueR3 As String = "Delete From CriterioEmpaque Where IDTipoEmpaque = 8300; Delete From TipoEmpaque Where IDTipoEmpaque = 8300;" &
+        " Delete From Producto Where IDProducto Like 'R3%'"
+
+    Private Shared Function CriterioR3(ByVal IDProducto As String) As String
+        Return " Insert Into CriterioEmpaque (IDTipoEmpaque, IDCompania, IDProducto, MezclarProducto, MezclarLote, MezclarEstadoCalidad) Values (8300, 1, '" & IDProducto & "', 'SI', 'SI', 'NO');"
+    End Function
+
+    ' PRD-14: from the menu, the packing-rule list searches packaging type 8300, sorts by product both
+    ' ways and pages by ten; a product's rule is added, edited and deleted through CriterioEmpaque_ABC.
+    <Fact>
+    Public Sub CriteriosDeEmpaqueListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = EmpaqueR3()
+        For i As Integer = 1 To 11
+            Alta &= CriterioR3("R3P" & i.ToString("00"))
+        Next
+        ConDatos(LimpiaEmpaqueR3, Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Criterios de empaque", "CriterioEmpaque", UsuarioR3)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDTipoEmpaque", "8300", "IDProducto", "R3P")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "CriterioEmpaque_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoEmpaque=0&IDProducto=0",
+                    "txtIDTipoEmpaque", "8300", "txtIDProducto", "R3P12", "ddlMezclarProducto", "NO", "ddlMezclarLote", "SI", "ddlMezclarEstadoCalidad", "NO")
+                Assert.Equal("NO|SI|NO", DB.ObtienePrimerDato("Select Concat(MezclarProducto, '|', MezclarLote, '|', MezclarEstadoCalidad) From CriterioEmpaque Where IDTipoEmpaque = 8300 And IDCompania = 1 And IDProducto = 'R3P12'"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "CriterioEmpaque", "IDProducto", "R3P12", "CriterioEmpaque_ABC.aspx?IDTipoEmpaque=8300&amp;IDCompania=1&amp;IDProducto=R3P12", "Producto R3 12",
+                    "Select Concat(MezclarProducto, '|', MezclarLote) From CriterioEmpaque Where IDTipoEmpaque = 8300 And IDCompania = 1 And IDProducto = 'R3P12'", "SI|NO",
+                    "ddlMezclarProducto", "SI", "ddlMezclarLote", "NO")
+            End Sub)
+    End Sub
+
+    ' PRD-14: a second rule for the same packaging type and product is refused by the database and
+    ' shown; the stored rule keeps its choices.
+    <Fact>
+    Public Sub CriterioDeEmpaqueRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaEmpaqueR3, EmpaqueR3() & CriterioR3("R3P01"),
+            Sub(DB)
+                RepetidoNoSeAgrega(DB, "CriterioEmpaque_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoEmpaque=0&IDProducto=0",
+                    "Select Concat(MezclarProducto, '|', MezclarEstadoCalidad) From CriterioEmpaque Where IDTipoEmpaque = 8300 And IDProducto = 'R3P01'", "SI|NO",
+                    "txtIDTipoEmpaque", "8300", "txtIDProducto", "R3P01", "ddlMezclarProducto", "NO", "ddlMezclarLote", "NO", "ddlMezclarEstadoCalidad", "SI")
+            End Sub)
+    End Sub
+
+#End Region
+
 End Class
