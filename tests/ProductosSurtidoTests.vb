@@ -135,13 +135,18 @@ Public Class ProductosSurtidoTests
 
 #Region "PRD-14 Criterios de empaque"
 
-    ' Packaging type 8300 and the products R3P01 to R3P12 of company 1.
-    Private Shared Function EmpaqueR3() As String
-        Dim Alta As String = "Insert Into TipoEmpaque (IDTipoEmpaque, Nombre) Values (8300, 'Empaque R3');"
-        For i As Integer = 1 To 12
+    ' The products R3P01 to R3P(Cuantos) of company 1, named "Producto R3 01" and on.
+    Private Shared Function ProductosR3(ByVal Cuantos As Integer) As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To Cuantos
             Alta &= " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R3P" & i.ToString("00") & "', 'Producto R3 " & i.ToString("00") & "');"
         Next
         Return Alta
+    End Function
+
+    ' Packaging type 8300 and the products R3P01 to R3P12 of company 1.
+    Private Shared Function EmpaqueR3() As String
+        Return "Insert Into TipoEmpaque (IDTipoEmpaque, Nombre) Values (8300, 'Empaque R3');" & ProductosR3(12)
     End Function
     Private Const LimpiaEmpaqueR3 As String = "Delete From CriterioEmpaque Where IDTipoEmpaque = 8300; Delete From TipoEmpaque Where IDTipoEmpaque = 8300;" &
         " Delete From Producto Where IDProducto Like 'R3%'"
@@ -184,6 +189,109 @@ Public Class ProductosSurtidoTests
                 RepetidoNoSeAgrega(DB, "CriterioEmpaque_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoEmpaque=0&IDProducto=0",
                     "Select Concat(MezclarProducto, '|', MezclarEstadoCalidad) From CriterioEmpaque Where IDTipoEmpaque = 8300 And IDProducto = 'R3P01'", "SI|NO",
                     "txtIDTipoEmpaque", "8300", "txtIDProducto", "R3P01", "ddlMezclarProducto", "NO", "ddlMezclarLote", "NO", "ddlMezclarEstadoCalidad", "SI")
+            End Sub)
+    End Sub
+
+#End Region
+
+#Region "PRD-17 Pasillos de surtido"
+
+    ' Warehouse 8300's aisle P1 with the locations 8301 to 8312 of fixed picking (use 2) and multiple
+    ' type (2), 8313 of fixed picking but simple type (1) and 8314 of general storage (use 1); the
+    ' products R3P01 to R3P13 and the picking criteria of R3P01 to R3P12 (no piece movements).
+    Private Shared Function UbicacionesR3() As String
+        Dim Alta As String = BodegaR3() & ProductosR3(13) &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (8300, 8300, 1, 1, 'P1', 'Pasillo R3');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (8300, 8300, 1, 1, 'P1', 1);" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (8300, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (8300, 'Grupo R3');"
+        For IDUbicacion As Integer = 8301 To 8314
+            Alta &= " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                " Values (8300, " & IDUbicacion & ", 8300, 1, 1, 'P1', 1, 1, 8300, 8300, " & If(IDUbicacion = 8314, 1, 2) & ", " & If(IDUbicacion = 8313, 1, 2) & ", 1, 1, " & (IDUbicacion - 8300) & ", 100, 'R3-" & IDUbicacion & "');"
+        Next
+        For i As Integer = 1 To 12
+            Alta &= CriterioSurtidoR3("R3P" & i.ToString("00"), "NO")
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaUbicacionesR3 As String = LimpiaBodegaR3 & "; Delete From Pasillo Where IDBodega = 8300; Delete From Lado Where IDBodega = 8300;" &
+        " Delete From Ubicacion Where IDBodega = 8300; Delete From Volumen Where IDVolumen = 8300; Delete From GrupoUbicacion Where IDGrupoUbicacion = 8300;" &
+        " Delete From PasilloSurtido Where IDBodega = 8300; Delete From CriterioSurtido Where IDProducto Like 'R3%'; Delete From Producto Where IDProducto Like 'R3%'"
+
+    Private Shared Function CriterioSurtidoR3(ByVal IDProducto As String, ByVal GeneraMovPiezas As String) As String
+        Return " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
+            " AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido," &
+            " VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
+            " Values (1, '" & IDProducto & "', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', '" & GeneraMovPiezas & "', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+    End Function
+
+    Private Shared Function PasilloSurtidoR3(ByVal IDUbicacion As Integer, ByVal IDProducto As String, ByVal IDTipoReposicion As Integer) As String
+        Return " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido)" &
+            " Values (8300, " & IDUbicacion & ", 1, '" & IDProducto & "', " & IDTipoReposicion & ", 1, 2, 1, 'SI');"
+    End Function
+
+    Private Const AltaPasilloR3 As String = "PasilloSurtido_ABC.aspx?IDBodega=0&IDUbicacion=0&IDCompania=0&IDProducto=0"
+
+    ' PRD-17: from the menu, the picking-aisle list searches warehouse 8300, sorts by product both
+    ' ways and pages by ten; a product's fixed pick location is added, edited and deleted through
+    ' PasilloSurtido_ABC.
+    <Fact>
+    Public Sub PasillosDeSurtidoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = UbicacionesR3()
+        For i As Integer = 1 To 11
+            Alta &= PasilloSurtidoR3(8300 + i, "R3P" & i.ToString("00"), 2)
+        Next
+        ConDatos(LimpiaUbicacionesR3, Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Pasillos de surtido", "PasilloSurtido", UsuarioR3)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8300", "IDProducto", "R3P")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, AltaPasilloR3, "txtIDBodega", "8300", "txtIDUbicacion", "8312", "txtIDProducto", "R3P12",
+                    "txtIDTipoReposicion", "2", "txtMinimo", "5", "txtReordenar", "10", "txtPrioridad", "1", "ddlDisponibleSurtido", "NO")
+                Assert.Equal("2|5|10|1|NO", DB.ObtienePrimerDato("Select Concat(IDTipoReposicion, '|', Minimo, '|', Reordenar, '|', Prioridad, '|', DisponibleSurtido) From PasilloSurtido Where IDBodega = 8300 And IDUbicacion = 8312 And IDProducto = 'R3P12'"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "PasilloSurtido", "IDUbicacion", "8312", "PasilloSurtido_ABC.aspx?IDBodega=8300&amp;IDUbicacion=8312&amp;IDCompania=1&amp;IDProducto=R3P12", "Producto R3 12",
+                    "Select Concat(Minimo, '|', DisponibleSurtido) From PasilloSurtido Where IDBodega = 8300 And IDUbicacion = 8312 And IDProducto = 'R3P12'", "7|SI",
+                    "txtMinimo", "7", "ddlDisponibleSurtido", "SI")
+            End Sub)
+    End Sub
+
+    ' PRD-17: a fixed pick location is added only for a product with a picking criterion, on a
+    ' location of fixed-picking use that is not of the simple type; each refusal is shown and
+    ' nothing is stored.
+    <Fact>
+    Public Sub PasilloDeSurtidoPideCriterioYUbicacionDeSurtidoFijo()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaUbicacionesR3, UbicacionesR3(),
+            Sub(DB)
+                For Each Caso As String() In {New String() {"8301", "R3P13", "faltar criterio de surtido"},
+                                              New String() {"8313", "R3P01", "el tipo de ubicacion es simple"},
+                                              New String() {"8314", "R3P01", "no es de uso surtido fijo"}}
+                    Dim N As Navegador = Abre(AltaPasilloR3)
+                    CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8300", "txtIDUbicacion", Caso(0), "txtIDProducto", Caso(1),
+                        "txtIDTipoReposicion", "2", "txtMinimo", "5", "txtReordenar", "10", "txtPrioridad", "1"})
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(2), N.Html)
+                Next
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 8300"))
+            End Sub)
+    End Sub
+
+    ' PRD-17: for a product that makes piece movements, its only piece location (replenished by
+    ' piece, type 3) is neither deleted nor changed to another replenishment type.
+    <Fact>
+    Public Sub PasilloDePiezasNoSeBorraNiCambiaDeTipo()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaUbicacionesR3, UbicacionesR3() & CriterioSurtidoR3("R3P13", "SI") & PasilloSurtidoR3(8305, "R3P13", 3),
+            Sub(DB)
+                Const Pagina As String = "PasilloSurtido_ABC.aspx?IDBodega=8300&IDUbicacion=8305&IDCompania=1&IDProducto=R3P13"
+                Dim N As Navegador = Abre(Pagina)
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Contains("No se puede eliminar la ubicacion de pasillo de surtido", N.Html)
+                N = Abre(Pagina)
+                N.Llena(N.Nombre("txtIDTipoReposicion"), "2").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("No se puede modificar la ubicacion de pasillo de surtido", N.Html)
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDTipoReposicion From PasilloSurtido Where IDBodega = 8300 And IDUbicacion = 8305 And IDProducto = 'R3P13'"))
             End Sub)
     End Sub
 
