@@ -1,3 +1,5 @@
+Imports System.Configuration
+Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -293,6 +295,75 @@ Public Class ProductosSurtidoTests
                 Assert.Contains("No se puede modificar la ubicacion de pasillo de surtido", N.Html)
                 Assert.Equal("3", DB.ObtienePrimerDato("Select IDTipoReposicion From PasilloSurtido Where IDBodega = 8300 And IDUbicacion = 8305 And IDProducto = 'R3P13'"))
             End Sub)
+    End Sub
+
+#End Region
+
+#Region "PRD-18 Etiquetas de producto"
+
+    ' The products R3P01 to R3P03 of company 1, of type 8300 and its catalogues, each with the label
+    ' 8300 (a start line and its name) in its configuration of warehouse 1.
+    Private Const EtiquetasR3 As String = "Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (8300, 1, 'Tipo R3');" &
+        " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (8300, 'Linea R3');" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida) Values (8300, 1, 1);" &
+        " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (8300, 'Definicion R3');" &
+        " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (8300, 0, 0);" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (8300, 'Producto R3', 6, '.txt');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (8300, 1, NULL, 'SI', '^XA');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (8300, 2, 'NombreProducto', 'SI', '^FD');" &
+        " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, SeEmpaca, Etiqueta)" &
+        " Select 1, Concat('R3P0', n), 8300, 8300, 8300, 8300, 8300, 1, Concat('Producto R3 0', n), 'NO', 'SI' From (Select 1 As n Union All Select 2 Union All Select 3) As T;" &
+        " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta) Select 1, 1, IDProducto, 8300 From Producto Where IDProducto Like 'R3P0%'"
+    Private Const LimpiaEtiquetasR3 As String = "Delete From ConfiguracionProducto Where IDProducto Like 'R3%'; Delete From Producto Where IDProducto Like 'R3%';" &
+        " Delete From TipoProducto Where IDTipoProducto = 8300; Delete From LineaVenta Where IDLineaVenta = 8300;" &
+        " Delete From UnidadProducto Where IDUnidadProducto = '8300'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 8300;" &
+        " Delete From Caducidad Where IDCaducidad = 8300; Delete From Etiqueta Where IDEtiqueta = 8300; Delete From DetalleEtiqueta Where IDEtiqueta = 8300"
+
+    ' PRD-18: from the menu, the label page filters the products of type 8300 and sorts them by name
+    ' both ways; printing with no row ticked asks for one, and with two rows ticked (one and two
+    ' copies) writes one file to strRutaEtiqueta with their labels.
+    <Fact>
+    Public Sub EtiquetasDeProductoFiltraYMarcaRenglones()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
+        Dim BorraArchivos As Action = Sub()
+                                          For Each Viejo As String In Directory.GetFiles(Carpeta, UsuarioR3 & "Producto*")
+                                              File.Delete(Viejo)
+                                          Next
+                                      End Sub
+        BorraArchivos()
+        Try
+            ConDatos(LimpiaEtiquetasR3, EtiquetasR3,
+                Sub(DB)
+                    Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Etiquetas de producto", "Productividad/prod_EtiquetaProducto", UsuarioR3)
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDTipoProducto"), "8300").Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Equal("Tipo R3", CatalogosBodegaTests.ValorDe(N, "txtNombreTipo"))
+                    Assert.Contains("Registros: 3", N.Texto)
+                    CatalogosBodegaTests.ClicEnGrid(N, "Nombre")
+                    CatalogosBodegaTests.ClicEnGrid(N, "Nombre")
+                    Assert.True(N.Texto.IndexOf("Producto R3 03") < N.Texto.IndexOf("Producto R3 01"), N.Texto)
+
+                    N.Clic(N.Nombre("cmdImprimir"))
+                    Assert.Contains("Seleccionar al menos un producto", N.Html)
+                    Assert.Empty(Directory.GetFiles(Carpeta, UsuarioR3 & "Producto*"))
+
+                    ' Rows in the order shown: R3P03, R3P02, R3P01.
+                    Dim Renglones As MatchCollection = Regex.Matches(N.Html, "name=""([^""]*\$)chkImprime""")
+                    Assert.Equal(3, Renglones.Count)
+                    N.Llena(Renglones(0).Groups(1).Value & "chkImprime", "on").Llena(Renglones(0).Groups(1).Value & "txtGrid", "1")
+                    N.Llena(Renglones(2).Groups(1).Value & "chkImprime", "on").Llena(Renglones(2).Groups(1).Value & "txtGrid", "2")
+                    N.Clic(N.Nombre("cmdImprimir"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("Impresión completada con exito", N.Html)
+                    Dim Archivos As String() = Directory.GetFiles(Carpeta, UsuarioR3 & "Producto*")
+                    Assert.Single(Archivos)
+                    Assert.Equal("^XA" & vbCrLf & "^FDProducto R3 03" & vbCrLf &
+                                 "^XA" & vbCrLf & "^FDProducto R3 01" & vbCrLf & vbCrLf & "^XA" & vbCrLf & "^FDProducto R3 01" & vbCrLf & vbCrLf & vbCrLf & vbCrLf, File.ReadAllText(Archivos(0)))
+                End Sub)
+        Finally
+            BorraArchivos()
+        End Try
     End Sub
 
 #End Region
