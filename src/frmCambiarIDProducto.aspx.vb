@@ -124,7 +124,7 @@ Public Class CambiarIDProducto
 
             ' _contador is reused here as the list index, so the count of checked rows is not
             ' available after this point.
-            If _contador > 0 Then
+            If _contador > 0 AndAlso _res = Nothing Then
                 For _contador = 0 To _ListaCambiaProducto.Count - 1
                     ' Each row runs as its own batch with its own transaction. A failing row rolls
                     ' back only itself, and rows before it stay committed, as the message on the

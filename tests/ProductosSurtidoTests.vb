@@ -368,4 +368,79 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
+#Region "PRD-19 Cambiar ID de producto"
+
+    ' The products R3VIEJO1 and R3VIEJO2 of company 1 with 12 pieces each at location 8301 of
+    ' warehouse 1.
+    Private Const ViejosR3 As String = "Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R3VIEJO1', 'Pieza R3 1'), (1, 'R3VIEJO2', 'Pieza R3 2');" &
+        " Insert Into UbicacionProductoInventario (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad) Values (1, 8301, 1, 'R3VIEJO1', 1, 12), (1, 8301, 1, 'R3VIEJO2', 1, 12)"
+    Private Const LimpiaViejosR3 As String = "Delete From Producto Where IDProducto Like 'R3%'; Delete From UbicacionProductoInventario Where IDProducto Like 'R3%'"
+
+    ' Uploads Lineas as the CSV R3Cambio.csv on the page N shows and returns the message shown.
+    Private Shared Function SubeCsv(ByVal N As Navegador, ByVal ParamArray Lineas As String()) As String
+        N.Sube(N.Nombre("cmdEjecuta"), N.Nombre("File1"), "R3Cambio.csv", String.Join(vbCrLf, Lineas))
+        Assert.Equal("", N.ErrorServidor)
+        Return Regex.Match(N.Html, "showErrorScript\([^,]*, '([^']*)'\)").Groups(1).Value
+    End Function
+
+    ' The products of company 1 whose code starts with R3, with their stock: "code name qty; ...".
+    Private Shared Function ProductosYExistencias(ByVal DB As DBNew_Class) As String
+        Dim Renglones As New List(Of String)
+        For Each R As DataRow In DB.ObtienConsulta("Select P.IDProducto, P.Nombre, U.Cantidad From Producto P Left Join UbicacionProductoInventario U" &
+                " On U.IDCompania = P.IDCompania And U.IDProducto = P.IDProducto Where P.IDCompania = 1 And P.IDProducto Like 'R3%' Order By P.IDProducto").Tables(0).Rows
+            Renglones.Add(R("IDProducto") & " " & R("Nombre") & " " & If(IsDBNull(R("Cantidad")), "-", CDbl(R("Cantidad")).ToString()))
+        Next
+        Return String.Join("; ", Renglones)
+    End Function
+
+    ' PRD-19: from the menu, a CSV of two rows changes both codes: the first divides the stock by 2,
+    ' the second multiplies it by 3.
+    <Fact>
+    Public Sub CambioDeIDProductoDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaViejosR3, ViejosR3,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Cambiar ID de producto", "CambiarIDProducto", UsuarioR3)
+                Assert.Equal("EXITO, 2 productos modificados.", SubeCsv(N, "1,R3VIEJO1,R3NUEVO1,Caja R3 1,,,2,10,2,,2", "1,R3VIEJO2,R3NUEVO2,Caja R3 2,,,1,10,2,3,"))
+                Assert.Equal("R3NUEVO1 Caja R3 1 6; R3NUEVO2 Caja R3 2 36", ProductosYExistencias(DB))
+            End Sub)
+    End Sub
+
+    ' PRD-19: with no file the page asks for one; a bad line (no units per box, both factors, too
+    ' few fields) is refused with its message and no code is changed.
+    <Fact>
+    Public Sub CambioDeIDProductoSinArchivoOConLineaMala()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaViejosR3, ViejosR3,
+            Sub(DB)
+                Dim N As Navegador = Abre("CambiarIDProducto.aspx")
+                N.Clic(N.Nombre("cmdEjecuta"))
+                Assert.Contains("Seleccione un archivo CSV para subir.", N.Html)
+                Assert.Equal("El registro 0 no tiene UnidadXCaja.", SubeCsv(Abre("CambiarIDProducto.aspx"), "1,R3VIEJO1,R3NUEVO1,Caja R3 1,,,0,10,2,,2"))
+                Assert.Equal("El registro 2 no puede tener ambos campos de FactorConversionMultiplica-FactorConversionDivide.",
+                             SubeCsv(Abre("CambiarIDProducto.aspx"), "1,R3VIEJO1,R3NUEVO1,Caja R3 1,,,2,10,2,,2", "1,R3VIEJO2,R3NUEVO2,Caja R3 2,,,1,10,2,3,3"))
+                Assert.NotEqual("", SubeCsv(Abre("CambiarIDProducto.aspx"), "1,R3VIEJO1,R3NUEVO1"))
+                Assert.Equal("R3VIEJO1 Pieza R3 1 12; R3VIEJO2 Pieza R3 2 12", ProductosYExistencias(DB))
+            End Sub)
+    End Sub
+
+    ' PRD-19: a row whose new code is already taken stops the change there with the database's error,
+    ' the rows before it staying changed; a row of an unknown old code finds nothing to copy and
+    ' makes no product.
+    <Fact>
+    Public Sub CambioDeIDProductoConCodigoTomadoODesconocido()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaViejosR3, ViejosR3,
+            Sub(DB)
+                Dim Mensaje As String = SubeCsv(Abre("CambiarIDProducto.aspx"), "1,R3VIEJO1,R3NUEVO1,Caja R3 1,,,2,10,2,,2", "1,R3VIEJO2,R3NUEVO1,Caja R3 2,,,1,10,2,3,")
+                Assert.StartsWith("Error en el registro 2 ", Mensaje)
+                Assert.Equal("R3NUEVO1 Caja R3 1 6; R3VIEJO2 Pieza R3 2 12", ProductosYExistencias(DB))
+                Mensaje = SubeCsv(Abre("CambiarIDProducto.aspx"), "1,R3NOEXISTE,R3NUEVO3,Caja R3 3,,,1,10,2,,2")
+                Assert.Equal("EXITO, 1 productos modificados.", Mensaje)
+                Assert.Equal("R3NUEVO1 Caja R3 1 6; R3VIEJO2 Pieza R3 2 12", ProductosYExistencias(DB))
+            End Sub)
+    End Sub
+
+#End Region
+
 End Class
