@@ -32,70 +32,10 @@ Public Class CatalogosBodegaTests
             " Values (7500, " & IDAnden & ", 7500, 1, " & IDUsoAnden & ", 1, '" & Nombre & "', 'SI');"
     End Function
 
-    ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it, to the
-    ' list page Lista.
-    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
-        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
-        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
-        Assert.True(Liga.Success, N.Texto)
-        N.Abre(Liga.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-        Return N
-    End Function
-
-    ' Follows the page's link whose address holds Destino.
-    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
-        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
-        Assert.True(Liga.Success, N.Texto)
-        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Clicks the button whose onclick goes to another page (cmdAlta: the _ABC page in add mode).
-    Private Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
-        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
-        Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
-        Assert.True(Destino.Success, N.Texto)
-        N.Abre(Destino.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
-    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
-        Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
-        Assert.True(Liga.Success, N.Texto)
-        N.Evento(Liga.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
     ' The value the page shows in its text box Id.
     Private Shared Function ValorDe(ByVal N As Navegador, ByVal Id As String) As String
         Return Regex.Match(Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*>").Value, "value=""([^""]*)""").Groups(1).Value
     End Function
-
-    ' Searches the list by the field Campo of "Buscar por".
-    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
-    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
-    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
-        Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
-        ClicEnGrid(N, Columna)
-        ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
-        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Prefijo & "10", N.Texto)
-        Assert.DoesNotContain(Prefijo & "11", N.Texto)
-        ClicEnGrid(N, "2")
-        Assert.Contains(Prefijo & "11", N.Texto)
-        Assert.DoesNotContain(Prefijo & "10", N.Texto)
-    End Sub
 
     ' Locations 7501 to 7512 of warehouse 7500 (one aisle side of building 7500), all of dock use
     ' (3) but 7512, of general storage (1).
@@ -112,24 +52,6 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
-    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
-    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
-        For i As Integer = 0 To Campos.Length - 1 Step 2
-            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
-        Next
-        N.Clic(N.Nombre("cmdAceptar"))
-    End Sub
-
-    ' From a list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are filled
-    ' and added ("Información agregada").
-    Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
-        SigueBoton(N, "cmdAlta")
-        Assert.Equal("Catalogos/" & Pagina, N.Pagina)
-        LlenaYAcepta(N, Campos)
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Información agregada", N.Html)
-    End Sub
-
     ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
     ' showing Muestra, where the link's keys cannot be changed: Aceptar is disabled) and deletes the
     ' row with Borrar, back to the list; Consulta then finds nothing.
@@ -140,25 +62,6 @@ Public Class CatalogosBodegaTests
         SigueLiga(N, Liga)
         Assert.Contains(Muestra, N.Html)
         Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
-        N.Clic(N.Nombre("cmdBorrar"))
-        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
-    End Sub
-
-    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
-    ' showing Muestra), saves Cambios (field id, value, ...) with cmdAceptar and is sent back to the
-    ' list, where Consulta reads Guardado; then opens the link again and deletes the row with cmdBorrar
-    ' (Consulta then finds nothing).
-    Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
-                                    ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
-        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
-        Busca(N, Campo, Valor)
-        SigueLiga(N, Liga)
-        Assert.Contains(Muestra, N.Html)
-        LlenaYAcepta(N, Cambios)
-        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
-        SigueLiga(N, Liga)
         N.Clic(N.Nombre("cmdBorrar"))
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Assert.Equal("", DB.ObtienePrimerDato(Consulta))
@@ -187,7 +90,7 @@ Public Class CatalogosBodegaTests
         Next
         ConDatos(LimpiaBodegaQ5, Docks,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Andenes", "Anden")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Andenes", "Anden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "Nombre", "Anden Q5 ")
 
                 AltaDesdeLista(N, "Anden_ABC.aspx?IDBodega=0&IDAnden=0", "txtIDBodega", "7500", "txtIDAnden", "20", "txtNombre", "Anden Q5 Nuevo",
@@ -221,22 +124,9 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(3, "Anden Q5 03"),
             Sub(DB)
-                RepetidoNoSeAgrega(DB, "Anden_ABC.aspx?IDBodega=0&IDAnden=0", "Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 3", "Anden Q5 03",
+                RepetidoNoSeAgrega(UsuarioQ5, DB, "Anden_ABC.aspx?IDBodega=0&IDAnden=0", "Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 3", "Anden Q5 03",
                     "txtIDBodega", "7500", "txtIDAnden", "3", "txtNombre", "Anden Q5 Otro", "txtIDTipoAnden", "7500", "txtIDUsoAnden", "1")
             End Sub)
-    End Sub
-
-    ' Adds on the _ABC page Pagina (in add mode) the fields Campos (id, value, ...) of a row whose key
-    ' is taken: the database refuses it, the page shows the error and no "Información agregada", and
-    ' Consulta still reads Guardado.
-    Private Shared Sub RepetidoNoSeAgrega(ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
-        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
-        N.Abre("/LORSANIX/Catalogos/" & Pagina)
-        LlenaYAcepta(N, Campos)
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("showErrorScript('Error'", N.Html)
-        Assert.DoesNotContain("Información agregada", N.Html)
-        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
     End Sub
 
     ' CAT-01: a dock's state may change to free or blocked, never to occupied.
@@ -293,7 +183,7 @@ Public Class CatalogosBodegaTests
         Next
         ConDatos(LimpiaBodegaQ5 & "; Delete From TipoAnden Where IDTipoAnden Between 7500 And 7599", Tipos,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Tipos de andén", "TipoAnden")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Tipos de andén", "TipoAnden")
                 BuscaOrdenaYPagina(N, "IDClaseTipoAnden", "7500", "Nombre", "Tipo Q5 ")
                 Assert.Contains("Clase Q5", N.Texto)
                 Assert.DoesNotContain("TipoAnden_ABC", N.Html)
@@ -313,7 +203,7 @@ Public Class CatalogosBodegaTests
         ConDatos(LimpiaBodegaQ5, Alta,
             Sub(DB)
                 DB.EjecutaQuery("Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 7500 And IDUbicacion = 7512")
-                Dim N As Navegador = DesdeElMenu("Ubicaciones de andén", "UbicacionAnden")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Ubicaciones de andén", "UbicacionAnden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDAnden", "Anden Q5 ")
 
                 AltaDesdeLista(N, "UbicacionAnden_ABC.aspx?IDBodega=0&IDUbicacion=0&IDAnden=0", "txtIDBodega", "7500", "txtIDUbicacion", "7512", "txtIDAnden", "12")
@@ -353,7 +243,7 @@ Public Class CatalogosBodegaTests
         Next
         ConDatos("Delete From Bodega Where IDBodega Between 7500 And 7599", Bodegas,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Bodegas", "Bodega")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Bodegas", "Bodega")
                 BuscaOrdenaYPagina(N, "Nombre", "Bodega Q5", "Nombre", "Bodega Q5 ")
 
                 SigueBoton(N, "cmdAlta")
@@ -384,7 +274,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Compañías", "Compania")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Compañías", "Compania")
                 BuscaOrdenaYPagina(N, "Nombre", "Compania Q5", "Nombre", "Compania Q5 ")
 
                 AltaDesdeLista(N, "Compania_ABC.aspx?IDCompania=0", "txtIDCompania", "7520", "txtNombre", "Compania Q5 Nueva", "txtRazonSocial", "Razon Q5 Nueva",
@@ -406,7 +296,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
             Sub(DB)
-                RepetidoNoSeAgrega(DB, "Compania_ABC.aspx?IDCompania=0", "Select Nombre From Compania Where IDCompania = 7503", "Compania Q5 03",
+                RepetidoNoSeAgrega(UsuarioQ5, DB, "Compania_ABC.aspx?IDCompania=0", "Select Nombre From Compania Where IDCompania = 7503", "Compania Q5 03",
                     "txtIDCompania", "7503", "txtNombre", "Compania Q5 Otra")
             End Sub)
     End Sub
@@ -429,7 +319,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Bodegas por compañía", "BodegaCompania")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Bodegas por compañía", "BodegaCompania")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDCompania", "Compania Q5 ")
 
                 AltaDesdeLista(N, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "txtIDBodega", "7500", "txtIDCompania", "7512")
@@ -446,7 +336,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
             Sub(DB)
-                RepetidoNoSeAgrega(DB, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "Select Count(*) From BodegaCompania Where IDBodega = 7500 And IDCompania = 7503", "1",
+                RepetidoNoSeAgrega(UsuarioQ5, DB, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "Select Count(*) From BodegaCompania Where IDBodega = 7500 And IDCompania = 7503", "1",
                     "txtIDBodega", "7500", "txtIDCompania", "7503")
             End Sub)
     End Sub
@@ -469,7 +359,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu("Andenes por bodega compañía", "BodegaCompaniaAnden")
+                Dim N As Navegador = DesdeElMenu(UsuarioQ5, "Andenes por bodega compañía", "BodegaCompaniaAnden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDAnden", "Anden Q5 ")
 
                 AltaDesdeLista(N, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0", "txtIDBodega", "7500", "txtIDAnden", "12", "txtPrioridad", "5")
@@ -488,7 +378,7 @@ Public Class CatalogosBodegaTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
             Sub(DB)
-                RepetidoNoSeAgrega(DB, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0",
+                RepetidoNoSeAgrega(UsuarioQ5, DB, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0",
                     "Select Prioridad From BodegaCompaniaAnden Where IDBodega = 7500 And IDCompania = 1 And IDAnden = 3", "3",
                     "txtIDBodega", "7500", "txtIDAnden", "3", "txtPrioridad", "8")
             End Sub)

@@ -1,0 +1,120 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The steps a catalogue test takes through a list page and its _ABC page, as a user takes them:
+' from the menu to the list, search, sort and page, Alta, a row's link, Aceptar and Borrar.
+Friend Module ListaYABC
+
+    ' Signed in as Usuario, opens the catalogue menu and follows the line whose text is Texto, as the
+    ' user clicks it, to the list page Lista.
+    Public Function DesdeElMenu(ByVal Usuario As String, ByVal Texto As String, ByVal Lista As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
+        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Liga.Groups(1).Value)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Return N
+    End Function
+
+    ' Follows the page's link whose address holds Destino (as the HTML writes it).
+    Public Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
+        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' Clicks the button Boton whose onclick goes to another page.
+    Public Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
+        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
+        Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
+        Assert.True(Destino.Success, N.Texto)
+        N.Abre(Destino.Groups(1).Value)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
+    Public Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
+        Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Evento(Liga.Groups(1).Value)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' Searches the list by the field Campo of "Buscar por".
+    Public Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
+        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
+    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
+    Public Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+        Busca(N, Campo, Valor)
+        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
+        ClicEnGrid(N, Columna)
+        ClicEnGrid(N, Columna)
+        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Contains(Prefijo & "10", N.Texto)
+        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        ClicEnGrid(N, "2")
+        Assert.Contains(Prefijo & "11", N.Texto)
+        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+    End Sub
+
+    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
+    Public Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAceptar"))
+    End Sub
+
+    ' From a list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are filled
+    ' and added ("Información agregada").
+    Public Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
+        SigueBoton(N, "cmdAlta")
+        Assert.Equal("Catalogos/" & Pagina, N.Pagina)
+        LlenaYAcepta(N, Campos)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains("Información agregada", N.Html)
+    End Sub
+
+    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
+    ' showing Muestra), saves Cambios (field id, value, ...) with Aceptar and is sent back to the list,
+    ' where Consulta reads Guardado; then opens the link again and deletes the row with Borrar
+    ' (Consulta then finds nothing).
+    Public Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                    ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        Busca(N, Campo, Valor)
+        SigueLiga(N, Liga)
+        Assert.Contains(Muestra, N.Html)
+        LlenaYAcepta(N, Cambios)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+        SigueLiga(N, Liga)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+    End Sub
+
+    ' Signed in as Usuario, adds on the _ABC page Pagina (in add mode) the fields Campos of a row
+    ' whose key is taken: the database refuses it, the page shows the error and no "Información
+    ' agregada", and Consulta still reads Guardado.
+    Public Sub RepetidoNoSeAgrega(ByVal Usuario As String, ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Catalogos/" & Pagina)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        LlenaYAcepta(N, Campos)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains("showErrorScript('Error'", N.Html)
+        Assert.DoesNotContain("Información agregada", N.Html)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+    End Sub
+
+End Module

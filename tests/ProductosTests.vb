@@ -1,0 +1,101 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' PRD jobs of the product set-up: products, storage and picking criteria, product configuration,
+' pallet builds (and by origin) and product units, each from its line in the catalogue menu, through
+' its list and its _ABC page. Rows of their own under company 1: ids 8100-8199 and "R1...".
+Public Class ProductosTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioR1 As String = "R1USR"
+
+    ' The catalogue rows a product of company 1 joins (type, sales line, unit, storage definition,
+    ' shelf life 8100, unit "8100"), the products "R1..." and every set-up row of them.
+    Private Const BaseR1 As String = "Insert Into TipoProducto (IDTipoProducto, Nombre) Values (8100, 'Tipo R1');" &
+        " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (8100, 'Linea R1');" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('8100', 'PZA', 'PZA', 1, 1);" &
+        " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (8100, 'Definicion R1');" &
+        " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (8100, 10, 30);"
+    Private Const LimpiaR1 As String = "Delete From TipoProducto Where IDTipoProducto = 8100; Delete From LineaVenta Where IDLineaVenta = 8100;" &
+        " Delete From UnidadProducto Where IDUnidadProducto = '8100'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 8100;" &
+        " Delete From Caducidad Where IDCaducidad = 8100; Delete From Producto Where IDProducto Like 'R1%';" &
+        " Delete From CriterioAlmacenaje Where IDProducto Like 'R1%'; Delete From ConfiguracionProducto Where IDProducto Like 'R1%';" &
+        " Delete From CriterioSurtido Where IDProducto Like 'R1%'; Delete From PasilloSurtido Where IDProducto Like 'R1%';" &
+        " Delete From Armado Where IDArmado Between 8100 And 8199; Delete From ArmadoOrigen Where IDArmado Between 8100 And 8199;" &
+        " Delete From Origen Where IDOrigen Like 'R1%'"
+
+    ' A product of company 1 on the catalogue rows of BaseR1.
+    Private Shared Function ProductoR1(ByVal IDProducto As String, ByVal Nombre As String) As String
+        Return " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, SeEmpaca, Etiqueta, ProductoActivo)" &
+            " Values (1, '" & IDProducto & "', 8100, 8100, '8100', 8100, 8100, 1, '" & Nombre & "', 'NO', 'NO', 'SI');"
+    End Function
+
+    ' Eleven products "R1P01" to "R1P11", named "Producto R1 01" to "11".
+    Private Shared Function OnceProductosR1() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= ProductoR1("R1P" & i.ToString("00"), "Producto R1 " & i.ToString("00"))
+        Next
+        Return Alta
+    End Function
+
+    ' Runs a test on the rows of BaseR1 plus Alta, signed in as R1USR; all of them go afterwards.
+    Private Shared Sub ConDatos(ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(LimpiaR1)
+        DatosPrueba.CreaUsuario(UsuarioR1)
+        Try
+            DB.EjecutaQuery(BaseR1 & Alta)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(LimpiaR1)
+            DatosPrueba.BorraUsuario(UsuarioR1)
+        End Try
+    End Sub
+
+    ' The fields of a new product "IDProducto" of company 1 on the rows of BaseR1.
+    Private Shared Function CamposProducto(ByVal IDProducto As String, ByVal Nombre As String) As String()
+        Return {"txtIDCompania", "1", "txtIDProducto", IDProducto, "txtNombre", Nombre, "txtIDTipoProducto", "8100", "txtIDLineaVenta", "8100",
+                "txtIDUnidadProducto", "8100", "txtIDDefinicionAlmacenaje", "8100", "txtIDCaducidad", "8100", "txtIDUnidadCubicacion", "1"}
+    End Function
+
+    ' PRD-01: from the menu, the product list searches "R1P", sorts by name both ways and pages by
+    ' ten; a product is added, viewed (read only), edited and deleted through Producto_ABC.
+    <Fact>
+    Public Sub ProductosListaAltaConsultaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(OnceProductosR1(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Productos", "Producto")
+                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "Nombre", "Producto R1 ")
+
+                AltaDesdeLista(N, "Producto_ABC.aspx?IDCompania=0&IDProducto=0", CamposProducto("R1N20", "Producto R1 Nuevo"))
+                Assert.Equal("Producto R1 Nuevo|8100|8100|NO", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDTipoProducto, '|', IDUnidadProducto, '|', SeEmpaca) From Producto Where IDCompania = 1 And IDProducto = 'R1N20'"))
+
+                N.Abre("/LORSANIX/Catalogos/Producto.aspx")
+                Busca(N, "IDProducto", "R1N20")
+                SigueLiga(N, "Producto_ABC.aspx?IDCompania=1&amp;IDProducto=R1N20&amp;Detalle=SI")
+                Assert.Contains("Producto R1 Nuevo", N.Html)
+                Assert.Contains("Tipo R1", N.Html)
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+                Assert.Contains("readonly", Regex.Match(N.Html, "<input[^>]*id=""txtNombre""[^>]*>").Value)
+
+                CambiaYBorra(DB, N, "Producto", "IDProducto", "R1N20", "Producto_ABC.aspx?IDCompania=1&amp;IDProducto=R1N20", "Producto R1 Nuevo",
+                    "Select Concat(Nombre, '|', Cast(Peso As Decimal(9,2))) From Producto Where IDCompania = 1 And IDProducto = 'R1N20'", "Producto R1 Cambiado|2.50",
+                    "txtNombre", "Producto R1 Cambiado", "txtPeso", "2.5")
+            End Sub)
+    End Sub
+
+    ' PRD-01: a product code already in the company is refused by the database and shown; the stored
+    ' product keeps its name.
+    <Fact>
+    Public Sub ProductoRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01"),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR1, DB, "Producto_ABC.aspx?IDCompania=0&IDProducto=0", "Select Nombre From Producto Where IDCompania = 1 And IDProducto = 'R1P01'", "Producto R1 01",
+                    CamposProducto("R1P01", "Producto R1 Otro"))
+            End Sub)
+    End Sub
+
+End Class
