@@ -98,4 +98,64 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
+    ' A storage criterion of warehouse 1, company 1, location use Uso and type 1 for the product.
+    Private Shared Function CriterioAlmacenajeR1(ByVal IDProducto As String, Optional ByVal IDUsoUbicacion As Integer = 1) As String
+        Return " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+            " Values (1, 1, " & IDUsoUbicacion & ", 1, '" & IDProducto & "', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
+    End Function
+
+    ' PRD-02: from the menu, the storage-criteria list searches the products "R1P", sorts by product
+    ' name both ways and pages by ten; a criterion is added, edited and deleted through its _ABC page.
+    <Fact>
+    Public Sub CriteriosAlmacenajeListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Criterios As String = OnceProductosR1()
+        For i As Integer = 1 To 11
+            Criterios &= CriterioAlmacenajeR1("R1P" & i.ToString("00"))
+        Next
+        ConDatos(Criterios,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Criterios de almacenaje", "CriterioAlmacenaje")
+                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+
+                AltaDesdeLista(N, "CriterioAlmacenaje_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoUbicacion=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioAlmacenaje.aspx",
+                    "txtIDBodega", "1", "txtIDUsoUbicacion", "2", "txtIDTipoUbicacion", "1", "txtIDProducto", "R1P01", "ddlMezclarLote", "NO")
+                Assert.Equal("SI|NO", DB.ObtienePrimerDato("Select Concat(MezclarProducto, '|', MezclarLote) From CriterioAlmacenaje Where IDBodega = 1 And IDCompania = 1 And IDUsoUbicacion = 2 And IDTipoUbicacion = 1 And IDProducto = 'R1P01'"))
+
+                CambiaYBorra(DB, N, "CriterioAlmacenaje", "IDUsoUbicacion", "2",
+                    "CriterioAlmacenaje_ABC.aspx?IDBodega=1&amp;IDCompania=1&amp;IDUsoUbicacion=2&amp;IDTipoUbicacion=1&amp;IDProducto=R1P01&amp;Url=/LORSANIX/Catalogos/CriterioAlmacenaje.aspx", "Producto R1 01",
+                    "Select Concat(MezclarLote, '|', MezclarArmado) From CriterioAlmacenaje Where IDBodega = 1 And IDCompania = 1 And IDUsoUbicacion = 2 And IDTipoUbicacion = 1 And IDProducto = 'R1P01'", "NO|NO",
+                    "ddlMezclarArmado", "NO")
+            End Sub)
+    End Sub
+
+    ' PRD-02: a criterion already given for the warehouse, use, type and product is refused and shown.
+    <Fact>
+    Public Sub CriterioAlmacenajeRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01") & CriterioAlmacenajeR1("R1P01"),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR1, DB, "CriterioAlmacenaje_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoUbicacion=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioAlmacenaje.aspx",
+                    "Select MezclarLote From CriterioAlmacenaje Where IDBodega = 1 And IDCompania = 1 And IDUsoUbicacion = 1 And IDTipoUbicacion = 1 And IDProducto = 'R1P01'", "SI",
+                    "txtIDBodega", "1", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDProducto", "R1P01", "ddlMezclarLote", "NO")
+            End Sub)
+    End Sub
+
+    ' PRD-02: reached from the product's set-up chain (not from its list), a criterion added with
+    ' "Configuración de producto" ticked sends the user on to the product's configuration.
+    <Fact>
+    Public Sub CriterioAlmacenajeSigueAConfiguracionDelProducto()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR1)
+                N.Abre("/LORSANIX/Catalogos/CriterioAlmacenaje_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoUbicacion=0&IDProducto=0&_IDProducto=R1P01")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("R1P01", Regex.Match(Regex.Match(N.Html, "<input[^>]*id=""txtIDProducto""[^>]*>").Value, "value=""([^""]*)""").Groups(1).Value)
+                LlenaYAcepta(N, {"txtIDBodega", "1", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "chkConfiguracionProducto", "on"})
+                Assert.Equal("SI", DB.ObtienePrimerDato("Select MezclarLote From CriterioAlmacenaje Where IDBodega = 1 And IDCompania = 1 And IDProducto = 'R1P01'"))
+                Assert.Equal("Catalogos/ConfiguracionProducto_ABC.aspx?IDBodega=0&IDCompania=0&IDProducto=0&_IDProducto=R1P01", N.Pagina)
+            End Sub)
+    End Sub
+
 End Class
