@@ -158,4 +158,48 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
+    ' The configuration of the product in warehouse 1 and company 1, with label 1.
+    Private Shared Function ConfiguracionR1(ByVal IDProducto As String) As String
+        Return " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta, DiasInventarioSeguro, DiasEntregaProveedor) Values (1, 1, '" & IDProducto & "', 1, 5, 3);"
+    End Function
+
+    ' PRD-03: from the menu, the product-configuration list searches the products "R1P", sorts by
+    ' product name both ways and pages by ten; a configuration is added, edited and deleted through
+    ' its _ABC page.
+    <Fact>
+    Public Sub ConfiguracionesDeProductoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Configuraciones As String = OnceProductosR1()
+        For i As Integer = 1 To 10
+            Configuraciones &= ConfiguracionR1("R1P" & i.ToString("00"))
+        Next
+        Configuraciones &= ConfiguracionR1("R1P11") & ProductoR1("R1N20", "Producto R1 Nuevo")
+        ConDatos(Configuraciones,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Configuración de productos", "ConfiguracionProducto")
+                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+
+                AltaDesdeLista(N, "ConfiguracionProducto_ABC.aspx?IDBodega=0&IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/ConfiguracionProducto.aspx",
+                    "txtIDBodega", "1", "txtIDProducto", "R1N20", "txtIDEtiqueta", "1", "txtDiasInventarioSeguro", "7", "txtDiasEntregaProveedor", "2")
+                Assert.Equal("1|7|2", DB.ObtienePrimerDato("Select Concat(IDEtiqueta, '|', DiasInventarioSeguro, '|', DiasEntregaProveedor) From ConfiguracionProducto Where IDBodega = 1 And IDCompania = 1 And IDProducto = 'R1N20'"))
+
+                CambiaYBorra(DB, N, "ConfiguracionProducto", "IDProducto", "R1N20",
+                    "ConfiguracionProducto_ABC.aspx?IDBodega=1&amp;IDCompania=1&amp;IDProducto=R1N20&amp;Url=/LORSANIX/Catalogos/ConfiguracionProducto.aspx", "Producto R1 Nuevo",
+                    "Select DiasInventarioSeguro From ConfiguracionProducto Where IDBodega = 1 And IDCompania = 1 And IDProducto = 'R1N20'", "9",
+                    "txtDiasInventarioSeguro", "9")
+            End Sub)
+    End Sub
+
+    ' PRD-03: a product already configured in the warehouse is refused and shown.
+    <Fact>
+    Public Sub ConfiguracionDeProductoRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01") & ConfiguracionR1("R1P01"),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR1, DB, "ConfiguracionProducto_ABC.aspx?IDBodega=0&IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/ConfiguracionProducto.aspx",
+                    "Select DiasInventarioSeguro From ConfiguracionProducto Where IDBodega = 1 And IDCompania = 1 And IDProducto = 'R1P01'", "5",
+                    "txtIDBodega", "1", "txtIDProducto", "R1P01", "txtIDEtiqueta", "1", "txtDiasInventarioSeguro", "8")
+            End Sub)
+    End Sub
+
 End Class

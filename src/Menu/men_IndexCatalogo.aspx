@@ -57,7 +57,7 @@
         <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/Producto.aspx">Productos</a></li>
         <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje.aspx">Criterios de almacenaje</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Product configuration per warehouse/company</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Configuración de productos</a></li>
         <li><a href="/LORSANIX/Catalogos/CriterioSurtido_ABC.aspx">Picking criteria per product</a></li>
         <li><a href="/LORSANIX/Catalogos/Armado.aspx">Pallet build / packing pattern</a></li>
         <li><a href="/LORSANIX/Catalogos/ArmadoOrigen.aspx">Pallet build by origin</a></li>
