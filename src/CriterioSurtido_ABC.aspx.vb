@@ -228,6 +228,7 @@ Public Class CriterioSurtido_ABC
     If Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDProducto") = "0" Then 'alta
       _Resultado = ValidaAgrega()
       If _Resultado Then
+        _CriterioSurtido.GeneraMovPiezas = Trim(ddlGeneraMovPiezas.SelectedValue)
         _CriterioSurtido.IDCompania = txtIDCompania.Text
         _CriterioSurtido.IDProducto = Trim(txtIDProducto.Text)
         _CriterioSurtido.Agrega()

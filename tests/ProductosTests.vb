@@ -202,4 +202,79 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
+    ' The picking criterion of the product in company 1, every option NO.
+    Private Shared Function CriterioSurtidoR1(ByVal IDProducto As String) As String
+        Return " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio," &
+            " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
+            " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, NumeroSerieEmpaque, SolicitaLoteEmpaque, CapturaSeriesCarga)" &
+            " Values (1, '" & IDProducto & "', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+    End Function
+
+    ' PRD-04: from the menu, the picking-criteria list searches the products "R1P", sorts by product
+    ' name both ways and pages by ten; a criterion is added, edited and deleted through its _ABC page.
+    <Fact>
+    Public Sub CriteriosSurtidoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Criterios As String = OnceProductosR1()
+        For i As Integer = 1 To 10
+            Criterios &= CriterioSurtidoR1("R1P" & i.ToString("00"))
+        Next
+        Criterios &= CriterioSurtidoR1("R1P11") & ProductoR1("R1N20", "Producto R1 Nuevo")
+        ConDatos(Criterios,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Criterios de surtido", "CriterioSurtido")
+                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+
+                AltaDesdeLista(N, "CriterioSurtido_ABC.aspx?IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioSurtido.aspx",
+                    "txtIDProducto", "R1N20", "ddlAplicaLote", "SI", "txtDiasCaducidad", "15", "txtPorcentajeCancelacion", "0", "txtPorcentajeSurtidoAdicional", "0")
+                Assert.Equal("SI|15", DB.ObtienePrimerDato("Select Concat(AplicaLote, '|', DiasCaducidad) From CriterioSurtido Where IDCompania = 1 And IDProducto = 'R1N20'"))
+
+                CambiaYBorra(DB, N, "CriterioSurtido", "IDProducto", "R1N20",
+                    "CriterioSurtido_ABC.aspx?IDCompania=1&amp;IDProducto=R1N20&amp;Url=/LORSANIX/Catalogos/CriterioSurtido.aspx", "Producto R1 Nuevo",
+                    "Select Concat(AplicaLote, '|', DiasCaducidad) From CriterioSurtido Where IDCompania = 1 And IDProducto = 'R1N20'", "NO|20",
+                    "ddlAplicaLote", "NO", "txtDiasCaducidad", "20")
+            End Sub)
+    End Sub
+
+    ' PRD-04: a product that already has picking criteria in the company is refused and shown.
+    <Fact>
+    Public Sub CriterioSurtidoRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01") & CriterioSurtidoR1("R1P01"),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR1, DB, "CriterioSurtido_ABC.aspx?IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioSurtido.aspx",
+                    "Select AplicaLote From CriterioSurtido Where IDCompania = 1 And IDProducto = 'R1P01'", "NO",
+                    "txtIDProducto", "R1P01", "ddlAplicaLote", "SI", "txtPorcentajeCancelacion", "0", "txtPorcentajeSurtidoAdicional", "0")
+            End Sub)
+    End Sub
+
+    ' PRD-04: piece movements (GeneraMovPiezas) need a picking-aisle location of the product with
+    ' piece replenishment: an add without one saves NO, an edit to SI without one is refused with its
+    ' message, and once the product has such a location the edit is saved.
+    <Fact>
+    Public Sub CriterioSurtidoGeneraPiezasSoloConPasilloDeSurtido()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01"),
+            Sub(DB)
+                Dim Consulta As String = "Select GeneraMovPiezas From CriterioSurtido Where IDCompania = 1 And IDProducto = 'R1P01'"
+                Dim N As Navegador = Navegador.Firmado(UsuarioR1)
+                N.Abre("/LORSANIX/Catalogos/CriterioSurtido_ABC.aspx?IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioSurtido.aspx")
+                LlenaYAcepta(N, {"txtIDProducto", "R1P01", "ddlGeneraMovPiezas", "SI", "txtPorcentajeCancelacion", "0", "txtPorcentajeSurtidoAdicional", "0"})
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("NO", DB.ObtienePrimerDato(Consulta))
+
+                Dim Cambio As String = "/LORSANIX/Catalogos/CriterioSurtido_ABC.aspx?IDCompania=1&IDProducto=R1P01&Url=/LORSANIX/Catalogos/CriterioSurtido.aspx"
+                N.Abre(Cambio)
+                N.Llena(N.Nombre("ddlGeneraMovPiezas"), "SI").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("No se puede modificar el valor de genera movimiento de piezas a SI", N.Html)
+                Assert.Equal("NO", DB.ObtienePrimerDato(Consulta))
+
+                DB.EjecutaQuery("Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad) Values (1, 8100, 1, 'R1P01', 3, 1, 1, 1)")
+                N.Abre(Cambio)
+                N.Llena(N.Nombre("ddlGeneraMovPiezas"), "SI").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("Catalogos/CriterioSurtido.aspx", N.Pagina)
+                Assert.Equal("SI", DB.ObtienePrimerDato(Consulta))
+            End Sub)
+    End Sub
+
 End Class
