@@ -277,4 +277,47 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
+    ' Pallet build IDArmado of the product in company 1: 40 boxes of 6 units, 5 layers.
+    Private Shared Function ArmadoR1(ByVal IDArmado As Integer, ByVal IDProducto As String) As String
+        Return " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (" & IDArmado & ", 1, '" & IDProducto & "', 40, 6, 5);"
+    End Function
+
+    ' PRD-05: from the menu, the pallet-build list searches the products "R1P", sorts by product name
+    ' both ways and pages by ten; a build is added, edited and deleted through Armado_ABC.
+    <Fact>
+    Public Sub ArmadosListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Armados As String = OnceProductosR1() & ProductoR1("R1N20", "Producto R1 Nuevo")
+        For i As Integer = 1 To 11
+            Armados &= ArmadoR1(8100 + i, "R1P" & i.ToString("00"))
+        Next
+        ConDatos(Armados,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Armados", "Armado")
+                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+
+                AltaDesdeLista(N, "Armado_ABC.aspx?IDArmado=0&Url=/LORSANIX/Catalogos/Armado.aspx",
+                    "txtIDArmado", "8120", "txtIDProducto", "R1N20", "txtCajaXConjunto", "30", "txtUnidadXCaja", "12", "txtCamaConjunto", "6")
+                Assert.Equal("R1N20|30|12|6", DB.ObtienePrimerDato("Select Concat(IDProducto, '|', CajaXConjunto, '|', UnidadXCaja, '|', CamaConjunto) From Armado Where IDArmado = 8120"))
+
+                CambiaYBorra(DB, N, "Armado", "IDArmado", "8120", "Armado_ABC.aspx?IDArmado=8120&amp;Url=/LORSANIX/Catalogos/Armado.aspx", "Producto R1 Nuevo",
+                    "Select CamaConjunto From Armado Where IDArmado = 8120", "8", "txtCamaConjunto", "8")
+            End Sub)
+    End Sub
+
+    ' PRD-05: a second build of the product with the same boxes, units and layers is refused with its
+    ' message and not stored.
+    <Fact>
+    Public Sub ArmadoRepetidoDelProductoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01") & ArmadoR1(8101, "R1P01"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR1)
+                N.Abre("/LORSANIX/Catalogos/Armado_ABC.aspx?IDArmado=0&Url=/LORSANIX/Catalogos/Armado.aspx")
+                LlenaYAcepta(N, {"txtIDArmado", "8102", "txtIDProducto", "R1P01", "txtCajaXConjunto", "40", "txtUnidadXCaja", "6", "txtCamaConjunto", "5"})
+                Assert.Contains("No se puede agregar el armado porque ya existe para el producto R1P01", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDArmado From Armado Where IDArmado = 8102"))
+            End Sub)
+    End Sub
+
 End Class

@@ -59,7 +59,7 @@
         <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje.aspx">Criterios de almacenaje</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Configuración de productos</a></li>
         <li><a href="/LORSANIX/Catalogos/CriterioSurtido.aspx">Criterios de surtido</a></li>
-        <li><a href="/LORSANIX/Catalogos/Armado.aspx">Pallet build / packing pattern</a></li>
+        <li><a href="/LORSANIX/Catalogos/Armado.aspx">Armados</a></li>
         <li><a href="/LORSANIX/Catalogos/ArmadoOrigen.aspx">Pallet build by origin</a></li>
         <li><a href="/LORSANIX/Catalogos/UnidadProducto.aspx">Product units and unit factors</a></li>
         <li><a href="/LORSANIX/Catalogos/ConversionProducto.aspx">Outside product codes</a></li>
