@@ -320,4 +320,68 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
+    ' Origin (supplier) "R1O01".
+    Private Const OrigenR1 As String = " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('R1O01', 1, 'Origen R1');"
+
+    ' PRD-06: from the menu, the list of pallet builds by origin searches the products "R1P", sorts
+    ' by product name both ways and pages by ten; a build is given an origin through its _ABC page,
+    ' shown there with Aceptar disabled, and deleted.
+    <Fact>
+    Public Sub ArmadosPorOrigenListaAltaYBaja()
+        If EnOtroDominio() Then Return
+        Dim Armados As String = OnceProductosR1() & OrigenR1 & ProductoR1("R1N20", "Producto R1 Nuevo") & ArmadoR1(8120, "R1N20")
+        For i As Integer = 1 To 11
+            Armados &= ArmadoR1(8100 + i, "R1P" & i.ToString("00")) & " Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (" & (8100 + i) & ", 'R1O01');"
+        Next
+        ConDatos(Armados,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Armados por origen", "ArmadoOrigen")
+                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+
+                AltaDesdeLista(N, "ArmadoOrigen_ABC.aspx?IDArmado=0&IDOrigen=0&Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx", "txtIDArmado", "8120", "txtIDOrigen", "R1O01")
+                Assert.Equal("R1O01", DB.ObtienePrimerDato("Select IDOrigen From ArmadoOrigen Where IDArmado = 8120"))
+
+                N.Abre("/LORSANIX/Catalogos/ArmadoOrigen.aspx")
+                Busca(N, "IDArmado", "8120")
+                SigueLiga(N, "ArmadoOrigen_ABC.aspx?IDArmado=8120&amp;IDOrigen=R1O01&amp;Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx")
+                Assert.Contains("Producto R1 Nuevo", N.Html)
+                Assert.Contains("disabled", Regex.Match(N.Html, "<input[^>]*id=""cmdAceptar""[^>]*>").Value)
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/ArmadoOrigen.aspx", N.Pagina)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDOrigen From ArmadoOrigen Where IDArmado = 8120"))
+            End Sub)
+    End Sub
+
+    ' PRD-05, PRD-06: a build added with "Armado por origen" ticked goes on to its origin with the
+    ' build filled in; the origin added there with "Regresa Armado" ticked goes back to a new build.
+    <Fact>
+    Public Sub ArmadoSigueASuOrigenYRegresa()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01") & OrigenR1,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR1)
+                N.Abre("/LORSANIX/Catalogos/Armado_ABC.aspx?IDArmado=0")
+                LlenaYAcepta(N, {"txtIDArmado", "8120", "txtIDProducto", "R1P01", "txtCajaXConjunto", "20", "txtUnidadXCaja", "4", "txtCamaConjunto", "3", "chkArmadoOrigen", "on"})
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Catalogos/ArmadoOrigen_ABC.aspx?IDArmado=0&IDOrigen=0&_IDArmado=8120&_CajaXConjunto=20&_UnidadXCaja=4&_IDProducto=R1P01", N.Pagina)
+                Assert.Contains("Regresa Armado", N.Html)
+                Assert.Matches("<input[^>]*id=""txtIDArmado""[^>]*value=""8120""|<input[^>]*value=""8120""[^>]*id=""txtIDArmado""", N.Html)
+
+                LlenaYAcepta(N, {"txtIDOrigen", "R1O01", "chkArmado", "on"})
+                Assert.Equal("R1O01", DB.ObtienePrimerDato("Select IDOrigen From ArmadoOrigen Where IDArmado = 8120"))
+                Assert.Equal("Catalogos/Armado_ABC.aspx?IDArmado=0", N.Pagina)
+            End Sub)
+    End Sub
+
+    ' PRD-06: an origin the build already has is refused by the database and shown.
+    <Fact>
+    Public Sub ArmadoOrigenRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(ProductoR1("R1P01", "Producto R1 01") & OrigenR1 & ArmadoR1(8101, "R1P01") & " Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (8101, 'R1O01');",
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR1, DB, "ArmadoOrigen_ABC.aspx?IDArmado=0&IDOrigen=0&Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx",
+                    "Select Count(*) From ArmadoOrigen Where IDArmado = 8101", "1", "txtIDArmado", "8101", "txtIDOrigen", "R1O01")
+            End Sub)
+    End Sub
+
 End Class

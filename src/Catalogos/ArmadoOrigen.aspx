@@ -1,0 +1,32 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ArmadoOrigen" %>
+<html>
+<head><title>Armados por origen</title></head>
+<body>
+<form id="Form1" runat="server">
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Alta" id="cmdAlta" runat="server" onclick="location.href='/LORSANIX/Catalogos/ArmadoOrigen_ABC.aspx?IDArmado=0&IDOrigen=0&Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexCatalogo.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:TemplateColumn HeaderText="IDArmado" SortExpression="IDArmado">
+                <ItemTemplate><asp:HyperLink id="lnkIDArmado" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "IDArmado") %>' NavigateUrl='<%# "/LORSANIX/Catalogos/ArmadoOrigen_ABC.aspx?IDArmado=" + DataBinder.Eval(Container.DataItem, "IDArmado") + "&IDOrigen=" + DataBinder.Eval(Container.DataItem, "IDOrigen") + "&Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx" %>' /></ItemTemplate>
+            </asp:TemplateColumn>
+            <asp:BoundColumn DataField="IDProducto" HeaderText="IDProducto" />
+            <asp:BoundColumn DataField="NombreProducto" HeaderText="NombreProducto" SortExpression="NombreProducto" />
+            <asp:BoundColumn DataField="CajaXConjunto" HeaderText="CajaXConjunto" />
+            <asp:BoundColumn DataField="UnidadXCaja" HeaderText="UnidadXCaja" />
+            <asp:BoundColumn DataField="CamaConjunto" HeaderText="CamaConjunto" />
+            <asp:BoundColumn DataField="IDOrigen" HeaderText="IDOrigen" SortExpression="IDOrigen" />
+            <asp:BoundColumn DataField="NombreOrigen" HeaderText="NombreOrigen" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexCatalogo.aspx'" />
+</form>
+</body>
+</html>
