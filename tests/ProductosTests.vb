@@ -17,7 +17,7 @@ Public Class ProductosTests
         " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (8100, 'Definicion R1');" &
         " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (8100, 10, 30);"
     Private Const LimpiaR1 As String = "Delete From TipoProducto Where IDTipoProducto = 8100; Delete From LineaVenta Where IDLineaVenta = 8100;" &
-        " Delete From UnidadProducto Where IDUnidadProducto = '8100'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 8100;" &
+        " Delete From UnidadProducto Where IDUnidadProducto Between '8100' And '8199'; Delete From UnidadMedida Where IDUnidadMedida Like 'R1%'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 8100;" &
         " Delete From Caducidad Where IDCaducidad = 8100; Delete From Producto Where IDProducto Like 'R1%';" &
         " Delete From CriterioAlmacenaje Where IDProducto Like 'R1%'; Delete From ConfiguracionProducto Where IDProducto Like 'R1%';" &
         " Delete From CriterioSurtido Where IDProducto Like 'R1%'; Delete From PasilloSurtido Where IDProducto Like 'R1%';" &
@@ -381,6 +381,41 @@ Public Class ProductosTests
             Sub(DB)
                 RepetidoNoSeAgrega(UsuarioR1, DB, "ArmadoOrigen_ABC.aspx?IDArmado=0&IDOrigen=0&Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx",
                     "Select Count(*) From ArmadoOrigen Where IDArmado = 8101", "1", "txtIDArmado", "8101", "txtIDOrigen", "R1O01")
+            End Sub)
+    End Sub
+
+    ' PRD-07: from the menu, the product-unit list searches the units entered in "R1M", sorts by the
+    ' entry factor both ways and pages by ten; a unit is added, edited and deleted through its _ABC
+    ' page.
+    <Fact>
+    Public Sub UnidadesDeProductoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Unidades As String = " Insert Into UnidadMedida (IDUnidadMedida, Nombre, Unidad) Values ('R1M', 'Medida R1', 'R1M');"
+        For i As Integer = 1 To 11
+            Unidades &= " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('" & (8100 + i) & "', 'R1M', 'R1M', " & i & ", 1);"
+        Next
+        ConDatos(Unidades,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Unidades de producto", "UnidadProducto")
+                BuscaOrdenaYPagina(N, "IDUnidadMedidaIngreso", "R1M", "FactorIngresoAlmacen", "81")
+
+                AltaDesdeLista(N, "UnidadProducto_ABC.aspx?IDUnidadProducto=0",
+                    "txtID", "8120", "ddlUnidadMedidaIngreso", "R1M", "ddlUnidadMedidaSalida", "PZA", "txtFactorIngresoAlmacen", "12", "txtFactorSalidaAlmacen", "1")
+                Assert.Equal("R1M|PZA|12", DB.ObtienePrimerDato("Select Concat(IDUnidadMedidaIngreso, '|', IDUnidadMedidaSalida, '|', Cast(FactorIngresoAlmacen As Int)) From UnidadProducto Where IDUnidadProducto = '8120'"))
+
+                CambiaYBorra(DB, N, "UnidadProducto", "IDUnidadProducto", "8120", "UnidadProducto_ABC.aspx?IDUnidadProducto=8120", "Medida R1",
+                    "Select Cast(FactorIngresoAlmacen As Int) From UnidadProducto Where IDUnidadProducto = '8120'", "24", "txtFactorIngresoAlmacen", "24")
+            End Sub)
+    End Sub
+
+    ' PRD-07: a unit number already taken is refused by the database and shown.
+    <Fact>
+    Public Sub UnidadDeProductoRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos("",
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR1, DB, "UnidadProducto_ABC.aspx?IDUnidadProducto=0", "Select IDUnidadMedidaIngreso From UnidadProducto Where IDUnidadProducto = '8100'", "PZA",
+                    "txtID", "8100", "ddlUnidadMedidaIngreso", "PZA", "ddlUnidadMedidaSalida", "PZA", "txtFactorIngresoAlmacen", "6", "txtFactorSalidaAlmacen", "1")
             End Sub)
     End Sub
 

@@ -61,7 +61,7 @@
         <li><a href="/LORSANIX/Catalogos/CriterioSurtido.aspx">Criterios de surtido</a></li>
         <li><a href="/LORSANIX/Catalogos/Armado.aspx">Armados</a></li>
         <li><a href="/LORSANIX/Catalogos/ArmadoOrigen.aspx">Armados por origen</a></li>
-        <li><a href="/LORSANIX/Catalogos/UnidadProducto.aspx">Product units and unit factors</a></li>
+        <li><a href="/LORSANIX/Catalogos/UnidadProducto.aspx">Unidades de producto</a></li>
         <li><a href="/LORSANIX/Catalogos/ConversionProducto.aspx">Outside product codes</a></li>
         <li><a href="/LORSANIX/Catalogos/ProductoConversion.aspx">Product-to-product conversion per warehouse</a></li>
         <li><a href="/LORSANIX/Catalogos/ProductoSustituto.aspx">Substitute products</a></li>
