@@ -30,13 +30,31 @@ Public Class ProductosTests
             " Values (1, '" & IDProducto & "', 8100, 8100, '8100', 8100, 8100, 1, '" & Nombre & "', 'NO', 'NO', 'SI');"
     End Function
 
-    ' Eleven products "R1P01" to "R1P11", named "Producto R1 01" to "11".
-    Private Shared Function OnceProductosR1() As String
+    ' The rows Fila(1) to Fila(11), one after the other.
+    Private Shared Function Once(ByVal Fila As Func(Of Integer, String)) As String
         Dim Alta As String = ""
         For i As Integer = 1 To 11
-            Alta &= ProductoR1("R1P" & i.ToString("00"), "Producto R1 " & i.ToString("00"))
+            Alta &= Fila(i)
         Next
         Return Alta
+    End Function
+
+    ' Product "R1P01" to "R1P11" (i = 1 to 11) of the rows Once writes.
+    Private Shared Function R1P(ByVal i As Integer) As String
+        Return "R1P" & i.ToString("00")
+    End Function
+
+    ' Eleven products "R1P01" to "R1P11", named "Producto R1 01" to "11".
+    Private Shared Function OnceProductosR1() As String
+        Return Once(Function(i) ProductoR1(R1P(i), "Producto R1 " & i.ToString("00")))
+    End Function
+
+    ' Opens from the menu line Texto the list Lista, whose eleven rows are of the products "R1P01" to
+    ' "R1P11": searches them, sorts them by product name both ways and pages them by ten.
+    Private Shared Function ListaDeOnceProductos(ByVal Texto As String, ByVal Lista As String) As Navegador
+        Dim N As Navegador = DesdeElMenu(UsuarioR1, Texto, Lista)
+        BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+        Return N
     End Function
 
     ' Runs a test on the rows of BaseR1 plus Alta, signed in as R1USR; all of them go afterwards.
@@ -109,14 +127,9 @@ Public Class ProductosTests
     <Fact>
     Public Sub CriteriosAlmacenajeListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Criterios As String = OnceProductosR1()
-        For i As Integer = 1 To 11
-            Criterios &= CriterioAlmacenajeR1("R1P" & i.ToString("00"))
-        Next
-        ConDatos(Criterios,
+        ConDatos(OnceProductosR1() & Once(Function(i) CriterioAlmacenajeR1(R1P(i))),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Criterios de almacenaje", "CriterioAlmacenaje")
-                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+                Dim N As Navegador = ListaDeOnceProductos("Criterios de almacenaje", "CriterioAlmacenaje")
 
                 AltaDesdeLista(N, "CriterioAlmacenaje_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoUbicacion=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioAlmacenaje.aspx",
                     "txtIDBodega", "1", "txtIDUsoUbicacion", "2", "txtIDTipoUbicacion", "1", "txtIDProducto", "R1P01", "ddlMezclarLote", "NO")
@@ -169,15 +182,9 @@ Public Class ProductosTests
     <Fact>
     Public Sub ConfiguracionesDeProductoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Configuraciones As String = OnceProductosR1()
-        For i As Integer = 1 To 10
-            Configuraciones &= ConfiguracionR1("R1P" & i.ToString("00"))
-        Next
-        Configuraciones &= ConfiguracionR1("R1P11") & ProductoR1("R1N20", "Producto R1 Nuevo")
-        ConDatos(Configuraciones,
+        ConDatos(OnceProductosR1() & Once(Function(i) ConfiguracionR1(R1P(i))) & ProductoR1("R1N20", "Producto R1 Nuevo"),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Configuración de productos", "ConfiguracionProducto")
-                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+                Dim N As Navegador = ListaDeOnceProductos("Configuración de productos", "ConfiguracionProducto")
 
                 AltaDesdeLista(N, "ConfiguracionProducto_ABC.aspx?IDBodega=0&IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/ConfiguracionProducto.aspx",
                     "txtIDBodega", "1", "txtIDProducto", "R1N20", "txtIDEtiqueta", "1", "txtDiasInventarioSeguro", "7", "txtDiasEntregaProveedor", "2")
@@ -215,15 +222,9 @@ Public Class ProductosTests
     <Fact>
     Public Sub CriteriosSurtidoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Criterios As String = OnceProductosR1()
-        For i As Integer = 1 To 10
-            Criterios &= CriterioSurtidoR1("R1P" & i.ToString("00"))
-        Next
-        Criterios &= CriterioSurtidoR1("R1P11") & ProductoR1("R1N20", "Producto R1 Nuevo")
-        ConDatos(Criterios,
+        ConDatos(OnceProductosR1() & Once(Function(i) CriterioSurtidoR1(R1P(i))) & ProductoR1("R1N20", "Producto R1 Nuevo"),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Criterios de surtido", "CriterioSurtido")
-                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+                Dim N As Navegador = ListaDeOnceProductos("Criterios de surtido", "CriterioSurtido")
 
                 AltaDesdeLista(N, "CriterioSurtido_ABC.aspx?IDCompania=0&IDProducto=0&Url=/LORSANIX/Catalogos/CriterioSurtido.aspx",
                     "txtIDProducto", "R1N20", "ddlAplicaLote", "SI", "txtDiasCaducidad", "15", "txtPorcentajeCancelacion", "0", "txtPorcentajeSurtidoAdicional", "0")
@@ -287,14 +288,9 @@ Public Class ProductosTests
     <Fact>
     Public Sub ArmadosListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Armados As String = OnceProductosR1() & ProductoR1("R1N20", "Producto R1 Nuevo")
-        For i As Integer = 1 To 11
-            Armados &= ArmadoR1(8100 + i, "R1P" & i.ToString("00"))
-        Next
-        ConDatos(Armados,
+        ConDatos(OnceProductosR1() & Once(Function(i) ArmadoR1(8100 + i, R1P(i))) & ProductoR1("R1N20", "Producto R1 Nuevo"),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Armados", "Armado")
-                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+                Dim N As Navegador = ListaDeOnceProductos("Armados", "Armado")
 
                 AltaDesdeLista(N, "Armado_ABC.aspx?IDArmado=0&Url=/LORSANIX/Catalogos/Armado.aspx",
                     "txtIDArmado", "8120", "txtIDProducto", "R1N20", "txtCajaXConjunto", "30", "txtUnidadXCaja", "12", "txtCamaConjunto", "6")
@@ -329,14 +325,10 @@ Public Class ProductosTests
     <Fact>
     Public Sub ArmadosPorOrigenListaAltaYBaja()
         If EnOtroDominio() Then Return
-        Dim Armados As String = OnceProductosR1() & OrigenR1 & ProductoR1("R1N20", "Producto R1 Nuevo") & ArmadoR1(8120, "R1N20")
-        For i As Integer = 1 To 11
-            Armados &= ArmadoR1(8100 + i, "R1P" & i.ToString("00")) & " Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (" & (8100 + i) & ", 'R1O01');"
-        Next
-        ConDatos(Armados,
+        ConDatos(OnceProductosR1() & OrigenR1 & ProductoR1("R1N20", "Producto R1 Nuevo") & ArmadoR1(8120, "R1N20") &
+                 Once(Function(i) ArmadoR1(8100 + i, R1P(i)) & " Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (" & (8100 + i) & ", 'R1O01');"),
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu(UsuarioR1, "Armados por origen", "ArmadoOrigen")
-                BuscaOrdenaYPagina(N, "IDProducto", "R1P", "NombreProducto", "Producto R1 ")
+                Dim N As Navegador = ListaDeOnceProductos("Armados por origen", "ArmadoOrigen")
 
                 AltaDesdeLista(N, "ArmadoOrigen_ABC.aspx?IDArmado=0&IDOrigen=0&Url=/LORSANIX/Catalogos/ArmadoOrigen.aspx", "txtIDArmado", "8120", "txtIDOrigen", "R1O01")
                 Assert.Equal("R1O01", DB.ObtienePrimerDato("Select IDOrigen From ArmadoOrigen Where IDArmado = 8120"))
@@ -390,11 +382,8 @@ Public Class ProductosTests
     <Fact>
     Public Sub UnidadesDeProductoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Unidades As String = " Insert Into UnidadMedida (IDUnidadMedida, Nombre, Unidad) Values ('R1M', 'Medida R1', 'R1M');"
-        For i As Integer = 1 To 11
-            Unidades &= " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('" & (8100 + i) & "', 'R1M', 'R1M', " & i & ", 1);"
-        Next
-        ConDatos(Unidades,
+        ConDatos(" Insert Into UnidadMedida (IDUnidadMedida, Nombre, Unidad) Values ('R1M', 'Medida R1', 'R1M');" &
+                 Once(Function(i) " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('" & (8100 + i) & "', 'R1M', 'R1M', " & i & ", 1);"),
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu(UsuarioR1, "Unidades de producto", "UnidadProducto")
                 BuscaOrdenaYPagina(N, "IDUnidadMedidaIngreso", "R1M", "FactorIngresoAlmacen", "81")
