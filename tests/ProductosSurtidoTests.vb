@@ -37,7 +37,7 @@ Public Class ProductosSurtidoTests
     ' still reads Guardado.
     Private Shared Sub RepetidoNoSeAgrega(ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
         Dim N As Navegador = Abre(Pagina)
-        CatalogosBodegaTests.LlenaYAcepta(N, Campos)
+        LlenaYAcepta(N, Campos)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("showErrorScript('Error'", N.Html)
         Assert.DoesNotContain("Información agregada", N.Html)
@@ -64,15 +64,15 @@ Public Class ProductosSurtidoTests
         Next
         ConDatos(LimpiaRotacionR3, Alta,
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Rotaciones ABC", "RotacionABC", UsuarioR3)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "R3 Rotacion", "Nombre", "R3 Rotacion ")
+                Dim N As Navegador = DesdeElMenu(UsuarioR3, "Rotaciones ABC", "RotacionABC")
+                BuscaOrdenaYPagina(N, "Nombre", "R3 Rotacion", "Nombre", "R3 Rotacion ")
 
-                CatalogosBodegaTests.AltaDesdeLista(N, "RotacionABC_ABC.aspx?IDRotacionABC=0", "txtID", "8320", "txtNombre", "R3 Nueva",
+                AltaDesdeLista(N, "RotacionABC_ABC.aspx?IDRotacionABC=0", "txtID", "8320", "txtNombre", "R3 Nueva",
                     "txtConteoXCiclo", "6", "txtDispersion", "3", "txtTrabajo", "2.5", "txtNmonico", "R3N")
                 Assert.Equal("R3 Nueva|6|3|2.5|R3N", DB.ObtienePrimerDato("Select Concat(Nombre, '|', ConteoXCiclo, '|', Dispersion, '|', Trabajo, '|', Nmonico) From RotacionABC Where IDRotacionABC = 8320"))
-                Assert.Equal("8321", CatalogosBodegaTests.ValorDe(N, "txtID"))
+                Assert.Equal("8321", N.Valor("txtID"))
 
-                CatalogosBodegaTests.CambiaYBorra(DB, N, "RotacionABC", "IDRotacionABC", "8320", "RotacionABC_ABC.aspx?IDRotacionABC=8320", "R3 Nueva",
+                CambiaYBorra(DB, N, "RotacionABC", "IDRotacionABC", "8320", "RotacionABC_ABC.aspx?IDRotacionABC=8320", "R3 Nueva",
                     "Select Concat(Nombre, '|', ConteoXCiclo) From RotacionABC Where IDRotacionABC = 8320", "R3 Cambiada|8",
                     "txtNombre", "R3 Cambiada", "txtConteoXCiclo", "8")
             End Sub)
@@ -119,14 +119,14 @@ Public Class ProductosSurtidoTests
         Next
         ConDatos(LimpiaBodegaR3, Alta,
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Rotación por sector", "RotacionSector", UsuarioR3)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8300", "Capacidad", "83")
+                Dim N As Navegador = DesdeElMenu(UsuarioR3, "Rotación por sector", "RotacionSector")
+                BuscaOrdenaYPagina(N, "IDBodega", "8300", "Capacidad", "83")
 
-                CatalogosBodegaTests.AltaDesdeLista(N, "RotacionSector_ABC.aspx?IDRotacionABC=0", "txtIDRotacionABC", "8312", "txtIDBodega", "8300",
+                AltaDesdeLista(N, "RotacionSector_ABC.aspx?IDRotacionABC=0", "txtIDRotacionABC", "8312", "txtIDBodega", "8300",
                     "txtIDNave", "8300", "txtIDArea", "1", "txtIDSector", "1", "txtCapacidad", "50", "txtPrioridad", "2")
                 Assert.Equal("8300|50|2", DB.ObtienePrimerDato("Select Concat(IDBodega, '|', Capacidad, '|', Prioridad) From RotacionSector Where IDRotacionABC = 8312"))
 
-                CatalogosBodegaTests.CambiaYBorra(DB, N, "RotacionSector", "IDRotacionABC", "8312", "RotacionSector_ABC.aspx?IDRotacionABC=8312", "Sector R3",
+                CambiaYBorra(DB, N, "RotacionSector", "IDRotacionABC", "8312", "RotacionSector_ABC.aspx?IDRotacionABC=8312", "Sector R3",
                     "Select Concat(Capacidad, '|', Prioridad) From RotacionSector Where IDRotacionABC = 8312", "70|3",
                     "txtCapacidad", "70", "txtPrioridad", "3")
                 Assert.Equal("R3 Rotacion 12", DB.ObtienePrimerDato("Select Nombre From RotacionABC Where IDRotacionABC = 8312"))
@@ -168,14 +168,14 @@ Public Class ProductosSurtidoTests
         Next
         ConDatos(LimpiaEmpaqueR3, Alta,
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Criterios de empaque", "CriterioEmpaque", UsuarioR3)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDTipoEmpaque", "8300", "IDProducto", "R3P")
+                Dim N As Navegador = DesdeElMenu(UsuarioR3, "Criterios de empaque", "CriterioEmpaque")
+                BuscaOrdenaYPagina(N, "IDTipoEmpaque", "8300", "IDProducto", "R3P")
 
-                CatalogosBodegaTests.AltaDesdeLista(N, "CriterioEmpaque_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoEmpaque=0&IDProducto=0",
+                AltaDesdeLista(N, "CriterioEmpaque_ABC.aspx?IDBodega=0&IDCompania=0&IDUsoUbicacion=0&IDTipoEmpaque=0&IDProducto=0",
                     "txtIDTipoEmpaque", "8300", "txtIDProducto", "R3P12", "ddlMezclarProducto", "NO", "ddlMezclarLote", "SI", "ddlMezclarEstadoCalidad", "NO")
                 Assert.Equal("NO|SI|NO", DB.ObtienePrimerDato("Select Concat(MezclarProducto, '|', MezclarLote, '|', MezclarEstadoCalidad) From CriterioEmpaque Where IDTipoEmpaque = 8300 And IDCompania = 1 And IDProducto = 'R3P12'"))
 
-                CatalogosBodegaTests.CambiaYBorra(DB, N, "CriterioEmpaque", "IDProducto", "R3P12", "CriterioEmpaque_ABC.aspx?IDTipoEmpaque=8300&amp;IDCompania=1&amp;IDProducto=R3P12", "Producto R3 12",
+                CambiaYBorra(DB, N, "CriterioEmpaque", "IDProducto", "R3P12", "CriterioEmpaque_ABC.aspx?IDTipoEmpaque=8300&amp;IDCompania=1&amp;IDProducto=R3P12", "Producto R3 12",
                     "Select Concat(MezclarProducto, '|', MezclarLote) From CriterioEmpaque Where IDTipoEmpaque = 8300 And IDCompania = 1 And IDProducto = 'R3P12'", "SI|NO",
                     "ddlMezclarProducto", "SI", "ddlMezclarLote", "NO")
             End Sub)
@@ -245,14 +245,14 @@ Public Class ProductosSurtidoTests
         Next
         ConDatos(LimpiaUbicacionesR3, Alta,
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Pasillos de surtido", "PasilloSurtido", UsuarioR3)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8300", "IDProducto", "R3P")
+                Dim N As Navegador = DesdeElMenu(UsuarioR3, "Pasillos de surtido", "PasilloSurtido")
+                BuscaOrdenaYPagina(N, "IDBodega", "8300", "IDProducto", "R3P")
 
-                CatalogosBodegaTests.AltaDesdeLista(N, AltaPasilloR3, "txtIDBodega", "8300", "txtIDUbicacion", "8312", "txtIDProducto", "R3P12",
+                AltaDesdeLista(N, AltaPasilloR3, "txtIDBodega", "8300", "txtIDUbicacion", "8312", "txtIDProducto", "R3P12",
                     "txtIDTipoReposicion", "2", "txtMinimo", "5", "txtReordenar", "10", "txtPrioridad", "1", "ddlDisponibleSurtido", "NO")
                 Assert.Equal("2|5|10|1|NO", DB.ObtienePrimerDato("Select Concat(IDTipoReposicion, '|', Minimo, '|', Reordenar, '|', Prioridad, '|', DisponibleSurtido) From PasilloSurtido Where IDBodega = 8300 And IDUbicacion = 8312 And IDProducto = 'R3P12'"))
 
-                CatalogosBodegaTests.CambiaYBorra(DB, N, "PasilloSurtido", "IDUbicacion", "8312", "PasilloSurtido_ABC.aspx?IDBodega=8300&amp;IDUbicacion=8312&amp;IDCompania=1&amp;IDProducto=R3P12", "Producto R3 12",
+                CambiaYBorra(DB, N, "PasilloSurtido", "IDUbicacion", "8312", "PasilloSurtido_ABC.aspx?IDBodega=8300&amp;IDUbicacion=8312&amp;IDCompania=1&amp;IDProducto=R3P12", "Producto R3 12",
                     "Select Concat(Minimo, '|', DisponibleSurtido) From PasilloSurtido Where IDBodega = 8300 And IDUbicacion = 8312 And IDProducto = 'R3P12'", "7|SI",
                     "txtMinimo", "7", "ddlDisponibleSurtido", "SI")
             End Sub)
@@ -270,7 +270,7 @@ Public Class ProductosSurtidoTests
                                               New String() {"8313", "R3P01", "el tipo de ubicacion es simple"},
                                               New String() {"8314", "R3P01", "no es de uso surtido fijo"}}
                     Dim N As Navegador = Abre(AltaPasilloR3)
-                    CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8300", "txtIDUbicacion", Caso(0), "txtIDProducto", Caso(1),
+                    LlenaYAcepta(N, {"txtIDBodega", "8300", "txtIDUbicacion", Caso(0), "txtIDProducto", Caso(1),
                         "txtIDTipoReposicion", "2", "txtMinimo", "5", "txtReordenar", "10", "txtPrioridad", "1"})
                     Assert.Equal("", N.ErrorServidor)
                     Assert.Contains(Caso(2), N.Html)
@@ -335,13 +335,13 @@ Public Class ProductosSurtidoTests
         Try
             ConDatos(LimpiaEtiquetasR3, EtiquetasR3,
                 Sub(DB)
-                    Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Etiquetas de producto", "Productividad/prod_EtiquetaProducto", UsuarioR3)
+                    Dim N As Navegador = DesdeElMenu(UsuarioR3, "Etiquetas de producto", "Productividad/prod_EtiquetaProducto")
                     N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDTipoProducto"), "8300").Clic(N.Nombre("cmdAplicaFiltro"))
                     Assert.Equal("", N.ErrorServidor)
-                    Assert.Equal("Tipo R3", CatalogosBodegaTests.ValorDe(N, "txtNombreTipo"))
+                    Assert.Equal("Tipo R3", N.Valor("txtNombreTipo"))
                     Assert.Contains("Registros: 3", N.Texto)
-                    CatalogosBodegaTests.ClicEnGrid(N, "Nombre")
-                    CatalogosBodegaTests.ClicEnGrid(N, "Nombre")
+                    ClicEnGrid(N, "Nombre")
+                    ClicEnGrid(N, "Nombre")
                     Assert.True(N.Texto.IndexOf("Producto R3 03") < N.Texto.IndexOf("Producto R3 01"), N.Texto)
 
                     N.Clic(N.Nombre("cmdImprimir"))
@@ -400,7 +400,7 @@ Public Class ProductosSurtidoTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaViejosR3, ViejosR3,
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Cambiar ID de producto", "CambiarIDProducto", UsuarioR3)
+                Dim N As Navegador = DesdeElMenu(UsuarioR3, "Cambiar ID de producto", "CambiarIDProducto")
                 Assert.Equal("EXITO, 2 productos modificados.", SubeCsv(N, "1,R3VIEJO1,R3NUEVO1,Caja R3 1,,,2,10,2,,2", "1,R3VIEJO2,R3NUEVO2,Caja R3 2,,,1,10,2,3,"))
                 Assert.Equal("R3NUEVO1 Caja R3 1 6; R3NUEVO2 Caja R3 2 36", ProductosYExistencias(DB))
             End Sub)

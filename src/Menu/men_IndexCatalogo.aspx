@@ -55,13 +55,13 @@
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Generic numeric-key catalogues chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx">Generic string-key catalogues chosen by ?Entidad=</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
-        <li><a href="/LORSANIX/Catalogos/Producto.aspx">Products</a></li>
-        <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje_ABC.aspx">Storage criteria per product</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Product configuration per warehouse/company</a></li>
-        <li><a href="/LORSANIX/Catalogos/CriterioSurtido_ABC.aspx">Picking criteria per product</a></li>
-        <li><a href="/LORSANIX/Catalogos/Armado.aspx">Pallet build / packing pattern</a></li>
-        <li><a href="/LORSANIX/Catalogos/ArmadoOrigen.aspx">Pallet build by origin</a></li>
-        <li><a href="/LORSANIX/Catalogos/UnidadProducto.aspx">Product units and unit factors</a></li>
+        <li><a href="/LORSANIX/Catalogos/Producto.aspx">Productos</a></li>
+        <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje.aspx">Criterios de almacenaje</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Configuración de productos</a></li>
+        <li><a href="/LORSANIX/Catalogos/CriterioSurtido.aspx">Criterios de surtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/Armado.aspx">Armados</a></li>
+        <li><a href="/LORSANIX/Catalogos/ArmadoOrigen.aspx">Armados por origen</a></li>
+        <li><a href="/LORSANIX/Catalogos/UnidadProducto.aspx">Unidades de producto</a></li>
         <li><a href="/LORSANIX/Catalogos/ConversionProducto.aspx">Outside product codes</a></li>
         <li><a href="/LORSANIX/Catalogos/ProductoConversion.aspx">Product-to-product conversion per warehouse</a></li>
         <li><a href="/LORSANIX/Catalogos/ProductoSustituto.aspx">Substitute products</a></li>
