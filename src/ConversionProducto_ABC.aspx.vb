@@ -42,7 +42,7 @@ Public Class ConversionProducto_ABC
         Dim vConversionProducto_Class As New ConversionProducto_Class
 
         vConversionProducto_Class.IDCompania = CLng(Page.Request.QueryString.Get("IDCompania"))
-        vConversionProducto_Class.IDConversionProducto = CLng(Page.Request.QueryString.Get("IDConversionProducto"))
+        vConversionProducto_Class.IDConversionProducto = Trim(Page.Request.QueryString.Get("IDConversionProducto"))
         vConversionProducto_Class.Elimina()
 
         If vConversionProducto_Class.Err Then

@@ -149,10 +149,9 @@ Public Class ConversionProducto_Class
         If IDCompania <> Nothing Then
             sSQL += " AND CP.IDCompania = " & IDCompania.ToString
         End If
-        ' A custom order is used only when TipoOrdena is empty and CampoOrdena passes the check,
-        ' so the direction must be written inside CampoOrdena. Anything else falls back to company
-        ' and code.
-        If CampoOrdena = Nothing Or TipoOrdena <> Nothing OrElse Not _OrdenValido(CampoOrdena) Then
+        ' A custom order is used only when CampoOrdena and TipoOrdena are given and CampoOrdena
+        ' passes the check. Anything else falls back to company and code.
+        If CampoOrdena = Nothing Or TipoOrdena = Nothing OrElse Not _OrdenValido(CampoOrdena) Then
             sSQL += " ORDER BY CP.IDCompania, IDConversionProducto "
         Else
             sSQL += " ORDER BY " & CampoOrdena & " " & TipoOrdena
@@ -209,7 +208,7 @@ Public Class ConversionProducto_Class
             Case "Marca"
                 sSQL += " AND CP.Marca LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
-        If CampoOrdena = Nothing Or TipoOrdena <> Nothing OrElse Not _OrdenValido(CampoOrdena) Then
+        If CampoOrdena = Nothing Or TipoOrdena = Nothing OrElse Not _OrdenValido(CampoOrdena) Then
             sSQL += " ORDER BY CP.IDCompania, IDConversionProducto "
         Else
             sSQL += " ORDER BY " & CampoOrdena & " " & TipoOrdena
