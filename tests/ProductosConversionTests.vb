@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' PRD jobs of the product catalogues: outside product codes, product-to-product conversion,
@@ -30,6 +31,18 @@ Public Class ProductosConversionTests
             DB.EjecutaQuery(Limpia)
             DatosPrueba.BorraUsuario(UsuarioR2)
         End Try
+    End Sub
+
+    ' From the menu line Texto, Alta on the list Lista opens its _ABC page, where the fields Campos (id,
+    ' value, ...) of a row whose key is taken are added: the page shows the error and Consulta still
+    ' reads Guardado.
+    Private Shared Sub RepetidoRechazado(ByVal DB As DBNew_Class, ByVal Texto As String, ByVal Lista As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
+        Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu(Texto, Lista, UsuarioR2)
+        CatalogosBodegaTests.SigueBoton(N, "cmdAlta")
+        CatalogosBodegaTests.LlenaYAcepta(N, Campos)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("showErrorScript('Error'", N.Html)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
     End Sub
 
     ' Outside codes R2C01 to R2C11 of company 1, code R2Cnn for product R2Pnn, brand "Marca R2 nn".
@@ -69,12 +82,8 @@ Public Class ProductosConversionTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaConversionesR2, ConversionesR2(),
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Conversión de productos", "ConversionProducto", UsuarioR2)
-                CatalogosBodegaTests.SigueBoton(N, "cmdAlta")
-                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtIDConversionProducto", "R2C01", "txtIDProducto", "R2P05", "txtMarca", "Otra"})
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("showErrorScript('Error'", N.Html)
-                Assert.Equal("R2P01", DB.ObtienePrimerDato("Select IDProducto From ConversionProducto Where IDCompania = 1 And IDConversionProducto = 'R2C01'"))
+                RepetidoRechazado(DB, "Conversión de productos", "ConversionProducto", "Select IDProducto From ConversionProducto Where IDCompania = 1 And IDConversionProducto = 'R2C01'", "R2P01",
+                    "txtIDConversionProducto", "R2C01", "txtIDProducto", "R2P05", "txtMarca", "Otra")
             End Sub)
     End Sub
 
@@ -117,12 +126,91 @@ Public Class ProductosConversionTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaProductoConversionesR2, ProductoConversionesR2(),
             Sub(DB)
-                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Productos de conversión", "ProductoConversion", UsuarioR2)
+                RepetidoRechazado(DB, "Productos de conversión", "ProductoConversion", "Select Cast(Cantidad As Int) From ProductoConversion Where IDCompania = 1 And IDBodega = 1 And IDProductoOrigen = 'R2P01' And IDProductoDestino = 'R2D01'", "2",
+                    "txtIDBodega", "1", "txtIDProductoOrigen", "R2P01", "txtIDProductoDestino", "R2D01", "txtCantidad", "9", "txtPrioridad", "1")
+            End Sub)
+    End Sub
+
+    ' Destinations R2DS1 and R2DS2 (zone 8200) and the substitutes for destination R2DS1 of products
+    ' R2P01 to R2P11 by product R2D01 (priority 1, 1 for 1, this year).
+    Private Shared Function SustitutosR2() As String
+        Dim Alta As String = ProductosR2() & " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R2D01', 'Sustituto R2');" &
+            " Insert Into Zona (IDZona, Nombre) Values (8200, 'Zona R2');" &
+            " Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, Nombre) Values ('R2DS1', 1, 1, 8200, 'Destino R2 1'), ('R2DS2', 1, 1, 8200, 'Destino R2 2');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into ProductoSustituto (IDDestino, IDCompania, IDProductoBase, IDProductoSustituto, Prioridad, FactorSustitucionA, FactorSustitucionB, FechaInicio, FechaFin)" &
+                " Values ('R2DS1', 1, 'R2P" & i.ToString("00") & "', 'R2D01', 1, 1, 1, '2026-01-01', '2026-12-31');"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaSustitutosR2 As String = "Delete From ProductoSustituto Where IDDestino Like 'R2%'; Delete From Destino Where IDDestino Like 'R2%'; Delete From Zona Where IDZona = 8200; " & LimpiaProductosR2
+    Private Const ConsultaSustitutoR2 As String = "Select Concat(Prioridad, '|', FactorSustitucionA, '|', FactorSustitucionB, '|', Convert(varchar(10), FechaFin, 120)) From ProductoSustituto" &
+        " Where IDDestino = 'R2DS2' And IDCompania = 1 And IDProductoBase = 'R2P01' And IDProductoSustituto = 'R2P02'"
+
+    ' PRD-10: from the menu, the substitute list searches the base products R2P, sorts by base product
+    ' name both ways and pages by ten; a substitute is added, edited and deleted through
+    ' ProductoSustituto_ABC.
+    <Fact>
+    Public Sub ProductoSustitutoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSustitutosR2, SustitutosR2(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Productos sustitutos", "ProductoSustituto", UsuarioR2)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDProductoBase", "R2P", "NombreProductoBase", "Producto R2 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ProductoSustituto_ABC.aspx?IDDestino=0&IDCompania=0&IDProductoBase=0&IDProductoSustituto=0",
+                    "txtIDDestino", "R2DS2", "txtIDProductoBase", "R2P01", "txtIDProductoSustituto", "R2P02", "txtPrioridad", "2",
+                    "txtFactorSustitucionA", "1", "txtFactorSustitucionB", "2", "txtFechaInicio", "01/02/2026", "txtFechaFin", "30/06/2026")
+                Assert.Equal("2|1|2|2026-06-30", DB.ObtienePrimerDato(ConsultaSustitutoR2))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ProductoSustituto", "IDDestino", "R2DS2",
+                    "ProductoSustituto_ABC.aspx?IDDestino=R2DS2&amp;IDCompania=1&amp;IDProductoBase=R2P01&amp;IDProductoSustituto=R2P02", "Producto R2 02",
+                    ConsultaSustitutoR2, "3|2|3|2026-07-31", "txtPrioridad", "3", "txtFactorSustitucionA", "2", "txtFactorSustitucionB", "3", "txtFechaFin", "31/07/2026")
+            End Sub)
+    End Sub
+
+    ' The posted name of the check box of the block page's grid row that shows IDDestino.
+    Private Shared Function CasillaDeDestino(ByVal N As Navegador, ByVal IDDestino As String) As String
+        Dim Fila As Match = Regex.Match(N.Html, "<tr[^>]*>(?:(?!</tr>).)*>" & IDDestino & "<(?:(?!</tr>).)*</tr>", RegexOptions.Singleline)
+        Assert.True(Fila.Success, N.Texto)
+        Return Regex.Match(Fila.Value, "type=""checkbox""[^>]*name=""([^""]*)""|name=""([^""]*)""[^>]*type=""checkbox""").Groups.Cast(Of Group)().Skip(1).First(Function(G) G.Success).Value
+    End Function
+
+    ' PRD-10: Alta en bloque adds the substitute for each destination ticked in the grid, in one
+    ' transaction; with none ticked it asks for one and adds nothing.
+    <Fact>
+    Public Sub ProductoSustitutoAltaEnBloque()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSustitutosR2, SustitutosR2(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Productos sustitutos", "ProductoSustituto", UsuarioR2)
+                CatalogosBodegaTests.SigueBoton(N, "cmdAltaBloque")
+                Assert.Equal("Catalogos/ProductoSustituto_ABCBloque.aspx?IDDestino=0&IDCompania=0&IDProductoBase=0&IDProductoSustituto=0", N.Pagina)
+                Dim Campos As String() = {"txtIDProductoBase", "R2P05", "txtIDProductoSustituto", "R2P06", "txtPrioridad", "1",
+                    "txtFactorSustitucionA", "1", "txtFactorSustitucionB", "1", "txtFechaInicio", "01/01/2026", "txtFechaFin", "31/12/2026"}
+                CatalogosBodegaTests.LlenaYAcepta(N, Campos)
+                Assert.Contains("Seleccionar al menos un destino", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ProductoSustituto Where IDProductoBase = 'R2P05' And IDProductoSustituto = 'R2P06'"))
+
+                N.Llena(CasillaDeDestino(N, "R2DS1"), "on").Llena(CasillaDeDestino(N, "R2DS2"), "on")
+                CatalogosBodegaTests.LlenaYAcepta(N, Campos)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("R2DS1,R2DS2,2", DB.ObtienePrimerDato("Select Concat(Min(IDDestino), ',', Max(IDDestino), ',', Count(*)) From ProductoSustituto Where IDCompania = 1 And IDProductoBase = 'R2P05' And IDProductoSustituto = 'R2P06'"))
+            End Sub)
+    End Sub
+
+    ' PRD-10: the start date may not come after the end date: nothing is added.
+    <Fact>
+    Public Sub ProductoSustitutoFechasInvertidasRechazadas()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSustitutosR2, SustitutosR2(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Productos sustitutos", "ProductoSustituto", UsuarioR2)
                 CatalogosBodegaTests.SigueBoton(N, "cmdAlta")
-                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtIDBodega", "1", "txtIDProductoOrigen", "R2P01", "txtIDProductoDestino", "R2D01", "txtCantidad", "9", "txtPrioridad", "1"})
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("showErrorScript('Error'", N.Html)
-                Assert.Equal("2", DB.ObtienePrimerDato("Select Cast(Cantidad As Int) From ProductoConversion Where IDCompania = 1 And IDBodega = 1 And IDProductoOrigen = 'R2P01' And IDProductoDestino = 'R2D01'"))
+                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtIDDestino", "R2DS2", "txtIDProductoBase", "R2P01", "txtIDProductoSustituto", "R2P02", "txtPrioridad", "1",
+                    "txtFactorSustitucionA", "1", "txtFactorSustitucionB", "1", "txtFechaInicio", "01/07/2026", "txtFechaFin", "30/06/2026"})
+                Assert.Contains("La fecha de inicio debe ser menor o igual a la fecha fin", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato(ConsultaSustitutoR2))
             End Sub)
     End Sub
 End Class
