@@ -213,4 +213,120 @@ Public Class ProductosConversionTests
                 Assert.Equal("", DB.ObtienePrimerDato(ConsultaSustitutoR2))
             End Sub)
     End Sub
+
+    ' Rows 8201 to 8211 of a one-key catalogue: Tabla (Columnas) with the values Valores(i) gives.
+    Private Shared Function FilasR2(ByVal Tabla As String, ByVal Columnas As String, ByVal Valores As Func(Of Integer, String)) As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into " & Tabla & " (" & Columnas & ") Values (" & (8200 + i) & ", " & Valores(i) & ");"
+        Next
+        Return Alta
+    End Function
+
+    ' Product types 8201 to 8211 "Tipo R2 nn" of class 1.
+    Private Shared Function TiposR2() As String
+        Return FilasR2("TipoProducto", "IDTipoProducto, IDClaseTipoProducto, Nombre", Function(i) "1, 'Tipo R2 " & i.ToString("00") & "'")
+    End Function
+    Private Const LimpiaTiposR2 As String = "Delete From TipoProducto Where IDTipoProducto Between 8200 And 8299"
+
+    ' Expiry rules 8201 to 8211: re-analysis after 8201 to 8211 days, expiry after 9001 to 9011.
+    Private Shared Function CaducidadesR2() As String
+        Return FilasR2("Caducidad", "IDCaducidad, DiasReanalisis, DiasCaducidad", Function(i) (8200 + i) & ", " & (9000 + i))
+    End Function
+    Private Const LimpiaCaducidadesR2 As String = "Delete From Caducidad Where IDCaducidad Between 8200 And 8299"
+
+    ' Packaging types 8201 to 8211 "Empaque R2 nn".
+    Private Shared Function EmpaquesR2() As String
+        Return FilasR2("TipoEmpaque", "IDTipoEmpaque, Nombre, Tolerancia, Peso, Largo, Ancho, Alto, Volumen", Function(i) "'Empaque R2 " & i.ToString("00") & "', 1, 10, 2, 2, 2, 8")
+    End Function
+    Private Const LimpiaEmpaquesR2 As String = "Delete From TipoEmpaque Where IDTipoEmpaque Between 8200 And 8299"
+
+    ' PRD-11: from the menu, the product type list searches the types "Tipo R2", sorts by name both
+    ' ways and pages by ten; a type is added, edited and deleted through TipoProducto_ABC.
+    <Fact>
+    Public Sub TipoProductoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaTiposR2, TiposR2(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Tipos de producto", "TipoProducto", UsuarioR2)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "Tipo R2", "Nombre", "Tipo R2 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "TipoProducto_ABC.aspx?IDTipoProducto=0", "txtID", "8220", "ddlClase", "1", "txtNombre", "Tipo R2 Nuevo")
+                Assert.Equal("1|Tipo R2 Nuevo", DB.ObtienePrimerDato("Select Concat(IDClaseTipoProducto, '|', Nombre) From TipoProducto Where IDTipoProducto = 8220"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "TipoProducto", "IDTipoProducto", "8220", "TipoProducto_ABC.aspx?IDTipoProducto=8220", "Tipo R2 Nuevo",
+                    "Select Nombre From TipoProducto Where IDTipoProducto = 8220", "Tipo R2 Cambiado", "txtNombre", "Tipo R2 Cambiado")
+            End Sub)
+    End Sub
+
+    ' PRD-11: a type number already taken is refused: the page shows the error and the type keeps its name.
+    <Fact>
+    Public Sub TipoProductoRepetidoRechazado()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaTiposR2, TiposR2(),
+            Sub(DB)
+                RepetidoRechazado(DB, "Tipos de producto", "TipoProducto", "Select Nombre From TipoProducto Where IDTipoProducto = 8201", "Tipo R2 01",
+                    "txtID", "8201", "ddlClase", "1", "txtNombre", "Otro")
+            End Sub)
+    End Sub
+
+    ' PRD-12: from the menu, the expiry rule list searches the re-analysis days 82.., sorts by expiry
+    ' days both ways and pages by ten; a rule is added, edited and deleted through Caducidad_ABC.
+    <Fact>
+    Public Sub CaducidadListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaCaducidadesR2, CaducidadesR2(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Caducidades", "Caducidad", UsuarioR2)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "DiasReanalisis", "82", "DiasCaducidad", "90")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "Caducidad_ABC.aspx?IDCaducidad=0", "txtID", "8220", "txtDiasReanalisis", "30", "txtDiasCaducidad", "365")
+                Assert.Equal("30|365", DB.ObtienePrimerDato("Select Concat(DiasReanalisis, '|', DiasCaducidad) From Caducidad Where IDCaducidad = 8220"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "Caducidad", "IDCaducidad", "8220", "Caducidad_ABC.aspx?IDCaducidad=8220", "365",
+                    "Select Concat(DiasReanalisis, '|', DiasCaducidad) From Caducidad Where IDCaducidad = 8220", "45|400", "txtDiasReanalisis", "45", "txtDiasCaducidad", "400")
+            End Sub)
+    End Sub
+
+    ' PRD-12: a rule number already taken is refused: the page shows the error and the rule keeps its days.
+    <Fact>
+    Public Sub CaducidadRepetidaRechazada()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaCaducidadesR2, CaducidadesR2(),
+            Sub(DB)
+                RepetidoRechazado(DB, "Caducidades", "Caducidad", "Select DiasCaducidad From Caducidad Where IDCaducidad = 8201", "9001",
+                    "txtID", "8201", "txtDiasReanalisis", "1", "txtDiasCaducidad", "2")
+            End Sub)
+    End Sub
+
+    ' PRD-13: from the menu, the packaging type list searches the types "Empaque R2", sorts by name
+    ' both ways and pages by ten; a type is added, edited and deleted through TipoEmpaque_ABC.
+    <Fact>
+    Public Sub TipoEmpaqueListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaEmpaquesR2, EmpaquesR2(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Tipos de empaque", "TipoEmpaque", UsuarioR2)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "Empaque R2", "Nombre", "Empaque R2 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "TipoEmpaque_ABC.aspx?IDTipoEmpaque=0", "txtID", "8220", "txtNombre", "Empaque R2 Nuevo", "txtTolerancia", "0.5",
+                    "txtPeso", "12", "txtLargo", "3", "txtAncho", "2", "txtAlto", "1", "txtVolumen", "6")
+                Dim Consulta As String = "Select Concat(Nombre, '|', Tolerancia, '|', Peso, '|', Largo, '|', Ancho, '|', Alto, '|', Volumen) From TipoEmpaque Where IDTipoEmpaque = 8220"
+                Assert.Equal("Empaque R2 Nuevo|0.5|12|3|2|1|6", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "TipoEmpaque", "IDTipoEmpaque", "8220", "TipoEmpaque_ABC.aspx?IDTipoEmpaque=8220", "Empaque R2 Nuevo",
+                    Consulta, "Empaque R2 Cambiado|0.5|15|3|2|1|6", "txtNombre", "Empaque R2 Cambiado", "txtPeso", "15")
+            End Sub)
+    End Sub
+
+    ' PRD-13: a packaging type number already taken is refused: the page shows the error and the type keeps its name.
+    <Fact>
+    Public Sub TipoEmpaqueRepetidoRechazado()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaEmpaquesR2, EmpaquesR2(),
+            Sub(DB)
+                RepetidoRechazado(DB, "Tipos de empaque", "TipoEmpaque", "Select Nombre From TipoEmpaque Where IDTipoEmpaque = 8201", "Empaque R2 01",
+                    "txtID", "8201", "txtNombre", "Otro", "txtTolerancia", "1", "txtPeso", "1", "txtLargo", "1", "txtAncho", "1", "txtAlto", "1", "txtVolumen", "1")
+            End Sub)
+    End Sub
 End Class
