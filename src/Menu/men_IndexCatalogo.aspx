@@ -83,7 +83,7 @@
         <li><a href="/LORSANIX/Catalogos/LineaTransporte.aspx">Carriers</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransporte.aspx">Transport types</a></li>
         <li><a href="/LORSANIX/Catalogos/UnidadTransporte.aspx">Transport units / vehicles</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Transport types allowed per dock</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Tipos de transporte por andén</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Transport types allowed per yard bay</a></li>
         <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Routes</a></li>
         <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Route costs</a></li>
