@@ -82,4 +82,24 @@ Public Class RutasCalendariosTests
                 Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From TipoTransporteAnden Where IDBodega = 8500"))
             End Sub)
     End Sub
+    ' PAR-11: desde el menú, la lista de tipos de transporte por cajón busca la bodega 8500, ordena por
+    ' tipo en ambos sentidos y pagina de diez (su página de alta y cambio no está en las fuentes).
+    <Fact>
+    Public Sub TiposTransporteCajonListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = TiposTransporteR5() & " Insert Into AreaCajon (IDBodega, IDAreaCajon, Nombre) Values (8500, 1, 'Area R5');" &
+            " Insert Into PasilloCajon (IDBodega, IDAreaCajon, IDPasilloCajon, Nombre) Values (8500, 1, 'R5', 'Pasillo R5');" &
+            " Insert Into LadoCajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon) Values (8500, 1, 'R5', 1);" &
+            " Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, IDEstadoCajon, IDBloqueo) Values (8500, 1, 'R5', 1, 1, 1, 1);"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into TipoTransporteCajon (IDTipoTransporte, IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (" & (8500 + i) & ", 8500, 1, 'R5', 1, 1);"
+        Next
+        ConDatos(LimpiaTransportesR5 & "; Delete From AreaCajon Where IDBodega = 8500; Delete From PasilloCajon Where IDBodega = 8500;" &
+                 " Delete From LadoCajon Where IDBodega = 8500; Delete From Cajon Where IDBodega = 8500", Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Tipos de transporte por cajón", "TipoTransporteCajon", UsuarioR5)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8500", "IDTipoTransporte", "R5 TT ")
+                Assert.Contains("Pasillo R5", N.Texto)
+            End Sub)
+    End Sub
 End Class

@@ -84,7 +84,7 @@
         <li><a href="/LORSANIX/Catalogos/TipoTransporte.aspx">Transport types</a></li>
         <li><a href="/LORSANIX/Catalogos/UnidadTransporte.aspx">Transport units / vehicles</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Tipos de transporte por andén</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Transport types allowed per yard bay</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Tipos de transporte por cajón</a></li>
         <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Routes</a></li>
         <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Route costs</a></li>
         <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinations per route</a></li>
