@@ -343,7 +343,7 @@ Public Class CostoRuta_Class
             Case "IDCostoRuta"
                 strSQLstr = strSQLstr & " AND IDCostoRuta = " & strNumero
             Case "IDRuta"
-                strSQLstr = strSQLstr & " AND IDRuta = " & strNumero
+                strSQLstr = strSQLstr & " AND CR.IDRuta = " & strNumero
             Case "Ruta"
                 ' Route names match by prefix, and single quotes are doubled so a name such as
                 ' O'Brien stays inside the literal.
@@ -460,7 +460,7 @@ Public Class CostoRuta_Class
 
         Select Case Seleccion
             Case TipoBusqueda.IDCostoRuta
-                strCampo = "CostoRuta"
+                strCampo = "IDCostoRuta"
             Case TipoBusqueda.IDRuta
                 strCampo = "IDRuta"
             Case TipoBusqueda.Ruta

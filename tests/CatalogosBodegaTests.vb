@@ -230,7 +230,11 @@ Public Class CatalogosBodegaTests
     ' is taken: the database refuses it, the page shows the error and no "Información agregada", and
     ' Consulta still reads Guardado.
     Private Shared Sub RepetidoNoSeAgrega(ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
-        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
+        RepetidoNoSeAgrega(Navegador.Firmado(UsuarioQ5), DB, Pagina, Consulta, Guardado, Campos)
+    End Sub
+
+    ' The same, in the browser N of a signed-in user.
+    Friend Shared Sub RepetidoNoSeAgrega(ByVal N As Navegador, ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
         N.Abre("/LORSANIX/Catalogos/" & Pagina)
         LlenaYAcepta(N, Campos)
         Assert.Equal("", N.ErrorServidor)

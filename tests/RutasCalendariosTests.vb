@@ -24,11 +24,6 @@ Public Class RutasCalendariosTests
         End Try
     End Sub
 
-    ' El error que la página muestra (el texto del script de DisplayError).
-    Private Shared Function ErrorMostrado(ByVal N As Navegador) As String
-        Return Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "showErrorScript[^<]*").Value)
-    End Function
-
     ' Bodega 8500 con su andén 8500 y los tipos de transporte 8501 a 8511 ("R5 TT 01" a "11").
     Private Const TransportesR5 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8500, 'Bodega R5', 'Bodega R5');" &
         " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (8500, 8500, 1, 1, 1, 1, 'Anden R5', 'SI');"
@@ -74,14 +69,11 @@ Public Class RutasCalendariosTests
         If EnOtroDominio() Then Return
         ConDatos(LimpiaTransportesR5, TiposTransporteR5() & " Insert Into TipoTransporteAnden (IDTipoTransporte, IDBodega, IDAnden) Values (8501, 8500, 8500)",
             Sub(DB)
-                Dim N As Navegador = Navegador.Firmado(UsuarioR5)
-                N.Abre("/LORSANIX/Catalogos/IDTipoTransporteAnden_ABC.aspx?IDTipoTransporte=0&IDBodega=0&IDAnden=0")
-                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtIDTipoTransporte", "8501", "txtIDBodega", "8500", "txtIDAnden", "8500"})
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.NotEqual("", ErrorMostrado(N))
-                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From TipoTransporteAnden Where IDBodega = 8500"))
+                CatalogosBodegaTests.RepetidoNoSeAgrega(Navegador.Firmado(UsuarioR5), DB, "IDTipoTransporteAnden_ABC.aspx?IDTipoTransporte=0&IDBodega=0&IDAnden=0",
+                    "Select Count(*) From TipoTransporteAnden Where IDBodega = 8500", "1", "txtIDTipoTransporte", "8501", "txtIDBodega", "8500", "txtIDAnden", "8500")
             End Sub)
     End Sub
+
     ' PAR-11: desde el menú, la lista de tipos de transporte por cajón busca la bodega 8500, ordena por
     ' tipo en ambos sentidos y pagina de diez (su página de alta y cambio no está en las fuentes).
     <Fact>
@@ -100,6 +92,86 @@ Public Class RutasCalendariosTests
                 Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Tipos de transporte por cajón", "TipoTransporteCajon", UsuarioR5)
                 CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8500", "IDTipoTransporte", "R5 TT ")
                 Assert.Contains("Pasillo R5", N.Texto)
+            End Sub)
+    End Sub
+
+    ' Tipo de ruta 8500 y las rutas 8501 a 8511 ("R5 Ruta 01" a "11").
+    Private Shared Function RutasR5() As String
+        Dim Alta As String = "Insert Into TipoRuta (IDTipoRuta, Nombre) Values (8500, 'Tipo R5'); Insert Into TipoRuta (IDTipoRuta, Nombre) Values (8501, 'Tipo R5 B');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Ruta (IDRuta, IDTipoRuta, Nombre) Values (" & (8500 + i) & ", 8500, 'R5 Ruta " & i.ToString("00") & "');"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaRutasR5 As String = "Delete From TipoRuta Where IDTipoRuta Between 8500 And 8599; Delete From Ruta Where IDRuta Between 8500 And 8599;" &
+        " Delete From CostoRuta Where IDCostoRuta Between 8500 And 8599 Or IDRuta Between 8500 And 8599; Delete From RutaDestino Where IDRuta Between 8500 And 8599;" &
+        " Delete From Destino Where IDDestino Like 'R5%'"
+
+    ' PAR-12: desde el menú, la lista de rutas busca por nombre, ordena por nombre en ambos sentidos y
+    ' pagina de diez; una ruta se agrega con "Costo de ruta" marcado, que lleva a la alta de su costo
+    ' con la ruta ya puesta; luego se cambia y se borra por Ruta_ABC.
+    <Fact>
+    Public Sub RutasListaAltaConCostoCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaRutasR5, RutasR5(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Rutas", "Ruta", UsuarioR5)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "R5 Ruta", "Nombre", "R5 Ruta ")
+
+                CatalogosBodegaTests.SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/Ruta_ABC.aspx?IDRuta=0", N.Pagina)
+                N.Llena(N.Nombre("chkCostoRuta"), "on").Evento(N.Nombre("chkCostoRuta"))
+                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtID", "8520", "ddlTipo", "8500", "txtNombre", "R5 Ruta Nueva"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/CostoRuta_ABC.aspx?IDCostoRuta=0&_IDRuta=8520", N.Pagina)
+                Assert.Equal("R5 Ruta Nueva|8500", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDTipoRuta) From Ruta Where IDRuta = 8520"))
+                Assert.Equal("8520", CatalogosBodegaTests.ValorDe(N, "txtIDRuta"))
+                Assert.Equal("R5 Ruta Nueva", CatalogosBodegaTests.ValorDe(N, "txtNombreRuta"))
+                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtIDCostoRuta", "8520", "txtCosto", "350"})
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("8520|350", DB.ObtienePrimerDato("Select Concat(IDRuta, '|', Cast(Costo As Int)) From CostoRuta Where IDCostoRuta = 8520"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "Ruta", "IDRuta", "8520", "Ruta_ABC.aspx?IDRuta=8520", "R5 Ruta Nueva",
+                    "Select Concat(Nombre, '|', IDTipoRuta) From Ruta Where IDRuta = 8520", "R5 Ruta Cambiada|8501",
+                    "txtNombre", "R5 Ruta Cambiada", "ddlTipo", "8501")
+            End Sub)
+    End Sub
+
+    ' PAR-12: una ruta con un número que ya existe la rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub RutaRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaRutasR5, RutasR5(),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR5)
+                N.Abre("/LORSANIX/Catalogos/Ruta_ABC.aspx?IDRuta=0")
+                Assert.Equal("8512", CatalogosBodegaTests.ValorDe(N, "txtID"))
+                CatalogosBodegaTests.RepetidoNoSeAgrega(N, DB, "Ruta_ABC.aspx?IDRuta=0", "Select Nombre From Ruta Where IDRuta = 8501", "R5 Ruta 01",
+                    "txtID", "8501", "ddlTipo", "8500", "txtNombre", "R5 Ruta Otra")
+            End Sub)
+    End Sub
+
+    ' PAR-13: desde el menú, la lista de costos de ruta busca la ruta 8501, ordena por costo en ambos
+    ' sentidos y pagina de diez; un costo se agrega desde Alta, se cambia y se borra por CostoRuta_ABC.
+    <Fact>
+    Public Sub CostosRutaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = RutasR5()
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into CostoRuta (IDCostoRuta, IDRuta, Costo, Peso) Values (" & (8500 + i) & ", 8501, " & (100 + i) & ", 99" & i.ToString("00") & ");"
+        Next
+        ConDatos(LimpiaRutasR5, Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Costos de ruta", "CostoRuta", UsuarioR5)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDRuta", "8501", "Peso", "99")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "CostoRuta_ABC.aspx?IDCostoRuta=0&Url=/LORSANIX/Catalogos/CostoRuta.aspx",
+                    "txtIDCostoRuta", "8520", "txtIDRuta", "8502", "txtCosto", "450", "txtPesoInicial", "10", "txtPesoFinal", "20")
+                Assert.Equal("8502|450|10|20", DB.ObtienePrimerDato("Select Concat(IDRuta, '|', Cast(Costo As Int), '|', Cast(PesoInicial As Int), '|', Cast(PesoFinal As Int)) From CostoRuta Where IDCostoRuta = 8520"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "CostoRuta", "IDCostoRuta", "8520", "CostoRuta_ABC.aspx?IDCostoRuta=8520&amp;Url=/LORSANIX/Catalogos/CostoRuta.aspx", "R5 Ruta 02",
+                    "Select Concat(Cast(Costo As Int), '|', IDRuta) From CostoRuta Where IDCostoRuta = 8520", "475|8502",
+                    "txtCosto", "475")
             End Sub)
     End Sub
 End Class

@@ -85,8 +85,8 @@
         <li><a href="/LORSANIX/Catalogos/UnidadTransporte.aspx">Transport units / vehicles</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Tipos de transporte por andén</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Tipos de transporte por cajón</a></li>
-        <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Routes</a></li>
-        <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Route costs</a></li>
+        <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Rutas</a></li>
+        <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Costos de ruta</a></li>
         <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinations per route</a></li>
         <li><a href="/LORSANIX/Catalogos/PeriodoCita.aspx">Appointment time periods</a></li>
         <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Non-working days</a></li>
