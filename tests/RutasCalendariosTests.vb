@@ -174,4 +174,41 @@ Public Class RutasCalendariosTests
                     "txtCosto", "475")
             End Sub)
     End Sub
+    ' PAR-14: desde el menú, la lista de destinos por ruta busca la ruta 8501, ordena por destino en
+    ' ambos sentidos y pagina de diez; un destino se liga a la ruta, se cambia y se borra por
+    ' RutaDestino_ABC.
+    <Fact>
+    Public Sub DestinosPorRutaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = RutasR5()
+        For i As Integer = 1 To 12
+            Alta &= " Insert Into Destino (IDDestino, Nombre) Values ('R5D" & i.ToString("00") & "', 'Destino R5 " & i.ToString("00") & "');"
+            If i <= 11 Then Alta &= " Insert Into RutaDestino (IDRuta, IDDestino, Secuencia) Values (8501, 'R5D" & i.ToString("00") & "', " & i & ");"
+        Next
+        ConDatos(LimpiaRutasR5, Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Destinos por ruta", "RutaDestino", UsuarioR5)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDRuta", "8501", "IDDestino", "R5D")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "RutaDestino_ABC.aspx?IDRuta=0&IDDestino=0",
+                    "txtIDRuta", "8502", "txtIDDestino", "R5D12", "txtSecuencia", "3", "txtKilometros", "120")
+                Assert.Equal("3|120", DB.ObtienePrimerDato("Select Concat(Secuencia, '|', Cast(Kilometros As Int)) From RutaDestino Where IDRuta = 8502 And IDDestino = 'R5D12'"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "RutaDestino", "IDRuta", "8502", "RutaDestino_ABC.aspx?IDRuta=8502&amp;IDDestino=R5D12", "Destino R5 12",
+                    "Select Concat(Secuencia, '|', Cast(Kilometros As Int), '|', Cast(ValorComparativo As Int)) From RutaDestino Where IDRuta = 8502 And IDDestino = 'R5D12'", "4|120|7",
+                    "txtSecuencia", "4", "txtValorComparativo", "7")
+            End Sub)
+    End Sub
+
+    ' PAR-14: un destino ya ligado a la ruta lo rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub DestinoPorRutaRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaRutasR5, RutasR5() & " Insert Into Destino (IDDestino, Nombre) Values ('R5D01', 'Destino R5 01');" &
+                 " Insert Into RutaDestino (IDRuta, IDDestino, Secuencia) Values (8501, 'R5D01', 1)",
+            Sub(DB)
+                CatalogosBodegaTests.RepetidoNoSeAgrega(Navegador.Firmado(UsuarioR5), DB, "RutaDestino_ABC.aspx?IDRuta=0&IDDestino=0",
+                    "Select Secuencia From RutaDestino Where IDRuta = 8501", "1", "txtIDRuta", "8501", "txtIDDestino", "R5D01", "txtSecuencia", "5")
+            End Sub)
+    End Sub
 End Class
