@@ -211,4 +211,28 @@ Public Class RutasCalendariosTests
                     "Select Secuencia From RutaDestino Where IDRuta = 8501", "1", "txtIDRuta", "8501", "txtIDDestino", "R5D01", "txtSecuencia", "5")
             End Sub)
     End Sub
+    ' PAR-15: desde el menú, la lista de periodos de cita busca por nombre, ordena por nombre en ambos
+    ' sentidos y pagina de diez; un periodo se agrega (su hora de hora, minuto y segundo), se cambia y
+    ' se borra por PeriodoCita_ABC.
+    <Fact>
+    Public Sub PeriodosCitaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into PeriodoCita (IDPeriodoCita, Nombre, Dia, Hora) Values (" & (8500 + i) & ", 'R5 Periodo " & i.ToString("00") & "', 'Lunes', '08:00:00');"
+        Next
+        ConDatos("Delete From PeriodoCita Where IDPeriodoCita Between 8500 And 8599", Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Periodos de cita", "PeriodoCita", UsuarioR5)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "R5 Periodo", "Nombre", "R5 Periodo ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "PeriodoCita_ABC.aspx?IDPeriodoCita=0",
+                    "txtID", "8520", "txtNombre", "R5 Periodo Nuevo", "ddlDia", "Martes", "txtHora", "09", "txtMinuto", "30", "txtSegundo", "00")
+                Assert.Equal("R5 Periodo Nuevo|Martes|09:30:00", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Dia, '|', Hora) From PeriodoCita Where IDPeriodoCita = 8520"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "PeriodoCita", "IDPeriodoCita", "8520", "PeriodoCita_ABC.aspx?IDPeriodoCita=8520", "R5 Periodo Nuevo",
+                    "Select Concat(Nombre, '|', Dia, '|', Hora) From PeriodoCita Where IDPeriodoCita = 8520", "R5 Periodo Cambiado|Viernes|10:30:00",
+                    "txtNombre", "R5 Periodo Cambiado", "ddlDia", "Viernes", "txtHora", "10")
+            End Sub)
+    End Sub
 End Class
