@@ -228,7 +228,7 @@ Public Class FechaNoLaborable_Class
         If bAlias = False Then
             Select Case CType(Seleccion, TipoBusqueda)
                 Case TipoBusqueda.IDFechaNoLaborable
-                    Return "FechaNoLaborable"
+                    Return "IDFechaNoLaborable"
                 Case TipoBusqueda.FechaNoLaborable
                     Return "FechaNoLaborable"
             End Select

@@ -235,4 +235,48 @@ Public Class RutasCalendariosTests
                     "txtNombre", "R5 Periodo Cambiado", "ddlDia", "Viernes", "txtHora", "10")
             End Sub)
     End Sub
+    Private Const LimpiaFechasR5 As String = "Delete From FechaNoLaborable Where IDFechaNoLaborable Between 8500 And 8599"
+
+    ' PAR-16: desde el menú, la lista de fechas no laborables (solo las de la prueba, del 1 al 11 de
+    ' enero de 2091) busca por fecha y por número, ordena por fecha en ambos sentidos y pagina de
+    ' diez; una fecha se agrega, se cambia y se borra por FechaNoLaborable_ABC.
+    <Fact>
+    Public Sub FechasNoLaborablesListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into FechaNoLaborable (IDFechaNoLaborable, FechaNoLaborable) Values (" & (8500 + i) & ", '2091-01-" & i.ToString("00") & "');"
+        Next
+        ConDatos(LimpiaFechasR5, Alta,
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Fechas no laborables", "FechaNoLaborable", UsuarioR5)
+                CatalogosBodegaTests.Busca(N, "FechaNoLaborable", "05/01/2091")
+                Assert.Contains("Registros: 1", N.Texto)
+                Assert.Contains("8505", N.Texto)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDFechaNoLaborable", "", "FechaNoLaborable", "85")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "FechaNoLaborable_ABC.aspx?IDFechaNoLaborable=0",
+                    "txtID", "8520", "txtFechaNoLaborable", "25/12/2091")
+                Assert.Equal("2091-12-25", DB.ObtienePrimerDato("Select Date_Format(FechaNoLaborable, '%Y-%m-%d') From FechaNoLaborable Where IDFechaNoLaborable = 8520"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "FechaNoLaborable", "IDFechaNoLaborable", "8520", "FechaNoLaborable_ABC.aspx?IDFechaNoLaborable=8520", "25/12/2091",
+                    "Select Date_Format(FechaNoLaborable, '%d/%m/%Y') From FechaNoLaborable Where IDFechaNoLaborable = 8520", "24/12/2091",
+                    "txtFechaNoLaborable", "24/12/2091")
+            End Sub)
+    End Sub
+
+    ' PAR-16: una fecha mal escrita no se guarda: la página dice que el formato es incorrecto.
+    <Fact>
+    Public Sub FechaNoLaborableMalEscritaNoSeGuarda()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaFechasR5, "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR5)
+                N.Abre("/LORSANIX/Catalogos/FechaNoLaborable_ABC.aspx?IDFechaNoLaborable=0")
+                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtID", "8520", "txtFechaNoLaborable", "31/02/2091"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("El formato de la fecha no laborable es incorrecto", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDFechaNoLaborable From FechaNoLaborable Where IDFechaNoLaborable = 8520"))
+            End Sub)
+    End Sub
 End Class

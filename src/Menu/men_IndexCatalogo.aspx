@@ -89,7 +89,7 @@
         <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Costos de ruta</a></li>
         <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinos por ruta</a></li>
         <li><a href="/LORSANIX/Catalogos/PeriodoCita.aspx">Periodos de cita</a></li>
-        <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Non-working days</a></li>
+        <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Fechas no laborables</a></li>
         <li><a href="/LORSANIX/Catalogos/CalendarioCompra.aspx">Purchase calendar per warehouse, company and product division</a></li>
     </ul>
 </form>

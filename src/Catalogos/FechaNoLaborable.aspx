@@ -1,0 +1,24 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.FechaNoLaborable" %>
+<html>
+<head><title>Fechas no laborables</title></head>
+<body>
+<form id="Form1" runat="server">
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Alta" id="cmdAlta" runat="server" onclick="location.href='/LORSANIX/Catalogos/FechaNoLaborable_ABC.aspx?IDFechaNoLaborable=0'" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexCatalogo.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:HyperLinkColumn DataTextField="IDFechaNoLaborable" DataNavigateUrlField="IDFechaNoLaborable" DataNavigateUrlFormatString="/LORSANIX/Catalogos/FechaNoLaborable_ABC.aspx?IDFechaNoLaborable={0}" HeaderText="IDFechaNoLaborable" SortExpression="IDFechaNoLaborable" />
+            <asp:BoundColumn DataField="FechaNoLaborable" HeaderText="FechaNoLaborable" SortExpression="FechaNoLaborable" DataFormatString="{0:dd/MM/yyyy}" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexCatalogo.aspx'" />
+</form>
+</body>
+</html>
