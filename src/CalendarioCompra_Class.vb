@@ -129,11 +129,11 @@ Public Class CalendarioCompra_Class
     Private Enum TipoBusqueda
         IDBodega = 0
         Bodega = 1
-        IDCompania = 2
-        Compania = 3
-        IDDivisionProducto = 4
-        DivisionProducto = 5
-        Dia = 6
+        IDDivisionProducto = 2
+        DivisionProducto = 3
+        Dia = 4
+        IDCompania = 5
+        Compania = 6
     End Enum
     Public Enum TipoConsulta
         ConPermisoUsuario = 0

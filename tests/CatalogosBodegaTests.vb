@@ -233,7 +233,7 @@ Public Class CatalogosBodegaTests
         RepetidoNoSeAgrega(Navegador.Firmado(UsuarioQ5), DB, Pagina, Consulta, Guardado, Campos)
     End Sub
 
-    ' The same, in the browser N of a signed-in user.
+    ' The same, in the browser N of a signed-in user (also for a row the page refuses for another reason).
     Friend Shared Sub RepetidoNoSeAgrega(ByVal N As Navegador, ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
         N.Abre("/LORSANIX/Catalogos/" & Pagina)
         LlenaYAcepta(N, Campos)

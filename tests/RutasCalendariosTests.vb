@@ -272,11 +272,55 @@ Public Class RutasCalendariosTests
         ConDatos(LimpiaFechasR5, "",
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(UsuarioR5)
-                N.Abre("/LORSANIX/Catalogos/FechaNoLaborable_ABC.aspx?IDFechaNoLaborable=0")
-                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtID", "8520", "txtFechaNoLaborable", "31/02/2091"})
-                Assert.Equal("", N.ErrorServidor)
+                CatalogosBodegaTests.RepetidoNoSeAgrega(N, DB, "FechaNoLaborable_ABC.aspx?IDFechaNoLaborable=0",
+                    "Select Count(*) From FechaNoLaborable Where IDFechaNoLaborable = 8520", "0", "txtID", "8520", "txtFechaNoLaborable", "31/02/2091")
                 Assert.Contains("El formato de la fecha no laborable es incorrecto", N.Html)
-                Assert.Equal("", DB.ObtienePrimerDato("Select IDFechaNoLaborable From FechaNoLaborable Where IDFechaNoLaborable = 8520"))
+            End Sub)
+    End Sub
+    ' Bodega 8500 y divisiones de producto 8501 a 8512 ("R5 Division 01" a "12"); las 11 primeras con
+    ' su día de compra (lunes) para la compañía 1.
+    Private Shared Function CalendarioR5() As String
+        Dim Alta As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8500, 'Bodega R5', 'Bodega R5');"
+        For i As Integer = 1 To 12
+            Alta &= " Insert Into DivisionProducto (IDDivisionProducto, Nombre) Values (" & (8500 + i) & ", 'R5 Division " & i.ToString("00") & "');"
+            If i <= 11 Then Alta &= " Insert Into CalendarioCompra (IDBodega, IDCompania, IDDivisionProducto, Dia, DiasCalculo, FechaInicio, FechaFin, TipoPromedio, TipoCalculo)" &
+                " Values (8500, 1, " & (8500 + i) & ", 'Lunes', 30, '2026-01-01', '2026-01-31', 'Diario', 'Requerido');"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaCalendarioR5 As String = "Delete From Bodega Where IDBodega = 8500; Delete From CalendarioCompra Where IDBodega = 8500;" &
+        " Delete From DivisionProducto Where IDDivisionProducto Between 8500 And 8599"
+
+    ' PAR-17: desde el menú, el calendario de compras de la compañía busca la bodega 8500, ordena por
+    ' división en ambos sentidos y pagina de diez; un día de compra se agrega (la compañía es la de la
+    ' sesión), se cambia y se borra por CalendarioCompra_ABC.
+    <Fact>
+    Public Sub CalendarioCompraListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaCalendarioR5, CalendarioR5(),
+            Sub(DB)
+                Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu("Calendario de compras", "CalendarioCompra", UsuarioR5)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8500", "IDDivisionProducto", "R5 Division ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "CalendarioCompra_ABC.aspx?IDBodega=0&IDCompania=0&IDDivisionProducto=0&Dia=0",
+                    "txtIDBodega", "8500", "txtIDDivisionProducto", "8512", "ddlDia", "Martes", "txtDiasCalculo", "15", "ddlTipoPromedio", "Semanal", "ddlTipoCalculo", "Consumido")
+                Assert.Equal("1|15|Semanal|Consumido", DB.ObtienePrimerDato("Select Concat(IDCompania, '|', DiasCalculo, '|', TipoPromedio, '|', TipoCalculo) From CalendarioCompra Where IDBodega = 8500 And IDDivisionProducto = 8512 And Dia = 'Martes'"))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "CalendarioCompra", "IDDivisionProducto", "8512", "CalendarioCompra_ABC.aspx?IDBodega=8500&amp;IDCompania=1&amp;IDDivisionProducto=8512&amp;Dia=Martes", "R5 Division 12",
+                    "Select Concat(DiasCalculo, '|', TipoPromedio) From CalendarioCompra Where IDBodega = 8500 And IDDivisionProducto = 8512", "20|Mensual",
+                    "txtDiasCalculo", "20", "ddlTipoPromedio", "Mensual")
+            End Sub)
+    End Sub
+    ' PAR-17: el mismo día de compra de la bodega, compañía y división lo rechaza la base de datos y
+    ' la página lo muestra.
+    <Fact>
+    Public Sub CalendarioCompraRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaCalendarioR5, CalendarioR5(),
+            Sub(DB)
+                CatalogosBodegaTests.RepetidoNoSeAgrega(Navegador.Firmado(UsuarioR5), DB, "CalendarioCompra_ABC.aspx?IDBodega=0&IDCompania=0&IDDivisionProducto=0&Dia=0",
+                    "Select Concat(Count(*), '|', Max(DiasCalculo)) From CalendarioCompra Where IDBodega = 8500 And IDDivisionProducto = 8501", "1|30",
+                    "txtIDBodega", "8500", "txtIDDivisionProducto", "8501", "ddlDia", "Lunes", "txtDiasCalculo", "10")
             End Sub)
     End Sub
 End Class

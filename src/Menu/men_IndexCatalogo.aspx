@@ -90,7 +90,7 @@
         <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinos por ruta</a></li>
         <li><a href="/LORSANIX/Catalogos/PeriodoCita.aspx">Periodos de cita</a></li>
         <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Fechas no laborables</a></li>
-        <li><a href="/LORSANIX/Catalogos/CalendarioCompra.aspx">Purchase calendar per warehouse, company and product division</a></li>
+        <li><a href="/LORSANIX/Catalogos/CalendarioCompra.aspx">Calendario de compras</a></li>
     </ul>
 </form>
 </body>
