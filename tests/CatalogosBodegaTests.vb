@@ -52,21 +52,6 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
-    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
-    ' showing Muestra, where the link's keys cannot be changed: Aceptar is disabled) and deletes the
-    ' row with Borrar, back to the list; Consulta then finds nothing.
-    Private Shared Sub BorraLiga(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
-                                 ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String)
-        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
-        Busca(N, Campo, Valor)
-        SigueLiga(N, Liga)
-        Assert.Contains(Muestra, N.Html)
-        Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
-        N.Clic(N.Nombre("cmdBorrar"))
-        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
-    End Sub
-
     ' Runs a test on its own rows and user: Limpia before and after, Alta before.
     Private Shared Sub ConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
         Dim DB As New DBNew_Class

@@ -107,7 +107,11 @@ Friend Module ListaYABC
     ' whose key is taken: the database refuses it, the page shows the error and no "Información
     ' agregada", and Consulta still reads Guardado.
     Public Sub RepetidoNoSeAgrega(ByVal Usuario As String, ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
-        Dim N As Navegador = Navegador.Firmado(Usuario)
+        RepetidoNoSeAgrega(Navegador.Firmado(Usuario), DB, Pagina, Consulta, Guardado, Campos)
+    End Sub
+
+    ' The same, in the browser N of a signed-in user (also for a row the page refuses for another reason).
+    Public Sub RepetidoNoSeAgrega(ByVal N As Navegador, ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
         N.Abre("/LORSANIX/Catalogos/" & Pagina)
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         LlenaYAcepta(N, Campos)
@@ -115,6 +119,21 @@ Friend Module ListaYABC
         Assert.Contains("showErrorScript('Error'", N.Html)
         Assert.DoesNotContain("Información agregada", N.Html)
         Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+    End Sub
+
+    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
+    ' showing Muestra, where the link's keys cannot be changed: Aceptar is disabled) and deletes the
+    ' row with Borrar, back to the list; Consulta then finds nothing.
+    Public Sub BorraLiga(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                 ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String)
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        Busca(N, Campo, Valor)
+        SigueLiga(N, Liga)
+        Assert.Contains(Muestra, N.Html)
+        Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
     End Sub
 
 End Module

@@ -83,14 +83,14 @@
         <li><a href="/LORSANIX/Catalogos/LineaTransporte.aspx">Carriers</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransporte.aspx">Transport types</a></li>
         <li><a href="/LORSANIX/Catalogos/UnidadTransporte.aspx">Transport units / vehicles</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Transport types allowed per dock</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Transport types allowed per yard bay</a></li>
-        <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Routes</a></li>
-        <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Route costs</a></li>
-        <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinations per route</a></li>
-        <li><a href="/LORSANIX/Catalogos/PeriodoCita.aspx">Appointment time periods</a></li>
-        <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Non-working days</a></li>
-        <li><a href="/LORSANIX/Catalogos/CalendarioCompra.aspx">Purchase calendar per warehouse, company and product division</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporteAnden.aspx">Tipos de transporte por andén</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoTransporteCajon.aspx">Tipos de transporte por cajón</a></li>
+        <li><a href="/LORSANIX/Catalogos/Ruta.aspx">Rutas</a></li>
+        <li><a href="/LORSANIX/Catalogos/CostoRuta.aspx">Costos de ruta</a></li>
+        <li><a href="/LORSANIX/Catalogos/RutaDestino.aspx">Destinos por ruta</a></li>
+        <li><a href="/LORSANIX/Catalogos/PeriodoCita.aspx">Periodos de cita</a></li>
+        <li><a href="/LORSANIX/Catalogos/FechaNoLaborable.aspx">Fechas no laborables</a></li>
+        <li><a href="/LORSANIX/Catalogos/CalendarioCompra.aspx">Calendario de compras</a></li>
     </ul>
 </form>
 </body>
