@@ -18,10 +18,10 @@
         <li><a href="/LORSANIX/Catalogos/ConfiguracionInventarioEtiq.aspx">Label used per warehouse, company and inventory type</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionProductoIngreso.aspx">Product receiving settings</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionReabasto.aspx">Replenishment settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtidoPC.aspx">Restocking settings per warehouse, company and product</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtido.aspx">Picking settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionAndenPatio.aspx">Dock and yard settings per warehouse, company and reception type</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionCita.aspx">Appointment settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtidoPC.aspx">Configuración de surtido por producto</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtido.aspx">Configuración de surtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionAndenPatio.aspx">Configuración de andenes y patios</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionCita.aspx">Configuración de citas</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacion.aspx">Put-away location rules</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx">Location label settings</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedor_ABC.aspx">Container settings per warehouse, company and container type</a></li>

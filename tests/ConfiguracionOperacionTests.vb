@@ -1,0 +1,170 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' CFG jobs of the operating rules (picking, docks and yard, appointments, locations, containers and
+' document fields), each from its line in the system menu, through its list and its _ABC page.
+Public Class ConfiguracionOperacionTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioR7 As String = "R7USR"
+
+    ' Warehouses 8701 to 8711 ("Bodega R7 01" to "11") of company 1, each with its link to it.
+    Private Shared Function BodegasR7() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8700 + i) & ", 'Bodega R7 " & i.ToString("00") & "', 'Bodega R7');" &
+                " Insert Into BodegaCompania (IDBodega, IDCompania) Values (" & (8700 + i) & ", 1);"
+        Next
+        Return Alta
+    End Function
+
+    ' Every row of the tag's warehouses (8700 to 8799) and products (R7...).
+    Private Shared ReadOnly LimpiaR7 As String = String.Join(";", Array.ConvertAll(New String() {"Bodega", "BodegaCompania", "ConfiguracionSurtidoPC",
+        "ConfiguracionSurtido", "ConfiguracionAndenPatio", "ConfiguracionCita", "ConfiguracionUbicacion", "ConfiguracionUbicacionEtiq",
+        "ConfiguracionContenedor", "ConfiguracionContenedorUbica", "ConfiguracionDocumentoIngreso", "ConfiguracionDocumentoSalida"},
+        Function(Tabla) "Delete From " & Tabla & " Where IDBodega Between 8700 And 8799")) & "; Delete From Producto Where IDProducto Like 'R7%'"
+
+    ' Runs a test signed in as R7USR on the tag's rows: Limpia before and after, Alta before.
+    Private Shared Sub ConDatos(ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(LimpiaR7)
+        DatosPrueba.CreaUsuario(UsuarioR7)
+        Try
+            If Alta <> "" Then DB.EjecutaQuery(Alta)
+            Prueba(DB, Navegador.Firmado(UsuarioR7))
+        Finally
+            DatosPrueba.BorraUsuario(UsuarioR7)
+            DB.EjecutaQuery(LimpiaR7)
+        End Try
+    End Sub
+
+    ' Opens the system menu and follows the line whose text is Texto, as the user clicks it, to the
+    ' list page Lista.
+    Private Shared Sub DesdeElMenu(ByVal N As Navegador, ByVal Texto As String, ByVal Lista As String)
+        N.Abre("/LORSANIX/Menu/men_IndexSistema.aspx")
+        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Liga.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+    End Sub
+
+    ' Follows the page's link whose address holds Destino.
+    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
+        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Clicks the button whose onclick goes to another page (cmdAlta: the _ABC page in add mode).
+    Private Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
+        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
+        Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
+        Assert.True(Destino.Success, N.Texto)
+        N.Abre(Destino.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
+    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
+        Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Evento(Liga.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Searches the list by the field Campo of "Buscar por".
+    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
+        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
+    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
+    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+        Busca(N, Campo, Valor)
+        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
+        ClicEnGrid(N, Columna)
+        ClicEnGrid(N, Columna)
+        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Contains(Prefijo & "10", N.Texto)
+        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        ClicEnGrid(N, "2")
+        Assert.Contains(Prefijo & "11", N.Texto)
+        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+    End Sub
+
+    ' One row a warehouse 8701 to 8711 of the table: Columnas and the values Valores after the
+    ' warehouse and company 1.
+    Private Shared Function UnaPorBodega(ByVal Tabla As String, ByVal Columnas As String, ByVal Valores As String) As String
+        Dim Alta As String = BodegasR7()
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into " & Tabla & " (IDBodega, IDCompania, " & Columnas & ") Values (" & (8700 + i) & ", 1, " & Valores & ");"
+        Next
+        Return Alta
+    End Function
+
+    ' CFG-11: from the menu, the restocking settings per product list searches the products of the
+    ' user's warehouse 8701 by name, sorts by product both ways and pages by ten.
+    <Fact>
+    Public Sub SurtidoPorProductoListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = BodegasR7()
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R7P" & i.ToString("00") & "', 'Producto R7 " & i.ToString("00") & "');" &
+                " Insert Into ConfiguracionSurtidoPC (IDBodega, IDCompania, IDProducto) Values (8701, 1, 'R7P" & i.ToString("00") & "');"
+        Next
+        ConDatos(Alta,
+            Sub(DB, N)
+                DB.EjecutaQuery("Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('R7USR', 8701, 1, 'NO')")
+                DesdeElMenu(N, "Configuración de surtido por producto", "ConfiguracionSurtidoPC")
+                BuscaOrdenaYPagina(N, "Producto", "Producto R7", "IDProducto", "Producto R7 ")
+            End Sub)
+    End Sub
+
+    ' CFG-11: the list shows only the warehouses the user is given: without warehouse 8701 its
+    ' product settings are not listed.
+    <Fact>
+    Public Sub SurtidoPorProductoSoloDeLasBodegasDelUsuario()
+        If EnOtroDominio() Then Return
+        ConDatos(BodegasR7() & " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R7P01', 'Producto R7 01');" &
+                 " Insert Into ConfiguracionSurtidoPC (IDBodega, IDCompania, IDProducto) Values (8701, 1, 'R7P01')",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionSurtidoPC.aspx")
+                Busca(N, "IDProducto", "R7P")
+                Assert.DoesNotContain("Producto R7 01", N.Texto)
+            End Sub)
+    End Sub
+
+    ' CFG-12, CFG-13, CFG-14: from the menu, the picking, dock and yard, and appointment settings
+    ' lists (one row a warehouse 8701 to 8711) search the warehouses "Bodega R7", sort by warehouse
+    ' both ways and page by ten.
+    <Fact>
+    Public Sub ListasPorBodegaBuscanOrdenanYPaginan()
+        If EnOtroDominio() Then Return
+        For Each Caso As String() In {New String() {"Configuración de surtido", "ConfiguracionSurtido", "IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque", "1, 'A', 2, 1, 1"},
+                                      New String() {"Configuración de andenes y patios", "ConfiguracionAndenPatio", "IDTipoRecepcion, AsignaAndenEnIngreso", "1, 'SI'"},
+                                      New String() {"Configuración de citas", "ConfiguracionCita", "IDTipoRecepcion, IDUnidadTiempo, TiempoTolerancia", "1, 1, 15"}}
+            ConDatos(UnaPorBodega(Caso(1), Caso(2), Caso(3)),
+                Sub(DB, N)
+                    DesdeElMenu(N, Caso(0), Caso(1))
+                    BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ")
+                End Sub)
+        Next
+    End Sub
+
+    ' CFG-12 to CFG-14: a setting whose warehouse is not linked to the company is not listed.
+    <Fact>
+    Public Sub ConfiguracionSinBodegaCompaniaNoSeLista()
+        If EnOtroDominio() Then Return
+        ConDatos(UnaPorBodega("ConfiguracionCita", "IDTipoRecepcion, IDUnidadTiempo", "1, 1") & " Delete From BodegaCompania Where IDBodega = 8701",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionCita.aspx")
+                Busca(N, "Bodega", "Bodega R7")
+                Assert.Contains("Registros: 10", N.Texto)
+                Assert.DoesNotContain("Bodega R7 01", N.Texto)
+            End Sub)
+    End Sub
+End Class
