@@ -1,0 +1,39 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ConfiguracionCita" %>
+<html>
+<head><title>Configuración de citas</title></head>
+<body>
+<form id="Form1" runat="server">
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Alta" id="cmdAlta" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexSistema.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:BoundColumn DataField="IDBodega" HeaderText="IDBodega" SortExpression="IDBodega" />
+            <asp:BoundColumn DataField="NombreBodega" HeaderText="NombreBodega" />
+            <asp:BoundColumn DataField="IDCompania" HeaderText="IDCompania" SortExpression="IDCompania" />
+            <asp:BoundColumn DataField="NombreCompania" HeaderText="NombreCompania" />
+            <asp:BoundColumn DataField="IDTipoRecepcion" HeaderText="IDTipoRecepcion" SortExpression="IDTipoRecepcion" />
+            <asp:BoundColumn DataField="NombreTipoRecepcion" HeaderText="NombreTipoRecepcion" />
+            <asp:BoundColumn DataField="IDUnidadTiempo" HeaderText="IDUnidadTiempo" SortExpression="IDUnidadTiempo" />
+            <asp:BoundColumn DataField="NombreUnidadTiempo" HeaderText="NombreUnidadTiempo" />
+            <asp:BoundColumn DataField="TiempoTolerancia" HeaderText="TiempoTolerancia" />
+            <asp:BoundColumn DataField="TiempoCancelacion" HeaderText="TiempoCancelacion" />
+            <asp:BoundColumn DataField="AsignaAnden" HeaderText="AsignaAnden" />
+            <asp:BoundColumn DataField="AsociaDoctoIngreso" HeaderText="AsociaDoctoIngreso" />
+            <asp:BoundColumn DataField="AsociaDoctoSalida" HeaderText="AsociaDoctoSalida" />
+            <asp:BoundColumn DataField="AsociaEmbarque" HeaderText="AsociaEmbarque" />
+            <asp:BoundColumn DataField="IngresoIncumplida" HeaderText="IngresoIncumplida" />
+            <asp:BoundColumn DataField="ModificaIncumplida" HeaderText="ModificaIncumplida" />
+            <asp:BoundColumn DataField="EliminaIncumplida" HeaderText="EliminaIncumplida" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexSistema.aspx'" />
+</form>
+</body>
+</html>

@@ -1,0 +1,36 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ConfiguracionSurtido" %>
+<html>
+<head><title>Configuración de surtido</title></head>
+<body>
+<form id="Form1" runat="server">
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Alta" id="cmdAlta" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexSistema.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:BoundColumn DataField="IDBodega" HeaderText="IDBodega" SortExpression="IDBodega" />
+            <asp:BoundColumn DataField="NombreBodega" HeaderText="NombreBodega" />
+            <asp:BoundColumn DataField="IDCompania" HeaderText="IDCompania" SortExpression="IDCompania" />
+            <asp:BoundColumn DataField="NombreCompania" HeaderText="NombreCompania" />
+            <asp:BoundColumn DataField="IDTipoSalida" HeaderText="IDTipoSalida" SortExpression="IDTipoSalida" />
+            <asp:BoundColumn DataField="NombreTipoSalida" HeaderText="NombreTipoSalida" />
+            <asp:BoundColumn DataField="IDEstadoCalidad" HeaderText="IDEstadoCalidad" SortExpression="IDEstadoCalidad" />
+            <asp:BoundColumn DataField="NombreEstadoCalidad" HeaderText="NombreEstadoCalidad" />
+            <asp:BoundColumn DataField="IDTipoSurtido" HeaderText="IDTipoSurtido" />
+            <asp:BoundColumn DataField="NombreTipoSurtido" HeaderText="NombreTipoSurtido" />
+            <asp:BoundColumn DataField="IDEtiqueta" HeaderText="IDEtiqueta" />
+            <asp:BoundColumn DataField="NombreEtiqueta" HeaderText="NombreEtiqueta" />
+            <asp:BoundColumn DataField="IDTipoEmbarque" HeaderText="IDTipoEmbarque" />
+            <asp:BoundColumn DataField="NombreTipoEmbarque" HeaderText="NombreTipoEmbarque" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexSistema.aspx'" />
+</form>
+</body>
+</html>
