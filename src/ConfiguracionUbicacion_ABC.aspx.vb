@@ -29,8 +29,9 @@ Public Class ConfiguracionUbicacion_ABC
 
 #End Region
     ''' <summary>
-    ''' Deletes the rule named by the query-string keys, never by the text boxes. CLng and CInt
-    ''' throw on non-numeric values, so each numeric key must be a whole number.
+    ''' Deletes the rule named by the query-string keys and the range type it shows (the eighth key
+    ''' of the rule). CLng and CInt throw on non-numeric values, so each numeric key must be a whole
+    ''' number.
     ''' </summary>
     Private Sub Elimina()
         Dim _ConfiguracionUbicacion As New ConfiguracionUbicacion_Class
@@ -43,6 +44,7 @@ Public Class ConfiguracionUbicacion_ABC
         ' the query string must carry it in its stored case.
         _ConfiguracionUbicacion.IDEstadoCalidad = Trim(Request.QueryString.Get("IDEstadoCalidad"))
         _ConfiguracionUbicacion.IDUsoUbicacion = CInt(Request.QueryString.Get("IDUsoUbicacion"))
+        _ConfiguracionUbicacion.IDTipoRangoUbicacion = CInt(txtIDTipoRangoUbicacion.Text)
         _ConfiguracionUbicacion.Elimina()
         If _ConfiguracionUbicacion.Err Then
             Common_Class.DisplayError(Me, (_ConfiguracionUbicacion.ErrorStr),)

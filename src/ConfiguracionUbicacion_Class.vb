@@ -178,19 +178,23 @@ Public Class ConfiguracionUbicacion_Class
 
     'Arma la clausula ORDER BY delimitando el campo como identificador y limitando la direccion a ASC o DESC
     Private Function _Ordenamiento() As String
-        ' Each dotted part is bracketed and any ] inside it is doubled. For example,
-        ' "CU.Prioridad" becomes "[CU].[Prioridad]", so the sort field can never close the
-        ' identifier and add SQL.
-        Dim Partes() As String = CStr(CampoOrdena).Split("."c)
-        For i As Integer = 0 To Partes.Length - 1
-            Partes(i) = "[" & Replace(Trim(Partes(i)), "]", "]]") & "]"
+        ' Each dotted part of each field of the comma list is bracketed and any ] inside it is
+        ' doubled. For example, "CU.Prioridad, CU.IDBodega" becomes "[CU].[Prioridad], [CU].[IDBodega]",
+        ' so the sort field can never close the identifier and add SQL.
+        Dim Campos() As String = CStr(CampoOrdena).Split(","c)
+        For c As Integer = 0 To Campos.Length - 1
+            Dim Partes() As String = Campos(c).Split("."c)
+            For i As Integer = 0 To Partes.Length - 1
+                Partes(i) = "[" & Replace(Trim(Partes(i)), "]", "]]") & "]"
+            Next
+            Campos(c) = String.Join(".", Partes)
         Next
         ' Any TipoOrdena other than DESC (trimmed, any case) sorts ascending.
         Dim Direccion As String = "ASC"
         If String.Equals(Trim(CStr(TipoOrdena)), "DESC", StringComparison.OrdinalIgnoreCase) Then
             Direccion = "DESC"
         End If
-        Return " ORDER BY " & String.Join(".", Partes) & " " & Direccion
+        Return " ORDER BY " & String.Join(", ", Campos) & " " & Direccion
     End Function
 
     Private Sub _Agrega()

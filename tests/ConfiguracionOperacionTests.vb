@@ -96,6 +96,41 @@ Public Class ConfiguracionOperacionTests
         Assert.DoesNotContain(Prefijo & "10", N.Texto)
     End Sub
 
+    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
+    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' On the list Lista, Alta opens the _ABC page Abc in add mode, where the fields Alta are added
+    ' (Consulta then reads Agregado); from the list searched by Campo = Valor the row's link to Liga
+    ' opens it, Cambios are saved (back to the list, Consulta reads Guardado) and, opened again,
+    ' Borrar deletes it (Consulta then finds nothing).
+    Private Shared Sub AltaCambioYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Abc As String,
+                                        ByVal Alta As String(), ByVal Consulta As String, ByVal Agregado As String,
+                                        ByVal Campo As String, ByVal Valor As String, ByVal Liga As String,
+                                        ByVal Cambios As String(), ByVal Guardado As String)
+        SigueBoton(N, "cmdAlta")
+        Assert.Equal("Catalogos/" & Abc, N.Pagina)
+        LlenaYAcepta(N, Alta)
+        Assert.Contains("Información agregada", N.Html)
+        Assert.Equal(Agregado, DB.ObtienePrimerDato(Consulta))
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        Busca(N, Campo, Valor)
+        SigueLiga(N, Liga)
+        LlenaYAcepta(N, Cambios)
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+        Busca(N, Campo, Valor)
+        SigueLiga(N, Liga)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+    End Sub
+
     ' One row a warehouse 8701 to 8711 of the table: Columnas and the values Valores after the
     ' warehouse and company 1.
     Private Shared Function UnaPorBodega(ByVal Tabla As String, ByVal Columnas As String, ByVal Valores As String) As String
@@ -167,4 +202,45 @@ Public Class ConfiguracionOperacionTests
                 Assert.DoesNotContain("Bodega R7 01", N.Texto)
             End Sub)
     End Sub
+    ' CFG-15: from the menu, the put-away location rules list searches the warehouses "Bodega R7",
+    ' sorts by warehouse both ways and pages by ten; a rule is added, viewed, edited and deleted
+    ' through ConfiguracionUbicacion_ABC.
+    <Fact>
+    Public Sub UbicacionListaAltaDetalleCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UnaPorBodega("ConfiguracionUbicacion", ColumnasUbicacion, "1, 1, 1, 'A', 1, 1, 1"),
+            Sub(DB, N)
+                DesdeElMenu(N, "Configuración de ubicación", "ConfiguracionUbicacion")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ")
+                DB.EjecutaQuery("Delete From ConfiguracionUbicacion Where IDBodega = 8702")
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacion.aspx")
+                AltaCambioYBorra(DB, N, "ConfiguracionUbicacion", "ConfiguracionUbicacion_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&IDTipoContenedor=0&IDEstadoArmado=0&IDEstadoCalidad=0&IDUsoUbicacion=0",
+                    AltaUbicacion, "Select Concat(IDTipoRangoUbicacion, '|', Prioridad) From ConfiguracionUbicacion Where IDBodega = 8702 And IDEstadoCalidad = 'Q'", "2|5",
+                    "IDBodega", "8702", "IDUsoUbicacion=3", {"txtPrioridad", "7"}, "2|7")
+
+                Busca(N, "IDBodega", "8701")
+                SigueLiga(N, "&amp;Detalle=SI")
+                Assert.Contains("Bodega R7 01", N.Html)
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+                Assert.DoesNotContain("id=""cmdBorrar""", N.Html)
+            End Sub)
+    End Sub
+
+    ' CFG-15: a rule whose keys are already set is not added twice: the page shows the database's
+    ' refusal and the rule keeps its priority.
+    <Fact>
+    Public Sub UbicacionDuplicadaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(BodegasR7() & " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, " & ColumnasUbicacion & ") Values (8702, 1, 2, 1, 1, 'Q', 3, 2, 1)",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacion_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&IDTipoContenedor=0&IDEstadoArmado=0&IDEstadoCalidad=0&IDUsoUbicacion=0")
+                LlenaYAcepta(N, AltaUbicacion)
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Prioridad From ConfiguracionUbicacion Where IDBodega = 8702"))
+            End Sub)
+    End Sub
+
+    Private Const ColumnasUbicacion As String = "IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad"
+    Private Shared ReadOnly AltaUbicacion As String() = {"txtIDBodega", "8702", "txtIDTipoIngreso", "2", "txtIDTipoContenedor", "1", "txtIDEstadoArmado", "1",
+        "txtIDEstadoCalidad", "q", "txtIDUsoUbicacion", "3", "txtIDTipoRangoUbicacion", "2", "txtPrioridad", "5"}
 End Class
