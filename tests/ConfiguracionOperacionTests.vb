@@ -8,21 +8,23 @@ Public Class ConfiguracionOperacionTests
 
     Private Const UsuarioR7 As String = "R7USR"
 
-    ' Warehouses 8701 to 8711 ("Bodega R7 01" to "11") of company 1, each with its link to it.
-    Private Shared Function BodegasR7() As String
+    ' Warehouses 8701 to 8711, or to 8700 + Cuantas, ("Bodega R7 01" to "11") of company 1, each
+    ' with its link to it.
+    Private Shared Function BodegasR7(Optional ByVal Cuantas As Integer = 11) As String
         Dim Alta As String = ""
-        For i As Integer = 1 To 11
+        For i As Integer = 1 To Cuantas
             Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8700 + i) & ", 'Bodega R7 " & i.ToString("00") & "', 'Bodega R7');" &
                 " Insert Into BodegaCompania (IDBodega, IDCompania) Values (" & (8700 + i) & ", 1);"
         Next
         Return Alta
     End Function
 
-    ' Every row of the tag's warehouses (8700 to 8799) and products (R7...).
+    ' Every row of the tag's warehouses (8700 to 8799), products (R7...) and labels (8700 to 8799).
     Private Shared ReadOnly LimpiaR7 As String = String.Join(";", Array.ConvertAll(New String() {"Bodega", "BodegaCompania", "ConfiguracionSurtidoPC",
         "ConfiguracionSurtido", "ConfiguracionAndenPatio", "ConfiguracionCita", "ConfiguracionUbicacion", "ConfiguracionUbicacionEtiq",
         "ConfiguracionContenedor", "ConfiguracionContenedorUbica", "ConfiguracionDocumentoIngreso", "ConfiguracionDocumentoSalida"},
-        Function(Tabla) "Delete From " & Tabla & " Where IDBodega Between 8700 And 8799")) & "; Delete From Producto Where IDProducto Like 'R7%'"
+        Function(Tabla) "Delete From " & Tabla & " Where IDBodega Between 8700 And 8799")) &
+        "; Delete From Producto Where IDProducto Like 'R7%'; Delete From Etiqueta Where IDEtiqueta Between 8700 And 8799"
 
     ' Runs a test signed in as R7USR on the tag's rows: Limpia before and after, Alta before.
     Private Shared Sub ConDatos(ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
@@ -80,20 +82,23 @@ Public Class ConfiguracionOperacionTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
-    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
-    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+    ' Searches the list so that it shows the rows named Prefijo & "01" to Filas (eleven unless told),
+    ' sorts them by Columna twice (descending), then turns on "Paginación" (Filas - 1 a page) and
+    ' goes to page 2.
+    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String,
+                                          Optional ByVal Filas As Integer = 11)
+        Dim Ultima As String = Prefijo & Filas.ToString("00"), Penultima As String = Prefijo & (Filas - 1).ToString("00")
         Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
+        Assert.True(N.Texto.Contains("Registros: " & Filas), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
         ClicEnGrid(N, Columna)
         ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Prefijo & "10", N.Texto)
-        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        Assert.Contains(Penultima, N.Texto)
+        Assert.DoesNotContain(Ultima, N.Texto)
         ClicEnGrid(N, "2")
-        Assert.Contains(Prefijo & "11", N.Texto)
-        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+        Assert.Contains(Ultima, N.Texto)
+        Assert.DoesNotContain(Penultima, N.Texto)
     End Sub
 
     ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
@@ -237,6 +242,42 @@ Public Class ConfiguracionOperacionTests
                 LlenaYAcepta(N, AltaUbicacion)
                 Assert.DoesNotContain("Información agregada", N.Html)
                 Assert.Equal("1", DB.ObtienePrimerDato("Select Prioridad From ConfiguracionUbicacion Where IDBodega = 8702"))
+            End Sub)
+    End Sub
+
+    ' CFG-16: from the menu, the location label settings list searches the warehouses "Bodega R7",
+    ' sorts by warehouse both ways and pages by twenty; a setting is added, edited (its label) and
+    ' deleted through ConfiguracionUbicacionEtiq_ABC.
+    <Fact>
+    Public Sub UbicacionEtiqListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = BodegasR7(21) & " Insert Into Etiqueta (IDEtiqueta, Nombre) Values (8700, 'Etiqueta R7');"
+        For i As Integer = 1 To 21
+            Alta &= " Insert Into ConfiguracionUbicacionEtiq (IDBodega, IDUsoUbicacion, IDTipoUbicacion, IDEtiqueta) Values (" & (8700 + i) & ", 1, 1, 1);"
+        Next
+        ConDatos(Alta,
+            Sub(DB, N)
+                DesdeElMenu(N, "Configuración de etiquetas de ubicación", "ConfiguracionUbicacionEtiq")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ", 21)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx")
+                AltaCambioYBorra(DB, N, "ConfiguracionUbicacionEtiq", "ConfiguracionUbicacionEtiq_ABC.aspx?IDBodega=0&IDUsoUbicacion=0&IDTipoUbicacion=0",
+                    {"txtIDBodega", "8702", "txtIDUsoUbicacion", "3", "txtIDTipoUbicacion", "2", "txtIDEtiqueta", "1"},
+                    "Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702 And IDUsoUbicacion = 3 And IDTipoUbicacion = 2", "1",
+                    "IDBodega", "8702", "IDUsoUbicacion=3&amp;IDTipoUbicacion=2", {"txtIDEtiqueta", "8700"}, "8700")
+            End Sub)
+    End Sub
+
+    ' CFG-16: a second label setting for the same warehouse, location use and type is refused and
+    ' the first keeps its label.
+    <Fact>
+    Public Sub UbicacionEtiqDuplicadaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(BodegasR7() & " Insert Into ConfiguracionUbicacionEtiq (IDBodega, IDUsoUbicacion, IDTipoUbicacion, IDEtiqueta) Values (8702, 1, 1, 1)",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq_ABC.aspx?IDBodega=0&IDUsoUbicacion=0&IDTipoUbicacion=0")
+                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDEtiqueta", "8700"})
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702"))
             End Sub)
     End Sub
 

@@ -23,7 +23,7 @@
         <li><a href="/LORSANIX/Catalogos/ConfiguracionAndenPatio.aspx">Configuración de andenes y patios</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionCita.aspx">Configuración de citas</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacion.aspx">Configuración de ubicación</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx">Location label settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx">Configuración de etiquetas de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedor_ABC.aspx">Container settings per warehouse, company and container type</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx">Container type to location use rules</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx">Inbound document field settings per warehouse, company, receipt type</a></li>
