@@ -281,6 +281,43 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
+    ' CFG-18: from the menu, the container type to location use rules list searches the warehouses
+    ' "Bodega R7", sorts by warehouse both ways and pages by ten; a rule is added, viewed, edited
+    ' and deleted through ConfiguracionContenedorUbicaUbica_ABC.
+    <Fact>
+    Public Sub ContenedorUbicaListaAltaDetalleCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UnaPorBodega("ConfiguracionContenedorUbica", "IDTipoContenedor, IDUsoUbicacion, Prioridad", "1, 1, 1"),
+            Sub(DB, N)
+                DesdeElMenu(N, "Configuración de contenedor por uso de ubicación", "ConfiguracionContenedorUbica")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ")
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx")
+                AltaCambioYBorra(DB, N, "ConfiguracionContenedorUbica", "ConfiguracionContenedorUbicaUbica_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0&IDUsoUbicacion=0",
+                    {"txtIDBodega", "8702", "txtIDTipoContenedor", "1", "txtIDUsoUbicacion", "3", "txtPrioridad", "4"},
+                    "Select Prioridad From ConfiguracionContenedorUbica Where IDBodega = 8702 And IDUsoUbicacion = 3", "4",
+                    "IDBodega", "8702", "IDUsoUbicacion=3", {"txtPrioridad", "6"}, "6")
+
+                Busca(N, "IDBodega", "8701")
+                SigueLiga(N, "&amp;Detalle=SI")
+                Assert.Contains("Bodega R7 01", N.Html)
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+            End Sub)
+    End Sub
+
+    ' CFG-18: a second rule for the same warehouse, company, container type and location use is
+    ' refused and the first keeps its priority.
+    <Fact>
+    Public Sub ContenedorUbicaDuplicadaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(BodegasR7() & " Insert Into ConfiguracionContenedorUbica (IDBodega, IDCompania, IDTipoContenedor, IDUsoUbicacion, Prioridad) Values (8702, 1, 1, 3, 1)",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionContenedorUbicaUbica_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0&IDUsoUbicacion=0")
+                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDTipoContenedor", "1", "txtIDUsoUbicacion", "3", "txtPrioridad", "9"})
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Prioridad From ConfiguracionContenedorUbica Where IDBodega = 8702"))
+            End Sub)
+    End Sub
+
     Private Const ColumnasUbicacion As String = "IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad"
     Private Shared ReadOnly AltaUbicacion As String() = {"txtIDBodega", "8702", "txtIDTipoIngreso", "2", "txtIDTipoContenedor", "1", "txtIDEstadoArmado", "1",
         "txtIDEstadoCalidad", "q", "txtIDUsoUbicacion", "3", "txtIDTipoRangoUbicacion", "2", "txtPrioridad", "5"}

@@ -25,7 +25,7 @@
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacion.aspx">Configuración de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx">Configuración de etiquetas de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedor_ABC.aspx">Container settings per warehouse, company and container type</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx">Container type to location use rules</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx">Configuración de contenedor por uso de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx">Inbound document field settings per warehouse, company, receipt type</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoSalida.aspx">Outbound document field settings</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoEmbarque.aspx">Shipment document field settings</a></li>
