@@ -101,10 +101,12 @@ Public Class ConfiguracionOperacionTests
         Assert.DoesNotContain(Penultima, N.Texto)
     End Sub
 
-    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
+    ' Fills the fields Campos (id, value, ...) and clicks Aceptar; a field whose id starts with "!"
+    ' posts back once filled, as its change does (AutoPostBack).
     Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
         For i As Integer = 0 To Campos.Length - 1 Step 2
-            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+            N.Llena(N.Nombre(Campos(i).TrimStart("!"c)), Campos(i + 1))
+            If Campos(i).StartsWith("!") Then N.Evento(N.Nombre(Campos(i).TrimStart("!"c)))
         Next
         N.Clic(N.Nombre("cmdAceptar"))
         Assert.Equal("", N.ErrorServidor)
@@ -134,6 +136,18 @@ Public Class ConfiguracionOperacionTests
         N.Clic(N.Nombre("cmdBorrar"))
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+    End Sub
+
+    ' On the tag's warehouses and the row Existente, the _ABC page Abc in add mode is given Campos
+    ' for the same key: the add is refused and Consulta still reads Antes.
+    Private Shared Sub AltaDuplicadaRechazada(ByVal Existente As String, ByVal Abc As String, ByVal Campos As String(), ByVal Consulta As String, ByVal Antes As String)
+        ConDatos(BodegasR7() & " " & Existente,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/" & Abc)
+                LlenaYAcepta(N, Campos)
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal(Antes, DB.ObtienePrimerDato(Consulta))
+            End Sub)
     End Sub
 
     ' One row a warehouse 8701 to 8711 of the table: Columnas and the values Valores after the
@@ -236,13 +250,10 @@ Public Class ConfiguracionOperacionTests
     <Fact>
     Public Sub UbicacionDuplicadaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(BodegasR7() & " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, " & ColumnasUbicacion & ") Values (8702, 1, 2, 1, 1, 'Q', 3, 2, 1)",
-            Sub(DB, N)
-                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacion_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&IDTipoContenedor=0&IDEstadoArmado=0&IDEstadoCalidad=0&IDUsoUbicacion=0")
-                LlenaYAcepta(N, AltaUbicacion)
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.Equal("1", DB.ObtienePrimerDato("Select Prioridad From ConfiguracionUbicacion Where IDBodega = 8702"))
-            End Sub)
+        AltaDuplicadaRechazada("Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, " & ColumnasUbicacion & ") Values (8702, 1, 2, 1, 1, 'Q', 3, 2, 1)",
+            "ConfiguracionUbicacion_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&IDTipoContenedor=0&IDEstadoArmado=0&IDEstadoCalidad=0&IDUsoUbicacion=0",
+            AltaUbicacion,
+            "Select Prioridad From ConfiguracionUbicacion Where IDBodega = 8702", "1")
     End Sub
 
     ' CFG-16: from the menu, the location label settings list searches the warehouses "Bodega R7",
@@ -272,13 +283,10 @@ Public Class ConfiguracionOperacionTests
     <Fact>
     Public Sub UbicacionEtiqDuplicadaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(BodegasR7() & " Insert Into ConfiguracionUbicacionEtiq (IDBodega, IDUsoUbicacion, IDTipoUbicacion, IDEtiqueta) Values (8702, 1, 1, 1)",
-            Sub(DB, N)
-                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq_ABC.aspx?IDBodega=0&IDUsoUbicacion=0&IDTipoUbicacion=0")
-                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDEtiqueta", "8700"})
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702"))
-            End Sub)
+        AltaDuplicadaRechazada("Insert Into ConfiguracionUbicacionEtiq (IDBodega, IDUsoUbicacion, IDTipoUbicacion, IDEtiqueta) Values (8702, 1, 1, 1)",
+            "ConfiguracionUbicacionEtiq_ABC.aspx?IDBodega=0&IDUsoUbicacion=0&IDTipoUbicacion=0",
+            {"txtIDBodega", "8702", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDEtiqueta", "8700"},
+            "Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702", "1")
     End Sub
 
     ' CFG-18: from the menu, the container type to location use rules list searches the warehouses
@@ -309,13 +317,39 @@ Public Class ConfiguracionOperacionTests
     <Fact>
     Public Sub ContenedorUbicaDuplicadaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(BodegasR7() & " Insert Into ConfiguracionContenedorUbica (IDBodega, IDCompania, IDTipoContenedor, IDUsoUbicacion, Prioridad) Values (8702, 1, 1, 3, 1)",
+        AltaDuplicadaRechazada("Insert Into ConfiguracionContenedorUbica (IDBodega, IDCompania, IDTipoContenedor, IDUsoUbicacion, Prioridad) Values (8702, 1, 1, 3, 1)",
+            "ConfiguracionContenedorUbicaUbica_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0&IDUsoUbicacion=0",
+            {"txtIDBodega", "8702", "txtIDTipoContenedor", "1", "txtIDUsoUbicacion", "3", "txtPrioridad", "9"},
+            "Select Prioridad From ConfiguracionContenedorUbica Where IDBodega = 8702", "1")
+    End Sub
+
+    ' CFG-20: from the menu, the outbound document field settings list searches the warehouses
+    ' "Bodega R7", sorts by warehouse both ways and pages by ten; a field setting (note 1 of the
+    ' document, with its default value) is added, edited and deleted through ConfiguracionDoctoSalida_ABC.
+    <Fact>
+    Public Sub DoctoSalidaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UnaPorBodega("ConfiguracionDocumentoSalida", "IDTipoSalida, Entidad, Campo, Visible, Editable, Modificable, Obligatorio", "1, 'DocumentoSalida', 'Nota1', 'SI', 'SI', 'SI', 'NO'"),
             Sub(DB, N)
-                N.Abre("/LORSANIX/Catalogos/ConfiguracionContenedorUbicaUbica_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0&IDUsoUbicacion=0")
-                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDTipoContenedor", "1", "txtIDUsoUbicacion", "3", "txtPrioridad", "9"})
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.Equal("1", DB.ObtienePrimerDato("Select Prioridad From ConfiguracionContenedorUbica Where IDBodega = 8702"))
+                DesdeElMenu(N, "Configuración de documento de salida", "ConfiguracionDoctoSalida")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ")
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionDoctoSalida.aspx")
+                AltaCambioYBorra(DB, N, "ConfiguracionDoctoSalida", "ConfiguracionDoctoSalida_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoSalida=0&Entidad=0&Campo=0",
+                    {"txtIDBodega", "8702", "txtIDTipoSalida", "2", "!ddlCampo", "Nota2", "txtCadena", "Nota R7", "ddlObligatorio", "SI"},
+                    "Select Concat(ValorDefault, '|', Obligatorio) From ConfiguracionDocumentoSalida Where IDBodega = 8702 And IDTipoSalida = 2 And Campo = 'Nota2'", "Nota R7|SI",
+                    "IDBodega", "8702", "Campo=Nota2", {"txtCadena", "Otra R7", "ddlObligatorio", "NO"}, "Otra R7|NO")
             End Sub)
+    End Sub
+
+    ' CFG-20: a second setting of the same document field for the warehouse and exit type is refused
+    ' and the first keeps its default value.
+    <Fact>
+    Public Sub DoctoSalidaDuplicadaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        AltaDuplicadaRechazada("Insert Into ConfiguracionDocumentoSalida (IDBodega, IDCompania, IDTipoSalida, Entidad, Campo, ValorDefault) Values (8702, 1, 2, 'DocumentoSalida', 'Nota2', 'Nota R7')",
+            "ConfiguracionDoctoSalida_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoSalida=0&Entidad=0&Campo=0",
+            {"txtIDBodega", "8702", "txtIDTipoSalida", "2", "!ddlCampo", "Nota2", "txtCadena", "Otra R7"},
+            "Select ValorDefault From ConfiguracionDocumentoSalida Where IDBodega = 8702", "Nota R7")
     End Sub
 
     Private Const ColumnasUbicacion As String = "IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad"
