@@ -289,6 +289,65 @@ Public Class ConfiguracionOperacionTests
             "Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702", "1")
     End Sub
 
+    ' CFG-17: from the menu, the container settings list (ConfiguracionContenedor.aspx, written
+    ' here) searches the warehouses "Bodega R7", sorts by warehouse both ways and pages by ten; a
+    ' setting is added, edited (its label) and deleted through ConfiguracionContenedor_ABC.
+    <Fact>
+    Public Sub ContenedorListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UnaPorBodega("ConfiguracionContenedor", "IDTipoContenedor, IDEtiqueta, MezclarOrigen", "1, 1, 'SI'") & " Insert Into Etiqueta (IDEtiqueta, Nombre) Values (8700, 'Etiqueta R7')",
+            Sub(DB, N)
+                DesdeElMenu(N, "Configuración de contenedores", "ConfiguracionContenedor")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ")
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionContenedor.aspx")
+                AltaCambioYBorra(DB, N, "ConfiguracionContenedor", "ConfiguracionContenedor_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0",
+                    {"txtIDBodega", "8702", "txtIDTipoContenedor", "-1", "txtIDEtiqueta", "1", "ddlMezclarDestino", "NO"},
+                    "Select Concat(IDEtiqueta, '|', MezclarOrigen, '|', MezclarDestino, '|', AsociaArmadoCompleto) From ConfiguracionContenedor Where IDBodega = 8702 And IDTipoContenedor = -1", "1|SI|NO|NO",
+                    "IDBodega", "8702", "IDTipoContenedor=-1", {"txtIDEtiqueta", "8700", "ddlAsociaArmadoCompleto", "SI"}, "8700|SI|NO|SI")
+            End Sub)
+    End Sub
+
+    ' CFG-17: a second setting for the same warehouse, company and container type is refused and
+    ' the first keeps its label.
+    <Fact>
+    Public Sub ContenedorDuplicadoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        AltaDuplicadaRechazada("Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta) Values (8702, 1, 1, 1)",
+            "ConfiguracionContenedor_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0",
+            {"txtIDBodega", "8702", "txtIDTipoContenedor", "1", "txtIDEtiqueta", "9"},
+            "Select IDEtiqueta From ConfiguracionContenedor Where IDBodega = 8702", "1")
+    End Sub
+
+    ' CFG-19: from the menu, the inbound document field settings list (ConfiguracionDoctoIngreso.aspx,
+    ' written here) searches the warehouses "Bodega R7", sorts by warehouse both ways and pages by
+    ' ten; a field setting (note 2 of the document, with its default value) is added, edited and
+    ' deleted through ConfiguracionDoctoIngreso_ABC.
+    <Fact>
+    Public Sub DoctoIngresoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UnaPorBodega("ConfiguracionDocumentoIngreso", "IDTipoIngreso, Entidad, Campo, Visible, Editable, Modificable, Obligatorio", "1, 'DocumentoIngreso', 'Nota1', 'SI', 'SI', 'SI', 'NO'"),
+            Sub(DB, N)
+                DesdeElMenu(N, "Configuración de documento de ingreso", "ConfiguracionDoctoIngreso")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R7", "IDBodega", "Bodega R7 ")
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionDoctoIngreso.aspx")
+                AltaCambioYBorra(DB, N, "ConfiguracionDoctoIngreso", "ConfiguracionDoctoIngreso_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&Entidad=0&Campo=0",
+                    {"txtIDBodega", "8702", "txtIDTipoIngreso", "2", "!ddlCampo", "Nota2", "txtCadena", "Nota R7", "ddlObligatorio", "SI"},
+                    "Select Concat(ValorDefault, '|', Obligatorio) From ConfiguracionDocumentoIngreso Where IDBodega = 8702 And IDTipoIngreso = 2 And Campo = 'Nota2'", "Nota R7|SI",
+                    "IDBodega", "8702", "Campo=Nota2", {"txtCadena", "Otra R7", "ddlObligatorio", "NO"}, "Otra R7|NO")
+            End Sub)
+    End Sub
+
+    ' CFG-19: a second setting of the same document field for the warehouse and receipt type is
+    ' refused and the first keeps its default value.
+    <Fact>
+    Public Sub DoctoIngresoDuplicadoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        AltaDuplicadaRechazada("Insert Into ConfiguracionDocumentoIngreso (IDBodega, IDCompania, IDTipoIngreso, Entidad, Campo, ValorDefault) Values (8702, 1, 2, 'DocumentoIngreso', 'Nota2', 'Nota R7')",
+            "ConfiguracionDoctoIngreso_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&Entidad=0&Campo=0",
+            {"txtIDBodega", "8702", "txtIDTipoIngreso", "2", "!ddlCampo", "Nota2", "txtCadena", "Otra R7"},
+            "Select ValorDefault From ConfiguracionDocumentoIngreso Where IDBodega = 8702", "Nota R7")
+    End Sub
+
     ' CFG-18: from the menu, the container type to location use rules list searches the warehouses
     ' "Bodega R7", sorts by warehouse both ways and pages by ten; a rule is added, viewed, edited
     ' and deleted through ConfiguracionContenedorUbicaUbica_ABC.

@@ -24,9 +24,9 @@
         <li><a href="/LORSANIX/Catalogos/ConfiguracionCita.aspx">Configuración de citas</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacion.aspx">Configuración de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx">Configuración de etiquetas de ubicación</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedor_ABC.aspx">Container settings per warehouse, company and container type</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedor.aspx">Configuración de contenedores</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx">Configuración de contenedor por uso de ubicación</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx">Inbound document field settings per warehouse, company, receipt type</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoIngreso.aspx">Configuración de documento de ingreso</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoSalida.aspx">Configuración de documento de salida</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoEmbarque.aspx">Shipment document field settings</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoCita.aspx">Appointment document field settings</a></li>
