@@ -45,57 +45,10 @@ Public Class CatalogosBodegaTests
         Return N
     End Function
 
-    ' Follows the page's link whose address holds Destino.
-    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
-        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
-        Assert.True(Liga.Success, N.Texto)
-        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Clicks the button whose onclick goes to another page (cmdAlta: the _ABC page in add mode).
-    Private Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
-        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
-        Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
-        Assert.True(Destino.Success, N.Texto)
-        N.Abre(Destino.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
-    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
-        Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
-        Assert.True(Liga.Success, N.Texto)
-        N.Evento(Liga.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
     ' The value the page shows in its text box Id.
     Private Shared Function ValorDe(ByVal N As Navegador, ByVal Id As String) As String
         Return Regex.Match(Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*>").Value, "value=""([^""]*)""").Groups(1).Value
     End Function
-
-    ' Searches the list by the field Campo of "Buscar por".
-    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
-    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
-    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
-        Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
-        ClicEnGrid(N, Columna)
-        ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
-        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Prefijo & "10", N.Texto)
-        Assert.DoesNotContain(Prefijo & "11", N.Texto)
-        ClicEnGrid(N, "2")
-        Assert.Contains(Prefijo & "11", N.Texto)
-        Assert.DoesNotContain(Prefijo & "10", N.Texto)
-    End Sub
 
     ' Locations 7501 to 7512 of warehouse 7500 (one aisle side of building 7500), all of dock use
     ' (3) but 7512, of general storage (1).
