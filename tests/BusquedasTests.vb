@@ -27,27 +27,27 @@ Public Class BusquedasTests
             Dim Llamador As String = "/LORSANIX/Catalogos/ubi_EtiquetaUbicacion.aspx"
             Dim N As Navegador = Navegador.Firmado()
             N.Abre(Llamador)
-            N.Abre(UrlDelBoton(N, "cmdBodega"))
+            N.Abre(N.Ventana("cmdBodega"))
             Assert.Contains("Selección de bodegas", N.Texto)
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3 Bodega").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"7301|Q3 Bodega Emergente"}, Filas(N))
+            N.Busca("Nombre", "Q3 Bodega")
+            Assert.Equal({"7301|Q3 Bodega Emergente"}, N.Selecciones())
 
             ' What the row hands back in txtIDBodega is what the caller names on applying its filter.
             N.Abre(Llamador)
             N.Llena(N.Nombre("txtIDBodega"), "7301").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Contains("value=""Q3 Bodega Emergente""", N.Html)
-            Dim Url As String = UrlDelBoton(N, "cmdNave")
+            Dim Url As String = N.Ventana("cmdNave")
             Assert.Contains("Entidad=Nave&IDBodega=7301", Url)
             N.Abre(Url)
             Assert.Contains("Selección de naves", N.Texto)
-            Assert.Equal(10, Filas(N).Count)
-            Assert.Equal("1|Q3 Nave 01", Filas(N)(0))
-            Enlace(N, ">")
-            Assert.Equal({"11|Q3 Nave 11", "12|Q3 Nave 12"}, Filas(N))
+            Assert.Equal(10, N.Selecciones().Count)
+            Assert.Equal("1|Q3 Nave 01", N.Selecciones()(0))
+            N.LigaDelGrid(">")
+            Assert.Equal({"11|Q3 Nave 11", "12|Q3 Nave 12"}, N.Selecciones())
             ' Sorting keeps the page: the second click on Nombre sorts descending, page 2 ends with 02 and 01.
-            Enlace(N, "Nombre")
-            Enlace(N, "Nombre")
-            Assert.Equal({"2|Q3 Nave 02", "1|Q3 Nave 01"}, Filas(N))
+            N.LigaDelGrid("Nombre")
+            N.LigaDelGrid("Nombre")
+            Assert.Equal({"2|Q3 Nave 02", "1|Q3 Nave 01"}, N.Selecciones())
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -63,10 +63,10 @@ Public Class BusquedasTests
         N.Abre("/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Nave")
         Assert.Contains("InvalidCastException", N.ErrorServidor)
         N.Abre("/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega")
-        Assert.NotEmpty(Filas(N))
-        N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3 Ninguna").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.NotEmpty(N.Selecciones())
+        N.Busca("Nombre", "Q3 Ninguna")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Empty(Filas(N))
+        Assert.Empty(N.Selecciones())
     End Sub
 
     ' COM-02: the documents-at-dock page opens the dock look-up on the trucks' (occupied) unloading
@@ -102,30 +102,30 @@ Public Class BusquedasTests
             Next
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Entradas/ent_DoctosEntEnAnden.aspx")
-            Dim Url As String = UrlDelBoton(N, "cmdAnden", "txtIDBodega", "1")
+            Dim Url As String = N.Ventana("cmdAnden", "txtIDBodega", "1")
             Assert.Equal("/LORSANIX/Catalogos/comm_AndenSP.aspx?BodegaID=1&EstadoAndenID=2&UsoAndenID=1", Url)
             N.Abre(Url)
-            Assert.Contains("7302|Q3 Anden Ocupado", Filas(N))
-            Assert.DoesNotContain("7301|Q3 Anden Libre", Filas(N))
+            Assert.Contains("7302|Q3 Anden Ocupado", N.Selecciones())
+            Assert.DoesNotContain("7301|Q3 Anden Libre", N.Selecciones())
             N.Llena(N.Nombre("rdblConsulta"), "1").Evento(N.Nombre("rdblConsulta") & "$0")
-            Assert.Contains("7301|Q3 Anden Libre", Filas(N))
-            Assert.DoesNotContain("7302|Q3 Anden Ocupado", Filas(N))
+            Assert.Contains("7301|Q3 Anden Libre", N.Selecciones())
+            Assert.DoesNotContain("7302|Q3 Anden Ocupado", N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_Anden.aspx?BodegaID=1&TipoTransporteID=1&UsoAndenID=1")
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"7301|Q3 Anden Libre"}, Filas(N))
+            N.Busca("Nombre", "Q3")
+            Assert.Equal({"7301|Q3 Anden Libre"}, N.Selecciones())
             N.Abre("/LORSANIX/Catalogos/comm_AndenSTT.aspx?BodegaID=1&EstadoAndenID=1&UsoAndenID=2")
-            Assert.Contains("7303|Q3 Anden Carga", Filas(N))
-            Assert.DoesNotContain("7301|Q3 Anden Libre", Filas(N))
+            Assert.Contains("7303|Q3 Anden Carga", N.Selecciones())
+            Assert.DoesNotContain("7301|Q3 Anden Libre", N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_Cajon.aspx?IDBodega=1")
-            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|1", Filas(N))
-            Enlace(N, ">")
-            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|11", Filas(N))
+            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|1", N.Selecciones())
+            N.LigaDelGrid(">")
+            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|11", N.Selecciones())
             ' The free bays for a transport type are those of the company linked to that type (1 to 10).
             N.Abre("/LORSANIX/Catalogos/comm_CajonCTT.aspx?IDBodega=1&IDTipoTransporte=1")
-            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|10", Filas(N))
-            Assert.DoesNotContain("7301|Q3 Patio|Q3P|Q3 Pasillo|1|11", Filas(N))
+            Assert.Contains("7301|Q3 Patio|Q3P|Q3 Pasillo|1|10", N.Selecciones())
+            Assert.DoesNotContain("7301|Q3 Patio|Q3P|Q3 Pasillo|1|11", N.Selecciones())
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -156,15 +156,15 @@ Public Class BusquedasTests
             Next
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx?IDBodega=1&IDTipoIngreso=1&IDOrigen=Q3")
-            Dim Url As String = UrlDelBoton(N, "cmdUbicacion")
+            Dim Url As String = N.Ventana("cmdUbicacion")
             Assert.Equal("/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=1&IDNave=&IDArea=&IDSector=&IDPasillo=&IDLado=", Url)
             N.Abre(Url)
             N.Llena(N.Nombre("ddlNave"), "7301").Evento(N.Nombre("ddlNave"))
             Assert.Contains("<option selected=""selected"" value=""Q3P"">", N.Html)
-            Assert.Equal(10, Filas(N).Count)
-            Assert.Equal("7301|7301|1|1|Q3P|1|1|2|10", Filas(N)(0))
-            Enlace(N, ">")
-            Assert.Equal({"7311|7301|1|1|Q3P|1|11|2|10"}, Filas(N))
+            Assert.Equal(10, N.Selecciones().Count)
+            Assert.Equal("7301|7301|1|1|Q3P|1|1|2|10", N.Selecciones()(0))
+            N.LigaDelGrid(">")
+            Assert.Equal({"7311|7301|1|1|Q3P|1|11|2|10"}, N.Selecciones())
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -194,34 +194,34 @@ Public Class BusquedasTests
             Next
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx")
-            Dim Calidad As String = UrlDelBoton(N, "cmdEdoCalidad")
-            N.Abre(UrlDelBoton(N, "cmdProducto"))
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3 Producto").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal(10, Filas(N).Count)
-            Assert.Equal("Q3P01|Q3 Producto 01", Filas(N)(0))
-            Enlace(N, ">")
-            Assert.Equal({"Q3P11|Q3 Producto 11"}, Filas(N))
-            Enlace(N, "Nombre")
-            Enlace(N, "Nombre")
-            Assert.Equal({"Q3P01|Q3 Producto 01"}, Filas(N))
+            Dim Calidad As String = N.Ventana("cmdEdoCalidad")
+            N.Abre(N.Ventana("cmdProducto"))
+            N.Busca("Nombre", "Q3 Producto")
+            Assert.Equal(10, N.Selecciones().Count)
+            Assert.Equal("Q3P01|Q3 Producto 01", N.Selecciones()(0))
+            N.LigaDelGrid(">")
+            Assert.Equal({"Q3P11|Q3 Producto 11"}, N.Selecciones())
+            N.LigaDelGrid("Nombre")
+            N.LigaDelGrid("Nombre")
+            Assert.Equal({"Q3P01|Q3 Producto 01"}, N.Selecciones())
 
             N.Abre(Calidad)
             ' The class's search reads no filter: the text typed leaves every state listed.
             N.Llena(N.Nombre("txtEstadoCalidad"), "Q").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Contains("Q|Cuarentena", Filas(N))
-            Assert.Contains("A|Aprobado", Filas(N))
+            Assert.Contains("Q|Cuarentena", N.Selecciones())
+            Assert.Contains("A|Aprobado", N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/Producto_ABC.aspx?IDCompania=0&IDProducto=0")
-            N.Abre(UrlDelBoton(N, "cmdUnidad"))
-            N.Llena(N.Nombre("ddlBusqueda"), "IDUnidadProducto").Llena(N.Nombre("txtBusqueda"), "Q3U").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"Q3U"}, Filas(N))
+            N.Abre(N.Ventana("cmdUnidad"))
+            N.Busca("IDUnidadProducto", "Q3U")
+            Assert.Equal({"Q3U"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_Armado.aspx?CompaniaID=1&CompaniaDesc=Compania%201&ProductoID=Q3P01&ProductoDesc=Q3%20Producto%2001")
             Assert.Contains("Q3 Producto 01", N.Texto)
-            Assert.Equal({"7302", "7301"}, Filas(N))
+            Assert.Equal({"7302", "7301"}, N.Selecciones())
             N.Abre("/LORSANIX/Catalogos/comm_Volumen.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "IDVolumen").Llena(N.Nombre("txtBusqueda"), "7301").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"7301|6"}, Filas(N))
+            N.Busca("IDVolumen", "7301")
+            Assert.Equal({"7301|6"}, N.Selecciones())
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -235,54 +235,12 @@ Public Class BusquedasTests
         Dim N As Navegador = Navegador.Firmado()
         N.Abre("/LORSANIX/Catalogos/comm_Anden.aspx?UsoAndenID=1")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Empty(Filas(N))
+        Assert.Empty(N.Selecciones())
         N.Abre("/LORSANIX/Catalogos/comm_Armado.aspx?ProductoID=Q3P01")
         Assert.Contains("InvalidCastException", N.ErrorServidor)
         N.Abre("/LORSANIX/Catalogos/comm_Producto.aspx")
-        N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q3 Ninguno").Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Busca("Nombre", "Q3 Ninguno")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Empty(Filas(N))
-    End Sub
-
-    ' The address a caller's button opens: the first argument of its window.open, with the values
-    ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
-    ' else those of the page shown.
-    Private Shared Function UrlDelBoton(ByVal N As Navegador, ByVal Boton As String, ByVal ParamArray Tecleado As String()) As String
-        Dim Etiqueta As Match = Regex.Match(N.Html, "<input\b[^>]*\bid=""" & Boton & """[^>]*>")
-        Assert.True(Etiqueta.Success, Boton & " no está en la página " & N.Estado & " " & Left(N.ErrorServidor & N.Html, 3000))
-        Dim Clic As String = HttpUtility.HtmlDecode(Regex.Match(Etiqueta.Value, "onclick=""([^""]*)""").Groups(1).Value)
-        Dim Argumento As String = Regex.Match(Clic, "window\.open\((.*?),\s*'[^']*',\s*'[^']*'\)").Groups(1).Value
-        Dim Url As String = ""
-        For Each Parte As Match In Regex.Matches(Argumento, "'([^']*)'|document\.Form1\.(\w+)\.value")
-            If Parte.Groups(1).Success Then
-                Url &= Parte.Groups(1).Value
-            ElseIf Array.IndexOf(Tecleado, Parte.Groups(2).Value) >= 0 Then
-                Url &= Tecleado(Array.IndexOf(Tecleado, Parte.Groups(2).Value) + 1)
-            Else
-                Dim Campo As Match = Regex.Match(N.Html, "<input\b[^>]*\bname=""" & Parte.Groups(2).Value & """[^>]*>")
-                Url &= HttpUtility.HtmlDecode(Regex.Match(Campo.Value, "value=""([^""]*)""").Groups(1).Value)
-            End If
-        Next
-        Return Url
-    End Function
-
-    ' The rows the pop-up offers, as "<id>|<nombre>" from each row's Selecciona call.
-    Private Shared Function Filas(ByVal N As Navegador) As List(Of String)
-        Dim Lista As New List(Of String)
-        For Each M As Match In Regex.Matches(HttpUtility.HtmlDecode(N.Html), "return Selecciona\(((?:""(?:[^""\\]|\\.)*""(?:,\s*)?)+)\)")
-            Dim Valores As New List(Of String)
-            For Each V As Match In Regex.Matches(M.Groups(1).Value, """((?:[^""\\]|\\.)*)""")
-                Valores.Add(Regex.Unescape(V.Groups(1).Value))
-            Next
-            Lista.Add(String.Join("|", Valores))
-        Next
-        Return Lista
-    End Function
-
-    ' Follows a grid link that posts back (a header to sort by, a page number).
-    Private Shared Sub Enlace(ByVal N As Navegador, ByVal Texto As String)
-        Dim M As Match = Regex.Match(HttpUtility.HtmlDecode(N.Html), "__doPostBack\('([^']*)','([^']*)'\)""[^>]*>" & Regex.Escape(Texto) & "</a>")
-        Assert.True(M.Success, "No hay enlace " & Texto)
-        N.Evento(M.Groups(1).Value, M.Groups(2).Value)
+        Assert.Empty(N.Selecciones())
     End Sub
 End Class

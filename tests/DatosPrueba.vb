@@ -55,6 +55,42 @@ Friend Module DatosPrueba
         Next
     End Sub
 
+    ' Clears a test's rows (Limpia) and its user IDUsuario, then writes the user (CreaUsuario) and the
+    ' rows (Datos).
+    Public Sub Prepara(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String)
+        Quita(IDUsuario, Limpia)
+        CreaUsuario(IDUsuario)
+        If Datos <> "" Then Call New LORSANIX.DBNew_Class().EjecutaQuery(Datos)
+    End Sub
+
+    ' Removes a test's user IDUsuario (BorraUsuario) and its rows (Limpia).
+    Public Sub Quita(ByVal IDUsuario As String, ByVal Limpia As String)
+        BorraUsuario(IDUsuario)
+        If Limpia <> "" Then Call New LORSANIX.DBNew_Class().EjecutaQuery(Limpia)
+    End Sub
+
+    ' Runs Prueba as a test of its own: its user IDUsuario and its rows (Datos) written after Limpia
+    ' (Prepara), both removed again (Quita) however it ends.
+    Public Sub Corre(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+        Try
+            Prepara(IDUsuario, Limpia, Datos)
+            Prueba(New LORSANIX.DBNew_Class)
+        Finally
+            Quita(IDUsuario, Limpia)
+        End Try
+    End Sub
+
+    ' The inserts of rows Primero to Ultimo of Tabla (its columns Campos), each row's values written by
+    ' Fila from its number.
+    Public Function Filas(ByVal Tabla As String, ByVal Campos As String, ByVal Primero As Integer, ByVal Ultimo As Integer,
+                          ByVal Fila As Func(Of Integer, String)) As String
+        Dim Sql As String = ""
+        For n As Integer = Primero To Ultimo
+            Sql &= "Insert Into " & Tabla & " (" & Campos & ") Values (" & Fila(n) & ");"
+        Next
+        Return Sql
+    End Function
+
     ' The TMS stand-in's store (Almacen; Antes, its text before the test, or Nothing) with company 1's
     ' billing scheme 3: 10 a unit.
     Public Sub EsquemaTms(ByVal Almacen As String, ByVal Antes As String)

@@ -110,6 +110,67 @@ Public Class Navegador
         Return Llena(Nombre("ddlBusqueda"), Campo).Llena(Nombre("txtBusqueda"), Valor).Clic(Nombre("cmdAplicaFiltro"))
     End Function
 
+    ' Sorts grid Grid by the column headed Columna twice: the first time Primero stands before Ultimo
+    ' in the page's HTML, the second time after it.
+    Public Function Ordena(ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String, Optional ByVal Grid As String = "DGDatos") As Navegador
+        For Each Orden As String() In {New String() {Primero, Ultimo, " ASC"}, New String() {Ultimo, Primero, " DESC"}}
+            LigaDelGrid(Columna, Grid)
+            If ErrorServidor <> "" Then Throw New Exception(ErrorServidor)
+            If Not Html.IndexOf(Orden(0)) < Html.IndexOf(Orden(1)) Then Throw New Exception(Columna & Orden(2))
+        Next
+        Return Me
+    End Function
+
+    ' Follows the page's link whose address (as the HTML writes it, "&amp;" between keys) holds Parte.
+    Public Function Sigue(ByVal Parte As String) As Navegador
+        Dim M As Match = Regex.Match(Html, "href=""([^""]*" & Regex.Escape(Parte) & "[^""]*)""")
+        If Not M.Success Then Throw New Exception("La página " & Pagina & " no tiene liga a " & Parte)
+        Return Abre(HttpUtility.HtmlDecode(M.Groups(1).Value))
+    End Function
+
+    ' The address a caller's button opens in its pop-up: the first argument of its window.open, with
+    ' the values its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor,
+    ' ...) or else those of the page shown.
+    Public Function Ventana(ByVal Boton As String, ByVal ParamArray Tecleado As String()) As String
+        Dim Etiqueta As Match = Regex.Match(Html, "<input\b[^>]*\bid=""" & Boton & """[^>]*>")
+        If Not Etiqueta.Success Then Throw New Exception(Boton & " no está en la página " & Estado & " " & Left(ErrorServidor & Html, 3000))
+        Dim Clic As String = HttpUtility.HtmlDecode(Regex.Match(Etiqueta.Value, "onclick=""([^""]*)""").Groups(1).Value)
+        Dim Argumento As String = Regex.Match(Clic, "window\.open\((.*?),\s*'[^']*',\s*'[^']*'\)").Groups(1).Value
+        Dim Url As String = ""
+        For Each Parte As Match In Regex.Matches(Argumento, "'([^']*)'|(?:encodeURIComponent\()?document\.Form1\.(\w+)\.value\)?")
+            If Parte.Groups(1).Success Then
+                Url &= Parte.Groups(1).Value
+            ElseIf Array.IndexOf(Tecleado, Parte.Groups(2).Value) >= 0 Then
+                Url &= HttpUtility.UrlEncode(Tecleado(Array.IndexOf(Tecleado, Parte.Groups(2).Value) + 1))
+            Else
+                Dim Campo As Match = Regex.Match(Html, "<input\b[^>]*\bname=""" & Parte.Groups(2).Value & """[^>]*>")
+                Url &= HttpUtility.UrlEncode(HttpUtility.HtmlDecode(Regex.Match(Campo.Value, "value=""([^""]*)""").Groups(1).Value))
+            End If
+        Next
+        Return Url
+    End Function
+
+    ' The rows a pop-up offers, as "<valor>|<valor>..." from each row's Selecciona call.
+    Public Function Selecciones() As List(Of String)
+        Dim Lista As New List(Of String)
+        For Each M As Match In Regex.Matches(HttpUtility.HtmlDecode(Html), "return Selecciona\(((?:""(?:[^""\\]|\\.)*""(?:,\s*)?)+)\)")
+            Dim Valores As New List(Of String)
+            For Each V As Match In Regex.Matches(M.Groups(1).Value, """((?:[^""\\]|\\.)*)""")
+                Valores.Add(Regex.Unescape(V.Groups(1).Value))
+            Next
+            Lista.Add(String.Join("|", Valores))
+        Next
+        Return Lista
+    End Function
+
+    ' Fills the fields Campos (id, value, id, value, ...) and clicks Aceptar (cmdAceptar).
+    Public Function Acepta(ByVal ParamArray Campos As String()) As Navegador
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            Llena(Nombre(Campos(i)), Campos(i + 1))
+        Next
+        Return Clic(Nombre("cmdAceptar"))
+    End Function
+
     Public Function Llena(ByVal Nombre As String, ByVal Valor As String) As Navegador
         Campos(Nombre) = Valor
         Return Me

@@ -29,31 +29,31 @@ Public Class VentanasAyudaTests
                 " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia) Values ('Q4S1', 1, 1, 1, 'Q4D', 1, 'Q4 Pedido 1')")
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx")
-            Dim Url As String = UrlDelBoton(N, "cmdEmbarque")
+            Dim Url As String = N.Ventana("cmdEmbarque")
             Assert.Equal("/LORSANIX/Catalogos/comm_Embarque.aspx", Url)
             N.Abre(Url)
             Assert.Contains("Selección de embarques", N.Texto)
             N.Llena(N.Nombre("txtIDEmbarque"), "Q4E").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal(10, Filas(N).Count)
-            Assert.Equal("Q4E01", Filas(N)(0))
-            Enlace(N, ">")
-            Assert.Equal({"Q4E11"}, Filas(N))
+            Assert.Equal(10, N.Selecciones().Count)
+            Assert.Equal("Q4E01", N.Selecciones()(0))
+            N.LigaDelGrid(">")
+            Assert.Equal({"Q4E11"}, N.Selecciones())
             ' The first click on the id header (the order already shown) sorts descending and keeps
             ' the page: page 2 then holds the lowest id.
-            Enlace(N, "IDEmbarque")
-            Assert.Equal({"Q4E01"}, Filas(N))
+            N.LigaDelGrid("IDEmbarque")
+            Assert.Equal({"Q4E01"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_DocumentoReferenciaDMI.aspx")
-            Assert.Empty(Filas(N))
+            Assert.Empty(N.Selecciones())
             N.Llena(N.Nombre("txtDocumentoReferencia"), "Q4 Ajuste").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"Q4 Ajuste 1|Q4M1", "Q4 Ajuste 2|Q4M2"}, Filas(N))
-            Enlace(N, "DocumentoReferencia")
-            Enlace(N, "DocumentoReferencia")
-            Assert.Equal({"Q4 Ajuste 2|Q4M2", "Q4 Ajuste 1|Q4M1"}, Filas(N))
+            Assert.Equal({"Q4 Ajuste 1|Q4M1", "Q4 Ajuste 2|Q4M2"}, N.Selecciones())
+            N.LigaDelGrid("DocumentoReferencia")
+            N.LigaDelGrid("DocumentoReferencia")
+            Assert.Equal({"Q4 Ajuste 2|Q4M2", "Q4 Ajuste 1|Q4M1"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_DocumentoReferenciaDS.aspx")
             N.Llena(N.Nombre("txtDocumentoReferencia"), "Q4 Pedido").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"Q4 Pedido 1|Q4S1"}, Filas(N))
+            Assert.Equal({"Q4 Pedido 1|Q4S1"}, N.Selecciones())
             Assert.Contains("Q4 Destino", N.Texto)
         Finally
             DB.EjecutaQuery(Limpia)
@@ -69,7 +69,7 @@ Public Class VentanasAyudaTests
             N.Abre("/LORSANIX/Catalogos/" & Partes(0))
             N.Llena(N.Nombre(Partes(1)), "Q4 Ninguno").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Equal("", N.ErrorServidor)
-            Assert.Empty(Filas(N))
+            Assert.Empty(N.Selecciones())
         Next
     End Sub
 
@@ -105,36 +105,36 @@ Public Class VentanasAyudaTests
             Next
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Cita/cit_CitaTransporte_ABC.aspx?IDCitaTransporte=0&IDBodega=1&IDCompania=1&IDTipoRecepcion=1")
-            Dim Url As String = UrlDelBoton(N, "cmdUnidadTransporte", "txtIDTipoTransporte", "7400")
+            Dim Url As String = N.Ventana("cmdUnidadTransporte", "txtIDTipoTransporte", "7400")
             Assert.Equal("/LORSANIX/Catalogos/comm_UnidadTransporte.aspx?TipoTransporteID=7400", Url)
             N.Abre(Url)
             Assert.Contains("Q4 Tipo transporte", N.Texto)
-            Assert.Equal(10, Filas(N).Count)
-            Assert.Equal("7401|Q4 Unidad 01", Filas(N)(0))
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q4 Unidad 03").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"7403|Q4 Unidad 03"}, Filas(N))
+            Assert.Equal(10, N.Selecciones().Count)
+            Assert.Equal("7401|Q4 Unidad 01", N.Selecciones()(0))
+            N.Busca("Nombre", "Q4 Unidad 03")
+            Assert.Equal({"7403|Q4 Unidad 03"}, N.Selecciones())
             N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
-            Enlace(N, ">")
-            Assert.Equal({"7411|Q4 Unidad 11"}, Filas(N))
+            N.LigaDelGrid(">")
+            Assert.Equal({"7411|Q4 Unidad 11"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_TipoTransaccion.aspx?ListaClaseTipoTransaccion=7400")
-            Assert.Equal({"7400|Q4 Transaccion A", "7401|Q4 Transaccion B"}, Filas(N))
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Q4 Transaccion B").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"7401|Q4 Transaccion B"}, Filas(N))
+            Assert.Equal({"7400|Q4 Transaccion A", "7401|Q4 Transaccion B"}, N.Selecciones())
+            N.Busca("Nombre", "Q4 Transaccion B")
+            Assert.Equal({"7401|Q4 Transaccion B"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_SalidaTransaccion.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "NombreTipoTransaccion").Llena(N.Nombre("txtBusqueda"), "Q4").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"1|General|7400|Q4 Transaccion A"}, Filas(N))
+            N.Busca("NombreTipoTransaccion", "Q4")
+            Assert.Equal({"1|General|7400|Q4 Transaccion A"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_SubtipoRecepcion.aspx?IDTipoRecepcion=7400")
             Assert.Contains("Q4 Recepcion", N.Texto)
-            Assert.Equal({"1|Q4 Subtipo B", "2|Q4 Subtipo A"}, Filas(N))
-            Enlace(N, "Nombre")
-            Assert.Equal({"2|Q4 Subtipo A", "1|Q4 Subtipo B"}, Filas(N))
+            Assert.Equal({"1|Q4 Subtipo B", "2|Q4 Subtipo A"}, N.Selecciones())
+            N.LigaDelGrid("Nombre")
+            Assert.Equal({"2|Q4 Subtipo A", "1|Q4 Subtipo B"}, N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_Usuario.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q4").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal({"Q4USR|Q4 Usuario"}, Filas(N))
+            N.Busca("IDUsuario", "Q4")
+            Assert.Equal({"Q4USR|Q4 Usuario"}, N.Selecciones())
 
             ' The guide hands its report name and the positions and headers of its columns.
             N.Abre("/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=Q4USR&NombreReporte=" & Reporte & "&Posiciones=0,1,2&NombreColumnas=Conjunto,Documento,Referencia")
@@ -167,10 +167,10 @@ Public Class VentanasAyudaTests
             N.Abre("/LORSANIX/Catalogos/comm_SubtipoRecepcion.aspx")
             Assert.Contains("InvalidCastException", N.ErrorServidor)
             N.Abre("/LORSANIX/Catalogos/comm_Usuario.aspx")
-            Assert.NotEmpty(Filas(N))
-            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q4 Ninguno").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.NotEmpty(N.Selecciones())
+            N.Busca("IDUsuario", "Q4 Ninguno")
             Assert.Equal("", N.ErrorServidor)
-            Assert.Empty(Filas(N))
+            Assert.Empty(N.Selecciones())
 
             N.Abre("/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=Q4VISTA&NombreReporte=Q4&Posiciones=0,1&NombreColumnas=Conjunto,Documento")
             For Each Casilla As Match In Regex.Matches(N.Html, "name=""([^""]*chkVisible)""")
@@ -192,9 +192,9 @@ Public Class VentanasAyudaTests
     Public Sub TextoYCalendarioDesdeLosAjustes()
         Dim N As Navegador = Navegador.Firmado()
         N.Abre("/LORSANIX/MovimientoInterno/mi_Ajustes.aspx")
-        Dim Texto As String = UrlDelBoton(N, "cmdObservacion", "txtObservacion", "Q4 revisar tarima")
-        Dim Inicio As String = UrlDelBoton(N, "cmdFechaInicio")
-        Assert.Equal("/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFinal", UrlDelBoton(N, "cmdFechaFin"))
+        Dim Texto As String = N.Ventana("cmdObservacion", "txtObservacion", "Q4 revisar tarima")
+        Dim Inicio As String = N.Ventana("cmdFechaInicio")
+        Assert.Equal("/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFinal", N.Ventana("cmdFechaFin"))
         N.Abre(Texto)
         Assert.Equal("", N.ErrorServidor)
         Assert.Matches("<h3><span id=""lblTitulo"">Observación</span></h3>", N.Html)
@@ -242,46 +242,4 @@ Public Class VentanasAyudaTests
         Next
         Return Lista
     End Function
-
-    ' The address a caller's button opens: the first argument of its window.open, with the values
-    ' its fields hold (document.Form1.<campo>.value): those typed (Tecleado: campo, valor, ...) or
-    ' else those of the page shown.
-    Private Shared Function UrlDelBoton(ByVal N As Navegador, ByVal Boton As String, ByVal ParamArray Tecleado As String()) As String
-        Dim Etiqueta As Match = Regex.Match(N.Html, "<input\b[^>]*\bid=""" & Boton & """[^>]*>")
-        Assert.True(Etiqueta.Success, Boton & " no está en la página " & N.Estado & " " & Left(N.ErrorServidor & N.Html, 3000))
-        Dim Clic As String = HttpUtility.HtmlDecode(Regex.Match(Etiqueta.Value, "onclick=""([^""]*)""").Groups(1).Value)
-        Dim Argumento As String = Regex.Match(Clic, "window\.open\((.*?),\s*'[^']*',\s*'[^']*'\)").Groups(1).Value
-        Dim Url As String = ""
-        For Each Parte As Match In Regex.Matches(Argumento, "'([^']*)'|(?:encodeURIComponent\()?document\.Form1\.(\w+)\.value\)?")
-            If Parte.Groups(1).Success Then
-                Url &= Parte.Groups(1).Value
-            ElseIf Array.IndexOf(Tecleado, Parte.Groups(2).Value) >= 0 Then
-                Url &= HttpUtility.UrlEncode(Tecleado(Array.IndexOf(Tecleado, Parte.Groups(2).Value) + 1))
-            Else
-                Dim Campo As Match = Regex.Match(N.Html, "<input\b[^>]*\bname=""" & Parte.Groups(2).Value & """[^>]*>")
-                Url &= HttpUtility.UrlEncode(HttpUtility.HtmlDecode(Regex.Match(Campo.Value, "value=""([^""]*)""").Groups(1).Value))
-            End If
-        Next
-        Return Url
-    End Function
-
-    ' The rows the pop-up offers, as "<valor>|<valor>..." from each row's Selecciona call.
-    Private Shared Function Filas(ByVal N As Navegador) As List(Of String)
-        Dim Lista As New List(Of String)
-        For Each M As Match In Regex.Matches(HttpUtility.HtmlDecode(N.Html), "return Selecciona\(((?:""(?:[^""\\]|\\.)*""(?:,\s*)?)+)\)")
-            Dim Valores As New List(Of String)
-            For Each V As Match In Regex.Matches(M.Groups(1).Value, """((?:[^""\\]|\\.)*)""")
-                Valores.Add(Regex.Unescape(V.Groups(1).Value))
-            Next
-            Lista.Add(String.Join("|", Valores))
-        Next
-        Return Lista
-    End Function
-
-    ' Follows a grid link that posts back (a header to sort by, a page number).
-    Private Shared Sub Enlace(ByVal N As Navegador, ByVal Texto As String)
-        Dim M As Match = Regex.Match(HttpUtility.HtmlDecode(N.Html), "__doPostBack\('([^']*)','([^']*)'\)""[^>]*>" & Regex.Escape(Texto) & "</a>")
-        Assert.True(M.Success, "No hay enlace " & Texto)
-        N.Evento(M.Groups(1).Value, M.Groups(2).Value)
-    End Sub
 End Class
