@@ -8,8 +8,6 @@ Imports Xunit
 Public Class PermisosTests
     Inherits PruebaEnSitio
 
-    Private Const Menu As String = "/LORSANIX/Menu/men_IndexSeguridadSistema.aspx"
-
     ' Every row the tests write: ids starting Q2, numbers 7200-7299.
     Private Const Limpia As String =
         "Delete From PermisoNave Where IDUsuario Like 'Q2%';" &
@@ -24,41 +22,20 @@ Public Class PermisosTests
         " Delete From ProcesoSubModulo Where IDSistema = 1 And IDModulo = 5 And IDSubModulo Between 7200 And 7299;" &
         " Delete From SubModulo Where IDSistema = 1 And IDModulo = 5 And IDSubModulo Between 7200 And 7299"
 
-    ' Signs in as a role-1 user of the tests' own (Q2USR, ADMIN's password), so that no other
-    ' test's sign-in as ADMIN closes this session.
+    ' Signs in as a role-1 user of the tests' own (Q2USR), so that no other test's sign-in as ADMIN
+    ' closes this session.
     Private Shared Function Firmado(ByVal DB As DBNew_Class) As Navegador
         DB.EjecutaQuery(Limpia)
-        DB.EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, Nombre, ApellidoPaterno, FechaCaducidad)" &
-                        " Select 'Q2USR', 1, 1, Password, 'Usuario Q2', 'Paterno', FechaCaducidad From Usuario Where IDUsuario = 'ADMIN'")
-        DB.EjecutaQuery("Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q2USR', 1)")
-        DB.EjecutaQuery("Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q2USR', 1, 1, 'SI')")
-        Return Navegador.Firmado("Q2USR", "Lorsanix2024")
+        DatosPrueba.CreaUsuario("Q2USR")
+        Return Navegador.Firmado("Q2USR")
     End Function
 
-    ' Opens the security menu and follows its link to Pagina.
-    Private Shared Function DesdeElMenu(ByVal N As Navegador, ByVal Pagina As String) As Navegador
-        N.Abre(Menu)
-        Dim Liga As String = Regex.Match(N.Html, "href=""([^""]*/" & Pagina & ")""").Groups(1).Value
-        Assert.NotEqual("", Liga)
-        N.Abre(Liga)
+    ' Opens the security menu and follows its link Texto to the page Pagina.
+    Private Shared Function DesdeElMenu(ByVal N As Navegador, ByVal Texto As String, ByVal Pagina As String) As Navegador
+        N.DesdeMenu("men_IndexSeguridadSistema", Texto)
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Assert.Equal("Catalogos/" & Pagina, N.Pagina)
         Return N
-    End Function
-
-    ' Where a button's onclick goes (location.href='...').
-    Private Shared Function Destino(ByVal N As Navegador, ByVal Boton As String) As String
-        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input\b[^>]*\bid=""" & Boton & """[^>]*>").Value)
-        Return Regex.Match(Etiqueta, "location\.href='([^']*)'").Groups(1).Value
-    End Function
-
-    ' The postback target of Grid's link (header or pager) whose text is Texto.
-    Private Shared Function Liga(ByVal N As Navegador, ByVal Texto As String, Optional ByVal Grid As String = "DGDatos") As String
-        For Each M As Match In Regex.Matches(N.Html, "<a\b[^>]*href=""javascript:__doPostBack\(([^)]*)\)""[^>]*>([^<]*)</a>")
-            Dim Destino As String = Regex.Match(Web.HttpUtility.HtmlDecode(M.Groups(1).Value), "'([^']*)'").Groups(1).Value
-            If Web.HttpUtility.HtmlDecode(M.Groups(2).Value).Trim() = Texto AndAlso Destino.StartsWith(Grid & "$") Then Return Destino
-        Next
-        Throw New Xunit.Sdk.XunitException("Sin liga " & Texto & " en " & N.Pagina)
     End Function
 
     ' Where Texto is shown on the page.
@@ -134,9 +111,9 @@ Public Class PermisosTests
         Dim DB As New DBNew_Class
         Dim N As Navegador = PreparaNaves(DB)
         Try
-            DesdeElMenu(N, "PermisoNave.aspx")
+            DesdeElMenu(N, "Permisos por nave", "PermisoNave.aspx")
             Assert.Contains("Buscar por", N.Texto)
-            Dim Alta As String = Destino(N, "cmdAlta")
+            Dim Alta As String = N.Destino("cmdAlta")
             AgregaPermisoNave(N, Alta, "Q2ADM", 7200)
             AgregaPermisoNave(N, Alta, "Q2ADM", 7201)
             Assert.Equal("2", CuentaNaves(DB, "Q2ADM"))
@@ -145,23 +122,23 @@ Public Class PermisosTests
             Next
 
             N.Abre("/LORSANIX/Catalogos/PermisoNave.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "IDUsuario").Llena(N.Nombre("txtBusqueda"), "Q2ADM").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Busca("IDUsuario", "Q2ADM")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("Nave Q2 7200", N.Texto)
             Assert.Contains("Registros: 12", N.Texto)
 
-            N.Evento(Liga(N, "IDNave"))
+            N.LigaDelGrid("IDNave")
             Assert.True(Posicion(N, "Nave Q2 7200") < Posicion(N, "Nave Q2 7201"))
-            N.Evento(Liga(N, "IDNave"))
+            N.LigaDelGrid("IDNave")
             Assert.True(Posicion(N, "Nave Q2 7211") < Posicion(N, "Nave Q2 7210"))
 
             N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
             Assert.Contains("Registros: 10", N.Texto)
             ' A browser posts a ticked box without a value attribute as "on".
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(Liga(N, ">"))
+            N.Llena(N.Nombre("chkPaginacion"), "on").LigaDelGrid(">")
             Assert.Contains("Registros: 2", N.Texto)
 
-            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*PermisoNave_ABC\.aspx\?IDUsuario=Q2ADM&amp;IDBodega=1&amp;IDNave=7211)""").Groups(1).Value))
+            N.Sigue("PermisoNave_ABC.aspx?IDUsuario=Q2ADM&amp;IDBodega=1&amp;IDNave=7211")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("value=""Nave Q2 7211""", N.Html)
             Assert.Contains("value=""Modificar""", N.Html)
@@ -237,7 +214,7 @@ Public Class PermisosTests
         Dim DB As New DBNew_Class
         Dim N As Navegador = PreparaEstructura(DB)
         Try
-            AceptaRol(DesdeElMenu(N, "Permiso.aspx"), 7200)
+            AceptaRol(DesdeElMenu(N, "Permisos a rol", "Permiso.aspx"), 7200)
             Assert.Contains("value=""Rol Q2""", N.Html)
             N.Llena(N.Nombre("ddlBusqueda"), "IDSubmodulo").Llena(N.Nombre("txtBusqueda"), "7200").Clic(N.Nombre("cmdFiltro"))
             Assert.Equal(4, Regex.Matches(Tabla(N, "DGDatos"), "<tr\b").Count)
@@ -247,8 +224,8 @@ Public Class PermisosTests
             Assert.Contains("Modificacion", Tabla(N, "DGDatos1"))
             Assert.DoesNotContain("Modificacion", Tabla(N, "DGDatos"))
 
-            N.Evento(Liga(N, "IDProceso", "DGDatos1"))
-            N.Evento(Liga(N, "IDProceso", "DGDatos1"))
+            N.LigaDelGrid("IDProceso", "DGDatos1")
+            N.LigaDelGrid("IDProceso", "DGDatos1")
             Dim Otorgados As String = Tabla(N, "DGDatos1")
             Assert.True(Otorgados.IndexOf("Modificacion") < Otorgados.IndexOf("Consulta"))
 
@@ -294,17 +271,6 @@ Public Class PermisosTests
 #End Region
 
 #Region "SEC-07"
-    ' The href of the page's link whose address starts with Inicio (HTML-decoded).
-    Private Shared Function Enlace(ByVal N As Navegador, ByVal Inicio As String) As String
-        Return Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""(" & Regex.Escape(Inicio) & "[^""]*)""").Groups(1).Value)
-    End Function
-
-    ' Where Regresar of ProcesoSubmodulo goes: the address kept in txtUrl.
-    Private Shared Function Regreso(ByVal N As Navegador) As String
-        Dim Campo As String = Regex.Match(N.Html, "<input\b[^>]*\bid=""txtUrl""[^>]*>").Value
-        Return Web.HttpUtility.HtmlDecode(Regex.Match(Campo, "\bvalue=""([^""]*)""").Groups(1).Value)
-    End Function
-
     ' SEC-07: from the menu, the modules are searched and sorted by name; the sub-modules list
     ' finds 5.7200, drills down to its child 5.7201 and on to the child's processes, which sort by
     ' process; Regresar goes back to the child list.
@@ -314,43 +280,43 @@ Public Class PermisosTests
         Dim DB As New DBNew_Class
         Dim N As Navegador = PreparaEstructura(DB)
         Try
-            DesdeElMenu(N, "Modulo.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "Nombre").Llena(N.Nombre("txtBusqueda"), "Modulo 5").Clic(N.Nombre("cmdAplicaFiltro"))
+            DesdeElMenu(N, "Módulos", "Modulo.aspx")
+            N.Busca("Nombre", "Modulo 5")
             Assert.Contains("Registros: 1", N.Texto)
             N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
-            N.Evento(Liga(N, "Nombre"))
-            N.Evento(Liga(N, "Nombre"))
+            N.LigaDelGrid("Nombre")
+            N.LigaDelGrid("Nombre")
             Assert.True(Posicion(N, "Modulo 8") < Posicion(N, "Modulo 1"))
 
-            N.Abre(Enlace(N, "SubModulo.aspx"))
+            N.Sigue("SubModulo.aspx")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
             Assert.Contains("Registros: 10", N.Texto)
             Dim Primera As String = Tabla(N, "DGDatos")
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(Liga(N, ">"))
+            N.Llena(N.Nombre("chkPaginacion"), "on").LigaDelGrid(">")
             Assert.Contains("Registros: 10", N.Texto)
             Assert.NotEqual(Primera, Tabla(N, "DGDatos"))
-            N.Evento(Liga(N, "<"))
-            N.Llena(N.Nombre("ddlBusqueda"), "IDSubModulo").Llena(N.Nombre("txtBusqueda"), "7200").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.LigaDelGrid("<")
+            N.Busca("IDSubModulo", "7200")
             Assert.Contains("Submodulo Q2", N.Texto)
             Assert.DoesNotContain("Submodulo Q2 hijo", N.Texto)
 
-            N.Abre(Enlace(N, "SubModuloHijo.aspx?IDSistemaHijo=1&amp;IDModuloHijo=5&amp;IDSubmoduloHijo=7200&amp;"))
+            N.Sigue("SubModuloHijo.aspx?IDSistemaHijo=1&amp;IDModuloHijo=5&amp;IDSubmoduloHijo=7200&amp;")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("value=""Submodulo Q2""", N.Html)
             Assert.Contains("Submodulo Q2 hijo", N.Texto)
 
-            N.Abre(Enlace(N, "ProcesoSubmodulo.aspx?IDSistema=1&amp;IDModulo=5&amp;IDSubmodulo=7201&amp;"))
+            N.Sigue("ProcesoSubmodulo.aspx?IDSistema=1&amp;IDModulo=5&amp;IDSubmodulo=7201&amp;")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("value=""Submodulo Q2 hijo""", N.Html)
-            N.Evento(Liga(N, "IDProceso"))
-            N.Evento(Liga(N, "IDProceso"))
+            N.LigaDelGrid("IDProceso")
+            N.LigaDelGrid("IDProceso")
             Assert.True(Posicion(N, "Alta") < Posicion(N, "Consulta"), N.Texto)
-            N.Llena(N.Nombre("ddlBusqueda"), "IDProceso").Llena(N.Nombre("txtBusqueda"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Busca("IDProceso", "1")
             Assert.Contains("Consulta", Tabla(N, "DGDatos"))
             Assert.DoesNotContain("Alta", Tabla(N, "DGDatos"))
 
-            N.Abre(Regreso(N))
+            N.Abre(N.Valor("txtUrl"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.StartsWith("Catalogos/SubModuloHijo.aspx?IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1", N.Pagina)
             Assert.Contains("Submodulo Q2 hijo", N.Texto)
@@ -371,7 +337,7 @@ Public Class PermisosTests
                    "&IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("Consulta", Tabla(N, "DGDatos"))
-            Assert.Equal("?IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0", Regreso(N))
+            Assert.Equal("?IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0", N.Valor("txtUrl"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try

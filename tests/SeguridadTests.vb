@@ -6,44 +6,20 @@ Imports Xunit
 Public Class SeguridadTests
     Inherits PruebaEnSitio
 
-    ' Opens the security menu and follows its link whose text is Texto.
-    Private Shared Sub DesdeMenu(ByVal N As Navegador, ByVal Texto As String)
-        N.Abre("/LORSANIX/Menu/men_IndexSeguridadSistema.aspx")
-        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*)"">" & Texto & "</a>")
-        Assert.True(Liga.Success, "El menu no tiene la liga " & Texto)
-        N.Abre(Liga.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' The postback target of the grid's link (sort header or page number) whose text is Texto.
-    Private Shared Function Enlace(ByVal N As Navegador, ByVal Texto As String) As String
-        Dim Liga As Match = Regex.Match(Web.HttpUtility.HtmlDecode(N.Html), "__doPostBack\('([^']*)',''\)""[^>]*>" & Texto & "</a>")
-        Assert.True(Liga.Success, "La pagina no tiene la liga " & Texto)
-        Return Liga.Groups(1).Value
-    End Function
-
-    ' Opens the link of the list whose address holds Destino.
-    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
-        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & "[^""]*)""")
-        Assert.True(Liga.Success, "La lista no tiene la liga " & Destino)
-        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
     ' On a list page: searches Campo = Valor (Total rows, the seeded OPERADOR not among them), sorts
     ' twice by the column headed Columna (descending: Primero shows before Ultimo), ticks paging and
     ' goes to page 2 (PorPagina rows on the first page, the rest on the second).
     Private Shared Sub BuscaOrdenaPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Total As Integer,
                                          ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String, ByVal PorPagina As Integer)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Busca(Campo, Valor)
         Assert.DoesNotContain("OPERADOR", N.Texto)
         Assert.Matches("Registros: " & Total & "(?!\d)", N.Texto)
-        N.Evento(Enlace(N, Columna))
-        N.Evento(Enlace(N, Columna))
+        N.LigaDelGrid(Columna)
+        N.LigaDelGrid(Columna)
         Assert.True(N.Texto.IndexOf(Primero) < N.Texto.IndexOf(Ultimo), Columna & " descendente")
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
         Assert.Matches("Registros: " & PorPagina & "(?!\d)", N.Texto)
-        N.Evento(Enlace(N, "2"))
+        N.LigaDelGrid("2")
         Assert.Matches("Registros: " & (Total - PorPagina) & "(?!\d)", N.Texto)
     End Sub
 
@@ -79,10 +55,10 @@ Public Class SeguridadTests
                 UsuarioDePrueba(DB, "Q1U" & i.ToString("00"), "Usuario Q1 " & i.ToString("00"))
             Next
             Dim N As Navegador = Navegador.Firmado()
-            DesdeMenu(N, "Usuarios")
+            Assert.Equal("", N.DesdeMenu("men_IndexSeguridadSistema", "Usuarios").ErrorServidor)
             Assert.Contains("OPERADOR", N.Texto)
             BuscaOrdenaPagina(N, "IDUsuario", "Q1U", 11, "Nombre", "Q1U11", "Q1U01", 10)
-            SigueLiga(N, "Usuario_ABC.aspx?IDUsuario=Q1U11")
+            Assert.Equal("", N.Sigue("Usuario_ABC.aspx?IDUsuario=Q1U11").ErrorServidor)
             Assert.Contains("value=""Usuario Q1 11""", N.Html)
             N.Llena(N.Nombre("txtNombre"), "Usuario Q1 cambiado").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
@@ -108,7 +84,7 @@ Public Class SeguridadTests
             DB.EjecutaQuery("Update Usuario Set FechaCaducidad = '2098-06-15' Where IDUsuario = 'Q1F01'")
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Catalogos/Usuario.aspx")
-            N.Llena(N.Nombre("ddlBusqueda"), "FechaCaducidad").Llena(N.Nombre("txtBusqueda"), "15/06/2098").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Busca("FechaCaducidad", "15/06/2098")
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Q1F01", N.Texto)
             Assert.DoesNotContain("OPERADOR", N.Texto)
@@ -211,13 +187,13 @@ Public Class SeguridadTests
             AgregaRol(N, "Q1R12", 7100)
             Assert.Contains("Informaci", N.Html)
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UsuarioRol Where IDUsuario = 'Q1R12' And IDRol = 7100"))
-            DesdeMenu(N, "Roles de usuario")
+            Assert.Equal("", N.DesdeMenu("men_IndexSeguridadSistema", "Roles de usuario").ErrorServidor)
             Assert.Contains("OPERADOR", N.Texto)
-            N.Llena(N.Nombre("ddlBusqueda"), "IDRol").Llena(N.Nombre("txtBusqueda"), "7100").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Busca("IDRol", "7100")
             Assert.DoesNotContain("OPERADOR", N.Texto)
             Assert.Matches("Registros: 12(?!\d)", N.Texto)
             BuscaOrdenaPagina(N, "IDUsuario", "Q1R", 12, "Nombre Usuario", "Q1R12", "Q1R01", 10)
-            SigueLiga(N, "UsuarioRol_ABC.aspx?IDUsuario=Q1R12&amp;IDRol=7100")
+            Assert.Equal("", N.Sigue("UsuarioRol_ABC.aspx?IDUsuario=Q1R12&amp;IDRol=7100").ErrorServidor)
             Assert.Contains("value=""Rol Q1 7100""", N.Html)
             N.Clic(N.Nombre("cmdBorrar"))
             Assert.Equal("Catalogos/UsuarioRol.aspx", N.Pagina)
@@ -278,10 +254,10 @@ Public Class SeguridadTests
             Dim N As Navegador = Navegador.Firmado()
             AgregaAcceso(N, "Q1B22")
             Assert.Equal("SI", DB.ObtienePrimerDato("Select EsSupervisor From UsuarioBodegaCompania Where IDUsuario = 'Q1B22' And IDBodega = 1 And IDCompania = 1"))
-            DesdeMenu(N, "Usuario Bodega Compañía")
+            Assert.Equal("", N.DesdeMenu("men_IndexSeguridadSistema", "Usuario Bodega Compañía").ErrorServidor)
             Assert.Contains("OPERADOR", N.Texto)
             BuscaOrdenaPagina(N, "IDUsuario", "Q1B", 22, "Nombre Usuario", "Q1B22", "Q1B01", 20)
-            SigueLiga(N, "UsuarioBodegaCompania_ABC.aspx?IDUsuario=Q1B22&amp;IDBodega=1&amp;IDCompania=1")
+            Assert.Equal("", N.Sigue("UsuarioBodegaCompania_ABC.aspx?IDUsuario=Q1B22&amp;IDBodega=1&amp;IDCompania=1").ErrorServidor)
             Assert.Contains("value=""Usuario Q1 22 Prueba", N.Html)
             N.Llena(N.Nombre("ddlEsSupervisor"), "NO").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
@@ -341,10 +317,10 @@ Public Class SeguridadTests
             AgregaPermiso(N, "Q1P12", "7100")
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From PermisoBodega Where IDUsuario = 'Q1P12' And IDBodega = 1"))
             Assert.Equal("7100", DB.ObtienePrimerDato("Select IDImpresora From UsuarioImpresora Where IDUsuario = 'Q1P12' And IDBodega = 1"))
-            DesdeMenu(N, "Permisos de bodega")
+            Assert.Equal("", N.DesdeMenu("men_IndexSeguridadSistema", "Permisos de bodega").ErrorServidor)
             Assert.Contains("OPERADOR", N.Texto)
             BuscaOrdenaPagina(N, "IDUsuario", "Q1P", 12, "Nombre Usuario", "Q1P12", "Q1P01", 10)
-            SigueLiga(N, "PermisoBodega_ABC.aspx?IDUsuario=Q1P12&amp;IDBodega=1")
+            Assert.Equal("", N.Sigue("PermisoBodega_ABC.aspx?IDUsuario=Q1P12&amp;IDBodega=1").ErrorServidor)
             Assert.Matches("<option[^>]*selected[^>]*value=""7100""|<option[^>]*value=""7100""[^>]*selected", N.Html)
             N.Llena(N.Nombre("ddlIDImpresora"), "7101").Clic(N.Nombre("cmdActualizaImpresora"))
             Assert.Equal("", N.ErrorServidor)
