@@ -9,11 +9,6 @@ Public Class CatalogosBodegaTests
     ' The tests sign in as their own user Q5USR (ADMIN's role, password and warehouse-company), so
     ' that a sign-in as ADMIN elsewhere does not close their session; its saved searches go with it.
     Private Const UsuarioQ5 As String = "Q5USR"
-    Private Const AltaUsuarioQ5 As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-        " Select 'Q5USR', 1, IDTipoUsuario, Password, FechaCaducidad, 'Usuario Q5', ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
-        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q5USR', 1); Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q5USR', 1, 1, 'SI');"
-    Private Const LimpiaUsuarioQ5 As String = "Delete From Usuario Where IDUsuario = 'Q5USR'; Delete From UsuarioRol Where IDUsuario = 'Q5USR';" &
-        " Delete From UsuarioBodegaCompania Where IDUsuario = 'Q5USR'; Delete From Sesion Where IDUsuario = 'Q5USR'; Delete From VariablesPC Where IDUsuario = 'Q5USR';"
 
     ' Warehouse 7500 and its dock type, the rows the dock pages join.
     Private Const BodegaQ5 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (7500, 'Bodega Q5', 'Bodega Q5');" &
@@ -35,64 +30,24 @@ Public Class CatalogosBodegaTests
     ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it, to the
     ' list page Lista.
     Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
-        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
-        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
-        Assert.True(Liga.Success, N.Texto)
-        N.Abre(Liga.Groups(1).Value)
+        Dim N As Navegador = Navegador.Firmado(UsuarioQ5).DesdeMenu("men_IndexCatalogo", Texto)
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Return N
     End Function
 
-    ' Follows the page's link whose address holds Destino.
-    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
-        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
-        Assert.True(Liga.Success, N.Texto)
-        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Clicks the button whose onclick goes to another page (cmdAlta: the _ABC page in add mode).
-    Private Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
-        Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
-        Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
-        Assert.True(Destino.Success, N.Texto)
-        N.Abre(Destino.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
-    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
-        Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
-        Assert.True(Liga.Success, N.Texto)
-        N.Evento(Liga.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
-    ' The value the page shows in its text box Id.
-    Private Shared Function ValorDe(ByVal N As Navegador, ByVal Id As String) As String
-        Return Regex.Match(Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*>").Value, "value=""([^""]*)""").Groups(1).Value
-    End Function
-
-    ' Searches the list by the field Campo of "Buscar por".
-    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
-
     ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
     ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
     Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
-        Busca(N, Campo, Valor)
+        Assert.Equal("", N.Busca(Campo, Valor).ErrorServidor)
         Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
-        ClicEnGrid(N, Columna)
-        ClicEnGrid(N, Columna)
+        Assert.Equal("", N.LigaDelGrid(Columna).ErrorServidor)
+        Assert.Equal("", N.LigaDelGrid(Columna).ErrorServidor)
         Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
         Assert.Contains(Prefijo & "10", N.Texto)
         Assert.DoesNotContain(Prefijo & "11", N.Texto)
-        ClicEnGrid(N, "2")
+        Assert.Equal("", N.LigaDelGrid("2").ErrorServidor)
         Assert.Contains(Prefijo & "11", N.Texto)
         Assert.DoesNotContain(Prefijo & "10", N.Texto)
     End Sub
@@ -112,20 +67,12 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
-    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
-    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
-        For i As Integer = 0 To Campos.Length - 1 Step 2
-            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
-        Next
-        N.Clic(N.Nombre("cmdAceptar"))
-    End Sub
-
     ' From a list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are filled
     ' and added ("Información agregada").
     Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
-        SigueBoton(N, "cmdAlta")
+        Assert.Equal("", N.Abre(N.Destino("cmdAlta")).ErrorServidor)
         Assert.Equal("Catalogos/" & Pagina, N.Pagina)
-        LlenaYAcepta(N, Campos)
+        N.Acepta(Campos)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Información agregada", N.Html)
     End Sub
@@ -136,8 +83,8 @@ Public Class CatalogosBodegaTests
     Private Shared Sub BorraLiga(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                  ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String)
         N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
-        Busca(N, Campo, Valor)
-        SigueLiga(N, Liga)
+        Assert.Equal("", N.Busca(Campo, Valor).ErrorServidor)
+        Assert.Equal("", N.Sigue(Liga).ErrorServidor)
         Assert.Contains(Muestra, N.Html)
         Assert.Matches("<input[^>]*id=""cmdAceptar""[^>]*disabled", N.Html)
         N.Clic(N.Nombre("cmdBorrar"))
@@ -152,28 +99,16 @@ Public Class CatalogosBodegaTests
     Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                     ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
         N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
-        Busca(N, Campo, Valor)
-        SigueLiga(N, Liga)
+        Assert.Equal("", N.Busca(Campo, Valor).ErrorServidor)
+        Assert.Equal("", N.Sigue(Liga).ErrorServidor)
         Assert.Contains(Muestra, N.Html)
-        LlenaYAcepta(N, Cambios)
+        N.Acepta(Cambios)
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
-        SigueLiga(N, Liga)
+        Assert.Equal("", N.Sigue(Liga).ErrorServidor)
         N.Clic(N.Nombre("cmdBorrar"))
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Assert.Equal("", DB.ObtienePrimerDato(Consulta))
-    End Sub
-
-    ' Runs a test on its own rows and user: Limpia before and after, Alta before.
-    Private Shared Sub ConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(LimpiaUsuarioQ5 & Limpia)
-        Try
-            DB.EjecutaQuery(AltaUsuarioQ5 & Alta)
-            Prueba(DB)
-        Finally
-            DB.EjecutaQuery(LimpiaUsuarioQ5 & Limpia)
-        End Try
     End Sub
 
     ' CAT-01: from the menu, the dock list searches warehouse 7500, sorts by name both ways and pages
@@ -185,7 +120,7 @@ Public Class CatalogosBodegaTests
         For i As Integer = 1 To 11
             Docks &= AndenQ5(i, "Anden Q5 " & i.ToString("00"))
         Next
-        ConDatos(LimpiaBodegaQ5, Docks,
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, Docks,
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Andenes", "Anden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "Nombre", "Anden Q5 ")
@@ -204,11 +139,11 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub AndenSinNumeroTomaElSiguiente()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(7, "Anden Q5 07"),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(7, "Anden Q5 07"),
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
                 N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=0&IDAnden=0")
-                LlenaYAcepta(N, {"txtIDBodega", "7500", "txtNombre", "Anden Q5 Sin Numero", "txtIDTipoAnden", "7500", "txtIDUsoAnden", "1"})
+                N.Acepta({"txtIDBodega", "7500", "txtNombre", "Anden Q5 Sin Numero", "txtIDTipoAnden", "7500", "txtIDUsoAnden", "1"})
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Equal("Anden Q5 Sin Numero", DB.ObtienePrimerDato("Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 8"))
             End Sub)
@@ -219,7 +154,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub AndenRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(3, "Anden Q5 03"),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(3, "Anden Q5 03"),
             Sub(DB)
                 RepetidoNoSeAgrega(DB, "Anden_ABC.aspx?IDBodega=0&IDAnden=0", "Select Nombre From Anden Where IDBodega = 7500 And IDAnden = 3", "Anden Q5 03",
                     "txtIDBodega", "7500", "txtIDAnden", "3", "txtNombre", "Anden Q5 Otro", "txtIDTipoAnden", "7500", "txtIDUsoAnden", "1")
@@ -232,7 +167,7 @@ Public Class CatalogosBodegaTests
     Private Shared Sub RepetidoNoSeAgrega(ByVal DB As DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
         Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
         N.Abre("/LORSANIX/Catalogos/" & Pagina)
-        LlenaYAcepta(N, Campos)
+        N.Acepta(Campos)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("showErrorScript('Error'", N.Html)
         Assert.DoesNotContain("Información agregada", N.Html)
@@ -243,7 +178,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub AndenNoPasaAOcupado()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(4, "Anden Q5 04"),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, BodegaQ5 & ";" & AndenQ5(4, "Anden Q5 04"),
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
                 N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=4")
@@ -269,7 +204,7 @@ Public Class CatalogosBodegaTests
     End Sub
 
     Private Shared Sub AndenEnUsoNoSeBorraNiCambiaDeUso(ByVal IDUsoAnden As Integer, ByVal Uso As String, ByVal Mensaje As String)
-        ConDatos(LimpiaBodegaQ5 & "; Delete From RecepcionTransporte Where IDRecepcionTransporte = 'Q5RT'; Delete From DetalleEmbarque Where IDEmbarque = 'Q5EMB'",
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5 & "; Delete From RecepcionTransporte Where IDRecepcionTransporte = 'Q5RT'; Delete From DetalleEmbarque Where IDEmbarque = 'Q5EMB'",
             BodegaQ5 & ";" & AndenQ5(5, "Anden Q5 05", IDUsoAnden) & Uso,
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
@@ -287,11 +222,9 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub TiposDeAndenListaBuscaOrdenaYPagina()
         If EnOtroDominio() Then Return
-        Dim Tipos As String = "Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (7500, 'Clase Q5');"
-        For i As Integer = 1 To 11
-            Tipos &= " Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (" & (7500 + i) & ", 7500, 'Tipo Q5 " & i.ToString("00") & "');"
-        Next
-        ConDatos(LimpiaBodegaQ5 & "; Delete From TipoAnden Where IDTipoAnden Between 7500 And 7599", Tipos,
+        Dim Tipos As String = "Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (7500, 'Clase Q5');" &
+            DatosPrueba.Filas("TipoAnden", "IDTipoAnden, IDClaseTipoAnden, Nombre", 7501, 7511, Function(n) n & ", 7500, 'Tipo Q5 " & (n - 7500).ToString("00") & "'")
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5 & "; Delete From TipoAnden Where IDTipoAnden Between 7500 And 7599", Tipos,
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Tipos de andén", "TipoAnden")
                 BuscaOrdenaYPagina(N, "IDClaseTipoAnden", "7500", "Nombre", "Tipo Q5 ")
@@ -310,7 +243,7 @@ Public Class CatalogosBodegaTests
             Alta &= AndenQ5(i, "Anden Q5 " & i.ToString("00"))
             If i <= 11 Then Alta &= " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (7500, " & (7500 + i) & ", " & i & ");"
         Next
-        ConDatos(LimpiaBodegaQ5, Alta,
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, Alta,
             Sub(DB)
                 DB.EjecutaQuery("Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 7500 And IDUbicacion = 7512")
                 Dim N As Navegador = DesdeElMenu("Ubicaciones de andén", "UbicacionAnden")
@@ -328,7 +261,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub UbicacionAjenaOYaTomadaNoSeLigaAlAnden()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaQ5, BodegaQ5 & ";" & UbicacionesQ5() & AndenQ5(1, "Anden Q5 01") & AndenQ5(2, "Anden Q5 02") &
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, BodegaQ5 & ";" & UbicacionesQ5() & AndenQ5(1, "Anden Q5 01") & AndenQ5(2, "Anden Q5 02") &
             " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (7500, 7501, 1)",
             Sub(DB)
                 For Each Caso As String() In {New String() {"7512", "no es de uso anden"}, New String() {"7501", "ya pertenece a otro anden"}}
@@ -347,18 +280,15 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub BodegasListaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Bodegas As String = ""
-        For i As Integer = 1 To 11
-            Bodegas &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (7500 + i) & ", 'Bodega Q5 " & i.ToString("00") & "', 'Razon Q5');"
-        Next
-        ConDatos("Delete From Bodega Where IDBodega Between 7500 And 7599", Bodegas,
+        Dim Bodegas As String = DatosPrueba.Filas("Bodega", "IDBodega, Nombre, RazonSocial", 7501, 7511, Function(n) n & ", 'Bodega Q5 " & (n - 7500).ToString("00") & "', 'Razon Q5'")
+        DatosPrueba.Corre(UsuarioQ5, "Delete From Bodega Where IDBodega Between 7500 And 7599", Bodegas,
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Bodegas", "Bodega")
                 BuscaOrdenaYPagina(N, "Nombre", "Bodega Q5", "Nombre", "Bodega Q5 ")
 
-                SigueBoton(N, "cmdAlta")
+                Assert.Equal("", N.Abre(N.Destino("cmdAlta")).ErrorServidor)
                 Assert.Equal("Catalogos/Bodega_ABC.aspx?IDBodega=0", N.Pagina)
-                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDBodega) + 1 From Bodega"), ValorDe(N, "txtIDBodega"))
+                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDBodega) + 1 From Bodega"), N.Valor("txtIDBodega"))
 
                 CambiaYBorra(DB, N, "Bodega", "IDBodega", "7505", "Bodega_ABC.aspx?IDBodega=7505", "Bodega Q5 05",
                     "Select Concat(Nombre, '|', RazonSocial, '|', RFC) From Bodega Where IDBodega = 7505", "Bodega Q5 05|Razon Q5 Cambiada|QCI750101AAA",
@@ -368,11 +298,7 @@ Public Class CatalogosBodegaTests
     End Sub
     ' Companies 7501 to 7511, named Compania Q5 01 to 11.
     Private Shared Function CompaniasQ5() As String
-        Dim Alta As String = ""
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into Compania (IDCompania, Nombre, RazonSocial) Values (" & (7500 + i) & ", 'Compania Q5 " & i.ToString("00") & "', 'Razon Q5');"
-        Next
-        Return Alta
+        Return DatosPrueba.Filas("Compania", "IDCompania, Nombre, RazonSocial", 7501, 7511, Function(n) n & ", 'Compania Q5 " & (n - 7500).ToString("00") & "', 'Razon Q5'")
     End Function
 
     Private Const LimpiaCompaniasQ5 As String = "Delete From Compania Where IDCompania Between 7500 And 7599"
@@ -382,14 +308,14 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub CompaniasListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaCompaniasQ5, CompaniasQ5(),
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Compañías", "Compania")
                 BuscaOrdenaYPagina(N, "Nombre", "Compania Q5", "Nombre", "Compania Q5 ")
 
                 AltaDesdeLista(N, "Compania_ABC.aspx?IDCompania=0", "txtIDCompania", "7520", "txtNombre", "Compania Q5 Nueva", "txtRazonSocial", "Razon Q5 Nueva",
                     "txtDestinatarioWMS", "wms.q5@prueba.local")
-                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDCompania) + 1 From Compania"), ValorDe(N, "txtIDCompania"))
+                Assert.Equal(DB.ObtienePrimerDato("Select Max(IDCompania) + 1 From Compania"), N.Valor("txtIDCompania"))
                 Assert.Equal("Razon Q5 Nueva|wms.q5@prueba.local", DB.ObtienePrimerDato("Select Concat(RazonSocial, '|', DestinatarioWMS) From Compania Where IDCompania = 7520"))
 
                 CambiaYBorra(DB, N, "Compania", "IDCompania", "7520", "Compania_ABC.aspx?IDCompania=7520", "Compania Q5 Nueva",
@@ -404,7 +330,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub CompaniaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaCompaniasQ5, CompaniasQ5(),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaCompaniasQ5, CompaniasQ5(),
             Sub(DB)
                 RepetidoNoSeAgrega(DB, "Compania_ABC.aspx?IDCompania=0", "Select Nombre From Compania Where IDCompania = 7503", "Compania Q5 03",
                     "txtIDCompania", "7503", "txtNombre", "Compania Q5 Otra")
@@ -427,7 +353,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub BodegasPorCompaniaListaAltaYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Bodegas por compañía", "BodegaCompania")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDCompania", "Compania Q5 ")
@@ -444,7 +370,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub BodegaCompaniaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaCompaniasQ5, BodegaCompaniasQ5(),
             Sub(DB)
                 RepetidoNoSeAgrega(DB, "BodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "Select Count(*) From BodegaCompania Where IDBodega = 7500 And IDCompania = 7503", "1",
                     "txtIDBodega", "7500", "txtIDCompania", "7503")
@@ -467,13 +393,13 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub AndenesPorBodegaCompaniaListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Andenes por bodega compañía", "BodegaCompaniaAnden")
                 BuscaOrdenaYPagina(N, "IDBodega", "7500", "IDAnden", "Anden Q5 ")
 
                 AltaDesdeLista(N, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0", "txtIDBodega", "7500", "txtIDAnden", "12", "txtPrioridad", "5")
-                Assert.Equal("1", ValorDe(N, "txtIDCompania"))
+                Assert.Equal("1", N.Valor("txtIDCompania"))
                 Dim Prioridad As String = "Select Prioridad From BodegaCompaniaAnden Where IDBodega = 7500 And IDCompania = 1 And IDAnden = 12"
                 Assert.Equal("5", DB.ObtienePrimerDato(Prioridad))
 
@@ -486,7 +412,7 @@ Public Class CatalogosBodegaTests
     <Fact>
     Public Sub AndenDeCompaniaRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5, AndenesDeCompaniaQ5(),
             Sub(DB)
                 RepetidoNoSeAgrega(DB, "BodegaCompaniaAnden_ABC.aspx?IDBodega=0&IDCompania=0&IDAnden=0",
                     "Select Prioridad From BodegaCompaniaAnden Where IDBodega = 7500 And IDCompania = 1 And IDAnden = 3", "3",

@@ -8,36 +8,25 @@ Imports Xunit
 Public Class CatalogosEquipoTests
     Inherits PruebaEnSitio
 
-    ' The tests' own user, a copy of ADMIN (same password and role), so that other runs signing in as
-    ' ADMIN do not end its session (one open session a user); SinUsuario removes it and its traces.
-    Private Const ConUsuario As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-        " Select 'Q8USR', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, 'Usuario', 'Q8' From Usuario Where IDUsuario = 'ADMIN';" &
-        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q8USR', 1);" &
-        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q8USR', 1, 1, 'SI')"
-    Private Const SinUsuario As String = "Delete From UsuarioBodegaCompania Where IDUsuario = 'Q8USR'; Delete From UsuarioRol Where IDUsuario = 'Q8USR';" &
-        " Delete From Sesion Where IDUsuario = 'Q8USR'; Delete From VariablesPC Where IDUsuario = 'Q8USR'; Delete From Usuario Where IDUsuario = 'Q8USR'"
+    ' The tests' own user (DatosPrueba.CreaUsuario), so that other runs signing in as ADMIN do not end
+    ' its session (one open session a user).
+    Private Const Usuario As String = "Q8USR"
 
     Private Shared Function Firmado() As Navegador
-        Return Navegador.Firmado("Q8USR")
+        Return Navegador.Firmado(Usuario)
     End Function
 
-    ' The list page of Pagina as the user reaches it: the area menu's link to it, followed.
+    ' The line of the area menus that leads to each list page of these tests.
+    Private Shared ReadOnly LineaDelMenu As New Dictionary(Of String, String) From {
+        {"Volumen", "Volúmenes"}, {"TipoEquipo", "Tipos de equipo"}, {"Equipo", "Equipos"}, {"NoAccesoTipoEquipo", "No acceso por tipo de equipo"},
+        {"Estacion", "Estaciones"}, {"EquipoUbicacion", "Ubicaciones de equipo"}, {"EstacionUbicacion", "Ubicaciones de estación"}}
+
+    ' The list page of Pagina as the user reaches it: the area menu's line to it, followed.
     Private Shared Function DesdeMenu(ByVal Menu As String, ByVal Pagina As String) As Navegador
-        Dim N As Navegador = Firmado()
-        N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
-        Dim Enlace As Match = Regex.Match(N.Html, "href=""(/LORSANIX/Catalogos/" & Pagina & "\.aspx)""")
-        Assert.True(Enlace.Success, Pagina & " no está en " & Menu)
-        N.Abre(Enlace.Groups(1).Value)
+        Dim N As Navegador = Firmado().DesdeMenu(Menu, LineaDelMenu(Pagina))
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("Catalogos/" & Pagina & ".aspx", N.Pagina)
         Return N
-    End Function
-
-    ' The postback target of the link whose text is Texto (a grid header or a pager number).
-    Private Shared Function Enlace(ByVal N As Navegador, ByVal Texto As String) As String
-        Dim M As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]+)(?:'|&#39;),(?:'|&#39;)(?:'|&#39;)\)""[^>]*>" & Regex.Escape(Texto) & "</a>")
-        Assert.True(M.Success, "No hay enlace " & Texto)
-        Return M.Groups(1).Value
     End Function
 
     ' Follows the page's first link (or onclick) whose address matches Patron.
@@ -68,16 +57,16 @@ Public Class CatalogosEquipoTests
         Dim N As Navegador = DesdeMenu(Menu, Pagina)
         Assert.Equal(Filas.Length, Orden(N, Filas).Count)
 
-        N.Llena(N.Nombre("ddlBusqueda"), CampoBusca).Llena(N.Nombre("txtBusqueda"), ValorBusca).Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Busca(CampoBusca, ValorBusca)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains(" " & Filas(0) & " ", N.Texto)
         Assert.DoesNotContain(" " & Filas(1) & " ", N.Texto)
         N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
 
-        N.Evento(Enlace(N, Columna))
+        N.LigaDelGrid(Columna)
         Assert.Equal("", N.ErrorServidor)
         Dim Primero As List(Of String) = Orden(N, Filas)
-        N.Evento(Enlace(N, Columna))
+        N.LigaDelGrid(Columna)
         Dim Segundo As List(Of String) = Orden(N, Filas)
         Primero.Reverse()
         Assert.Equal(Primero, Segundo)
@@ -88,7 +77,7 @@ Public Class CatalogosEquipoTests
         Assert.Contains("Registros: 10", N.Texto)
         Dim Pagina1 As Integer = Filas.Count(Function(F) N.Texto.Contains(" " & F & " "))
         Assert.True(Pagina1 <= 10)
-        N.Evento(Enlace(N, "&gt;"))
+        N.LigaDelGrid(">")
         Assert.Equal("", N.ErrorServidor)
         Dim Pagina2 As Integer = Filas.Count(Function(F) N.Texto.Contains(" " & F & " "))
         Assert.Equal(Filas.Length, Pagina1 + Pagina2)
@@ -128,11 +117,6 @@ Public Class CatalogosEquipoTests
         Assert.Equal("0", New LORSANIX.DBNew_Class().ObtienePrimerDato(Cuenta))
     End Sub
 
-    ' The value the page shows in its text box Id.
-    Private Shared Function Campo(ByVal N As Navegador, ByVal Id As String) As String
-        Return Regex.Match(N.Html, "<input\b[^>]*\bid=""([^""]*_)?" & Id & """[^>]*>").Value.Split({"value="""}, StringSplitOptions.None).Skip(1).DefaultIfEmpty("""").First().Split(""""c)(0)
-    End Function
-
     ' The error shown by the page (Common_Class.DisplayError), or "".
     Private Shared Function MensajeError(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "showErrorScript\('Error', '([^']*)'\)").Groups(1).Value
@@ -143,33 +127,29 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub VolumenSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            RecorreLista("men_IndexCatalogo", "Volumen", "IDVolumen", "7800", "IDVolumen", InsertaFilas(DB, "Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values ({0}, 1.5, 2, 3, 9)"))
-            DB.EjecutaQuery("Delete From Volumen Where IDVolumen Between 7800 And 7899")
+        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                RecorreLista("men_IndexCatalogo", "Volumen", "IDVolumen", "7800", "IDVolumen", InsertaFilas(DB, "Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values ({0}, 1.5, 2, 3, 9)"))
+                DB.EjecutaQuery("Delete From Volumen Where IDVolumen Between 7800 And 7899")
 
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Volumen")
-            Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=0")
-            N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("txtLadoFrontal"), "1.25").Llena(N.Nombre("txtAltura"), "2")
-            N.Llena(N.Nombre("txtProfundidad"), "3").Llena(N.Nombre("txtVolumen"), "7.5")
-            Agrega(N)
-            Assert.Equal("7.5", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7850"))
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Volumen")
+                Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=0")
+                N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("txtLadoFrontal"), "1.25").Llena(N.Nombre("txtAltura"), "2")
+                N.Llena(N.Nombre("txtProfundidad"), "3").Llena(N.Nombre("txtVolumen"), "7.5")
+                Agrega(N)
+                Assert.Equal("7.5", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7850"))
 
-            N = DesdeMenu("men_IndexCatalogo", "Volumen")
-            Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=7850")
-            Assert.Equal("1.25", Campo(N, "txtLadoFrontal"))
-            N.Llena(N.Nombre("txtAltura"), "4").Llena(N.Nombre("txtVolumen"), "15")
-            Modifica(N, "Volumen")
-            Assert.Equal("15", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7850"))
-            Assert.Equal("4", DB.ObtienePrimerDato("Select Altura From Volumen Where IDVolumen = 7850"))
+                N = DesdeMenu("men_IndexCatalogo", "Volumen")
+                Sigue(N, "Volumen_ABC\.aspx\?IDVolumen=7850")
+                Assert.Equal("1.25", N.Valor("txtLadoFrontal"))
+                N.Llena(N.Nombre("txtAltura"), "4").Llena(N.Nombre("txtVolumen"), "15")
+                Modifica(N, "Volumen")
+                Assert.Equal("15", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7850"))
+                Assert.Equal("4", DB.ObtienePrimerDato("Select Altura From Volumen Where IDVolumen = 7850"))
 
-            Borra(N, "Volumen", "Volumen_ABC\.aspx\?IDVolumen=7850", "Select Count(*) From Volumen Where IDVolumen = 7850")
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+                Borra(N, "Volumen", "Volumen_ABC\.aspx\?IDVolumen=7850", "Select Count(*) From Volumen Where IDVolumen = 7850")
+            End Sub)
     End Sub
 
     ' CAT-22: a measure left empty stops the save before anything is stored (CDbl of the empty box),
@@ -177,84 +157,72 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub VolumenSinMedidaOConLlaveRepetidaNoSeGuarda()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            Dim N As Navegador = Firmado()
-            N.Abre("/LORSANIX/Catalogos/Volumen_ABC.aspx?IDVolumen=0")
-            N.Llena(N.Nombre("txtID"), "7851").Llena(N.Nombre("txtAltura"), "2").Llena(N.Nombre("txtProfundidad"), "3")
-            N.Llena(N.Nombre("txtVolumen"), "6").Clic(N.Nombre("cmdAceptar"))
-            Assert.Contains("InvalidCast", N.ErrorServidor)
-            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Volumen Where IDVolumen = 7851"))
+        Dim Limpia As String = "Delete From Volumen Where IDVolumen Between 7800 And 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                Dim N As Navegador = Firmado()
+                N.Abre("/LORSANIX/Catalogos/Volumen_ABC.aspx?IDVolumen=0")
+                N.Llena(N.Nombre("txtID"), "7851").Llena(N.Nombre("txtAltura"), "2").Llena(N.Nombre("txtProfundidad"), "3")
+                N.Llena(N.Nombre("txtVolumen"), "6").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("InvalidCast", N.ErrorServidor)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Volumen Where IDVolumen = 7851"))
 
-            DB.EjecutaQuery("Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (7852, 1, 1, 1, 1)")
-            N.Abre("/LORSANIX/Catalogos/Volumen_ABC.aspx?IDVolumen=0")
-            N.Llena(N.Nombre("txtID"), "7852").Llena(N.Nombre("txtLadoFrontal"), "5").Llena(N.Nombre("txtAltura"), "5")
-            N.Llena(N.Nombre("txtProfundidad"), "5").Llena(N.Nombre("txtVolumen"), "125").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.NotEqual("", MensajeError(N))
-            Assert.Equal("1", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7852"))
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+                DB.EjecutaQuery("Insert Into Volumen (IDVolumen, LadoFrontal, Altura, Profundidad, Volumen) Values (7852, 1, 1, 1, 1)")
+                N.Abre("/LORSANIX/Catalogos/Volumen_ABC.aspx?IDVolumen=0")
+                N.Llena(N.Nombre("txtID"), "7852").Llena(N.Nombre("txtLadoFrontal"), "5").Llena(N.Nombre("txtAltura"), "5")
+                N.Llena(N.Nombre("txtProfundidad"), "5").Llena(N.Nombre("txtVolumen"), "125").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.NotEqual("", MensajeError(N))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7852"))
+            End Sub)
     End Sub
     ' CAT-24: equipment types from the equipment menu: listed, searched by name, sorted and paged; one
     ' added on TipoEquipo_ABC with its capacity type picked from the list, edited and deleted.
     <Fact>
     Public Sub TipoEquipoSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
-            RecorreLista("men_IndexEquipo", "TipoEquipo", "Nombre", "Q8T00", "IDTipoEquipo", InsertaFilas(DB, "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values ({0}, 7899, 'Q8T{1}', 'NO')"))
-            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899")
+        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
+                RecorreLista("men_IndexEquipo", "TipoEquipo", "Nombre", "Q8T00", "IDTipoEquipo", InsertaFilas(DB, "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values ({0}, 7899, 'Q8T{1}', 'NO')"))
+                DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899")
 
-            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "TipoEquipo")
-            Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=0")
-            Assert.Contains(">Capacidad Q8</option>", N.Html)
-            N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Montacargas Q8")
-            N.Llena(N.Nombre("txtMaximoTarimas"), "2").Llena(N.Nombre("ddlSurtePaquetes"), "SI").Llena(N.Nombre("txtPaquetesPorViaje"), "8")
-            Agrega(N)
-            Assert.Equal("Montacargas Q8|SI|8|7899", DB.ObtienePrimerDato("Select Concat(Nombre, '|', SurtePaquetes, '|', PaquetesPorViaje, '|', IDTipoCapacidadEquipo) From TipoEquipo Where IDTipoEquipo = 7850"))
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "TipoEquipo")
+                Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=0")
+                Assert.Contains(">Capacidad Q8</option>", N.Html)
+                N.Llena(N.Nombre("txtID"), "7850").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Montacargas Q8")
+                N.Llena(N.Nombre("txtMaximoTarimas"), "2").Llena(N.Nombre("ddlSurtePaquetes"), "SI").Llena(N.Nombre("txtPaquetesPorViaje"), "8")
+                Agrega(N)
+                Assert.Equal("Montacargas Q8|SI|8|7899", DB.ObtienePrimerDato("Select Concat(Nombre, '|', SurtePaquetes, '|', PaquetesPorViaje, '|', IDTipoCapacidadEquipo) From TipoEquipo Where IDTipoEquipo = 7850"))
 
-            N = DesdeMenu("men_IndexEquipo", "TipoEquipo")
-            Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850")
-            Assert.Equal("Montacargas Q8", Campo(N, "txtNombre"))
-            N.Llena(N.Nombre("txtNombre"), "Patín Q8").Llena(N.Nombre("txtMaximoTarimas"), "1")
-            Modifica(N, "TipoEquipo")
-            Assert.Equal("Patín Q8|1", DB.ObtienePrimerDato("Select Concat(Nombre, '|', MaximoTarimas) From TipoEquipo Where IDTipoEquipo = 7850"))
+                N = DesdeMenu("men_IndexEquipo", "TipoEquipo")
+                Sigue(N, "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850")
+                Assert.Equal("Montacargas Q8", N.Valor("txtNombre"))
+                N.Llena(N.Nombre("txtNombre"), "Patín Q8").Llena(N.Nombre("txtMaximoTarimas"), "1")
+                Modifica(N, "TipoEquipo")
+                Assert.Equal("Patín Q8|1", DB.ObtienePrimerDato("Select Concat(Nombre, '|', MaximoTarimas) From TipoEquipo Where IDTipoEquipo = 7850"))
 
-            Borra(N, "TipoEquipo", "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850", "Select Count(*) From TipoEquipo Where IDTipoEquipo = 7850")
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+                Borra(N, "TipoEquipo", "TipoEquipo_ABC\.aspx\?IDTipoEquipo=7850", "Select Count(*) From TipoEquipo Where IDTipoEquipo = 7850")
+            End Sub)
     End Sub
 
     ' CAT-24: a type whose key is taken is refused by the database and the stored one keeps its name.
     <Fact>
     Public Sub TipoEquipoConLlaveRepetidaNoSeGuarda()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
-                " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7851, 7899, 'Original Q8', 'NO')")
-            Dim N As Navegador = Firmado()
-            N.Abre("/LORSANIX/Catalogos/TipoEquipo_ABC.aspx?IDTipoEquipo=0")
-            N.Llena(N.Nombre("txtID"), "7851").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Otro Q8").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.NotEqual("", MensajeError(N))
-            Assert.Equal("Original Q8", DB.ObtienePrimerDato("Select Nombre From TipoEquipo Where IDTipoEquipo = 7851"))
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
+                    " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7851, 7899, 'Original Q8', 'NO')")
+                Dim N As Navegador = Firmado()
+                N.Abre("/LORSANIX/Catalogos/TipoEquipo_ABC.aspx?IDTipoEquipo=0")
+                N.Llena(N.Nombre("txtID"), "7851").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899").Llena(N.Nombre("txtNombre"), "Otro Q8").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.NotEqual("", MensajeError(N))
+                Assert.Equal("Original Q8", DB.ObtienePrimerDato("Select Nombre From TipoEquipo Where IDTipoEquipo = 7851"))
+            End Sub)
     End Sub
 
     ' CAT-23: equipment from the equipment menu: listed, searched by name, sorted and paged; a lift
@@ -262,36 +230,32 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub EquipoSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Equipo Where IDEquipo Between 7800 And 7899; Delete From TipoEquipo Where IDTipoEquipo = 7898; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
-                " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7898, 7899, 'Montacargas Q8', 'NO')")
-            RecorreLista("men_IndexEquipo", "Equipo", "Nombre", "Q8E00", "IDEquipo", InsertaFilas(DB, "Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values ({0}, 7898, 1, 'Q8E{1}', 1)"))
-            DB.EjecutaQuery("Delete From Equipo Where IDEquipo Between 7800 And 7899")
+        Dim Limpia As String = "Delete From Equipo Where IDEquipo Between 7800 And 7899; Delete From TipoEquipo Where IDTipoEquipo = 7898; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
+                    " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7898, 7899, 'Montacargas Q8', 'NO')")
+                RecorreLista("men_IndexEquipo", "Equipo", "Nombre", "Q8E00", "IDEquipo", InsertaFilas(DB, "Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values ({0}, 7898, 1, 'Q8E{1}', 1)"))
+                DB.EjecutaQuery("Delete From Equipo Where IDEquipo Between 7800 And 7899")
 
-            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipo")
-            Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=0")
-            N.Llena(N.Nombre("txtIDEquipo"), "7850").Llena(N.Nombre("txtIDTipoEquipo"), "7898").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
-            N.Llena(N.Nombre("txtNombre"), "Montacargas Q8 uno").Llena(N.Nombre("txtFechaServicioAnterior"), "10/01/2025")
-            N.Llena(N.Nombre("txtFechaServicioSiguiente"), "10/07/2025").Llena(N.Nombre("txtNumeroSerie"), "SQ8").Llena(N.Nombre("txtNumeroContenedores"), "2")
-            Agrega(N)
-            Assert.Equal("Montacargas Q8 uno|2025-07-10|2", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Date(FechaServicioSiguiente), '|', NumeroContenedores) From Equipo Where IDEquipo = 7850"))
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipo")
+                Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=0")
+                N.Llena(N.Nombre("txtIDEquipo"), "7850").Llena(N.Nombre("txtIDTipoEquipo"), "7898").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
+                N.Llena(N.Nombre("txtNombre"), "Montacargas Q8 uno").Llena(N.Nombre("txtFechaServicioAnterior"), "10/01/2025")
+                N.Llena(N.Nombre("txtFechaServicioSiguiente"), "10/07/2025").Llena(N.Nombre("txtNumeroSerie"), "SQ8").Llena(N.Nombre("txtNumeroContenedores"), "2")
+                Agrega(N)
+                Assert.Equal("Montacargas Q8 uno|2025-07-10|2", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Date(FechaServicioSiguiente), '|', NumeroContenedores) From Equipo Where IDEquipo = 7850"))
 
-            N = DesdeMenu("men_IndexEquipo", "Equipo")
-            Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=7850")
-            Assert.Equal("Montacargas Q8", Campo(N, "txtNombreTipoEquipo"))
-            Assert.Equal("10/7/2025", Campo(N, "txtFechaServicioSiguiente"))
-            N.Llena(N.Nombre("txtIDEstadoEquipo"), "2").Llena(N.Nombre("txtIDUsuario"), "OPERADOR")
-            Modifica(N, "Equipo")
-            Assert.Equal("2|OPERADOR", DB.ObtienePrimerDato("Select Concat(IDEstadoEquipo, '|', IDUsuario) From Equipo Where IDEquipo = 7850"))
+                N = DesdeMenu("men_IndexEquipo", "Equipo")
+                Sigue(N, "Equipo_ABC\.aspx\?IDEquipo=7850")
+                Assert.Equal("Montacargas Q8", N.Valor("txtNombreTipoEquipo"))
+                Assert.Equal("10/7/2025", N.Valor("txtFechaServicioSiguiente"))
+                N.Llena(N.Nombre("txtIDEstadoEquipo"), "2").Llena(N.Nombre("txtIDUsuario"), "OPERADOR")
+                Modifica(N, "Equipo")
+                Assert.Equal("2|OPERADOR", DB.ObtienePrimerDato("Select Concat(IDEstadoEquipo, '|', IDUsuario) From Equipo Where IDEquipo = 7850"))
 
-            Borra(N, "Equipo", "Equipo_ABC\.aspx\?IDEquipo=7850", "Select Count(*) From Equipo Where IDEquipo = 7850")
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+                Borra(N, "Equipo", "Equipo_ABC\.aspx\?IDEquipo=7850", "Select Count(*) From Equipo Where IDEquipo = 7850")
+            End Sub)
     End Sub
 
     ' CAT-23: a date not in day/month/year form, or a previous service after the next one, is refused
@@ -299,26 +263,22 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub EquipoConFechasInvalidasNoSeGuarda()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Equipo Where IDEquipo Between 7800 And 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            For Each Caso As String() In New String()() {
-                    New String() {"31-01-2025", "10/07/2025", "El formato de la fecha de servicio anterior es incorrecto"},
-                    New String() {"10/07/2025", "10/01/2025", "La fecha de servicio anterior debe ser menor o igual a la fecha de servicio siguiente"}}
-                Dim N As Navegador = Firmado()
-                N.Abre("/LORSANIX/Catalogos/Equipo_ABC.aspx?IDEquipo=0")
-                N.Llena(N.Nombre("txtIDEquipo"), "7851").Llena(N.Nombre("txtIDTipoEquipo"), "1").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
-                N.Llena(N.Nombre("txtFechaServicioAnterior"), Caso(0)).Llena(N.Nombre("txtFechaServicioSiguiente"), Caso(1))
-                N.Llena(N.Nombre("txtNumeroContenedores"), "1").Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Equal(Caso(2), MensajeError(N))
-                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = 7851"))
-            Next
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+        Dim Limpia As String = "Delete From Equipo Where IDEquipo Between 7800 And 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                For Each Caso As String() In New String()() {
+                        New String() {"31-01-2025", "10/07/2025", "El formato de la fecha de servicio anterior es incorrecto"},
+                        New String() {"10/07/2025", "10/01/2025", "La fecha de servicio anterior debe ser menor o igual a la fecha de servicio siguiente"}}
+                    Dim N As Navegador = Firmado()
+                    N.Abre("/LORSANIX/Catalogos/Equipo_ABC.aspx?IDEquipo=0")
+                    N.Llena(N.Nombre("txtIDEquipo"), "7851").Llena(N.Nombre("txtIDTipoEquipo"), "1").Llena(N.Nombre("txtIDEstadoEquipo"), "1")
+                    N.Llena(N.Nombre("txtFechaServicioAnterior"), Caso(0)).Llena(N.Nombre("txtFechaServicioSiguiente"), Caso(1))
+                    N.Llena(N.Nombre("txtNumeroContenedores"), "1").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Equal(Caso(2), MensajeError(N))
+                    Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = 7851"))
+                Next
+            End Sub)
     End Sub
     ' CAT-25: the places each equipment type may not enter, from the equipment menu: listed with the
     ' type's and the warehouse's names, searched by type name, sorted and paged (its add/edit page is
@@ -326,24 +286,20 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub NoAccesoTipoEquipoSeListaBuscaOrdenaYPagina()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
         Dim Limpia As String = "Delete From NoAccesoTipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899;" &
             " Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899; Delete From Pasillo Where IDBodega = 1 And IDNave = 7890;" &
-            " Delete From Sector Where IDBodega = 1 And IDNave = 7890; Delete From Area Where IDBodega = 1 And IDNave = 7890; Delete From Nave Where IDBodega = 1 And IDNave = 7890; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            DB.EjecutaQuery("Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 7890, 'Nave Q8'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7890, 7890, 'Area Q8');" &
-                " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7890, 7890, 7890, 'Sector Q8');" &
-                " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7890, 7890, 7890, 'Q8P', 'Pasillo Q8');" &
-                " Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
-            RecorreLista("men_IndexEquipo", "NoAccesoTipoEquipo", "TipoEquipo", "Q8N00", "IDTipoEquipo", InsertaFilas(DB, "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values ({0}, 7899, 'Q8N{1}', 'NO');" &
-                    " Insert Into NoAccesoTipoEquipo (IDTipoEquipo, IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF) Values ({0}, 1, 7890, 7890, 7890, 'Q8P', 1, 1, 4, 1, 3)"))
-            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "NoAccesoTipoEquipo")
-            Assert.Contains(" 7805 Q8N05 1 Bodega 1 7890 7890 7890 Q8P 1 1 4 1 3 ", N.Texto)
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+            " Delete From Sector Where IDBodega = 1 And IDNave = 7890; Delete From Area Where IDBodega = 1 And IDNave = 7890; Delete From Nave Where IDBodega = 1 And IDNave = 7890"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 7890, 'Nave Q8'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 7890, 7890, 'Area Q8');" &
+                    " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 7890, 7890, 7890, 'Sector Q8');" &
+                    " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 7890, 7890, 7890, 'Q8P', 'Pasillo Q8');" &
+                    " Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
+                RecorreLista("men_IndexEquipo", "NoAccesoTipoEquipo", "TipoEquipo", "Q8N00", "IDTipoEquipo", InsertaFilas(DB, "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values ({0}, 7899, 'Q8N{1}', 'NO');" &
+                        " Insert Into NoAccesoTipoEquipo (IDTipoEquipo, IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF) Values ({0}, 1, 7890, 7890, 7890, 'Q8P', 1, 1, 4, 1, 3)"))
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "NoAccesoTipoEquipo")
+                Assert.Contains(" 7805 Q8N05 1 Bodega 1 7890 7890 7890 Q8P 1 1 4 1 3 ", N.Texto)
+            End Sub)
     End Sub
 
     ' CAT-27: work stations from the catalogue menu: listed, searched by name, sorted and paged; one
@@ -351,30 +307,26 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub EstacionSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Estacion Where IDEstacion Between 7800 And 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            RecorreLista("men_IndexCatalogo", "Estacion", "Nombre", "Q8S00", "IDEstacion", InsertaFilas(DB, "Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, {0}, 'Q8S{1}')"))
-            DB.EjecutaQuery("Delete From Estacion Where IDEstacion Between 7800 And 7899")
+        Dim Limpia As String = "Delete From Estacion Where IDEstacion Between 7800 And 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                RecorreLista("men_IndexCatalogo", "Estacion", "Nombre", "Q8S00", "IDEstacion", InsertaFilas(DB, "Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, {0}, 'Q8S{1}')"))
+                DB.EjecutaQuery("Delete From Estacion Where IDEstacion Between 7800 And 7899")
 
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Estacion")
-            Sigue(N, "Estacion_ABC\.aspx\?IDBodega=0&IDEstacion=0")
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "7850").Llena(N.Nombre("txtNombre"), "Empaque Q8")
-            Agrega(N)
-            Assert.Equal("Empaque Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7850"))
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Estacion")
+                Sigue(N, "Estacion_ABC\.aspx\?IDBodega=0&IDEstacion=0")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "7850").Llena(N.Nombre("txtNombre"), "Empaque Q8")
+                Agrega(N)
+                Assert.Equal("Empaque Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7850"))
 
-            N = DesdeMenu("men_IndexCatalogo", "Estacion")
-            Sigue(N, "Estacion_ABC\.aspx\?IDBodega=1&IDEstacion=7850")
-            Assert.Equal("Bodega 1", Campo(N, "txtNombreBodega"))
-            N.Llena(N.Nombre("txtNombre"), "Embarque Q8")
-            Modifica(N, "Estacion")
-            Assert.Equal("Embarque Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7850"))
-            Borra(N, "Estacion", "Estacion_ABC\.aspx\?IDBodega=1&IDEstacion=7850", "Select Count(*) From Estacion Where IDEstacion = 7850")
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+                N = DesdeMenu("men_IndexCatalogo", "Estacion")
+                Sigue(N, "Estacion_ABC\.aspx\?IDBodega=1&IDEstacion=7850")
+                Assert.Equal("Bodega 1", N.Valor("txtNombreBodega"))
+                N.Llena(N.Nombre("txtNombre"), "Embarque Q8")
+                Modifica(N, "Estacion")
+                Assert.Equal("Embarque Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7850"))
+                Borra(N, "Estacion", "Estacion_ABC\.aspx\?IDBodega=1&IDEstacion=7850", "Select Count(*) From Estacion Where IDEstacion = 7850")
+            End Sub)
     End Sub
 
     ' CAT-27: a station added with no number takes the one after the highest; one whose number is taken
@@ -382,25 +334,21 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub EstacionSinNumeroTomaElSiguienteYRepetidaNoSeGuarda()
         If EnOtroDominio() Then Return
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = "Delete From Estacion Where IDEstacion Between 7800 And 7899; " & SinUsuario
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario)
-            DB.EjecutaQuery("Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, 7860, 'Original Q8')")
-            Dim N As Navegador = Firmado()
-            N.Abre("/LORSANIX/Catalogos/Estacion_ABC.aspx?IDBodega=0&IDEstacion=0")
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "").Llena(N.Nombre("txtNombre"), "Siguiente Q8")
-            Agrega(N)
-            Assert.Equal("Siguiente Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7861"))
+        Dim Limpia As String = "Delete From Estacion Where IDEstacion Between 7800 And 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, 7860, 'Original Q8')")
+                Dim N As Navegador = Firmado()
+                N.Abre("/LORSANIX/Catalogos/Estacion_ABC.aspx?IDBodega=0&IDEstacion=0")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "").Llena(N.Nombre("txtNombre"), "Siguiente Q8")
+                Agrega(N)
+                Assert.Equal("Siguiente Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7861"))
 
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "7860").Llena(N.Nombre("txtNombre"), "Otra Q8").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.NotEqual("", MensajeError(N))
-            Assert.Equal("Original Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7860"))
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstacion"), "7860").Llena(N.Nombre("txtNombre"), "Otra Q8").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.NotEqual("", MensajeError(N))
+                Assert.Equal("Original Q8", DB.ObtienePrimerDato("Select Nombre From Estacion Where IDBodega = 1 And IDEstacion = 7860"))
+            End Sub)
     End Sub
 
     ' The layout of warehouse 1 the location tests stand on: building, area, sector 7880, aisle Q8U,
@@ -451,8 +399,8 @@ Public Class CatalogosEquipoTests
         N = DesdeMenu(Menu, Tabla)
         Dim Fila As String = Tabla & "_ABC\.aspx\?IDBodega=1&" & Llave & "=" & ID & "&IDUbicacion=7850"
         Sigue(N, Fila)
-        Assert.Equal(Nombre, Campo(N, "txtNombre" & Entidad))
-        Assert.Equal("Q8U|7880|10", Campo(N, "txtIDPasillo") & "|" & Campo(N, "txtIDSector") & "|" & Campo(N, "txtCapacidad"))
+        Assert.Equal(Nombre, N.Valor("txtNombre" & Entidad))
+        Assert.Equal("Q8U|7880|10", N.Valor("txtIDPasillo") & "|" & N.Valor("txtIDSector") & "|" & N.Valor("txtCapacidad"))
         Assert.Matches("<input\b[^>]*\bvalue=""Modificar""[^>]*\bdisabled", Regex.Match(N.Html, "<input\b[^>]*\bid=""cmdAceptar""[^>]*>").Value)
         Sigue(N, Tabla & "\.aspx")
         Borra(N, Tabla, Fila, Cuenta)
@@ -483,37 +431,24 @@ Public Class CatalogosEquipoTests
     Private Const Equipos As String = "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7880, 7880, 'Tipo Q8U', 'NO');" &
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (7870, 7880, 1, 'MontacargasQ8U', 1), (7871, 7880, 1, 'OtroQ8U', 1)"
     Private Const SinEquipoUbicacion As String = "Delete From EquipoUbicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899;" &
-        " Delete From Equipo Where IDEquipo Between 7870 And 7879; Delete From TipoEquipo Where IDTipoEquipo = 7880; " & SinTrazo & "; " & SinUsuario
+        " Delete From Equipo Where IDEquipo Between 7870 And 7879; Delete From TipoEquipo Where IDTipoEquipo = 7880; " & SinTrazo & ""
     Private Const Estaciones As String = "Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, 7870, 'EmpaqueQ8U'), (1, 7871, 'OtraQ8U')"
     Private Const SinEstacionUbicacion As String = "Delete From EstacionUbicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899;" &
-        " Delete From Estacion Where IDEstacion Between 7870 And 7879; " & SinTrazo & "; " & SinUsuario
-
-    ' Runs Prueba with the user, the layout and the holders (Titulares) in place; Limpia removes them
-    ' before and after.
-    Private Shared Sub ConTitulares(ByVal Titulares As String, ByVal Limpia As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
-        Dim DB As New LORSANIX.DBNew_Class
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(ConUsuario & "; " & ConTrazo & "; " & Titulares)
-            Prueba(DB)
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
-    End Sub
+        " Delete From Estacion Where IDEstacion Between 7870 And 7879; " & SinTrazo & ""
 
     ' CAT-26: equipment locations from the equipment menu: listed, searched, sorted and paged; one
     ' assigned on EquipoUbicacion_ABC, shown from its row and deleted there.
     <Fact>
     Public Sub EquipoUbicacionSeListaAgregaMuestraYBorra()
         If EnOtroDominio() Then Return
-        ConTitulares(Equipos, SinEquipoUbicacion, Sub(DB) RecorreAsignacion(DB, "men_IndexEquipo", "EquipoUbicacion", "IDEquipo", "7870", "MontacargasQ8U", "Equipo"))
+        DatosPrueba.Corre(Usuario, SinEquipoUbicacion, ConTrazo & "; " & Equipos, Sub(DB) RecorreAsignacion(DB, "men_IndexEquipo", "EquipoUbicacion", "IDEquipo", "7870", "MontacargasQ8U", "Equipo"))
     End Sub
 
     ' CAT-26: a location another equipment holds, one docks use, or one not in the layout is refused.
     <Fact>
     Public Sub EquipoUbicacionOcupadaDeAndenOInexistenteNoSeGuarda()
         If EnOtroDominio() Then Return
-        ConTitulares(Equipos, SinEquipoUbicacion, Sub(DB) RechazaUbicaciones(DB, "EquipoUbicacion", "IDEquipo", "7870", "7871",
+        DatosPrueba.Corre(Usuario, SinEquipoUbicacion, ConTrazo & "; " & Equipos, Sub(DB) RechazaUbicaciones(DB, "EquipoUbicacion", "IDEquipo", "7870", "7871",
                                                                          "No se puede agregar o modificar porque la ubicacion ya pertenece a otra Equipo"))
     End Sub
 
@@ -522,14 +457,14 @@ Public Class CatalogosEquipoTests
     <Fact>
     Public Sub EstacionUbicacionSeListaAgregaMuestraYBorra()
         If EnOtroDominio() Then Return
-        ConTitulares(Estaciones, SinEstacionUbicacion, Sub(DB) RecorreAsignacion(DB, "men_IndexCatalogo", "EstacionUbicacion", "IDEstacion", "7870", "EmpaqueQ8U", "Estacion"))
+        DatosPrueba.Corre(Usuario, SinEstacionUbicacion, ConTrazo & "; " & Estaciones, Sub(DB) RecorreAsignacion(DB, "men_IndexCatalogo", "EstacionUbicacion", "IDEstacion", "7870", "EmpaqueQ8U", "Estacion"))
     End Sub
 
     ' CAT-28: a location another station holds, one docks use, or one not in the layout is refused.
     <Fact>
     Public Sub EstacionUbicacionOcupadaDeAndenOInexistenteNoSeGuarda()
         If EnOtroDominio() Then Return
-        ConTitulares(Estaciones, SinEstacionUbicacion, Sub(DB) RechazaUbicaciones(DB, "EstacionUbicacion", "IDEstacion", "7870", "7871",
+        DatosPrueba.Corre(Usuario, SinEstacionUbicacion, ConTrazo & "; " & Estaciones, Sub(DB) RechazaUbicaciones(DB, "EstacionUbicacion", "IDEstacion", "7870", "7871",
                                                                               "No se puede agregar o modificar porque la ubicacion ya pertenece a otra estacion"))
     End Sub
 End Class

@@ -8,25 +8,9 @@ Imports Xunit
 Public Class CatalogosGenericosTests
     Inherits PruebaEnSitio
 
-    ' A user of the test's own with ADMIN's role, password and warehouse-company (ADMIN's session is
-    ' closed by any other sign-in of ADMIN); Limpia also drops its sessions and saved page choices.
-    Private Const UsuarioQ9 As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-        " Select 'Q9ADMIN', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
-        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q9ADMIN', 1);" &
-        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q9ADMIN', 1, 1, 'SI')"
-    Private Const LimpiaUsuarioQ9 As String = "Delete From UsuarioBodegaCompania Where IDUsuario = 'Q9ADMIN'; Delete From UsuarioRol Where IDUsuario = 'Q9ADMIN';" &
-        " Delete From Usuario Where IDUsuario = 'Q9ADMIN'; Delete From Sesion Where IDUsuario = 'Q9ADMIN'; Delete From VariablesPC Where IDUsuario = 'Q9ADMIN'"
-
-    ' Clears the rows of a test (Limpia), then writes its user and its rows (Datos).
-    Private Shared Sub Prepara(ByVal Limpia As String, ByVal Datos As String)
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(LimpiaUsuarioQ9 & If(Limpia = "", "", "; " & Limpia))
-        DB.EjecutaQuery(UsuarioQ9 & If(Datos = "", "", "; " & Datos))
-    End Sub
-
-    Private Shared Sub Limpia(ByVal Sql As String)
-        Call New DBNew_Class().EjecutaQuery(LimpiaUsuarioQ9 & If(Sql = "", "", "; " & Sql))
-    End Sub
+    ' The tests sign in as their own user (DatosPrueba.CreaUsuario), whose session no sign-in of ADMIN
+    ' closes; DatosPrueba.Corre writes it with a test's rows and removes both.
+    Private Const Usuario As String = "Q9ADMIN"
 
     Private Shared Function Cuenta(ByVal Sql As String) As String
         Return New DBNew_Class().ObtienePrimerDato("Select Count(*) " & Sql)
@@ -36,89 +20,29 @@ Public Class CatalogosGenericosTests
         Return New DBNew_Class().ObtienePrimerDato(Sql)
     End Function
 
-    ' Rows Primero to Ultimo of a table, written by Fila (the values of one row from its number).
-    Private Shared Function Filas(ByVal Tabla As String, ByVal Campos As String, ByVal Primero As Integer, ByVal Ultimo As Integer,
-                                  ByVal Fila As Func(Of Integer, String)) As String
-        Dim Sql As String = ""
-        For n As Integer = Primero To Ultimo
-            Sql &= "Insert Into " & Tabla & " (" & Campos & ") Values (" & Fila(n) & ");"
-        Next
-        Return Sql
-    End Function
-
     ' The list page reached as its users reach it: the area menu's link, followed.
     Private Shared Function DesdeMenu(ByVal Menu As String, ByVal Texto As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado("Q9ADMIN")
-        N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
-        Dim M As Match = Regex.Match(N.Html, "<a href=""([^""]+)"">" & Regex.Escape(Texto) & "</a>")
-        Assert.True(M.Success, Texto)
-        N.Abre(Web.HttpUtility.HtmlDecode(M.Groups(1).Value))
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Registros:", N.Texto)
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu(Menu, Texto)
+        Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains("Registros:"), Texto & " " & N.ErrorServidor)
         Return N
     End Function
-
-    ' The onclick of a button without a server handler.
-    Private Shared Function AlPulsar(ByVal N As Navegador, ByVal Id As String) As String
-        Dim M As Match = Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*onclick=""([^""]+)""")
-        Assert.True(M.Success, Id)
-        Return Web.HttpUtility.HtmlDecode(M.Groups(1).Value)
-    End Function
-
-    ' The address a button goes to: its onclick's location.href, with location.search the query of
-    ' the page it is on.
-    Private Shared Function Destino(ByVal N As Navegador, ByVal Id As String) As String
-        Dim Consulta As String = If(N.Pagina.Contains("?"), N.Pagina.Substring(N.Pagina.IndexOf("?"c)), "")
-        Dim M As Match = Regex.Match(AlPulsar(N, Id), "^location\.href='(.*)'$")
-        Assert.True(M.Success, Id)
-        Return M.Groups(1).Value.Replace("' + location.search + '", Consulta)
-    End Function
-
-    ' The value a text field of the page shows.
-    Private Shared Function Valor(ByVal N As Navegador, ByVal Id As String) As String
-        Dim M As Match = Regex.Match(N.Html, "<input[^>]*\bname=""" & Regex.Escape(N.Nombre(Id)) & """[^>]*>")
-        Assert.True(M.Success, Id)
-        Return Web.HttpUtility.HtmlDecode(Regex.Match(M.Value, "\bvalue=""([^""]*)""").Groups(1).Value)
-    End Function
-
-    ' Raises the grid's link (the pager's next page, "&gt;", or a sortable header) whose text is Texto.
-    Private Shared Sub EnlaceDelGrid(ByVal N As Navegador, ByVal Texto As String)
-        Dim M As Match = Regex.Match(N.Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">" & Texto & "</a>")
-        Assert.True(M.Success, Texto)
-        N.Evento(M.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
 
     ' The search on Campo = Valor leaves Quedan rows (more than ten); with paging on, the first page
     ' shows ten of them and the pager's next page the rest.
     Private Shared Sub BuscaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Quedan As Integer)
-        Busca(N, Campo, Valor)
+        Assert.Equal("", N.Busca(Campo, Valor).ErrorServidor)
         Assert.Contains("Registros: " & Quedan, N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Registros: 10", N.Texto)
-        EnlaceDelGrid(N, "&gt;")
+        Assert.Equal("", N.LigaDelGrid(">").ErrorServidor)
         Assert.Contains("Registros: " & (Quedan - 10), N.Texto)
-    End Sub
-
-    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-    End Sub
-
-    ' Sorting on Columna puts Primero before Ultimo, sorting on it again puts Ultimo first. A list
-    ' opens sorted up by its key, so the first sort on the key's column sorts it down.
-    Private Shared Sub Ordena(ByVal N As Navegador, ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String)
-        EnlaceDelGrid(N, Columna)
-        Assert.True(N.Html.IndexOf(Primero) < N.Html.IndexOf(Ultimo), Columna & " ASC")
-        EnlaceDelGrid(N, Columna)
-        Assert.True(N.Html.IndexOf(Ultimo) < N.Html.IndexOf(Primero), Columna & " DESC")
     End Sub
 
     ' The list Lista, searched on Campo = Valor, shows the Modificar link to Edita; the link is followed.
     Private Shared Sub SigueModificar(ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String, ByVal Edita As String)
         N.Abre("/LORSANIX/Catalogos/" & Lista)
-        Busca(N, Campo, Valor)
+        Assert.Equal("", N.Busca(Campo, Valor).ErrorServidor)
         Assert.Contains(Edita.Replace("&", "&amp;"), N.Html)
         N.Abre(Edita)
         Assert.Equal("", N.ErrorServidor)
@@ -128,10 +52,7 @@ Public Class CatalogosGenericosTests
     Private Shared Sub AgregaPorAlta(ByVal N As Navegador, ByVal Alta As String, ByVal ParamArray Campos As String())
         N.Abre(Alta)
         Assert.Equal("", N.ErrorServidor)
-        For i As Integer = 0 To Campos.Length - 1 Step 2
-            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
-        Next
-        N.Clic(N.Nombre("cmdAceptar"))
+        N.Acepta(Campos)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Información agregada", N.Html)
     End Sub
@@ -150,7 +71,7 @@ Public Class CatalogosGenericosTests
     Private Shared Sub RenombraYBorra(ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Clave As String,
                                       ByVal Edita As String, ByVal Antes As String, ByVal Nuevo As String, ByVal Fila As String)
         SigueModificar(N, Lista, Campo, Clave, Edita)
-        Assert.Equal(Antes, Valor(N, "txtNombre"))
+        Assert.Equal(Antes, N.Valor("txtNombre"))
         N.Llena(N.Nombre("txtNombre"), Nuevo).Clic(N.Nombre("cmdAceptar"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("Catalogos/" & Lista, N.Pagina)
@@ -168,27 +89,25 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub ImpresorasSeListanModificanYBorran()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaImpresorasQ9, Filas("Impresora", "IDBodega, IDImpresora, Nombre, Puerto, DireccionIP", 7900, 7910,
-                                          Function(n) "1, " & n & ", 'Impresora Q9 " & n & "', 'P" & n & "', '10.0.0." & (n - 7900) & "'"))
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Impresoras")
-            Ordena(N, "IDImpresora", "IDImpresora=7910""", "IDImpresora=7900""")
-            BuscaYPagina(N, "Nombre", "Impresora Q9", 11)
+        DatosPrueba.Corre(Usuario, LimpiaImpresorasQ9, Filas("Impresora", "IDBodega, IDImpresora, Nombre, Puerto, DireccionIP", 7900, 7910,
+                                          Function(n) "1, " & n & ", 'Impresora Q9 " & n & "', 'P" & n & "', '10.0.0." & (n - 7900) & "'"),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Impresoras")
+                N.Ordena("IDImpresora", "IDImpresora=7910""", "IDImpresora=7900""")
+                BuscaYPagina(N, "Nombre", "Impresora Q9", 11)
 
-            Dim Edita As String = "Impresora_ABC.aspx?IDBodega=1&IDImpresora=7910"
-            SigueModificar(N, "Impresora.aspx", "IDImpresora", "7910", Edita)
-            Assert.Equal("P7910", Valor(N, "txtPuerto"))
-            N.Llena(N.Nombre("txtNombre"), "Impresora Q9 d'Anden").Llena(N.Nombre("txtPuerto"), "9100").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("Catalogos/Impresora.aspx", N.Pagina)
-            Assert.Equal("Impresora Q9 dAnden|9100", Dato("Select Concat(Nombre, '|', Puerto) From Impresora Where IDBodega = 1 And IDImpresora = 7910"))
+                Dim Edita As String = "Impresora_ABC.aspx?IDBodega=1&IDImpresora=7910"
+                SigueModificar(N, "Impresora.aspx", "IDImpresora", "7910", Edita)
+                Assert.Equal("P7910", N.Valor("txtPuerto"))
+                N.Llena(N.Nombre("txtNombre"), "Impresora Q9 d'Anden").Llena(N.Nombre("txtPuerto"), "9100").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/Impresora.aspx", N.Pagina)
+                Assert.Equal("Impresora Q9 dAnden|9100", Dato("Select Concat(Nombre, '|', Puerto) From Impresora Where IDBodega = 1 And IDImpresora = 7910"))
 
-            N.Abre(Edita).Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/Impresora.aspx", N.Pagina)
-            Assert.Equal("0", Cuenta("From Impresora Where IDImpresora = 7910"))
-        Finally
-            Limpia(LimpiaImpresorasQ9)
-        End Try
+                N.Abre(Edita).Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/Impresora.aspx", N.Pagina)
+                Assert.Equal("0", Cuenta("From Impresora Where IDImpresora = 7910"))
+            End Sub)
     End Sub
 
     ' CAT-29: Alta adds the printer; the page has no warehouse field,
@@ -197,20 +116,18 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub ImpresoraSeAgregaSinBodegaYNoSeRepite()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaImpresorasQ9, "Insert Into Impresora (IDBodega, IDImpresora, Nombre, Puerto, DireccionIP) Values (1, 7900, 'Impresora Q9 7900', 'P7900', '10.0.0.0')")
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Impresoras")
-            Dim Alta As String = Destino(N, "cmdAlta")
-            AgregaPorAlta(N, Alta, "txtID", "7950", "txtNombre", "Impresora Q9 alta", "txtPuerto", "9100", "txtDireccionIP", "10.0.0.50")
-            Assert.Equal("0", Dato("Select IDBodega From Impresora Where IDImpresora = 7950"))
-            N.Abre("/LORSANIX/Catalogos/Impresora.aspx")
-            Assert.Contains("Impresora Q9 7900", N.Html)
-            Assert.DoesNotContain("Impresora Q9 alta", N.Html)
+        DatosPrueba.Corre(Usuario, LimpiaImpresorasQ9, "Insert Into Impresora (IDBodega, IDImpresora, Nombre, Puerto, DireccionIP) Values (1, 7900, 'Impresora Q9 7900', 'P7900', '10.0.0.0')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Impresoras")
+                Dim Alta As String = N.Destino("cmdAlta")
+                AgregaPorAlta(N, Alta, "txtID", "7950", "txtNombre", "Impresora Q9 alta", "txtPuerto", "9100", "txtDireccionIP", "10.0.0.50")
+                Assert.Equal("0", Dato("Select IDBodega From Impresora Where IDImpresora = 7950"))
+                N.Abre("/LORSANIX/Catalogos/Impresora.aspx")
+                Assert.Contains("Impresora Q9 7900", N.Html)
+                Assert.DoesNotContain("Impresora Q9 alta", N.Html)
 
-            NoSeRepite(N, Alta, "7950", "Select Nombre From Impresora Where IDImpresora = 7950", "Impresora Q9 alta")
-        Finally
-            Limpia(LimpiaImpresorasQ9)
-        End Try
+                NoSeRepite(N, Alta, "7950", "Select Nombre From Impresora Where IDImpresora = 7950", "Impresora Q9 alta")
+            End Sub)
     End Sub
 
     ' Container types 7900 (A) and 7901 (B) and containers Q9C00 to Q9C10 of type A and Q9C11 of
@@ -228,19 +145,17 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub ContenedoresSeListanBuscanYOrdenan()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaContenedoresQ9, ContenedoresQ9())
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Contenedores")
-            Ordena(N, "IDContenedor", "Q9C10", "Q9C00")
-            Busca(N, "IDTipoContenedor", "7901")
-            Assert.Contains("Registros: 1", N.Texto)
-            Assert.Contains("Q9C11", N.Html)
-            BuscaYPagina(N, "TipoContenedor", "Tipo Q9 A", 11)
-            Assert.DoesNotContain("Q9C11", N.Html)
-            Assert.DoesNotContain("onclick", Regex.Match(N.Html, "<input[^>]*id=""cmdAlta""[^>]*>").Value)
-        Finally
-            Limpia(LimpiaContenedoresQ9)
-        End Try
+        DatosPrueba.Corre(Usuario, LimpiaContenedoresQ9, ContenedoresQ9(),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Contenedores")
+                N.Ordena("IDContenedor", "Q9C10", "Q9C00")
+                Assert.Equal("", N.Busca("IDTipoContenedor", "7901").ErrorServidor)
+                Assert.Contains("Registros: 1", N.Texto)
+                Assert.Contains("Q9C11", N.Html)
+                BuscaYPagina(N, "TipoContenedor", "Tipo Q9 A", 11)
+                Assert.DoesNotContain("Q9C11", N.Html)
+                Assert.DoesNotContain("onclick", Regex.Match(N.Html, "<input[^>]*id=""cmdAlta""[^>]*>").Value)
+            End Sub)
     End Sub
 
     Private Const LimpiaTiposQ9 As String = "Delete From TipoContenedor Where IDTipoContenedor Between 7900 And 7999"
@@ -251,19 +166,17 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub TiposDeContenedorSeListanAgreganModificanYBorran()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaTiposQ9, Filas("TipoContenedor", "IDTipoContenedor, Nombre", 7900, 7910, Function(n) n & ", 'Tipo Q9 " & n & "'"))
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Tipos de contenedor")
-            BuscaYPagina(N, "Nombre", "Tipo Q9", 11)
+        DatosPrueba.Corre(Usuario, LimpiaTiposQ9, Filas("TipoContenedor", "IDTipoContenedor, Nombre", 7900, 7910, Function(n) n & ", 'Tipo Q9 " & n & "'"),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Tipos de contenedor")
+                BuscaYPagina(N, "Nombre", "Tipo Q9", 11)
 
-            AgregaPorAlta(N, Destino(N, "cmdAlta"), "txtID", "7911", "txtNombre", "Tipo Q9 alta", "txtUnidadPorCaja", "12",
-                          "txtCajaXContenedor", "40", "ddlClaseMotivoAjuste", "2")
-            Assert.Equal("Tipo Q9 alta|12|40|2", Dato("Select Concat(Nombre, '|', UnidadPorCaja, '|', CajaXContenedor, '|', IDClaseMotivoAjuste) From TipoContenedor Where IDTipoContenedor = 7911"))
-            RenombraYBorra(N, "TipoContenedor.aspx", "IDTipoContenedor", "7911", "TipoContenedor_ABC.aspx?IDTipoContenedor=7911",
-                           "Tipo Q9 alta", "Tipo Q9 cambiado", "From TipoContenedor Where IDTipoContenedor = 7911")
-        Finally
-            Limpia(LimpiaTiposQ9)
-        End Try
+                AgregaPorAlta(N, N.Destino("cmdAlta"), "txtID", "7911", "txtNombre", "Tipo Q9 alta", "txtUnidadPorCaja", "12",
+                              "txtCajaXContenedor", "40", "ddlClaseMotivoAjuste", "2")
+                Assert.Equal("Tipo Q9 alta|12|40|2", Dato("Select Concat(Nombre, '|', UnidadPorCaja, '|', CajaXContenedor, '|', IDClaseMotivoAjuste) From TipoContenedor Where IDTipoContenedor = 7911"))
+                RenombraYBorra(N, "TipoContenedor.aspx", "IDTipoContenedor", "7911", "TipoContenedor_ABC.aspx?IDTipoContenedor=7911",
+                               "Tipo Q9 alta", "Tipo Q9 cambiado", "From TipoContenedor Where IDTipoContenedor = 7911")
+            End Sub)
     End Sub
 
     ' CAT-31: a type number already used is not added again (the key's error is shown and the row
@@ -271,16 +184,14 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub TipoDeContenedorRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaTiposQ9, "Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (7900, 'Tipo Q9 7900')")
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Tipos de contenedor")
-            Busca(N, "Nombre", "Q9 ninguno")
-            Assert.Contains("Falta información en la entidad TipoContenedor", N.Html)
+        DatosPrueba.Corre(Usuario, LimpiaTiposQ9, "Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (7900, 'Tipo Q9 7900')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Tipos de contenedor")
+                Assert.Equal("", N.Busca("Nombre", "Q9 ninguno").ErrorServidor)
+                Assert.Contains("Falta información en la entidad TipoContenedor", N.Html)
 
-            NoSeRepite(N, Destino(N, "cmdAlta"), "7900", "Select Nombre From TipoContenedor Where IDTipoContenedor = 7900", "Tipo Q9 7900")
-        Finally
-            Limpia(LimpiaTiposQ9)
-        End Try
+                NoSeRepite(N, N.Destino("cmdAlta"), "7900", "Select Nombre From TipoContenedor Where IDTipoContenedor = 7900", "Tipo Q9 7900")
+            End Sub)
     End Sub
 
     Private Const LimpiaDefinicionesQ9 As String = "Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje Between 7900 And 7999;" &
@@ -292,16 +203,14 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub DefinicionesDeAlmacenajeSeListanBuscanYOrdenan()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaDefinicionesQ9, "Insert Into ClaseDefinicionAlmacenaje (IDClaseDefinicionAlmacenaje, Nombre) Values (7900, 'Clase Q9');" &
-                Filas("DefinicionAlmacenaje", "IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre", 7900, 7910, Function(n) n & ", 7900, 'Definicion Q9 " & n & "'"))
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Definiciones de almacenaje")
-            Ordena(N, "Nombre", "Definicion Q9 7900", "Definicion Q9 7910")
-            BuscaYPagina(N, "ClaseDefinicionAlmacenaje", "Clase Q9", 11)
-            Assert.DoesNotContain("onclick", Regex.Match(N.Html, "<input[^>]*id=""cmdAlta""[^>]*>").Value)
-        Finally
-            Limpia(LimpiaDefinicionesQ9)
-        End Try
+        DatosPrueba.Corre(Usuario, LimpiaDefinicionesQ9, "Insert Into ClaseDefinicionAlmacenaje (IDClaseDefinicionAlmacenaje, Nombre) Values (7900, 'Clase Q9');" &
+                Filas("DefinicionAlmacenaje", "IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre", 7900, 7910, Function(n) n & ", 7900, 'Definicion Q9 " & n & "'"),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Definiciones de almacenaje")
+                N.Ordena("Nombre", "Definicion Q9 7900", "Definicion Q9 7910")
+                BuscaYPagina(N, "ClaseDefinicionAlmacenaje", "Clase Q9", 11)
+                Assert.DoesNotContain("onclick", Regex.Match(N.Html, "<input[^>]*id=""cmdAlta""[^>]*>").Value)
+            End Sub)
     End Sub
 
     ' A generic catalogue (Pagina: EntidadABC or EntidadABCStr) reached by the menu's link Texto, its
@@ -312,9 +221,9 @@ Public Class CatalogosGenericosTests
                                                ByVal Ultimo As String, ByVal Nombre As String, ByVal Clave As String, ByVal Fila As String)
         Dim N As Navegador = DesdeMenu("men_IndexCatalogo", Texto)
         Assert.Equal("Catalogos/" & Pagina & ".aspx?Entidad=" & Entidad, N.Pagina)
-        Ordena(N, "Identificador", "Identificador=" & Primero & """", "Identificador=" & Ultimo & """")
+        N.Ordena("Identificador", "Identificador=" & Primero & """", "Identificador=" & Ultimo & """")
         BuscaYPagina(N, "Nombre", Nombre, 11)
-        AgregaPorAlta(N, Destino(N, "cmdAlta"), "txtID", Clave, "txtNombre", Nombre & " alta")
+        AgregaPorAlta(N, N.Destino("cmdAlta"), "txtID", Clave, "txtNombre", Nombre & " alta")
         Assert.Equal(Nombre & " alta", Dato("Select Nombre " & Fila))
         RenombraYBorra(N, Pagina & ".aspx?Entidad=" & Entidad, "Identificador", Clave, Pagina & "_ABC.aspx?Entidad=" & Entidad & "&Identificador=" & Clave,
                        Nombre & " alta", Nombre & " cambiado", Fila)
@@ -328,13 +237,11 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub CatalogoNumericoSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaFamiliasQ9, Filas("FamiliaProducto", "IDFamiliaProducto, Nombre", 7900, 7910, Function(n) n & ", 'Familia Q9 " & n & "'"))
-        Try
-            RecorreCatalogoGenerico("EntidadABC", "Familia de productos", "FamiliaProducto", "7910", "7900", "Familia Q9", "7911",
-                                    "From FamiliaProducto Where IDFamiliaProducto = 7911")
-        Finally
-            Limpia(LimpiaFamiliasQ9)
-        End Try
+        DatosPrueba.Corre(Usuario, LimpiaFamiliasQ9, Filas("FamiliaProducto", "IDFamiliaProducto, Nombre", 7900, 7910, Function(n) n & ", 'Familia Q9 " & n & "'"),
+            Sub(DB)
+                RecorreCatalogoGenerico("EntidadABC", "Familia de productos", "FamiliaProducto", "7910", "7900", "Familia Q9", "7911",
+                                        "From FamiliaProducto Where IDFamiliaProducto = 7911")
+            End Sub)
     End Sub
 
     ' CAT-33: a number already in the catalogue is not added again (the key's error is shown); an
@@ -342,18 +249,16 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub CatalogoNumericoRepetidoOEntidadDesconocida()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaFamiliasQ9, "Insert Into FamiliaProducto (IDFamiliaProducto, Nombre) Values (7900, 'Familia Q9 7900')")
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Familia de productos")
-            NoSeRepite(N, Destino(N, "cmdAlta"), "7900", "Select Nombre From FamiliaProducto Where IDFamiliaProducto = 7900", "Familia Q9 7900")
+        DatosPrueba.Corre(Usuario, LimpiaFamiliasQ9, "Insert Into FamiliaProducto (IDFamiliaProducto, Nombre) Values (7900, 'Familia Q9 7900')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Familia de productos")
+                NoSeRepite(N, N.Destino("cmdAlta"), "7900", "Select Nombre From FamiliaProducto Where IDFamiliaProducto = 7900", "Familia Q9 7900")
 
-            For Each Pagina As String In {"EntidadABC.aspx?Entidad=Q9X", "EntidadABC_ABC.aspx?Entidad=Q9X&Identificador=0"}
-                N.Abre("/LORSANIX/Catalogos/" & Pagina)
-                Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
-            Next
-        Finally
-            Limpia(LimpiaFamiliasQ9)
-        End Try
+                For Each Pagina As String In {"EntidadABC.aspx?Entidad=Q9X", "EntidadABC_ABC.aspx?Entidad=Q9X&Identificador=0"}
+                    N.Abre("/LORSANIX/Catalogos/" & Pagina)
+                    Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
+                Next
+            End Sub)
     End Sub
 
     Private Const LimpiaCentrosQ9 As String = "Delete From CentroCosto Where IDCentroCosto Like 'Q9%'"
@@ -365,16 +270,14 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub CatalogoDeClaveTextoSeListaAgregaModificaYBorra()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaCentrosQ9, Filas("CentroCosto", "IDCentroCosto, Nombre", 0, 10, Function(n) "'Q9CC" & n.ToString("00") & "', 'Centro Q9 " & n.ToString("00") & "'"))
-        Try
-            RecorreCatalogoGenerico("EntidadABCStr", "Centros de Costo", "CentroCosto", "Q9CC10", "Q9CC00", "Centro Q9", "Q9CC11",
-                                    "From CentroCosto Where IDCentroCosto = 'Q9CC11'")
+        DatosPrueba.Corre(Usuario, LimpiaCentrosQ9, Filas("CentroCosto", "IDCentroCosto, Nombre", 0, 10, Function(n) "'Q9CC" & n.ToString("00") & "', 'Centro Q9 " & n.ToString("00") & "'"),
+            Sub(DB)
+                RecorreCatalogoGenerico("EntidadABCStr", "Centros de Costo", "CentroCosto", "Q9CC10", "Q9CC00", "Centro Q9", "Q9CC11",
+                                        "From CentroCosto Where IDCentroCosto = 'Q9CC11'")
 
-            NoSeRepite(Navegador.Firmado("Q9ADMIN"), "/LORSANIX/Catalogos/EntidadABCStr_ABC.aspx?Entidad=CentroCosto&Identificador=0", "Q9CC00",
-                       "Select Nombre From CentroCosto Where IDCentroCosto = 'Q9CC00'", "Centro Q9 00")
-        Finally
-            Limpia(LimpiaCentrosQ9)
-        End Try
+                NoSeRepite(Navegador.Firmado(Usuario), "/LORSANIX/Catalogos/EntidadABCStr_ABC.aspx?Entidad=CentroCosto&Identificador=0", "Q9CC00",
+                           "Select Nombre From CentroCosto Where IDCentroCosto = 'Q9CC00'", "Centro Q9 00")
+            End Sub)
     End Sub
 
     ' CAT-35: the task states (EntidadC.aspx?Entidad=EstadoTarea), from the system menu: its
@@ -383,25 +286,23 @@ Public Class CatalogosGenericosTests
     <Fact>
     Public Sub TablaDelSistemaSeListaOrdenaYBusca()
         If EnOtroDominio() Then Return
-        Prepara("", "")
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexSistema", "Estados de tarea")
-            Assert.Contains("Estados de tarea", N.Texto)
-            Assert.Contains("Registros: 14", N.Texto)
-            Ordena(N, "Identificador", "Proceso Manual", "Por Procesar Por Cola De Peticiones")
-            Busca(N, "Identificador", "12")
-            Assert.Contains("Registros: 1", N.Texto)
-            Assert.Contains("Proceso Manual", N.Texto)
-            Busca(N, "Identificador", "")
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-            Assert.Contains("Registros: 10", N.Texto)
-            EnlaceDelGrid(N, "&gt;")
-            Assert.Contains("Registros: 4", N.Texto)
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexSistema", "Estados de tarea")
+                Assert.Contains("Estados de tarea", N.Texto)
+                Assert.Contains("Registros: 14", N.Texto)
+                N.Ordena("Identificador", "Proceso Manual", "Por Procesar Por Cola De Peticiones")
+                Assert.Equal("", N.Busca("Identificador", "12").ErrorServidor)
+                Assert.Contains("Registros: 1", N.Texto)
+                Assert.Contains("Proceso Manual", N.Texto)
+                Assert.Equal("", N.Busca("Identificador", "").ErrorServidor)
+                N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+                Assert.Contains("Registros: 10", N.Texto)
+                Assert.Equal("", N.LigaDelGrid(">").ErrorServidor)
+                Assert.Contains("Registros: 4", N.Texto)
 
-            N.Abre("/LORSANIX/Catalogos/EntidadC.aspx?Entidad=Q9X")
-            Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
-        Finally
-            Limpia("")
-        End Try
+                N.Abre("/LORSANIX/Catalogos/EntidadC.aspx?Entidad=Q9X")
+                Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
+            End Sub)
     End Sub
 End Class

@@ -8,76 +8,30 @@ Imports Xunit
 Public Class CatalogosNaveTests
     Inherits PruebaEnSitio
 
-    ' A user of the test's own with ADMIN's role, password and warehouse-company (ADMIN's session is
-    ' closed by any other sign-in of ADMIN); Limpia also drops its sessions and saved page choices.
-    Private Const UsuarioQ6 As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-        " Select 'Q6ADMIN', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
-        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q6ADMIN', 1);" &
-        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q6ADMIN', 1, 1, 'SI')"
-    Private Const LimpiaUsuarioQ6 As String = "Delete From UsuarioBodegaCompania Where IDUsuario = 'Q6ADMIN'; Delete From UsuarioRol Where IDUsuario = 'Q6ADMIN';" &
-        " Delete From Usuario Where IDUsuario = 'Q6ADMIN'; Delete From Sesion Where IDUsuario = 'Q6ADMIN'; Delete From VariablesPC Where IDUsuario = 'Q6ADMIN'"
+    ' The tests sign in as their own user (DatosPrueba.CreaUsuario), whose session no sign-in of ADMIN
+    ' closes; DatosPrueba.Corre writes it with a test's rows and removes both.
+    Private Const Usuario As String = "Q6ADMIN"
 
-    ' Clears the rows of a test (Limpia), then writes its user and its rows (Datos).
-    Private Shared Sub Prepara(ByVal Limpia As String, ByVal Datos As String)
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(LimpiaUsuarioQ6 & "; " & Limpia)
-        DB.EjecutaQuery(UsuarioQ6 & "; " & Datos)
-    End Sub
-
-    Private Shared Sub Limpia(ByVal Sql As String)
-        Call New DBNew_Class().EjecutaQuery(LimpiaUsuarioQ6 & "; " & Sql)
-    End Sub
-
-    ' The list page reached as its users reach it: the area menu's link, followed.
+    ' The list page reached from the area menu Menu by its link Texto, as its users reach it.
     Private Shared Function DesdeMenu(ByVal Menu As String, ByVal Texto As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado("Q6ADMIN")
-        N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
-        Dim M As Match = Regex.Match(N.Html, "<a href=""([^""]+)"">" & Texto & "</a>")
-        Assert.True(M.Success, Texto)
-        N.Abre(M.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Registros:", N.Texto)
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu(Menu, Texto)
+        Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains("Registros:"), Texto & " " & N.ErrorServidor)
         Return N
     End Function
-
-    ' The address a button without a server handler goes to (its onclick's location.href).
-    Private Shared Function Destino(ByVal N As Navegador, ByVal Id As String) As String
-        Dim M As Match = Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*onclick=""location.href=&#39;([^""]+)&#39;""")
-        Assert.True(M.Success, Id)
-        Return Web.HttpUtility.HtmlDecode(M.Groups(1).Value)
-    End Function
-
-    ' The value a text field of the page shows.
-    Private Shared Function Valor(ByVal N As Navegador, ByVal Id As String) As String
-        Dim M As Match = Regex.Match(N.Html, "<input[^>]*\bname=""" & Regex.Escape(N.Nombre(Id)) & """[^>]*>")
-        Assert.True(M.Success, Id)
-        Return Web.HttpUtility.HtmlDecode(Regex.Match(M.Value, "\bvalue=""([^""]*)""").Groups(1).Value)
-    End Function
-
-    ' Raises the grid's link (the pager's next page, "&gt;", or a sortable header) whose text is Texto.
-    Private Shared Sub EnlaceDelGrid(ByVal N As Navegador, ByVal Texto As String)
-        Dim M As Match = Regex.Match(N.Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">" & Texto & "</a>")
-        Assert.True(M.Success, Texto)
-        N.Evento(M.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
 
     ' Search, sort and page of a list page that shows more than ten rows of the test: the search on
     ' Campo = Valor leaves Quedan rows; sorting twice on Columna puts Ultimo before Primero; with
     ' paging on, the first page shows ten and the pager leads to the rest.
     Private Shared Sub ListaPaginaBuscaYOrdena(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Quedan As Integer,
                                                ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Busca(Campo, Valor)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Registros: " & Quedan, N.Texto)
-        EnlaceDelGrid(N, Columna)
-        Assert.True(N.Html.IndexOf(Primero) < N.Html.IndexOf(Ultimo), Columna & " ASC")
-        EnlaceDelGrid(N, Columna)
-        Assert.True(N.Html.IndexOf(Ultimo) < N.Html.IndexOf(Primero), Columna & " DESC")
+        N.Ordena(Columna, Primero, Ultimo)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Registros: 10", N.Texto)
-        EnlaceDelGrid(N, "&gt;")
+        Assert.Equal("", N.LigaDelGrid(">").ErrorServidor)
         Assert.DoesNotContain("Registros: 10", N.Texto)
         ' Paging off again (the page keeps the choice for the user's next visit).
         N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
@@ -107,38 +61,35 @@ Public Class CatalogosNaveTests
     <Fact>
     Public Sub CajonesPorBodegaCompaniaSeListanAgreganModificanYBorran()
         If EnOtroDominio() Then Return
-        Dim DB As New DBNew_Class
-        Prepara(LimpiaPatioQ6, PatioQ6)
-        Try
-            For Cajon As Integer = 1 To 12
-                DB.EjecutaQuery("Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (1, 7600, 'Q6P', 1, " & Cajon & ")")
-                If Cajon < 12 Then DB.EjecutaQuery("Insert Into BodegaCompaniaCajon (IDBodega, IDCompania, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, Prioridad) Values (1, 1, 7600, 'Q6P', 1, " & Cajon & ", " & Cajon & ")")
-            Next
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Cajones por bodega y compañía")
-            ListaPaginaBuscaYOrdena(N, "IDAreaCajon", "7600", 11, "IDCajon", "IDCajon=1""", "IDCajon=11""")
+        DatosPrueba.Corre(Usuario, LimpiaPatioQ6, PatioQ6,
+            Sub(DB)
+                For Cajon As Integer = 1 To 12
+                    DB.EjecutaQuery("Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (1, 7600, 'Q6P', 1, " & Cajon & ")")
+                    If Cajon < 12 Then DB.EjecutaQuery("Insert Into BodegaCompaniaCajon (IDBodega, IDCompania, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, Prioridad) Values (1, 1, 7600, 'Q6P', 1, " & Cajon & ", " & Cajon & ")")
+                Next
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Cajones por bodega y compañía")
+                ListaPaginaBuscaYOrdena(N, "IDAreaCajon", "7600", 11, "IDCajon", "IDCajon=1""", "IDCajon=11""")
 
-            N.Abre(Destino(N, "cmdAlta"))
-            Assert.Equal("Compania 1", Valor(N, "txtNombreCompania"))
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "7600").Llena(N.Nombre("txtIDPasilloCajon"), "Q6P")
-            N.Llena(N.Nombre("txtIDLadoCajon"), "1").Llena(N.Nombre("txtIDCajon"), "12").Llena(N.Nombre("txtPrioridad"), "5").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("Información agregada", N.Html)
-            Assert.Equal("5", DB.ObtienePrimerDato("Select Prioridad From BodegaCompaniaCajon Where IDCompania = 1 And IDAreaCajon = 7600 And IDCajon = 12"))
+                N.Abre(N.Destino("cmdAlta"))
+                Assert.Equal("Compania 1", N.Valor("txtNombreCompania"))
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "7600").Llena(N.Nombre("txtIDPasilloCajon"), "Q6P")
+                N.Llena(N.Nombre("txtIDLadoCajon"), "1").Llena(N.Nombre("txtIDCajon"), "12").Llena(N.Nombre("txtPrioridad"), "5").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("5", DB.ObtienePrimerDato("Select Prioridad From BodegaCompaniaCajon Where IDCompania = 1 And IDAreaCajon = 7600 And IDCajon = 12"))
 
-            Dim Edita As String = "BodegaCompaniaCajon_ABC.aspx?IDBodega=1&IDCompania=1&IDAreaCajon=7600&IDPasilloCajon=Q6P&IDLadoCajon=1&IDCajon=12"
-            SigueModificar(N, "BodegaCompaniaCajon", Edita)
-            Assert.Equal("5", Valor(N, "txtPrioridad"))
-            N.Llena(N.Nombre("txtPrioridad"), "7").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("Catalogos/BodegaCompaniaCajon.aspx", N.Pagina)
-            Assert.Equal("7", DB.ObtienePrimerDato("Select Prioridad From BodegaCompaniaCajon Where IDCompania = 1 And IDAreaCajon = 7600 And IDCajon = 12"))
+                Dim Edita As String = "BodegaCompaniaCajon_ABC.aspx?IDBodega=1&IDCompania=1&IDAreaCajon=7600&IDPasilloCajon=Q6P&IDLadoCajon=1&IDCajon=12"
+                SigueModificar(N, "BodegaCompaniaCajon", Edita)
+                Assert.Equal("5", N.Valor("txtPrioridad"))
+                N.Llena(N.Nombre("txtPrioridad"), "7").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/BodegaCompaniaCajon.aspx", N.Pagina)
+                Assert.Equal("7", DB.ObtienePrimerDato("Select Prioridad From BodegaCompaniaCajon Where IDCompania = 1 And IDAreaCajon = 7600 And IDCajon = 12"))
 
-            N.Abre(Edita).Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/BodegaCompaniaCajon.aspx", N.Pagina)
-            Assert.Equal("0", Cuenta("From BodegaCompaniaCajon Where IDAreaCajon = 7600 And IDCajon = 12"))
-        Finally
-            Limpia(LimpiaPatioQ6)
-        End Try
+                N.Abre(Edita).Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/BodegaCompaniaCajon.aspx", N.Pagina)
+                Assert.Equal("0", Cuenta("From BodegaCompaniaCajon Where IDAreaCajon = 7600 And IDCajon = 12"))
+            End Sub)
     End Sub
 
     ' CAT-08: a bay already given to the company is not given twice (the key's error is shown and
@@ -146,26 +97,24 @@ Public Class CatalogosNaveTests
     <Fact>
     Public Sub CajonPorBodegaCompaniaRepetidoOVacioNoSeAgrega()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaPatioQ6, PatioQ6 & "; Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (1, 7600, 'Q6P', 1, 1);" &
-                " Insert Into BodegaCompaniaCajon (IDBodega, IDCompania, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, Prioridad) Values (1, 1, 7600, 'Q6P', 1, 1, 1)")
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Cajones por bodega y compañía")
-            Dim Alta As String = Destino(N, "cmdAlta")
-            N.Abre(Alta)
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "7600").Llena(N.Nombre("txtIDPasilloCajon"), "Q6P")
-            N.Llena(N.Nombre("txtIDLadoCajon"), "1").Llena(N.Nombre("txtIDCajon"), "1").Llena(N.Nombre("txtPrioridad"), "9").Clic(N.Nombre("cmdAceptar"))
-            Assert.Contains("El registro que intenta agregar ya existe en el sistema.", N.Html)
-            Assert.DoesNotContain("Información agregada", N.Html)
-            Assert.Equal("1", Cuenta("From BodegaCompaniaCajon Where IDAreaCajon = 7600 And Prioridad = 1"))
+        DatosPrueba.Corre(Usuario, LimpiaPatioQ6, PatioQ6 & "; Insert Into Cajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon) Values (1, 7600, 'Q6P', 1, 1);" &
+                " Insert Into BodegaCompaniaCajon (IDBodega, IDCompania, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon, Prioridad) Values (1, 1, 7600, 'Q6P', 1, 1, 1)",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Cajones por bodega y compañía")
+                Dim Alta As String = N.Destino("cmdAlta")
+                N.Abre(Alta)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "7600").Llena(N.Nombre("txtIDPasilloCajon"), "Q6P")
+                N.Llena(N.Nombre("txtIDLadoCajon"), "1").Llena(N.Nombre("txtIDCajon"), "1").Llena(N.Nombre("txtPrioridad"), "9").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("El registro que intenta agregar ya existe en el sistema.", N.Html)
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("1", Cuenta("From BodegaCompaniaCajon Where IDAreaCajon = 7600 And Prioridad = 1"))
 
-            N.Abre(Alta)
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "7600").Llena(N.Nombre("txtIDPasilloCajon"), "Q6P")
-            N.Llena(N.Nombre("txtIDLadoCajon"), "1").Llena(N.Nombre("txtPrioridad"), "9").Clic(N.Nombre("cmdAceptar"))
-            Assert.Contains("Conversion from string """" to type 'Integer' is not valid", N.ErrorServidor)
-            Assert.Equal("1", Cuenta("From BodegaCompaniaCajon Where IDAreaCajon = 7600"))
-        Finally
-            Limpia(LimpiaPatioQ6)
-        End Try
+                N.Abre(Alta)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "7600").Llena(N.Nombre("txtIDPasilloCajon"), "Q6P")
+                N.Llena(N.Nombre("txtIDLadoCajon"), "1").Llena(N.Nombre("txtPrioridad"), "9").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("Conversion from string """" to type 'Integer' is not valid", N.ErrorServidor)
+                Assert.Equal("1", Cuenta("From BodegaCompaniaCajon Where IDAreaCajon = 7600"))
+            End Sub)
     End Sub
 
     ' Equipment 7600 to 7611 of the test, all but the last given to warehouse 1 and company 1.
@@ -185,31 +134,29 @@ Public Class CatalogosNaveTests
     <Fact>
     Public Sub EquiposPorBodegaCompaniaSeListanAgreganYBorran()
         If EnOtroDominio() Then Return
-        Prepara(LimpiaEquiposQ6, EquiposQ6())
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipos por bodega y compañía")
-            ListaPaginaBuscaYOrdena(N, "Equipo", "Equipo Q6", 11, "IDEquipo", "IDEquipo=7600""", "IDEquipo=7610""")
+        DatosPrueba.Corre(Usuario, LimpiaEquiposQ6, EquiposQ6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipos por bodega y compañía")
+                ListaPaginaBuscaYOrdena(N, "Equipo", "Equipo Q6", 11, "IDEquipo", "IDEquipo=7600""", "IDEquipo=7610""")
 
-            Dim Alta As String = Destino(N, "cmdAlta")
-            N.Abre(Alta)
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEquipo"), "7611").Clic(N.Nombre("cmdAceptar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Contains("Información agregada", N.Html)
-            Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDBodega = 1 And IDCompania = 1 And IDEquipo = 7611"))
+                Dim Alta As String = N.Destino("cmdAlta")
+                N.Abre(Alta)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEquipo"), "7611").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDBodega = 1 And IDCompania = 1 And IDEquipo = 7611"))
 
-            N.Abre(Alta)
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEquipo"), "7611").Clic(N.Nombre("cmdAceptar"))
-            Assert.Contains("El registro que intenta agregar ya existe en el sistema.", N.Html)
-            Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
+                N.Abre(Alta)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEquipo"), "7611").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("El registro que intenta agregar ya existe en el sistema.", N.Html)
+                Assert.Equal("1", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
 
-            SigueModificar(N, "BodegaCompaniaEquipo", "BodegaCompaniaEquipo_ABC.aspx?IDBodega=1&IDCompania=1&IDEquipo=7611")
-            Assert.Equal("Equipo Q6 7611", Valor(N, "txtNombreEquipo"))
-            N.Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("Catalogos/BodegaCompaniaEquipo.aspx", N.Pagina)
-            Assert.Equal("0", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
-        Finally
-            Limpia(LimpiaEquiposQ6)
-        End Try
+                SigueModificar(N, "BodegaCompaniaEquipo", "BodegaCompaniaEquipo_ABC.aspx?IDBodega=1&IDCompania=1&IDEquipo=7611")
+                Assert.Equal("Equipo Q6 7611", N.Valor("txtNombreEquipo"))
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/BodegaCompaniaEquipo.aspx", N.Pagina)
+                Assert.Equal("0", Cuenta("From BodegaCompaniaEquipo Where IDEquipo = 7611"))
+            End Sub)
     End Sub
 
     ' Warehouse 1's building 7600 and, under it, rows 7600 to 7610 (aisles Q6P00 to Q6P10) at the
@@ -245,37 +192,32 @@ Public Class CatalogosNaveTests
     Private Shared Sub RecorreCatalogoQ6(ByVal Nivel As Integer, ByVal Texto As String, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                          ByVal Orden As String, ByVal Primero As String, ByVal Ultimo As String, ByVal Campos As String(),
                                          ByVal Edita As String, ByVal Fila As String, ByVal NombreNuevo As String)
-        Prepara(LimpiaNaveQ6, NaveQ6(Nivel))
-        Try
-            Dim N As Navegador = DesdeMenu("men_IndexCatalogo", Texto)
-            ListaPaginaBuscaYOrdena(N, Campo, Valor, 11, Orden, Primero, Ultimo)
-            Dim Alta As String = Destino(N, "cmdAlta")
-            For Vez As Integer = 1 To 2
-                N.Abre(Alta)
-                Assert.Equal("", N.ErrorServidor)
-                For i As Integer = 0 To Campos.Length - 1 Step 2
-                    N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        DatosPrueba.Corre(Usuario, LimpiaNaveQ6, NaveQ6(Nivel),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", Texto)
+                ListaPaginaBuscaYOrdena(N, Campo, Valor, 11, Orden, Primero, Ultimo)
+                Dim Alta As String = N.Destino("cmdAlta")
+                For Vez As Integer = 1 To 2
+                    N.Abre(Alta)
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Acepta(Campos)
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(If(Vez = 1, "Información agregada", "El registro que intenta agregar ya existe en el sistema."), N.Html)
+                    Assert.Equal("1", Cuenta(Fila))
                 Next
-                N.Clic(N.Nombre("cmdAceptar"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains(If(Vez = 1, "Información agregada", "El registro que intenta agregar ya existe en el sistema."), N.Html)
-                Assert.Equal("1", Cuenta(Fila))
-            Next
-            If NombreNuevo IsNot Nothing Then
+                If NombreNuevo IsNot Nothing Then
+                    SigueModificar(N, Lista, Edita)
+                    N.Llena(N.Nombre("txtNombre"), NombreNuevo).Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+                    Assert.Equal(NombreNuevo.Replace("'", "").Trim(), New DBNew_Class().ObtienePrimerDato("Select Nombre " & Fila))
+                End If
                 SigueModificar(N, Lista, Edita)
-                N.Llena(N.Nombre("txtNombre"), NombreNuevo).Clic(N.Nombre("cmdAceptar"))
+                N.Clic(N.Nombre("cmdBorrar"))
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-                Assert.Equal(NombreNuevo.Replace("'", "").Trim(), New DBNew_Class().ObtienePrimerDato("Select Nombre " & Fila))
-            End If
-            SigueModificar(N, Lista, Edita)
-            N.Clic(N.Nombre("cmdBorrar"))
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-            Assert.Equal("0", Cuenta(Fila))
-        Finally
-            Limpia(LimpiaNaveQ6)
-        End Try
+                Assert.Equal("0", Cuenta(Fila))
+            End Sub)
     End Sub
 
     ' CAT-10: buildings of warehouse 1 from the catalogue menu; building 7611 added, not added

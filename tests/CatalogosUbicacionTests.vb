@@ -7,26 +7,18 @@ Imports Xunit
 Public Class CatalogosUbicacionTests
     Inherits PruebaEnSitio
 
-    Private Const LimpiaUsuario As String = "Delete From Usuario Where IDUsuario = 'Q7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'Q7ADMIN';" &
-        " Delete From PermisoBodega Where IDUsuario = 'Q7ADMIN'; Delete From UsuarioBodegaCompania Where IDUsuario = 'Q7ADMIN';" &
-        " Delete From Sesion Where IDUsuario = 'Q7ADMIN'; Delete From VariablesPC Where IDUsuario = 'Q7ADMIN'"
-
-    ' A browser signed in as the tests' own user Q7ADMIN (role 1, warehouse 1), so that no other
-    ' sign-in of ADMIN closes its session halfway.
+    ' A browser signed in as the tests' own user Q7ADMIN (DatosPrueba.CreaUsuario, with permission on
+    ' warehouse 1), so that no other sign-in of ADMIN closes its session halfway.
     Private Shared Function Firmado() As Navegador
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(LimpiaUsuario)
-        DB.EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
-            " Values ('Q7ADMIN', 1, 1, '20991231', '0B1E70FD850E54B20F79877B2361F7BF', 'Ubicaciones', 'Q7');" &
-            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('Q7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('Q7ADMIN', 1);" &
-            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('Q7ADMIN', 1, 1, 'SI')")
+        DatosPrueba.CreaUsuario("Q7ADMIN")
+        Call New DBNew_Class().EjecutaQuery("Delete From PermisoBodega Where IDUsuario = 'Q7ADMIN'; Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('Q7ADMIN', 1)")
         Return Navegador.Firmado("Q7ADMIN")
     End Function
 
-    ' Deletes the test's rows (Sql) and the user Q7ADMIN with its session and stored page values.
+    ' Deletes the test's rows (Sql) and the user Q7ADMIN with its warehouse permission, session and
+    ' stored page values.
     Private Shared Sub Limpia(ByVal Sql As String)
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(Sql & "; " & LimpiaUsuario)
+        DatosPrueba.Quita("Q7ADMIN", Sql & "; Delete From PermisoBodega Where IDUsuario = 'Q7ADMIN'")
     End Sub
 
     ' A layout of the tests' own in warehouse 1 (building, area, sector 7700, aisle Q7A with sides 1
@@ -63,42 +55,24 @@ Public Class CatalogosUbicacionTests
 
     ' A signed-in browser that opens the catalogue menu and follows the link whose text is Texto.
     Private Shared Function DesdeMenu(ByVal Texto As String) As Navegador
-        Dim N As Navegador = Firmado()
-        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
-        Dim M As Match = Regex.Match(N.Html, "<a href=""([^""]+)"">" & Regex.Escape(Texto) & "</a>")
-        Assert.True(M.Success, "El menú no tiene el enlace " & Texto)
-        N.Abre(M.Groups(1).Value)
+        Dim N As Navegador = Firmado().DesdeMenu("men_IndexCatalogo", Texto)
         Assert.Equal("", N.ErrorServidor)
         Return N
-    End Function
-
-    ' The postback target of the grid link (a sort header or a page number) whose text is Texto.
-    Private Shared Function Enlace(ByVal N As Navegador, ByVal Texto As String) As String
-        Dim M As Match = Regex.Match(N.Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">" & Regex.Escape(Texto) & "</a>")
-        If Not M.Success Then M = Regex.Match(N.Html, "__doPostBack\('([^']+)',''\)"">" & Regex.Escape(Texto) & "</a>")
-        Assert.True(M.Success, "La página no tiene el enlace " & Texto)
-        Return M.Groups(1).Value
-    End Function
-
-    ' The value the page shows in its text field Id.
-    Private Shared Function Valor(ByVal N As Navegador, ByVal Id As String) As String
-        Dim Campo As String = Regex.Match(N.Html, "<input\b[^>]*\bname=""" & Regex.Escape(N.Nombre(Id)) & """[^>]*>").Value
-        Return System.Web.HttpUtility.HtmlDecode(Regex.Match(Campo, "\bvalue=""([^""]*)""").Groups(1).Value)
     End Function
 
     ' Opens the list page Lista and searches Valor in its field Campo; the text shown matches Esperado.
     Private Shared Sub Busca(ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String, ByVal Esperado As String)
         N.Abre(Lista)
-        N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Busca(Campo, Valor)
         Assert.Matches(Esperado, N.Texto)
     End Sub
 
     ' Sorts the list by the column whose header is Columna twice: ascending (Primero before
     ' Segundo), then descending.
     Private Shared Sub Ordena(ByVal N As Navegador, ByVal Columna As String, ByVal Primero As String, ByVal Segundo As String)
-        N.Evento(Enlace(N, Columna))
+        N.LigaDelGrid(Columna)
         Assert.Matches(Regex.Escape(Primero) & ".*" & Regex.Escape(Segundo), N.Texto)
-        N.Evento(Enlace(N, Columna))
+        N.LigaDelGrid(Columna)
         Assert.Matches(Regex.Escape(Segundo) & ".*" & Regex.Escape(Primero), N.Texto)
     End Sub
 
@@ -144,12 +118,12 @@ Public Class CatalogosUbicacionTests
             Next
             N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
             Assert.Contains("Registros: 10", N.Texto)
-            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(Enlace(N, "&gt;"))
+            N.Llena(N.Nombre("chkPaginacion"), "on").LigaDelGrid(">")
             Assert.Matches("Q7 Zona 7718.*Q7 Zona 7719.*Registros: 2", N.Texto)
             Assert.DoesNotContain("Q7 Zona Norte", N.Texto)
 
             N.Abre(Editar)
-            Assert.Equal("Q7 Zona Sur", Valor(N, "txtNombre"))
+            Assert.Equal("Q7 Zona Sur", N.Valor("txtNombre"))
             CambiaYBorra(N, "/LORSANIX/Catalogos/Zona_ABC.aspx?IDZona=7702", "Catalogos/Zona.aspx", "txtNombre", "Q7 Zona Poniente",
                          "Select Nombre From Zona Where IDZona = 7702", "Q7 Zona Poniente", "Select Count(*) From Zona Where IDZona = 7702")
         Finally
@@ -191,8 +165,8 @@ Public Class CatalogosUbicacionTests
             Assert.Equal("Catalogos/Ubicacion.aspx", N.Pagina)
             Assert.Contains("Ubicacion_ABC.aspx?IDBodega=0&amp;IDUbicacion=0", N.Html)
             N.Abre("/LORSANIX/Catalogos/Ubicacion_ABC.aspx?IDBodega=0&IDUbicacion=0")
-            Assert.Equal("Sin Bloqueo", Valor(N, "txtNombreBloqueo"))
-            Assert.Equal("Libre", Valor(N, "txtNombreEstado"))
+            Assert.Equal("Sin Bloqueo", N.Valor("txtNombreBloqueo"))
+            Assert.Equal("Libre", N.Valor("txtNombreEstado"))
             LlenaTrazo(N, "1")
             N.Llena(N.Nombre("txtIDUbicacion"), "7701").Llena(N.Nombre("txtPosX"), "3").Llena(N.Nombre("txtPosY"), "2").Llena(N.Nombre("txtPrioridadPS"), "0").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
@@ -203,8 +177,8 @@ Public Class CatalogosUbicacionTests
             Busca(N, "/LORSANIX/Catalogos/Ubicacion.aspx", "IDPasillo", "Q7A", "7700-Q7A-1-3-2.*7700-Q7A-2-1-1.*Registros: 2")
             Ordena(N, "Nombre", "7700-Q7A-1-3-2", "7700-Q7A-2-1-1")
 
-            N.Abre("/LORSANIX/Catalogos/" & System.Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""(Ubicacion_ABC.aspx\?IDBodega=1&amp;IDUbicacion=7701&amp;Detalle=SI)""").Groups(1).Value))
-            Assert.Equal("Q7 Nave", Valor(N, "txtNombreNave"))
+            N.Sigue("Ubicacion_ABC.aspx?IDBodega=1&amp;IDUbicacion=7701&amp;Detalle=SI")
+            Assert.Equal("Q7 Nave", N.Valor("txtNombreNave"))
             Assert.DoesNotContain("cmdAceptar", N.Html)
             CambiaYBorra(N, "/LORSANIX/Catalogos/Ubicacion_ABC.aspx?IDBodega=1&IDUbicacion=7701", "Catalogos/Ubicacion.aspx", "txtPosX", "4",
                          "Select NombreUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 7701", "7700-Q7A-1-4-2",
@@ -275,9 +249,9 @@ Public Class CatalogosUbicacionTests
             N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDNave"), "7700").Llena(N.Nombre("txtIDPasillo"), "Q7A").Llena(N.Nombre("txtIDLado"), "2")
             N.Llena(N.Nombre("txtIDEstadoUbicacion"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("Q7 Nave", Valor(N, "txtNombreNave"))
-            Assert.Equal("Q7 Pasillo", Valor(N, "txtNombrePasillo"))
-            Assert.Equal("Libre", Valor(N, "txtNombreEstadoUbicacion"))
+            Assert.Equal("Q7 Nave", N.Valor("txtNombreNave"))
+            Assert.Equal("Q7 Pasillo", N.Valor("txtNombrePasillo"))
+            Assert.Equal("Libre", N.Valor("txtNombreEstadoUbicacion"))
             Assert.Contains("7700-Q7A-2-1-1", N.Texto)
             Assert.DoesNotContain("7700-Q7A-1-1-1", N.Texto)
             Assert.DoesNotContain("Nombre bodega", N.Texto)
@@ -338,7 +312,7 @@ Public Class CatalogosUbicacionTests
             DB.EjecutaQuery(Trazo & "; " & Ubicacion(7701, 1, 1, 1) & "; " & Ubicacion(7702, 2, 1, 1) & "; " & EtiquetaUbicacion)
             Dim N As Navegador = FiltraEtiquetas(DesdeMenu("Etiquetas de ubicación"))
             Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("Q7 Nave", Valor(N, "txtNombreNave"))
+            Assert.Equal("Q7 Nave", N.Valor("txtNombreNave"))
             Assert.Matches("7700-Q7A-1-1-1.*7700-Q7A-2-1-1.*Registros: 2", N.Texto)
             Ordena(N, "Ubicacion", "7700-Q7A-1-1-1", "7700-Q7A-2-1-1")
             Dim Casilla As String = Regex.Match(N.Html, "name=""([^""]*\$chkImprime)""").Groups(1).Value
@@ -457,14 +431,14 @@ Public Class CatalogosUbicacionTests
             Assert.Equal("Catalogos/Cajon.aspx", N.Pagina)
             Const Alta As String = "/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0&IDLadoCajon=0&IDCajon=0"
             N.Abre(Alta)
-            Assert.Equal("Libre", Valor(N, "txtNombreEstadoCajon"))
-            Assert.Equal("Sin Bloqueo", Valor(N, "txtNombreBloqueo"))
+            Assert.Equal("Libre", N.Valor("txtNombreEstadoCajon"))
+            Assert.Equal("Sin Bloqueo", N.Valor("txtNombreBloqueo"))
             Agrega(N, Alta, {"txtIDBodega", "txtIDAreaCajon", "txtIDPasilloCajon", "txtIDLadoCajon", "txtIDCajon"},
                    {"1", "7700", "Q7P", "1", "7701"}, {"1", "7700", "Q7P", "1", "7702"})
             Busca(N, "/LORSANIX/Catalogos/Cajon.aspx", "IDPasilloCajon", "Q7P", "7701.*7702.*Registros: 2")
             Ordena(N, "Cajón", "7701", "7702")
             N.Abre("/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=1&IDAreaCajon=7700&IDPasilloCajon=Q7P&IDLadoCajon=1&IDCajon=7702&Detalle=SI")
-            Assert.Equal("Q7 Pasillo patio", Valor(N, "txtNombrePasilloCajon"))
+            Assert.Equal("Q7 Pasillo patio", N.Valor("txtNombrePasilloCajon"))
             Assert.DoesNotContain("cmdAceptar", N.Html)
             CambiaYBorra(N, "/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=1&IDAreaCajon=7700&IDPasilloCajon=Q7P&IDLadoCajon=1&IDCajon=7702", "Catalogos/Cajon.aspx", "txtIDBloqueo", "2",
                          "Select IDBloqueo From Cajon Where IDBodega = 1 And IDAreaCajon = 7700 And IDCajon = 7702", "2",
