@@ -154,4 +154,60 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
+    ' Desde el menú del sistema, la lista de Tabla (TipoSalida o TipoProcesoBitacora, con su campo
+    ' SI/NO Campo) busca por nombre, ordena por nombre en ambos sentidos y pagina de diez; Alta abre
+    ' la página _ABC con el número siguiente al mayor, donde una fila se agrega (el apóstrofo del
+    ' nombre no se guarda), y luego se cambia y se borra.
+    Private Shared Sub CatalogoListaAltaCambioYBaja(ByVal Tabla As String, ByVal Texto As String, ByVal Campo As String)
+        ConDatos(UsuarioS1, "Delete From " & Tabla & " Where ID" & Tabla & " Between 9650 And 9699", OnceFilas(Tabla, "S1 Fila ", ", " & Campo, ", 'NO'"),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioS1, Texto, Tabla, MenuSistema)
+                BuscaOrdenaYPagina(N, "Nombre", "S1 Fila", "Nombre", "S1 Fila ")
+
+                AltaDesdeLista(N, Tabla & "_ABC.aspx?ID" & Tabla & "=0", "txtID", "9670", "txtNombre", "S1 D'Nueva", "ddl" & Campo, "SI")
+                Dim Consulta As String = "Select Concat(Nombre, '|', " & Campo & ") From " & Tabla & " Where ID" & Tabla & " = 9670"
+                Assert.Equal("S1 DNueva|SI", DB.ObtienePrimerDato(Consulta))
+                Assert.True(CLng(N.Valor("txtID")) > 9670, N.Valor("txtID"))
+
+                CambiaYBorra(DB, N, Tabla, "ID" & Tabla, "9670", Tabla & "_ABC.aspx?ID" & Tabla & "=9670", "S1 DNueva",
+                    Consulta, "S1 Cambiada|NO", "txtNombre", "S1 Cambiada", "ddl" & Campo, "NO")
+            End Sub)
+    End Sub
+
+    ' CFG-43: tipos de salida: lista, alta, cambio y baja.
+    <Fact>
+    Public Sub TiposSalidaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        CatalogoListaAltaCambioYBaja("TipoSalida", "Tipos de salida", "Fraccionar")
+    End Sub
+
+    ' CFG-44: tipos de proceso de bitácora: lista, alta, cambio y baja.
+    <Fact>
+    Public Sub TiposProcesoBitacoraListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        CatalogoListaAltaCambioYBaja("TipoProcesoBitacora", "Tipos de proceso de bitácora", "Activo")
+    End Sub
+
+    ' CFG-43, CFG-44: un número de tipo de salida o de proceso de bitácora que ya existe lo rechaza la
+    ' base de datos y la página lo muestra; la fila guardada no cambia.
+    <Fact>
+    Public Sub TipoSalidaYProcesoRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        Dim Tablas As String() = {"TipoSalida", "TipoProcesoBitacora"}
+        Dim Limpia As String = ""
+        Dim Alta As String = ""
+        For Each Tabla As String In Tablas
+            Limpia &= " Delete From " & Tabla & " Where ID" & Tabla & " Between 9650 And 9699;"
+            Alta &= " Insert Into " & Tabla & " (ID" & Tabla & ", Nombre) Values (9651, 'S1 Guardada');"
+        Next
+        ConDatos(UsuarioS1, Limpia, Alta,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioS1)
+                For Each Tabla As String In Tablas
+                    RepetidoNoSeAgrega(N, DB, Tabla & "_ABC.aspx?ID" & Tabla & "=0", "Select Nombre From " & Tabla & " Where ID" & Tabla & " = 9651", "S1 Guardada",
+                        "txtID", "9651", "txtNombre", "S1 Otra")
+                Next
+            End Sub)
+    End Sub
+
 End Class

@@ -1,0 +1,27 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.TipoSalida" %>
+<html>
+<head><title>Tipos de salida</title></head>
+<body>
+<form id="Form1" runat="server">
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <asp:Label id="lblNombreTabla" runat="server" Visible="False" />
+    <asp:Label id="lblNombreCampo" runat="server" Visible="False" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Alta" id="cmdAlta" runat="server" onclick="location.href='/LORSANIX/Catalogos/TipoSalida_ABC.aspx?IDTipoSalida=0'" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexSistema.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:HyperLinkColumn DataTextField="IDTipoSalida" DataNavigateUrlField="IDTipoSalida" DataNavigateUrlFormatString="/LORSANIX/Catalogos/TipoSalida_ABC.aspx?IDTipoSalida={0}" HeaderText="IDTipoSalida" SortExpression="IDTipoSalida" />
+            <asp:BoundColumn DataField="Nombre" HeaderText="Nombre" SortExpression="Nombre" />
+            <asp:BoundColumn DataField="Fraccionar" HeaderText="Fraccionar" SortExpression="Fraccionar" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexSistema.aspx'" />
+</form>
+</body>
+</html>
