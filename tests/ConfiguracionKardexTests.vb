@@ -210,4 +210,52 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
+    Private Const LimpiaPrioridadS1 As String = "Delete From Prioridad Where IDPrioridad Between 9650 And 9699"
+
+    ' CFG-45: desde el menú del sistema, la lista de prioridades busca por nombre, ordena por nombre en
+    ' ambos sentidos y pagina de diez; Alta abre Prioridad_ABC, donde una prioridad se agrega (con
+    ' porcentaje 100) y vuelve a la lista; luego se cambia y se borra por su liga, que lleva el nombre.
+    <Fact>
+    Public Sub PrioridadesListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioS1, LimpiaPrioridadS1, OnceFilas("Prioridad", "S1 Pri "),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioS1, "Prioridades", "Prioridad", MenuSistema)
+                BuscaOrdenaYPagina(N, "Nombre", "S1 Pri", "Nombre", "S1 Pri ")
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/Prioridad_ABC.aspx?IDPrioridad=0&Nombre=0", N.Pagina)
+                LlenaYAcepta(N, New String() {"txtIDPrioridad", "9670", "txtNombrePrioridad", "S1 Pri Nueva"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/Prioridad.aspx", N.Pagina)
+                Assert.Equal("S1 Pri Nueva|100", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Cast(Porcentaje As Int)) From Prioridad Where IDPrioridad = 9670"))
+
+                Busca(N, "IDPrioridad", "9670")
+                SigueLiga(N, "Prioridad_ABC.aspx?IDPrioridad=9670&amp;Nombre=S1+Pri+Nueva")
+                Assert.Equal("S1 Pri Nueva", N.Valor("txtNombrePrioridad"))
+                LlenaYAcepta(N, New String() {"txtNombrePrioridad", "S1 Pri Cambiada"})
+                Assert.Equal("Catalogos/Prioridad.aspx", N.Pagina)
+                Assert.Equal("S1 Pri Cambiada", DB.ObtienePrimerDato("Select Nombre From Prioridad Where IDPrioridad = 9670"))
+                SigueLiga(N, "Prioridad_ABC.aspx?IDPrioridad=9670&amp;Nombre=S1+Pri+Cambiada")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/Prioridad.aspx", N.Pagina)
+                Assert.Equal("", DB.ObtienePrimerDato("Select Nombre From Prioridad Where IDPrioridad = 9670"))
+            End Sub)
+    End Sub
+
+    ' CFG-45: una prioridad con un número que no es número la rechaza la página, y una con un número
+    ' que ya existe la rechaza la base de datos; ninguna se agrega.
+    <Fact>
+    Public Sub PrioridadNoNumericaORepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioS1, LimpiaPrioridadS1, "Insert Into Prioridad (IDPrioridad, Nombre) Values (9651, 'S1 Guardada')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioS1)
+                Const Consulta As String = "Select Group_Concat(Nombre) From Prioridad Where Nombre Like 'S1%'"
+                RepetidoNoSeAgrega(N, DB, "Prioridad_ABC.aspx?IDPrioridad=0&Nombre=0", Consulta, "S1 Guardada", "txtIDPrioridad", "S1X", "txtNombrePrioridad", "S1 Otra")
+                Assert.Contains("El campo IDPrioridad debe ser numerico", N.Html)
+                RepetidoNoSeAgrega(N, DB, "Prioridad_ABC.aspx?IDPrioridad=0&Nombre=0", Consulta, "S1 Guardada", "txtIDPrioridad", "9651", "txtNombrePrioridad", "S1 Otra")
+            End Sub)
+    End Sub
+
 End Class
