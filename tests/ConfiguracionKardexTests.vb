@@ -258,4 +258,33 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
+    ' Desde el menú del sistema, la lista de sólo consulta Tabla (sin Alta) busca por nombre, ordena
+    ' por nombre en ambos sentidos y pagina de diez; también busca por su cadena de prioridad.
+    Private Shared Sub PrioridadListaBuscaOrdenaYPagina(ByVal Tabla As String, ByVal Texto As String)
+        ConDatos(UsuarioS1, "Delete From " & Tabla & " Where ID" & Tabla & " Between 9650 And 9699",
+                 OnceFilas(Tabla, "S1 Pri ", ", CadenaPrioridad", ", 'S1 Cadena'"),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioS1, Texto, Tabla, MenuSistema)
+                Assert.DoesNotContain("id=""cmdAlta""", N.Html)
+                BuscaOrdenaYPagina(N, "Nombre", "S1 Pri", "Nombre", "S1 Pri ")
+                N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
+                Busca(N, "CadenaPrioridad", "S1 Cad")
+                Assert.Contains("Registros: 11", N.Texto)
+            End Sub)
+    End Sub
+
+    ' CFG-46: prioridades de reabasto: lista, búsqueda, orden y paginación.
+    <Fact>
+    Public Sub PrioridadesReabastoListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        PrioridadListaBuscaOrdenaYPagina("PrioridadReabasto", "Prioridades de reabasto")
+    End Sub
+
+    ' CFG-47: prioridades de surtido: lista, búsqueda, orden y paginación.
+    <Fact>
+    Public Sub PrioridadesSurtidoListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        PrioridadListaBuscaOrdenaYPagina("PrioridadSurtido", "Prioridades de surtido")
+    End Sub
+
 End Class
