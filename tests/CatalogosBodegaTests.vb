@@ -32,11 +32,11 @@ Public Class CatalogosBodegaTests
             " Values (7500, " & IDAnden & ", 7500, 1, " & IDUsoAnden & ", 1, '" & Nombre & "', 'SI');"
     End Function
 
-    ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it, to the
-    ' list page Lista.
-    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
-        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
+    ' Opens the catalogue menu (or the area menu Menu, signed in as Usuario) and follows the line whose
+    ' text is Texto, as the user clicks it, to the list page Lista.
+    Friend Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String, Optional ByVal Menu As String = "men_IndexCatalogo", Optional ByVal Usuario As String = UsuarioQ5) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
         Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
         N.Abre(Liga.Groups(1).Value)
@@ -46,7 +46,7 @@ Public Class CatalogosBodegaTests
     End Function
 
     ' Follows the page's link whose address holds Destino.
-    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
+    Friend Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
         Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
         Assert.True(Liga.Success, N.Texto)
         N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
@@ -54,7 +54,7 @@ Public Class CatalogosBodegaTests
     End Sub
 
     ' Clicks the button whose onclick goes to another page (cmdAlta: the _ABC page in add mode).
-    Private Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
+    Friend Shared Sub SigueBoton(ByVal N As Navegador, ByVal Boton As String)
         Dim Etiqueta As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""" & Boton & """[^>]*>").Value)
         Dim Destino As Match = Regex.Match(Etiqueta, "location.href='([^']*)'")
         Assert.True(Destino.Success, N.Texto)
@@ -63,7 +63,7 @@ Public Class CatalogosBodegaTests
     End Sub
 
     ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
-    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
+    Friend Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
         Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
         N.Evento(Liga.Groups(1).Value)
@@ -71,19 +71,19 @@ Public Class CatalogosBodegaTests
     End Sub
 
     ' The value the page shows in its text box Id.
-    Private Shared Function ValorDe(ByVal N As Navegador, ByVal Id As String) As String
+    Friend Shared Function ValorDe(ByVal N As Navegador, ByVal Id As String) As String
         Return Regex.Match(Regex.Match(N.Html, "<input[^>]*id=""" & Id & """[^>]*>").Value, "value=""([^""]*)""").Groups(1).Value
     End Function
 
     ' Searches the list by the field Campo of "Buscar por".
-    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
+    Friend Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
         N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
     ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
     ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
-    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+    Friend Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
         Busca(N, Campo, Valor)
         Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
         ClicEnGrid(N, Columna)
@@ -113,7 +113,7 @@ Public Class CatalogosBodegaTests
     End Function
 
     ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
-    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
+    Friend Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
         For i As Integer = 0 To Campos.Length - 1 Step 2
             N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
         Next
@@ -122,7 +122,7 @@ Public Class CatalogosBodegaTests
 
     ' From a list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are filled
     ' and added ("Información agregada").
-    Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
+    Friend Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
         SigueBoton(N, "cmdAlta")
         Assert.Equal("Catalogos/" & Pagina, N.Pagina)
         LlenaYAcepta(N, Campos)
@@ -149,7 +149,7 @@ Public Class CatalogosBodegaTests
     ' showing Muestra), saves Cambios (field id, value, ...) with cmdAceptar and is sent back to the
     ' list, where Consulta reads Guardado; then opens the link again and deletes the row with cmdBorrar
     ' (Consulta then finds nothing).
-    Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+    Friend Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                     ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
         N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
         Busca(N, Campo, Valor)

@@ -8,16 +8,16 @@
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <asp:ImageButton id="ImgCambiarUsuario" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionSistema.aspx">System settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionBodega.aspx">Warehouse settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionBodegaCompania.aspx">Warehouse-company settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionCompania.aspx">Company settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionEstacion.aspx">Station settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionEquipo_ABC.aspx">Equipment settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionInventario.aspx">Inventory settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionInventarioEtiq.aspx">Label used per warehouse, company and inventory type</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionProductoIngreso.aspx">Product receiving settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionReabasto.aspx">Replenishment settings</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSistema.aspx">Configuración del sistema</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionBodega.aspx">Configuración de bodega</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionBodegaCompania.aspx">Configuración de bodega compañía</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionCompania.aspx">Configuración de compañía</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionEstacion.aspx">Configuración de estación</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionEquipo.aspx">Configuración de equipo</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionInventario.aspx">Configuración de inventario</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionInventarioEtiq.aspx">Configuración de etiqueta de inventario</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionProductoIngreso.aspx">Configuración de ingreso de producto</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionReabasto.aspx">Configuración de reabasto</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtidoPC.aspx">Restocking settings per warehouse, company and product</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSurtido.aspx">Picking settings</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionAndenPatio.aspx">Dock and yard settings per warehouse, company and reception type</a></li>

@@ -1,0 +1,99 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' CFG jobs of the settings area: system, warehouse, warehouse-company, company, station, equipment,
+' inventory, inventory label, product receiving and replenishment settings, each from its line in
+' the system menu, through its list and its _ABC page, on rows of ids of its own (R6, 8600-8699).
+Public Class ConfiguracionTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioR6 As String = "R6USR"
+
+    ' Opens the system menu as R6USR and follows the line whose text is Texto to the list page Lista.
+    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
+        Return CatalogosBodegaTests.DesdeElMenu(Texto, Lista, "men_IndexSistema", UsuarioR6)
+    End Function
+
+    ' Runs a test on its own rows and user: Limpia before and after, Alta before.
+    Private Shared Sub ConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+        Dim DB As New LORSANIX.DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.CreaUsuario(UsuarioR6)
+        Try
+            If Alta <> "" Then DB.EjecutaQuery(Alta)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            DatosPrueba.BorraUsuario(UsuarioR6)
+        End Try
+    End Sub
+
+    ' Opens Pagina, fills Campos (id, value, ...) and clicks Aceptar; the page shows no server error.
+    Private Shared Function Acepta(ByVal Pagina As String, ByVal ParamArray Campos As String()) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioR6)
+        N.Abre("/LORSANIX/Catalogos/" & Pagina)
+        Assert.Equal("", N.ErrorServidor)
+        CatalogosBodegaTests.LlenaYAcepta(N, Campos)
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Systems 8601 to 8611 (Sistema R6 01 to 11), each with its settings row.
+    Private Const LimpiaSistemasR6 As String = "Delete From ConfiguracionSistema Where IDSistema Between 8600 And 8699; Delete From Sistema Where IDSistema Between 8600 And 8699"
+    Private Shared Function SistemasR6() As String
+        Dim Alta As String = " Insert Into Sistema (IDSistema, Nombre) Values (8620, 'Sistema R6 Nuevo');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Sistema (IDSistema, Nombre) Values (" & (8600 + i) & ", 'Sistema R6 " & i.ToString("00") & "');" &
+                " Insert Into ConfiguracionSistema (IDSistema, DiasVigenciaPassword, MenuAyuda, PasswordSMTP) Values (" & (8600 + i) & ", 30, 'NO', 'clave');"
+        Next
+        Return Alta
+    End Function
+
+    ' Fields of ConfiguracionSistema_ABC, all but the system.
+    Private Shared ReadOnly CamposSistema As String() = {"txtDiasVigenciaPassword", "45", "txtAnioInicioCalendario", "2020", "txtMaxAnioCalendario", "2030",
+        "txtPaginacionMinima1", "10", "txtPaginacionMinima2", "20", "txtPaginacionMaxima", "50", "txtNumeroDecimales", "2",
+        "txtTiempoProcesadorAutomatico", "1.5", "txtTiempoDepuradorResurtido", "2", "txtSemaforoProcesadorAutomatico", "0",
+        "txtTiempoTareasSurtidoAutomatico", "3", "txtHora", "23", "txtMinuto", "5", "txtSegundo", "0", "txtServidorSMTP", "smtp.r6.local",
+        "txtPuertoSMTP", "25", "txtUsuarioSMTP", "r6", "txtPasswordSMTP", "secreto", "txtCorreoElectronico", "r6@prueba.local"}
+
+    ' CFG-01: from the menu, the system settings list searches by system name, sorts by it both ways
+    ' and pages by ten; settings are added for system 8620, shown read-only (Detalle), edited with
+    ' the SMTP password left empty (the stored one is kept) and deleted.
+    <Fact>
+    Public Sub ConfiguracionSistemaListaAltaDetalleCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSistemasR6, SistemasR6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración del sistema", "ConfiguracionSistema")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Sistema", "Sistema R6 ", "NombreSistema", "Sistema R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionSistema_ABC.aspx?IDSistema=0", {"txtIDSistema", "8620"}.Concat(CamposSistema).ToArray())
+                Dim Consulta As String = "Select Concat(DiasVigenciaPassword, '|', PaginacionMaxima, '|', ServidorSMTP, '|', PasswordSMTP, '|', Hour(HoraCancelacionVencidos)) From ConfiguracionSistema Where IDSistema = 8620"
+                Assert.Equal("45|50|smtp.r6.local|secreto|23", DB.ObtienePrimerDato(Consulta))
+
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionSistema.aspx")
+                CatalogosBodegaTests.Busca(N, "IDSistema", "8620")
+                CatalogosBodegaTests.SigueLiga(N, "ConfiguracionSistema_ABC.aspx?Detalle=SI&amp;IDSistema=8620")
+                Assert.Contains("Sistema R6 Nuevo", N.Html)
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+                Assert.DoesNotContain("id=""cmdBorrar""", N.Html)
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionSistema", "IDSistema", "8620", "ConfiguracionSistema_ABC.aspx?IDSistema=8620", "Sistema R6 Nuevo", Consulta, "60|50|smtp2.r6.local|secreto|23",
+                    "txtDiasVigenciaPassword", "60", "txtServidorSMTP", "smtp2.r6.local", "txtPasswordSMTP", "")
+            End Sub)
+    End Sub
+
+    ' CFG-01: settings for a system that already has them are refused by the database and shown;
+    ' the stored row keeps its values.
+    <Fact>
+    Public Sub ConfiguracionSistemaRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSistemasR6, SistemasR6(),
+            Sub(DB)
+                Dim N As Navegador = Acepta("ConfiguracionSistema_ABC.aspx?IDSistema=0", {"txtIDSistema", "8601"}.Concat(CamposSistema).ToArray())
+                Assert.Contains("showErrorScript('Error'", N.Html)
+                Assert.DoesNotContain("Información agregada", N.Html)
+                Assert.Equal("30", DB.ObtienePrimerDato("Select DiasVigenciaPassword From ConfiguracionSistema Where IDSistema = 8601"))
+            End Sub)
+    End Sub
+End Class
