@@ -83,17 +83,61 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
+    ' Adds on the _ABC page Pagina (add mode) the fields Campos of a row whose key is taken: the
+    ' database refuses it, the page shows the error and no "Información agregada", and Consulta
+    ' still reads Guardado.
+    Private Shared Sub RepetidoNoSeAgrega(ByVal DB As LORSANIX.DBNew_Class, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal Campos As String())
+        Dim N As Navegador = Acepta(Pagina, Campos)
+        Assert.Contains("showErrorScript('Error'", N.Html)
+        Assert.DoesNotContain("Información agregada", N.Html)
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+    End Sub
+
     ' CFG-01: settings for a system that already has them are refused by the database and shown;
     ' the stored row keeps its values.
     <Fact>
     Public Sub ConfiguracionSistemaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
         ConDatos(LimpiaSistemasR6, SistemasR6(),
+            Sub(DB) RepetidoNoSeAgrega(DB, "ConfiguracionSistema_ABC.aspx?IDSistema=0", "Select DiasVigenciaPassword From ConfiguracionSistema Where IDSistema = 8601", "30",
+                {"txtIDSistema", "8601"}.Concat(CamposSistema).ToArray()))
+    End Sub
+
+    ' Warehouses 8601 to 8611 (Bodega R6 01 to 11) and 8620 (Bodega R6 Nueva), with the rows of
+    ' each warehouse's settings that AltaPorBodega gives.
+    Private Const LimpiaBodegasR6 As String = "Delete From Bodega Where IDBodega Between 8600 And 8699"
+    Private Shared Function BodegasR6(ByVal AltaPorBodega As Func(Of Integer, String)) As String
+        Dim Alta As String = " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8620, 'Bodega R6 Nueva', 'Razon R6');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8600 + i) & ", 'Bodega R6 " & i.ToString("00") & "', 'Razon R6');" & AltaPorBodega(8600 + i)
+        Next
+        Return Alta
+    End Function
+
+    Private Const LimpiaConfiguracionBodegaR6 As String = LimpiaBodegasR6 & "; Delete From ConfiguracionBodega Where IDBodega Between 8600 And 8699"
+    Private Shared Function ConfiguracionBodegaR6(ByVal IDBodega As Integer) As String
+        Return " Insert Into ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, SurtirPorEstacion, ModoUbicarReabasto) Values (" & IDBodega & ", 1, 1, 'NO', 'Manual');"
+    End Function
+
+    ' CFG-02: from the menu, the warehouse settings list searches by warehouse name, sorts by it
+    ' both ways and pages by ten; settings are added for warehouse 8620 (the picking priorities
+    ' left empty), edited and deleted.
+    <Fact>
+    Public Sub ConfiguracionBodegaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionBodegaR6, BodegasR6(AddressOf ConfiguracionBodegaR6),
             Sub(DB)
-                Dim N As Navegador = Acepta("ConfiguracionSistema_ABC.aspx?IDSistema=0", {"txtIDSistema", "8601"}.Concat(CamposSistema).ToArray())
-                Assert.Contains("showErrorScript('Error'", N.Html)
-                Assert.DoesNotContain("Información agregada", N.Html)
-                Assert.Equal("30", DB.ObtienePrimerDato("Select DiasVigenciaPassword From ConfiguracionSistema Where IDSistema = 8601"))
+                Dim N As Navegador = DesdeElMenu("Configuración de bodega", "ConfiguracionBodega")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "NombreBodega", "Bodega R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionBodega_ABC.aspx?IDBodega=0", "txtIDBodega", "8620", "txtIDEtiquetaCargaCamion", "1",
+                    "txtIDPrioridadReabasto", "1", "dllModoUbicarReabasto", "Manual", "ddlSurtirPorEstacion", "SI")
+                Dim Consulta As String = "Select Concat(IDEtiquetaCargaCamion, '|', SurtirPorEstacion, '|', ModoUbicarReabasto, '|', Coalesce(IDPrioridadSurtidoEmbarque, 'nulo')) From ConfiguracionBodega Where IDBodega = 8620"
+                Assert.Equal("1|SI|Manual|nulo", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionBodega", "IDBodega", "8620", "ConfiguracionBodega_ABC.aspx?IDBodega=8620", "Bodega R6 Nueva", Consulta, "1|NO|Automatico|1",
+                    "ddlSurtirPorEstacion", "NO", "dllModoUbicarReabasto", "Automatico", "txtIDPrioridadSurtidoEmbarque", "1")
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDPrioridadReabasto From ConfiguracionBodega Where IDBodega = 1"))
             End Sub)
     End Sub
 End Class
