@@ -140,4 +140,50 @@ Public Class ConfiguracionTests
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDPrioridadReabasto From ConfiguracionBodega Where IDBodega = 1"))
             End Sub)
     End Sub
+
+    ' Settings of warehouse IDBodega with company 1, a warehouse R6USR works in.
+    Private Const LimpiaConfiguracionBodegaCompaniaR6 As String = LimpiaBodegasR6 & "; Delete From ConfiguracionBodegaCompania Where IDBodega Between 8600 And 8699"
+    Private Shared Function ConfiguracionBodegaCompaniaR6(ByVal IDBodega As Integer) As String
+        Return " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, DiasVigenciaDocumento, AplicaModuloCitas) Values (" & IDBodega & ", 1, 30, 'NO');" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & UsuarioR6 & "', " & IDBodega & ", 1, 'NO');"
+    End Function
+
+    ' CFG-03: from the menu, the warehouse-company settings list searches by warehouse name, sorts
+    ' by it both ways and pages by ten; settings are added for warehouse 8620 and company 1, edited
+    ' and deleted.
+    <Fact>
+    Public Sub ConfiguracionBodegaCompaniaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionBodegaCompaniaR6, BodegasR6(AddressOf ConfiguracionBodegaCompaniaR6) &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & UsuarioR6 & "', 8620, 1, 'NO')",
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de bodega compañía", "ConfiguracionBodegaCompania")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "NombreBodega", "Bodega R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionBodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "txtIDBodega", "8620", "txtIDCompania", "1",
+                    "txtDiasVigenciaDocumento", "15", "ddlAplicaModuloCitas", "SI", "txtIDTipoImpresion", "1")
+                Dim Consulta As String = "Select Concat(DiasVigenciaDocumento, '|', AplicaModuloCitas) From ConfiguracionBodegaCompania Where IDBodega = 8620 And IDCompania = 1"
+                Assert.Equal("15|SI", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionBodegaCompania", "IDBodega", "8620", "ConfiguracionBodegaCompania_ABC.aspx?IDBodega=8620&amp;IDCompania=1", "Bodega R6 Nueva",
+                    Consulta, "20|NO", "txtDiasVigenciaDocumento", "20", "ddlAplicaModuloCitas", "NO")
+                Assert.Equal("30", DB.ObtienePrimerDato("Select DiasVigenciaDocumento From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1"))
+            End Sub)
+    End Sub
+
+    ' CFG-03: the list shows only the settings of the user's company in the warehouses the user
+    ' works in: those of a warehouse R6USR does not work in are not listed.
+    <Fact>
+    Public Sub ConfiguracionBodegaCompaniaSoloDeBodegasDelUsuario()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionBodegaCompaniaR6, BodegasR6(AddressOf ConfiguracionBodegaCompaniaR6),
+            Sub(DB)
+                DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = '" & UsuarioR6 & "' And IDBodega = 8605")
+                Dim N As Navegador = DesdeElMenu("Configuración de bodega compañía", "ConfiguracionBodegaCompania")
+                CatalogosBodegaTests.Busca(N, "Bodega", "Bodega R6 ")
+                Assert.Contains("Bodega R6 04", N.Texto)
+                Assert.DoesNotContain("Bodega R6 05", N.Texto)
+                Assert.Contains("Registros: 10", N.Texto)
+            End Sub)
+    End Sub
 End Class
