@@ -186,4 +186,40 @@ Public Class ConfiguracionTests
                 Assert.Contains("Registros: 10", N.Texto)
             End Sub)
     End Sub
+
+    ' Companies 8601 to 8611 (Compania R6 01 to 11) with their settings, and 8620 (Compania R6 Nueva).
+    Private Const LimpiaConfiguracionCompaniaR6 As String = "Delete From Compania Where IDCompania Between 8600 And 8699; Delete From ConfiguracionCompania Where IDCompania Between 8600 And 8699"
+    Private Shared Function ConfiguracionCompaniaR6() As String
+        Dim Alta As String = " Insert Into Compania (IDCompania, Nombre, RazonSocial) Values (8620, 'Compania R6 Nueva', 'Razon R6');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Compania (IDCompania, Nombre, RazonSocial) Values (" & (8600 + i) & ", 'Compania R6 " & i.ToString("00") & "', 'Razon R6');" &
+                " Insert Into ConfiguracionCompania (IDCompania, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, IDEtiquetaProducto, VinculadoTMS) Values (" & (8600 + i) & ", 1, 1, 1, 'NO');"
+        Next
+        Return Alta
+    End Function
+
+    ' CFG-04: from the menu, the company settings list searches by company name, sorts by it both
+    ' ways and pages by ten; settings are added for company 8620 linked to TMS (the page goes back
+    ' to the list), opened with the name of their product label, edited and deleted.
+    <Fact>
+    Public Sub ConfiguracionCompaniaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionCompaniaR6, ConfiguracionCompaniaR6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de compañía", "ConfiguracionCompania")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Compania", "Compania R6 ", "NombreCompania", "Compania R6 ")
+
+                CatalogosBodegaTests.SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/ConfiguracionCompania_ABC.aspx?IDCompania=0", N.Pagina)
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDCompania", "8620", "ddlTipoCubicacionEmbarque", "2", "txtIDEtiquetaProducto", "1", "ddlVinculadoTMS", "SI"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/ConfiguracionCompania.aspx", N.Pagina)
+                Dim Consulta As String = "Select Concat(IDTipoCubicacionEmbarque, '|', IDEtiquetaProducto, '|', VinculadoTMS) From ConfiguracionCompania Where IDCompania = 8620"
+                Assert.Equal("2|1|SI", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionCompania", "IDCompania", "8620", "ConfiguracionCompania_ABC.aspx?IDCompania=8620", "Etiqueta 1",
+                    Consulta, "2|1|NO", "ddlVinculadoTMS", "NO")
+                Assert.Equal("NO|1", DB.ObtienePrimerDato("Select Concat(VinculadoTMS, '|', IDEtiquetaProducto) From ConfiguracionCompania Where IDCompania = 1"))
+            End Sub)
+    End Sub
 End Class
