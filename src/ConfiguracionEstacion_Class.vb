@@ -169,18 +169,23 @@ Public Class ConfiguracionEstacion_Class
     End Sub
 
     ''' <summary>
-    ''' Builds the ORDER BY from CampoOrdena by bracketing each dotted part and doubling any "]".
-    ''' For example, "CE.IDBodega" becomes "[CE].[IDBodega]".
+    ''' Builds the ORDER BY from CampoOrdena, a column or a comma list of columns, by bracketing
+    ''' each dotted part and doubling any "]". For example, "CE.IDBodega,CE.IDEstacion" becomes
+    ''' "[CE].[IDBodega], [CE].[IDEstacion]".
     ''' </summary>
     Private Function _OrdenSql() As String
-        Dim Partes() As String = CStr(CampoOrdena).Split("."c)
-        For i As Integer = 0 To Partes.Length - 1
-            Partes(i) = "[" & Replace(Trim(Partes(i)), "]", "]]") & "]"
+        Dim Columnas() As String = CStr(CampoOrdena).Split(","c)
+        For c As Integer = 0 To Columnas.Length - 1
+            Dim Partes() As String = Columnas(c).Split("."c)
+            For i As Integer = 0 To Partes.Length - 1
+                Partes(i) = "[" & Replace(Trim(Partes(i)), "]", "]]") & "]"
+            Next
+            Columnas(c) = String.Join(".", Partes)
         Next
         ' Any direction that starts with DESC after trimming, in any case, sorts descending;
         ' everything else sorts ascending. For example, "desc" gives DESC and "" gives ASC.
         Dim Direccion As String = IIf(UCase(Trim(CStr(TipoOrdena))).StartsWith("DESC"), "DESC", "ASC")
-        Return " ORDER BY " & String.Join(".", Partes) & " " & Direccion
+        Return " ORDER BY " & String.Join(", ", Columnas) & " " & Direccion
     End Function
 
     Private Sub _Elimina()

@@ -222,4 +222,39 @@ Public Class ConfiguracionTests
                 Assert.Equal("NO|1", DB.ObtienePrimerDato("Select Concat(VinculadoTMS, '|', IDEtiquetaProducto) From ConfiguracionCompania Where IDCompania = 1"))
             End Sub)
     End Sub
+
+    ' Warehouse 8600, which R6USR works in, with stations 8601 to 8611 (Estacion R6 01 to 11) and
+    ' their settings, and station 8620 (Estacion R6 Nueva).
+    Private Const LimpiaConfiguracionEstacionR6 As String = "Delete From Bodega Where IDBodega = 8600; Delete From Estacion Where IDBodega = 8600; Delete From ConfiguracionEstacion Where IDBodega = 8600"
+    Private Shared Function ConfiguracionEstacionR6() As String
+        Dim Alta As String = " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8600, 'Bodega R6', 'Razon R6');" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & UsuarioR6 & "', 8600, 1, 'NO');" &
+            " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (8600, 8620, 'Estacion R6 Nueva');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (8600, " & (8600 + i) & ", 'Estacion R6 " & i.ToString("00") & "');" &
+                " Insert Into ConfiguracionEstacion (IDBodega, IDEstacion, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtidoConsConEtiqMtra) Values (8600, " & (8600 + i) & ", 0, 0, 'NO');"
+        Next
+        Return Alta
+    End Function
+
+    ' CFG-05: from the menu, the station settings list (first in warehouse and station order)
+    ' searches by station name, sorts by it both ways and pages by ten; settings are added for
+    ' station 8620 of warehouse 8600 with no picking priorities, edited and deleted.
+    <Fact>
+    Public Sub ConfiguracionEstacionListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionEstacionR6, ConfiguracionEstacionR6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de estación", "ConfiguracionEstacion")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Estacion", "Estacion R6 ", "NombreEstacion", "Estacion R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionEstacion_ABC.aspx?IDBodega=0&IDEstacion=0", "txtIDBodega", "8600", "txtIDEstacion", "8620",
+                    "dllSurtidoConsConEtiqMtra", "SI")
+                Dim Consulta As String = "Select Concat(SurtidoConsConEtiqMtra, '|', IDPrioridadSurtidoEmbarque) From ConfiguracionEstacion Where IDBodega = 8600 And IDEstacion = 8620"
+                Assert.Equal("SI|", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionEstacion", "IDEstacion", "8620", "ConfiguracionEstacion_ABC.aspx?IDBodega=8600&amp;IDEstacion=8620", "Estacion R6 Nueva",
+                    Consulta, "NO|", "dllSurtidoConsConEtiqMtra", "NO")
+            End Sub)
+    End Sub
 End Class
