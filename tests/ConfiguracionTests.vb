@@ -257,4 +257,42 @@ Public Class ConfiguracionTests
                     Consulta, "NO|", "dllSurtidoConsConEtiqMtra", "NO")
             End Sub)
     End Sub
+
+    ' Equipment 8601 to 8611 (Equipo R6 01 to 11), each with its settings row 1 for sales line 8600,
+    ' and equipment 8620 (Equipo R6 Nuevo) with none.
+    Private Const LimpiaConfiguracionEquipoR6 As String = "Delete From Equipo Where IDEquipo Between 8600 And 8699; Delete From LineaVenta Where IDLineaVenta = 8600;" &
+        " Delete From ConfiguracionEquipo Where IDEquipo Between 8600 And 8699"
+    Private Shared Function ConfiguracionEquipoR6() As String
+        Dim Alta As String = " Insert Into LineaVenta (IDLineaVenta, Nombre) Values (8600, 'Linea R6');" &
+            " Insert Into Equipo (IDEquipo, Nombre) Values (8620, 'Equipo R6 Nuevo');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Equipo (IDEquipo, Nombre) Values (" & (8600 + i) & ", 'Equipo R6 " & i.ToString("00") & "');" &
+                " Insert Into ConfiguracionEquipo (IDConfiguracionEquipo, IDEquipo, IDLineaVenta, IDTipoTarea, IDTipoMovimiento) Values (1, " & (8600 + i) & ", 8600, 1, 1);"
+        Next
+        Return Alta
+    End Function
+
+    ' CFG-06: from the menu, the equipment settings list (its page written here) searches by
+    ' equipment name, sorts by it both ways and pages by ten; settings are added for equipment 8620
+    ' with no number (they take the next one of the equipment: 1, then 2), edited and deleted.
+    <Fact>
+    Public Sub ConfiguracionEquipoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionEquipoR6, ConfiguracionEquipoR6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de equipo", "ConfiguracionEquipo")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Equipo", "Equipo R6 ", "NombreEquipo", "Equipo R6 ")
+
+                Dim Campos As String() = {"txtIDEquipo", "8620", "txtIDLineaVenta", "8600", "txtIDTipoTarea", "2", "txtIDTipoMovimiento", "1"}
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionEquipo_ABC.aspx?IDEquipo=0&IDConfiguracionEquipo=0", Campos)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionEquipo.aspx")
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionEquipo_ABC.aspx?IDEquipo=0&IDConfiguracionEquipo=0", Campos)
+                Dim Consulta As String = "Select Concat(Count(*), '|', Max(IDConfiguracionEquipo), '|', Max(IDTipoTarea)) From ConfiguracionEquipo Where IDEquipo = 8620"
+                Assert.Equal("2|2|2", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionEquipo", "IDEquipo", "8620", "ConfiguracionEquipo_ABC.aspx?IDEquipo=8620&amp;IDConfiguracionEquipo=2", "Equipo R6 Nuevo",
+                    "Select IDTipoTarea From ConfiguracionEquipo Where IDEquipo = 8620 And IDConfiguracionEquipo = 2", "3", "txtIDTipoTarea", "3")
+                Assert.Equal("1|1|2", DB.ObtienePrimerDato(Consulta))
+            End Sub)
+    End Sub
 End Class
