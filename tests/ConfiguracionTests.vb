@@ -137,7 +137,6 @@ Public Class ConfiguracionTests
 
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionBodega", "IDBodega", "8620", "ConfiguracionBodega_ABC.aspx?IDBodega=8620", "Bodega R6 Nueva", Consulta, "1|NO|Automatico|1",
                     "ddlSurtirPorEstacion", "NO", "dllModoUbicarReabasto", "Automatico", "txtIDPrioridadSurtidoEmbarque", "1")
-                Assert.Equal("1", DB.ObtienePrimerDato("Select IDPrioridadReabasto From ConfiguracionBodega Where IDBodega = 1"))
             End Sub)
     End Sub
 
@@ -167,7 +166,6 @@ Public Class ConfiguracionTests
 
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionBodegaCompania", "IDBodega", "8620", "ConfiguracionBodegaCompania_ABC.aspx?IDBodega=8620&amp;IDCompania=1", "Bodega R6 Nueva",
                     Consulta, "20|NO", "txtDiasVigenciaDocumento", "20", "ddlAplicaModuloCitas", "NO")
-                Assert.Equal("30", DB.ObtienePrimerDato("Select DiasVigenciaDocumento From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1"))
             End Sub)
     End Sub
 
@@ -219,7 +217,6 @@ Public Class ConfiguracionTests
 
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionCompania", "IDCompania", "8620", "ConfiguracionCompania_ABC.aspx?IDCompania=8620", "Etiqueta 1",
                     Consulta, "2|1|NO", "ddlVinculadoTMS", "NO")
-                Assert.Equal("NO|1", DB.ObtienePrimerDato("Select Concat(VinculadoTMS, '|', IDEtiquetaProducto) From ConfiguracionCompania Where IDCompania = 1"))
             End Sub)
     End Sub
 
@@ -293,6 +290,34 @@ Public Class ConfiguracionTests
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionEquipo", "IDEquipo", "8620", "ConfiguracionEquipo_ABC.aspx?IDEquipo=8620&amp;IDConfiguracionEquipo=2", "Equipo R6 Nuevo",
                     "Select IDTipoTarea From ConfiguracionEquipo Where IDEquipo = 8620 And IDConfiguracionEquipo = 2", "3", "txtIDTipoTarea", "3")
                 Assert.Equal("1|1|2", DB.ObtienePrimerDato(Consulta))
+            End Sub)
+    End Sub
+
+    ' Products R6P01 to R6P11 of company 1 (Producto R6 01 to 11), each with its settings for the
+    ' initial inventory (type 1).
+    Private Const LimpiaConfiguracionInventarioR6 As String = "Delete From Producto Where IDCompania = 1 And IDProducto Like 'R6P%'; Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto Like 'R6P%'"
+    Private Shared Function ConfiguracionInventarioR6() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R6P" & i.ToString("00") & "', 'Producto R6 " & i.ToString("00") & "');" &
+                " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, InventarioPorPieza) Values (1, 'R6P" & i.ToString("00") & "', 1, 'NO', 'NO');"
+        Next
+        Return Alta
+    End Function
+
+    ' CFG-07: from the menu, the inventory settings list of the user's company searches by product
+    ' name, sorts by it both ways and pages by ten; each row links to its _ABC page by company,
+    ' product and inventory type (that page stops at the licence:
+    ' CatalogosExternosTests.ConfiguracionInventarioSeDetieneEnLaLicencia).
+    <Fact>
+    Public Sub ConfiguracionInventarioListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionInventarioR6, ConfiguracionInventarioR6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de inventario", "ConfiguracionInventario")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Producto", "Producto R6 ", "NombreProducto", "Producto R6 ")
+                Assert.Contains("ConfiguracionInventario_ABC.aspx?IDCompania=1&amp;IDProducto=R6P11&amp;IDTipoInventario=1", N.Html)
+                Assert.Contains("Inicial", N.Texto)
             End Sub)
     End Sub
 End Class

@@ -1,51 +1,51 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ConfiguracionInventario_ABC" %>
 <html>
-<head><title>ConfiguracionInventario_ABC</title></head>
+<head><title>Configuración de inventario</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
-    <asp:TextBox id="txtNombreCompania" runat="server" />
-    <asp:TextBox id="txtIDProducto" runat="server" AutoPostBack="True" />
-    <asp:TextBox id="txtNombreProducto" runat="server" />
-    <asp:TextBox id="txtIDTipoInventario" runat="server" />
-    <asp:TextBox id="txtNombreTipoInventario" runat="server" />
-    <asp:DropDownList id="ddlSolicitaEstadoCalidad" runat="server" />
-    <asp:TextBox id="txtIDEstadoCalidad" runat="server" />
-    <asp:TextBox id="txtNombreEstadoCalidad" runat="server" />
-    <asp:DropDownList id="ddlSolicitaTipoContenedor" runat="server" />
-    <asp:TextBox id="txtIDTipoContenedor" runat="server" />
-    <asp:TextBox id="txtNombreTipoContenedor" runat="server" />
-    <asp:DropDownList id="ddlSolicitaLoteFabricante" runat="server" />
-    <asp:TextBox id="txtLoteFabricante" runat="server" />
-    <asp:DropDownList id="ddlSolicitaLoteProveedor" runat="server" />
-    <asp:TextBox id="txtLoteProveedor" runat="server" />
-    <asp:DropDownList id="ddlSolicitaArmado" runat="server" />
-    <asp:TextBox id="txtCajaXConjunto" runat="server" />
-    <asp:TextBox id="txtUnidadXCaja" runat="server" />
-    <asp:DropDownList id="ddlSolicitaFechaCaducidad" runat="server" />
-    <asp:TextBox id="txtIDCriterioFechaCaducidad" runat="server" />
-    <asp:TextBox id="txtNombreCriterioFechaCaducidad" runat="server" />
-    <asp:TextBox id="txtFechaCaducidad" runat="server" />
-    <asp:DropDownList id="ddlSolicitaFechaReanalisis" runat="server" />
-    <asp:TextBox id="txtIDCriterioFechaReanalisis" runat="server" />
-    <asp:TextBox id="txtNombreCriterioFechaReanalisis" runat="server" />
-    <asp:TextBox id="txtFechaReanalisis" runat="server" />
-    <input type="submit" value="cmdProducto" id="cmdProducto" runat="server" />
-    <input type="submit" value="cmdTipoInventario" id="cmdTipoInventario" runat="server" />
-    <input type="submit" value="cmdEstadoCalidad" id="cmdEstadoCalidad" runat="server" />
-    <input type="submit" value="cmdTipoContenedor" id="cmdTipoContenedor" runat="server" />
-    <input type="submit" value="cmdCriterioFechaCaducidad" id="cmdCriterioFechaCaducidad" runat="server" />
-    <input type="submit" value="cmdFechaCaducidad" id="cmdFechaCaducidad" runat="server" />
-    <input type="submit" value="cmdCriterioFechaReanalisis" id="cmdCriterioFechaReanalisis" runat="server" />
-    <input type="submit" value="cmdFechaReanalisis" id="cmdFechaReanalisis" runat="server" />
-    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="cmdBorrar" id="cmdBorrar" runat="server" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/ConfiguracionInventario.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/ConfiguracionInventario.aspx'" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
+    Nombre compañía <asp:TextBox id="txtNombreCompania" runat="server" ReadOnly="True" />
+    Producto <asp:TextBox id="txtIDProducto" runat="server" AutoPostBack="True" />
+    Nombre producto <asp:TextBox id="txtNombreProducto" runat="server" ReadOnly="True" />
+    Tipo inventario <asp:TextBox id="txtIDTipoInventario" runat="server" />
+    Nombre tipo inventario <asp:TextBox id="txtNombreTipoInventario" runat="server" ReadOnly="True" />
+    Solicita estado calidad <asp:DropDownList id="ddlSolicitaEstadoCalidad" runat="server" />
+    Estado calidad <asp:TextBox id="txtIDEstadoCalidad" runat="server" />
+    Nombre estado calidad <asp:TextBox id="txtNombreEstadoCalidad" runat="server" ReadOnly="True" />
+    Solicita tipo contenedor <asp:DropDownList id="ddlSolicitaTipoContenedor" runat="server" />
+    Tipo contenedor <asp:TextBox id="txtIDTipoContenedor" runat="server" />
+    Nombre tipo contenedor <asp:TextBox id="txtNombreTipoContenedor" runat="server" ReadOnly="True" />
+    Solicita lote fabricante <asp:DropDownList id="ddlSolicitaLoteFabricante" runat="server" />
+    Lote fabricante <asp:TextBox id="txtLoteFabricante" runat="server" />
+    Solicita lote proveedor <asp:DropDownList id="ddlSolicitaLoteProveedor" runat="server" />
+    Lote proveedor <asp:TextBox id="txtLoteProveedor" runat="server" />
+    Solicita armado <asp:DropDownList id="ddlSolicitaArmado" runat="server" />
+    Caja xconjunto <asp:TextBox id="txtCajaXConjunto" runat="server" />
+    Unidad xcaja <asp:TextBox id="txtUnidadXCaja" runat="server" />
+    Solicita fecha caducidad <asp:DropDownList id="ddlSolicitaFechaCaducidad" runat="server" />
+    Criterio fecha caducidad <asp:TextBox id="txtIDCriterioFechaCaducidad" runat="server" />
+    Nombre criterio fecha caducidad <asp:TextBox id="txtNombreCriterioFechaCaducidad" runat="server" ReadOnly="True" />
+    Fecha caducidad <asp:TextBox id="txtFechaCaducidad" runat="server" />
+    Solicita fecha reanálisis <asp:DropDownList id="ddlSolicitaFechaReanalisis" runat="server" />
+    Criterio fecha reanálisis <asp:TextBox id="txtIDCriterioFechaReanalisis" runat="server" />
+    Nombre criterio fecha reanálisis <asp:TextBox id="txtNombreCriterioFechaReanalisis" runat="server" ReadOnly="True" />
+    Fecha reanálisis <asp:TextBox id="txtFechaReanalisis" runat="server" />
+    <input type="button" value="Producto" id="cmdProducto" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Producto.aspx')" />
+    <input type="button" value="Tipo inventario" id="cmdTipoInventario" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoInventario')" />
+    <input type="button" value="Estado calidad" id="cmdEstadoCalidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EstadoCalidad.aspx')" />
+    <input type="button" value="Tipo contenedor" id="cmdTipoContenedor" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoContenedor')" />
+    <input type="button" value="Criterio fecha caducidad" id="cmdCriterioFechaCaducidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=CriterioFechaInventario')" />
+    <input type="button" value="Fecha caducidad" id="cmdFechaCaducidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.ascx')" />
+    <input type="button" value="Criterio fecha reanálisis" id="cmdCriterioFechaReanalisis" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=CriterioFechaInventario')" />
+    <input type="button" value="Fecha reanálisis" id="cmdFechaReanalisis" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.ascx')" />
+    <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
     <asp:Label id="lblLicencia" runat="server" />
-    <asp:DropDownList id="ddlInventarioPorPieza" runat="server" />
-    <asp:DropDownList id="ddlSegConteo" runat="server" />
+    Inventario por pieza <asp:DropDownList id="ddlInventarioPorPieza" runat="server" />
+    Segundo conteo <asp:DropDownList id="ddlSegConteo" runat="server" />
 </form>
 </body>
 </html>
