@@ -320,4 +320,34 @@ Public Class ConfiguracionTests
                 Assert.Contains("Inicial", N.Texto)
             End Sub)
     End Sub
+
+    ' Warehouse IDBodega with company 1, and its label (1) for the initial inventory.
+    Private Const LimpiaConfiguracionInventarioEtiqR6 As String = LimpiaBodegasR6 & "; Delete From BodegaCompania Where IDBodega Between 8600 And 8699;" &
+        " Delete From ConfiguracionInventarioEtiq Where IDBodega Between 8600 And 8699; Delete From Etiqueta Where IDEtiqueta = 8600"
+    Private Shared Function ConfiguracionInventarioEtiqR6(ByVal IDBodega As Integer) As String
+        Return " Insert Into BodegaCompania (IDBodega, IDCompania) Values (" & IDBodega & ", 1);" &
+            " Insert Into ConfiguracionInventarioEtiq (IDBodega, IDCompania, IDTipoInventario, IDEtiqueta) Values (" & IDBodega & ", 1, 1, 1);"
+    End Function
+
+    ' CFG-08: from the menu, the list of inventory labels of the user's company searches by
+    ' warehouse name, sorts by it both ways and pages by ten; the label of the cyclic inventory of
+    ' warehouse 8620 is added, changed to label 8600 and deleted.
+    <Fact>
+    Public Sub ConfiguracionInventarioEtiqListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionInventarioEtiqR6, BodegasR6(AddressOf ConfiguracionInventarioEtiqR6) &
+            " Insert Into BodegaCompania (IDBodega, IDCompania) Values (8620, 1); Insert Into Etiqueta (IDEtiqueta, Nombre) Values (8600, 'Etiqueta R6')",
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de etiqueta de inventario", "ConfiguracionInventarioEtiq")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "NombreBodega", "Bodega R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionInventarioEtiq_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoInventario=0", "txtIDBodega", "8620", "txtIDCompania", "1",
+                    "txtIDTipoInventario", "2", "txtIDEtiqueta", "1")
+                Dim Consulta As String = "Select IDEtiqueta From ConfiguracionInventarioEtiq Where IDBodega = 8620 And IDCompania = 1 And IDTipoInventario = 2"
+                Assert.Equal("1", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionInventarioEtiq", "IDBodega", "8620", "ConfiguracionInventarioEtiq_ABC.aspx?IDBodega=8620&amp;IDCompania=1&amp;IDTipoInventario=2", "Bodega R6 Nueva",
+                    Consulta, "8600", "txtIDEtiqueta", "8600")
+            End Sub)
+    End Sub
 End Class
