@@ -350,4 +350,38 @@ Public Class ConfiguracionTests
                     Consulta, "8600", "txtIDEtiqueta", "8600")
             End Sub)
     End Sub
+
+    ' Warehouse IDBodega with company 1, and the receiving settings there of product R6P01.
+    Private Const LimpiaConfiguracionProductoIngresoR6 As String = LimpiaBodegasR6 & "; Delete From BodegaCompania Where IDBodega Between 8600 And 8699;" &
+        " Delete From ConfiguracionProductoIngreso Where IDBodega Between 8600 And 8699; Delete From Producto Where IDCompania = 1 And IDProducto = 'R6P01'"
+    Private Shared Function ConfiguracionProductoIngresoR6(ByVal IDBodega As Integer) As String
+        Return " Insert Into BodegaCompania (IDBodega, IDCompania) Values (" & IDBodega & ", 1);" &
+            " Insert Into ConfiguracionProductoIngreso (IDBodega, IDCompania, IDProducto, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, IDCondicionIngreso, IDEtiqueta, PorcentajeReciboAdicional)" &
+            " Values (" & IDBodega & ", 1, 'R6P01', 'A', 1, 1, 1, 1, 0);"
+    End Function
+
+    ' CFG-09: from the menu, the product receiving settings list of the user's company searches by
+    ' warehouse name, sorts by it both ways and pages by ten; the settings of product R6P01 in
+    ' warehouse 8620 are added (the quality state typed in lower case is kept in upper case),
+    ' edited and deleted.
+    <Fact>
+    Public Sub ConfiguracionProductoIngresoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionProductoIngresoR6, BodegasR6(AddressOf ConfiguracionProductoIngresoR6) &
+            " Insert Into BodegaCompania (IDBodega, IDCompania) Values (8620, 1); Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'R6P01', 'Producto R6')",
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de ingreso de producto", "ConfiguracionProductoIngreso")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "NombreBodega", "Bodega R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionProductoIngreso_ABC.aspx?IDBodega=0&IDCompania=0&IDProducto=0", "txtIDBodega", "8620", "txtIDCompania", "1",
+                    "txtIDProducto", "R6P01", "txtIDEstadoCalidad", "q", "txtIDTipoContenedor", "1", "txtIDNivelImpresion", "2", "txtIDCondicionIngreso", "1",
+                    "txtIDEtiqueta", "1", "txtPorcentajeReciboAdicional", "10", "ddlSolicitaLoteProveedor", "SI")
+                Dim Consulta As String = "Select Concat(IDEstadoCalidad, '|', IDNivelImpresion, '|', PorcentajeReciboAdicional, '|', SolicitaLoteProveedor) From ConfiguracionProductoIngreso" &
+                    " Where IDBodega = 8620 And IDCompania = 1 And IDProducto = 'R6P01'"
+                Assert.Equal("Q|2|10|SI", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionProductoIngreso", "IDBodega", "8620", "ConfiguracionProductoIngreso_ABC.aspx?IDBodega=8620&amp;IDCompania=1&amp;IDProducto=R6P01", "Bodega R6 Nueva",
+                    Consulta, "A|2|15|SI", "txtIDEstadoCalidad", "A", "txtPorcentajeReciboAdicional", "15")
+            End Sub)
+    End Sub
 End Class
