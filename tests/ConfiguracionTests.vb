@@ -220,18 +220,22 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
-    ' Warehouse 8600, which R6USR works in, with stations 8601 to 8611 (Estacion R6 01 to 11) and
-    ' their settings, and station 8620 (Estacion R6 Nueva).
-    Private Const LimpiaConfiguracionEstacionR6 As String = "Delete From Bodega Where IDBodega = 8600; Delete From Estacion Where IDBodega = 8600; Delete From ConfiguracionEstacion Where IDBodega = 8600"
-    Private Shared Function ConfiguracionEstacionR6() As String
+    ' Warehouse 8600, which R6USR works in, with stations 8601 to 8611 (Estacion R6 01 to 11), each
+    ' with the rows AltaPorEstacion gives, and station 8620 (Estacion R6 Nueva).
+    Private Const LimpiaEstacionesR6 As String = "Delete From Bodega Where IDBodega = 8600; Delete From Estacion Where IDBodega = 8600"
+    Private Shared Function EstacionesR6(ByVal AltaPorEstacion As Func(Of Integer, String)) As String
         Dim Alta As String = " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8600, 'Bodega R6', 'Razon R6');" &
             " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & UsuarioR6 & "', 8600, 1, 'NO');" &
             " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (8600, 8620, 'Estacion R6 Nueva');"
         For i As Integer = 1 To 11
-            Alta &= " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (8600, " & (8600 + i) & ", 'Estacion R6 " & i.ToString("00") & "');" &
-                " Insert Into ConfiguracionEstacion (IDBodega, IDEstacion, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtidoConsConEtiqMtra) Values (8600, " & (8600 + i) & ", 0, 0, 'NO');"
+            Alta &= " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (8600, " & (8600 + i) & ", 'Estacion R6 " & i.ToString("00") & "');" & AltaPorEstacion(8600 + i)
         Next
         Return Alta
+    End Function
+
+    Private Const LimpiaConfiguracionEstacionR6 As String = LimpiaEstacionesR6 & "; Delete From ConfiguracionEstacion Where IDBodega = 8600"
+    Private Shared Function ConfiguracionEstacionR6(ByVal IDEstacion As Integer) As String
+        Return " Insert Into ConfiguracionEstacion (IDBodega, IDEstacion, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtidoConsConEtiqMtra) Values (8600, " & IDEstacion & ", 0, 0, 'NO');"
     End Function
 
     ' CFG-05: from the menu, the station settings list (first in warehouse and station order)
@@ -240,7 +244,7 @@ Public Class ConfiguracionTests
     <Fact>
     Public Sub ConfiguracionEstacionListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaConfiguracionEstacionR6, ConfiguracionEstacionR6(),
+        ConDatos(LimpiaConfiguracionEstacionR6, EstacionesR6(AddressOf ConfiguracionEstacionR6),
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Configuración de estación", "ConfiguracionEstacion")
                 CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Estacion", "Estacion R6 ", "NombreEstacion", "Estacion R6 ")
@@ -382,6 +386,40 @@ Public Class ConfiguracionTests
 
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionProductoIngreso", "IDBodega", "8620", "ConfiguracionProductoIngreso_ABC.aspx?IDBodega=8620&amp;IDCompania=1&amp;IDProducto=R6P01", "Bodega R6 Nueva",
                     Consulta, "A|2|15|SI", "txtIDEstadoCalidad", "A", "txtPorcentajeReciboAdicional", "15")
+            End Sub)
+    End Sub
+
+    ' Warehouse IDBodega, which R6USR works in, with its station 1 and that station's automatic
+    ' replenishment.
+    Private Const LimpiaConfiguracionReabastoR6 As String = LimpiaBodegasR6 & "; Delete From Estacion Where IDBodega Between 8600 And 8699;" &
+        " Delete From ConfiguracionReabasto Where IDBodega Between 8600 And 8699"
+    Private Shared Function ConfiguracionReabastoR6(ByVal IDBodega As Integer) As String
+        Return EstacionR6(IDBodega) & " Insert Into ConfiguracionReabasto (IDBodega, IDEstacion, IDTipoReabasto, IDPrioridadReabasto, UtilizarContenedor) Values (" & IDBodega & ", 1, 'Automatico', 1, 'NO');"
+    End Function
+
+    Private Shared Function EstacionR6(ByVal IDBodega As Integer) As String
+        Return " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & UsuarioR6 & "', " & IDBodega & ", 1, 'NO');" &
+            " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (" & IDBodega & ", 1, 'Estacion R6');"
+    End Function
+
+    ' CFG-10: from the menu, the replenishment settings list of the user's warehouses searches by
+    ' warehouse name, sorts by it both ways and pages by ten; the automatic replenishment of station
+    ' 1 of warehouse 8620 is added, edited and deleted.
+    <Fact>
+    Public Sub ConfiguracionReabastoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionReabastoR6, BodegasR6(AddressOf ConfiguracionReabastoR6) & EstacionR6(8620),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("Configuración de reabasto", "ConfiguracionReabasto")
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "NombreBodega", "Bodega R6 ")
+
+                CatalogosBodegaTests.AltaDesdeLista(N, "ConfiguracionReabasto_ABC.aspx?IDBodega=0&IDEstacion=0&IDTipoReabasto=0", "txtIDBodega", "8620", "txtIDEstacion", "1",
+                    "txtIDPrioridadReabasto", "1", "ddlUtilizarContenedor", "SI")
+                Dim Consulta As String = "Select Concat(IDPrioridadReabasto, '|', UtilizarContenedor) From ConfiguracionReabasto Where IDBodega = 8620 And IDEstacion = 1 And IDTipoReabasto = 'Automatico'"
+                Assert.Equal("1|SI", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionReabasto", "IDBodega", "8620", "ConfiguracionReabasto_ABC.aspx?IDBodega=8620&amp;IDEstacion=1&amp;IDTipoReabasto=Automatico", "Bodega R6 Nueva",
+                    Consulta, "1|NO", "ddlUtilizarContenedor", "NO")
             End Sub)
     End Sub
 End Class
