@@ -93,16 +93,6 @@ Public Class ConfiguracionTests
         Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
     End Sub
 
-    ' CFG-01: settings for a system that already has them are refused by the database and shown;
-    ' the stored row keeps its values.
-    <Fact>
-    Public Sub ConfiguracionSistemaRepetidaNoSeAgrega()
-        If EnOtroDominio() Then Return
-        ConDatos(LimpiaSistemasR6, SistemasR6(),
-            Sub(DB) RepetidoNoSeAgrega(DB, "ConfiguracionSistema_ABC.aspx?IDSistema=0", "Select DiasVigenciaPassword From ConfiguracionSistema Where IDSistema = 8601", "30",
-                {"txtIDSistema", "8601"}.Concat(CamposSistema).ToArray()))
-    End Sub
-
     ' Warehouses 8601 to 8611 (Bodega R6 01 to 11) and 8620 (Bodega R6 Nueva), with the rows of
     ' each warehouse's settings that AltaPorBodega gives.
     Private Const LimpiaBodegasR6 As String = "Delete From Bodega Where IDBodega Between 8600 And 8699"
@@ -166,22 +156,6 @@ Public Class ConfiguracionTests
 
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionBodegaCompania", "IDBodega", "8620", "ConfiguracionBodegaCompania_ABC.aspx?IDBodega=8620&amp;IDCompania=1", "Bodega R6 Nueva",
                     Consulta, "20|NO", "txtDiasVigenciaDocumento", "20", "ddlAplicaModuloCitas", "NO")
-            End Sub)
-    End Sub
-
-    ' CFG-03: the list shows only the settings of the user's company in the warehouses the user
-    ' works in: those of a warehouse R6USR does not work in are not listed.
-    <Fact>
-    Public Sub ConfiguracionBodegaCompaniaSoloDeBodegasDelUsuario()
-        If EnOtroDominio() Then Return
-        ConDatos(LimpiaConfiguracionBodegaCompaniaR6, BodegasR6(AddressOf ConfiguracionBodegaCompaniaR6),
-            Sub(DB)
-                DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = '" & UsuarioR6 & "' And IDBodega = 8605")
-                Dim N As Navegador = DesdeElMenu("Configuración de bodega compañía", "ConfiguracionBodegaCompania")
-                CatalogosBodegaTests.Busca(N, "Bodega", "Bodega R6 ")
-                Assert.Contains("Bodega R6 04", N.Texto)
-                Assert.DoesNotContain("Bodega R6 05", N.Texto)
-                Assert.Contains("Registros: 10", N.Texto)
             End Sub)
     End Sub
 
@@ -420,6 +394,79 @@ Public Class ConfiguracionTests
 
                 CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionReabasto", "IDBodega", "8620", "ConfiguracionReabasto_ABC.aspx?IDBodega=8620&amp;IDEstacion=1&amp;IDTipoReabasto=Automatico", "Bodega R6 Nueva",
                     Consulta, "1|NO", "ddlUtilizarContenedor", "NO")
+            End Sub)
+    End Sub
+
+    ' CFG-01, CFG-02, CFG-03: settings added for a key that already has them (system 8601, warehouse
+    ' 8601, warehouse 8601 with company 1) are refused by the database and shown; the stored rows
+    ' keep their values.
+    <Fact>
+    Public Sub ConfiguracionRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSistemasR6 & ";" & LimpiaConfiguracionBodegaR6 & ";" & LimpiaConfiguracionBodegaCompaniaR6,
+            SistemasR6() & BodegasR6(Function(IDBodega) ConfiguracionBodegaR6(IDBodega) & ConfiguracionBodegaCompaniaR6(IDBodega)),
+            Sub(DB)
+                RepetidoNoSeAgrega(DB, "ConfiguracionSistema_ABC.aspx?IDSistema=0", "Select DiasVigenciaPassword From ConfiguracionSistema Where IDSistema = 8601", "30",
+                    {"txtIDSistema", "8601"}.Concat(CamposSistema).ToArray())
+                RepetidoNoSeAgrega(DB, "ConfiguracionBodega_ABC.aspx?IDBodega=0", "Select ModoUbicarReabasto From ConfiguracionBodega Where IDBodega = 8601", "Manual",
+                    {"txtIDBodega", "8601", "txtIDEtiquetaCargaCamion", "1", "txtIDPrioridadReabasto", "1", "dllModoUbicarReabasto", "Automatico"})
+                RepetidoNoSeAgrega(DB, "ConfiguracionBodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0", "Select DiasVigenciaDocumento From ConfiguracionBodegaCompania Where IDBodega = 8601 And IDCompania = 1", "30",
+                    {"txtIDBodega", "8601", "txtIDCompania", "1", "txtDiasVigenciaDocumento", "15", "txtIDTipoImpresion", "1"})
+            End Sub)
+    End Sub
+
+    ' CFG-03, CFG-05, CFG-10: the warehouse-company, station and replenishment settings lists show
+    ' only the warehouses the user works in: those of warehouse 8605, which R6USR does not work in,
+    ' are not listed.
+    <Fact>
+    Public Sub ConfiguracionesSoloDeBodegasDelUsuario()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaConfiguracionBodegaCompaniaR6 & ";" & LimpiaConfiguracionReabastoR6 & "; Delete From ConfiguracionEstacion Where IDBodega Between 8600 And 8699",
+            BodegasR6(Function(IDBodega) ConfiguracionReabastoR6(IDBodega) &
+                " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, DiasVigenciaDocumento, AplicaModuloCitas) Values (" & IDBodega & ", 1, 30, 'NO');" &
+                " Insert Into ConfiguracionEstacion (IDBodega, IDEstacion, SurtidoConsConEtiqMtra) Values (" & IDBodega & ", 1, 'NO');"),
+            Sub(DB)
+                DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = '" & UsuarioR6 & "' And IDBodega = 8605")
+                For Each Lista As String() In {New String() {"Configuración de bodega compañía", "ConfiguracionBodegaCompania"},
+                                               New String() {"Configuración de estación", "ConfiguracionEstacion"},
+                                               New String() {"Configuración de reabasto", "ConfiguracionReabasto"}}
+                    Dim N As Navegador = DesdeElMenu(Lista(0), Lista(1))
+                    CatalogosBodegaTests.Busca(N, "Bodega", "Bodega R6 ")
+                    Assert.Contains("Bodega R6 04", N.Texto)
+                    Assert.DoesNotContain("Bodega R6 05", N.Texto)
+                    Assert.Contains("Registros: 10", N.Texto)
+                Next
+            End Sub)
+    End Sub
+
+    ' CFG-07, CFG-08, CFG-09: the inventory, inventory label and product receiving settings lists
+    ' show only the rows of the user's company (1): those of company 8601 in the same warehouse and
+    ' for a product of its own are not listed.
+    <Fact>
+    Public Sub ConfiguracionesSoloDeLaCompaniaDelUsuario()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8601, 'Bodega R6 01', 'Razon R6');" &
+            " Insert Into Compania (IDCompania, Nombre, RazonSocial) Values (8601, 'Compania R6', 'Razon R6');"
+        For Each Fila As String() In {New String() {"1", "R6P01"}, New String() {"8601", "R6P02"}}
+            Alta &= " Insert Into BodegaCompania (IDBodega, IDCompania) Values (8601, " & Fila(0) & ");" &
+                " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (" & Fila(0) & ", '" & Fila(1) & "', 'Producto R6 " & Fila(1) & "');" &
+                " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario) Values (" & Fila(0) & ", '" & Fila(1) & "', 1);" &
+                " Insert Into ConfiguracionInventarioEtiq (IDBodega, IDCompania, IDTipoInventario, IDEtiqueta) Values (8601, " & Fila(0) & ", 1, 1);" &
+                " Insert Into ConfiguracionProductoIngreso (IDBodega, IDCompania, IDProducto, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, IDCondicionIngreso, IDEtiqueta)" &
+                " Values (8601, " & Fila(0) & ", '" & Fila(1) & "', 'A', 1, 1, 1, 1);"
+        Next
+        ConDatos(LimpiaConfiguracionInventarioEtiqR6 & ";" & LimpiaConfiguracionProductoIngresoR6 & ";" & LimpiaConfiguracionCompaniaR6 &
+            "; Delete From Producto Where IDProducto In ('R6P01', 'R6P02'); Delete From ConfiguracionInventario Where IDProducto In ('R6P01', 'R6P02')", Alta,
+            Sub(DB)
+                For Each Lista As String() In {New String() {"Configuración de inventario", "ConfiguracionInventario", "Producto", "Producto R6"},
+                                               New String() {"Configuración de etiqueta de inventario", "ConfiguracionInventarioEtiq", "Bodega", "Bodega R6"},
+                                               New String() {"Configuración de ingreso de producto", "ConfiguracionProductoIngreso", "Bodega", "Bodega R6"}}
+                    Dim N As Navegador = DesdeElMenu(Lista(0), Lista(1))
+                    CatalogosBodegaTests.Busca(N, Lista(2), Lista(3))
+                    Assert.Contains("Registros: 1", N.Texto)
+                    Assert.DoesNotContain("Compania R6", N.Texto)
+                    Assert.DoesNotContain("R6P02", N.Texto)
+                Next
             End Sub)
     End Sub
 End Class
