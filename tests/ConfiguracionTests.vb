@@ -415,6 +415,16 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
+    ' Opens each list (menu line, list page, search field, value) from the menu, searches it and
+    ' checks what it shows with Revisa.
+    Private Shared Sub EnCadaLista(ByVal Listas As String()(), ByVal Revisa As Action(Of Navegador))
+        For Each Lista As String() In Listas
+            Dim N As Navegador = DesdeElMenu(Lista(0), Lista(1))
+            CatalogosBodegaTests.Busca(N, Lista(2), Lista(3))
+            Revisa(N)
+        Next
+    End Sub
+
     ' CFG-03, CFG-05, CFG-10: the warehouse-company, station and replenishment settings lists show
     ' only the warehouses the user works in: those of warehouse 8605, which R6USR does not work in,
     ' are not listed.
@@ -427,15 +437,14 @@ Public Class ConfiguracionTests
                 " Insert Into ConfiguracionEstacion (IDBodega, IDEstacion, SurtidoConsConEtiqMtra) Values (" & IDBodega & ", 1, 'NO');"),
             Sub(DB)
                 DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = '" & UsuarioR6 & "' And IDBodega = 8605")
-                For Each Lista As String() In {New String() {"Configuración de bodega compañía", "ConfiguracionBodegaCompania"},
-                                               New String() {"Configuración de estación", "ConfiguracionEstacion"},
-                                               New String() {"Configuración de reabasto", "ConfiguracionReabasto"}}
-                    Dim N As Navegador = DesdeElMenu(Lista(0), Lista(1))
-                    CatalogosBodegaTests.Busca(N, "Bodega", "Bodega R6 ")
-                    Assert.Contains("Bodega R6 04", N.Texto)
-                    Assert.DoesNotContain("Bodega R6 05", N.Texto)
-                    Assert.Contains("Registros: 10", N.Texto)
-                Next
+                EnCadaLista({New String() {"Configuración de bodega compañía", "ConfiguracionBodegaCompania", "Bodega", "Bodega R6 "},
+                             New String() {"Configuración de estación", "ConfiguracionEstacion", "Bodega", "Bodega R6 "},
+                             New String() {"Configuración de reabasto", "ConfiguracionReabasto", "Bodega", "Bodega R6 "}},
+                    Sub(N)
+                        Assert.Contains("Bodega R6 04", N.Texto)
+                        Assert.DoesNotContain("Bodega R6 05", N.Texto)
+                        Assert.Contains("Registros: 10", N.Texto)
+                    End Sub)
             End Sub)
     End Sub
 
@@ -458,15 +467,14 @@ Public Class ConfiguracionTests
         ConDatos(LimpiaConfiguracionInventarioEtiqR6 & ";" & LimpiaConfiguracionProductoIngresoR6 & ";" & LimpiaConfiguracionCompaniaR6 &
             "; Delete From Producto Where IDProducto In ('R6P01', 'R6P02'); Delete From ConfiguracionInventario Where IDProducto In ('R6P01', 'R6P02')", Alta,
             Sub(DB)
-                For Each Lista As String() In {New String() {"Configuración de inventario", "ConfiguracionInventario", "Producto", "Producto R6"},
-                                               New String() {"Configuración de etiqueta de inventario", "ConfiguracionInventarioEtiq", "Bodega", "Bodega R6"},
-                                               New String() {"Configuración de ingreso de producto", "ConfiguracionProductoIngreso", "Bodega", "Bodega R6"}}
-                    Dim N As Navegador = DesdeElMenu(Lista(0), Lista(1))
-                    CatalogosBodegaTests.Busca(N, Lista(2), Lista(3))
-                    Assert.Contains("Registros: 1", N.Texto)
-                    Assert.DoesNotContain("Compania R6", N.Texto)
-                    Assert.DoesNotContain("R6P02", N.Texto)
-                Next
+                EnCadaLista({New String() {"Configuración de inventario", "ConfiguracionInventario", "Producto", "Producto R6"},
+                             New String() {"Configuración de etiqueta de inventario", "ConfiguracionInventarioEtiq", "Bodega", "Bodega R6"},
+                             New String() {"Configuración de ingreso de producto", "ConfiguracionProductoIngreso", "Bodega", "Bodega R6"}},
+                    Sub(N)
+                        Assert.Contains("Registros: 1", N.Texto)
+                        Assert.DoesNotContain("Compania R6", N.Texto)
+                        Assert.DoesNotContain("R6P02", N.Texto)
+                    End Sub)
             End Sub)
     End Sub
 End Class
