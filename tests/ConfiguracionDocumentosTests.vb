@@ -56,28 +56,38 @@ Public Class ConfiguracionDocumentosTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
+    ' A document-field settings list (Lista, "Texto" in the system menu) of table Tabla, whose type
+    ' column is ColumnaTipo: searched by warehouse 8800, sorted by field both ways and paged by ten;
+    ' the field Campo of entity Entidad is added with the default Valor, then its Visible/default
+    ' changed and the setting deleted through the _ABC page.
+    Private Sub DocumentoListaAltaCambioYBaja(ByVal Texto As String, ByVal Lista As String, ByVal Tabla As String, ByVal ColumnaTipo As String,
+                                               ByVal Entidad As String, ByVal Campo As String, ByVal Valor As String)
+        ConDatos(LimpiaBodegaR8, BodegaR8 & CamposR8(Tabla, ColumnaTipo, Entidad),
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", Texto)
+                Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8800", "Campo", "R8C")
+
+                N.Abre(N.Destino("cmdAlta"))
+                AltaDeCampo(N, "txt" & ColumnaTipo, Entidad, Campo, Valor)
+                Assert.Contains("Información agregada", N.Html)
+                Dim Consulta As String = "Select Concat(Visible, '|', ValorDefault, '|', Obligatorio) From " & Tabla &
+                    " Where IDBodega = 8800 And IDCompania = 1 And " & ColumnaTipo & " = 8800 And Entidad = '" & Entidad & "' And Campo = '" & Campo & "'"
+                Assert.Equal("SI|" & Valor & "|NO", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, Lista, "Campo", Campo,
+                    Lista & "_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;" & ColumnaTipo & "=8800&amp;Entidad=" & Entidad & "&amp;Campo=" & Campo, Valor,
+                    Consulta, "NO|R8-OTRO|SI", "ddlVisible", "NO", "txtCadena", "R8-OTRO", "ddlObligatorio", "SI")
+            End Sub)
+    End Sub
+
     ' CFG-21: from the menu, the shipment document field settings search warehouse 8800, sort by
     ' field both ways and page by ten; a setting is added, edited and deleted through its _ABC page.
     <Fact>
     Public Sub ConfiguracionDoctoEmbarqueListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaBodegaR8, BodegaR8 & CamposR8("ConfiguracionDocumentoEmbarque", "IDTipoEmbarque", "Embarque"),
-            Sub(DB, N)
-                N.DesdeMenu("men_IndexSistema", "Configuración de documentos de embarque")
-                Assert.Equal("Catalogos/ConfiguracionDoctoEmbarque.aspx", N.Pagina)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "IDBodega", "8800", "Campo", "R8C")
-
-                N.Abre(N.Destino("cmdAlta"))
-                AltaDeCampo(N, "txtIDTipoEmbarque", "DetalleEmbarque", "Placas", "R8-PLACA")
-                Assert.Contains("Información agregada", N.Html)
-                Dim Consulta As String = "Select Concat(Visible, '|', ValorDefault, '|', Obligatorio) From ConfiguracionDocumentoEmbarque" &
-                    " Where IDBodega = 8800 And IDCompania = 1 And IDTipoEmbarque = 8800 And Entidad = 'DetalleEmbarque' And Campo = 'Placas'"
-                Assert.Equal("SI|R8-PLACA|NO", DB.ObtienePrimerDato(Consulta))
-
-                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionDoctoEmbarque", "Campo", "Placas",
-                    "ConfiguracionDoctoEmbarque_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;IDTipoEmbarque=8800&amp;Entidad=DetalleEmbarque&amp;Campo=Placas", "R8-PLACA",
-                    Consulta, "NO|R8-OTRA|SI", "ddlVisible", "NO", "txtCadena", "R8-OTRA", "ddlObligatorio", "SI")
-            End Sub)
+        DocumentoListaAltaCambioYBaja("Configuración de documentos de embarque", "ConfiguracionDoctoEmbarque", "ConfiguracionDocumentoEmbarque", "IDTipoEmbarque",
+            "DetalleEmbarque", "Placas", "R8-PLACA")
     End Sub
 
     ' CFG-21: a field already set for the warehouse, company and shipment type is refused by the
@@ -94,6 +104,15 @@ Public Class ConfiguracionDocumentosTests
                 Assert.DoesNotContain("Información agregada", N.Html)
                 Assert.Equal("R8 Antes", DB.ObtienePrimerDato("Select ValorDefault From ConfiguracionDocumentoEmbarque Where IDBodega = 8800 And Campo = 'Observacion'"))
             End Sub)
+    End Sub
+
+    ' CFG-22: from the menu, the appointment document field settings search warehouse 8800, sort by
+    ' field both ways and page by ten; a setting is added, edited and deleted through its _ABC page.
+    <Fact>
+    Public Sub ConfiguracionDoctoCitaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        DocumentoListaAltaCambioYBaja("Configuración de documentos de citas", "ConfiguracionDoctoCita", "ConfiguracionDocumentoCita", "IDTipoRecepcion",
+            "Cita", "PlacaTractor", "R8-TRACTOR")
     End Sub
 
 End Class
