@@ -115,4 +115,78 @@ Public Class ConfiguracionDocumentosTests
             "Cita", "PlacaTractor", "R8-TRACTOR")
     End Sub
 
+    ' Warehouses 8801 to 8811 with the lot sequence of company 1 (prefixes R8P01 to R8P11).
+    Private Shared Function SecuenciasR8() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8800 + i) & ", 'Bodega R8 " & i & "', 'Bodega R8');" &
+                " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
+                " Values (" & (8800 + i) & ", 1, 1, " & i & ", '2026-01-01', 'R8P" & i.ToString("00") & "', 0);"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaSecuenciasR8 As String = LimpiaBodegaR8 & " Delete From Bodega Where IDBodega Between 8801 And 8811;" &
+        " Delete From SecuenciaLote Where IDBodega Between 8800 And 8811; Delete From SecuenciaDocumentoIngreso Where IDBodega = 8800;"
+
+    ' CFG-23: from the menu, the lot sequences search prefix R8P, sort by prefix both ways and page
+    ' by ten; warehouse 8800's lot sequence is added, edited (prefix upper-cased) and deleted through
+    ' Secuencia_ABC, back to the lot sequences each time.
+    <Fact>
+    Public Sub SecuenciaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8(),
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Secuencias de lote")
+                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
+                Assert.Contains("Secuencias de lote", N.Texto)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Prefijo", "R8P", "Prefijo", "R8P")
+
+                N.Abre(N.Destino("cmdAlta"))
+                Assert.Equal("Catalogos/Secuencia_ABC.aspx?Entidad=SecuenciaLote&IDBodega=0&IDCompania=0", N.Pagina)
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txtIDPeriodoSecuencia", "1", "txtSecuencia", "0", "txtFechaInicioSecuencia", "01/02/2026",
+                    "txtPrefijo", "r8nuevo", "txtValorInicial", "5"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Dim Consulta As String = "Select Concat(Prefijo, '|', Secuencia, '|', ValorInicial, '|', Date_Format(FechaInicioSecuencia, '%Y-%m-%d')) From SecuenciaLote Where IDBodega = 8800 And IDCompania = 1"
+                Assert.Equal("R8NUEVO|0|5|2026-02-01", DB.ObtienePrimerDato(Consulta))
+
+                N.Abre("/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaLote")
+                N.Busca("IDBodega", "8800")
+                CatalogosBodegaTests.SigueLiga(N, "Secuencia_ABC.aspx?Entidad=SecuenciaLote&amp;IDBodega=8800&amp;IDCompania=1")
+                Assert.Equal("R8NUEVO", N.Valor("txtPrefijo"))
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtPrefijo", "r8otro", "txtSecuencia", "7"})
+                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
+                Assert.Equal("R8OTRO|7|5|2026-02-01", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.SigueLiga(N, "Secuencia_ABC.aspx?Entidad=SecuenciaLote&amp;IDBodega=8800&amp;IDCompania=1")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
+                Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+                Assert.Equal("L", DB.ObtienePrimerDato("Select Prefijo From SecuenciaLote Where IDBodega = 1 And IDCompania = 1"))
+            End Sub)
+    End Sub
+
+    ' CFG-23: a prefix another sequence already uses (of any table) is refused with its message,
+    ' both on adding and on changing a sequence; its own unchanged prefix is kept on an edit.
+    <Fact>
+    Public Sub SecuenciaPrefijoRepetidoNoSeGuarda()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8(),
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/Secuencia_ABC.aspx?Entidad=SecuenciaDocumentoIngreso&IDBodega=0&IDCompania=0")
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txtIDPeriodoSecuencia", "1", "txtSecuencia", "0", "txtPrefijo", "R8P03", "txtValorInicial", "0"})
+                Assert.Contains("El prefijo ya existe en Secuencia Lote", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select Prefijo From SecuenciaDocumentoIngreso Where IDBodega = 8800"))
+
+                N.Abre("/LORSANIX/Catalogos/Secuencia_ABC.aspx?Entidad=SecuenciaLote&IDBodega=8802&IDCompania=1")
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtPrefijo", "R8P04"})
+                Assert.Contains("El prefijo ya existe en Secuencia Lote", N.Html)
+                Assert.Equal("R8P02|2", DB.ObtienePrimerDato("Select Concat(Prefijo, '|', Secuencia) From SecuenciaLote Where IDBodega = 8802"))
+
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtPrefijo", "R8P02", "txtSecuencia", "9"})
+                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
+                Assert.Equal("R8P02|9", DB.ObtienePrimerDato("Select Concat(Prefijo, '|', Secuencia) From SecuenciaLote Where IDBodega = 8802"))
+            End Sub)
+    End Sub
+
 End Class

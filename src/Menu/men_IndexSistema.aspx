@@ -30,7 +30,21 @@
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoSalida.aspx">Outbound document field settings</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoEmbarque.aspx">Configuración de documentos de embarque</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoCita.aspx">Configuración de documentos de citas</a></li>
-        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx">Secuencias</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaCitaTransporte">Secuencias de cita de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaConjunto">Secuencias de conjunto</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaContenedor">Secuencias de contenedor</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaDocumentoIngreso">Secuencias de documentos de ingreso</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaDocumentoSalida">Secuencias de documentos de salida</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaEmbarque">Secuencias de embarque</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaEmpaque">Secuencias de empaque</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaLote">Secuencias de lote</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaPresurtido">Secuencias de presurtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaRecepcionTransporte">Secuencias de recepción de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaTarea">Secuencias de tarea</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaMovimientoInterno">Secuencias de movimiento interno</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecDoctoIngresoAlternativo">Secuencias de documentos de ingreso alternativo</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecDoctoSalidaAlternativo">Secuencias de documentos de salida alternativo</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaMovtoIntAlternativo">Secuencias de documentos de movimientos internos alternativo</a></li>
         <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx">Secuencias B</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuencia.aspx">Configuración de secuencias</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Configuración de secuencias B</a></li>
