@@ -115,54 +115,104 @@ Public Class ConfiguracionDocumentosTests
             "Cita", "PlacaTractor", "R8-TRACTOR")
     End Sub
 
-    ' Warehouses 8801 to 8811 with the lot sequence of company 1 (prefixes R8P01 to R8P11).
-    Private Shared Function SecuenciasR8() As String
+    ' Warehouses 8801 to 8800 + Filas with a sequence of Tabla (of company 1 where Compania) and
+    ' prefixes Prefijo & "01", "02", ...
+    Private Shared Function SecuenciasR8(ByVal Tabla As String, ByVal Compania As Boolean, ByVal Prefijo As String, ByVal Filas As Integer) As String
         Dim Alta As String = ""
-        For i As Integer = 1 To 11
+        For i As Integer = 1 To Filas
             Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8800 + i) & ", 'Bodega R8 " & i & "', 'Bodega R8');" &
-                " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
-                " Values (" & (8800 + i) & ", 1, 1, " & i & ", '2026-01-01', 'R8P" & i.ToString("00") & "', 0);"
+                " Insert Into " & Tabla & " (IDBodega, " & If(Compania, "IDCompania, ", "") & "IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
+                " Values (" & (8800 + i) & ", " & If(Compania, "1, ", "") & "1, " & i & ", '2026-01-01', '" & Prefijo & i.ToString("00") & "', 0);"
         Next
         Return Alta
     End Function
-    Private Const LimpiaSecuenciasR8 As String = LimpiaBodegaR8 & " Delete From Bodega Where IDBodega Between 8801 And 8811;" &
-        " Delete From SecuenciaLote Where IDBodega Between 8800 And 8811; Delete From SecuenciaDocumentoIngreso Where IDBodega = 8800;"
+    Private Const LimpiaSecuenciasR8 As String = LimpiaBodegaR8 & " Delete From Bodega Where IDBodega Between 8801 And 8821;" &
+        " Delete From SecuenciaLote Where IDBodega Between 8800 And 8821; Delete From SecuenciaDocumentoIngreso Where IDBodega = 8800;" &
+        " Delete From SecuenciaEtiquetaMaestra Where IDBodega Between 8800 And 8821;"
 
-    ' CFG-23: from the menu, the lot sequences search prefix R8P, sort by prefix both ways and page
-    ' by ten; warehouse 8800's lot sequence is added, edited (prefix upper-cased) and deleted through
-    ' Secuencia_ABC, back to the lot sequences each time.
-    <Fact>
-    Public Sub SecuenciaListaAltaCambioYBaja()
-        If EnOtroDominio() Then Return
-        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8(),
+    ' A sequence list (Lista.aspx?Entidad=Tabla, "Texto" in the system menu) whose rows are keyed by
+    ' the warehouse and Llave (the rest of the row link's query): searched by prefix (Filas rows),
+    ' sorted by prefix both ways and paged by Filas - 1 (the page size the list asks for); warehouse 8800's sequence is added, edited (prefix
+    ' upper-cased) and deleted through the _ABC page, back to the list each time. Warehouse 1's
+    ' sequence is left as it was.
+    Private Sub SecuenciaListaAltaCambioYBaja(ByVal Texto As String, ByVal Lista As String, ByVal Tabla As String, ByVal Llave As String, ByVal Prefijo As String, ByVal Filas As Integer)
+        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8(Tabla, Llave <> "", Prefijo, Filas),
             Sub(DB, N)
-                N.DesdeMenu("men_IndexSistema", "Secuencias de lote")
-                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
-                Assert.Contains("Secuencias de lote", N.Texto)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Prefijo", "R8P", "Prefijo", "R8P")
+                Dim Seeded As String = "Select Concat(Prefijo, '|', Secuencia) From " & Tabla & " Where IDBodega = 1"
+                Dim Antes As String = DB.ObtienePrimerDato(Seeded)
+                Dim Pagina As String = "Catalogos/" & Lista & ".aspx?Entidad=" & Tabla
+                N.DesdeMenu("men_IndexSistema", Texto)
+                Assert.Equal(Pagina, N.Pagina)
+                Assert.Contains(Texto, N.Texto)
+                N.Busca("Prefijo", Prefijo)
+                Assert.Contains("Registros: " & Filas, N.Texto)
+                N.LigaDelGrid("Prefijo").LigaDelGrid("Prefijo")
+                Assert.True(N.Texto.IndexOf(Prefijo & Filas) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+                N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+                Assert.Contains(Prefijo & (Filas - 1), N.Texto)
+                Assert.DoesNotContain(Prefijo & Filas, N.Texto)
+                N.LigaDelGrid("2")
+                Assert.Contains(Prefijo & Filas, N.Texto)
+                Assert.DoesNotContain(Prefijo & (Filas - 1), N.Texto)
+                N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
 
                 N.Abre(N.Destino("cmdAlta"))
-                Assert.Equal("Catalogos/Secuencia_ABC.aspx?Entidad=SecuenciaLote&IDBodega=0&IDCompania=0", N.Pagina)
+                Assert.Contains("_ABC.aspx?Entidad=" & Tabla & "&IDBodega=0", N.Pagina)
                 CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txtIDPeriodoSecuencia", "1", "txtSecuencia", "0", "txtFechaInicioSecuencia", "01/02/2026",
                     "txtPrefijo", "r8nuevo", "txtValorInicial", "5"})
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains("Información agregada", N.Html)
-                Dim Consulta As String = "Select Concat(Prefijo, '|', Secuencia, '|', ValorInicial, '|', Date_Format(FechaInicioSecuencia, '%Y-%m-%d')) From SecuenciaLote Where IDBodega = 8800 And IDCompania = 1"
+                Dim Consulta As String = "Select Concat(Prefijo, '|', Secuencia, '|', ValorInicial, '|', Date_Format(FechaInicioSecuencia, '%Y-%m-%d')) From " & Tabla & " Where IDBodega = 8800"
                 Assert.Equal("R8NUEVO|0|5|2026-02-01", DB.ObtienePrimerDato(Consulta))
 
-                N.Abre("/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaLote")
+                Dim Liga As String = Lista & "_ABC.aspx?Entidad=" & Tabla & "&amp;IDBodega=8800" & Llave
+                N.Abre("/LORSANIX/" & Pagina)
                 N.Busca("IDBodega", "8800")
-                CatalogosBodegaTests.SigueLiga(N, "Secuencia_ABC.aspx?Entidad=SecuenciaLote&amp;IDBodega=8800&amp;IDCompania=1")
+                CatalogosBodegaTests.SigueLiga(N, Liga)
                 Assert.Equal("R8NUEVO", N.Valor("txtPrefijo"))
                 CatalogosBodegaTests.LlenaYAcepta(N, {"txtPrefijo", "r8otro", "txtSecuencia", "7"})
-                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
+                Assert.Equal(Pagina, N.Pagina)
                 Assert.Equal("R8OTRO|7|5|2026-02-01", DB.ObtienePrimerDato(Consulta))
 
-                CatalogosBodegaTests.SigueLiga(N, "Secuencia_ABC.aspx?Entidad=SecuenciaLote&amp;IDBodega=8800&amp;IDCompania=1")
+                CatalogosBodegaTests.SigueLiga(N, Liga)
                 N.Clic(N.Nombre("cmdBorrar"))
-                Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
+                Assert.Equal(Pagina, N.Pagina)
                 Assert.Equal("", DB.ObtienePrimerDato(Consulta))
-                Assert.Equal("L", DB.ObtienePrimerDato("Select Prefijo From SecuenciaLote Where IDBodega = 1 And IDCompania = 1"))
+                Assert.Equal(Antes, DB.ObtienePrimerDato(Seeded))
+            End Sub)
+    End Sub
+
+    ' CFG-23: from the menu, the lot sequences search prefix R8P, sort by prefix both ways and page
+    ' by ten; warehouse 8800's lot sequence is added, edited and deleted through Secuencia_ABC.
+    <Fact>
+    Public Sub SecuenciaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        SecuenciaListaAltaCambioYBaja("Secuencias de lote", "Secuencia", "SecuenciaLote", "&amp;IDCompania=1", "R8P", 11)
+    End Sub
+
+    ' CFG-24: from the menu, the master-label sequences (one a warehouse) search prefix R8E, sort
+    ' and page (by twenty: the list asks for the second minimum page size); warehouse 8800's is added, edited and deleted through SecuenciaB_ABC.
+    <Fact>
+    Public Sub SecuenciaBListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        SecuenciaListaAltaCambioYBaja("Secuencias de etiqueta maestra", "SecuenciaB", "SecuenciaEtiquetaMaestra", "", "R8E", 21)
+    End Sub
+
+    ' CFG-24: a start date later than today or not a date is refused with its message, and nothing
+    ' is added.
+    <Fact>
+    Public Sub SecuenciaBFechaInicioInvalidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaSecuenciasR8, BodegaR8,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/SecuenciaB_ABC.aspx?Entidad=SecuenciaEtiquetaMaestra&IDBodega=0")
+                For Each Caso As String() In {New String() {Date.Today.AddDays(1).ToString("dd/MM/yyyy"), "La fecha de inicio secuencia debe ser menor o igual a la fecha de hoy"},
+                                              New String() {"31/02/2026", "El formato de la fecha de inicio secuencia es incorrecto"}}
+                    CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txtIDPeriodoSecuencia", "1", "txtSecuencia", "0", "txtFechaInicioSecuencia", Caso(0),
+                        "txtPrefijo", "R8FUTURO", "txtValorInicial", "0"})
+                    Assert.Contains(Caso(1), N.Html)
+                    Assert.Equal("", DB.ObtienePrimerDato("Select Prefijo From SecuenciaEtiquetaMaestra Where IDBodega = 8800"))
+                Next
             End Sub)
     End Sub
 
@@ -171,7 +221,7 @@ Public Class ConfiguracionDocumentosTests
     <Fact>
     Public Sub SecuenciaPrefijoRepetidoNoSeGuarda()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8(),
+        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8("SecuenciaLote", True, "R8P", 11),
             Sub(DB, N)
                 N.Abre("/LORSANIX/Catalogos/Secuencia_ABC.aspx?Entidad=SecuenciaDocumentoIngreso&IDBodega=0&IDCompania=0")
                 CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txtIDPeriodoSecuencia", "1", "txtSecuencia", "0", "txtPrefijo", "R8P03", "txtValorInicial", "0"})

@@ -45,7 +45,8 @@
         <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecDoctoIngresoAlternativo">Secuencias de documentos de ingreso alternativo</a></li>
         <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecDoctoSalidaAlternativo">Secuencias de documentos de salida alternativo</a></li>
         <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaMovtoIntAlternativo">Secuencias de documentos de movimientos internos alternativo</a></li>
-        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx">Secuencias B</a></li>
+        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx?Entidad=SecuenciaEtiquetaMaestra">Secuencias de etiqueta maestra</a></li>
+        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx?Entidad=SecuenciaBitacora">Secuencias de bitácoras</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuencia.aspx">Configuración de secuencias</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Configuración de secuencias B</a></li>
         <li><a href="/LORSANIX/Catalogos/PeriodoSecuencia.aspx">Periodos de secuencia</a></li>
