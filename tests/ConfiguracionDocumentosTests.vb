@@ -115,20 +115,29 @@ Public Class ConfiguracionDocumentosTests
             "Cita", "PlacaTractor", "R8-TRACTOR")
     End Sub
 
-    ' Warehouses 8801 to 8800 + Filas with a sequence of Tabla (of company 1 where Compania) and
+    ' Warehouses 8801 to 8800 + Filas, named R8B01, R8B02, ...
+    Private Shared Function BodegasR8(ByVal Filas As Integer) As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To Filas
+            Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8800 + i) & ", 'R8B" & i.ToString("00") & "', 'Bodega R8');"
+        Next
+        Return Alta
+    End Function
+
+    ' The sequences of warehouses 8801 to 8800 + Filas of Tabla (of company 1 where Compania) and
     ' prefixes Prefijo & "01", "02", ...
     Private Shared Function SecuenciasR8(ByVal Tabla As String, ByVal Compania As Boolean, ByVal Prefijo As String, ByVal Filas As Integer) As String
         Dim Alta As String = ""
         For i As Integer = 1 To Filas
-            Alta &= " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (" & (8800 + i) & ", 'Bodega R8 " & i & "', 'Bodega R8');" &
-                " Insert Into " & Tabla & " (IDBodega, " & If(Compania, "IDCompania, ", "") & "IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
+            Alta &= " Insert Into " & Tabla & " (IDBodega, " & If(Compania, "IDCompania, ", "") & "IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
                 " Values (" & (8800 + i) & ", " & If(Compania, "1, ", "") & "1, " & i & ", '2026-01-01', '" & Prefijo & i.ToString("00") & "', 0);"
         Next
         Return Alta
     End Function
     Private Const LimpiaSecuenciasR8 As String = LimpiaBodegaR8 & " Delete From Bodega Where IDBodega Between 8801 And 8821;" &
         " Delete From SecuenciaLote Where IDBodega Between 8800 And 8821; Delete From SecuenciaDocumentoIngreso Where IDBodega = 8800;" &
-        " Delete From SecuenciaEtiquetaMaestra Where IDBodega Between 8800 And 8821;"
+        " Delete From SecuenciaEtiquetaMaestra Where IDBodega Between 8800 And 8821;" &
+        " Delete From ConfiguracionSecuencia Where IDBodega Between 8800 And 8821; Delete From ConfiguracionSecuenciaB Where IDBodega Between 8800 And 8821;"
 
     ' A sequence list (Lista.aspx?Entidad=Tabla, "Texto" in the system menu) whose rows are keyed by
     ' the warehouse and Llave (the rest of the row link's query): searched by prefix (Filas rows),
@@ -136,7 +145,7 @@ Public Class ConfiguracionDocumentosTests
     ' upper-cased) and deleted through the _ABC page, back to the list each time. Warehouse 1's
     ' sequence is left as it was.
     Private Sub SecuenciaListaAltaCambioYBaja(ByVal Texto As String, ByVal Lista As String, ByVal Tabla As String, ByVal Llave As String, ByVal Prefijo As String, ByVal Filas As Integer)
-        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8(Tabla, Llave <> "", Prefijo, Filas),
+        ConDatos(LimpiaSecuenciasR8, BodegaR8 & BodegasR8(Filas) & SecuenciasR8(Tabla, Llave <> "", Prefijo, Filas),
             Sub(DB, N)
                 Dim Seeded As String = "Select Concat(Prefijo, '|', Secuencia) From " & Tabla & " Where IDBodega = 1"
                 Dim Antes As String = DB.ObtienePrimerDato(Seeded)
@@ -221,7 +230,7 @@ Public Class ConfiguracionDocumentosTests
     <Fact>
     Public Sub SecuenciaPrefijoRepetidoNoSeGuarda()
         If EnOtroDominio() Then Return
-        ConDatos(LimpiaSecuenciasR8, BodegaR8 & SecuenciasR8("SecuenciaLote", True, "R8P", 11),
+        ConDatos(LimpiaSecuenciasR8, BodegaR8 & BodegasR8(11) & SecuenciasR8("SecuenciaLote", True, "R8P", 11),
             Sub(DB, N)
                 N.Abre("/LORSANIX/Catalogos/Secuencia_ABC.aspx?Entidad=SecuenciaDocumentoIngreso&IDBodega=0&IDCompania=0")
                 CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txtIDPeriodoSecuencia", "1", "txtSecuencia", "0", "txtPrefijo", "R8P03", "txtValorInicial", "0"})
@@ -236,6 +245,34 @@ Public Class ConfiguracionDocumentosTests
                 CatalogosBodegaTests.LlenaYAcepta(N, {"txtPrefijo", "R8P02", "txtSecuencia", "9"})
                 Assert.Equal("Catalogos/Secuencia.aspx?Entidad=SecuenciaLote", N.Pagina)
                 Assert.Equal("R8P02|9", DB.ObtienePrimerDato("Select Concat(Prefijo, '|', Secuencia) From SecuenciaLote Where IDBodega = 8802"))
+            End Sub)
+    End Sub
+
+    ' CFG-25: from the menu, the sequence settings search the warehouses named R8B, sort by warehouse
+    ' both ways and page by ten; warehouse 8800's lot-sequence setting is added, edited and deleted
+    ' through ConfiguracionSecuencia_ABC.
+    <Fact>
+    Public Sub ConfiguracionSecuenciaListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = BodegaR8 & BodegasR8(11)
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into ConfiguracionSecuencia (IDBodega, IDCompania, IDTipoSecuencia, Anio, Mes, Dia, NmonicoBodega, NmonicoCompania) Values (" & (8800 + i) & ", 1, 4, 'SI', 'SI', 'SI', 'NO', 'NO');"
+        Next
+        ConDatos(LimpiaSecuenciasR8, Alta,
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Configuración de secuencias")
+                Assert.Equal("Catalogos/ConfiguracionSecuencia.aspx", N.Pagina)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "R8B", "IDBodega", "R8B")
+
+                N.Abre(N.Destino("cmdAlta"))
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "ddlTipoSecuencia", "8", "ddlDia", "NO", "ddlNmonicoBodega", "SI"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Dim Consulta As String = "Select Concat(Anio, Mes, Dia, '|', NmonicoBodega, NmonicoCompania) From ConfiguracionSecuencia Where IDBodega = 8800 And IDCompania = 1 And IDTipoSecuencia = 8"
+                Assert.Equal("SISINO|SINO", DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionSecuencia", "IDBodega", "8800", "ConfiguracionSecuencia_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;IDTipoSecuencia=8",
+                    "Bodega R8", Consulta, "SINONO|SISI", "ddlMes", "NO", "ddlNmonicoCompania", "SI")
             End Sub)
     End Sub
 
