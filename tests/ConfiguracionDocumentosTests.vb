@@ -248,32 +248,57 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
+    ' A sequence-settings list (Lista, "Texto" in the system menu) over eleven rows Fila(8801 ...
+    ' 8811) of the warehouses named R8B: searched by warehouse name, sorted by warehouse both ways
+    ' and paged by ten; a setting of warehouse 8800 is added with Alta (field id, value, ...) and
+    ' Consulta reads Agregado, then it is changed at Liga with Cambios (Consulta reads Cambiado) and
+    ' deleted.
+    Private Sub ConfiguracionSecuenciaListaAltaCambioYBaja(ByVal Texto As String, ByVal Lista As String, ByVal Fila As Func(Of Integer, String), ByVal Alta As String(),
+                                                          ByVal Consulta As String, ByVal Agregado As String, ByVal Liga As String, ByVal Cambiado As String, ByVal Cambios As String())
+        Dim Filas As String = BodegaR8 & BodegasR8(11)
+        For i As Integer = 8801 To 8811
+            Filas &= Fila(i)
+        Next
+        ConDatos(LimpiaSecuenciasR8, Filas,
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", Texto)
+                Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "R8B", "IDBodega", "R8B")
+
+                N.Abre(N.Destino("cmdAlta"))
+                CatalogosBodegaTests.LlenaYAcepta(N, Alta)
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal(Agregado, DB.ObtienePrimerDato(Consulta))
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, Lista, "IDBodega", "8800", Liga, "Bodega R8", Consulta, Cambiado, Cambios)
+            End Sub)
+    End Sub
+
     ' CFG-25: from the menu, the sequence settings search the warehouses named R8B, sort by warehouse
     ' both ways and page by ten; warehouse 8800's lot-sequence setting is added, edited and deleted
     ' through ConfiguracionSecuencia_ABC.
     <Fact>
     Public Sub ConfiguracionSecuenciaListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        Dim Alta As String = BodegaR8 & BodegasR8(11)
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into ConfiguracionSecuencia (IDBodega, IDCompania, IDTipoSecuencia, Anio, Mes, Dia, NmonicoBodega, NmonicoCompania) Values (" & (8800 + i) & ", 1, 4, 'SI', 'SI', 'SI', 'NO', 'NO');"
-        Next
-        ConDatos(LimpiaSecuenciasR8, Alta,
-            Sub(DB, N)
-                N.DesdeMenu("men_IndexSistema", "Configuración de secuencias")
-                Assert.Equal("Catalogos/ConfiguracionSecuencia.aspx", N.Pagina)
-                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Bodega", "R8B", "IDBodega", "R8B")
+        ConfiguracionSecuenciaListaAltaCambioYBaja("Configuración de secuencias", "ConfiguracionSecuencia",
+            Function(IDBodega) " Insert Into ConfiguracionSecuencia (IDBodega, IDCompania, IDTipoSecuencia, Anio, Mes, Dia, NmonicoBodega, NmonicoCompania) Values (" & IDBodega & ", 1, 4, 'SI', 'SI', 'SI', 'NO', 'NO');",
+            {"txtIDBodega", "8800", "ddlTipoSecuencia", "8", "ddlDia", "NO", "ddlNmonicoBodega", "SI"},
+            "Select Concat(Anio, Mes, Dia, '|', NmonicoBodega, NmonicoCompania) From ConfiguracionSecuencia Where IDBodega = 8800 And IDCompania = 1 And IDTipoSecuencia = 8", "SISINO|SINO",
+            "ConfiguracionSecuencia_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;IDTipoSecuencia=8", "SINONO|SISI", {"ddlMes", "NO", "ddlNmonicoCompania", "SI"})
+    End Sub
 
-                N.Abre(N.Destino("cmdAlta"))
-                CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "ddlTipoSecuencia", "8", "ddlDia", "NO", "ddlNmonicoBodega", "SI"})
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("Información agregada", N.Html)
-                Dim Consulta As String = "Select Concat(Anio, Mes, Dia, '|', NmonicoBodega, NmonicoCompania) From ConfiguracionSecuencia Where IDBodega = 8800 And IDCompania = 1 And IDTipoSecuencia = 8"
-                Assert.Equal("SISINO|SINO", DB.ObtienePrimerDato(Consulta))
-
-                CatalogosBodegaTests.CambiaYBorra(DB, N, "ConfiguracionSecuencia", "IDBodega", "8800", "ConfiguracionSecuencia_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;IDTipoSecuencia=8",
-                    "Bodega R8", Consulta, "SINONO|SISI", "ddlMes", "NO", "ddlNmonicoCompania", "SI")
-            End Sub)
+    ' CFG-26: from the menu, the per-warehouse sequence settings search the warehouses named R8B,
+    ' sort by warehouse both ways and page by ten; warehouse 8800's master-label sequence setting is
+    ' added, edited and deleted through ConfiguracionSecuenciaB_ABC.
+    <Fact>
+    Public Sub ConfiguracionSecuenciaBListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConfiguracionSecuenciaListaAltaCambioYBaja("Configuración de secuencias por bodega", "ConfiguracionSecuenciaB",
+            Function(IDBodega) " Insert Into ConfiguracionSecuenciaB (IDBodega, IDTipoSecuenciaB, Anio, Mes, Dia, NmonicoBodega) Values (" & IDBodega & ", 2, 'SI', 'SI', 'SI', 'NO');",
+            {"txtIDBodega", "8800", "ddlTipoSecuenciaB", "1", "ddlAnio", "NO", "ddlNmonicoBodega", "SI"},
+            "Select Concat(Anio, Mes, Dia, '|', NmonicoBodega) From ConfiguracionSecuenciaB Where IDBodega = 8800 And IDTipoSecuenciaB = 1", "NOSISI|SI",
+            "ConfiguracionSecuenciaB_ABC.aspx?IDBodega=8800&amp;IDTipoSecuenciaB=1", "NOSINO|NO", {"ddlDia", "NO", "ddlNmonicoBodega", "NO"})
     End Sub
 
 End Class

@@ -48,7 +48,7 @@
         <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx?Entidad=SecuenciaEtiquetaMaestra">Secuencias de etiqueta maestra</a></li>
         <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx?Entidad=SecuenciaBitacora">Secuencias de bitácoras</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuencia.aspx">Configuración de secuencias</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Configuración de secuencias B</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Configuración de secuencias por bodega</a></li>
         <li><a href="/LORSANIX/Catalogos/PeriodoSecuencia.aspx">Periodos de secuencia</a></li>
         <li><a href="/LORSANIX/Catalogos/RangoDefinicionAlmacenaje.aspx">Rangos de definición de almacenaje</a></li>
         <li><a href="/LORSANIX/Catalogos/RangoDestino.aspx">Rangos por destino</a></li>
