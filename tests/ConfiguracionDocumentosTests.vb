@@ -301,4 +301,22 @@ Public Class ConfiguracionDocumentosTests
             "ConfiguracionSecuenciaB_ABC.aspx?IDBodega=8800&amp;IDTipoSecuenciaB=1", "NOSINO|NO", {"ddlDia", "NO", "ddlNmonicoBodega", "NO"})
     End Sub
 
+    ' CFG-27: from the menu, the sequence periods search the periods named R8S, sort by name both
+    ' ways and page by ten (their add/edit page is not in the sources).
+    <Fact>
+    Public Sub PeriodoSecuenciaListaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into PeriodoSecuencia (IDPeriodoSecuencia, IDClasePeriodoSecuencia, Nombre, DiasPeriodo) Values (" & (8800 + i) & ", 6, 'R8S" & i.ToString("00") & "', 365);"
+        Next
+        ConDatos("Delete From PeriodoSecuencia Where IDPeriodoSecuencia Between 8801 And 8811", Alta,
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Periodos de secuencia")
+                Assert.Equal("Catalogos/PeriodoSecuencia.aspx", N.Pagina)
+                CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "R8S", "Nombre", "R8S")
+                Assert.Contains("Anual", N.Texto)
+            End Sub)
+    End Sub
+
 End Class
