@@ -44,6 +44,23 @@ Public Class ConfiguracionDocumentosTests
         Return Alta
     End Function
 
+    ' Searches the list by Campo = Valor so that it shows the Filas rows named Prefijo & "01" ...,
+    ' sorts them by Columna twice (descending), turns on "Paginación" (Filas - 1 a page: the page size
+    ' the list asks for), goes to page 2 and turns paging off again.
+    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String, ByVal Filas As Integer)
+        N.Busca(Campo, Valor)
+        Assert.Contains("Registros: " & Filas, N.Texto)
+        N.LigaDelGrid(Columna).LigaDelGrid(Columna)
+        Assert.True(N.Texto.IndexOf(Prefijo & Filas) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Contains(Prefijo & (Filas - 1), N.Texto)
+        Assert.DoesNotContain(Prefijo & Filas, N.Texto)
+        N.LigaDelGrid("2")
+        Assert.Contains(Prefijo & Filas, N.Texto)
+        Assert.DoesNotContain(Prefijo & (Filas - 1), N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
+    End Sub
+
     ' A document-field settings page (_ABC in add mode at Pagina): the type IDTipo, the entity
     ' Entidad and its field Campo chosen (the field list and the default's editor follow the
     ' choice), then the default Valor is typed and added.
@@ -153,17 +170,7 @@ Public Class ConfiguracionDocumentosTests
                 N.DesdeMenu("men_IndexSistema", Texto)
                 Assert.Equal(Pagina, N.Pagina)
                 Assert.Contains(Texto, N.Texto)
-                N.Busca("Prefijo", Prefijo)
-                Assert.Contains("Registros: " & Filas, N.Texto)
-                N.LigaDelGrid("Prefijo").LigaDelGrid("Prefijo")
-                Assert.True(N.Texto.IndexOf(Prefijo & Filas) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
-                N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-                Assert.Contains(Prefijo & (Filas - 1), N.Texto)
-                Assert.DoesNotContain(Prefijo & Filas, N.Texto)
-                N.LigaDelGrid("2")
-                Assert.Contains(Prefijo & Filas, N.Texto)
-                Assert.DoesNotContain(Prefijo & (Filas - 1), N.Texto)
-                N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
+                BuscaOrdenaYPagina(N, "Prefijo", Prefijo, "Prefijo", Prefijo, Filas)
 
                 N.Abre(N.Destino("cmdAlta"))
                 Assert.Contains("_ABC.aspx?Entidad=" & Tabla & "&IDBodega=0", N.Pagina)
@@ -317,6 +324,84 @@ Public Class ConfiguracionDocumentosTests
                 CatalogosBodegaTests.BuscaOrdenaYPagina(N, "Nombre", "R8S", "Nombre", "R8S")
                 Assert.Contains("Anual", N.Texto)
             End Sub)
+    End Sub
+
+    ' Building 1 of warehouse 8800 down to aisle P1 (area 1, sector 1), 21 storage definitions
+    ' R8A01 to R8A21 (8801 ...) and 21 destinations R8D01 to R8D21, the rows the ranges join.
+    Private Shared Function LayoutR8() As String
+        Dim Alta As String = BodegaR8 & " Insert Into Nave (IDBodega, IDNave, Nombre) Values (8800, 1, 'Nave R8'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (8800, 1, 1, 'Area R8');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (8800, 1, 1, 1, 'Sector R8');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (8800, 1, 1, 1, 'P1', 'Pasillo R8');"
+        For i As Integer = 1 To 21
+            Alta &= " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (" & (8800 + i) & ", 1, 'R8A" & i.ToString("00") & "');" &
+                " Insert Into Destino (IDDestino, Nombre) Values ('R8D" & i.ToString("00") & "', 'Destino R8 " & i & "');"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaLayoutR8 As String = LimpiaBodegaR8 & " Delete From Nave Where IDBodega = 8800; Delete From Area Where IDBodega = 8800;" &
+        " Delete From Sector Where IDBodega = 8800; Delete From Pasillo Where IDBodega = 8800;" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje Between 8801 And 8821; Delete From Destino Where IDDestino Like 'R8D%';" &
+        " Delete From RangoDefinicionAlmacenaje Where IDBodega = 8800; Delete From RangoDestino Where IDBodega = 8800;"
+
+    ' A range of Tabla (keyed by Columna = Valor) over aisle P1, side 1, X from PosX to PosX + 1, Y 1 to 2.
+    Private Shared Function RangoR8(ByVal Tabla As String, ByVal Columna As String, ByVal Valor As String, ByVal PosX As Integer, ByVal Prioridad As Integer) As String
+        Return " Insert Into " & Tabla & " (IDBodega, IDCompania, " & Columna & ", IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+            " Values (8800, 1, " & Valor & ", 'A', 1, 1, 1, 'P1', 1, " & PosX & ", " & (PosX + 1) & ", 1, 2, " & Prioridad & ");"
+    End Function
+
+    ' A range list (Lista, "Texto" in the system menu) of Tabla, whose own key is Columna (Valor(i)
+    ' its i-th row, Prefijo & "01" ... its text): the list searches warehouse 8800 (Filas rows), sorts
+    ' by Columna both ways and pages by Filas - 1; a range of the twentieth key is added with Nuevo through the
+    ' _ABC page, edited (priority) through its row link, viewed through its Detalle link (nothing
+    ' can be saved or deleted there) and deleted.
+    Private Sub RangoListaAltaCambioVistaYBaja(ByVal Texto As String, ByVal Lista As String, ByVal Tabla As String, ByVal Columna As String,
+                                               ByVal Valor As Func(Of Integer, String), ByVal Prefijo As String, ByVal Nuevo As String, ByVal Filas As Integer)
+        Dim Alta As String = LayoutR8()
+        For i As Integer = 1 To Filas
+            Alta &= RangoR8(Tabla, Columna, Valor(i), 1, i)
+        Next
+        ConDatos(LimpiaLayoutR8, Alta,
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", Texto)
+                Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+                BuscaOrdenaYPagina(N, "IDBodega", "8800", Columna, Prefijo, Filas)
+
+                N.Abre(N.Destino("cmdAlta"))
+                CatalogosBodegaTests.LlenaYAcepta(N, {"txtIDBodega", "8800", "txt" & Columna, Nuevo, "txtIDEstadoCalidad", "q", "txtIDNave", "1", "txtIDArea", "1",
+                    "txtIDSector", "1", "txtIDPasillo", "P1", "txtIDLado", "1", "txtPosXi", "3", "txtPosXf", "4", "txtPosYi", "1", "txtPosYf", "5", "txtPrioridad", "7"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Información agregada", N.Html)
+                Dim Consulta As String = "Select Concat(IDCompania, '|', Prioridad) From " & Tabla & " Where IDBodega = 8800 And " & Columna & " = '" & Nuevo & "' And IDEstadoCalidad = 'Q' And PosXI = 3 And PosYF = 5"
+                Assert.Equal("1|7", DB.ObtienePrimerDato(Consulta))
+
+                Dim Liga As String = Lista & "_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;" & Columna & "=" & Nuevo &
+                    "&amp;IDEstadoCalidad=Q&amp;IDNave=1&amp;IDArea=1&amp;IDSector=1&amp;IDPasillo=P1&amp;IDLado=1&amp;PosXI=3&amp;PosXF=4&amp;PosYI=1&amp;PosYF=5"
+                N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+                CatalogosBodegaTests.SigueLiga(N, Liga & "&amp;Detalle=SI")
+                Assert.Equal("7", N.Valor("txtPrioridad"))
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+                Assert.DoesNotContain("id=""cmdBorrar""", N.Html)
+
+                CatalogosBodegaTests.CambiaYBorra(DB, N, Lista, "IDBodega", "8800", Liga, "Pasillo R8", Consulta, "1|9", "txtPrioridad", "9")
+                Assert.Equal(Filas.ToString(), DB.ObtienePrimerDato("Select Count(*) From " & Tabla & " Where IDBodega = 8800"))
+            End Sub)
+    End Sub
+
+    ' CFG-28: from the menu, the storage-definition ranges search warehouse 8800, sort by definition
+    ' both ways and page by ten; a range is added, edited, viewed and deleted through its _ABC page.
+    <Fact>
+    Public Sub RangoDefinicionAlmacenajeListaAltaCambioVistaYBaja()
+        If EnOtroDominio() Then Return
+        RangoListaAltaCambioVistaYBaja("Rangos de definición de almacenaje", "RangoDefinicionAlmacenaje", "RangoDefinicionAlmacenaje", "IDDefinicionAlmacenaje",
+            Function(i) (8800 + i).ToString(), "R8A", "8811", 11)
+    End Sub
+
+    ' CFG-29: from the menu, the destination ranges search warehouse 8800, sort by destination both
+    ' ways and page by twenty (the list asks for the second minimum page size); a range is added, edited, viewed and deleted through its _ABC page.
+    <Fact>
+    Public Sub RangoDestinoListaAltaCambioVistaYBaja()
+        If EnOtroDominio() Then Return
+        RangoListaAltaCambioVistaYBaja("Rangos por destino", "RangoDestino", "RangoDestino", "IDDestino", Function(i) "'R8D" & i.ToString("00") & "'", "R8D", "R8D11", 21)
     End Sub
 
 End Class
