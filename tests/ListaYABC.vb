@@ -65,8 +65,8 @@ Friend Module ListaYABC
     End Sub
 
     ' Searches the list so that it shows the rows named Prefijo & "01" to Filas (eleven unless told),
-    ' sorts them by Columna twice (descending), then turns on "Paginación" (Filas - 1 a page) and
-    ' goes to page 2.
+    ' sorts them by Columna twice (descending), then turns on "Paginación" (Filas - 1 a page), goes
+    ' to page 2 and turns paging off again.
     Public Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String,
                                           Optional ByVal Filas As Integer = 11)
         Dim Ultima As String = Prefijo & Filas.ToString("00"), Penultima As String = Prefijo & (Filas - 1).ToString("00")
@@ -81,6 +81,8 @@ Friend Module ListaYABC
         ClicEnGrid(N, "2")
         Assert.Contains(Ultima, N.Texto)
         Assert.DoesNotContain(Penultima, N.Texto)
+        ' Paging off again (the page keeps the choice for the user's next visit).
+        N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
     End Sub
 
     ' Fills the fields Campos (id, value, ...) and clicks Aceptar.

@@ -28,15 +28,30 @@
         <li><a href="/LORSANIX/Catalogos/ConfiguracionContenedorUbica.aspx">Configuración de contenedor por uso de ubicación</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoIngreso.aspx">Configuración de documento de ingreso</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoSalida.aspx">Configuración de documento de salida</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoEmbarque.aspx">Shipment document field settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoCita.aspx">Appointment document field settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx">Document number sequences</a></li>
-        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx">Secondary sequences</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuencia.aspx">Sequence settings</a></li>
-        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Secondary sequence settings per warehouse</a></li>
-        <li><a href="/LORSANIX/Catalogos/PeriodoSecuencia.aspx">Sequence periods</a></li>
-        <li><a href="/LORSANIX/Catalogos/RangoDefinicionAlmacenaje.aspx">Storage-definition location ranges</a></li>
-        <li><a href="/LORSANIX/Catalogos/RangoDestino.aspx">Location ranges per destination</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoEmbarque.aspx">Configuración de documentos de embarque</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionDoctoCita.aspx">Configuración de documentos de citas</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaCitaTransporte">Secuencias de cita de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaConjunto">Secuencias de conjunto</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaContenedor">Secuencias de contenedor</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaDocumentoIngreso">Secuencias de documentos de ingreso</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaDocumentoSalida">Secuencias de documentos de salida</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaEmbarque">Secuencias de embarque</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaEmpaque">Secuencias de empaque</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaLote">Secuencias de lote</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaPresurtido">Secuencias de presurtido</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaRecepcionTransporte">Secuencias de recepción de transporte</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaTarea">Secuencias de tarea</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaMovimientoInterno">Secuencias de movimiento interno</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecDoctoIngresoAlternativo">Secuencias de documentos de ingreso alternativo</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecDoctoSalidaAlternativo">Secuencias de documentos de salida alternativo</a></li>
+        <li><a href="/LORSANIX/Catalogos/Secuencia.aspx?Entidad=SecuenciaMovtoIntAlternativo">Secuencias de documentos de movimientos internos alternativo</a></li>
+        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx?Entidad=SecuenciaEtiquetaMaestra">Secuencias de etiqueta maestra</a></li>
+        <li><a href="/LORSANIX/Catalogos/SecuenciaB.aspx?Entidad=SecuenciaBitacora">Secuencias de bitácoras</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuencia.aspx">Configuración de secuencias</a></li>
+        <li><a href="/LORSANIX/Catalogos/ConfiguracionSecuenciaB.aspx">Configuración de secuencias por bodega</a></li>
+        <li><a href="/LORSANIX/Catalogos/PeriodoSecuencia.aspx">Periodos de secuencia</a></li>
+        <li><a href="/LORSANIX/Catalogos/RangoDefinicionAlmacenaje.aspx">Rangos de definición de almacenaje</a></li>
+        <li><a href="/LORSANIX/Catalogos/RangoDestino.aspx">Rangos por destino</a></li>
         <li><a href="/LORSANIX/Catalogos/RangoOrigen.aspx">Location ranges per origin</a></li>
         <li><a href="/LORSANIX/Catalogos/RangoTipoContenedor.aspx">Location ranges per container type</a></li>
         <li><a href="/LORSANIX/Catalogos/CambioCalidad.aspx">Allowed quality-state changes per warehouse</a></li>
