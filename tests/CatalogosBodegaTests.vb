@@ -46,7 +46,7 @@ Public Class CatalogosBodegaTests
     End Function
 
     ' Follows the page's link whose address holds Destino.
-    Private Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
+    Friend Shared Sub SigueLiga(ByVal N As Navegador, ByVal Destino As String)
         Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*" & Regex.Escape(Destino) & ")""")
         Assert.True(Liga.Success, N.Texto)
         N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
@@ -63,7 +63,7 @@ Public Class CatalogosBodegaTests
     End Sub
 
     ' Clicks the grid's postback link whose text is Texto (a column header or a page number).
-    Private Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
+    Friend Shared Sub ClicEnGrid(ByVal N As Navegador, ByVal Texto As String)
         Dim Liga As Match = Regex.Match(N.Html, "__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
         N.Evento(Liga.Groups(1).Value)
@@ -76,7 +76,7 @@ Public Class CatalogosBodegaTests
     End Function
 
     ' Searches the list by the field Campo of "Buscar por".
-    Private Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
+    Friend Shared Sub Busca(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String)
         N.Llena(N.Nombre("ddlBusqueda"), Campo).Llena(N.Nombre("txtBusqueda"), Valor).Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
     End Sub
@@ -113,7 +113,7 @@ Public Class CatalogosBodegaTests
     End Function
 
     ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
-    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
+    Friend Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
         For i As Integer = 0 To Campos.Length - 1 Step 2
             N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
         Next

@@ -1,0 +1,44 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.Origen_ABC" %>
+<html>
+<head><title>Origen</title></head>
+<body>
+<form id="Form1" runat="server">
+    Nombre <asp:TextBox id="txtNombre" runat="server" />
+    Nombre tipo <asp:TextBox id="txtNombreTipo" runat="server" />
+    Observación <asp:TextBox id="txtObservacion" runat="server" />
+    Nota1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota2 <asp:TextBox id="txtNota2" runat="server" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/Origen.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/Origen.aspx'" />
+    Telefono1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Telefono2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Fax <asp:TextBox id="txtFax" runat="server" />
+    Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
+    Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
+    Lada <asp:TextBox id="txtLada" runat="server" />
+    País <asp:TextBox id="txtPais" runat="server" />
+    Delegación municipio <asp:TextBox id="txtDelegacionMunicipio" runat="server" />
+    Estado federativo <asp:TextBox id="txtEstadoFederativo" runat="server" />
+    Razón social <asp:TextBox id="txtRazonSocial" runat="server" />
+    RFC <asp:TextBox id="txtRFC" runat="server" />
+    Calle número <asp:TextBox id="txtCalleNumero" runat="server" />
+    Origen <asp:TextBox id="txtIDOrigen" runat="server" />
+    Tipo origen <asp:TextBox id="txtIDTipoOrigen" runat="server" />
+    Prioridad <asp:TextBox id="txtIDPrioridad" runat="server" />
+    Nombre prioridad <asp:TextBox id="txtNombrePrioridad" runat="server" />
+    Zona <asp:TextBox id="txtIDZona" runat="server" />
+    Nombre zona <asp:TextBox id="txtNombreZona" runat="server" />
+    Colonia población <asp:TextBox id="txtColoniaPoblacion" runat="server" />
+    <input type="button" value="Prioridad" id="cmdPrioridad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Prioridad', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Zona" id="cmdZona" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Zona', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Tipo" id="cmdTipo" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoOrigen', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Contacto <asp:TextBox id="txtContacto" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
+    Nombre compañía <asp:TextBox id="txtNombreCompania" runat="server" />
+    <input type="button" value="Compañía" id="cmdCompania" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Compania', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+</form>
+</body>
+</html>

@@ -1,0 +1,274 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' PAR jobs of origins, destinations and transport: each from its line in the catalogue menu,
+' through its list and its _ABC page, on rows of the tests' own (ids R4..., numbers 8400-8499).
+Public Class OrigenesDestinosTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioR4 As String = "R4USR"
+
+    ' Zone 8400 and the destinations R4D01 to R4D11 (company 1) that the destination pages join,
+    ' plus R4X (Libre R4) with nothing hanging from it.
+    Private Shared Function DestinosR4() As String
+        Return "Insert Into Zona (IDZona, Nombre) Values (8400, 'Zona R4');" &
+            " Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, IDCompania, DiasCaducidad, Nombre) Values ('R4X', 4, 1, 8400, 1, 0, 'Libre R4');" &
+            Once(Function(i) "Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, IDCompania, DiasCaducidad, Nombre, RazonSocial)" &
+                " Values ('R4D" & i.ToString("00") & "', 4, 1, 8400, 1, 0, 'Destino R4 " & i.ToString("00") & "', 'Destino R4 SA')")
+    End Function
+    Private Const LimpiaR4 As String = "Delete From Zona Where IDZona = 8400; Delete From Destino Where IDDestino Like 'R4%';" &
+        " Delete From Origen Where IDOrigen Like 'R4%'; Delete From ClienteDestino Where IDClienteDestino Like 'R4%';" &
+        " Delete From CadenaDireccionFiscal Where IDDestino Like 'R4%'; Delete From DestinoTipoContenedor Where IDDestino Like 'R4%';" &
+        " Delete From ConfiguracionDiasCaducidadDestino Where IDDestino Like 'R4%';" &
+        " Delete From UnidadTransporte Where IDUnidadTransporte Between 8400 And 8499; Delete From LineaTransporte Where IDLineaTransporte Between 8400 And 8499;" &
+        " Delete From TipoTransporte Where IDTipoTransporte Between 8400 And 8499; Delete From ClaseTipoTransporte Where IDClaseTipoTransporte = 8400;" &
+        " Delete From ClaseUnidadTransporte Where IDClaseUnidadTransporte = 8400"
+
+    ' Eleven rows made by Fila(i), i = 1 to 11.
+    Private Shared Function Once(ByVal Fila As Func(Of Integer, String)) As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= Fila(i) & ";"
+        Next
+        Return Alta
+    End Function
+
+    ' Runs a test on its own rows and user: the rows of LimpiaR4 cleaned before and after, Alta before.
+    Private Shared Sub ConDatos(ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(LimpiaR4)
+        DatosPrueba.CreaUsuario(UsuarioR4)
+        Try
+            DB.EjecutaQuery(DestinosR4() & Alta)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(LimpiaR4)
+            DatosPrueba.BorraUsuario(UsuarioR4)
+        End Try
+    End Sub
+
+    ' Opens the catalogue menu and follows the line whose text is Texto to the list page Lista.
+    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioR4)
+        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
+        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
+        Assert.True(Liga.Success, N.Texto)
+        N.Abre(Liga.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
+        Return N
+    End Function
+
+    ' The error message the page shows (its script alert), or "".
+    Private Shared Function Aviso(ByVal N As Navegador) As String
+        Return Regex.Match(N.Html, "showErrorScript[^<]*").Value
+    End Function
+
+    ' From the menu line Texto to the list Lista; searched by Campo = Valor it shows the eleven rows
+    ' Prefijo & "01" to "11", sorted by Columna twice (descending), then with "Paginación" (ten a
+    ' page) page 2 holds only the eleventh.
+    Private Shared Function ListaBuscaOrdenaYPagina(ByVal Texto As String, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                                    ByVal Columna As String, ByVal Prefijo As String) As Navegador
+        Dim N As Navegador = DesdeElMenu(Texto, Lista)
+        CatalogosBodegaTests.Busca(N, Campo, Valor)
+        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Aviso(N))
+        CatalogosBodegaTests.ClicEnGrid(N, Columna)
+        CatalogosBodegaTests.ClicEnGrid(N, Columna)
+        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+        Assert.Contains(Prefijo & "10", N.Texto)
+        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        CatalogosBodegaTests.ClicEnGrid(N, "2")
+        Assert.Contains(Prefijo & "11", N.Texto)
+        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+        N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
+        Return N
+    End Function
+
+    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
+    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
+        CatalogosBodegaTests.LlenaYAcepta(N, Campos)
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' From the list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are
+    ' filled and added ("Información agregada").
+    Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
+        Dim Boton As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""cmdAlta""[^>]*>").Value)
+        Dim Destino As Match = Regex.Match(Boton, "location.href='([^']*)'")
+        Assert.True(Destino.Success, N.Texto)
+        N.Abre(Destino.Groups(1).Value)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Catalogos/" & Pagina, N.Pagina)
+        LlenaYAcepta(N, Campos)
+        Assert.True(N.Html.Contains("Información agregada"), N.Texto & Aviso(N))
+    End Sub
+
+    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
+    ' showing Muestra), saves Cambios (field id, value, ...) and is sent back to the list, where
+    ' Consulta reads Guardado; then opens the link again and deletes the row with Borrar (Consulta
+    ' then finds nothing).
+    Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+                                    ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
+        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+        CatalogosBodegaTests.Busca(N, Campo, Valor)
+        CatalogosBodegaTests.SigueLiga(N, Liga)
+        Assert.Contains(Muestra, N.Html)
+        LlenaYAcepta(N, Cambios)
+        Assert.True("Catalogos/" & Lista & ".aspx" = N.Pagina, N.Texto & Aviso(N))
+        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
+        CatalogosBodegaTests.SigueLiga(N, Liga)
+        N.Clic(N.Nombre("cmdBorrar"))
+        Assert.True("Catalogos/" & Lista & ".aspx" = N.Pagina, N.Texto & Aviso(N))
+        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+    End Sub
+
+    ' PAR-01: from the menu, the origin list searches R4O, sorts by name both ways and pages by ten;
+    ' an origin is added, edited and deleted through Origen_ABC.
+    <Fact>
+    Public Sub OrigenesListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(Once(Function(i) "Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre) Values ('R4O" & i.ToString("00") & "', 1, 1, 8400, 1, 'Origen R4 " & i.ToString("00") & "')"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Orígenes", "Origen", "IDOrigen", "R4O", "Nombre", "Origen R4 ")
+                AltaDesdeLista(N, "Origen_ABC.aspx?IDOrigen=0", "txtIDOrigen", "R4ONEW", "txtIDTipoOrigen", "1", "txtIDPrioridad", "2", "txtIDZona", "8400",
+                    "txtIDCompania", "1", "txtNombre", "Origen R4 Nuevo", "txtRazonSocial", "Origen R4 SA")
+                Assert.Equal("Origen R4 Nuevo|2|8400", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDPrioridad, '|', IDZona) From Origen Where IDOrigen = 'R4ONEW'"))
+                CambiaYBorra(DB, N, "Origen", "IDOrigen", "R4ONEW", "Origen_ABC.aspx?IDOrigen=R4ONEW", "Origen R4 Nuevo",
+                    "Select Concat(Nombre, '|', IDPrioridad) From Origen Where IDOrigen = 'R4ONEW'", "Origen R4 Cambiado|3", "txtNombre", "Origen R4 Cambiado", "txtIDPrioridad", "3")
+            End Sub)
+    End Sub
+
+    ' PAR-02: from the menu, the destination list searches R4D, sorts by name and pages; with the
+    ' company linked to the TMS (its stand-in listening), a destination is added, edited and deleted
+    ' through Destino_ABC.
+    <Fact>
+    Public Sub DestinosListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        ConDatos("",
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Destinos", "Destino", "IDDestino", "R4D", "Nombre", "Destino R4 ")
+                AltaDesdeLista(N, "Destino_ABC.aspx?IDDestino=0", "txtIDDestino", "R4DNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
+                    "txtIDCompania", "1", "txtNombre", "Destino R4 Nuevo", "txtRazonSocial", "Destino R4 Nuevo SA", "txtDiasCaducidad", "10")
+                Assert.Equal("Destino R4 Nuevo|2|10", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDPrioridad, '|', DiasCaducidad) From Destino Where IDDestino = 'R4DNEW'"))
+                CambiaYBorra(DB, N, "Destino", "IDDestino", "R4DNEW", "Destino_ABC.aspx?IDDestino=R4DNEW", "Destino R4 Nuevo",
+                    "Select Concat(Nombre, '|', DiasCaducidad) From Destino Where IDDestino = 'R4DNEW'", "Destino R4 Cambiado|20", "txtNombre", "Destino R4 Cambiado", "txtDiasCaducidad", "20")
+            End Sub)
+    End Sub
+
+    ' PAR-03: from the menu, the customer-destination list searches R4C, sorts by name and pages; a
+    ' customer destination is added, edited and deleted through ClienteDestino_ABC.
+    <Fact>
+    Public Sub ClientesDestinoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(Once(Function(i) "Insert Into ClienteDestino (IDClienteDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre) Values ('R4C" & i.ToString("00") & "', 1, 4, 1, 8400, 'Cliente R4 " & i.ToString("00") & "')"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Clientes destino", "ClienteDestino", "IDClienteDestino", "R4C", "Nombre", "Cliente R4 ")
+                AltaDesdeLista(N, "ClienteDestino_ABC.aspx?IDClienteDestino=0", "txtIDClienteDestino", "R4CNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
+                    "txtNombre", "Cliente R4 Nuevo", "txtRazonSocial", "Cliente R4 SA")
+                Assert.Equal("Cliente R4 Nuevo|2", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDPrioridad) From ClienteDestino Where IDClienteDestino = 'R4CNEW'"))
+                CambiaYBorra(DB, N, "ClienteDestino", "IDClienteDestino", "R4CNEW", "ClienteDestino_ABC.aspx?IDClienteDestino=R4CNEW", "Cliente R4 Nuevo",
+                    "Select Concat(Nombre, '|', IDPrioridad) From ClienteDestino Where IDClienteDestino = 'R4CNEW'", "Cliente R4 Cambiado|3", "txtNombre", "Cliente R4 Cambiado", "txtIDPrioridad", "3")
+            End Sub)
+    End Sub
+
+    ' PAR-04: from the menu, the chain and tax-address list searches R4D, sorts by destination and
+    ' pages; the chain and tax address of destination R4X are added, edited and deleted through
+    ' CadenaDireccionFiscal_ABC.
+    <Fact>
+    Public Sub CadenaDireccionFiscalListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(Once(Function(i) "Insert Into CadenaDireccionFiscal (IDDestino, IDCadena, IDDireccionFiscal) Values ('R4D" & i.ToString("00") & "', 'R4X', 'R4X')"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Cadena y dirección fiscal", "CadenaDireccionFiscal", "IDDestino", "R4D", "IDDestino", "R4D")
+                AltaDesdeLista(N, "CadenaDireccionFiscal_ABC.aspx?IDDestino=0", "txtIDDestino", "R4X", "txtIDCadena", "R4D01", "txtIDDireccionFiscal", "R4D02")
+                Assert.Equal("R4D01|R4D02", DB.ObtienePrimerDato("Select Concat(IDCadena, '|', IDDireccionFiscal) From CadenaDireccionFiscal Where IDDestino = 'R4X'"))
+                CambiaYBorra(DB, N, "CadenaDireccionFiscal", "IDDestino", "R4X", "CadenaDireccionFiscal_ABC.aspx?IDDestino=R4X", "Libre R4",
+                    "Select Concat(IDCadena, '|', IDDireccionFiscal) From CadenaDireccionFiscal Where IDDestino = 'R4X'", "R4D03|R4D02", "txtIDCadena", "R4D03")
+            End Sub)
+    End Sub
+
+    ' PAR-05: from the menu, the list of container types per destination searches R4D, sorts by
+    ' destination and pages; container type 1 of destination R4X is added, changed to -1 and deleted
+    ' through DestinoTipoContenedor_ABC.
+    <Fact>
+    Public Sub TiposContenedorPorDestinoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(Once(Function(i) "Insert Into DestinoTipoContenedor (IDDestino, IDTipoContenedor) Values ('R4D" & i.ToString("00") & "', 1)"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Tipos de contenedor por destino", "DestinoTipoContenedor", "IDDestino", "R4D", "IDDestino", "R4D")
+                AltaDesdeLista(N, "DestinoTipoContenedor_ABC.aspx?IDDestino=0&IDTipoContenedor=0", "txtIDDestino", "R4X", "txtIDTipoContenedor", "1")
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'"))
+                CambiaYBorra(DB, N, "DestinoTipoContenedor", "IDDestino", "R4X", "DestinoTipoContenedor_ABC.aspx?IDDestino=R4X&amp;IDTipoContenedor=1", "Libre R4",
+                    "Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'", "-1", "txtIDTipoContenedor", "-1")
+            End Sub)
+    End Sub
+
+    ' PAR-06: from the menu, the list of shelf-life days per destination (DiasCaducidadDestino.aspx)
+    ' searches "Destino R4", sorts by days and pages; the days of R4X for exit type 2 are added,
+    ' edited and deleted through DiasCaducidadDestino_ABC.
+    <Fact>
+    Public Sub DiasCaducidadDestinoListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(Once(Function(i) "Insert Into ConfiguracionDiasCaducidadDestino (IDTipoSalida, IDDestino, DiasCaducidad) Values (1, 'R4D" & i.ToString("00") & "', " & (8400 + i) & ")"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Días de caducidad por destino", "DiasCaducidadDestino", "NombreDestino", "Destino R4", "DiasCaducidad", "R4D")
+                AltaDesdeLista(N, "DiasCaducidadDestino_ABC.aspx?IDDestino=0&IDTipoSalida=0", "txtIDDestino", "R4X", "txtIDTipoSalida", "2", "txtDiasCaducidad", "30")
+                Assert.Equal("30", DB.ObtienePrimerDato("Select DiasCaducidad From ConfiguracionDiasCaducidadDestino Where IDDestino = 'R4X' And IDTipoSalida = 2"))
+                CambiaYBorra(DB, N, "DiasCaducidadDestino", "IDDestino", "R4X", "DiasCaducidadDestino_ABC.aspx?IDDestino=R4X&amp;IDTipoSalida=2", "Libre R4",
+                    "Select DiasCaducidad From ConfiguracionDiasCaducidadDestino Where IDDestino = 'R4X' And IDTipoSalida = 2", "45", "txtDiasCaducidad", "45")
+            End Sub)
+    End Sub
+
+    ' PAR-07: from the menu, the carrier list searches "Linea R4", sorts by name and pages; a carrier
+    ' is added, edited and deleted through LineaTransporte_ABC.
+    <Fact>
+    Public Sub LineasTransporteListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(Once(Function(i) "Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (" & (8400 + i) & ", 'Linea R4 " & i.ToString("00") & "')"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Líneas de transporte", "LineaTransporte", "Nombre", "Linea R4", "Nombre", "Linea R4 ")
+                AltaDesdeLista(N, "LineaTransporte_ABC.aspx?IDLineaTransporte=0", "txtIDLineaTransporte", "8420", "txtNombre", "Linea R4 Nueva", "txtRazonSocial", "Linea R4 SA", "txtRFC", "LRC840101AAA")
+                Assert.Equal("Linea R4 Nueva|LRC840101AAA", DB.ObtienePrimerDato("Select Concat(Nombre, '|', RFC) From LineaTransporte Where IDLineaTransporte = 8420"))
+                CambiaYBorra(DB, N, "LineaTransporte", "IDLineaTransporte", "8420", "LineaTransporte_ABC.aspx?IDLineaTransporte=8420", "Linea R4 Nueva",
+                    "Select Nombre From LineaTransporte Where IDLineaTransporte = 8420", "Linea R4 Cambiada", "txtNombre", "Linea R4 Cambiada")
+            End Sub)
+    End Sub
+
+    ' PAR-08: from the menu, the transport-type list searches "Tipo R4", sorts by name and pages.
+    <Fact>
+    Public Sub TiposTransporteLista()
+        If EnOtroDominio() Then Return
+        ConDatos("Insert Into ClaseTipoTransporte (IDClaseTipoTransporte, Nombre) Values (8400, 'Clase R4');" &
+                 Once(Function(i) "Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre, Peso) Values (" & (8400 + i) & ", 8400, 'Tipo R4 " & i.ToString("00") & "', 1000)"),
+            Sub(DB) ListaBuscaOrdenaYPagina("Tipos de transporte", "TipoTransporte", "Nombre", "Tipo R4", "Nombre", "Tipo R4 "))
+    End Sub
+
+    ' PAR-09: from the menu, the transport-unit list searches "Unidad R4", sorts by name and pages;
+    ' a unit is added, viewed (Detalle: nothing to save), edited and deleted through UnidadTransporte_ABC.
+    <Fact>
+    Public Sub UnidadesTransporteListaAltaConsultaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos("Insert Into ClaseTipoTransporte (IDClaseTipoTransporte, Nombre) Values (8400, 'Clase R4');" &
+                 " Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre) Values (8400, 8400, 'Tipo R4');" &
+                 " Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (8400, 'Linea R4');" &
+                 " Insert Into ClaseUnidadTransporte (IDClaseUnidadTransporte, Nombre) Values (8400, 'Clase unidad R4');" &
+                 Once(Function(i) "Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre, Placas, Refrigerador)" &
+                    " Values (" & (8400 + i) & ", 8400, 1, 8400, 8400, 'Unidad R4 " & i.ToString("00") & "', 'R4-" & i & "', 'NO')"),
+            Sub(DB)
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Unidades de transporte", "UnidadTransporte", "Nombre", "Unidad R4", "Nombre", "Unidad R4 ")
+                AltaDesdeLista(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=0", "txtIDUnidadTransporte", "8420", "txtNombre", "Unidad R4 Nueva", "txtIDTipoTransporte", "8400",
+                    "txtIDEstadoUnidadTransporte", "1", "txtIDLineaTransporte", "8400", "txtIDClaseUnidadTransporte", "8400", "txtPlacas", "R4-20", "ddlRefrigerador", "SI")
+                Assert.Equal("Unidad R4 Nueva|R4-20|SI", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Placas, '|', Refrigerador) From UnidadTransporte Where IDUnidadTransporte = 8420"))
+                N.Abre("/LORSANIX/Catalogos/UnidadTransporte.aspx")
+                CatalogosBodegaTests.Busca(N, "IDUnidadTransporte", "8420")
+                CatalogosBodegaTests.SigueLiga(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8420&amp;Detalle=SI")
+                Assert.Contains("Unidad R4 Nueva", N.Html)
+                Assert.DoesNotMatch("<input[^>]*id=""cmdAceptar""", N.Html)
+                CambiaYBorra(DB, N, "UnidadTransporte", "IDUnidadTransporte", "8420", "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8420", "Unidad R4 Nueva",
+                    "Select Concat(Nombre, '|', Placas) From UnidadTransporte Where IDUnidadTransporte = 8420", "Unidad R4 Cambiada|R4-21", "txtNombre", "Unidad R4 Cambiada", "txtPlacas", "R4-21")
+            End Sub)
+    End Sub
+End Class
