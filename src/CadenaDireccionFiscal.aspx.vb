@@ -87,7 +87,7 @@ Public Class CadenaDireccionFiscal
             Case "IDRuta"
                 intGrid.CampoOrdena = "RD.IDRuta"
             Case "IDDestino"
-                intGrid.CampoOrdena = "RD.IDDestino"
+                intGrid.CampoOrdena = "CDF.IDDestino"
             Case Else
                 intGrid.CampoOrdena = _CampoOrdena
         End Select

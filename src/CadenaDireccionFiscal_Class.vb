@@ -295,7 +295,7 @@ Public Class CadenaDireccionFiscal_Class : Inherits EntidadGenerica_Class
         _SeleccionaProceso()
     End Sub
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
-        _ComboBusqueda("IDDestino,NombreDestino,IDcompania,NombreCompania", ddlBusqueda)
+        _ComboBusqueda("IDDestino,NombreDestino,IDCadena,NombreCadena,IDDireccionFiscal,NombreDireccionFiscal", ddlBusqueda)
     End Sub
     Public Function ComboSeleccion(ByVal Seleccion As Integer) As String
         Return _ComboSeleccion(Seleccion)

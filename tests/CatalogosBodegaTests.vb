@@ -133,7 +133,7 @@ Public Class CatalogosBodegaTests
     ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
     ' showing Muestra, where the link's keys cannot be changed: Aceptar is disabled) and deletes the
     ' row with Borrar, back to the list; Consulta then finds nothing.
-    Private Shared Sub BorraLiga(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+    Friend Shared Sub BorraLiga(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                  ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String)
         N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
         Busca(N, Campo, Valor)

@@ -8,13 +8,13 @@ Public Class OrigenesDestinosTests
 
     Private Const UsuarioR4 As String = "R4USR"
 
-    ' Zone 8400 and the destinations R4D01 to R4D11 (company 1) that the destination pages join,
-    ' plus R4X (Libre R4) with nothing hanging from it.
+    ' Zone 8400 and the destinations (company 1) that the destination pages join: R4D01 to R4D11,
+    ' R4E12 to R4E21 (Destino R4 nn) and R4X (Libre R4) with nothing hanging from it.
     Private Shared Function DestinosR4() As String
         Return "Insert Into Zona (IDZona, Nombre) Values (8400, 'Zona R4');" &
             " Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, IDCompania, DiasCaducidad, Nombre) Values ('R4X', 4, 1, 8400, 1, 0, 'Libre R4');" &
-            Once(Function(i) "Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, IDCompania, DiasCaducidad, Nombre, RazonSocial)" &
-                " Values ('R4D" & i.ToString("00") & "', 4, 1, 8400, 1, 0, 'Destino R4 " & i.ToString("00") & "', 'Destino R4 SA')")
+            Filas(Function(i) "Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, IDCompania, DiasCaducidad, Nombre, RazonSocial)" &
+                " Values ('R4" & If(i > 11, "E", "D") & i.ToString("00") & "', 4, 1, 8400, 1, 0, 'Destino R4 " & i.ToString("00") & "', 'Destino R4 SA')", 21)
     End Function
     Private Const LimpiaR4 As String = "Delete From Zona Where IDZona = 8400; Delete From Destino Where IDDestino Like 'R4%';" &
         " Delete From Origen Where IDOrigen Like 'R4%'; Delete From ClienteDestino Where IDClienteDestino Like 'R4%';" &
@@ -24,10 +24,10 @@ Public Class OrigenesDestinosTests
         " Delete From TipoTransporte Where IDTipoTransporte Between 8400 And 8499; Delete From ClaseTipoTransporte Where IDClaseTipoTransporte = 8400;" &
         " Delete From ClaseUnidadTransporte Where IDClaseUnidadTransporte = 8400"
 
-    ' Eleven rows made by Fila(i), i = 1 to 11.
-    Private Shared Function Once(ByVal Fila As Func(Of Integer, String)) As String
+    ' The rows made by Fila(i), i = 1 to Cuantas (eleven unless told).
+    Private Shared Function Filas(ByVal Fila As Func(Of Integer, String), Optional ByVal Cuantas As Integer = 11) As String
         Dim Alta As String = ""
-        For i As Integer = 1 To 11
+        For i As Integer = 1 To Cuantas
             Alta &= Fila(i) & ";"
         Next
         Return Alta
@@ -54,7 +54,7 @@ Public Class OrigenesDestinosTests
         Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
         N.Abre(Liga.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
         Return N
     End Function
@@ -64,23 +64,25 @@ Public Class OrigenesDestinosTests
         Return Regex.Match(N.Html, "showErrorScript[^<]*").Value
     End Function
 
-    ' From the menu line Texto to the list Lista; searched by Campo = Valor it shows the eleven rows
-    ' Prefijo & "01" to "11", sorted by Columna twice (descending), then with "Paginación" (ten a
-    ' page) page 2 holds only the eleventh.
+    ' From the menu line Texto to the list Lista; searched by Campo = Valor it shows the rows Prefijo &
+    ' "01" to one more than a page (PorPagina, ten unless told), sorted by Columna twice
+    ' (descending); then with "Paginación" page 2 holds only the last one.
     Private Shared Function ListaBuscaOrdenaYPagina(ByVal Texto As String, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
-                                                    ByVal Columna As String, ByVal Prefijo As String) As Navegador
+                                                    ByVal Columna As String, ByVal Prefijo As String, Optional ByVal PorPagina As Integer = 10) As Navegador
+        Dim Ultima As String = Prefijo & (PorPagina + 1).ToString("00")
+        Dim Penultima As String = Prefijo & PorPagina.ToString("00")
         Dim N As Navegador = DesdeElMenu(Texto, Lista)
         CatalogosBodegaTests.Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Aviso(N))
+        Assert.True(N.Texto.Contains("Registros: " & (PorPagina + 1)), N.Texto & Aviso(N))
         CatalogosBodegaTests.ClicEnGrid(N, Columna)
         CatalogosBodegaTests.ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Prefijo & "10", N.Texto)
-        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        Assert.Contains(Penultima, N.Texto)
+        Assert.DoesNotContain(Ultima, N.Texto)
         CatalogosBodegaTests.ClicEnGrid(N, "2")
-        Assert.Contains(Prefijo & "11", N.Texto)
-        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+        Assert.Contains(Ultima, N.Texto)
+        Assert.DoesNotContain(Penultima, N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
         Return N
     End Function
@@ -98,7 +100,7 @@ Public Class OrigenesDestinosTests
         Dim Destino As Match = Regex.Match(Boton, "location.href='([^']*)'")
         Assert.True(Destino.Success, N.Texto)
         N.Abre(Destino.Groups(1).Value)
-        Assert.Equal("", N.ErrorServidor)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Assert.Equal("Catalogos/" & Pagina, N.Pagina)
         LlenaYAcepta(N, Campos)
         Assert.True(N.Html.Contains("Información agregada"), N.Texto & Aviso(N))
@@ -128,7 +130,7 @@ Public Class OrigenesDestinosTests
     <Fact>
     Public Sub OrigenesListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(Once(Function(i) "Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre) Values ('R4O" & i.ToString("00") & "', 1, 1, 8400, 1, 'Origen R4 " & i.ToString("00") & "')"),
+        ConDatos(Filas(Function(i) "Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre) Values ('R4O" & i.ToString("00") & "', 1, 1, 8400, 1, 'Origen R4 " & i.ToString("00") & "')"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Orígenes", "Origen", "IDOrigen", "R4O", "Nombre", "Origen R4 ")
                 AltaDesdeLista(N, "Origen_ABC.aspx?IDOrigen=0", "txtIDOrigen", "R4ONEW", "txtIDTipoOrigen", "1", "txtIDPrioridad", "2", "txtIDZona", "8400",
@@ -163,7 +165,7 @@ Public Class OrigenesDestinosTests
     <Fact>
     Public Sub ClientesDestinoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(Once(Function(i) "Insert Into ClienteDestino (IDClienteDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre) Values ('R4C" & i.ToString("00") & "', 1, 4, 1, 8400, 'Cliente R4 " & i.ToString("00") & "')"),
+        ConDatos(Filas(Function(i) "Insert Into ClienteDestino (IDClienteDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre) Values ('R4C" & i.ToString("00") & "', 1, 4, 1, 8400, 'Cliente R4 " & i.ToString("00") & "')"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Clientes destino", "ClienteDestino", "IDClienteDestino", "R4C", "Nombre", "Cliente R4 ")
                 AltaDesdeLista(N, "ClienteDestino_ABC.aspx?IDClienteDestino=0", "txtIDClienteDestino", "R4CNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
@@ -174,15 +176,15 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-04: from the menu, the chain and tax-address list searches R4D, sorts by destination and
-    ' pages; the chain and tax address of destination R4X are added, edited and deleted through
+    ' PAR-04: from the menu, the chain and tax-address list searches "Destino R4", sorts by
+    ' destination and pages (twenty a page); the chain and tax address of destination R4X are added, edited and deleted through
     ' CadenaDireccionFiscal_ABC.
     <Fact>
     Public Sub CadenaDireccionFiscalListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(Once(Function(i) "Insert Into CadenaDireccionFiscal (IDDestino, IDCadena, IDDireccionFiscal) Values ('R4D" & i.ToString("00") & "', 'R4X', 'R4X')"),
+        ConDatos(Filas(Function(i) "Insert Into CadenaDireccionFiscal (IDDestino, IDCadena, IDDireccionFiscal) Values ('R4" & If(i > 11, "E", "D") & i.ToString("00") & "', 'R4X', 'R4X')", 21),
             Sub(DB)
-                Dim N As Navegador = ListaBuscaOrdenaYPagina("Cadena y dirección fiscal", "CadenaDireccionFiscal", "IDDestino", "R4D", "IDDestino", "R4D")
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Cadena y dirección fiscal", "CadenaDireccionFiscal", "NombreDestino", "Destino R4", "IDDestino", "Destino R4 ", 20)
                 AltaDesdeLista(N, "CadenaDireccionFiscal_ABC.aspx?IDDestino=0", "txtIDDestino", "R4X", "txtIDCadena", "R4D01", "txtIDDireccionFiscal", "R4D02")
                 Assert.Equal("R4D01|R4D02", DB.ObtienePrimerDato("Select Concat(IDCadena, '|', IDDireccionFiscal) From CadenaDireccionFiscal Where IDDestino = 'R4X'"))
                 CambiaYBorra(DB, N, "CadenaDireccionFiscal", "IDDestino", "R4X", "CadenaDireccionFiscal_ABC.aspx?IDDestino=R4X", "Libre R4",
@@ -191,18 +193,18 @@ Public Class OrigenesDestinosTests
     End Sub
 
     ' PAR-05: from the menu, the list of container types per destination searches R4D, sorts by
-    ' destination and pages; container type 1 of destination R4X is added, changed to -1 and deleted
-    ' through DestinoTipoContenedor_ABC.
+    ' destination and pages; container type 1 of destination R4X is added through
+    ' DestinoTipoContenedor_ABC, shown there with its keys fixed (Aceptar disabled) and deleted.
     <Fact>
     Public Sub TiposContenedorPorDestinoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(Once(Function(i) "Insert Into DestinoTipoContenedor (IDDestino, IDTipoContenedor) Values ('R4D" & i.ToString("00") & "', 1)"),
+        ConDatos(Filas(Function(i) "Insert Into DestinoTipoContenedor (IDDestino, IDTipoContenedor) Values ('R4D" & i.ToString("00") & "', 1)"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Tipos de contenedor por destino", "DestinoTipoContenedor", "IDDestino", "R4D", "IDDestino", "R4D")
                 AltaDesdeLista(N, "DestinoTipoContenedor_ABC.aspx?IDDestino=0&IDTipoContenedor=0", "txtIDDestino", "R4X", "txtIDTipoContenedor", "1")
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'"))
-                CambiaYBorra(DB, N, "DestinoTipoContenedor", "IDDestino", "R4X", "DestinoTipoContenedor_ABC.aspx?IDDestino=R4X&amp;IDTipoContenedor=1", "Libre R4",
-                    "Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'", "-1", "txtIDTipoContenedor", "-1")
+                CatalogosBodegaTests.BorraLiga(DB, N, "DestinoTipoContenedor", "IDDestino", "R4X", "DestinoTipoContenedor_ABC.aspx?IDDestino=R4X&amp;IDTipoContenedor=1", "Libre R4",
+                    "Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'")
             End Sub)
     End Sub
 
@@ -212,7 +214,7 @@ Public Class OrigenesDestinosTests
     <Fact>
     Public Sub DiasCaducidadDestinoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(Once(Function(i) "Insert Into ConfiguracionDiasCaducidadDestino (IDTipoSalida, IDDestino, DiasCaducidad) Values (1, 'R4D" & i.ToString("00") & "', " & (8400 + i) & ")"),
+        ConDatos(Filas(Function(i) "Insert Into ConfiguracionDiasCaducidadDestino (IDTipoSalida, IDDestino, DiasCaducidad) Values (1, 'R4D" & i.ToString("00") & "', " & (8400 + i) & ")"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Días de caducidad por destino", "DiasCaducidadDestino", "NombreDestino", "Destino R4", "DiasCaducidad", "R4D")
                 AltaDesdeLista(N, "DiasCaducidadDestino_ABC.aspx?IDDestino=0&IDTipoSalida=0", "txtIDDestino", "R4X", "txtIDTipoSalida", "2", "txtDiasCaducidad", "30")
@@ -227,7 +229,7 @@ Public Class OrigenesDestinosTests
     <Fact>
     Public Sub LineasTransporteListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(Once(Function(i) "Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (" & (8400 + i) & ", 'Linea R4 " & i.ToString("00") & "')"),
+        ConDatos(Filas(Function(i) "Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (" & (8400 + i) & ", 'Linea R4 " & i.ToString("00") & "')"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Líneas de transporte", "LineaTransporte", "Nombre", "Linea R4", "Nombre", "Linea R4 ")
                 AltaDesdeLista(N, "LineaTransporte_ABC.aspx?IDLineaTransporte=0", "txtIDLineaTransporte", "8420", "txtNombre", "Linea R4 Nueva", "txtRazonSocial", "Linea R4 SA", "txtRFC", "LRC840101AAA")
@@ -242,11 +244,12 @@ Public Class OrigenesDestinosTests
     Public Sub TiposTransporteLista()
         If EnOtroDominio() Then Return
         ConDatos("Insert Into ClaseTipoTransporte (IDClaseTipoTransporte, Nombre) Values (8400, 'Clase R4');" &
-                 Once(Function(i) "Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre, Peso) Values (" & (8400 + i) & ", 8400, 'Tipo R4 " & i.ToString("00") & "', 1000)"),
+                 Filas(Function(i) "Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre, Peso) Values (" & (8400 + i) & ", 8400, 'Tipo R4 " & i.ToString("00") & "', 1000)"),
             Sub(DB) ListaBuscaOrdenaYPagina("Tipos de transporte", "TipoTransporte", "Nombre", "Tipo R4", "Nombre", "Tipo R4 "))
     End Sub
 
-    ' PAR-09: from the menu, the transport-unit list searches "Unidad R4", sorts by name and pages;
+    ' PAR-09: from the menu, the transport-unit list searches "Unidad R4", sorts by name and pages
+    ' (twenty a page);
     ' a unit is added, viewed (Detalle: nothing to save), edited and deleted through UnidadTransporte_ABC.
     <Fact>
     Public Sub UnidadesTransporteListaAltaConsultaCambioYBaja()
@@ -255,10 +258,10 @@ Public Class OrigenesDestinosTests
                  " Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre) Values (8400, 8400, 'Tipo R4');" &
                  " Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (8400, 'Linea R4');" &
                  " Insert Into ClaseUnidadTransporte (IDClaseUnidadTransporte, Nombre) Values (8400, 'Clase unidad R4');" &
-                 Once(Function(i) "Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre, Placas, Refrigerador)" &
+                 Filas(Function(i) "Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre, Placas, Refrigerador)" &
                     " Values (" & (8400 + i) & ", 8400, 1, 8400, 8400, 'Unidad R4 " & i.ToString("00") & "', 'R4-" & i & "', 'NO')"),
             Sub(DB)
-                Dim N As Navegador = ListaBuscaOrdenaYPagina("Unidades de transporte", "UnidadTransporte", "Nombre", "Unidad R4", "Nombre", "Unidad R4 ")
+                Dim N As Navegador = ListaBuscaOrdenaYPagina("Unidades de transporte", "UnidadTransporte", "Nombre", "Unidad R4", "Nombre", "Unidad R4 ", 20)
                 AltaDesdeLista(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=0", "txtIDUnidadTransporte", "8420", "txtNombre", "Unidad R4 Nueva", "txtIDTipoTransporte", "8400",
                     "txtIDEstadoUnidadTransporte", "1", "txtIDLineaTransporte", "8400", "txtIDClaseUnidadTransporte", "8400", "txtPlacas", "R4-20", "ddlRefrigerador", "SI")
                 Assert.Equal("Unidad R4 Nueva|R4-20|SI", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Placas, '|', Refrigerador) From UnidadTransporte Where IDUnidadTransporte = 8420"))

@@ -1,47 +1,47 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.Destino_ABC" %>
 <html>
-<head><title>Destino_ABC</title></head>
+<head><title>Destino</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtIDDestino" runat="server" />
-    <asp:TextBox id="txtIDTipoDestino" runat="server" />
-    <asp:TextBox id="txtNombreTipo" runat="server" />
-    <asp:TextBox id="txtNombre" runat="server" />
-    <asp:TextBox id="txtRazonSocial" runat="server" />
-    <asp:TextBox id="txtIDPrioridad" runat="server" />
-    <asp:TextBox id="txtNombrePrioridad" runat="server" />
-    <asp:TextBox id="txtIDZona" runat="server" />
-    <asp:TextBox id="txtNombreZona" runat="server" />
-    <asp:TextBox id="txtRFC" runat="server" />
-    <asp:TextBox id="txtCalleNumero" runat="server" />
-    <asp:TextBox id="txtColoniaPoblacion" runat="server" />
-    <asp:TextBox id="txtDelegacionMunicipio" runat="server" />
-    <asp:TextBox id="txtEstadoFederativo" runat="server" />
-    <asp:TextBox id="txtPais" runat="server" />
-    <asp:TextBox id="txtCodigoPostal" runat="server" />
-    <asp:TextBox id="txtLada" runat="server" />
-    <asp:TextBox id="txtTelefono1" runat="server" />
-    <asp:TextBox id="txtTelefono2" runat="server" />
-    <asp:TextBox id="txtFax" runat="server" />
-    <asp:TextBox id="txtCorreoElectronico" runat="server" />
-    <asp:TextBox id="txtObservacion" runat="server" />
-    <asp:TextBox id="txtNota1" runat="server" />
-    <asp:TextBox id="txtNota2" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="cmdBorrar" id="cmdBorrar" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <input type="submit" value="cmdPrioridad" id="cmdPrioridad" runat="server" />
-    <input type="submit" value="cmdZona" id="cmdZona" runat="server" />
-    <input type="submit" value="cmdTipo" id="cmdTipo" runat="server" />
-    <asp:TextBox id="txtContacto" runat="server" />
-    <asp:TextBox id="txtClienteDestinoID" runat="server" />
-    <asp:TextBox id="txtClienteDestinoDesc" runat="server" />
-    <asp:TextBox id="txtDiasCaducidad" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
-    <asp:TextBox id="txtNombreCompania" runat="server" />
-    <input type="submit" value="cmdCompania" id="cmdCompania" runat="server" />
+    Destino <asp:TextBox id="txtIDDestino" runat="server" />
+    Tipo destino <asp:TextBox id="txtIDTipoDestino" runat="server" />
+    Nombre tipo <asp:TextBox id="txtNombreTipo" runat="server" />
+    Nombre <asp:TextBox id="txtNombre" runat="server" />
+    Razón social <asp:TextBox id="txtRazonSocial" runat="server" />
+    Prioridad <asp:TextBox id="txtIDPrioridad" runat="server" />
+    Nombre prioridad <asp:TextBox id="txtNombrePrioridad" runat="server" />
+    Zona <asp:TextBox id="txtIDZona" runat="server" />
+    Nombre zona <asp:TextBox id="txtNombreZona" runat="server" />
+    RFC <asp:TextBox id="txtRFC" runat="server" />
+    Calle número <asp:TextBox id="txtCalleNumero" runat="server" />
+    Colonia población <asp:TextBox id="txtColoniaPoblacion" runat="server" />
+    Delegación municipio <asp:TextBox id="txtDelegacionMunicipio" runat="server" />
+    Estado federativo <asp:TextBox id="txtEstadoFederativo" runat="server" />
+    País <asp:TextBox id="txtPais" runat="server" />
+    Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
+    Lada <asp:TextBox id="txtLada" runat="server" />
+    Telefono1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Telefono2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Fax <asp:TextBox id="txtFax" runat="server" />
+    Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
+    Observación <asp:TextBox id="txtObservacion" runat="server" />
+    Nota1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota2 <asp:TextBox id="txtNota2" runat="server" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/Destino.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/Destino.aspx'" />
+    <input type="button" value="Prioridad" id="cmdPrioridad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Prioridad', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Zona" id="cmdZona" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Zona', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Tipo" id="cmdTipo" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoDestino', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Contacto <asp:TextBox id="txtContacto" runat="server" />
+    Cliente destino ID <asp:TextBox id="txtClienteDestinoID" runat="server" />
+    Cliente destino desc <asp:TextBox id="txtClienteDestinoDesc" runat="server" />
+    Días caducidad <asp:TextBox id="txtDiasCaducidad" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
+    Nombre compañía <asp:TextBox id="txtNombreCompania" runat="server" />
+    <input type="button" value="Compañía" id="cmdCompania" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Compania', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
 </form>
 </body>
 </html>
