@@ -76,7 +76,7 @@ Public Class OrigenesDestinosTests
         Assert.True(N.Texto.Contains("Registros: " & (PorPagina + 1)), N.Texto & Aviso(N))
         CatalogosBodegaTests.ClicEnGrid(N, Columna)
         CatalogosBodegaTests.ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto & Aviso(N))
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
         Assert.Contains(Penultima, N.Texto)
         Assert.DoesNotContain(Ultima, N.Texto)
@@ -259,19 +259,19 @@ Public Class OrigenesDestinosTests
                  " Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (8400, 'Linea R4');" &
                  " Insert Into ClaseUnidadTransporte (IDClaseUnidadTransporte, Nombre) Values (8400, 'Clase unidad R4');" &
                  Filas(Function(i) "Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre, Placas, Refrigerador)" &
-                    " Values (" & (8400 + i) & ", 8400, 1, 8400, 8400, 'Unidad R4 " & i.ToString("00") & "', 'R4-" & i & "', 'NO')"),
+                    " Values (" & (8400 + i) & ", 8400, 1, 8400, 8400, 'Unidad R4 " & i.ToString("00") & "', 'R4-" & i & "', 'NO')", 21),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Unidades de transporte", "UnidadTransporte", "Nombre", "Unidad R4", "Nombre", "Unidad R4 ", 20)
-                AltaDesdeLista(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=0", "txtIDUnidadTransporte", "8420", "txtNombre", "Unidad R4 Nueva", "txtIDTipoTransporte", "8400",
+                AltaDesdeLista(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=0", "txtIDUnidadTransporte", "8430", "txtNombre", "Unidad R4 Nueva", "txtIDTipoTransporte", "8400",
                     "txtIDEstadoUnidadTransporte", "1", "txtIDLineaTransporte", "8400", "txtIDClaseUnidadTransporte", "8400", "txtPlacas", "R4-20", "ddlRefrigerador", "SI")
-                Assert.Equal("Unidad R4 Nueva|R4-20|SI", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Placas, '|', Refrigerador) From UnidadTransporte Where IDUnidadTransporte = 8420"))
+                Assert.Equal("Unidad R4 Nueva|R4-20|SI", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Placas, '|', Refrigerador) From UnidadTransporte Where IDUnidadTransporte = 8430"))
                 N.Abre("/LORSANIX/Catalogos/UnidadTransporte.aspx")
-                CatalogosBodegaTests.Busca(N, "IDUnidadTransporte", "8420")
-                CatalogosBodegaTests.SigueLiga(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8420&amp;Detalle=SI")
+                CatalogosBodegaTests.Busca(N, "IDUnidadTransporte", "8430")
+                CatalogosBodegaTests.SigueLiga(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8430&amp;Detalle=SI")
                 Assert.Contains("Unidad R4 Nueva", N.Html)
                 Assert.DoesNotMatch("<input[^>]*id=""cmdAceptar""", N.Html)
-                CambiaYBorra(DB, N, "UnidadTransporte", "IDUnidadTransporte", "8420", "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8420", "Unidad R4 Nueva",
-                    "Select Concat(Nombre, '|', Placas) From UnidadTransporte Where IDUnidadTransporte = 8420", "Unidad R4 Cambiada|R4-21", "txtNombre", "Unidad R4 Cambiada", "txtPlacas", "R4-21")
+                CambiaYBorra(DB, N, "UnidadTransporte", "IDUnidadTransporte", "8430", "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8430", "Unidad R4 Nueva",
+                    "Select Concat(Nombre, '|', Placas) From UnidadTransporte Where IDUnidadTransporte = 8430", "Unidad R4 Cambiada|R4-21", "txtNombre", "Unidad R4 Cambiada", "txtPlacas", "R4-21")
             End Sub)
     End Sub
 End Class
