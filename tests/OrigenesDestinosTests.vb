@@ -274,4 +274,36 @@ Public Class OrigenesDestinosTests
                     "Select Concat(Nombre, '|', Placas) From UnidadTransporte Where IDUnidadTransporte = 8430", "Unidad R4 Cambiada|R4-21", "txtNombre", "Unidad R4 Cambiada", "txtPlacas", "R4-21")
             End Sub)
     End Sub
+
+    ' PAR-01: an origin added with the key of one that exists is refused with the program's message
+    ' (the page stays open) and the existing origin keeps its data.
+    <Fact>
+    Public Sub OrigenConClaveExistenteNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos("Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre) Values ('R4O01', 1, 1, 8400, 1, 'Origen R4 01')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR4)
+                N.Abre("/LORSANIX/Catalogos/Origen_ABC.aspx?IDOrigen=0")
+                LlenaYAcepta(N, New String() {"txtIDOrigen", "R4O01", "txtIDTipoOrigen", "2", "txtIDPrioridad", "2", "txtIDZona", "8400", "txtIDCompania", "1", "txtNombre", "Otro origen R4"})
+                Assert.Contains("El registro que intenta agregar ya existe en el sistema", Aviso(N))
+                Assert.Equal("Catalogos/Origen_ABC.aspx?IDOrigen=0", N.Pagina)
+                Assert.Equal("Origen R4 01|1", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDTipoOrigen) From Origen Where IDOrigen = 'R4O01'"))
+            End Sub)
+    End Sub
+
+    ' PAR-07: the edit page of a carrier that no longer exists (deleted since the list was shown)
+    ' says what is missing, and Aceptar then saves nothing.
+    <Fact>
+    Public Sub LineaTransporteInexistenteAvisaYNoGuarda()
+        If EnOtroDominio() Then Return
+        ConDatos("",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR4)
+                N.Abre("/LORSANIX/Catalogos/LineaTransporte_ABC.aspx?IDLineaTransporte=8499")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Falta información en la entidad LineaTransporte para el IDLineaTransporte 8499", Aviso(N))
+                LlenaYAcepta(N, New String() {"txtNombre", "Linea R4 Fantasma"})
+                Assert.Equal("", DB.ObtienePrimerDato("Select Nombre From LineaTransporte Where IDLineaTransporte = 8499"))
+            End Sub)
+    End Sub
 End Class
