@@ -32,10 +32,10 @@ Public Class CatalogosBodegaTests
             " Values (7500, " & IDAnden & ", 7500, 1, " & IDUsoAnden & ", 1, '" & Nombre & "', 'SI');"
     End Function
 
-    ' Opens the catalogue menu and follows the line whose text is Texto, as the user clicks it, to the
-    ' list page Lista.
-    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
+    ' Opens the catalogue menu (signed in as Usuario, Q5USR unless told) and follows the line whose
+    ' text is Texto, as the user clicks it, to the list page Lista.
+    Friend Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String, Optional ByVal Usuario As String = UsuarioQ5) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
         N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
         Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
@@ -81,20 +81,24 @@ Public Class CatalogosBodegaTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
-    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
-    Private Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+    ' Searches the list so that it shows the rows named Prefijo & "01" to one more than a page
+    ' (PorPagina, ten unless told: "01" to "11"), sorts them by Columna twice (descending), then turns
+    ' on "Paginación" and goes to page 2, which holds only the last one.
+    Friend Shared Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String,
+                                         Optional ByVal PorPagina As Integer = 10)
+        Dim Ultima As String = Prefijo & (PorPagina + 1).ToString("00")
+        Dim Penultima As String = Prefijo & PorPagina.ToString("00")
         Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
+        Assert.True(N.Texto.Contains("Registros: " & (PorPagina + 1)), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
         ClicEnGrid(N, Columna)
         ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Prefijo & "10", N.Texto)
-        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        Assert.Contains(Penultima, N.Texto)
+        Assert.DoesNotContain(Ultima, N.Texto)
         ClicEnGrid(N, "2")
-        Assert.Contains(Prefijo & "11", N.Texto)
-        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+        Assert.Contains(Ultima, N.Texto)
+        Assert.DoesNotContain(Penultima, N.Texto)
     End Sub
 
     ' Locations 7501 to 7512 of warehouse 7500 (one aisle side of building 7500), all of dock use
@@ -122,7 +126,7 @@ Public Class CatalogosBodegaTests
 
     ' From a list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are filled
     ' and added ("Información agregada").
-    Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
+    Friend Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
         SigueBoton(N, "cmdAlta")
         Assert.Equal("Catalogos/" & Pagina, N.Pagina)
         LlenaYAcepta(N, Campos)
@@ -149,7 +153,7 @@ Public Class CatalogosBodegaTests
     ' showing Muestra), saves Cambios (field id, value, ...) with cmdAceptar and is sent back to the
     ' list, where Consulta reads Guardado; then opens the link again and deletes the row with cmdBorrar
     ' (Consulta then finds nothing).
-    Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
+    Friend Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                     ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
         N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
         Busca(N, Campo, Valor)

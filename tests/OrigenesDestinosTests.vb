@@ -47,83 +47,24 @@ Public Class OrigenesDestinosTests
         End Try
     End Sub
 
-    ' Opens the catalogue menu and follows the line whose text is Texto to the list page Lista.
-    Private Shared Function DesdeElMenu(ByVal Texto As String, ByVal Lista As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioR4)
-        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
-        Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
-        Assert.True(Liga.Success, N.Texto)
-        N.Abre(Liga.Groups(1).Value)
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        Assert.Equal("Catalogos/" & Lista & ".aspx", N.Pagina)
-        Return N
-    End Function
 
     ' The error message the page shows (its script alert), or "".
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "showErrorScript[^<]*").Value
     End Function
 
-    ' From the menu line Texto to the list Lista; searched by Campo = Valor it shows the rows Prefijo &
-    ' "01" to one more than a page (PorPagina, ten unless told), sorted by Columna twice
-    ' (descending); then with "Paginación" page 2 holds only the last one.
+    ' From the menu line Texto to the list Lista, searched, sorted both ways and paged (see
+    ' CatalogosBodegaTests.BuscaOrdenaYPagina); paging is turned off again for the steps after.
     Private Shared Function ListaBuscaOrdenaYPagina(ByVal Texto As String, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
                                                     ByVal Columna As String, ByVal Prefijo As String, Optional ByVal PorPagina As Integer = 10) As Navegador
-        Dim Ultima As String = Prefijo & (PorPagina + 1).ToString("00")
-        Dim Penultima As String = Prefijo & PorPagina.ToString("00")
-        Dim N As Navegador = DesdeElMenu(Texto, Lista)
-        CatalogosBodegaTests.Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: " & (PorPagina + 1)), N.Texto & Aviso(N))
-        CatalogosBodegaTests.ClicEnGrid(N, Columna)
-        CatalogosBodegaTests.ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto & Aviso(N))
-        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Penultima, N.Texto)
-        Assert.DoesNotContain(Ultima, N.Texto)
-        CatalogosBodegaTests.ClicEnGrid(N, "2")
-        Assert.Contains(Ultima, N.Texto)
-        Assert.DoesNotContain(Penultima, N.Texto)
+        Dim N As Navegador = CatalogosBodegaTests.DesdeElMenu(Texto, Lista, UsuarioR4)
+        CatalogosBodegaTests.BuscaOrdenaYPagina(N, Campo, Valor, Columna, Prefijo, PorPagina)
         N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
         Return N
     End Function
 
-    ' Fills the fields Campos (id, value, ...) and clicks Aceptar.
-    Private Shared Sub LlenaYAcepta(ByVal N As Navegador, ByVal Campos As String())
-        CatalogosBodegaTests.LlenaYAcepta(N, Campos)
-        Assert.Equal("", N.ErrorServidor)
-    End Sub
 
-    ' From the list, Alta opens its _ABC page at Pagina (add mode), where the fields Campos are
-    ' filled and added ("Información agregada").
-    Private Shared Sub AltaDesdeLista(ByVal N As Navegador, ByVal Pagina As String, ByVal ParamArray Campos As String())
-        Dim Boton As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""cmdAlta""[^>]*>").Value)
-        Dim Destino As Match = Regex.Match(Boton, "location.href='([^']*)'")
-        Assert.True(Destino.Success, N.Texto)
-        N.Abre(Destino.Groups(1).Value)
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        Assert.Equal("Catalogos/" & Pagina, N.Pagina)
-        LlenaYAcepta(N, Campos)
-        Assert.True(N.Html.Contains("Información agregada"), N.Texto & Aviso(N))
-    End Sub
 
-    ' From the list Lista searched by Campo = Valor, opens the row's link to Liga (its _ABC page,
-    ' showing Muestra), saves Cambios (field id, value, ...) and is sent back to the list, where
-    ' Consulta reads Guardado; then opens the link again and deletes the row with Borrar (Consulta
-    ' then finds nothing).
-    Private Shared Sub CambiaYBorra(ByVal DB As DBNew_Class, ByVal N As Navegador, ByVal Lista As String, ByVal Campo As String, ByVal Valor As String,
-                                    ByVal Liga As String, ByVal Muestra As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Cambios As String())
-        N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
-        CatalogosBodegaTests.Busca(N, Campo, Valor)
-        CatalogosBodegaTests.SigueLiga(N, Liga)
-        Assert.Contains(Muestra, N.Html)
-        LlenaYAcepta(N, Cambios)
-        Assert.True("Catalogos/" & Lista & ".aspx" = N.Pagina, N.Texto & Aviso(N))
-        Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
-        CatalogosBodegaTests.SigueLiga(N, Liga)
-        N.Clic(N.Nombre("cmdBorrar"))
-        Assert.True("Catalogos/" & Lista & ".aspx" = N.Pagina, N.Texto & Aviso(N))
-        Assert.Equal("", DB.ObtienePrimerDato(Consulta))
-    End Sub
 
     ' PAR-01: from the menu, the origin list searches R4O, sorts by name both ways and pages by ten;
     ' an origin is added, edited and deleted through Origen_ABC.
@@ -133,10 +74,10 @@ Public Class OrigenesDestinosTests
         ConDatos(Filas(Function(i) "Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre) Values ('R4O" & i.ToString("00") & "', 1, 1, 8400, 1, 'Origen R4 " & i.ToString("00") & "')"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Orígenes", "Origen", "IDOrigen", "R4O", "Nombre", "Origen R4 ")
-                AltaDesdeLista(N, "Origen_ABC.aspx?IDOrigen=0", "txtIDOrigen", "R4ONEW", "txtIDTipoOrigen", "1", "txtIDPrioridad", "2", "txtIDZona", "8400",
+                CatalogosBodegaTests.AltaDesdeLista(N, "Origen_ABC.aspx?IDOrigen=0", "txtIDOrigen", "R4ONEW", "txtIDTipoOrigen", "1", "txtIDPrioridad", "2", "txtIDZona", "8400",
                     "txtIDCompania", "1", "txtNombre", "Origen R4 Nuevo", "txtRazonSocial", "Origen R4 SA")
                 Assert.Equal("Origen R4 Nuevo|2|8400", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDPrioridad, '|', IDZona) From Origen Where IDOrigen = 'R4ONEW'"))
-                CambiaYBorra(DB, N, "Origen", "IDOrigen", "R4ONEW", "Origen_ABC.aspx?IDOrigen=R4ONEW", "Origen R4 Nuevo",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "Origen", "IDOrigen", "R4ONEW", "Origen_ABC.aspx?IDOrigen=R4ONEW", "Origen R4 Nuevo",
                     "Select Concat(Nombre, '|', IDPrioridad) From Origen Where IDOrigen = 'R4ONEW'", "Origen R4 Cambiado|3", "txtNombre", "Origen R4 Cambiado", "txtIDPrioridad", "3")
             End Sub)
     End Sub
@@ -152,10 +93,10 @@ Public Class OrigenesDestinosTests
         ConDatos("",
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Destinos", "Destino", "IDDestino", "R4D", "Nombre", "Destino R4 ")
-                AltaDesdeLista(N, "Destino_ABC.aspx?IDDestino=0", "txtIDDestino", "R4DNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
+                CatalogosBodegaTests.AltaDesdeLista(N, "Destino_ABC.aspx?IDDestino=0", "txtIDDestino", "R4DNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
                     "txtIDCompania", "1", "txtNombre", "Destino R4 Nuevo", "txtRazonSocial", "Destino R4 Nuevo SA", "txtDiasCaducidad", "10")
                 Assert.Equal("Destino R4 Nuevo|2|10", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDPrioridad, '|', DiasCaducidad) From Destino Where IDDestino = 'R4DNEW'"))
-                CambiaYBorra(DB, N, "Destino", "IDDestino", "R4DNEW", "Destino_ABC.aspx?IDDestino=R4DNEW", "Destino R4 Nuevo",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "Destino", "IDDestino", "R4DNEW", "Destino_ABC.aspx?IDDestino=R4DNEW", "Destino R4 Nuevo",
                     "Select Concat(Nombre, '|', DiasCaducidad) From Destino Where IDDestino = 'R4DNEW'", "Destino R4 Cambiado|20", "txtNombre", "Destino R4 Cambiado", "txtDiasCaducidad", "20")
             End Sub)
     End Sub
@@ -168,10 +109,10 @@ Public Class OrigenesDestinosTests
         ConDatos(Filas(Function(i) "Insert Into ClienteDestino (IDClienteDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre) Values ('R4C" & i.ToString("00") & "', 1, 4, 1, 8400, 'Cliente R4 " & i.ToString("00") & "')"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Clientes destino", "ClienteDestino", "IDClienteDestino", "R4C", "Nombre", "Cliente R4 ")
-                AltaDesdeLista(N, "ClienteDestino_ABC.aspx?IDClienteDestino=0", "txtIDClienteDestino", "R4CNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
+                CatalogosBodegaTests.AltaDesdeLista(N, "ClienteDestino_ABC.aspx?IDClienteDestino=0", "txtIDClienteDestino", "R4CNEW", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "8400",
                     "txtNombre", "Cliente R4 Nuevo", "txtRazonSocial", "Cliente R4 SA")
                 Assert.Equal("Cliente R4 Nuevo|2", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDPrioridad) From ClienteDestino Where IDClienteDestino = 'R4CNEW'"))
-                CambiaYBorra(DB, N, "ClienteDestino", "IDClienteDestino", "R4CNEW", "ClienteDestino_ABC.aspx?IDClienteDestino=R4CNEW", "Cliente R4 Nuevo",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "ClienteDestino", "IDClienteDestino", "R4CNEW", "ClienteDestino_ABC.aspx?IDClienteDestino=R4CNEW", "Cliente R4 Nuevo",
                     "Select Concat(Nombre, '|', IDPrioridad) From ClienteDestino Where IDClienteDestino = 'R4CNEW'", "Cliente R4 Cambiado|3", "txtNombre", "Cliente R4 Cambiado", "txtIDPrioridad", "3")
             End Sub)
     End Sub
@@ -185,9 +126,9 @@ Public Class OrigenesDestinosTests
         ConDatos(Filas(Function(i) "Insert Into CadenaDireccionFiscal (IDDestino, IDCadena, IDDireccionFiscal) Values ('R4" & If(i > 11, "E", "D") & i.ToString("00") & "', 'R4X', 'R4X')", 21),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Cadena y dirección fiscal", "CadenaDireccionFiscal", "NombreDestino", "Destino R4", "IDDestino", "Destino R4 ", 20)
-                AltaDesdeLista(N, "CadenaDireccionFiscal_ABC.aspx?IDDestino=0", "txtIDDestino", "R4X", "txtIDCadena", "R4D01", "txtIDDireccionFiscal", "R4D02")
+                CatalogosBodegaTests.AltaDesdeLista(N, "CadenaDireccionFiscal_ABC.aspx?IDDestino=0", "txtIDDestino", "R4X", "txtIDCadena", "R4D01", "txtIDDireccionFiscal", "R4D02")
                 Assert.Equal("R4D01|R4D02", DB.ObtienePrimerDato("Select Concat(IDCadena, '|', IDDireccionFiscal) From CadenaDireccionFiscal Where IDDestino = 'R4X'"))
-                CambiaYBorra(DB, N, "CadenaDireccionFiscal", "IDDestino", "R4X", "CadenaDireccionFiscal_ABC.aspx?IDDestino=R4X", "Libre R4",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "CadenaDireccionFiscal", "IDDestino", "R4X", "CadenaDireccionFiscal_ABC.aspx?IDDestino=R4X", "Libre R4",
                     "Select Concat(IDCadena, '|', IDDireccionFiscal) From CadenaDireccionFiscal Where IDDestino = 'R4X'", "R4D03|R4D02", "txtIDCadena", "R4D03")
             End Sub)
     End Sub
@@ -201,7 +142,7 @@ Public Class OrigenesDestinosTests
         ConDatos(Filas(Function(i) "Insert Into DestinoTipoContenedor (IDDestino, IDTipoContenedor) Values ('R4D" & i.ToString("00") & "', 1)"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Tipos de contenedor por destino", "DestinoTipoContenedor", "IDDestino", "R4D", "IDDestino", "R4D")
-                AltaDesdeLista(N, "DestinoTipoContenedor_ABC.aspx?IDDestino=0&IDTipoContenedor=0", "txtIDDestino", "R4X", "txtIDTipoContenedor", "1")
+                CatalogosBodegaTests.AltaDesdeLista(N, "DestinoTipoContenedor_ABC.aspx?IDDestino=0&IDTipoContenedor=0", "txtIDDestino", "R4X", "txtIDTipoContenedor", "1")
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'"))
                 CatalogosBodegaTests.BorraLiga(DB, N, "DestinoTipoContenedor", "IDDestino", "R4X", "DestinoTipoContenedor_ABC.aspx?IDDestino=R4X&amp;IDTipoContenedor=1", "Libre R4",
                     "Select IDTipoContenedor From DestinoTipoContenedor Where IDDestino = 'R4X'")
@@ -217,9 +158,9 @@ Public Class OrigenesDestinosTests
         ConDatos(Filas(Function(i) "Insert Into ConfiguracionDiasCaducidadDestino (IDTipoSalida, IDDestino, DiasCaducidad) Values (1, 'R4D" & i.ToString("00") & "', " & (8400 + i) & ")"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Días de caducidad por destino", "DiasCaducidadDestino", "NombreDestino", "Destino R4", "DiasCaducidad", "R4D")
-                AltaDesdeLista(N, "DiasCaducidadDestino_ABC.aspx?IDDestino=0&IDTipoSalida=0", "txtIDDestino", "R4X", "txtIDTipoSalida", "2", "txtDiasCaducidad", "30")
+                CatalogosBodegaTests.AltaDesdeLista(N, "DiasCaducidadDestino_ABC.aspx?IDDestino=0&IDTipoSalida=0", "txtIDDestino", "R4X", "txtIDTipoSalida", "2", "txtDiasCaducidad", "30")
                 Assert.Equal("30", DB.ObtienePrimerDato("Select DiasCaducidad From ConfiguracionDiasCaducidadDestino Where IDDestino = 'R4X' And IDTipoSalida = 2"))
-                CambiaYBorra(DB, N, "DiasCaducidadDestino", "IDDestino", "R4X", "DiasCaducidadDestino_ABC.aspx?IDDestino=R4X&amp;IDTipoSalida=2", "Libre R4",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "DiasCaducidadDestino", "IDDestino", "R4X", "DiasCaducidadDestino_ABC.aspx?IDDestino=R4X&amp;IDTipoSalida=2", "Libre R4",
                     "Select DiasCaducidad From ConfiguracionDiasCaducidadDestino Where IDDestino = 'R4X' And IDTipoSalida = 2", "45", "txtDiasCaducidad", "45")
             End Sub)
     End Sub
@@ -232,9 +173,9 @@ Public Class OrigenesDestinosTests
         ConDatos(Filas(Function(i) "Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (" & (8400 + i) & ", 'Linea R4 " & i.ToString("00") & "')"),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Líneas de transporte", "LineaTransporte", "Nombre", "Linea R4", "Nombre", "Linea R4 ")
-                AltaDesdeLista(N, "LineaTransporte_ABC.aspx?IDLineaTransporte=0", "txtIDLineaTransporte", "8420", "txtNombre", "Linea R4 Nueva", "txtRazonSocial", "Linea R4 SA", "txtRFC", "LRC840101AAA")
+                CatalogosBodegaTests.AltaDesdeLista(N, "LineaTransporte_ABC.aspx?IDLineaTransporte=0", "txtIDLineaTransporte", "8420", "txtNombre", "Linea R4 Nueva", "txtRazonSocial", "Linea R4 SA", "txtRFC", "LRC840101AAA")
                 Assert.Equal("Linea R4 Nueva|LRC840101AAA", DB.ObtienePrimerDato("Select Concat(Nombre, '|', RFC) From LineaTransporte Where IDLineaTransporte = 8420"))
-                CambiaYBorra(DB, N, "LineaTransporte", "IDLineaTransporte", "8420", "LineaTransporte_ABC.aspx?IDLineaTransporte=8420", "Linea R4 Nueva",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "LineaTransporte", "IDLineaTransporte", "8420", "LineaTransporte_ABC.aspx?IDLineaTransporte=8420", "Linea R4 Nueva",
                     "Select Nombre From LineaTransporte Where IDLineaTransporte = 8420", "Linea R4 Cambiada", "txtNombre", "Linea R4 Cambiada")
             End Sub)
     End Sub
@@ -262,7 +203,7 @@ Public Class OrigenesDestinosTests
                     " Values (" & (8400 + i) & ", 8400, 1, 8400, 8400, 'Unidad R4 " & i.ToString("00") & "', 'R4-" & i & "', 'NO')", 21),
             Sub(DB)
                 Dim N As Navegador = ListaBuscaOrdenaYPagina("Unidades de transporte", "UnidadTransporte", "Nombre", "Unidad R4", "Nombre", "Unidad R4 ", 20)
-                AltaDesdeLista(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=0", "txtIDUnidadTransporte", "8430", "txtNombre", "Unidad R4 Nueva", "txtIDTipoTransporte", "8400",
+                CatalogosBodegaTests.AltaDesdeLista(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=0", "txtIDUnidadTransporte", "8430", "txtNombre", "Unidad R4 Nueva", "txtIDTipoTransporte", "8400",
                     "txtIDEstadoUnidadTransporte", "1", "txtIDLineaTransporte", "8400", "txtIDClaseUnidadTransporte", "8400", "txtPlacas", "R4-20", "ddlRefrigerador", "SI")
                 Assert.Equal("Unidad R4 Nueva|R4-20|SI", DB.ObtienePrimerDato("Select Concat(Nombre, '|', Placas, '|', Refrigerador) From UnidadTransporte Where IDUnidadTransporte = 8430"))
                 N.Abre("/LORSANIX/Catalogos/UnidadTransporte.aspx")
@@ -270,7 +211,7 @@ Public Class OrigenesDestinosTests
                 CatalogosBodegaTests.SigueLiga(N, "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8430&amp;Detalle=SI")
                 Assert.Contains("Unidad R4 Nueva", N.Html)
                 Assert.DoesNotMatch("<input[^>]*id=""cmdAceptar""", N.Html)
-                CambiaYBorra(DB, N, "UnidadTransporte", "IDUnidadTransporte", "8430", "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8430", "Unidad R4 Nueva",
+                CatalogosBodegaTests.CambiaYBorra(DB, N, "UnidadTransporte", "IDUnidadTransporte", "8430", "UnidadTransporte_ABC.aspx?IDUnidadTransporte=8430", "Unidad R4 Nueva",
                     "Select Concat(Nombre, '|', Placas) From UnidadTransporte Where IDUnidadTransporte = 8430", "Unidad R4 Cambiada|R4-21", "txtNombre", "Unidad R4 Cambiada", "txtPlacas", "R4-21")
             End Sub)
     End Sub
@@ -284,7 +225,7 @@ Public Class OrigenesDestinosTests
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(UsuarioR4)
                 N.Abre("/LORSANIX/Catalogos/Origen_ABC.aspx?IDOrigen=0")
-                LlenaYAcepta(N, New String() {"txtIDOrigen", "R4O01", "txtIDTipoOrigen", "2", "txtIDPrioridad", "2", "txtIDZona", "8400", "txtIDCompania", "1", "txtNombre", "Otro origen R4"})
+                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtIDOrigen", "R4O01", "txtIDTipoOrigen", "2", "txtIDPrioridad", "2", "txtIDZona", "8400", "txtIDCompania", "1", "txtNombre", "Otro origen R4"})
                 Assert.Contains("El registro que intenta agregar ya existe en el sistema", Aviso(N))
                 Assert.Equal("Catalogos/Origen_ABC.aspx?IDOrigen=0", N.Pagina)
                 Assert.Equal("Origen R4 01|1", DB.ObtienePrimerDato("Select Concat(Nombre, '|', IDTipoOrigen) From Origen Where IDOrigen = 'R4O01'"))
@@ -302,7 +243,7 @@ Public Class OrigenesDestinosTests
                 N.Abre("/LORSANIX/Catalogos/LineaTransporte_ABC.aspx?IDLineaTransporte=8499")
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains("Falta información en la entidad LineaTransporte para el IDLineaTransporte 8499", Aviso(N))
-                LlenaYAcepta(N, New String() {"txtNombre", "Linea R4 Fantasma"})
+                CatalogosBodegaTests.LlenaYAcepta(N, New String() {"txtNombre", "Linea R4 Fantasma"})
                 Assert.Equal("", DB.ObtienePrimerDato("Select Nombre From LineaTransporte Where IDLineaTransporte = 8499"))
             End Sub)
     End Sub
