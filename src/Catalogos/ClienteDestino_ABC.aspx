@@ -23,14 +23,14 @@
     País <asp:TextBox id="txtPais" runat="server" />
     Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
     Lada <asp:TextBox id="txtLada" runat="server" />
-    Telefono1 <asp:TextBox id="txtTelefono1" runat="server" />
-    Telefono2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Teléfono 1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Teléfono 2 <asp:TextBox id="txtTelefono2" runat="server" />
     Fax <asp:TextBox id="txtFax" runat="server" />
     Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
     Contacto <asp:TextBox id="txtContacto" runat="server" />
     Observación <asp:TextBox id="txtObservacion" runat="server" />
-    Nota1 <asp:TextBox id="txtNota1" runat="server" />
-    Nota2 <asp:TextBox id="txtNota2" runat="server" />
+    Nota 1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota 2 <asp:TextBox id="txtNota2" runat="server" />
     <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
     <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/ClienteDestino.aspx'" />

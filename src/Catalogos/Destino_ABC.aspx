@@ -20,13 +20,13 @@
     País <asp:TextBox id="txtPais" runat="server" />
     Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
     Lada <asp:TextBox id="txtLada" runat="server" />
-    Telefono1 <asp:TextBox id="txtTelefono1" runat="server" />
-    Telefono2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Teléfono 1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Teléfono 2 <asp:TextBox id="txtTelefono2" runat="server" />
     Fax <asp:TextBox id="txtFax" runat="server" />
     Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
     Observación <asp:TextBox id="txtObservacion" runat="server" />
-    Nota1 <asp:TextBox id="txtNota1" runat="server" />
-    Nota2 <asp:TextBox id="txtNota2" runat="server" />
+    Nota 1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota 2 <asp:TextBox id="txtNota2" runat="server" />
     Usuario <asp:Label id="lblUsuario" runat="server" />
     <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
     <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
@@ -37,7 +37,7 @@
     <input type="button" value="Tipo" id="cmdTipo" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoDestino', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     Contacto <asp:TextBox id="txtContacto" runat="server" />
     Cliente destino ID <asp:TextBox id="txtClienteDestinoID" runat="server" />
-    Cliente destino desc <asp:TextBox id="txtClienteDestinoDesc" runat="server" />
+    Nombre cliente destino <asp:TextBox id="txtClienteDestinoDesc" runat="server" />
     Días caducidad <asp:TextBox id="txtDiasCaducidad" runat="server" />
     Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     Nombre compañía <asp:TextBox id="txtNombreCompania" runat="server" />

@@ -15,8 +15,8 @@
     País <asp:TextBox id="txtPais" runat="server" />
     Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
     Lada <asp:TextBox id="txtLada" runat="server" />
-    Telefono1 <asp:TextBox id="txtTelefono1" runat="server" />
-    Telefono2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Teléfono 1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Teléfono 2 <asp:TextBox id="txtTelefono2" runat="server" />
     Fax <asp:TextBox id="txtFax" runat="server" />
     Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
     Observación <asp:TextBox id="txtObservacion" runat="server" />
@@ -25,8 +25,8 @@
     <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/LineaTransporte.aspx'" />
     Contacto <asp:TextBox id="txtContacto" runat="server" />
-    Nota1 <asp:TextBox id="txtNota1" runat="server" />
-    Nota2 <asp:TextBox id="txtNota2" runat="server" />
+    Nota 1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota 2 <asp:TextBox id="txtNota2" runat="server" />
 </form>
 </body>
 </html>

@@ -6,15 +6,15 @@
     Nombre <asp:TextBox id="txtNombre" runat="server" />
     Nombre tipo <asp:TextBox id="txtNombreTipo" runat="server" />
     Observación <asp:TextBox id="txtObservacion" runat="server" />
-    Nota1 <asp:TextBox id="txtNota1" runat="server" />
-    Nota2 <asp:TextBox id="txtNota2" runat="server" />
+    Nota 1 <asp:TextBox id="txtNota1" runat="server" />
+    Nota 2 <asp:TextBox id="txtNota2" runat="server" />
     Usuario <asp:Label id="lblUsuario" runat="server" />
     <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
     <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/Origen.aspx'" />
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/Origen.aspx'" />
-    Telefono1 <asp:TextBox id="txtTelefono1" runat="server" />
-    Telefono2 <asp:TextBox id="txtTelefono2" runat="server" />
+    Teléfono 1 <asp:TextBox id="txtTelefono1" runat="server" />
+    Teléfono 2 <asp:TextBox id="txtTelefono2" runat="server" />
     Fax <asp:TextBox id="txtFax" runat="server" />
     Correo electrónico <asp:TextBox id="txtCorreoElectronico" runat="server" />
     Código postal <asp:TextBox id="txtCodigoPostal" runat="server" />
