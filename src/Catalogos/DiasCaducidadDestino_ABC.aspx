@@ -12,7 +12,7 @@
     <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/DiasCaducidadDestino.aspx'" />
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/DiasCaducidadDestino.aspx'" />
-    <input type="button" value="Prioridad" id="cmdPrioridad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Prioridad', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Prioridad" id="cmdPrioridad" runat="server" />
     <input type="button" value="Destino" id="cmdDestino" runat="server" />
     <input type="button" value="Tipo salida" id="cmdTipoSalida" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoSalida', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     Días caducidad <asp:TextBox id="txtDiasCaducidad" runat="server" />
