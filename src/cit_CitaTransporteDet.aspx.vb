@@ -40,9 +40,9 @@ Public Class cit_CitaTransporteDet
         txtNombreUnidadTransporte.Text = _CitaTransporte.NombreUnidadTransporte
         txtIDAnden.Text = IIf(_CitaTransporte.IDAnden = 0, Nothing, _CitaTransporte.IDAnden)
         txtNombreAnden.Text = _CitaTransporte.NombreAnden
-        txtIDOrigen.Text = IIf(_CitaTransporte.IDOrigen = 0, Nothing, _CitaTransporte.IDOrigen)
-        txtNombreOrigen.Text = _CitaTransporte.NombreAnden
-        txtIDDestino.Text = IIf(_CitaTransporte.IDDestino = 0, Nothing, _CitaTransporte.IDDestino)
+        txtIDOrigen.Text = _CitaTransporte.IDOrigen
+        txtNombreOrigen.Text = _CitaTransporte.NombreOrigen
+        txtIDDestino.Text = _CitaTransporte.IDDestino
         txtNombreDestino.Text = _CitaTransporte.NombreDestino
         txtIDPeriodoCita.Text = IIf(_CitaTransporte.IDPeriodoCita = 0, Nothing, _CitaTransporte.IDPeriodoCita)
         txtNombrePeriodoCita.Text = _CitaTransporte.NombrePeriodoCita

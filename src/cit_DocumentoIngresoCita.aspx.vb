@@ -205,6 +205,8 @@ Public Class cit_DocumentoIngresoCita
                     Indice += 1
                 Next
             End If
+            ' The appointment page takes its document list back from this variable and saves it with the appointment.
+            Call New VariablesPC_Class().Escribe(lblUsuario.Text, "/LORSANIX/Cita/cit_CitaTransporte_ABC.aspx.Documento", txtListaDocumentos.Text)
         End If
         CitaDoctoIngreso = Nothing
 

@@ -7,9 +7,11 @@ Imports System.IO
 Friend Module DatosPrueba
 
     ' The receipt configuration of warehouse 1 and company 1 for a receipt type: every option off but
-    ' asking the supplier's lot (unless told), approved quality, the given container type, print level and label.
+    ' asking the supplier's lot (unless told), approved quality, the given container type, print level and label
+    ' (another warehouse, or the appointment module on, when told).
     Public Function ConfiguracionIngreso(ByVal IDTipoIngreso As Integer, ByVal IDTipoContenedor As Integer, ByVal IDNivelImpresion As Integer,
-                                         ByVal IDEtiqueta As Integer, Optional ByVal SolicitaLoteProveedor As String = "SI") As String
+                                         ByVal IDEtiqueta As Integer, Optional ByVal SolicitaLoteProveedor As String = "SI",
+                                         Optional ByVal IDBodega As Long = 1, Optional ByVal AplicaModuloCitas As String = "NO") As String
         Return "Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
             "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
             "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
@@ -29,8 +31,8 @@ Friend Module DatosPrueba
             "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
             "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
             "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso)" &
-            " Values (1, 1, " & IDTipoIngreso & ", 'A', " & IDTipoContenedor & ", " & IDNivelImpresion & ", 3, " & IDEtiqueta & ", " &
-            "'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', '" & SolicitaLoteProveedor & "', 'NO', " &
+            " Values (" & IDBodega & ", 1, " & IDTipoIngreso & ", 'A', " & IDTipoContenedor & ", " & IDNivelImpresion & ", 3, " & IDEtiqueta & ", " &
+            "'" & AplicaModuloCitas & "', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', '" & SolicitaLoteProveedor & "', 'NO', " &
             "'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', " &
             "'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'A', 'NO', 0, 'NO', 'NO', 'NO', " &
             "'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 0, " &

@@ -9,7 +9,7 @@
     <asp:ImageButton id="Imagebutton2" runat="server" />
     <asp:ImageButton id="ImgEmbarque" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Cita/cit_CitaTransporte.aspx">Transport appointments</a></li>
+        <li><a href="/LORSANIX/Cita/cit_CitaTransporte.aspx">Citas de transporte</a></li>
         <li><a href="/LORSANIX/Cita/cit_IngresoCita.aspx">Receive by appointment</a></li>
         <li><a href="/LORSANIX/Cita/cit_MonitoreoCita.aspx">Appointment monitor by supplier</a></li>
         <li><a href="/LORSANIX/Recepcion/rec_TipoRecepcion.aspx">Truck reception documents</a></li>

@@ -47,6 +47,8 @@ Public Class Translator
     Private ReadOnly _scopes As New List(Of Dictionary(Of String, String))
     Private ReadOnly _naming As New HashSet(Of QuerySpecification)
     Private _exprN As Integer
+    ' While a HAVING clause is written: the source text of its query's GROUP BY expressions (not plain columns).
+    Private _havingGroups As HashSet(Of String)
     Private _aliasN As Integer
     ' compound-statement state
     Private _cursorDecls As New List(Of String)
@@ -440,7 +442,8 @@ Public Class Translator
                 If v.IsDefaultValues Then
                     sb.Append("VALUES ()")
                 Else
-                    sb.Append("VALUES " & String.Join(", ", v.RowValues.Select(Function(r) "(" & String.Join(", ", r.ColumnValues.Select(Function(c) Rx(c))) & ")")))
+                    Dim cols = If(sp.Columns, New List(Of ColumnReferenceExpression)())
+                    sb.Append("VALUES " & String.Join(", ", v.RowValues.Select(Function(r) "(" & String.Join(", ", r.ColumnValues.Select(Function(c, i) If(i < cols.Count, ValueFor(sp.Target, cols(i), c), Rx(c)))) & ")")))
                 End If
             Case TypeOf sp.InsertSource Is SelectInsertSource
                 sb.Append(Rx(CType(sp.InsertSource, SelectInsertSource).Select))
@@ -448,6 +451,20 @@ Public Class Translator
                 Throw New TranslateException(50000, "INSERT ... EXEC is not supported by the stand-in")
         End Select
         Return sb.ToString()
+    End Function
+
+    ' The value written to a column: a string literal stored in a text column stays as written (a date-like
+    ' text is not turned into a date there), any other value as Rx writes it.
+    Private _updateTarget As TableReference
+
+    Private Function ValueFor(target As TableReference, col As ColumnReferenceExpression, value As ScalarExpression) As String
+        Dim lit = TryCast(value, StringLiteral)
+        If lit Is Nothing OrElse target Is Nothing OrElse col Is Nothing OrElse col.MultiPartIdentifier Is Nothing Then Return Rx(value)
+        Dim n = TryCast(target, NamedTableReference)
+        If n Is Nothing Then Return Rx(value)
+        Dim db = If(n.SchemaObject.DatabaseIdentifier IsNot Nothing AndAlso n.SchemaObject.DatabaseIdentifier.Value <> "", _schema.MapDatabase(n.SchemaObject.DatabaseIdentifier.Value), _db)
+        If _schema.ColumnKind(db, n.SchemaObject.BaseIdentifier.Value, col.MultiPartIdentifier.Identifiers.Last().Value) = "S"c Then Return StrLitRaw(lit.Value)
+        Return Rx(value)
     End Function
 
     ' Name a DML target refers to (the alias or the table as written).
@@ -482,6 +499,7 @@ Public Class Translator
 
     Private Function UpdateStmt(s As UpdateStatement) As String
         Dim sp = s.UpdateSpecification
+        _updateTarget = sp.Target
         If sp.FromClause Is Nothing Then
             PushScope(New TableReference() {sp.Target})
             Dim sets = String.Join(", ", sp.SetClauses.Select(Function(c) SetClause(c, Nothing)))
@@ -516,7 +534,7 @@ Public Class Translator
         Else
             col = Rx(a.Column)
         End If
-        Dim v = Rx(a.NewValue)
+        Dim v = ValueFor(_updateTarget, a.Column, a.NewValue)
         Select Case a.AssignmentKind
             Case AssignmentKind.AddEquals : v = If(KindOf(a.NewValue) = "S"c, "CONCAT(" & col & ", " & v & ")", col & " + (" & v & ")")
             Case AssignmentKind.SubtractEquals : v = col & " - (" & v & ")"
@@ -1097,6 +1115,15 @@ Public Class Translator
     ' Renders any fragment.
     Public Function Rx(f As TSqlFragment) As String
         If f Is Nothing Then Return ""
+        If _havingGroups IsNot Nothing AndAlso _havingGroups.Count > 0 AndAlso TypeOf f Is ScalarExpression AndAlso _havingGroups.Contains(SourceText(f)) Then
+            Dim before = _havingGroups
+            _havingGroups = Nothing
+            Try
+                Return "MIN(" & Rx(f) & ")"
+            Finally
+                _havingGroups = before
+            End Try
+        End If
         Select Case True
             Case TypeOf f Is Identifier : Return Qt(CType(f, Identifier).Value)
             Case TypeOf f Is StringLiteral
@@ -1300,11 +1327,33 @@ Public Class Translator
         If q.FromClause IsNot Nothing Then sb.Append(" " & Rx(q.FromClause))
         If q.WhereClause IsNot Nothing Then sb.Append(" " & Rx(q.WhereClause))
         If q.GroupByClause IsNot Nothing Then sb.Append(" " & Rx(q.GroupByClause))
-        If q.HavingClause IsNot Nothing Then sb.Append(" " & Rx(q.HavingClause))
+        If q.HavingClause IsNot Nothing Then sb.Append(" " & HavingSql(q))
         If q.OrderByClause IsNot Nothing Then sb.Append(" " & Rx(q.OrderByClause))
         If q.TopRowFilter IsNot Nothing Then sb.Append(" LIMIT " & Rx(q.TopRowFilter.Expression))
         PopScope()
         Return sb.ToString()
+    End Function
+
+    ' SQL Server's HAVING may name a GROUP BY expression outside any aggregate; MariaDB's HAVING sees only
+    ' the select list and grouped columns, so such an expression (one value a group) is written MIN(expr).
+    Private Function HavingSql(q As QuerySpecification) As String
+        Dim before = _havingGroups
+        _havingGroups = New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        If q.GroupByClause IsNot Nothing Then
+            For Each g In q.GroupByClause.GroupingSpecifications
+                Dim e = TryCast(g, ExpressionGroupingSpecification)
+                If e IsNot Nothing AndAlso Not TypeOf e.Expression Is ColumnReferenceExpression Then _havingGroups.Add(SourceText(e.Expression))
+            Next
+        End If
+        Try
+            Return Rx(q.HavingClause)
+        Finally
+            _havingGroups = before
+        End Try
+    End Function
+
+    Private Shared Function SourceText(f As TSqlFragment) As String
+        Return Regex.Replace(TokensText(f, f.FirstTokenIndex, f.LastTokenIndex), "\s+", "")
     End Function
 
     Private Function TvfRef(t As SchemaObjectFunctionTableReference) As String
@@ -1354,6 +1403,16 @@ Public Class Translator
 
     Private Function FuncCall(f As FunctionCall) As String
         Dim name = f.FunctionName.Value.ToUpperInvariant()
+        If _havingGroups IsNot Nothing AndAlso {"COUNT", "COUNT_BIG", "SUM", "MIN", "MAX", "AVG"}.Contains(name) Then
+            ' Inside an aggregate of HAVING the row values are meant, not the group's.
+            Dim before = _havingGroups
+            _havingGroups = Nothing
+            Try
+                Return FuncCall(f)
+            Finally
+                _havingGroups = before
+            End Try
+        End If
         Dim a = f.Parameters.Select(Function(p) Rx(p)).ToList()
         Select Case name
             Case "ISNULL" : Return "IFNULL(" & String.Join(", ", a) & ")"

@@ -1,0 +1,202 @@
+Imports System.Data
+Imports System.Text.RegularExpressions
+Imports LORSANIX
+Imports Xunit
+
+' Transport appointments, receiving by appointment and the truck at the gate (jobs CIT and REC), on
+' warehouse 9700 of the tests' own with the appointment module on: a supplier, an inbound document,
+' one appointment period a day of the appointment's weekday taking one appointment at a time.
+Public Class CitasTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S2USR"
+    ' The appointment's day: next week, never today's weekday (the period list hides today's past hours).
+    Private ReadOnly Fecha As Date = Date.Today.AddDays(8)
+
+    Private Const Limpia As String = "Delete From Bodega Where IDBodega = 9700; Delete From BodegaCompania Where IDBodega = 9700;" &
+        " Delete From ConfiguracionBodegaCompania Where IDBodega = 9700;" &
+        " Delete From ConfiguracionCita Where IDBodega = 9700; Delete From SecuenciaCitaTransporte Where IDBodega = 9700;" &
+        " Delete From PeriodoCita Where IDPeriodoCita = 9700; Delete From Origen Where IDOrigen = 'S2ORI';" &
+        " Delete From ConfiguracionIngreso Where IDBodega = 9700; Delete From DocumentoIngreso Where IDBodega = 9700;" &
+        " Delete From CitaDoctoIngreso Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
+        " Delete From TransCitaTransporte Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
+        " Delete From HistTransCitaTransporte Where IDCitaTransporte Like 'S2C%'; Delete From CitaTransporte Where IDBodega = 9700;" &
+        " Delete From FechaNoLaborable Where IDFechaNoLaborable = 9700"
+
+    ' Warehouse 9700 for company 1 as warehouse 1 is but with the appointment module, the test's user in it.
+    Private Sub CreaBodega(ByVal DB As DBNew_Class)
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.CreaUsuario(Usuario)
+        Dim Resultado As String = DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (9700, 'Bodega S2', 'Bodega S2');" &
+            " Insert Into BodegaCompania (IDBodega, IDCompania) Values (9700, 1);" &
+            " Insert Into ConfiguracionBodegaCompania Select 9700, 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, 'SI', AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & Usuario & "', 9700, 1, 'SI');" &
+            " Insert Into ConfiguracionCita (IDBodega, IDCompania, IDTipoRecepcion, IDUnidadTiempo, TiempoTolerancia, TiempoCancelacion, AsignaAnden, AsociaDoctoIngreso, AsociaDoctoSalida, AsociaEmbarque, IngresoIncumplida, ModificaIncumplida, EliminaIncumplida, CitasSimultaneas)" &
+            " Values (9700, 1, 1, 2, 1, 1, 'SI', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 1);" &
+            " Insert Into SecuenciaCitaTransporte (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9700, 1, 1, 0, '2024-01-01', 'S2C', 0);" &
+            " Insert Into PeriodoCita (IDPeriodoCita, Nombre, Dia, Hora) Values (9700, 'Periodo S2', '" & Common_Class.DiaDeSemana(Weekday(Fecha)) & "', '10:00:00');" &
+            " Insert Into Origen (IDOrigen, IDTipoOrigen, IDPrioridad, IDZona, IDCompania, Nombre, RazonSocial, CorreoElectronico) Values ('S2ORI', 1, 1, 1, 1, 'Proveedor S2', 'Proveedor S2 SA', 's2proveedor@localhost');" &
+            " " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 9700, "SI") & ";" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia)" &
+            " Values ('S2DI1', 9700, 1, 1, 1, 2, 'S2ORI', 1, 'Factura S2')")
+        Assert.Matches("^[0-9]+$", Resultado)
+    End Sub
+
+    Private Sub SinError(ByVal N As Navegador)
+        Assert.True(N.ErrorServidor = "", N.Pagina & ": " & N.ErrorServidor)
+    End Sub
+
+    Private Sub Borra(ByVal DB As DBNew_Class)
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.BorraUsuario(Usuario)
+    End Sub
+
+    ' The appointment's page for a new Descarga appointment of warehouse 9700, reached from the list's
+    ' Alta and the reception type chosen (the link takes the warehouse chosen in the page's list).
+    Private Function NuevaCita() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexTransporte", "Citas de transporte")
+        SinError(N)
+        N.Abre(N.Destino("cmdAlta"))
+        SinError(N)
+        Dim Liga As Match = Regex.Match(N.Html, "href=""([^""]*IDTipoRecepcion=1&amp;[^""]*)""")
+        Assert.True(Liga.Success, "Sin liga del tipo de recepción 1")
+        N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value) & "&IDBodega=9700")
+        SinError(N)
+        Return N
+    End Function
+
+    ' From the appointment's page, its period on the appointment's day (cmdAnden, choose the period, Aceptar).
+    Private Sub EligeHorario(ByVal N As Navegador)
+        N.Llena(N.Nombre("txtFechaCita"), Fecha.ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAnden"))
+        SinError(N)
+        Assert.Contains("cit_PeriodoCitaAnden.aspx", N.Pagina)
+        N.LigaDelGrid("Seleccionar", "DGDatos1")
+        Assert.Equal("9700", N.Valor("txtIDPeriodoCita"))
+        N.Clic(N.Nombre("cmdAceptar"))
+        SinError(N)
+        Assert.Contains("cit_CitaTransporte_ABC.aspx", N.Pagina)
+    End Sub
+
+    ' CIT-01: a Descarga appointment for the supplier at 10:00 on its day, from the menu: added (the
+    ' supplier mailed), found in the list, its inbound document associated, changed, seen in its
+    ' detail and deleted (its documents let go, its moves kept in history).
+    <Fact>
+    Public Sub CitaSeAgregaAsociaCambiaYBorra()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = NuevaCita()
+            Assert.Equal("Descarga", N.Valor("txtNombreTipoRecepcion"))
+            EligeHorario(N)
+            N.Llena(N.Nombre("txtIDOrigen"), "S2ORI").Llena(N.Nombre("txtPlacaTractor"), "S2-111").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Dim Cita As DataTable = DB.ObtienConsulta("Select IDCitaTransporte, IDEstadoCita, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, PlacaTractor From CitaTransporte Where IDBodega = 9700").Tables(0)
+            Assert.Equal(1, Cita.Rows.Count)
+            Dim IDCita As String = CStr(Cita.Rows(0)("IDCitaTransporte"))
+            Assert.Contains("Ingreso de cita terminada con exito con clave " & IDCita, N.Html)
+            Assert.Equal("1", CStr(Cita.Rows(0)("IDEstadoCita")))
+            Assert.Equal(Fecha.AddHours(10), CDate(Cita.Rows(0)("FechaHoraInicio")))
+            Assert.Equal(Fecha.AddHours(11), CDate(Cita.Rows(0)("FechaHoraFin")))
+            Assert.Equal("S2-111", CStr(Cita.Rows(0)("PlacaTractor")))
+
+            N.DesdeMenu("men_IndexTransporte", "Citas de transporte")
+            N.Llena(N.Nombre("txtIDBodega"), "9700").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.Contains("Periodo S2", N.Html)
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*cit_CitaTransporte_ABC[^""]*)""").Groups(1).Value))
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            N.Clic(N.Nombre("cmdDoctoEntrada"))
+            SinError(N)
+            Assert.Contains("cit_DocumentoIngresoCita.aspx", N.Pagina)
+            N.Llena(N.Nombre("chkAsocia"), "on").Clic(N.Nombre("cmdAsocia"))
+            SinError(N)
+            Assert.Equal("S2DI1", DB.ObtienePrimerDato("Select IDDocumentoIngreso From CitaDoctoIngreso Where IDCitaTransporte = '" & IDCita & "'"))
+            N.Abre(N.Destino("cmdRegresar"))
+            SinError(N)
+            Assert.Equal("S2DI1", N.Valor("txtDocumento"))
+            N.Llena(N.Nombre("txtPlacaTractor"), "S2-222").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("S2-222", DB.ObtienePrimerDato("Select PlacaTractor From CitaTransporte Where IDCitaTransporte = '" & IDCita & "'"))
+
+            N.Llena(N.Nombre("txtIDBodega"), "9700").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*cit_CitaTransporteDet[^""]*)""").Groups(1).Value))
+            SinError(N)
+            Assert.Equal("S2-222", N.Valor("txtPlacaTractor"))
+            Assert.Equal("S2ORI", N.Valor("txtIDOrigen"))
+            Assert.Equal("Periodo S2", N.Valor("txtNombrePeriodoCita"))
+
+            N.Abre("/LORSANIX/Cita/cit_CitaTransporte_ABC.aspx?IDCitaTransporte=" & IDCita & "&IDBodega=9700&IDCompania=1&IDTipoRecepcion=1")
+            N.Clic(N.Nombre("cmdBorrar"))
+            SinError(N)
+            Assert.Contains("cit_CitaTransporte.aspx", N.Pagina)
+            ' The appointment row stays for the history reports; its documents are let go and its moves go to history.
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CitaDoctoIngreso Where IDCitaTransporte = '" & IDCita & "'"))
+            Assert.NotEqual("0", DB.ObtienePrimerDato("Select Count(*) From HistTransCitaTransporte Where IDCitaTransporte = '" & IDCita & "'"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-01: an appointment is not made on a past day (cmdAnden) nor on a non-working day (Aceptar), and
+    ' a warehouse without the appointment module lists none.
+    <Fact>
+    Public Sub CitaEnFechaPasadaONoLaborableNoSeAgrega()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = NuevaCita()
+            N.Llena(N.Nombre("txtFechaCita"), Date.Today.AddDays(-1).ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAnden"))
+            SinError(N)
+            Assert.Contains("La fecha de la cita no puede ser menor al dia de hoy", N.Html)
+            Assert.Contains("cit_CitaTransporte_ABC.aspx", N.Pagina)
+
+            DB.EjecutaQuery("Insert Into FechaNoLaborable (IDFechaNoLaborable, FechaNoLaborable) Values (9700, '" & Fecha.ToString("yyyy-MM-dd") & "')")
+            EligeHorario(N)
+            N.Llena(N.Nombre("txtIDOrigen"), "S2ORI").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("La fecha no es laborable", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CitaTransporte Where IDBodega = 9700"))
+
+            N.DesdeMenu("men_IndexTransporte", "Citas de transporte")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.Contains("Para esta bodega/compania no aplica modulo de citas", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-01: with the period's one appointment of the day taken (made by Cita_Class with the supplier's
+    ' document), a new appointment is not offered that period, and the document is no longer pending.
+    <Fact>
+    Public Sub HorarioYDocumentoOcupadosNoSeOfrecen()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim Cita As New Cita_Class
+            Cita.IDBodega = 9700 : Cita.IDCompania = 1 : Cita.IDTipoRecepcion = 1 : Cita.IDEstadoCita = 1
+            Cita.IDOrigen = "S2ORI" : Cita.IDPeriodoCita = 9700
+            Cita.FechaHoraInicio = Fecha.AddHours(10) : Cita.FechaHoraFin = Fecha.AddHours(11)
+            Dim IDCita As String = Nothing
+            Cita.AgregaCita(Usuario, 1, "S2DI1", IDCita)
+            Assert.False(Cita.Err, Cita.ErrorStr)
+
+            Dim N As Navegador = NuevaCita()
+            N.Llena(N.Nombre("txtFechaCita"), Fecha.ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAnden"))
+            SinError(N)
+            Assert.Contains("cit_PeriodoCitaAnden.aspx", N.Pagina)
+            Assert.DoesNotContain("Periodo S2", N.Html)
+
+            N.Abre("/LORSANIX/Cita/cit_DocumentoIngresoCita.aspx?IDBodega=9700&IDCitaTransporte=" & IDCita & "&IDOrigen=S2ORI")
+            SinError(N)
+            Assert.DoesNotContain("chkAsocia", N.Html)
+            Assert.Contains("chkDesasocia", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+End Class
