@@ -21,7 +21,8 @@ Public Class CitasTests
         " Delete From CitaDoctoIngreso Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
         " Delete From TransCitaTransporte Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
         " Delete From HistTransCitaTransporte Where IDCitaTransporte Like 'S2C%'; Delete From CitaTransporte Where IDBodega = 9700;" &
-        " Delete From FechaNoLaborable Where IDFechaNoLaborable = 9700"
+        " Delete From FechaNoLaborable Where IDFechaNoLaborable = 9700; Delete From RecepcionTransporte Where IDBodega = 9700;" &
+        " Delete From TransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'"
 
     ' Warehouse 9700 for company 1 as warehouse 1 is but with the appointment module, the test's user in it.
     Private Sub CreaBodega(ByVal DB As DBNew_Class)
@@ -195,6 +196,87 @@ Public Class CitasTests
             SinError(N)
             Assert.DoesNotContain("chkAsocia", N.Html)
             Assert.Contains("chkDesasocia", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' A truck of the tests' own in warehouse 9700's yard (the yard module on), made with
+    ' RecepcionTransporte_Class: a Descarga reception in state Estado and operation state Operacion.
+    Private Sub CreaRecepcion(ByVal ID As String, ByVal Estado As Integer, ByVal Operacion As Integer, ByVal Placa As String)
+        Dim R As New RecepcionTransporte_Class
+        R.IDRecepcionTransporte = ID : R.IDBodega = 9700 : R.IDCompania = 1 : R.IDTipoRecepcion = 1 : R.IDSubTipoRecepcion = -1
+        R.IDEstadoRecepcion = Estado : R.IDEstadoOperacion = Operacion : R.PlacaTractor = Placa
+        R.Agrega()
+        Assert.False(R.Err, R.ErrorStr)
+    End Sub
+
+    ' The truck exit page of the menu for warehouse 9700, all its receptions listed.
+    Private Function SalidaDeBodega(ByVal Opcion As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexTransporte", "Salida de recepción")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "9700").Llena(N.Nombre("ddlOpcion"), Opcion).Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Return N
+    End Function
+
+    ' REC-02: an unloaded truck waiting in the yard is listed ready to leave, its detail opens, and its
+    ' exit is registered: the reception goes, its moves kept in history.
+    <Fact>
+    Public Sub CamionDescargadoRegistraSalida()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set AplicaModuloPatios = 'SI' Where IDBodega = 9700")
+            CreaRecepcion("S2REC1", 6, 2, "S2-333")
+            Dim N As Navegador = SalidaDeBodega("Lista para salir")
+            Assert.Contains("S2-333", N.Html)
+            N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*rec_RecepcionDet[^""]*)""").Groups(1).Value))
+            SinError(N)
+            Assert.Equal("Espera Anden Cajon", N.Valor("txtNombreEstadoRecepcion"))
+            Assert.Equal("S2-333", N.Valor("txtPlacaTractor"))
+            N = SalidaDeBodega("Lista para salir")
+            N.Llena(N.Nombre("chkSalida"), "on").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("Salida de la unidad de transporte terminada con exito", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'S2REC1'"))
+            Assert.NotEqual("0", DB.ObtienePrimerDato("Select Count(*) From HistTransRecepcionTransporte Where IDRecepcionTransporte = 'S2REC1'"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' REC-02: a truck still unloading may not leave; one still loaded leaves only once the user
+    ' confirms; none ticked, nothing done; a warehouse without the yard module lists none.
+    <Fact>
+    Public Sub SalidaSoloEnEsperaYConfirmada()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = SalidaDeBodega("Todas")
+            Assert.Contains("Para esta bodega/compania no aplica modulo de anden/patio", N.Html)
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set AplicaModuloPatios = 'SI' Where IDBodega = 9700")
+            CreaRecepcion("S2REC2", 3, 1, "S2-444")
+            N = SalidaDeBodega("Todas")
+            N.Clic(N.Nombre("cmdAceptar"))
+            Assert.Contains("Seleccionar al menos una unidad de transporte", N.Html)
+            N.Llena(N.Nombre("chkSalida"), "on").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("El estado de la unidad de transporte con placas S2-444 es Comienza Descarga por lo cual no se puede registrar su salida", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'S2REC2'"))
+
+            DB.EjecutaQuery("Update RecepcionTransporte Set IDEstadoRecepcion = 6 Where IDRecepcionTransporte = 'S2REC2'")
+            N = SalidaDeBodega("Todas")
+            N.Llena(N.Nombre("chkSalida"), "on").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'S2REC2'"))
+            N.Llena(N.Nombre("chkSalida"), "on").Llena(N.Nombre("txtConfirma"), "SI").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.Contains("Salida de la unidad de transporte terminada con exito", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'S2REC2'"))
         Finally
             Borra(DB)
         End Try

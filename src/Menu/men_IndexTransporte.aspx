@@ -13,7 +13,7 @@
         <li><a href="/LORSANIX/Cita/cit_IngresoCita.aspx">Receive by appointment</a></li>
         <li><a href="/LORSANIX/Cita/cit_MonitoreoCita.aspx">Appointment monitor by supplier</a></li>
         <li><a href="/LORSANIX/Recepcion/rec_TipoRecepcion.aspx">Truck reception documents</a></li>
-        <li><a href="/LORSANIX/Recepcion/rec_SalidaRecepcion.aspx">Truck exit</a></li>
+        <li><a href="/LORSANIX/Recepcion/rec_SalidaRecepcion.aspx">Salida de recepción</a></li>
     </ul>
 </form>
 </body>
