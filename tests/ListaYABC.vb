@@ -5,11 +5,26 @@ Imports Xunit
 ' from the menu to the list, search, sort and page, Alta, a row's link, Aceptar and Borrar.
 Friend Module ListaYABC
 
-    ' Signed in as Usuario, opens the catalogue menu and follows the line whose text is Texto, as the
-    ' user clicks it, to the list page Lista (Catalogos/Lista.aspx unless Lista names its folder).
-    Public Function DesdeElMenu(ByVal Usuario As String, ByVal Texto As String, ByVal Lista As String) As Navegador
+    ' Runs a test signed in as its own user Usuario on its own rows: Limpia before and after, Alta before.
+    Public Sub ConDatos(ByVal Usuario As String, ByVal Limpia As String, ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.CreaUsuario(Usuario)
+        Try
+            If Alta <> "" Then DB.EjecutaQuery(Alta)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            DatosPrueba.BorraUsuario(Usuario)
+        End Try
+    End Sub
+
+    ' Signed in as Usuario, opens the catalogue menu (or the area menu Menu) and follows the line whose
+    ' text is Texto, as the user clicks it, to the list page Lista (Catalogos/Lista.aspx unless Lista
+    ' names its folder).
+    Public Function DesdeElMenu(ByVal Usuario As String, ByVal Texto As String, ByVal Lista As String, Optional ByVal Menu As String = "men_IndexCatalogo") As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.Abre("/LORSANIX/Menu/men_IndexCatalogo.aspx")
+        N.Abre("/LORSANIX/Menu/" & Menu & ".aspx")
         Dim Liga As Match = Regex.Match(N.Html, "<a href=""([^""]*)"">" & Regex.Escape(Texto) & "</a>")
         Assert.True(Liga.Success, N.Texto)
         N.Abre(Liga.Groups(1).Value)

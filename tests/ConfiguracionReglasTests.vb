@@ -1,0 +1,83 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Trabajos CFG de reglas de operación: rangos de ubicación por origen y por tipo de contenedor,
+' cambios de estado de calidad, motivos de ajuste, etiquetas, tipos de etiqueta maestra, plantillas
+' PDF y transacciones de ingreso y de salida; cada lista desde su línea del menú de sistema, con
+' búsqueda, orden y paginación, y sus altas, cambios y bajas por su página _ABC. Datos propios:
+' claves "R9..." y números 8900-8999; usuario R9USR.
+Public Class ConfiguracionReglasTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioR9 As String = "R9USR"
+    Private Const Menu As String = "men_IndexSistema"
+
+    ' Bodega 8900 con su nave 8900, área 1, sector 1 y pasillo R9P.
+    Private Const BodegaR9 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8900, 'Bodega R9', 'Bodega R9');" &
+        " Insert Into Nave (IDBodega, IDNave, Nombre) Values (8900, 8900, 'Nave R9'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (8900, 8900, 1, 'Area R9');" &
+        " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (8900, 8900, 1, 1, 'Sector R9');" &
+        " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (8900, 8900, 1, 1, 'R9P', 'Pasillo R9');"
+    Private Const LimpiaBodegaR9 As String = "Delete From Bodega Where IDBodega = 8900; Delete From Nave Where IDBodega = 8900; Delete From Area Where IDBodega = 8900;" &
+        " Delete From Sector Where IDBodega = 8900; Delete From Pasillo Where IDBodega = 8900;"
+
+    ' Orígenes R9O01 a R9O11 y R9O20, y un rango de la bodega 8900 (compañía 1) por cada uno de los once primeros.
+    Private Shared Function RangosOrigenR9() As String
+        Dim Alta As String = BodegaR9 & " Insert Into Origen (IDOrigen, Nombre) Values ('R9O20', 'Origen R9 20');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Origen (IDOrigen, Nombre) Values ('R9O" & i.ToString("00") & "', 'Origen R9 " & i.ToString("00") & "');" &
+                " Insert Into RangoOrigen (IDBodega, IDCompania, IDOrigen, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+                " Values (8900, 1, 'R9O" & i.ToString("00") & "', 'A', 8900, 1, 1, 'R9P', 1, 1, 5, 1, 3, " & i & ");"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaRangosOrigenR9 As String = LimpiaBodegaR9 & " Delete From Origen Where IDOrigen Like 'R9O%'; Delete From RangoOrigen Where IDBodega = 8900"
+
+    Private Const AltaRangoOrigen As String = "RangoOrigen_ABC.aspx?IDBodega=0&IDCompania=0&IDOrigen=0&IDEstadoCalidad=0&IDNave=0&IDArea=0&IDSector=0&IDPasillo=0&IDLado=0&PosXi=0&PosXf=0&PosYi=0&PosYf=0"
+
+    ' Los campos de un rango de la bodega 8900 en su página _ABC: llave Prefijo y ubicación, prioridad.
+    Private Shared Function CamposRango(ByVal Llave As String, ByVal Valor As String, ByVal Prioridad As String) As String()
+        Return {"txtIDBodega", "8900", Llave, Valor, "txtIDEstadoCalidad", "a", "txtIDNave", "8900", "txtIDArea", "1", "txtIDSector", "1",
+            "txtIDPasillo", "R9P", "txtIDLado", "1", "txtPosXi", "1", "txtPosXf", "5", "txtPosYi", "1", "txtPosYf", "3", "txtPrioridad", Prioridad}
+    End Function
+
+    ' CFG-30: desde el menú de sistema, la lista de rangos por origen busca la bodega 8900, ordena por
+    ' origen en ambos sentidos y pagina de diez; un rango se agrega por RangoOrigen_ABC (estado de
+    ' calidad en mayúsculas), se consulta por su liga Detalle (sin Aceptar ni Borrar), se cambia su
+    ' prioridad y se borra.
+    <Fact>
+    Public Sub RangosOrigenListaAltaConsultaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaRangosOrigenR9, RangosOrigenR9(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Rangos de ubicación por origen", "RangoOrigen", Menu)
+                BuscaOrdenaYPagina(N, "IDBodega", "8900", "IDOrigen", "R9O")
+
+                AltaDesdeLista(N, AltaRangoOrigen,
+                    CamposRango("txtIDOrigen", "R9O20", "7"))
+                Dim Consulta As String = "Select Concat(IDEstadoCalidad, '|', Prioridad) From RangoOrigen Where IDBodega = 8900 And IDOrigen = 'R9O20'"
+                Assert.Equal("A|7", DB.ObtienePrimerDato(Consulta))
+
+                Dim Liga As String = "RangoOrigen_ABC.aspx?IDBodega=8900&amp;IDCompania=1&amp;IDOrigen=R9O20&amp;IDEstadoCalidad=A&amp;IDNave=8900&amp;IDArea=1&amp;IDSector=1&amp;IDPasillo=R9P&amp;IDLado=1&amp;PosXi=1&amp;PosXf=5&amp;PosYi=1&amp;PosYf=3"
+                N.Abre("/LORSANIX/Catalogos/RangoOrigen.aspx")
+                Busca(N, "IDOrigen", "R9O20")
+                SigueLiga(N, Liga & "&amp;Detalle=SI")
+                Assert.Contains("Origen R9 20", N.Html)
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+                Assert.DoesNotContain("id=""cmdBorrar""", N.Html)
+
+                CambiaYBorra(DB, N, "RangoOrigen", "IDOrigen", "R9O20", Liga, "Pasillo R9", Consulta, "A|9", "txtPrioridad", "9")
+            End Sub)
+    End Sub
+
+    ' CFG-30: un rango con la misma llave que otro lo rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub RangoOrigenRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaRangosOrigenR9, RangosOrigenR9(),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR9, DB, AltaRangoOrigen,
+                    "Select Prioridad From RangoOrigen Where IDBodega = 8900 And IDOrigen = 'R9O03'", "3", CamposRango("txtIDOrigen", "R9O03", "8"))
+            End Sub)
+    End Sub
+
+End Class
