@@ -32,9 +32,23 @@ Public Class ConfiguracionReglasTests
     End Function
     Private Const LimpiaRangosOrigenR9 As String = LimpiaBodegaR9 & " Delete From Origen Where IDOrigen Like 'R9O%'; Delete From RangoOrigen Where IDBodega = 8900"
 
+    ' Tipos de contenedor 8901 a 8911 ("R9 TC 01" a "11") y 8920, y un rango de la bodega 8900 por cada uno de los once primeros.
+    Private Shared Function RangosTipoContenedorR9() As String
+        Dim Alta As String = BodegaR9 & " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (8920, 'R9 TC 20');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (" & (8900 + i) & ", 'R9 TC " & i.ToString("00") & "');" &
+                " Insert Into RangoTipoContenedor (IDBodega, IDCompania, IDTipoContenedor, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+                " Values (8900, 1, " & (8900 + i) & ", 8900, 1, 1, 'R9P', 1, 1, 5, 1, 3, " & i & ");"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaRangosTipoContenedorR9 As String = LimpiaBodegaR9 & " Delete From TipoContenedor Where IDTipoContenedor Between 8900 And 8999; Delete From RangoTipoContenedor Where IDBodega = 8900"
+    Private Const AltaRangoTipoContenedor As String = "RangoTipoContenedor_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0&IDNave=0&IDArea=0&IDSector=0&IDPasillo=0&IDLado=0&PosXi=0&PosXf=0&PosYi=0&PosYf=0"
+
     Private Const AltaRangoOrigen As String = "RangoOrigen_ABC.aspx?IDBodega=0&IDCompania=0&IDOrigen=0&IDEstadoCalidad=0&IDNave=0&IDArea=0&IDSector=0&IDPasillo=0&IDLado=0&PosXi=0&PosXf=0&PosYi=0&PosYf=0"
 
-    ' Los campos de un rango de la bodega 8900 en su página _ABC: llave Prefijo y ubicación, prioridad.
+    ' Los campos de un rango de la bodega 8900 en su página _ABC: el campo Llave con Valor, estado de
+    ' calidad "a" (donde la página lo pide) y la ubicación, y la prioridad.
     Private Shared Function CamposRango(ByVal Llave As String, ByVal Valor As String, ByVal Prioridad As String) As String()
         Return {"txtIDBodega", "8900", Llave, Valor, "txtIDEstadoCalidad", "a", "txtIDNave", "8900", "txtIDArea", "1", "txtIDSector", "1",
             "txtIDPasillo", "R9P", "txtIDLado", "1", "txtPosXi", "1", "txtPosXf", "5", "txtPosYi", "1", "txtPosYf", "3", "txtPrioridad", Prioridad}
@@ -47,25 +61,45 @@ Public Class ConfiguracionReglasTests
     <Fact>
     Public Sub RangosOrigenListaAltaConsultaCambioYBaja()
         If EnOtroDominio() Then Return
-        ConDatos(UsuarioR9, LimpiaRangosOrigenR9, RangosOrigenR9(),
+        RangosListaAltaConsultaCambioYBaja(LimpiaRangosOrigenR9, RangosOrigenR9(), "Rangos de ubicación por origen", "RangoOrigen", "IDOrigen", "R9O",
+            AltaRangoOrigen, CamposRango("txtIDOrigen", "R9O20", "7"), "Select Concat(IDEstadoCalidad, '|', Prioridad) From RangoOrigen Where IDBodega = 8900 And IDOrigen = 'R9O20'", "A|",
+            "IDOrigen=R9O20&amp;IDEstadoCalidad=A", "R9O20", "Origen R9 20")
+    End Sub
+
+    ' CFG-31: la lista de rangos por tipo de contenedor, de la misma forma, por el tipo de contenedor.
+    <Fact>
+    Public Sub RangosTipoContenedorListaAltaConsultaCambioYBaja()
+        If EnOtroDominio() Then Return
+        RangosListaAltaConsultaCambioYBaja(LimpiaRangosTipoContenedorR9, RangosTipoContenedorR9(), "Rangos de ubicación por tipo de contenedor", "RangoTipoContenedor",
+            "IDTipoContenedor", "R9 TC ", AltaRangoTipoContenedor, CamposRango("txtIDTipoContenedor", "8920", "7"),
+            "Select Prioridad From RangoTipoContenedor Where IDBodega = 8900 And IDTipoContenedor = 8920", "", "IDTipoContenedor=8920", "8920", "R9 TC 20")
+    End Sub
+
+    ' Desde el menú de sistema, la lista Lista de rangos de la bodega 8900 (Alta sus once rangos)
+    ' busca la bodega, ordena por Columna (nombres Prefijo 01 a 11) en ambos sentidos y pagina de
+    ' diez; se agrega por su _ABC (AltaUrl) el rango de Campos con prioridad 7, que Consulta lee como
+    ' Guardado & "7"; se abre por su liga Detalle (Llave, buscada por Columna = Valor), que muestra
+    ' Muestra sin Aceptar ni Borrar, se cambia su prioridad a 9 y se borra.
+    Private Shared Sub RangosListaAltaConsultaCambioYBaja(ByVal Limpia As String, ByVal Alta As String, ByVal Texto As String, ByVal Lista As String,
+                                                          ByVal Columna As String, ByVal Prefijo As String, ByVal AltaUrl As String, ByVal Campos As String(),
+                                                          ByVal Consulta As String, ByVal Guardado As String, ByVal Llave As String, ByVal Valor As String, ByVal Muestra As String)
+        ConDatos(UsuarioR9, Limpia, Alta,
             Sub(DB)
-                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Rangos de ubicación por origen", "RangoOrigen", Menu)
-                BuscaOrdenaYPagina(N, "IDBodega", "8900", "IDOrigen", "R9O")
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, Texto, Lista, Menu)
+                BuscaOrdenaYPagina(N, "IDBodega", "8900", Columna, Prefijo)
 
-                AltaDesdeLista(N, AltaRangoOrigen,
-                    CamposRango("txtIDOrigen", "R9O20", "7"))
-                Dim Consulta As String = "Select Concat(IDEstadoCalidad, '|', Prioridad) From RangoOrigen Where IDBodega = 8900 And IDOrigen = 'R9O20'"
-                Assert.Equal("A|7", DB.ObtienePrimerDato(Consulta))
+                AltaDesdeLista(N, AltaUrl, Campos)
+                Assert.Equal(Guardado & "7", DB.ObtienePrimerDato(Consulta))
 
-                Dim Liga As String = "RangoOrigen_ABC.aspx?IDBodega=8900&amp;IDCompania=1&amp;IDOrigen=R9O20&amp;IDEstadoCalidad=A&amp;IDNave=8900&amp;IDArea=1&amp;IDSector=1&amp;IDPasillo=R9P&amp;IDLado=1&amp;PosXi=1&amp;PosXf=5&amp;PosYi=1&amp;PosYf=3"
-                N.Abre("/LORSANIX/Catalogos/RangoOrigen.aspx")
-                Busca(N, "IDOrigen", "R9O20")
+                Dim Liga As String = Lista & "_ABC.aspx?IDBodega=8900&amp;IDCompania=1&amp;" & Llave & "&amp;IDNave=8900&amp;IDArea=1&amp;IDSector=1&amp;IDPasillo=R9P&amp;IDLado=1&amp;PosXi=1&amp;PosXf=5&amp;PosYi=1&amp;PosYf=3"
+                N.Abre("/LORSANIX/Catalogos/" & Lista & ".aspx")
+                Busca(N, Columna, Valor)
                 SigueLiga(N, Liga & "&amp;Detalle=SI")
-                Assert.Contains("Origen R9 20", N.Html)
+                Assert.Contains(Muestra, N.Html)
                 Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
                 Assert.DoesNotContain("id=""cmdBorrar""", N.Html)
 
-                CambiaYBorra(DB, N, "RangoOrigen", "IDOrigen", "R9O20", Liga, "Pasillo R9", Consulta, "A|9", "txtPrioridad", "9")
+                CambiaYBorra(DB, N, Lista, Columna, Valor, Liga, "Pasillo R9", Consulta, Guardado & "9", "txtPrioridad", "9")
             End Sub)
     End Sub
 
