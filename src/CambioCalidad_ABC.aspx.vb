@@ -143,7 +143,7 @@ Public Class CambioCalidad_ABC
 
         If danCambioCalidad.Err Then
             Common_Class.DisplayError(Me, danCambioCalidad.ErrorStr)
-        Else
+        ElseIf _Err = 0 Then
             If Me.Page.Request.QueryString.Get("IDBodega") = "0" And Me.Page.Request.QueryString.Get("IDEstadoCalidadOrigen") = "0" And Me.Page.Request.QueryString.Get("IDEstadoCalidadDestino") = "0" Then
                 Common_Class.DisplayMsg(Me, "Agrega", "Información agregada")
                 Response.Redirect("/LORSANIX/Catalogos/CambioCalidad.aspx")

@@ -114,4 +114,67 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' Cambios de calidad de la bodega 8900 (compañía 1): de A a Q y de A a S.
+    Private Const CambiosCalidadR9 As String = BodegaR9 & " Insert Into CambiosCalidad (IDEstadoCalidadOrigen, IDEstadoCalidadDestino, IDBodega, IDCompania, TipoMovimiento)" &
+        " Values ('A', 'Q', 8900, 1, 'R9 TM 1'), ('A', 'S', 8900, 1, 'R9 TM 2')"
+    Private Const LimpiaCambiosCalidadR9 As String = LimpiaBodegaR9 & " Delete From CambiosCalidad Where IDBodega = 8900"
+    Private Const LigaCambioCalidad As String = "CambioCalidad_ABC.aspx?IDBodega=8900&amp;IDEstadoCalidadOrigen="
+    Private Const AltaCambioCalidad As String = "/LORSANIX/Catalogos/CambioCalidad_ABC.aspx?IDBodega=0&IDEstadoCalidadOrigen=0&IDEstadoCalidadDestino=0"
+
+    ' CFG-32: desde el menú de sistema, la lista de cambios de calidad muestra los de la bodega 8900 y
+    ' ordena por tipo de movimiento en ambos sentidos; un cambio de Q a A se agrega por
+    ' CambioCalidad_ABC, se cambia a destino S y se borra, volviendo cada vez a la lista.
+    <Fact>
+    Public Sub CambiosCalidadListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaCambiosCalidadR9, CambiosCalidadR9,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Cambios de estado de calidad", "CambioCalidad", Menu)
+                Assert.Contains("Bodega R9", N.Texto)
+                ClicEnGrid(N, "TipoMovimiento")
+                Assert.True(N.Texto.IndexOf("R9 TM 2") < N.Texto.IndexOf("R9 TM 1"), N.Texto)
+                ClicEnGrid(N, "TipoMovimiento")
+                Assert.True(N.Texto.IndexOf("R9 TM 1") < N.Texto.IndexOf("R9 TM 2"), N.Texto)
+
+                SigueBoton(N, "cmdControlCalidad")
+                LlenaYAcepta(N, {"txtIDBodega", "8900", "txtIDEstadoCalidadOrigen", "Q", "txtIDEstadoCalidadDestino", "A", "txtTipoMovimiento", "R9 TM 3"})
+                Assert.Equal("Catalogos/CambioCalidad.aspx", N.Pagina)
+                Dim Consulta As String = "Select Concat(IDEstadoCalidadDestino, '|', TipoMovimiento) From CambiosCalidad Where IDBodega = 8900 And IDEstadoCalidadOrigen = 'Q'"
+                Assert.Equal("A|R9 TM 3", DB.ObtienePrimerDato(Consulta))
+
+                SigueLiga(N, LigaCambioCalidad & "Q&amp;IDEstadoCalidadDestino=A")
+                Assert.Equal("R9 TM 3", N.Valor("txtTipoMovimiento"))
+                LlenaYAcepta(N, {"txtIDEstadoCalidadDestino", "S", "txtTipoMovimiento", "R9 TM 4"})
+                Assert.Equal("Catalogos/CambioCalidad.aspx", N.Pagina)
+                Assert.Equal("S|R9 TM 4", DB.ObtienePrimerDato(Consulta))
+
+                SigueLiga(N, LigaCambioCalidad & "Q&amp;IDEstadoCalidadDestino=S")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Catalogos/CambioCalidad.aspx", N.Pagina)
+                Assert.Equal("", DB.ObtienePrimerDato(Consulta))
+            End Sub)
+    End Sub
+
+    ' CFG-32: un cambio que la bodega ya tiene no se agrega, ni otro se cambia a él: la página dice
+    ' "El registro ya existe" y no vuelve a la lista.
+    <Fact>
+    Public Sub CambioCalidadRepetidoNoSeAgregaNiSeCambia()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaCambiosCalidadR9, CambiosCalidadR9,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR9)
+                N.Abre(AltaCambioCalidad)
+                LlenaYAcepta(N, {"txtIDBodega", "8900", "txtIDEstadoCalidadOrigen", "A", "txtIDEstadoCalidadDestino", "Q", "txtTipoMovimiento", "R9 TM 9"})
+                Assert.Contains("El registro ya existe", N.Html)
+                Assert.StartsWith("Catalogos/CambioCalidad_ABC.aspx", N.Pagina)
+
+                N.Abre("/LORSANIX/Catalogos/" & Web.HttpUtility.HtmlDecode(LigaCambioCalidad) & "A&IDEstadoCalidadDestino=Q")
+                LlenaYAcepta(N, {"txtIDEstadoCalidadDestino", "S", "txtTipoMovimiento", "R9 TM 9"})
+                Assert.Contains("El registro ya existe", N.Html)
+                Assert.StartsWith("Catalogos/CambioCalidad_ABC.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CambiosCalidad Where IDBodega = 8900 And TipoMovimiento = 'R9 TM 9'"))
+                Assert.Equal("R9 TM 1", DB.ObtienePrimerDato("Select TipoMovimiento From CambiosCalidad Where IDBodega = 8900 And IDEstadoCalidadDestino = 'Q'"))
+            End Sub)
+    End Sub
+
 End Class

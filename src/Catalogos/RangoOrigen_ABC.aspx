@@ -13,7 +13,7 @@
     <input type="button" value="Origen" id="cmdOrigen" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Origen', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombreOrigen" runat="server" ReadOnly="True" />
     Estado de calidad <asp:TextBox id="txtIDEstadoCalidad" runat="server" />
-    <input type="button" value="Estado de calidad" id="cmdEstadoCalidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=EstadoCalidad', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Estado de calidad" id="cmdEstadoCalidad" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EstadoCalidad.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
     <asp:TextBox id="txtNombreEstadoCalidad" runat="server" ReadOnly="True" />
     Nave <asp:TextBox id="txtIDNave" runat="server" />
     <input type="button" value="Nave" id="cmdNave" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Nave' + '&IDBodega=' + document.Form1.txtIDBodega.value, 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
