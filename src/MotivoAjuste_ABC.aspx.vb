@@ -29,6 +29,7 @@ Public Class MotivoAjuste_ABC
         Dim _MotivoAjuste As New MotivoAjuste_Class
 
         _MotivoAjuste.IDMotivoAjuste = Request.QueryString.Get("IDMotivoAjuste")
+        _MotivoAjuste.IDClaseMotivoAjuste = Request.QueryString.Get("IDClaseMotivoAjuste")
         _MotivoAjuste.Elimina()
 
         If _MotivoAjuste.Err Then
@@ -99,6 +100,7 @@ Public Class MotivoAjuste_ABC
         Dim _MotivoAjuste As New MotivoAjuste_Class
 
         _MotivoAjuste.IDMotivoAjuste = Request.QueryString.Get("IDMotivoAjuste")
+        _MotivoAjuste.IDClaseMotivoAjuste = Request.QueryString.Get("IDClaseMotivoAjuste")
         _MotivoAjuste.SeleccionaProceso()
 
         If _MotivoAjuste.Err Then

@@ -177,4 +177,46 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' Motivos de ajuste 8901 a 8911 ("R9 MA 01" a "11") de la clase 1.
+    Private Shared Function MotivosAjusteR9() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (" & (8900 + i) & ", 1, 'R9 MA " & i.ToString("00") & "');"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaMotivosAjusteR9 As String = "Delete From MotivoAjuste Where IDMotivoAjuste Between 8900 And 8999"
+
+    ' CFG-33: desde el menú de sistema, la lista de motivos de ajuste busca por nombre, ordena por
+    ' nombre en ambos sentidos y pagina de diez; un motivo se agrega por MotivoAjuste_ABC (que luego
+    ' propone el número siguiente), se cambia de nombre y se borra.
+    <Fact>
+    Public Sub MotivosAjusteListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaMotivosAjusteR9, MotivosAjusteR9(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Motivos de ajuste", "MotivoAjuste", Menu)
+                BuscaOrdenaYPagina(N, "Nombre", "R9 MA", "Nombre", "R9 MA ")
+
+                AltaDesdeLista(N, "MotivoAjuste_ABC.aspx?IDMotivoAjuste=0", "txtID", "8920", "ddlClase", "2", "txtNombre", "R9 MA Nuevo")
+                Assert.Equal((CLng(DB.ObtienePrimerDato("Select Max(IDMotivoAjuste) From MotivoAjuste")) + 1).ToString(), N.Valor("txtID"))
+                Dim Consulta As String = "Select Concat(IDClaseMotivoAjuste, '|', Nombre) From MotivoAjuste Where IDMotivoAjuste = 8920"
+                Assert.Equal("2|R9 MA Nuevo", DB.ObtienePrimerDato(Consulta))
+
+                CambiaYBorra(DB, N, "MotivoAjuste", "IDMotivoAjuste", "8920", "MotivoAjuste_ABC.aspx?IDMotivoAjuste=8920&amp;IDClaseMotivoAjuste=2", "R9 MA Nuevo", Consulta, "2|R9 MA Cambiado",
+                    "txtNombre", "R9 MA Cambiado")
+            End Sub)
+    End Sub
+
+    ' CFG-33: un motivo con el número y la clase de otro lo rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub MotivoAjusteRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaMotivosAjusteR9, MotivosAjusteR9(),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR9, DB, "MotivoAjuste_ABC.aspx?IDMotivoAjuste=0", "Select Nombre From MotivoAjuste Where IDMotivoAjuste = 8903", "R9 MA 03",
+                    "txtID", "8903", "ddlClase", "1", "txtNombre", "R9 MA Otro")
+            End Sub)
+    End Sub
+
 End Class

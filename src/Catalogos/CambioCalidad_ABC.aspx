@@ -19,7 +19,7 @@
     <asp:Label id="Origen" runat="server" style="display:none" />
     <asp:Label id="Destino" runat="server" style="display:none" />
     <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" disabled="disabled" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/CambioCalidad.aspx'" />
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/CambioCalidad.aspx'" />
 </form>

@@ -35,7 +35,7 @@
     PosY final <asp:TextBox id="txtPosYf" runat="server" />
     Prioridad <asp:TextBox id="txtPrioridad" runat="server" />
     <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" disabled="disabled" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/RangoOrigen.aspx'" />
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/RangoOrigen.aspx'" />
 </form>

@@ -32,7 +32,7 @@
     PosY final <asp:TextBox id="txtPosYf" runat="server" />
     Prioridad <asp:TextBox id="txtPrioridad" runat="server" />
     <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" />
+    <input type="submit" value="Borrar" id="cmdBorrar" runat="server" disabled="disabled" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Catalogos/RangoTipoContenedor.aspx'" />
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Catalogos/RangoTipoContenedor.aspx'" />
 </form>
