@@ -349,6 +349,7 @@ Public Class Etiqueta_Class
             Case TipoBusqueda.DirectorioArchivo
                 Return "DirectorioArchivo"
             Case TipoBusqueda.Extension
+                Return "Extension"
         End Select
     End Function
 

@@ -219,4 +219,51 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' Etiquetas 8901 a 8911 ("R9 ET 01" a "11") de tipo 1 y extensión R9X.
+    Private Shared Function EtiquetasR9() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (" & (8900 + i) & ", 'R9 ET " & i.ToString("00") & "', 1, 'R9X', 2);"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaEtiquetasR9 As String = "Delete From Etiqueta Where IDEtiqueta Between 8900 And 8999"
+
+    ' CFG-34: desde el menú de sistema, la lista de etiquetas (Etiqueta.aspx) ordena todas por nombre,
+    ' busca por extensión y por nombre, ordena por nombre en ambos sentidos y pagina de diez; una
+    ' etiqueta se agrega por Etiqueta_ABC (que luego propone el número siguiente), se cambia y se borra.
+    <Fact>
+    Public Sub EtiquetasListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaEtiquetasR9, EtiquetasR9(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Etiquetas", "Etiqueta", Menu)
+                ClicEnGrid(N, "Nombre")
+                Assert.DoesNotContain("showErrorScript", N.Html)
+                Assert.Contains("R9 ET 01", N.Texto)
+                Busca(N, "Extension", "R9X")
+                Assert.Contains("Registros: 11", N.Texto)
+                BuscaOrdenaYPagina(N, "Nombre", "R9 ET", "Nombre", "R9 ET ")
+
+                AltaDesdeLista(N, "Etiqueta_ABC.aspx?IDEtiqueta=0", "txtID", "8920", "txtNombre", "R9 ET Nuevo", "txtIDTipoEtiqueta", "2", "txtExtension", "zpl", "txtLineasDetalle", "3")
+                Assert.Equal((CLng(DB.ObtienePrimerDato("Select Max(IDEtiqueta) From Etiqueta")) + 1).ToString(), N.Valor("txtID"))
+                Dim Consulta As String = "Select Concat(Nombre, '|', IDTipoEtiqueta, '|', Extension, '|', LineasDetalle) From Etiqueta Where IDEtiqueta = 8920"
+                Assert.Equal("R9 ET Nuevo|2|zpl|3", DB.ObtienePrimerDato(Consulta))
+
+                CambiaYBorra(DB, N, "Etiqueta", "IDEtiqueta", "8920", "Etiqueta_ABC.aspx?IDEtiqueta=8920", "R9 ET Nuevo", Consulta, "R9 ET Cambiada|2|zpl|5",
+                    "txtNombre", "R9 ET Cambiada", "txtLineasDetalle", "5")
+            End Sub)
+    End Sub
+
+    ' CFG-34: una etiqueta con el número de otra la rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub EtiquetaRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaEtiquetasR9, EtiquetasR9(),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR9, DB, "Etiqueta_ABC.aspx?IDEtiqueta=0", "Select Nombre From Etiqueta Where IDEtiqueta = 8903", "R9 ET 03",
+                    "txtID", "8903", "txtNombre", "R9 ET Otra", "txtIDTipoEtiqueta", "1", "txtExtension", "zpl", "txtLineasDetalle", "1")
+            End Sub)
+    End Sub
+
 End Class

@@ -41,7 +41,7 @@
         <li><a href="/LORSANIX/Catalogos/RangoTipoContenedor.aspx">Rangos de ubicación por tipo de contenedor</a></li>
         <li><a href="/LORSANIX/Catalogos/CambioCalidad.aspx">Cambios de estado de calidad</a></li>
         <li><a href="/LORSANIX/Catalogos/MotivoAjuste.aspx">Motivos de ajuste</a></li>
-        <li><a href="/LORSANIX/Catalogos/Etiqueta_ABC.aspx">Label layouts</a></li>
+        <li><a href="/LORSANIX/Catalogos/Etiqueta.aspx">Etiquetas</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoEtiquetaMaestra.aspx">Master-label types</a></li>
         <li><a href="/LORSANIX/Catalogos/PDFCab.aspx">PDF document templates</a></li>
         <li><a href="/LORSANIX/Catalogos/IngresoTransaccion.aspx">Inbound transaction types</a></li>
