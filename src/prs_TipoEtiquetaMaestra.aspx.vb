@@ -72,12 +72,12 @@ Public Class TipoEtiquetaMaestra
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
         Dim _TipoEtiquetaMaestra As New TipoEtiquetaMaestra_Class
 
-        ' Grid sort expressions are mapped to alias-qualified columns. Any other expression is
+        ' Grid sort expressions are mapped to the columns they sort by. Any other expression is
         ' passed through unchanged.
         Select Case _CampoOrdena
 
             Case "Nombre"
-                _TipoEtiquetaMaestra.CampoOrdena = "T.Nombre"
+                _TipoEtiquetaMaestra.CampoOrdena = "Nombre"
 
             Case "IDClaseTipoEtiquetaMaestra"
                 _TipoEtiquetaMaestra.CampoOrdena = "T.IDClaseTipoEtiquetaMaestra"

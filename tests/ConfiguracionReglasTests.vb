@@ -266,4 +266,54 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' Tipos de etiqueta maestra 8901 a 8921 ("R9 TEM 01" a "21"), con peso 10 (la lista pagina de veinte).
+    Private Shared Function TiposEtiquetaMaestraR9() As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To 21
+            Alta &= " Insert Into TipoEtiquetaMaestra (IDTipoEtiquetaMaestra, Nombre, Peso) Values (" & (8900 + i) & ", 'R9 TEM " & i.ToString("00") & "', 10);"
+        Next
+        Return Alta
+    End Function
+    Private Const LimpiaTiposEtiquetaMaestraR9 As String = "Delete From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra Between 8900 And 8999"
+
+    ' CFG-35: desde el menú de sistema, la lista de tipos de etiqueta maestra busca por nombre, ordena
+    ' por nombre (no por número) en ambos sentidos y pagina de veinte; un tipo se agrega por
+    ' TipoEtiquetaMaestra_ABC, se cambia y se borra.
+    <Fact>
+    Public Sub TiposEtiquetaMaestraListaAltaCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaTiposEtiquetaMaestraR9, TiposEtiquetaMaestraR9(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Tipos de etiqueta maestra", "TipoEtiquetaMaestra", Menu)
+                BuscaOrdenaYPagina(N, "Nombre", "R9 TEM", "Nombre", "R9 TEM ", 21)
+                ' El tipo 8950, "R9 TEM 00", va primero por nombre y último por número: en la
+                ' página 2 por nombre quedan los tipos 20 y 21.
+                DB.EjecutaQuery("Insert Into TipoEtiquetaMaestra (IDTipoEtiquetaMaestra, Nombre) Values (8950, 'R9 TEM 00')")
+                ClicEnGrid(N, "Nombre")
+                Assert.Contains("R9 TEM 20", N.Texto)
+                Assert.DoesNotContain("R9 TEM 00", N.Texto)
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/TipoEtiquetaMaestra_ABC.aspx?IDTipoEtiquetaMaestra=0", N.Pagina)
+                LlenaYAcepta(N, {"txtID", "8930", "txtNombre", "R9 TEM Nuevo", "txtPeso", "12", "txtLargo", "3"})
+                Assert.Contains("Informacion agregada", N.Html)
+                Dim Consulta As String = "Select Concat(Nombre, '|', Peso, '|', Largo, '|', Coalesce(Alto, 0)) From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra = 8930"
+                Assert.Equal("R9 TEM Nuevo|12|3|0", DB.ObtienePrimerDato(Consulta))
+
+                CambiaYBorra(DB, N, "TipoEtiquetaMaestra", "IDTipoEtiquetaMaestra", "8930", "TipoEtiquetaMaestra_ABC.aspx?IDTipoEtiquetaMaestra=8930", "R9 TEM Nuevo", Consulta,
+                    "R9 TEM Cambiado|12|3|4", "txtNombre", "R9 TEM Cambiado", "txtAlto", "4")
+            End Sub)
+    End Sub
+
+    ' CFG-35: un tipo con el número de otro lo rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub TipoEtiquetaMaestraRepetidoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaTiposEtiquetaMaestraR9, TiposEtiquetaMaestraR9(),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR9, DB, "TipoEtiquetaMaestra_ABC.aspx?IDTipoEtiquetaMaestra=0", "Select Nombre From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra = 8903", "R9 TEM 03",
+                    "txtID", "8903", "txtNombre", "R9 TEM Otro")
+            End Sub)
+    End Sub
+
 End Class

@@ -64,20 +64,22 @@ Friend Module ListaYABC
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
     End Sub
 
-    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11", sorts them by
-    ' Columna twice (descending), then turns on "Paginación" (ten a page) and goes to page 2.
-    Public Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String)
+    ' Searches the list so that it shows the eleven rows named Prefijo & "01" to "11" (or the Filas
+    ' rows of a list that pages by Filas - 1), sorts them by Columna twice (descending), then turns on
+    ' "Paginación" (ten a page, or Filas - 1) and goes to page 2.
+    Public Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String, Optional ByVal Filas As Integer = 11)
+        Dim Ultima As String = Prefijo & Filas.ToString("00"), Penultima As String = Prefijo & (Filas - 1).ToString("00")
         Busca(N, Campo, Valor)
-        Assert.True(N.Texto.Contains("Registros: 11"), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
+        Assert.True(N.Texto.Contains("Registros: " & Filas), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
         ClicEnGrid(N, Columna)
         ClicEnGrid(N, Columna)
-        Assert.True(N.Texto.IndexOf(Prefijo & "11") < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
+        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
         N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Prefijo & "10", N.Texto)
-        Assert.DoesNotContain(Prefijo & "11", N.Texto)
+        Assert.Contains(Penultima, N.Texto)
+        Assert.DoesNotContain(Ultima, N.Texto)
         ClicEnGrid(N, "2")
-        Assert.Contains(Prefijo & "11", N.Texto)
-        Assert.DoesNotContain(Prefijo & "10", N.Texto)
+        Assert.Contains(Ultima, N.Texto)
+        Assert.DoesNotContain(Penultima, N.Texto)
     End Sub
 
     ' Fills the fields Campos (id, value, ...) and clicks Aceptar.

@@ -42,7 +42,7 @@
         <li><a href="/LORSANIX/Catalogos/CambioCalidad.aspx">Cambios de estado de calidad</a></li>
         <li><a href="/LORSANIX/Catalogos/MotivoAjuste.aspx">Motivos de ajuste</a></li>
         <li><a href="/LORSANIX/Catalogos/Etiqueta.aspx">Etiquetas</a></li>
-        <li><a href="/LORSANIX/Catalogos/TipoEtiquetaMaestra.aspx">Master-label types</a></li>
+        <li><a href="/LORSANIX/Catalogos/TipoEtiquetaMaestra.aspx">Tipos de etiqueta maestra</a></li>
         <li><a href="/LORSANIX/Catalogos/PDFCab.aspx">PDF document templates</a></li>
         <li><a href="/LORSANIX/Catalogos/IngresoTransaccion.aspx">Inbound transaction types</a></li>
         <li><a href="/LORSANIX/Catalogos/SalidaTransaccion.aspx">Outbound transaction types</a></li>
