@@ -139,9 +139,11 @@ Public Class SalidaTransaccion_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             Return Defecto
         End If
-        Dim Campos() As String = {"IDTipoSalida", "NombreTipoSalida", "IDTipoTransaccion", "NombreTipoTransaccion"}
+        Dim Campos() As String = {"IDTipoSalida", "NombreTipoSalida", "IDTipoTransaccion", "NombreTipoTransaccion", _
+                                  "ST.IDTipoSalida", "TS.Nombre", "ST.IDTipoTransaccion", "TT.Nombre"}
         Dim Solicitado As String = CStr(CampoOrdena).Trim()
-        ' Only the four listed columns can be sorted on. The match ignores case and returns the
+        ' Only the four listed columns (by output name or qualified column, as the list page
+        ' sends them) can be sorted on. The match ignores case and returns the
         ' listed spelling, so " nombretiposalida" with "desc" yields " ORDER BY NombreTipoSalida
         ' DESC".
         Dim Campo As String = Array.Find(Campos, Function(c As String) String.Equals(c, Solicitado, StringComparison.OrdinalIgnoreCase))

@@ -316,4 +316,75 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' El tipo de ingreso o de salida (Tipo: "Ingreso" o "Salida") 8900 con los tipos de transacción
+    ' 8901 a 8911 ("R9 TT 01" a "11") ligados, y el tipo de transacción 8920 ("R9 TT 20") libre.
+    Private Shared Function TransaccionesR9(ByVal Tipo As String) As String
+        Dim Alta As String = " Insert Into Tipo" & Tipo & " (IDTipo" & Tipo & ", Nombre) Values (8900, 'R9 Tipo " & Tipo & "');" &
+            " Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values (8920, 1, 'R9 TT 20');"
+        For i As Integer = 1 To 11
+            Alta &= " Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values (" & (8900 + i) & ", 1, 'R9 TT " & i.ToString("00") & "');" &
+                " Insert Into " & Tipo & "Transaccion (IDTipo" & Tipo & ", IDTipoTransaccion) Values (8900, " & (8900 + i) & ");"
+        Next
+        Return Alta
+    End Function
+    Private Shared Function LimpiaTransaccionesR9(ByVal Tipo As String) As String
+        Return "Delete From Tipo" & Tipo & " Where IDTipo" & Tipo & " = 8900; Delete From TipoTransaccion Where IDTipoTransaccion Between 8900 And 8999;" &
+            " Delete From " & Tipo & "Transaccion Where IDTipo" & Tipo & " = 8900"
+    End Function
+
+    ' CFG-37: desde el menú de sistema, la lista de transacciones de ingreso busca el tipo de ingreso
+    ' 8900, ordena por el nombre de la transacción en ambos sentidos y pagina de diez; una transacción
+    ' se liga al tipo por IngresoTransaccion_ABC, que la muestra después con Aceptar deshabilitado, y
+    ' se desliga con Borrar.
+    <Fact>
+    Public Sub TransaccionesIngresoListaAltaYBaja()
+        If EnOtroDominio() Then Return
+        TransaccionesListaAltaYBaja("Ingreso", "Transacciones de ingreso")
+    End Sub
+
+    ' CFG-38: la lista de transacciones de salida, de la misma forma, por el tipo de salida 8900.
+    <Fact>
+    Public Sub TransaccionesSalidaListaAltaYBaja()
+        If EnOtroDominio() Then Return
+        TransaccionesListaAltaYBaja("Salida", "Transacciones de salida")
+    End Sub
+
+    Private Shared Sub TransaccionesListaAltaYBaja(ByVal Tipo As String, ByVal Texto As String)
+        ConDatos(UsuarioR9, LimpiaTransaccionesR9(Tipo), TransaccionesR9(Tipo),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, Texto, Tipo & "Transaccion", Menu)
+                BuscaOrdenaYPagina(N, "IDTipo" & Tipo, "8900", "NombreTipoTransaccion", "R9 TT ")
+
+                AltaDesdeLista(N, Tipo & "Transaccion_ABC.aspx?IDTipo" & Tipo & "=0&IDTipoTransaccion=0", "txtIDTipo" & Tipo, "8900", "txtIDTipoTransaccion", "8920")
+                Dim Liga As String = "Select Count(*) From " & Tipo & "Transaccion Where IDTipo" & Tipo & " = 8900 And IDTipoTransaccion = 8920"
+                Assert.Equal("1", DB.ObtienePrimerDato(Liga))
+
+                N.Abre("/LORSANIX/Catalogos/" & Tipo & "Transaccion.aspx")
+                BorraLiga(DB, N, Tipo & "Transaccion", "IDTipoTransaccion", "8920", Tipo & "Transaccion_ABC.aspx?IDTipo" & Tipo & "=8900&amp;IDTipoTransaccion=8920", "R9 TT 20",
+                    "Select IDTipoTransaccion From " & Tipo & "Transaccion Where IDTipo" & Tipo & " = 8900 And IDTipoTransaccion = 8920")
+            End Sub)
+    End Sub
+
+    ' CFG-37: una transacción ya ligada al tipo de ingreso la rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub TransaccionIngresoRepetidaNoSeLiga()
+        If EnOtroDominio() Then Return
+        TransaccionRepetidaNoSeLiga("Ingreso")
+    End Sub
+
+    ' CFG-38: lo mismo con el tipo de salida.
+    <Fact>
+    Public Sub TransaccionSalidaRepetidaNoSeLiga()
+        If EnOtroDominio() Then Return
+        TransaccionRepetidaNoSeLiga("Salida")
+    End Sub
+
+    Private Shared Sub TransaccionRepetidaNoSeLiga(ByVal Tipo As String)
+        ConDatos(UsuarioR9, LimpiaTransaccionesR9(Tipo), TransaccionesR9(Tipo),
+            Sub(DB)
+                RepetidoNoSeAgrega(UsuarioR9, DB, Tipo & "Transaccion_ABC.aspx?IDTipo" & Tipo & "=0&IDTipoTransaccion=0",
+                    "Select Count(*) From " & Tipo & "Transaccion Where IDTipo" & Tipo & " = 8900", "11", "txtIDTipo" & Tipo, "8900", "txtIDTipoTransaccion", "8903")
+            End Sub)
+    End Sub
+
 End Class

@@ -44,8 +44,8 @@
         <li><a href="/LORSANIX/Catalogos/Etiqueta.aspx">Etiquetas</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoEtiquetaMaestra.aspx">Tipos de etiqueta maestra</a></li>
         <li><a href="/LORSANIX/Catalogos/PDFCab.aspx">PDF document templates</a></li>
-        <li><a href="/LORSANIX/Catalogos/IngresoTransaccion.aspx">Inbound transaction types</a></li>
-        <li><a href="/LORSANIX/Catalogos/SalidaTransaccion.aspx">Outbound transaction types</a></li>
+        <li><a href="/LORSANIX/Catalogos/IngresoTransaccion.aspx">Transacciones de ingreso</a></li>
+        <li><a href="/LORSANIX/Catalogos/SalidaTransaccion.aspx">Transacciones de salida</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransaccion.aspx">Transaction types</a></li>
         <li><a href="/LORSANIX/Catalogos/CreaKardexAjuste.aspx">Stock-ledger mapping for adjustments</a></li>
         <li><a href="/LORSANIX/Catalogos/CreaKardexIngreso.aspx">Stock-ledger mapping for receipts</a></li>
