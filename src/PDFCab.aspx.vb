@@ -81,7 +81,7 @@ Public Class PDFCab
         ' passed through unchanged.
         Select Case (_CampoOrdena)
             Case "Nombre"
-                Obj.CampoOrdena = "E.Nombre"
+                Obj.CampoOrdena = "P.Nombre"
             Case "IDTipoEtiqueta"
                 Obj.CampoOrdena = "E.IDTipoEtiqueta"
             Case "NombreTipoEtiqueta"

@@ -12,6 +12,21 @@ Public Class ConfiguracionReglasTests
     Private Const UsuarioR9 As String = "R9USR"
     Private Const Menu As String = "men_IndexSistema"
 
+    ' Las filas Fila, con {0} el número 8900 + i, {1} el i de dos cifras y {2} el i, para i de 1 a Cuantas.
+    Private Shared Function Filas(ByVal Fila As String, Optional ByVal Cuantas As Integer = 11) As String
+        Dim Alta As String = ""
+        For i As Integer = 1 To Cuantas
+            Alta &= " " & String.Format(Fila, 8900 + i, i.ToString("00"), i)
+        Next
+        Return Alta
+    End Function
+
+    ' Con sus datos (Limpia antes y después, Alta antes), la página _ABC Pagina (en alta) rechaza los
+    ' Campos de una fila cuya llave ya existe; Consulta sigue leyendo Guardado.
+    Private Shared Sub RepetidoConDatos(ByVal Limpia As String, ByVal Alta As String, ByVal Pagina As String, ByVal Consulta As String, ByVal Guardado As String, ByVal ParamArray Campos As String())
+        ConDatos(UsuarioR9, Limpia, Alta, Sub(DB) RepetidoNoSeAgrega(UsuarioR9, DB, Pagina, Consulta, Guardado, Campos))
+    End Sub
+
     ' Bodega 8900 con su nave 8900, área 1, sector 1 y pasillo R9P.
     Private Const BodegaR9 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (8900, 'Bodega R9', 'Bodega R9');" &
         " Insert Into Nave (IDBodega, IDNave, Nombre) Values (8900, 8900, 'Nave R9'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (8900, 8900, 1, 'Area R9');" &
@@ -22,25 +37,19 @@ Public Class ConfiguracionReglasTests
 
     ' Orígenes R9O01 a R9O11 y R9O20, y un rango de la bodega 8900 (compañía 1) por cada uno de los once primeros.
     Private Shared Function RangosOrigenR9() As String
-        Dim Alta As String = BodegaR9 & " Insert Into Origen (IDOrigen, Nombre) Values ('R9O20', 'Origen R9 20');"
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into Origen (IDOrigen, Nombre) Values ('R9O" & i.ToString("00") & "', 'Origen R9 " & i.ToString("00") & "');" &
+        Return BodegaR9 & " Insert Into Origen (IDOrigen, Nombre) Values ('R9O20', 'Origen R9 20');" &
+            Filas("Insert Into Origen (IDOrigen, Nombre) Values ('R9O{1}', 'Origen R9 {1}');" &
                 " Insert Into RangoOrigen (IDBodega, IDCompania, IDOrigen, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
-                " Values (8900, 1, 'R9O" & i.ToString("00") & "', 'A', 8900, 1, 1, 'R9P', 1, 1, 5, 1, 3, " & i & ");"
-        Next
-        Return Alta
+                " Values (8900, 1, 'R9O{1}', 'A', 8900, 1, 1, 'R9P', 1, 1, 5, 1, 3, {2});")
     End Function
     Private Const LimpiaRangosOrigenR9 As String = LimpiaBodegaR9 & " Delete From Origen Where IDOrigen Like 'R9O%'; Delete From RangoOrigen Where IDBodega = 8900"
 
     ' Tipos de contenedor 8901 a 8911 ("R9 TC 01" a "11") y 8920, y un rango de la bodega 8900 por cada uno de los once primeros.
     Private Shared Function RangosTipoContenedorR9() As String
-        Dim Alta As String = BodegaR9 & " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (8920, 'R9 TC 20');"
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (" & (8900 + i) & ", 'R9 TC " & i.ToString("00") & "');" &
+        Return BodegaR9 & " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (8920, 'R9 TC 20');" &
+            Filas("Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values ({0}, 'R9 TC {1}');" &
                 " Insert Into RangoTipoContenedor (IDBodega, IDCompania, IDTipoContenedor, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
-                " Values (8900, 1, " & (8900 + i) & ", 8900, 1, 1, 'R9P', 1, 1, 5, 1, 3, " & i & ");"
-        Next
-        Return Alta
+                " Values (8900, 1, {0}, 8900, 1, 1, 'R9P', 1, 1, 5, 1, 3, {2});")
     End Function
     Private Const LimpiaRangosTipoContenedorR9 As String = LimpiaBodegaR9 & " Delete From TipoContenedor Where IDTipoContenedor Between 8900 And 8999; Delete From RangoTipoContenedor Where IDBodega = 8900"
     Private Const AltaRangoTipoContenedor As String = "RangoTipoContenedor_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0&IDNave=0&IDArea=0&IDSector=0&IDPasillo=0&IDLado=0&PosXi=0&PosXf=0&PosYi=0&PosYf=0"
@@ -107,11 +116,8 @@ Public Class ConfiguracionReglasTests
     <Fact>
     Public Sub RangoOrigenRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(UsuarioR9, LimpiaRangosOrigenR9, RangosOrigenR9(),
-            Sub(DB)
-                RepetidoNoSeAgrega(UsuarioR9, DB, AltaRangoOrigen,
+        RepetidoConDatos(LimpiaRangosOrigenR9, RangosOrigenR9(), AltaRangoOrigen,
                     "Select Prioridad From RangoOrigen Where IDBodega = 8900 And IDOrigen = 'R9O03'", "3", CamposRango("txtIDOrigen", "R9O03", "8"))
-            End Sub)
     End Sub
 
     ' Cambios de calidad de la bodega 8900 (compañía 1): de A a Q y de A a S.
@@ -179,11 +185,7 @@ Public Class ConfiguracionReglasTests
 
     ' Motivos de ajuste 8901 a 8911 ("R9 MA 01" a "11") de la clase 1.
     Private Shared Function MotivosAjusteR9() As String
-        Dim Alta As String = ""
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (" & (8900 + i) & ", 1, 'R9 MA " & i.ToString("00") & "');"
-        Next
-        Return Alta
+        Return Filas("Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values ({0}, 1, 'R9 MA {1}');")
     End Function
     Private Const LimpiaMotivosAjusteR9 As String = "Delete From MotivoAjuste Where IDMotivoAjuste Between 8900 And 8999"
 
@@ -212,20 +214,13 @@ Public Class ConfiguracionReglasTests
     <Fact>
     Public Sub MotivoAjusteRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(UsuarioR9, LimpiaMotivosAjusteR9, MotivosAjusteR9(),
-            Sub(DB)
-                RepetidoNoSeAgrega(UsuarioR9, DB, "MotivoAjuste_ABC.aspx?IDMotivoAjuste=0", "Select Nombre From MotivoAjuste Where IDMotivoAjuste = 8903", "R9 MA 03",
+        RepetidoConDatos(LimpiaMotivosAjusteR9, MotivosAjusteR9(), "MotivoAjuste_ABC.aspx?IDMotivoAjuste=0", "Select Nombre From MotivoAjuste Where IDMotivoAjuste = 8903", "R9 MA 03",
                     "txtID", "8903", "ddlClase", "1", "txtNombre", "R9 MA Otro")
-            End Sub)
     End Sub
 
     ' Etiquetas 8901 a 8911 ("R9 ET 01" a "11") de tipo 1 y extensión R9X.
     Private Shared Function EtiquetasR9() As String
-        Dim Alta As String = ""
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (" & (8900 + i) & ", 'R9 ET " & i.ToString("00") & "', 1, 'R9X', 2);"
-        Next
-        Return Alta
+        Return Filas("Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values ({0}, 'R9 ET {1}', 1, 'R9X', 2);")
     End Function
     Private Const LimpiaEtiquetasR9 As String = "Delete From Etiqueta Where IDEtiqueta Between 8900 And 8999"
 
@@ -259,20 +254,13 @@ Public Class ConfiguracionReglasTests
     <Fact>
     Public Sub EtiquetaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(UsuarioR9, LimpiaEtiquetasR9, EtiquetasR9(),
-            Sub(DB)
-                RepetidoNoSeAgrega(UsuarioR9, DB, "Etiqueta_ABC.aspx?IDEtiqueta=0", "Select Nombre From Etiqueta Where IDEtiqueta = 8903", "R9 ET 03",
+        RepetidoConDatos(LimpiaEtiquetasR9, EtiquetasR9(), "Etiqueta_ABC.aspx?IDEtiqueta=0", "Select Nombre From Etiqueta Where IDEtiqueta = 8903", "R9 ET 03",
                     "txtID", "8903", "txtNombre", "R9 ET Otra", "txtIDTipoEtiqueta", "1", "txtExtension", "zpl", "txtLineasDetalle", "1")
-            End Sub)
     End Sub
 
     ' Tipos de etiqueta maestra 8901 a 8921 ("R9 TEM 01" a "21"), con peso 10 (la lista pagina de veinte).
     Private Shared Function TiposEtiquetaMaestraR9() As String
-        Dim Alta As String = ""
-        For i As Integer = 1 To 21
-            Alta &= " Insert Into TipoEtiquetaMaestra (IDTipoEtiquetaMaestra, Nombre, Peso) Values (" & (8900 + i) & ", 'R9 TEM " & i.ToString("00") & "', 10);"
-        Next
-        Return Alta
+        Return Filas("Insert Into TipoEtiquetaMaestra (IDTipoEtiquetaMaestra, Nombre, Peso) Values ({0}, 'R9 TEM {1}', 10);", 21)
     End Function
     Private Const LimpiaTiposEtiquetaMaestraR9 As String = "Delete From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra Between 8900 And 8999"
 
@@ -309,23 +297,16 @@ Public Class ConfiguracionReglasTests
     <Fact>
     Public Sub TipoEtiquetaMaestraRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatos(UsuarioR9, LimpiaTiposEtiquetaMaestraR9, TiposEtiquetaMaestraR9(),
-            Sub(DB)
-                RepetidoNoSeAgrega(UsuarioR9, DB, "TipoEtiquetaMaestra_ABC.aspx?IDTipoEtiquetaMaestra=0", "Select Nombre From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra = 8903", "R9 TEM 03",
+        RepetidoConDatos(LimpiaTiposEtiquetaMaestraR9, TiposEtiquetaMaestraR9(), "TipoEtiquetaMaestra_ABC.aspx?IDTipoEtiquetaMaestra=0", "Select Nombre From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra = 8903", "R9 TEM 03",
                     "txtID", "8903", "txtNombre", "R9 TEM Otro")
-            End Sub)
     End Sub
 
     ' El tipo de ingreso o de salida (Tipo: "Ingreso" o "Salida") 8900 con los tipos de transacción
     ' 8901 a 8911 ("R9 TT 01" a "11") ligados, y el tipo de transacción 8920 ("R9 TT 20") libre.
     Private Shared Function TransaccionesR9(ByVal Tipo As String) As String
-        Dim Alta As String = " Insert Into Tipo" & Tipo & " (IDTipo" & Tipo & ", Nombre) Values (8900, 'R9 Tipo " & Tipo & "');" &
-            " Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values (8920, 1, 'R9 TT 20');"
-        For i As Integer = 1 To 11
-            Alta &= " Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values (" & (8900 + i) & ", 1, 'R9 TT " & i.ToString("00") & "');" &
-                " Insert Into " & Tipo & "Transaccion (IDTipo" & Tipo & ", IDTipoTransaccion) Values (8900, " & (8900 + i) & ");"
-        Next
-        Return Alta
+        Return " Insert Into Tipo" & Tipo & " (IDTipo" & Tipo & ", Nombre) Values (8900, 'R9 Tipo " & Tipo & "');" &
+            " Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values (8920, 1, 'R9 TT 20');" &
+            Filas("Insert Into TipoTransaccion (IDTipoTransaccion, IDClaseTipoTransaccion, Nombre) Values ({0}, 1, 'R9 TT {1}'); Insert Into " & Tipo & "Transaccion (IDTipo" & Tipo & ", IDTipoTransaccion) Values (8900, {0});")
     End Function
     Private Shared Function LimpiaTransaccionesR9(ByVal Tipo As String) As String
         Return "Delete From Tipo" & Tipo & " Where IDTipo" & Tipo & " = 8900; Delete From TipoTransaccion Where IDTipoTransaccion Between 8900 And 8999;" &
@@ -380,11 +361,93 @@ Public Class ConfiguracionReglasTests
     End Sub
 
     Private Shared Sub TransaccionRepetidaNoSeLiga(ByVal Tipo As String)
-        ConDatos(UsuarioR9, LimpiaTransaccionesR9(Tipo), TransaccionesR9(Tipo),
-            Sub(DB)
-                RepetidoNoSeAgrega(UsuarioR9, DB, Tipo & "Transaccion_ABC.aspx?IDTipo" & Tipo & "=0&IDTipoTransaccion=0",
+        RepetidoConDatos(LimpiaTransaccionesR9(Tipo), TransaccionesR9(Tipo), Tipo & "Transaccion_ABC.aspx?IDTipo" & Tipo & "=0&IDTipoTransaccion=0",
                     "Select Count(*) From " & Tipo & "Transaccion Where IDTipo" & Tipo & " = 8900", "11", "txtIDTipo" & Tipo, "8900", "txtIDTipoTransaccion", "8903")
+    End Sub
+
+    ' Plantillas PDF 8901 a 8911 ("R9 PDF 01" a "11") del tipo 2, de cinco líneas de detalle.
+    Private Shared Function PlantillasPDFR9() As String
+        Return Filas("Insert Into PDF (IDPDF, IDTipoPDF, Nombre, LineasDetalle) Values ({0}, 2, 'R9 PDF {1}', 5);")
+    End Function
+    Private Const LimpiaPlantillasPDFR9 As String = "Delete From PDF Where IDPDF Between 8900 And 8999; Delete From DetallePDF Where IDPDF Between 8900 And 8999"
+
+    ' CFG-36: desde el menú de sistema, la lista de plantillas PDF busca por nombre, ordena por nombre
+    ' en ambos sentidos y pagina de diez; una plantilla se agrega por PDF_ABC con la consulta que arma
+    ' de los campos de ingreso elegidos (y muestra los de salida al cambiar de documento); sus líneas
+    ' se agregan, cambian y borran en DetallePDF; PDF_CamposIngreso y PDF_CamposSalida arman sus
+    ' consultas; la plantilla se cambia y se borra.
+    <Fact>
+    Public Sub PlantillasPDFListaAltaDetalleCambioYBaja()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaPlantillasPDFR9, PlantillasPDFR9(),
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Plantillas PDF", "PDFCab", Menu)
+                BuscaOrdenaYPagina(N, "Nombre", "R9 PDF", "Nombre", "R9 PDF ")
+
+                SigueBoton(N, "cmdAlta")
+                Assert.Equal("Catalogos/PDF_ABC.aspx?IDPDF=0", N.Pagina)
+                N.Llena(N.Nombre("ddlDocumento"), "1").Evento(N.Nombre("ddlDocumento"))
+                Assert.Contains("chkIDDS", N.Html)
+                Assert.DoesNotContain("chkIDDI", N.Html)
+                N.Llena(N.Nombre("ddlDocumento"), "0").Evento(N.Nombre("ddlDocumento"))
+                N.Llena(N.Nombre("txtIDPDF"), "8920").Llena(N.Nombre("txtNombre"), "R9 PDF Nuevo").Llena(N.Nombre("txtIDTipoPDF"), "2").Llena(N.Nombre("txtLineasDetalle"), "4")
+                N.Llena(N.Nombre("chkIDDI"), "on").Llena(N.Nombre("chknombodega"), "on").Clic(N.Nombre("cmdArmar"))
+                Assert.Equal("SELECT DI.IDDocumentoIngreso,B.Nombre as NombreBodega FROM DocumentoIngreso DI Left Join Bodega B on DI.IDBodega=B.IDBodega WHERE DI.IDDocumentoIngreso='#Documento#' GROUP BY DI.IDDocumentoIngreso,B.Nombre",
+                    ConsultaArmada(N))
+                N.Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("Información agregada", N.Html)
+                Dim Consulta As String = "Select Concat(Nombre, '|', LineasDetalle, '|', IDTipoPDF) From PDF Where IDPDF = 8920"
+                Assert.Equal("R9 PDF Nuevo|4|2", DB.ObtienePrimerDato(Consulta))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From PDF Where IDPDF = 8920 And Consulta Like '%FROM DocumentoIngreso DI Left Join Bodega B%'"))
+
+                ' La plantilla abierta desde la lista lleva a sus líneas y a sus campos de ingreso y de salida.
+                N.Abre("/LORSANIX/Catalogos/PDFCab.aspx")
+                Busca(N, "Nombre", "R9 PDF Nuevo")
+                SigueLiga(N, "PDF_ABC.aspx?IDPDF=8920")
+                Dim Detalles As String = Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "<input[^>]*id=""cmdDetalles""[^>]*>").Value)
+                Assert.DoesNotContain("disabled", Detalles)
+                Assert.Contains("location.href='/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=' + document.Form1.txtIDPDF.value + '&IDTipoPDF=' + document.Form1.txtIDTipoPDF.value", Detalles)
+                Assert.Equal("8920|2", N.Valor("txtIDPDF") & "|" & N.Valor("txtIDTipoPDF"))
+                Assert.Contains("location.href='/LORSANIX/Catalogos/PDF_CamposIngreso.aspx' + location.search", Web.HttpUtility.HtmlDecode(N.Html))
+
+                N.Abre("/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=8920&IDTipoPDF=2")
+                Assert.Equal("1", N.Valor("txtIDDetallePDF"))
+                LlenaYAcepta(N, {"txtCampo", "IDDocumentoIngreso", "txtXi", "10", "txtXf", "100", "txtYi", "20", "txtYf", "30"})
+                Dim Linea As String = "Select Concat(Campo, '|', Xi, '|', Xf, '|', Yi, '|', Yf, '|', Coalesce(Valor, '')) From DetallePDF Where IDPDF = 8920 And IDDetallePDF = 1"
+                Assert.Equal("IDDocumentoIngreso|10|100|20|30|", DB.ObtienePrimerDato(Linea))
+                ClicEnGrid(N, "Seleccionar")
+                Assert.Equal("IDDocumentoIngreso", N.Valor("txtCampo"))
+                LlenaYAcepta(N, {"txtValor", "R9"})
+                Assert.Contains("Información modificada", N.Html)
+                Assert.Equal("IDDocumentoIngreso|10|100|20|30|R9", DB.ObtienePrimerDato(Linea))
+                ClicEnGrid(N, "Seleccionar")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("", DB.ObtienePrimerDato(Linea))
+
+                N.Abre("/LORSANIX/Catalogos/PDF_CamposIngreso.aspx?IDPDF=8920")
+                N.Llena(N.Nombre("chkIDDI"), "on").Clic(N.Nombre("cmdArmar"))
+                Assert.Equal("SELECT DI.IDDocumentoIngreso FROM DocumentoIngreso DI WHERE DI.IDDocumentoIngreso='#Documento#' GROUP BY DI.IDDocumentoIngreso", ConsultaArmada(N))
+                N.Abre("/LORSANIX/Catalogos/PDF_CamposSalida.aspx?IDPDF=8920")
+                N.Llena(N.Nombre("chkIDDS"), "on").Clic(N.Nombre("cmdArmarDS"))
+                Assert.Equal("SELECT DS.IDDocumentoSalida FROM DocumentoSalida DS WHERE DS.IDDocumentoSalida='#Documento#' GROUP BY DS.IDDocumentoSalida", ConsultaArmada(N))
+
+                CambiaYBorra(DB, N, "PDFCab", "IDPDF", "8920", "PDF_ABC.aspx?IDPDF=8920", "R9 PDF Nuevo", Consulta, "R9 PDF Cambiado|4|2",
+                    "txtNombre", "R9 PDF Cambiado")
             End Sub)
+    End Sub
+
+    ' La consulta que la página armó en txtConsulta, con los espacios seguidos como uno solo.
+    Private Shared Function ConsultaArmada(ByVal N As Navegador) As String
+        Dim Texto As String = Regex.Match(N.Html, "<textarea[^>]*id=""txtConsulta""[^>]*>([^<]*)</textarea>").Groups(1).Value
+        Return Regex.Replace(Web.HttpUtility.HtmlDecode(Texto), "\s+", " ").Trim()
+    End Function
+
+    ' CFG-36: una plantilla con el número de otra la rechaza la base de datos y la página lo muestra.
+    <Fact>
+    Public Sub PlantillaPDFRepetidaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        RepetidoConDatos(LimpiaPlantillasPDFR9, PlantillasPDFR9(), "PDF_ABC.aspx?IDPDF=0", "Select Nombre From PDF Where IDPDF = 8903", "R9 PDF 03",
+                    "txtIDPDF", "8903", "txtNombre", "R9 PDF Otra", "txtIDTipoPDF", "2", "txtLineasDetalle", "1")
     End Sub
 
 End Class

@@ -43,7 +43,7 @@
         <li><a href="/LORSANIX/Catalogos/MotivoAjuste.aspx">Motivos de ajuste</a></li>
         <li><a href="/LORSANIX/Catalogos/Etiqueta.aspx">Etiquetas</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoEtiquetaMaestra.aspx">Tipos de etiqueta maestra</a></li>
-        <li><a href="/LORSANIX/Catalogos/PDFCab.aspx">PDF document templates</a></li>
+        <li><a href="/LORSANIX/Catalogos/PDFCab.aspx">Plantillas PDF</a></li>
         <li><a href="/LORSANIX/Catalogos/IngresoTransaccion.aspx">Transacciones de ingreso</a></li>
         <li><a href="/LORSANIX/Catalogos/SalidaTransaccion.aspx">Transacciones de salida</a></li>
         <li><a href="/LORSANIX/Catalogos/TipoTransaccion.aspx">Transaction types</a></li>
