@@ -39,6 +39,18 @@ Friend Module DatosPrueba
             "'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
     End Function
 
+    ' The picking configuration of warehouse 1 and company 1 for an output type: approved quality,
+    ' picking type 2, shipment type 1, the given label, every option off but those told.
+    Public Function ConfiguracionSurtido(ByVal IDTipoSalida As Integer, ByVal IDEtiqueta As Integer, Optional ByVal CreaDocumentoAutomatico As String = "NO",
+                                         Optional ByVal ArmadoEmbarque As String = "NO", Optional ByVal DistribucionSalida As String = "NO") As String
+        Return " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque, EnviarAlerta, AplicaModuloCitas, AplicaModuloPatios," &
+            " CreaDocumentoAutomatico, AsignaExistencias, ArmadoEmbarque, LiberacionEmbarque, SurtidoInterno, SurtidoEmbarque, VerificacionUbicacion, VerificacionSurtido, SeleccionaPrioridad," &
+            " CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico, LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida," &
+            " ForzarReabastoEnSurtido, Empaque, VerificaEquipo, EmpaqueMultipleEtiqueta, SolicitaDatosTransporteEmb)" &
+            " Values (1, 1, " & IDTipoSalida & ", 'A', 2, " & IDEtiqueta & ", 1, 'NO', 'NO', 'NO', '" & CreaDocumentoAutomatico & "', 'NO', '" & ArmadoEmbarque & "', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO'," &
+            " 'NO', 'NO', 'NO', 'NO', 'NO', '" & DistribucionSalida & "', 'NO', 'NO', 'NO', 'NO', 'NO')"
+    End Function
+
     ' A user of the test's own, IDUsuario, with ADMIN's password, role 1 and warehouse 1/company 1:
     ' signing in as it leaves ADMIN's session (one open session a user) to the other tests.
     Public Sub CreaUsuario(ByVal IDUsuario As String)

@@ -249,11 +249,7 @@ Public Class DocumentosExternosTests
                 " Insert Into ClienteDestino (IDClienteDestino, IDCompania, Nombre) Values ('B7CD08', 1, 'Cliente B7');" &
                 " Insert Into TipoSalida (IDTipoSalida, Nombre, Fraccionar) Values (9208, 'Salida Pallet B7', 'NO');" &
                 " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9208, 'Salida B7', 5, '.txt');" &
-                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque, EnviarAlerta, AplicaModuloCitas, AplicaModuloPatios," &
-                " CreaDocumentoAutomatico, AsignaExistencias, ArmadoEmbarque, LiberacionEmbarque, SurtidoInterno, SurtidoEmbarque, VerificacionUbicacion, VerificacionSurtido, SeleccionaPrioridad," &
-                " CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico, LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida," &
-                " ForzarReabastoEnSurtido, Empaque, VerificaEquipo, EmpaqueMultipleEtiqueta, SolicitaDatosTransporteEmb)" &
-                " Values (1, 1, 9208, 'A', 2, 9208, 1, 'NO', 'NO', 'NO', 'SI', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO', 'NO')")
+                DatosPrueba.ConfiguracionSurtido(9208, 9208, CreaDocumentoAutomatico:="SI", ArmadoEmbarque:="SI", DistribucionSalida:="SI"))
             Dim N As Navegador = Navegador.Firmado()
             N.Abre("/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx")
             N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), "B7C08").Clic(N.Nombre("cmdAceptar"))

@@ -18,10 +18,10 @@
         <li><a href="/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx">Cancel inbound documents</a></li>
         <li><a href="/LORSANIX/Documentos/doc_DoctoEntradaXDevolucion.aspx">Inbound document from a customer return</a></li>
         <li><a href="/LORSANIX/Documentos/doc_AnalisisDoctoIngreso.aspx">Inbound document analysis</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_DoctosSalida.aspx">Outbound documents</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_DoctoSalEmbarcado.aspx">Shipped outbound documents</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx">Outbound document or remission from pallets by destination</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx">Cross-dock</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctosSalida.aspx">Documentos de salida</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoSalEmbarcado.aspx">Documentos de salida embarcados</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx">Documento de salida de pallet/contenedor</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx">Cruce de andén</a></li>
         <li><a href="/LORSANIX/Entradas/ent_DoctosEntradaEnAnden.aspx">Dock receiving of inbound documents</a></li>
         <li><a href="/LORSANIX/Entradas/ent_DocumentoEntrada.aspx">Blind receipt</a></li>
         <li><a href="/LORSANIX/Entradas/ent_DoctosEntEnAnden.aspx">Documents in a dock reception</a></li>

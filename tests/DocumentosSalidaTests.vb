@@ -1,0 +1,106 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Outbound document jobs (DOC-06 to DOC-09) through their pages, as user S4USR: each test makes its
+' own rows (keys starting S4, numbers 6100-6199) and removes them after.
+Public Class DocumentosSalidaTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S4USR"
+
+    ' Output type 6100 of warehouse 1/company 1 (its picking set-up: quality A), destination S4D and
+    ' product S4P; the documents S4DS.. made on the pages go with their lines.
+    Private Const Limpia As String = "Delete From TipoSalida Where IDTipoSalida = 6100; Delete From ConfiguracionSurtido Where IDTipoSalida = 6100; Delete From Etiqueta Where IDEtiqueta = 6100;" &
+        " Delete From Destino Where IDDestino = 'S4D'; Delete From Producto Where IDCompania = 1 And IDProducto = 'S4P';" &
+        " Delete From Conjunto Where IDConjunto Like 'S4C%'; Delete From DetalleSalida Where IDDocumentoSalida Like 'S4DS%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'S4DS%'"
+    Private Shared ReadOnly Datos As String = "Insert Into TipoSalida (IDTipoSalida, Nombre) Values (6100, 'Salida S4');" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (6100, 'Salida S4', 5, '.txt');" & DatosPrueba.ConfiguracionSurtido(6100, 6100) & ";" &
+        " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('S4D', 1, 'Tienda S4');" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen) Values (1, 'S4P', 'Caja S4', 0.5)"
+
+    ' DOC-06 doc_DoctosSalida: from the menu, a new outbound document (doc_SalidaHea) goes on to its
+    ' lines (doc_SalidaDet), where a line is added, changed and deleted; the header is changed and
+    ' deleted from the list's link.
+    <Fact>
+    Public Sub DocumentoDeSalidaConPartidas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos,
+            Sub(DB)
+                Dim N As Navegador = ListaYABC.DesdeElMenu(Usuario, "Documentos de salida", "Documentos/doc_DoctosSalida", "men_IndexManejoFisico")
+                N.Abre("/LORSANIX/Documentos/doc_SalidaHea.aspx?IDDocumentoSalida=0&IDBodega=1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Acepta("txtDocto", "S4DS01", "txtTipoSalidaID", "6100", "txtDestinoID", "S4D", "txtTipoBackOrderID", "1", "txtDoctoReferencia", "S4REF")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Documentos/doc_SalidaDet.aspx", N.Pagina.Split("?"c)(0))
+                Assert.Equal("1 6100 S4D S4REF", DB.ObtienePrimerDato("Select Concat(IDBodega, ' ', IDTipoSalida, ' ', IDDestino, ' ', DocumentoReferencia) From DocumentoSalida Where IDDocumentoSalida = 'S4DS01'"))
+                N.Acepta("txtProductoID", "S4P", "txtCantidadRequerida", "10", "ddlTipoLote", "Ninguno")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("S4P 10 A 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', IDEstadoCalidad, ' ', IDEstadoAsignacion) From DetalleSalida Where IDDocumentoSalida = 'S4DS01' And IDDetalleSalida = 1"))
+                ' The line chosen in the grid is changed; its detail page shows it.
+                N.LigaDelGrid("Seleccionar")
+                N.Acepta("txtCantidadRequerida", "12")
+                Assert.Contains("Información modificada", N.Html)
+                Assert.Equal("12", DB.ObtienePrimerDato("Select CantidadRequerida From DetalleSalida Where IDDocumentoSalida = 'S4DS01' And IDDetalleSalida = 1"))
+                Dim Lineas As String = N.Pagina
+                N.Sigue("doc_SalidaDetDetalle.aspx")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("S4P 12", N.Valor("txtProductoID") & " " & N.Valor("txtCantidadRequerida"))
+                N.Abre("/LORSANIX/" & Lineas)
+                N.LigaDelGrid("Seleccionar").Clic(N.Nombre("cmdBorrar"))
+                Assert.Contains("Información eliminada", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDProducto From DetalleSalida Where IDDocumentoSalida = 'S4DS01'"))
+                ' The header, from the list's link: changed, then deleted (back to the list).
+                N.Abre("/LORSANIX/Documentos/doc_DoctosSalida.aspx").Busca("IDDocumentoSalida", "S4DS01").Sigue("IDDocumentoSalida=S4DS01")
+                Assert.Equal("S4REF", N.Valor("txtDoctoReferencia"))
+                N.Acepta("txtDoctoReferencia", "S4REF2")
+                Assert.Contains("Información modificada", N.Html)
+                Assert.Equal("S4REF2", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoSalida Where IDDocumentoSalida = 'S4DS01'"))
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("Documentos/doc_DoctosSalida.aspx", N.Pagina)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'S4DS01'"))
+            End Sub)
+    End Sub
+
+    ' DOC-06 doc_SalidaHea, doc_SalidaDet: a start date after the end date, or a lot type with no lot,
+    ' are refused and nothing is written.
+    <Fact>
+    Public Sub FechasYLoteSeValidan()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos & "; Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, FechaDocumento, FechaInicio, FechaFin)" &
+                          " Values ('S4DS02', 1, 1, 6100, 'S4D', 1, '2024-03-05', '2024-03-05', '2024-03-06')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Documentos/doc_SalidaHea.aspx?IDDocumentoSalida=0&IDBodega=1&IDTipoSalida=6100")
+                N.Acepta("txtDocto", "S4DS03", "txtDestinoID", "S4D", "txtTipoBackOrderID", "1", "txtFechaInicio", "10/03/2024", "txtFechaFin", "09/03/2024")
+                Assert.Contains("La fecha de inicio debe ser menor o igual a la fecha fin", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'S4DS03'"))
+                N.Abre("/LORSANIX/Documentos/doc_SalidaDet.aspx?IDDocumentoSalida=S4DS02")
+                N.Acepta("txtProductoID", "S4P", "txtCantidadRequerida", "5", "ddlTipoLote", "LoteProveedor", "txtLote", "")
+                Assert.Contains("Falta valor en Lote", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleSalida Where IDDocumentoSalida = 'S4DS02'"))
+            End Sub)
+    End Sub
+
+    ' DOC-06 doc_SalidaDetInventario: the stock pop-up shows the product's stock by lot; the quantity
+    ' typed on a row becomes a line of the document with that lot; with none typed nothing is added.
+    <Fact>
+    Public Sub InventarioDisponibleAgregaPartida()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos & "; Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, FechaDocumento, FechaInicio, FechaFin)" &
+                          " Values ('S4DS04', 1, 1, 6100, 'S4D', 1, '2024-03-05', '2024-03-05', '2024-03-06');" &
+                          " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, Cantidad, IDEstadoCalidad, LoteProveedor, IDTipoContenedor, IDUnidadMedida)" &
+                          " Values ('S4C1', 'S4C1', 1, 1, 'S4P', 30, 'A', 'S4LP', 1, 'PZA')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Documentos/doc_SalidaDet.aspx?IDDocumentoSalida=S4DS04").Llena(N.Nombre("txtProductoID"), "S4P")
+                N.Abre(N.Ventana("cmdInventarioDisponible", "txtProductoID", "S4P"))
+                Assert.True(N.ErrorServidor = "", N.Pagina & Left(N.ErrorServidor, 1500))
+                Assert.Contains("S4LP A", N.Texto)
+                N.Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("Seleccionar al menos un registro", N.Html)
+                N.Llena(N.Nombre("txtCantidad"), "8").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("Información agregada", N.Html)
+                Assert.Equal("S4P 8 S4LP LoteProveedor 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDTipoLote, ' ', IDTipoContenedor) From DetalleSalida Where IDDocumentoSalida = 'S4DS04'"))
+            End Sub)
+    End Sub
+End Class
