@@ -103,4 +103,81 @@ Public Class DocumentosSalidaTests
                 Assert.Equal("S4P 8 S4LP LoteProveedor 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDTipoLote, ' ', IDTipoContenedor) From DetalleSalida Where IDDocumentoSalida = 'S4DS04'"))
             End Sub)
     End Sub
+
+    ' Output type 6108 that makes documents from pallets (automatic document, shipment building and
+    ' distribution on; type 6100 does not), client S4CD and container S4C08: one pallet of 12
+    ' S4P in location 6108, received with document S4DI08.
+    Private Shared Function DatosPallet() As String
+        Return Datos & "; Insert Into TipoSalida (IDTipoSalida, Nombre, Fraccionar) Values (6108, 'Salida pallet S4', 'NO');" &
+            DatosPrueba.ConfiguracionSurtido(6108, 6100, CreaDocumentoAutomatico:="SI", ArmadoEmbarque:="SI", DistribucionSalida:="SI") & ";" &
+            " Insert Into ClienteDestino (IDClienteDestino, IDCompania, Nombre) Values ('S4CD', 1, 'Cliente S4');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDSector, IDPasillo, IDLado, PosX, PosY, IDUsoUbicacion, NombreUbicacion) Values (1, 6108, 1, 'S4', 1, 1, 1, 1, 'S4-UB-08');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDCondicionIngreso) Values ('S4DI08', 1, 1, 1, 3, 1);" &
+            " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida) Values ('S4DI08', 1, 1, 'S4P', 12);" &
+            " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDDocumentoIngreso, IDDetalleIngreso, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida)" &
+            " Values ('S4C08', 'S4C08', 1, 1, 'S4P', 'S4DI08', 1, 6108, 12, 'A', 'S4L08', 1, 'PZA')"
+    End Function
+
+    Private Const LimpiaPallet As String = Limpia & "; Delete From TipoSalida Where IDTipoSalida = 6108; Delete From ConfiguracionSurtido Where IDTipoSalida = 6108;" &
+        " Delete From ClienteDestino Where IDClienteDestino = 'S4CD'; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 6108;" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'S4DI08'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'S4DI08'"
+
+    ' doc_SalidaPalletXDestino searched by container S4C08 (the container row shown), with Marca
+    ' ticked or not, the type Tipo, destination S4D, client S4CD and document Documento: Genera salida.
+    Private Shared Function GeneraSalida(ByVal Marca As String, ByVal Tipo As String, ByVal Documento As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx")
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), "S4C08").Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains("S4C08 S4P", N.Texto)
+        N.Llena(N.Nombre("Checkbox2"), Marca).Llena(N.Nombre("txtIDTipoSalida"), Tipo).Llena(N.Nombre("txtIDDestinoSalida"), "S4D")
+        N.Llena(N.Nombre("txtClienteDestinoID"), "S4CD").Llena(N.Nombre("txtIDDocumentoSalida"), Documento).Clic(N.Nombre("cmdGeneraSalida"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The shipment made for the document S4DS08 (found through its line) is removed with it.
+    Private Shared Sub QuitaEmbarque(ByVal DB As DBNew_Class)
+        Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'S4DS08'")
+        If Embarque <> "" Then DB.EjecutaQuery("Delete From DetalleEmbarque Where IDEmbarque = '" & Embarque & "'; Delete From Embarque Where IDEmbarque = '" & Embarque & "'")
+    End Sub
+
+    ' DOC-08 doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
+    ' the ticked container becomes outbound document S4DS08 for destination S4D with a line of its 12
+    ' units, on a shipment.
+    <Fact>
+    Public Sub SalidaDePalletPorDestino()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaPallet, DatosPallet(),
+            Sub(DB)
+                Try
+                    Dim N As Navegador = ListaYABC.DesdeElMenu(Usuario, "Documento de salida de pallet/contenedor", "Documentos/doc_SalidaPalletXDestino", "men_IndexManejoFisico")
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), "S4C08").Clic(N.Nombre("cmdAceptar"))
+                    N.Sigue("doc_DetalleContenedorSalida.aspx?IDContenedor=S4C08")
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("S4C08 S4P Caja S4 12 A S4L08", N.Texto)
+                    N = GeneraSalida("on", "6108", "S4DS08")
+                    Assert.Contains("S4DS08", N.Html)
+                    Assert.Equal("6108 S4D S4CD", DB.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino, ' ', IDClienteDestino) From DocumentoSalida Where IDDocumentoSalida = 'S4DS08'"))
+                    Assert.Equal("S4P 12", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida) From DetalleSalida Where IDDocumentoSalida = 'S4DS08'"))
+                    Assert.NotEqual("", DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'S4DS08'"))
+                Finally
+                    QuitaEmbarque(DB)
+                End Try
+            End Sub)
+    End Sub
+
+    ' DOC-08: nothing ticked, a document id already taken, or an output type that does not make
+    ' documents from pallets: refused, no document is made.
+    <Fact>
+    Public Sub SalidaDePalletSinMarcaRepetidaOTipoQueNoLaAcepta()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaPallet, DatosPallet() & "; Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('S4DS09', 1, 1, 6100, 'S4D')",
+            Sub(DB)
+                Assert.Contains("Seleccionar al menos un pallet/contenedor", GeneraSalida("", "6108", "S4DS08").Html)
+                Assert.Contains("El documento de salida ya existe en el sistema", GeneraSalida("on", "6108", "S4DS09").Html)
+                Assert.Contains("El tipo de salida no acepta crear un documento de salida apartir de un pallet/contenedor", GeneraSalida("on", "6100", "S4DS08").Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'S4DS08'"))
+            End Sub)
+    End Sub
 End Class
