@@ -13,11 +13,11 @@
     <asp:ImageButton id="Imagebutton5" runat="server" />
     <asp:ImageButton id="Imagebutton6" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Documentos/doc_DoctosEntrada.aspx">Inbound documents</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_DoctoEntRecibido.aspx">Received inbound documents</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx">Cancel inbound documents</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_DoctoEntradaXDevolucion.aspx">Inbound document from a customer return</a></li>
-        <li><a href="/LORSANIX/Documentos/doc_AnalisisDoctoIngreso.aspx">Inbound document analysis</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctosEntrada.aspx">Documentos de entrada</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoEntRecibido.aspx">Documentos de entrada recibidos</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx">Cancelación de documentos de entrada</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_DoctoEntradaXDevolucion.aspx">Documento de entrada por devolución</a></li>
+        <li><a href="/LORSANIX/Documentos/doc_AnalisisDoctoIngreso.aspx">Análisis de documento de ingreso</a></li>
         <li><a href="/LORSANIX/Documentos/doc_DoctosSalida.aspx">Outbound documents</a></li>
         <li><a href="/LORSANIX/Documentos/doc_DoctoSalEmbarcado.aspx">Shipped outbound documents</a></li>
         <li><a href="/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx">Outbound document or remission from pallets by destination</a></li>

@@ -1,0 +1,157 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' DOC jobs of inbound documents: the documents and their lines, the received ones, their cancelling,
+' the receipt of a customer return and the analysis of a receipt, each from its line in the physical
+' handling menu. The tests use their own rows (keys starting S3, numbers 9800-9899) and user S3USR.
+Public Class DocumentosTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S3USR"
+
+    ' Receipt type 9801 of warehouse 1 / company 1 (its ConfiguracionIngreso, with distribution of lines), supplier S3ORI, product
+    ' S3P01 and destination S3DES.
+    Private Shared ReadOnly Alta As String = "Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9801, 'Ingreso S3');" &
+        " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('S3ORI', 1, 'Proveedor S3');" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'S3P01', 'Caja S3');" &
+        " Insert Into Destino (IDDestino, Nombre) Values ('S3DES', 'Destino S3');" &
+        DatosPrueba.ConfiguracionIngreso(9801, 1, 1, 1) & "; Update ConfiguracionIngreso Set DistribucionIngreso = 'SI' Where IDTipoIngreso = 9801;"
+    Private Const Limpia As String = "Delete From DistribucionIngreso Where IDDocumentoIngreso Like 'S3%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'S3%';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'S3%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S3%';" &
+        " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S3%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S3%';" &
+        " Delete From ConfiguracionIngreso Where IDTipoIngreso = 9801; Delete From TipoIngreso Where IDTipoIngreso = 9801;" &
+        " Delete From Origen Where IDOrigen = 'S3ORI'; Delete From Producto Where IDProducto Like 'S3%'; Delete From Destino Where IDDestino = 'S3DES'"
+
+    ' A document S3DI.. of type 9801 from S3ORI, in state Estado, with one line of 30 S3P01.
+    Private Shared Function Documento(ByVal ID As String, ByVal Estado As Integer, ByVal Fecha As String) As String
+        Return " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+            " Values ('" & ID & "', 1, 1, 9801, " & Estado & ", 2, 'S3ORI', 3, 'REF-" & ID & "', '" & Fecha & "');" &
+            " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, IDEstadoIngreso, CantidadPedida, CantidadImportada, CantidadRecibida, CantidadAduana, LoteProveedor, LoteFabricante)" &
+            " Values ('" & ID & "', 1, 1, 'S3P01', " & Estado & ", 30, 30, 0, 0, 'LP', 'LF');"
+    End Function
+
+    ' Runs a test signed in as S3USR on the rows of Alta (and Mas): Limpia before and after.
+    Private Shared Sub ConDatos(ByVal Mas As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.CreaUsuario(Usuario)
+        Try
+            DB.EjecutaQuery(Alta & Mas)
+            Prueba(DB, Navegador.Firmado(Usuario))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            DatosPrueba.BorraUsuario(Usuario)
+        End Try
+    End Sub
+
+    Private Shared Sub SinError(ByVal N As Navegador)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' DOC-01 doc_DoctosEntrada: from the menu to the list, Nuevo with the receipt type opens the header
+    ' page, which adds the document and goes on to its lines; a line is added, changed and given a
+    ' distribution, the line's and the document's detail pop-ups show them, then the line and the header
+    ' are deleted.
+    <Fact>
+    Public Sub DocumentoDeEntradaConPartidaYDistribucion()
+        If EnOtroDominio() Then Return
+        ConDatos("", Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Documentos de entrada")
+            SinError(N)
+            Assert.Equal("Documentos/doc_DoctosEntrada.aspx", N.Pagina)
+            Dim Nuevo As String = N.Destino("cmdNew")
+            Assert.StartsWith("doc_IngresoHea.aspx?IDDocumentoIngreso=0&IDBodega=", Nuevo)
+            N.Abre("/LORSANIX/Documentos/doc_IngresoHea.aspx?IDDocumentoIngreso=0&IDBodega=1&IDTipoIngreso=9801&NombreTipoIngreso=Ingreso%20S3")
+            SinError(N)
+            Assert.Equal("3", N.Valor("txtIDCondicionIngreso"))
+            N.Llena(N.Nombre("txtDocto"), "S3DI01").Llena(N.Nombre("txtOrigenID"), "S3ORI").Llena(N.Nombre("txtDoctoReferencia"), "FAC-S301")
+            N.Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("Documentos/doc_IngresoDet.aspx?IDDocumentoIngreso=S3DI01", N.Pagina)
+            Assert.Equal("1 9801 S3ORI FAC-S301 2", DB.ObtienePrimerDato("Select Concat(IDEstadoIngreso, ' ', IDTipoIngreso, ' ', IDOrigen, ' ', DocumentoReferencia, ' ', IDProcedencia) From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI01'"))
+            Assert.Equal("1", N.Valor("txtDetalleIngreso"))
+            N.Llena(N.Nombre("txtProductoID"), "S3P01").Llena(N.Nombre("txtCantidadPedida"), "25").Llena(N.Nombre("txtLoteProveedor"), "LP1")
+            N.Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("S3P01 25 LP1 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadPedida, ' ', LoteProveedor, ' ', IDEstadoIngreso) From DetalleIngreso Where IDDocumentoIngreso = 'S3DI01' And IDDetalleIngreso = 1"))
+            Assert.Contains("Registros: 1", N.Texto)
+            ' The line is picked in the grid and changed.
+            N.LigaDelGrid("Seleccionar")
+            SinError(N)
+            Assert.Equal("25", N.Valor("txtCantidadPedida"))
+            N.Llena(N.Nombre("txtCantidadPedida"), "40").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("40", DB.ObtienePrimerDato("Select CantidadPedida + 0 From DetalleIngreso Where IDDocumentoIngreso = 'S3DI01' And IDDetalleIngreso = 1"))
+            Dim Lineas As String = N.Pagina
+            ' Its detail pop-up and its distribution to destination S3DES.
+            ListaYABC.SigueLiga(N, "doc_IngresoDetDetalle.aspx?IDDocumentoIngreso=S3DI01&amp;DetalleID=1&amp;Url=doc_IngresoDet.aspx")
+            Assert.Equal("S3P01", N.Valor("txtProductoID"))
+            Assert.Equal("LP1", N.Valor("txtLoteProveedor"))
+            N.Abre("/LORSANIX/" & Lineas)
+            ListaYABC.SigueLiga(N, "doc_IngresoDistribucion.aspx?IDDocumentoIngreso=S3DI01&amp;DetalleID=1&amp;Url=doc_IngresoDet.aspx")
+            Assert.Equal("40", N.Valor("txtCantidadPedida"))
+            N.Llena(N.Nombre("txtIDDestino"), "S3DES").Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtCantidadPedidaDI"), "15").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("1 15", DB.ObtienePrimerDato("Select Concat(IDBodega, ' ', CantidadPedida + 0) From DistribucionIngreso Where IDDocumentoIngreso = 'S3DI01' And IDDetalleIngreso = 1 And IDDestino = 'S3DES'"))
+            Assert.Contains("Destino S3", N.Texto)
+            N.LigaDelGrid("Seleccionar")
+            N.Clic(N.Nombre("cmdBorrar"))
+            SinError(N)
+            Assert.Equal("", DB.ObtienePrimerDato("Select IDDestino From DistribucionIngreso Where IDDocumentoIngreso = 'S3DI01'"))
+            ' The document's detail pop-up (opened from the dock receiving pages).
+            N.Abre("/LORSANIX/Documentos/doc_DoctosEntradaDet.aspx?IDDocumento=S3DI01&Url=ent_DoctosEntradaEnAnden.aspx&BodegaID=1")
+            SinError(N)
+            Assert.Equal("FAC-S301", N.Valor("txtDoctoReferencia"))
+            Assert.StartsWith("ent_DoctosEntradaEnAnden.aspx?BodegaID=1", N.Valor("txtUrl"))
+            ' The line and then the header are deleted.
+            N.Abre("/LORSANIX/" & Lineas)
+            N.LigaDelGrid("Seleccionar").Clic(N.Nombre("cmdBorrar"))
+            SinError(N)
+            Assert.Equal("", DB.ObtienePrimerDato("Select IDDetalleIngreso From DetalleIngreso Where IDDocumentoIngreso = 'S3DI01'"))
+            N.Abre("/LORSANIX/Documentos/doc_DoctosEntrada.aspx")
+            ListaYABC.Busca(N, "IDDocumentoIngreso", "S3DI01")
+            ListaYABC.SigueLiga(N, "doc_IngresoHea.aspx?IDDocumentoIngreso=S3DI01&amp;IDBodega=1&amp;IDCompania=1&amp;IDTipoIngreso=9801")
+            Assert.Equal("FAC-S301", N.Valor("txtDoctoReferencia"))
+            N.Clic(N.Nombre("cmdBorrar"))
+            SinError(N)
+            Assert.Equal("Documentos/doc_DoctosEntrada.aspx", N.Pagina)
+            Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI01'"))
+        End Sub)
+    End Sub
+
+    ' DOC-01 doc_IngresoHea: a document whose key is taken is refused with the database's error, and a
+    ' start date after the end date is refused before saving; neither leaves the header page.
+    <Fact>
+    Public Sub DocumentoDeEntradaRepetidoOConFechasInvertidasNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI02", 1, "2024-03-05"), Sub(DB, N)
+            Dim Alta As String = "/LORSANIX/Documentos/doc_IngresoHea.aspx?IDDocumentoIngreso=0&IDBodega=1&IDTipoIngreso=9801&NombreTipoIngreso=Ingreso%20S3"
+            N.Abre(Alta)
+            N.Llena(N.Nombre("txtDocto"), "S3DI02").Llena(N.Nombre("txtOrigenID"), "S3ORI").Llena(N.Nombre("txtDoctoReferencia"), "OTRA").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.StartsWith("Documentos/doc_IngresoHea.aspx", N.Pagina)
+            Assert.Contains("showErrorScript('Error'", N.Html)
+            Assert.Equal("REF-S3DI02", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI02'"))
+            N.Abre(Alta)
+            N.Llena(N.Nombre("txtDocto"), "S3DI03").Llena(N.Nombre("txtOrigenID"), "S3ORI").Llena(N.Nombre("txtFechaInicio"), "10/03/2024").Llena(N.Nombre("txtFechaFin"), "09/03/2024").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("La fecha de inicio debe ser menor o igual a la fecha fin", N.Html)
+            Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI03'"))
+        End Sub)
+    End Sub
+
+    ' DOC-01 doc_IngresoDet: a line without a numeric quantity is refused and not added.
+    <Fact>
+    Public Sub PartidaSinCantidadNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI04", 1, "2024-03-05"), Sub(DB, N)
+            N.Abre("/LORSANIX/Documentos/doc_IngresoDet.aspx?IDDocumentoIngreso=S3DI04")
+            SinError(N)
+            Assert.Equal("2", N.Valor("txtDetalleIngreso"))
+            N.Llena(N.Nombre("txtProductoID"), "S3P01").Llena(N.Nombre("txtCantidadPedida"), "").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("La cantidad debe ser num", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleIngreso Where IDDocumentoIngreso = 'S3DI04'"))
+        End Sub)
+    End Sub
+End Class
