@@ -231,21 +231,26 @@ Public Class DetalleIngresoRecibido_Class
     End Sub
 
     ''' <summary>
-    ''' Builds ORDER BY text from CampoOrdena and TipoOrdena. Each dotted part is stripped of
-    ''' existing brackets, gets any inner ']' doubled, and is re-bracketed. For example, "P.Nombre"
-    ''' with "desc" becomes "[P].[Nombre] DESC".
+    ''' Builds ORDER BY text from CampoOrdena and TipoOrdena. In each comma-separated field, each
+    ''' dotted part is stripped of existing brackets, gets any inner ']' doubled, and is re-bracketed.
+    ''' For example, "P.Nombre" with "desc" becomes "[P].[Nombre] DESC", and "DIR.A, DIR.B" with "asc"
+    ''' becomes "[DIR].[A], [DIR].[B] ASC".
     ''' </summary>
     Private Function _ExpresionOrden() As String
-        Dim partes() As String = CStr(CampoOrdena).Trim().Split("."c)
-        For i As Integer = 0 To partes.Length - 1
-            partes(i) = "[" & partes(i).Trim().Trim("["c, "]"c).Replace("]", "]]") & "]"
+        Dim campos() As String = CStr(CampoOrdena).Trim().Split(","c)
+        For j As Integer = 0 To campos.Length - 1
+            Dim partes() As String = campos(j).Trim().Split("."c)
+            For i As Integer = 0 To partes.Length - 1
+                partes(i) = "[" & partes(i).Trim().Trim("["c, "]"c).Replace("]", "]]") & "]"
+            Next
+            campos(j) = String.Join(".", partes)
         Next
         Dim strDireccion As String = CStr(TipoOrdena).Trim().ToUpperInvariant()
         ' Any direction other than ASC or DESC, in any letter case, falls back to ASC.
         If strDireccion <> "ASC" AndAlso strDireccion <> "DESC" Then
             strDireccion = "ASC"
         End If
-        Return String.Join(".", partes) & " " & strDireccion
+        Return String.Join(", ", campos) & " " & strDireccion
     End Function
 
     Private Function _Selecciona() As DataSet

@@ -13,14 +13,16 @@ Public Class DocumentosTests
     ' S3P01 and destination S3DES.
     Private Shared ReadOnly Alta As String = "Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9801, 'Ingreso S3');" &
         " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('S3ORI', 1, 'Proveedor S3');" &
-        " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'S3P01', 'Caja S3');" &
+        " Insert Into TipoProducto (IDTipoProducto, Nombre) Values (9801, 'Tipo S3'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9801, 'Linea S3');" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta) Values (1, 'S3P01', 'Caja S3', 9801, 9801);" &
         " Insert Into Destino (IDDestino, Nombre) Values ('S3DES', 'Destino S3');" &
         DatosPrueba.ConfiguracionIngreso(9801, 1, 1, 1) & "; Update ConfiguracionIngreso Set DistribucionIngreso = 'SI' Where IDTipoIngreso = 9801;"
     Private Const Limpia As String = "Delete From DistribucionIngreso Where IDDocumentoIngreso Like 'S3%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'S3%';" &
         " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'S3%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S3%';" &
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S3%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S3%';" &
         " Delete From ConfiguracionIngreso Where IDTipoIngreso = 9801; Delete From TipoIngreso Where IDTipoIngreso = 9801;" &
-        " Delete From Origen Where IDOrigen = 'S3ORI'; Delete From Producto Where IDProducto Like 'S3%'; Delete From Destino Where IDDestino = 'S3DES'"
+        " Delete From Origen Where IDOrigen = 'S3ORI'; Delete From Producto Where IDProducto Like 'S3%'; Delete From Destino Where IDDestino = 'S3DES';" &
+        " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S3%'"
 
     ' A document S3DI.. of type 9801 from S3ORI, in state Estado, with one line of 30 S3P01.
     Private Shared Function Documento(ByVal ID As String, ByVal Estado As Integer, ByVal Fecha As String) As String
@@ -152,6 +154,57 @@ Public Class DocumentosTests
             SinError(N)
             Assert.Contains("La cantidad debe ser num", N.Html)
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleIngreso Where IDDocumentoIngreso = 'S3DI04'"))
+        End Sub)
+    End Sub
+
+    ' Line 1 of document ID received in full (30 of quality A into warehouse 1) by S3USR on Fecha: its
+    ' received quantities, the receipt's transaction and the received line.
+    Private Shared Function Recibido(ByVal ID As String, ByVal Fecha As String) As String
+        Return " Update DetalleIngreso Set CantidadRecibida = 30, CantidadAduana = 30, IDEstadoIngreso = 3 Where IDDocumentoIngreso = '" & ID & "';" &
+            " Insert Into TransDetalleIngreso (FechaHora, IDUsuario, IDTipoTransaccion, IDDetalleIngreso, IDDocumentoIngreso, IDProducto, IDCompania, IDEstadoIngreso, CantidadPedida, CantidadRecibida, CantidadAduana, LoteProveedor)" &
+            " Values ('" & Fecha & " 10:00:00', 'S3USR', 1, 1, '" & ID & "', 'S3P01', 1, 3, 30, 30, 30, 'LP');" &
+            " Insert Into DetalleIngresoRecibido (IDDocumentoIngreso, IDDetalleIngreso, IDBodega, IDEstadoCalidad, CantidadRecibida, CantidadAduana) Values ('" & ID & "', 1, 1, 'A', 30, 30);"
+    End Function
+
+    ' DOC-02 doc_DoctoEntRecibido: from the menu, the received documents of supplier S3ORI in a date range
+    ' show the received document with its quantities, grouped by document and by line; its link opens
+    ' doc_IngresoDocRecibido with the received line and its transaction.
+    <Fact>
+    Public Sub DocumentoRecibidoYSusPartidas()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI05", 3, "2024-03-05") & Recibido("S3DI05", "2024-03-06"), Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Documentos de entrada recibidos")
+            SinError(N)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDOrigen"), "S3ORI")
+            N.Llena(N.Nombre("txtFechaInicial"), "06/03/2024").Llena(N.Nombre("txtFechaFinal"), "06/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            N.Llena(N.Nombre("rblOpcion"), "2").Evento(N.Nombre("rblOpcion") & "$1")
+            SinError(N)
+            Assert.Contains("S3P01 Caja S3", N.Texto)
+            ListaYABC.SigueLiga(N, "doc_IngresoDocRecibido.aspx?IDDocumentoIngreso=S3DI05&amp;Url=doc_DoctoEntRecibido.aspx")
+            Assert.Equal("9801", N.Valor("txtTipoIngresoID"))
+            Assert.True(N.Texto.Contains("S3P01 Caja S3 A"), N.Texto)
+            Assert.Contains("S3USR", N.Texto)
+            Assert.StartsWith("doc_DoctoEntRecibido.aspx?IDDocumentoIngreso=S3DI05&BodegaID=1", N.Valor("txtUrl"))
+        End Sub)
+    End Sub
+
+    ' DOC-02 doc_DoctoEntRecibido: a range whose final date is missing or before the initial one is
+    ' refused with its message, and a range with no receipt shows no document.
+    <Fact>
+    Public Sub RangoDeFechasDeRecibidosSeValida()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI05", 3, "2024-03-05") & Recibido("S3DI05", "2024-03-06"), Sub(DB, N)
+            N.Abre("/LORSANIX/Documentos/doc_DoctoEntRecibido.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDOrigen"), "S3ORI").Llena(N.Nombre("txtFechaInicial"), "06/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("Falta la fecha final", N.Html)
+            N.Llena(N.Nombre("txtFechaFinal"), "01/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", N.Html)
+            N.Llena(N.Nombre("txtFechaInicial"), "07/03/2024").Llena(N.Nombre("txtFechaFinal"), "08/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.DoesNotContain("S3DI05", N.Texto)
         End Sub)
     End Sub
 End Class
