@@ -27,7 +27,7 @@ Public Class DocumentosTests
     ' A document S3DI.. of type 9801 from S3ORI, in state Estado, with one line of 30 S3P01.
     Private Shared Function Documento(ByVal ID As String, ByVal Estado As Integer, ByVal Fecha As String) As String
         Return " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
-            " Values ('" & ID & "', 1, 1, 9801, " & Estado & ", 2, 'S3ORI', 3, 'REF-" & ID & "', '" & Fecha & "');" &
+            " Values ('" & ID & "', 1, 1, 9801, " & Estado & ", 1, 'S3ORI', 3, 'REF-" & ID & "', '" & Fecha & "');" &
             " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, IDEstadoIngreso, CantidadPedida, CantidadImportada, CantidadRecibida, CantidadAduana, LoteProveedor, LoteFabricante)" &
             " Values ('" & ID & "', 1, 1, 'S3P01', " & Estado & ", 30, 30, 0, 0, 'LP', 'LF');"
     End Function
@@ -205,6 +205,57 @@ Public Class DocumentosTests
             N.Llena(N.Nombre("txtFechaInicial"), "07/03/2024").Llena(N.Nombre("txtFechaFinal"), "08/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
             SinError(N)
             Assert.DoesNotContain("S3DI05", N.Texto)
+        End Sub)
+    End Sub
+
+    ' DOC-03 doc_CancelaDoctosEntrada: from the menu, the pending documents of a document date range
+    ' (a received one is not offered); the line detail page shows the document's line, and the chosen
+    ' document is cancelled with its lines and queued to the interface.
+    <Fact>
+    Public Sub CancelaDocumentoDeEntradaPorRangoDeFechas()
+        If EnOtroDominio() Then Return
+        ' Without distribution of lines, the cancellation goes to the interface by the document's own lines.
+        ConDatos(Documento("S3DI06", 1, "2024-03-05") & Documento("S3DI07", 3, "2024-03-05") & Documento("S3DI08", 1, "2024-04-01") &
+                 " Update ConfiguracionIngreso Set DistribucionIngreso = 'NO' Where IDTipoIngreso = 9801", Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Cancelación de documentos de entrada")
+            SinError(N)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtFechaInicial"), "05/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.Contains("S3DI06", N.Texto)
+            Assert.DoesNotContain("S3DI07", N.Texto)
+            Assert.DoesNotContain("S3DI08", N.Texto)
+            ListaYABC.SigueLiga(N, "doc_CancelaDoctosEntradaDet.aspx?IDDocumentoIngreso=S3DI06&amp;BodegaID=1&amp;TipoIngresoID=9801&amp;CompaniaID=1")
+            Assert.Equal("Ingreso S3", N.Valor("txtNombreTipoIngreso"))
+            Assert.Contains("1 S3P01 Caja S3 Por Recibir 30", N.Texto)
+            N.Abre("/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtFechaInicial"), "05/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Dim Fila As Match = Regex.Match(N.Html, "S3DI06.*?name=""([^""]*chkCancela)""", RegexOptions.Singleline)
+            Assert.True(Fila.Success, N.Texto)
+            N.Llena(Fila.Groups(1).Value, "on").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("Cancelacion de documentos de entrada completado con exito", N.Html)
+            Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI06'"))
+            Assert.Equal("CANCELADO", DB.ObtienePrimerDato("Select Observacion From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'S3DI06'"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI08'"))
+        End Sub)
+    End Sub
+
+    ' DOC-03 doc_CancelaDoctosEntrada: a range with nothing to cancel shows no document, Aceptar with none
+    ' chosen asks for one, and a document date range that ends before it starts is refused.
+    <Fact>
+    Public Sub CancelacionSinDocumentosNoCancelaNada()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI06", 1, "2024-03-05"), Sub(DB, N)
+            N.Abre("/LORSANIX/Documentos/doc_CancelaDoctosEntrada.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtFechaInicial"), "01/01/2001").Llena(N.Nombre("txtFechaFinal"), "02/01/2001").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.DoesNotContain("chkCancela", N.Html)
+            N.Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("Seleccionar al menos un documento de ingreso", N.Html)
+            N.Llena(N.Nombre("txtFechaInicial"), "06/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("El rango inicial de la fecha de documento debe ser menor o igual al rango final", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI06'"))
         End Sub)
     End Sub
 End Class
