@@ -22,7 +22,9 @@ Public Class DocumentosTests
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S3%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S3%';" &
         " Delete From ConfiguracionIngreso Where IDTipoIngreso = 9801; Delete From TipoIngreso Where IDTipoIngreso = 9801;" &
         " Delete From Origen Where IDOrigen = 'S3ORI'; Delete From Producto Where IDProducto Like 'S3%'; Delete From Destino Where IDDestino = 'S3DES';" &
-        " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S3%'"
+        " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S3%';" &
+        " Delete From DetalleSalida Where IDDocumentoSalida Like 'S3%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'S3%';" &
+        " Delete From DetalleEmbarque Where IDEmbarque Like 'S3%'; Delete From Embarque Where IDEmbarque Like 'S3%'"
 
     ' A document S3DI.. of type 9801 from S3ORI, in state Estado, with one line of 30 S3P01.
     Private Shared Function Documento(ByVal ID As String, ByVal Estado As Integer, ByVal Fecha As String) As String
@@ -256,6 +258,65 @@ Public Class DocumentosTests
             N.Llena(N.Nombre("txtFechaInicial"), "06/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Contains("El rango inicial de la fecha de documento debe ser menor o igual al rango final", N.Html)
             Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI06'"))
+        End Sub)
+    End Sub
+
+    ' Outbound document S3DS01 of warehouse 1 to S3DES with line 1 of 12 S3P01 loaded on shipment S3EM01
+    ' in state Estado (7 closed and above: shipped).
+    Private Shared Function Embarcado(ByVal Estado As Integer) As String
+        Return " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin, FechaCaducidad)" &
+            " Values ('S3DS01', 1, 1, 1, 'S3DES', 1, 'PED-S301', '2024-03-01', '2024-03-01', '2024-03-02', '2025-03-01');" &
+            " Insert Into Embarque (IDEmbarque) Values ('S3EM01');" &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque) Values ('S3EM01', 1, " & Estado & ");" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEmbarque, IDDetalleEmbarque, CantidadRequerida, CantidadSurtida, CantidadCargada)" &
+            " Values ('S3DS01', 1, 1, 1, 'S3P01', 'A', 'S3EM01', 1, 12, 12, 12);"
+    End Function
+
+    ' DOC-04 doc_DoctoEntradaXDevolucion: from the menu, the shipped outbound document is listed; with
+    ' receipt type 9801 its page shows its loaded line, and the chosen line (10 of the 12 returned) makes
+    ' the return receipt S3DI09 from supplier S3ORI, pending, with that line.
+    <Fact>
+    Public Sub DocumentoDeEntradaPorDevolucionDeUnaSalidaEmbarcada()
+        If EnOtroDominio() Then Return
+        ConDatos(Embarcado(7), Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Documento de entrada por devolución")
+            SinError(N)
+            ListaYABC.Busca(N, "IDDocumentoSalida", "S3DS01")
+            Assert.Contains("S3DS01 PED-S301 1", N.Texto)
+            ' The document's link goes to its return page with the receipt type chosen on the list.
+            Dim Liga As String = Regex.Match(N.Html, "location.href=""(doc_DoctoEntradaXDevolucionDet.aspx\?IDDocumentoSalida=S3DS01&IDBodega=1&IDCompania=1&IDTipoIngreso=)"" \+ document.Form1.txtIDTipoIngreso.value").Groups(1).Value
+            Assert.True(Liga <> "", N.Texto)
+            N.Abre("/LORSANIX/Documentos/" & Liga & "9801&NombreTipoIngreso=Ingreso%20S3")
+            SinError(N)
+            Assert.Contains("S3P01 Caja S3", N.Texto)
+            Assert.Equal("12", N.Valor("txtCantidad"))
+            N.Llena(N.Nombre("txtIDDocumentoIngreso"), "S3DI09").Llena(N.Nombre("txtOrigenID"), "S3ORI")
+            N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("Exito en la generación del documento de ingreso: S3DI09", N.Html)
+            Assert.Equal("9801 S3ORI 1", DB.ObtienePrimerDato("Select Concat(IDTipoIngreso, ' ', IDOrigen, ' ', IDEstadoIngreso) From DocumentoIngreso Where IDDocumentoIngreso = 'S3DI09'"))
+            Assert.Equal("S3P01 10", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadPedida + 0) From DetalleIngreso Where IDDocumentoIngreso = 'S3DI09' And IDDetalleIngreso = 1"))
+        End Sub)
+    End Sub
+
+    ' DOC-04: a document still on an open shipment is not offered; a receipt whose number is taken, or
+    ' with no line chosen, is not made.
+    <Fact>
+    Public Sub DevolucionRepetidaOSinPartidaNoSeCrea()
+        If EnOtroDominio() Then Return
+        ConDatos(Embarcado(6) & Documento("S3DI09", 1, "2024-03-05"), Sub(DB, N)
+            N.Abre("/LORSANIX/Documentos/doc_DoctoEntradaXDevolucion.aspx")
+            ListaYABC.Busca(N, "IDDocumentoSalida", "S3DS01")
+            Assert.DoesNotContain("S3DS01", N.Texto)
+            N.Abre("/LORSANIX/Documentos/doc_DoctoEntradaXDevolucionDet.aspx?IDDocumentoSalida=S3DS01&IDBodega=1&IDCompania=1&IDTipoIngreso=9801&NombreTipoIngreso=Ingreso%20S3")
+            SinError(N)
+            N.Llena(N.Nombre("txtIDDocumentoIngreso"), "S3DI09").Llena(N.Nombre("txtOrigenID"), "S3ORI").Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("El documento de ingreso ya existe en el sistema", N.Html)
+            N.Llena(N.Nombre("txtIDDocumentoIngreso"), "S3DI10").Llena(N.Nombre("chkSelecciona"), "").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("Seleccionar al menos un producto", N.Html)
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleIngreso Where IDDocumentoIngreso Like 'S3DI%'"))
         End Sub)
     End Sub
 End Class
