@@ -113,7 +113,9 @@ GO
 CREATE VIEW dbo.vDoctoIngresoAgrupadoDocto AS
 SELECT DocI.IDBodega, DocI.IDCompania, DocI.IDDocumentoIngreso, DocI.DocumentoReferencia, DocI.DocumentoAlternativo, DocI.FechaDocumento,
   DocI.IDTipoIngreso, DocI.IDEstadoIngreso, DocI.IDOrigen, O.Nombre AS NombreOrigen, DocI.IDDestino AS IDDestino, D.Nombre AS NombreDestino,
-  COUNT(*) AS Partidas, SUM(ISNULL(DetI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DetI.CantidadRecibida, 0)) AS CantidadRecibida
+  COUNT(*) AS Partidas, SUM(ISNULL(DetI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DetI.CantidadRecibida, 0)) AS CantidadRecibida,
+  1 AS TotalDocumentos, CASE WHEN DocI.IDEstadoIngreso = 1 THEN 1 ELSE 0 END AS PorRecibir, CASE WHEN DocI.IDEstadoIngreso = 2 THEN 1 ELSE 0 END AS RecibidoParcial,
+  CASE WHEN DocI.IDEstadoIngreso IN (3, 4) THEN 1 ELSE 0 END AS Recibido
 FROM DocumentoIngreso AS DocI INNER JOIN DetalleIngreso AS DetI ON DocI.IDDocumentoIngreso = DetI.IDDocumentoIngreso
 LEFT OUTER JOIN Origen AS O ON DocI.IDOrigen = O.IDOrigen
 LEFT OUTER JOIN Destino AS D ON DocI.IDDestino = D.IDDestino
@@ -123,7 +125,9 @@ GO
 CREATE VIEW dbo.vDoctoIngresoAgrupadoOrigen AS
 SELECT DocI.IDBodega, DocI.IDCompania, DocI.IDDocumentoIngreso, DocI.DocumentoReferencia, DocI.DocumentoAlternativo, DocI.FechaDocumento,
   DocI.IDTipoIngreso, DocI.IDEstadoIngreso, DocI.IDOrigen, O.Nombre AS NombreOrigen, DocI.IDDestino AS IDDestino, D.Nombre AS NombreDestino,
-  COUNT(*) AS Partidas, SUM(ISNULL(DetI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DetI.CantidadRecibida, 0)) AS CantidadRecibida
+  COUNT(*) AS Partidas, SUM(ISNULL(DetI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DetI.CantidadRecibida, 0)) AS CantidadRecibida,
+  1 AS TotalDocumentos, CASE WHEN DocI.IDEstadoIngreso = 1 THEN 1 ELSE 0 END AS PorRecibir, CASE WHEN DocI.IDEstadoIngreso = 2 THEN 1 ELSE 0 END AS RecibidoParcial,
+  CASE WHEN DocI.IDEstadoIngreso IN (3, 4) THEN 1 ELSE 0 END AS Recibido
 FROM DocumentoIngreso AS DocI INNER JOIN DetalleIngreso AS DetI ON DocI.IDDocumentoIngreso = DetI.IDDocumentoIngreso
 LEFT OUTER JOIN Origen AS O ON DocI.IDOrigen = O.IDOrigen
 LEFT OUTER JOIN Destino AS D ON DocI.IDDestino = D.IDDestino
@@ -133,7 +137,9 @@ GO
 CREATE VIEW dbo.vDoctoIngresoAgrupadoDestino AS
 SELECT DocI.IDBodega, DocI.IDCompania, DocI.IDDocumentoIngreso, DocI.DocumentoReferencia, DocI.DocumentoAlternativo, DocI.FechaDocumento,
   DocI.IDTipoIngreso, DocI.IDEstadoIngreso, DocI.IDOrigen, O.Nombre AS NombreOrigen, DocI.IDDestino AS IDDestino, D.Nombre AS NombreDestino,
-  COUNT(*) AS Partidas, SUM(ISNULL(DetI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DetI.CantidadRecibida, 0)) AS CantidadRecibida
+  COUNT(*) AS Partidas, SUM(ISNULL(DetI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DetI.CantidadRecibida, 0)) AS CantidadRecibida,
+  1 AS TotalDocumentos, CASE WHEN DocI.IDEstadoIngreso = 1 THEN 1 ELSE 0 END AS PorRecibir, CASE WHEN DocI.IDEstadoIngreso = 2 THEN 1 ELSE 0 END AS RecibidoParcial,
+  CASE WHEN DocI.IDEstadoIngreso IN (3, 4) THEN 1 ELSE 0 END AS Recibido
 FROM DocumentoIngreso AS DocI INNER JOIN DetalleIngreso AS DetI ON DocI.IDDocumentoIngreso = DetI.IDDocumentoIngreso
 LEFT OUTER JOIN Origen AS O ON DocI.IDOrigen = O.IDOrigen
 LEFT OUTER JOIN Destino AS D ON DocI.IDDestino = D.IDDestino
@@ -143,7 +149,9 @@ GO
 CREATE VIEW dbo.vDoctoIngresoAgrupadoDoctoDI AS
 SELECT DocI.IDBodega, DocI.IDCompania, DocI.IDDocumentoIngreso, DocI.DocumentoReferencia, DocI.DocumentoAlternativo, DocI.FechaDocumento,
   DocI.IDTipoIngreso, DocI.IDEstadoIngreso, DocI.IDOrigen, O.Nombre AS NombreOrigen, DI.IDDestino AS IDDestino, D.Nombre AS NombreDestino,
-  COUNT(*) AS Partidas, SUM(ISNULL(DI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DI.CantidadRecibida, 0)) AS CantidadRecibida
+  COUNT(*) AS Partidas, SUM(ISNULL(DI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DI.CantidadRecibida, 0)) AS CantidadRecibida,
+  1 AS TotalDocumentos, CASE WHEN DocI.IDEstadoIngreso = 1 THEN 1 ELSE 0 END AS PorRecibir, CASE WHEN DocI.IDEstadoIngreso = 2 THEN 1 ELSE 0 END AS RecibidoParcial,
+  CASE WHEN DocI.IDEstadoIngreso IN (3, 4) THEN 1 ELSE 0 END AS Recibido
 FROM DocumentoIngreso AS DocI INNER JOIN DistribucionIngreso AS DI ON DocI.IDDocumentoIngreso = DI.IDDocumentoIngreso
 LEFT OUTER JOIN Origen AS O ON DocI.IDOrigen = O.IDOrigen
 LEFT OUTER JOIN Destino AS D ON DI.IDDestino = D.IDDestino
@@ -153,7 +161,9 @@ GO
 CREATE VIEW dbo.vDoctoIngresoAgrupadoDestinoDI AS
 SELECT DocI.IDBodega, DocI.IDCompania, DocI.IDDocumentoIngreso, DocI.DocumentoReferencia, DocI.DocumentoAlternativo, DocI.FechaDocumento,
   DocI.IDTipoIngreso, DocI.IDEstadoIngreso, DocI.IDOrigen, O.Nombre AS NombreOrigen, DI.IDDestino AS IDDestino, D.Nombre AS NombreDestino,
-  COUNT(*) AS Partidas, SUM(ISNULL(DI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DI.CantidadRecibida, 0)) AS CantidadRecibida
+  COUNT(*) AS Partidas, SUM(ISNULL(DI.CantidadPedida, 0)) AS CantidadPedida, SUM(ISNULL(DI.CantidadRecibida, 0)) AS CantidadRecibida,
+  1 AS TotalDocumentos, CASE WHEN DocI.IDEstadoIngreso = 1 THEN 1 ELSE 0 END AS PorRecibir, CASE WHEN DocI.IDEstadoIngreso = 2 THEN 1 ELSE 0 END AS RecibidoParcial,
+  CASE WHEN DocI.IDEstadoIngreso IN (3, 4) THEN 1 ELSE 0 END AS Recibido
 FROM DocumentoIngreso AS DocI INNER JOIN DistribucionIngreso AS DI ON DocI.IDDocumentoIngreso = DI.IDDocumentoIngreso
 LEFT OUTER JOIN Origen AS O ON DocI.IDOrigen = O.IDOrigen
 LEFT OUTER JOIN Destino AS D ON DI.IDDestino = D.IDDestino

@@ -48,6 +48,12 @@ Public Class DocumentosTests
         End Try
     End Sub
 
+    ' The text the grid Grid shows.
+    Private Shared Function Tabla(ByVal N As Navegador, ByVal Grid As String) As String
+        Dim Html As String = Regex.Match(N.Html, "<table[^>]*id=""" & Grid & """.*?</table>", RegexOptions.Singleline).Value
+        Return Regex.Replace(Web.HttpUtility.HtmlDecode(Regex.Replace(Html, "<[^>]+>", " ")), "\s+", " ")
+    End Function
+
     Private Shared Sub SinError(ByVal N As Navegador)
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
     End Sub
@@ -317,6 +323,30 @@ Public Class DocumentosTests
             SinError(N)
             Assert.Contains("Seleccionar al menos un producto", N.Html)
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleIngreso Where IDDocumentoIngreso Like 'S3DI%'"))
+        End Sub)
+    End Sub
+
+    ' DOC-05 doc_AnalisisDoctoIngreso: from the menu, with its nine grids shown, the analysis of supplier
+    ' S3ORI's receipts gives the received document's quantities (30 asked, 30 received, none left to
+    ' receive, 100%) and counts it among the received documents; the quantities regroup by supplier.
+    <Fact>
+    Public Sub AnalisisDeLoRecibidoDelProveedor()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI05", 3, "2024-03-05") & Recibido("S3DI05", "2024-03-06"), Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Análisis de documento de ingreso")
+            SinError(N)
+            For Each Grid As String In New String() {"", "1", "2", "3", "4", "5", "6", "7", "8"}
+                N.Llena(N.Nombre("chkVisible" & Grid), "on").Evento(N.Nombre("chkVisible" & Grid))
+                SinError(N)
+            Next
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDOrigen"), "S3ORI").Clic(N.Nombre("cmdAplicaFiltroT"))
+            SinError(N)
+            Assert.Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3 30 30 30 30 0 0 0 100 Registros: 1", Tabla(N, "DGDatos"))
+            Assert.Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3 Sin Destino o Multiples Destinos 1 0 0 1 100 Registros: 1", Tabla(N, "DGDatos1"))
+            N.Llena(N.Nombre("rblOpcion"), "3").Evento(N.Nombre("rblOpcion") & "$2")
+            SinError(N)
+            Assert.Contains("S3ORI Proveedor S3 30 30 30 30 0 0 0 100 Registros: 1", Tabla(N, "DGDatos"))
+            Assert.DoesNotContain("S3DI05", Tabla(N, "DGDatos"))
         End Sub)
     End Sub
 End Class
