@@ -165,6 +165,20 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
+    ' DOC-01 doc_DoctosEntrada: the list searched by document (S3L01 to S3L11), sorted and paged.
+    <Fact>
+    Public Sub ListaDeDocumentosDeEntradaBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        Dim Alta As String = ""
+        For i As Integer = 1 To 11
+            Alta &= Documento("S3L" & i.ToString("00"), 1, "2024-03-05")
+        Next
+        ConDatos(Alta, Sub(DB, N)
+            N.Abre("/LORSANIX/Documentos/doc_DoctosEntrada.aspx")
+            ListaYABC.BuscaOrdenaYPagina(N, "IDDocumentoIngreso", "S3L", "DocumentoReferencia", "S3L")
+        End Sub)
+    End Sub
+
     ' Line 1 of document ID received in full (30 of quality A into warehouse 1) by S3USR on Fecha: its
     ' received quantities, the receipt's transaction and the received line.
     Private Shared Function Recibido(ByVal ID As String, ByVal Fecha As String) As String

@@ -11,13 +11,13 @@
     <asp:TextBox id="txtNombreBodega" runat="server" />
     <input type="button" value="..." id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
     Fecha de documento inicial <asp:TextBox id="txtFechaInicial" runat="server" />
-    <input type="button" value="..." id="cmdFechaInicial" runat="server" />
+    <input type="button" value="..." id="cmdFechaInicial" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaInicial', 'Calendario', 'width=400,height=300')" />
     Fecha de documento final <asp:TextBox id="txtFechaFinal" runat="server" />
-    <input type="button" value="..." id="cmdFechaFinal" runat="server" />
+    <input type="button" value="..." id="cmdFechaFinal" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFinal', 'Calendario', 'width=400,height=300')" />
     Fecha de inicio <asp:TextBox id="txtFechaInicio" runat="server" />
-    <input type="button" value="..." id="cmdFechaInicio" runat="server" />
+    <input type="button" value="..." id="cmdFechaInicio" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaInicio', 'Calendario', 'width=400,height=300')" />
     Fecha fin <asp:TextBox id="txtFechaFin" runat="server" />
-    <input type="button" value="..." id="cmdFechaFin" runat="server" />
+    <input type="button" value="..." id="cmdFechaFin" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFin', 'Calendario', 'width=400,height=300')" />
     <asp:TextBox id="txtOpcion" runat="server" Visible="False" />
     <asp:RadioButtonList id="rblOpcion" runat="server" AutoPostBack="True">
         <asp:ListItem Value="1" Selected="True">Por recibir y recibidos parcialmente</asp:ListItem>
@@ -27,6 +27,7 @@
     <input type="submit" value="Aplicar filtro" id="cmdAplicaFiltro" runat="server" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
         <Columns>
             <asp:BoundColumn DataField="IDDocumentoIngreso" HeaderText="IDDocumentoIngreso" SortExpression="IDDocumentoIngreso" />
             <asp:BoundColumn DataField="DocumentoReferencia" HeaderText="DocumentoReferencia" SortExpression="DocumentoReferencia" />

@@ -17,6 +17,7 @@
     <asp:TextBox id="txtOpcion" runat="server" style="display:none" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
         <Columns>
             <asp:BoundColumn DataField="IDDetalleIngreso" HeaderText="IDDetalleIngreso" SortExpression="IDDetalleIngreso" />
             <asp:BoundColumn DataField="IDProducto" HeaderText="IDProducto" SortExpression="IDProducto" />

@@ -38,9 +38,9 @@
     <asp:TextBox id="txtNombreLineaVenta" runat="server" />
     <input type="button" value="..." id="cmdLinea" runat="server" />
     Fecha inicial <asp:TextBox id="txtFechaInicial" runat="server" />
-    <input type="button" value="..." id="cmdFechaInicial" runat="server" />
+    <input type="button" value="..." id="cmdFechaInicial" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaInicial', 'Calendario', 'width=400,height=300')" />
     Fecha final <asp:TextBox id="txtFechaFinal" runat="server" />
-    <input type="button" value="..." id="cmdFechaFinal" runat="server" />
+    <input type="button" value="..." id="cmdFechaFinal" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFinal', 'Calendario', 'width=400,height=300')" />
     <asp:RadioButtonList id="rblOpcion" runat="server" AutoPostBack="True" Enabled="False">
         <asp:ListItem Value="1" Selected="True">Por documento</asp:ListItem>
         <asp:ListItem Value="2">Por partida</asp:ListItem>

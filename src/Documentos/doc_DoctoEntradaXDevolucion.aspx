@@ -17,6 +17,7 @@
     <input type="button" value="..." id="cmdTipoIngreso" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoIngreso', 'TipoIngreso', 'width=600,height=500,scrollbars=yes')" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="history.back()" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
         <Columns>
             <asp:TemplateColumn HeaderText="IDDocumentoSalida" SortExpression="IDDocumentoSalida">
                 <ItemTemplate><a href="#" onclick='<%# "location.href=\"doc_DoctoEntradaXDevolucionDet.aspx?IDDocumentoSalida=" + DataBinder.Eval(Container.DataItem, "IDDocumentoSalida") + "&IDBodega=" + DataBinder.Eval(Container.DataItem, "IDBodega") + "&IDCompania=" + DataBinder.Eval(Container.DataItem, "IDCompania") + "&IDTipoIngreso=\" + document.Form1.txtIDTipoIngreso.value + \"&NombreTipoIngreso=\" + escape(document.Form1.txtNombreTipoIngreso.value); return false;" %>'><%# DataBinder.Eval(Container.DataItem, "IDDocumentoSalida") %></a></ItemTemplate>

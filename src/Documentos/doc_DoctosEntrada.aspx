@@ -18,6 +18,7 @@
     <input type="button" value="Nuevo" id="cmdNew" runat="server" onclick="location.href='doc_IngresoHea.aspx?IDDocumentoIngreso=0&IDBodega=' + document.Form1.txtBodegaID.value + '&IDTipoIngreso=' + document.Form1.txtIDTipoIngreso.value + '&NombreTipoIngreso=' + escape(document.Form1.txtNombreTipoIngreso.value)" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="history.back()" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
         <Columns>
             <asp:TemplateColumn HeaderText="IDDocumentoIngreso" SortExpression="IDDocumentoIngreso">
                 <ItemTemplate><asp:HyperLink id="Hiper1" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "IDDocumentoIngreso") %>' NavigateUrl='<%# "doc_IngresoHea.aspx?IDDocumentoIngreso=" + DataBinder.Eval(Container.DataItem, "IDDocumentoIngreso") + "&IDBodega=" + DataBinder.Eval(Container.DataItem, "IDBodega") + "&IDCompania=" + DataBinder.Eval(Container.DataItem, "IDCompania") + "&IDTipoIngreso=" + DataBinder.Eval(Container.DataItem, "IDTipoIngreso") %>' /></ItemTemplate>

@@ -35,6 +35,7 @@
     <input type="submit" value="Nuevo" id="cmdNuevo" runat="server" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
         <Columns>
             <asp:BoundColumn DataField="IDDestino" HeaderText="IDDestino" SortExpression="IDDestino" />
             <asp:BoundColumn DataField="NombreDestino" HeaderText="NombreDestino" />

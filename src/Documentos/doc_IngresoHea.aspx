@@ -32,13 +32,13 @@
     <asp:Label id="lblFechas" runat="server" Text="Fechas" />
     <asp:Label id="lblFechaDocumento" runat="server" Text="Fecha del documento" />
     <asp:TextBox id="txtFechaDocto" runat="server" />
-    <input type="button" value="..." id="cmdFechaDocto" runat="server" />
+    <input type="button" value="..." id="cmdFechaDocto" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaDocto', 'Calendario', 'width=400,height=300')" />
     <asp:Label id="lblFechaInicio" runat="server" Text="Fecha de inicio" />
     <asp:TextBox id="txtFechaInicio" runat="server" />
-    <input type="button" value="..." id="cmdFechaInicio" runat="server" />
+    <input type="button" value="..." id="cmdFechaInicio" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaInicio', 'Calendario', 'width=400,height=300')" />
     <asp:Label id="lblFechaFin" runat="server" Text="Fecha fin" />
     <asp:TextBox id="txtFechaFin" runat="server" />
-    <input type="button" value="..." id="cmdFechaFin" runat="server" />
+    <input type="button" value="..." id="cmdFechaFin" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaFin', 'Calendario', 'width=400,height=300')" />
     <asp:Label id="lblObsNotas" runat="server" Text="Observaciones y notas" />
     <asp:Label id="lblObservacion" runat="server" Text="Observación" />
     <asp:TextBox id="txtObs" runat="server" />
