@@ -24,7 +24,7 @@ Public Class DocumentosTests
         " Delete From Origen Where IDOrigen = 'S3ORI'; Delete From Producto Where IDProducto Like 'S3%'; Delete From Destino Where IDDestino = 'S3DES';" &
         " Delete From TipoProducto Where IDTipoProducto = 9801; Delete From LineaVenta Where IDLineaVenta = 9801; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S3%';" &
         " Delete From DetalleSalida Where IDDocumentoSalida Like 'S3%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'S3%';" &
-        " Delete From DetalleEmbarque Where IDEmbarque Like 'S3%'; Delete From Embarque Where IDEmbarque Like 'S3%'"
+        " Delete From DetalleEmbarque Where IDEmbarque Like 'S3%'; Delete From Embarque Where IDEmbarque Like 'S3%'; Delete From Conjunto Where IDConjunto Like 'S3%'"
 
     ' A document S3DI.. of type 9801 from S3ORI, in state Estado, with one line of 30 S3P01.
     Private Shared Function Documento(ByVal ID As String, ByVal Estado As Integer, ByVal Fecha As String) As String
@@ -342,11 +342,15 @@ Public Class DocumentosTests
 
     ' DOC-05 doc_AnalisisDoctoIngreso: from the menu, with its nine grids shown, the analysis of supplier
     ' S3ORI's receipts gives the received document's quantities (30 asked, 30 received, none left to
-    ' receive, 100%) and counts it among the received documents; the quantities regroup by supplier.
+    ' receive, 100%), counts it among the received documents, and shows its pallet in the warehouse with its
+    ' quantity; the quantities regroup by supplier.
     <Fact>
     Public Sub AnalisisDeLoRecibidoDelProveedor()
         If EnOtroDominio() Then Return
-        ConDatos(Documento("S3DI05", 3, "2024-03-05") & Recibido("S3DI05", "2024-03-06"), Sub(DB, N)
+        ' The received line went onto pallet S3CJ01, still in the warehouse.
+        ConDatos(Documento("S3DI05", 3, "2024-03-05") & Recibido("S3DI05", "2024-03-06") &
+                 " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDEstadoCalidad, Cantidad, IDDocumentoIngreso, IDDetalleIngreso)" &
+                 " Values ('S3CJ01', 'S3CJ01', 1, 1, 'S3P01', 'A', 30, 'S3DI05', 1)", Sub(DB, N)
             N.DesdeMenu("men_IndexManejoFisico", "Análisis de documento de ingreso")
             SinError(N)
             For Each Grid As String In New String() {"", "1", "2", "3", "4", "5", "6", "7", "8"}
@@ -357,6 +361,8 @@ Public Class DocumentosTests
             SinError(N)
             Assert.Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3 30 30 30 30 0 0 0 100 Registros: 1", Tabla(N, "DGDatos"))
             Assert.Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3 Sin Destino o Multiples Destinos 1 0 0 1 100 Registros: 1", Tabla(N, "DGDatos1"))
+            Assert.True(Tabla(N, "DGDatos8").Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3 1 0 1 0 1"), Tabla(N, "DGDatos8"))
+            Assert.True(Tabla(N, "DGDatos7").Contains("S3DI05 REF-S3DI05 S3ORI Proveedor S3 30"), Tabla(N, "DGDatos7"))
             N.Llena(N.Nombre("rblOpcion"), "3").Evento(N.Nombre("rblOpcion") & "$2")
             SinError(N)
             Assert.Contains("S3ORI Proveedor S3 30 30 30 30 0 0 0 100 Registros: 1", Tabla(N, "DGDatos"))
