@@ -600,7 +600,7 @@ Public Class CitaTransporte_Class
             Case TipoBusqueda.FechaCita.ToString
                 sCad = sCad + " AND FechaHoraInicio >= " + FormateaFecha(ValorBusca)
                 Dim fechFin As Date = AgregaHoraAFecha(ConvierteFecha(ValorBusca.Trim), 23, 59, 59)
-                sCad = sCad + " AND FechaHoraInicio <= " + FormateaFecha(fechFin)
+                sCad = sCad + " AND FechaHoraInicio <= " + FormateaFechaHora(fechFin)
             Case TipoBusqueda.IDTipoRecepcion.ToString
                 sCad = sCad + " AND CT.IDTipoRecepcion = " + ValorBusca
             Case TipoBusqueda.TipoRecepcion.ToString

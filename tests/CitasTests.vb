@@ -22,7 +22,9 @@ Public Class CitasTests
         " Delete From TransCitaTransporte Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
         " Delete From HistTransCitaTransporte Where IDCitaTransporte Like 'S2C%'; Delete From CitaTransporte Where IDBodega = 9700;" &
         " Delete From FechaNoLaborable Where IDFechaNoLaborable = 9700; Delete From RecepcionTransporte Where IDBodega = 9700;" &
-        " Delete From TransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'"
+        " Delete From TransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%';" &
+        " Delete From RecepcionDoctoIngreso Where IDRecepcionTransporte Like 'S2R%'; Delete From Anden Where IDBodega = 9700;" &
+        " Delete From VariablesPC Where IDUsuario = '" & Usuario & "'"
 
     ' Warehouse 9700 for company 1 as warehouse 1 is but with the appointment module, the test's user in it.
     Private Sub CreaBodega(ByVal DB As DBNew_Class)
@@ -170,6 +172,19 @@ Public Class CitasTests
         End Try
     End Sub
 
+    ' The supplier's Descarga appointment at 10:00 on its day with its inbound document, made by
+    ' Cita_Class (at dock IDAnden when given).
+    Private Function CreaCita(Optional ByVal IDAnden As Integer = 0) As String
+        Dim Cita As New Cita_Class
+        Cita.IDBodega = 9700 : Cita.IDCompania = 1 : Cita.IDTipoRecepcion = 1 : Cita.IDEstadoCita = 1
+        Cita.IDOrigen = "S2ORI" : Cita.IDPeriodoCita = 9700 : Cita.IDAnden = IDAnden
+        Cita.FechaHoraInicio = Fecha.AddHours(10) : Cita.FechaHoraFin = Fecha.AddHours(11)
+        Dim IDCita As String = Nothing
+        Cita.AgregaCita(Usuario, 1, "S2DI1", IDCita)
+        Assert.False(Cita.Err, Cita.ErrorStr)
+        Return IDCita
+    End Function
+
     ' CIT-01: with the period's one appointment of the day taken (made by Cita_Class with the supplier's
     ' document), a new appointment is not offered that period, and the document is no longer pending.
     <Fact>
@@ -178,13 +193,7 @@ Public Class CitasTests
         Dim DB As New DBNew_Class
         CreaBodega(DB)
         Try
-            Dim Cita As New Cita_Class
-            Cita.IDBodega = 9700 : Cita.IDCompania = 1 : Cita.IDTipoRecepcion = 1 : Cita.IDEstadoCita = 1
-            Cita.IDOrigen = "S2ORI" : Cita.IDPeriodoCita = 9700
-            Cita.FechaHoraInicio = Fecha.AddHours(10) : Cita.FechaHoraFin = Fecha.AddHours(11)
-            Dim IDCita As String = Nothing
-            Cita.AgregaCita(Usuario, 1, "S2DI1", IDCita)
-            Assert.False(Cita.Err, Cita.ErrorStr)
+            Dim IDCita As String = CreaCita()
 
             Dim N As Navegador = NuevaCita()
             N.Llena(N.Nombre("txtFechaCita"), Fecha.ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAnden"))
@@ -277,6 +286,76 @@ Public Class CitasTests
             SinError(N)
             Assert.Contains("Salida de la unidad de transporte terminada con exito", N.Html)
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'S2REC2'"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' The appointments to fulfil of warehouse 9700 on the menu's receiving by appointment page, with
+    ' the supplier's appointment IDCita at the warehouse's dock 9750, free.
+    Private Function IngresoPorCita(ByVal DB As DBNew_Class, ByRef IDCita As String) As Navegador
+        IDCita = CreaCita(9750)
+        DB.EjecutaQuery("Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (9700, 9750, 4, 1, 1, 1, 'Anden S2', 0, 0, '')")
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexTransporte", "Ingreso por cita")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "9700").Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Return N
+    End Function
+
+    ' CIT-02: the supplier's appointment at dock 9750 is listed to fulfil, its inbound document is
+    ' shown ready to receive, and its link goes on to dock receiving with the appointment and the
+    ' dock; the page keeps the appointment for the user's next visit.
+    <Fact>
+    Public Sub IngresoPorCitaLlevaALaRecepcionEnAnden()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim IDCita As String = Nothing
+            Dim N As Navegador = IngresoPorCita(DB, IDCita)
+            Assert.Contains("Periodo S2", N.Html)
+            N.Sigue("cit_DoctosEntradaEnCita.aspx?IDCitaTransporte=" & IDCita)
+            SinError(N)
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            Assert.Equal("Anden S2", N.Valor("txtNombreAnden"))
+            Assert.Contains("Factura S2", N.Html)
+            Assert.Equal("/LORSANIX/Entradas/ent_RecepcionDocto.aspx?IDDocumentoIngreso=S2DI1&IDCitaTransporte=" & IDCita & "&IDAnden=9750&Url=/LORSANIX/Cita/cit_DoctosEntradaEnCita.aspx",
+                         Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*ent_RecepcionDocto[^""]*)""").Groups(1).Value))
+            N.Abre("/LORSANIX/Cita/cit_DoctosEntradaEnCita.aspx")
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            N.Abre(N.Destino("cmdRegresar3"))
+            SinError(N)
+            Assert.Equal("9700", N.Valor("txtIDBodega"))
+            Assert.Contains("Periodo S2", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-02: a date search is checked for its format; with the appointment's dock taken, its
+    ' document is shown but not offered for receiving.
+    <Fact>
+    Public Sub IngresoPorCitaFechaMalYAndenOcupado()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim IDCita As String = Nothing
+            Dim N As Navegador = IngresoPorCita(DB, IDCita)
+            N.Busca("FechaCita", "31-31-2026")
+            Assert.Contains("El formato de la fecha de cita es incorrecto", N.Html)
+            N.Busca("FechaCita", Fecha.ToString("dd/MM/yyyy"))
+            SinError(N)
+            Assert.Contains(IDCita, N.Html)
+
+            DB.EjecutaQuery("Update Anden Set IDEstadoAnden = 2 Where IDBodega = 9700 And IDAnden = 9750")
+            N.Sigue("cit_DoctosEntradaEnCita.aspx?IDCitaTransporte=" & IDCita)
+            SinError(N)
+            Assert.Contains("El anden 9750 se encuentra ocupado", N.Html)
+            Assert.Contains("Factura S2", N.Html)
+            Assert.DoesNotContain("ent_RecepcionDocto", N.Html)
         Finally
             Borra(DB)
         End Try

@@ -10,7 +10,7 @@
     <asp:ImageButton id="ImgEmbarque" runat="server" />
     <ul class="menu">
         <li><a href="/LORSANIX/Cita/cit_CitaTransporte.aspx">Citas de transporte</a></li>
-        <li><a href="/LORSANIX/Cita/cit_IngresoCita.aspx">Receive by appointment</a></li>
+        <li><a href="/LORSANIX/Cita/cit_IngresoCita.aspx">Ingreso por cita</a></li>
         <li><a href="/LORSANIX/Cita/cit_MonitoreoCita.aspx">Appointment monitor by supplier</a></li>
         <li><a href="/LORSANIX/Recepcion/rec_TipoRecepcion.aspx">Truck reception documents</a></li>
         <li><a href="/LORSANIX/Recepcion/rec_SalidaRecepcion.aspx">Salida de recepción</a></li>
