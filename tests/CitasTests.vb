@@ -360,4 +360,60 @@ Public Class CitasTests
             Borra(DB)
         End Try
     End Sub
+
+    ' The appointment monitor of the menu for warehouse 9700 (dates From..To when given).
+    Private Function Monitoreo(ByVal IDBodega As String, Optional ByVal Desde As String = "", Optional ByVal Hasta As String = "") As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexTransporte", "Monitoreo de citas")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), IDBodega).Llena(N.Nombre("txtFechaInicio"), Desde).Llena(N.Nombre("txtFechaFinal"), Hasta).Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Return N
+    End Function
+
+    ' CIT-03: the supplier with its one programmed appointment, then its appointment, then the
+    ' appointment's inbound document, each grid from the row chosen in the one before.
+    <Fact>
+    Public Sub MonitoreoDeProveedorCitaYDocumentos()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim IDCita As String = CreaCita()
+            Dim N As Navegador = Monitoreo("9700")
+            Assert.Matches("S2ORI</td><td>Proveedor S2</td><td>1</td><td>0</td><td>0</td><td>0</td><td>0</td><td>1</td>", N.Html)
+            Assert.DoesNotContain(IDCita, N.Html)
+            N.LigaDelGrid("Seleccionar", "DGDatos1")
+            SinError(N)
+            Assert.Equal("S2ORI", N.Valor("txtOrigenID"))
+            Assert.Contains(IDCita, N.Html)
+            Assert.DoesNotContain("S2DI1", N.Html)
+            N.LigaDelGrid("Seleccionar", "DGDatos2")
+            SinError(N)
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            Assert.Contains("S2DI1", N.Html)
+            Assert.Contains("cit_TipoRecepcion.aspx", N.Destino("cmdAlta"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-03: appointments outside the dates are not counted; a warehouse without the appointment
+    ' module shows none and may not add one.
+    <Fact>
+    Public Sub MonitoreoFueraDeFechasOSinModulo()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            CreaCita()
+            Dim N As Navegador = Monitoreo("9700", Fecha.AddDays(1).ToString("dd/MM/yyyy"), Fecha.AddDays(2).ToString("dd/MM/yyyy"))
+            Assert.DoesNotContain("Proveedor S2", N.Html)
+            N = Monitoreo("1")
+            Assert.Contains("Para esta bodega/compania no aplica modulo de citas", N.Html)
+            Assert.Matches("<input[^>]*id=""cmdAlta""[^>]*disabled", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
 End Class
