@@ -416,4 +416,98 @@ Public Class CitasTests
             Borra(DB)
         End Try
     End Sub
+
+    ' The inbound document page of a reception at the gate (as the truck entry page opens it) or,
+    ' with Recepcion, of that reception in the yard; warehouse 9700's documents under the yard module.
+    Private Function DocumentosDeRecepcion(ByVal DB As DBNew_Class, Optional ByVal Recepcion As String = "") As Navegador
+        DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaModuloPatios = 'SI' Where IDBodega = 9700")
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        If Recepcion = "" Then
+            ' The truck entry page keeps the truck's list of documents, empty at first.
+            Dim Lista As New VariablesPC_Class
+            Lista.Escribe(Usuario, "/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx.Documento", "")
+            Assert.False(Lista.Err, Lista.ErrorStr)
+            N.Abre("/LORSANIX/Recepcion/rec_DocumentoIngreso.aspx?IDBodega=9700")
+        Else
+            N.Abre("/LORSANIX/Recepcion/rec_DocumentoIngresoPatio.aspx?IDRecepcion=" & Recepcion & "&IDBodega=9700")
+        End If
+        SinError(N)
+        Return N
+    End Function
+
+    ' Ticks the document's box (chkAsocia or chkDesasocia) and clicks Boton.
+    Private Sub MarcaYClic(ByVal N As Navegador, ByVal Casilla As String, ByVal Boton As String)
+        N.Llena(N.Nombre(Casilla), "on").Clic(N.Nombre(Boton))
+        SinError(N)
+    End Sub
+
+    ' REC-01: from the menu the reception type is chosen (on to the truck entry page); at the gate
+    ' the supplier's document goes into the truck's list and back out; in the yard it is
+    ' associated with the reception and dissociated, and the page returns to the receptions with
+    ' their read-only detail.
+    <Fact>
+    Public Sub DocumentosSeAsocianALaRecepcionEnPuertaYPatio()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.DesdeMenu("men_IndexTransporte", "Recepción de transporte")
+            SinError(N)
+            Assert.Contains("Descarga", N.Html)
+            Assert.Contains("/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx?IDTipoRecepcion=1""", N.Html)
+
+            N = DocumentosDeRecepcion(DB)
+            Assert.Contains("Factura S2", N.Html)
+            MarcaYClic(N, "chkAsocia", "cmdAsocia")
+            Assert.Equal("S2DI1", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = '" & Usuario & "' And NombreVariable = '/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx.Documento'"))
+            Assert.DoesNotContain("chkAsocia", N.Html)
+            MarcaYClic(N, "chkDesasocia", "cmdDesasocia")
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From VariablesPC Where IDUsuario = '" & Usuario & "' And Valor = 'S2DI1'"))
+            Assert.DoesNotContain("chkDesasocia", N.Html)
+            Assert.Equal("/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx", N.Destino("cmdRegresar"))
+
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set AplicaModuloPatios = 'SI' Where IDBodega = 9700")
+            CreaRecepcion("S2REC3", 6, 2, "S2-555")
+            N = DocumentosDeRecepcion(DB, "S2REC3")
+            Assert.Equal("S2REC3", N.Valor("txtIDRecepcion"))
+            MarcaYClic(N, "chkAsocia", "cmdAsocia")
+            Assert.Equal("S2DI1", DB.ObtienePrimerDato("Select IDDocumentoIngreso From RecepcionDoctoIngreso Where IDRecepcionTransporte = 'S2REC3'"))
+            Assert.Contains("chkDesasocia", N.Html)
+            MarcaYClic(N, "chkDesasocia", "cmdDesasocia")
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionDoctoIngreso Where IDRecepcionTransporte = 'S2REC3'"))
+            Assert.Contains("chkAsocia", N.Html)
+
+            N.Abre(N.Destino("cmdRegresar"))
+            N.Llena(N.Nombre("txtIDBodega"), "9700").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Sigue("rec_RecepcionDet.aspx?IDRecepcionTransporte=S2REC3")
+            SinError(N)
+            Assert.Equal("S2-555", N.Valor("txtPlacaTractor"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' REC-01: Asocia or Desasocia with no document ticked does nothing; a document whose inbound type
+    ' is not under the yard module is not offered.
+    <Fact>
+    Public Sub AsociaSinDocumentoOFueraDelModuloPatios()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = DocumentosDeRecepcion(DB)
+            N.Clic(N.Nombre("cmdAsocia"))
+            Assert.Contains("Seleccionar al menos de documento de ingreso", N.Html)
+            N.Clic(N.Nombre("cmdDesasocia"))
+            Assert.Contains("Seleccionar al menos un documento de ingreso", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From VariablesPC Where IDUsuario = '" & Usuario & "' And Valor = 'S2DI1'"))
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaModuloPatios = 'NO' Where IDBodega = 9700")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.DoesNotContain("Factura S2", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
 End Class

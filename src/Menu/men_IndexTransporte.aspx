@@ -12,7 +12,7 @@
         <li><a href="/LORSANIX/Cita/cit_CitaTransporte.aspx">Citas de transporte</a></li>
         <li><a href="/LORSANIX/Cita/cit_IngresoCita.aspx">Ingreso por cita</a></li>
         <li><a href="/LORSANIX/Cita/cit_MonitoreoCita.aspx">Monitoreo de citas</a></li>
-        <li><a href="/LORSANIX/Recepcion/rec_TipoRecepcion.aspx">Truck reception documents</a></li>
+        <li><a href="/LORSANIX/Recepcion/rec_TipoRecepcion.aspx">Recepción de transporte</a></li>
         <li><a href="/LORSANIX/Recepcion/rec_SalidaRecepcion.aspx">Salida de recepción</a></li>
     </ul>
 </form>
