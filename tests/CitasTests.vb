@@ -22,7 +22,9 @@ Public Class CitasTests
         " Delete From TransCitaTransporte Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
         " Delete From HistTransCitaTransporte Where IDCitaTransporte Like 'S2C%'; Delete From CitaTransporte Where IDBodega = 9700;" &
         " Delete From FechaNoLaborable Where IDFechaNoLaborable = 9700; Delete From RecepcionTransporte Where IDBodega = 9700;" &
-        " Delete From TransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'"
+        " Delete From TransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like 'S2R%';" &
+        " Delete From RecepcionDoctoIngreso Where IDRecepcionTransporte Like 'S2R%'; Delete From Anden Where IDBodega = 9700;" &
+        " Delete From VariablesPC Where IDUsuario = '" & Usuario & "'"
 
     ' Warehouse 9700 for company 1 as warehouse 1 is but with the appointment module, the test's user in it.
     Private Sub CreaBodega(ByVal DB As DBNew_Class)
@@ -170,6 +172,19 @@ Public Class CitasTests
         End Try
     End Sub
 
+    ' The supplier's Descarga appointment at 10:00 on its day with its inbound document, made by
+    ' Cita_Class (at dock IDAnden when given).
+    Private Function CreaCita(Optional ByVal IDAnden As Integer = 0) As String
+        Dim Cita As New Cita_Class
+        Cita.IDBodega = 9700 : Cita.IDCompania = 1 : Cita.IDTipoRecepcion = 1 : Cita.IDEstadoCita = 1
+        Cita.IDOrigen = "S2ORI" : Cita.IDPeriodoCita = 9700 : Cita.IDAnden = IDAnden
+        Cita.FechaHoraInicio = Fecha.AddHours(10) : Cita.FechaHoraFin = Fecha.AddHours(11)
+        Dim IDCita As String = Nothing
+        Cita.AgregaCita(Usuario, 1, "S2DI1", IDCita)
+        Assert.False(Cita.Err, Cita.ErrorStr)
+        Return IDCita
+    End Function
+
     ' CIT-01: with the period's one appointment of the day taken (made by Cita_Class with the supplier's
     ' document), a new appointment is not offered that period, and the document is no longer pending.
     <Fact>
@@ -178,13 +193,7 @@ Public Class CitasTests
         Dim DB As New DBNew_Class
         CreaBodega(DB)
         Try
-            Dim Cita As New Cita_Class
-            Cita.IDBodega = 9700 : Cita.IDCompania = 1 : Cita.IDTipoRecepcion = 1 : Cita.IDEstadoCita = 1
-            Cita.IDOrigen = "S2ORI" : Cita.IDPeriodoCita = 9700
-            Cita.FechaHoraInicio = Fecha.AddHours(10) : Cita.FechaHoraFin = Fecha.AddHours(11)
-            Dim IDCita As String = Nothing
-            Cita.AgregaCita(Usuario, 1, "S2DI1", IDCita)
-            Assert.False(Cita.Err, Cita.ErrorStr)
+            Dim IDCita As String = CreaCita()
 
             Dim N As Navegador = NuevaCita()
             N.Llena(N.Nombre("txtFechaCita"), Fecha.ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAnden"))
@@ -277,6 +286,226 @@ Public Class CitasTests
             SinError(N)
             Assert.Contains("Salida de la unidad de transporte terminada con exito", N.Html)
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'S2REC2'"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' The appointments to fulfil of warehouse 9700 on the menu's receiving by appointment page, with
+    ' the supplier's appointment IDCita at the warehouse's dock 9750, free.
+    Private Function IngresoPorCita(ByVal DB As DBNew_Class, ByRef IDCita As String) As Navegador
+        IDCita = CreaCita(9750)
+        DB.EjecutaQuery("Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (9700, 9750, 4, 1, 1, 1, 'Anden S2', 0, 0, '')")
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexTransporte", "Ingreso por cita")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "9700").Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Return N
+    End Function
+
+    ' CIT-02: the supplier's appointment at dock 9750 is listed to fulfil, its inbound document is
+    ' shown ready to receive, and its link goes on to dock receiving with the appointment and the
+    ' dock; the page keeps the appointment for the user's next visit.
+    <Fact>
+    Public Sub IngresoPorCitaLlevaALaRecepcionEnAnden()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim IDCita As String = Nothing
+            Dim N As Navegador = IngresoPorCita(DB, IDCita)
+            Assert.Contains("Periodo S2", N.Html)
+            N.Sigue("cit_DoctosEntradaEnCita.aspx?IDCitaTransporte=" & IDCita)
+            SinError(N)
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            Assert.Equal("Anden S2", N.Valor("txtNombreAnden"))
+            Assert.Contains("Factura S2", N.Html)
+            Assert.Equal("/LORSANIX/Entradas/ent_RecepcionDocto.aspx?IDDocumentoIngreso=S2DI1&IDCitaTransporte=" & IDCita & "&IDAnden=9750&Url=/LORSANIX/Cita/cit_DoctosEntradaEnCita.aspx",
+                         Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*ent_RecepcionDocto[^""]*)""").Groups(1).Value))
+            N.Abre("/LORSANIX/Cita/cit_DoctosEntradaEnCita.aspx")
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            N.Abre(N.Destino("cmdRegresar3"))
+            SinError(N)
+            Assert.Equal("9700", N.Valor("txtIDBodega"))
+            Assert.Contains("Periodo S2", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-02: a date search is checked for its format; with the appointment's dock taken, its
+    ' document is shown but not offered for receiving.
+    <Fact>
+    Public Sub IngresoPorCitaFechaMalYAndenOcupado()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim IDCita As String = Nothing
+            Dim N As Navegador = IngresoPorCita(DB, IDCita)
+            N.Busca("FechaCita", "31-31-2026")
+            Assert.Contains("El formato de la fecha de cita es incorrecto", N.Html)
+            N.Busca("FechaCita", Fecha.ToString("dd/MM/yyyy"))
+            SinError(N)
+            Assert.Contains(IDCita, N.Html)
+
+            DB.EjecutaQuery("Update Anden Set IDEstadoAnden = 2 Where IDBodega = 9700 And IDAnden = 9750")
+            N.Sigue("cit_DoctosEntradaEnCita.aspx?IDCitaTransporte=" & IDCita)
+            SinError(N)
+            Assert.Contains("El anden 9750 se encuentra ocupado", N.Html)
+            Assert.Contains("Factura S2", N.Html)
+            Assert.DoesNotContain("ent_RecepcionDocto", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' The appointment monitor of the menu for warehouse 9700 (dates From..To when given).
+    Private Function Monitoreo(ByVal IDBodega As String, Optional ByVal Desde As String = "", Optional ByVal Hasta As String = "") As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexTransporte", "Monitoreo de citas")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), IDBodega).Llena(N.Nombre("txtFechaInicio"), Desde).Llena(N.Nombre("txtFechaFinal"), Hasta).Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Return N
+    End Function
+
+    ' CIT-03: the supplier with its one programmed appointment, then its appointment, then the
+    ' appointment's inbound document, each grid from the row chosen in the one before.
+    <Fact>
+    Public Sub MonitoreoDeProveedorCitaYDocumentos()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim IDCita As String = CreaCita()
+            Dim N As Navegador = Monitoreo("9700")
+            Assert.Matches("S2ORI</td><td>Proveedor S2</td><td>1</td><td>0</td><td>0</td><td>0</td><td>0</td><td>1</td>", N.Html)
+            Assert.DoesNotContain(IDCita, N.Html)
+            N.LigaDelGrid("Seleccionar", "DGDatos1")
+            SinError(N)
+            Assert.Equal("S2ORI", N.Valor("txtOrigenID"))
+            Assert.Contains(IDCita, N.Html)
+            Assert.DoesNotContain("S2DI1", N.Html)
+            N.LigaDelGrid("Seleccionar", "DGDatos2")
+            SinError(N)
+            Assert.Equal(IDCita, N.Valor("txtIDCitaTransporte"))
+            Assert.Contains("S2DI1", N.Html)
+            Assert.Contains("cit_TipoRecepcion.aspx", N.Destino("cmdAlta"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-03: appointments outside the dates are not counted; a warehouse without the appointment
+    ' module shows none and may not add one.
+    <Fact>
+    Public Sub MonitoreoFueraDeFechasOSinModulo()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            CreaCita()
+            Dim N As Navegador = Monitoreo("9700", Fecha.AddDays(1).ToString("dd/MM/yyyy"), Fecha.AddDays(2).ToString("dd/MM/yyyy"))
+            Assert.DoesNotContain("Proveedor S2", N.Html)
+            N = Monitoreo("1")
+            Assert.Contains("Para esta bodega/compania no aplica modulo de citas", N.Html)
+            Assert.Matches("<input[^>]*id=""cmdAlta""[^>]*disabled", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' The inbound document page of a reception at the gate (as the truck entry page opens it) or,
+    ' with Recepcion, of that reception in the yard; warehouse 9700's documents under the yard module.
+    Private Function DocumentosDeRecepcion(ByVal DB As DBNew_Class, Optional ByVal Recepcion As String = "") As Navegador
+        DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaModuloPatios = 'SI' Where IDBodega = 9700")
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        If Recepcion = "" Then
+            ' The truck entry page keeps the truck's list of documents, empty at first.
+            Dim Lista As New VariablesPC_Class
+            Lista.Escribe(Usuario, "/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx.Documento", "")
+            Assert.False(Lista.Err, Lista.ErrorStr)
+            N.Abre("/LORSANIX/Recepcion/rec_DocumentoIngreso.aspx?IDBodega=9700")
+        Else
+            N.Abre("/LORSANIX/Recepcion/rec_DocumentoIngresoPatio.aspx?IDRecepcion=" & Recepcion & "&IDBodega=9700")
+        End If
+        SinError(N)
+        Return N
+    End Function
+
+    ' Ticks the document's box (chkAsocia or chkDesasocia) and clicks Boton.
+    Private Sub MarcaYClic(ByVal N As Navegador, ByVal Casilla As String, ByVal Boton As String)
+        N.Llena(N.Nombre(Casilla), "on").Clic(N.Nombre(Boton))
+        SinError(N)
+    End Sub
+
+    ' REC-01: from the menu the reception type is chosen (on to the truck entry page); at the gate
+    ' the supplier's document goes into the truck's list and back out; in the yard it is
+    ' associated with the reception and dissociated, and the page returns to the receptions with
+    ' their read-only detail.
+    <Fact>
+    Public Sub DocumentosSeAsocianALaRecepcionEnPuertaYPatio()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.DesdeMenu("men_IndexTransporte", "Recepción de transporte")
+            SinError(N)
+            Assert.Contains("Descarga", N.Html)
+            Assert.Contains("/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx?IDTipoRecepcion=1""", N.Html)
+
+            N = DocumentosDeRecepcion(DB)
+            Assert.Contains("Factura S2", N.Html)
+            MarcaYClic(N, "chkAsocia", "cmdAsocia")
+            Assert.Equal("S2DI1", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = '" & Usuario & "' And NombreVariable = '/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx.Documento'"))
+            Assert.DoesNotContain("chkAsocia", N.Html)
+            MarcaYClic(N, "chkDesasocia", "cmdDesasocia")
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From VariablesPC Where IDUsuario = '" & Usuario & "' And Valor = 'S2DI1'"))
+            Assert.DoesNotContain("chkDesasocia", N.Html)
+            Assert.Equal("/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx", N.Destino("cmdRegresar"))
+
+            DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set AplicaModuloPatios = 'SI' Where IDBodega = 9700")
+            CreaRecepcion("S2REC3", 6, 2, "S2-555")
+            N = DocumentosDeRecepcion(DB, "S2REC3")
+            Assert.Equal("S2REC3", N.Valor("txtIDRecepcion"))
+            MarcaYClic(N, "chkAsocia", "cmdAsocia")
+            Assert.Equal("S2DI1", DB.ObtienePrimerDato("Select IDDocumentoIngreso From RecepcionDoctoIngreso Where IDRecepcionTransporte = 'S2REC3'"))
+            Assert.Contains("chkDesasocia", N.Html)
+            MarcaYClic(N, "chkDesasocia", "cmdDesasocia")
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionDoctoIngreso Where IDRecepcionTransporte = 'S2REC3'"))
+            Assert.Contains("chkAsocia", N.Html)
+
+            N.Abre(N.Destino("cmdRegresar"))
+            N.Llena(N.Nombre("txtIDBodega"), "9700").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Sigue("rec_RecepcionDet.aspx?IDRecepcionTransporte=S2REC3")
+            SinError(N)
+            Assert.Equal("S2-555", N.Valor("txtPlacaTractor"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' REC-01: Asocia or Desasocia with no document ticked does nothing; a document whose inbound type
+    ' is not under the yard module is not offered.
+    <Fact>
+    Public Sub AsociaSinDocumentoOFueraDelModuloPatios()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            Dim N As Navegador = DocumentosDeRecepcion(DB)
+            N.Clic(N.Nombre("cmdAsocia"))
+            Assert.Contains("Seleccionar al menos de documento de ingreso", N.Html)
+            N.Clic(N.Nombre("cmdDesasocia"))
+            Assert.Contains("Seleccionar al menos un documento de ingreso", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From VariablesPC Where IDUsuario = '" & Usuario & "' And Valor = 'S2DI1'"))
+            DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaModuloPatios = 'NO' Where IDBodega = 9700")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.DoesNotContain("Factura S2", N.Html)
         Finally
             Borra(DB)
         End Try
