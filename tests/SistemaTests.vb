@@ -94,7 +94,7 @@ Public Class SistemaTests
         N.Abre("/LORSANIX/Personal/prs_DesfirmarUsuario.aspx")
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("OPERADOR", N.Texto)
-        Dim Casilla As String = Text.RegularExpressions.Regex.Match(N.Html, "name=""([^""]*chkBorrar)""").Groups(1).Value
+        Dim Casilla As String = Text.RegularExpressions.Regex.Match(N.Html, ">OPERADOR</td>.*?name=""([^""]*chkBorrar)""", Text.RegularExpressions.RegexOptions.Singleline).Groups(1).Value
         N.Llena(Casilla, "on").Clic("cmdDesconectar")
         Assert.Equal("", N.ErrorServidor)
         Dim DB As New LORSANIX.DBNew_Class
