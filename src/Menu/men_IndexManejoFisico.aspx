@@ -47,11 +47,11 @@
         <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Container put-away</a></li>
         <li><a href="/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx">Container labels</a></li>
         <li><a href="/LORSANIX/Contenedor/con_Conjunto.aspx">Container contents inquiry</a></li>
-        <li><a href="/LORSANIX/Inventario/inv_InicioInventarioCiclico.aspx">Start a cyclic count on a filtered set of locations.</a></li>
-        <li><a href="/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx">Close cyclic counts</a></li>
-        <li><a href="/LORSANIX/Inventario/inv_MonitoreoInventario.aspx">Count progress monitor</a></li>
-        <li><a href="/LORSANIX/Inventario/inv_InventarioCiclicoHist.aspx">Cyclic count history</a></li>
-        <li><a href="/LORSANIX/Inventario/inv_InicioInventarioInicial.aspx">Initial inventory</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InicioInventarioCiclico.aspx">Inicio de inventario cíclico</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx">Cierre de inventario cíclico</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_MonitoreoInventario.aspx">Monitoreo de inventario</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InventarioCiclicoHist.aspx">Histórico de inventario cíclico</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_InicioInventarioInicial.aspx">Inventario inicial</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InventarioBodega.aspx">Stock per warehouse and product.</a></li>
         <li><a href="/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx">Stock per product and quality state</a></li>
         <li><a href="/LORSANIX/Inventario/inv_PorFechaIngreso.aspx">Stock by receipt date</a></li>
