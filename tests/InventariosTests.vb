@@ -1,0 +1,97 @@
+Imports System.Data
+Imports Xunit
+
+' Inventory count jobs (INV-01 to INV-05) run through their pages as a user clicks them, on warehouse
+' 6600 of the pallet fixture (DatosTarima: location 6600 holding pallet S9T1 of product S9P1, 6 pieces)
+' and user S9USR; counts recorded with the classes the RF count page uses. Each test removes its rows.
+Public Class InventariosTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S9USR"
+
+    Private Shared ReadOnly Limpia As String =
+        "Delete From UbicacionInventario Where IDBodega = 6600; Delete From UbicacionProductoInventario Where IDBodega = 6600;" &
+        " Delete From UbicacionProductoInventarioSis Where IDBodega = 6600; Delete From HistUbicacionProductoInv Where IDBodega = 6600;" &
+        " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600;" &
+        " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'S9P1'; Delete From ConfiguracionIngreso Where IDBodega = 6600;" &
+        DatosTarima.BorraTarima(6600, "S9", Usuario)
+
+    ' The pallet fixture with location 6600 counted and adjusted before (state 12), and the count set-up
+    ' of product S9P1 (by unit, one count).
+    Private Shared ReadOnly Datos As String = DatosTarima.Tarima(6600, "S9", Usuario) &
+        " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (6600, 6600, 12);" &
+        " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
+        " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+
+    Private Shared Sub Corre(ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(Datos)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' Menu → inv_InicioInventarioCiclico: the locations of warehouse 6600 whose last count was adjusted.
+    Private Shared Function Inicio() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Inicio de inventario cíclico")
+        Assert.Equal("Inventario/inv_InicioInventarioCiclico.aspx", N.Pagina)
+        N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' INV-01: starting the cyclic count of location 6600 (held by a process) clears its last count
+    ' (kept in the history) and sets its lock to 1, ready to be counted.
+    <Fact>
+    Public Sub InicioInventarioCiclicoBloqueaLaUbicacion()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Update Ubicacion Set IDBloqueo = 2 Where IDBodega = 6600 And IDUbicacion = 6600")
+                  Dim N As Navegador = Inicio()
+                  Assert.Contains("Bodega S9", N.Texto)
+                  N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Inicio de inventario ciclico completado con exito", N.Html)
+                  Assert.Equal("1", DB.ObtienePrimerDato("Select IDBloqueo From Ubicacion Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionInventario Where IDBodega = 6600"))
+              End Sub)
+    End Sub
+
+    ' INV-02: location 6600 started (INV-01) and counted with 4 pieces of S9P1 as the RF count page
+    ' records it (InventarioCiclico_Class), then closed from the menu: pallet S9T1 goes from 6 to 4
+    ' pieces and the location's count ends adjusted (state 12).
+    <Fact>
+    Public Sub CierreInventarioCiclicoAjustaLaTarimaAlConteo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
+                  Dim N As Navegador = Inicio()
+                  N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
+                  Cuenta(4)
+                  N = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario cíclico")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Bodega S9", N.Texto)
+                  N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Cierre de inventario ciclico completado con exito", N.Html)
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+
+    ' The count of location 6600 as the RF count page records it: the user takes the location,
+    ' registers Cantidad pieces of S9P1 (no lot, expiry or build: its count set-up asks none) and closes it.
+    Private Shared Sub Cuenta(ByVal Cantidad As Double)
+        Dim Conteo As New InventarioCiclico_Class
+        Conteo.PreparaInventarioUbicacion(6600, 6600, Usuario)
+        Assert.Equal(Nothing, Conteo.ErrorStr)
+        Conteo.RegistraProducto(6600, 6600, 1, "S9P1", Cantidad, Nothing, "0", "0")
+        Assert.Equal(Nothing, Conteo.ErrorStr)
+        Conteo.CierraConteoUbicacion(6600, 6600, Usuario)
+        Assert.Equal(Nothing, Conteo.ErrorStr)
+    End Sub
+End Class
