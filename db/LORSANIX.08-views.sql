@@ -98,7 +98,15 @@ LEFT OUTER JOIN UbicacionProductoInventarioSis AS UPIS ON UPI.IDBodega = UPIS.ID
 WHERE ISNULL(UPI.Cantidad, 0) <> ISNULL(UPIS.Cantidad, 0)
 GO
 CREATE VIEW dbo.vHistUbicacionProductoInventario AS
-SELECT H.* FROM HistUbicacionProductoInvSis AS H
+SELECT H.IDBodega, B.Nombre AS NombreBodega, H.IDUbicacion, H.IDCompania, Cia.Nombre AS NombreCompania, H.IDProducto, P.Nombre AS NombreProducto,
+  H.FechaHora, H.IDEstadoInventario, H.CantidadSis, H.CantidadCC, H.FechaCaducidadSis, H.FechaCaducidadCC
+FROM (SELECT IDBodega, IDUbicacion, IDCompania, IDProducto, FechaHora, IDEstadoInventario, Cantidad AS CantidadSis, 0 AS CantidadCC,
+  FechaCaducidad AS FechaCaducidadSis, NULL AS FechaCaducidadCC FROM HistUbicacionProductoInvSis
+ UNION ALL
+ SELECT IDBodega, IDUbicacion, IDCompania, IDProducto, FechaHora, IDEstadoInventario, 0, Cantidad, NULL, FechaCaducidad FROM HistUbicacionProductoInv) AS H
+INNER JOIN Bodega AS B ON H.IDBodega = B.IDBodega
+INNER JOIN Compania AS Cia ON H.IDCompania = Cia.IDCompania
+INNER JOIN Producto AS P ON H.IDCompania = P.IDCompania AND H.IDProducto = P.IDProducto
 GO
 CREATE VIEW dbo.vTransDetalleIngresoAgrupadoDetalle AS
 SELECT T.IDDocumentoIngreso, T.IDDetalleIngreso, T.IDTipoTransaccion, DocI.IDDestino, MIN(T.FechaHora) AS FechaHoraMin, MAX(T.FechaHora) AS FechaHoraMax

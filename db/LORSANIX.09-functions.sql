@@ -4,8 +4,8 @@
 
 CREATE FUNCTION dbo.fHistUbicacionProductoInventario(@FechaInicial datetime, @FechaFinal datetime)
 RETURNS TABLE AS RETURN (
-SELECT H.* FROM HistUbicacionProductoInvSis AS H
-WHERE H.FechaHora >= @FechaInicial AND H.FechaHora < DATEADD(DAY, 1, @FechaFinal)
+SELECT V.* FROM vHistUbicacionProductoInventario AS V
+WHERE V.FechaHora >= @FechaInicial AND V.FechaHora < DATEADD(DAY, 1, @FechaFinal)
 )
 GO
 CREATE FUNCTION dbo.fTransDetalleIngresoAgrupadoDetalle(@FechaInicial datetime, @FechaFinal datetime)

@@ -43,6 +43,29 @@ Public Class InventariosTests
         Return N
     End Function
 
+    ' Ticks the first row of the page's grid and accepts: the page ends with Mensaje.
+    Private Shared Sub MarcaYAcepta(ByVal N As Navegador, ByVal Mensaje As String)
+        N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(Mensaje, N.Html)
+    End Sub
+
+    ' Location 6600 started (INV-01), counted with Cantidad pieces of S9P1 as the RF count page records
+    ' it (Cuenta), and closed from the menu (INV-02).
+    Private Shared Function CuentaYCierra(ByVal DB As DBNew_Class, ByVal Cantidad As Double) As Navegador
+        DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
+        MarcaYAcepta(Inicio(), Iniciado)
+        Cuenta(Cantidad)
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario cíclico")
+        N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Bodega S9", N.Texto)
+        MarcaYAcepta(N, "Cierre de inventario ciclico completado con exito")
+        Return N
+    End Function
+
+    Private Const Iniciado As String = "Inicio de inventario ciclico completado con exito"
+
     ' INV-01: starting the cyclic count of location 6600 (held by a process) clears its last count
     ' (kept in the history) and sets its lock to 1, ready to be counted.
     <Fact>
@@ -52,32 +75,19 @@ Public Class InventariosTests
                   DB.EjecutaQuery("Update Ubicacion Set IDBloqueo = 2 Where IDBodega = 6600 And IDUbicacion = 6600")
                   Dim N As Navegador = Inicio()
                   Assert.Contains("Bodega S9", N.Texto)
-                  N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
-                  Assert.Equal("", N.ErrorServidor)
-                  Assert.Contains("Inicio de inventario ciclico completado con exito", N.Html)
+                  MarcaYAcepta(N, Iniciado)
                   Assert.Equal("1", DB.ObtienePrimerDato("Select IDBloqueo From Ubicacion Where IDBodega = 6600 And IDUbicacion = 6600"))
                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionInventario Where IDBodega = 6600"))
               End Sub)
     End Sub
 
-    ' INV-02: location 6600 started (INV-01) and counted with 4 pieces of S9P1 as the RF count page
-    ' records it (InventarioCiclico_Class), then closed from the menu: pallet S9T1 goes from 6 to 4
-    ' pieces and the location's count ends adjusted (state 12).
+    ' INV-02: location 6600 counted with 4 pieces of S9P1 and closed from the menu (CuentaYCierra):
+    ' pallet S9T1 goes from 6 to 4 pieces and the location's count ends adjusted (state 12).
     <Fact>
     Public Sub CierreInventarioCiclicoAjustaLaTarimaAlConteo()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
-                  Dim N As Navegador = Inicio()
-                  N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
-                  Cuenta(4)
-                  N = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario cíclico")
-                  N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
-                  Assert.Equal("", N.ErrorServidor)
-                  Assert.Contains("Bodega S9", N.Texto)
-                  N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAceptar"))
-                  Assert.Equal("", N.ErrorServidor)
-                  Assert.Contains("Cierre de inventario ciclico completado con exito", N.Html)
+                  CuentaYCierra(DB, 4)
                   Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
                   Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
               End Sub)
@@ -93,5 +103,24 @@ Public Class InventariosTests
         Assert.Equal(Nothing, Conteo.ErrorStr)
         Conteo.CierraConteoUbicacion(6600, 6600, Usuario)
         Assert.Equal(Nothing, Conteo.ErrorStr)
+    End Sub
+
+    ' INV-04: after a count of 4 against 6 is closed and the location started again (its count goes
+    ' to the history), both versions of the history page (the menu's and inv_InventarioCiclicoH) show
+    ' the location's 6 initial, 4 final and a difference of 2.
+    <Fact>
+    Public Sub HistoricoInventarioCiclicoMuestraLaDiferencia()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  CuentaYCierra(DB, 4)
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Histórico de inventario cíclico")
+                  For Each Pagina As String In {"inv_InventarioCiclicoHist.aspx", "inv_InventarioCiclicoH.aspx"}
+                      N.Abre("/LORSANIX/Inventario/" & Pagina).Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Contains("S9P1 Producto S9", N.Texto)
+                      Assert.Contains("Total: 6 4 2", N.Texto)
+                  Next
+              End Sub)
     End Sub
 End Class
