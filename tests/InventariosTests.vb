@@ -12,7 +12,7 @@ Public Class InventariosTests
     Private Shared ReadOnly Limpia As String =
         "Delete From UbicacionInventario Where IDBodega = 6600; Delete From UbicacionProductoInventario Where IDBodega = 6600;" &
         " Delete From UbicacionProductoInventarioSis Where IDBodega = 6600; Delete From HistUbicacionProductoInv Where IDBodega = 6600;" &
-        " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600;" &
+        " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600; Delete From InventarioInicial Where IDBodega = 6600; Delete From ConjuntoInventario Where IDBodega = 6600;" &
         " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'S9P1'; Delete From ConfiguracionIngreso Where IDBodega = 6600;" &
         DatosTarima.BorraTarima(6600, "S9", Usuario)
 
@@ -121,6 +121,26 @@ Public Class InventariosTests
                       Assert.Contains("S9P1 Producto S9", N.Texto)
                       Assert.Contains("Total: 6 4 2", N.Texto)
                   Next
+              End Sub)
+    End Sub
+
+    ' INV-05: starting the initial inventory of warehouse 6600 from the menu (one storage location)
+    ' leaves location 6600 ready for its first count; the close page then lists no counted pallet.
+    <Fact>
+    Public Sub InicioInventarioInicialDejaLasUbicacionesParaElPrimerConteo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Inventario inicial")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("1", N.Valor("txtTotalUbicaciones"))
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
+                  Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  N.Abre("/LORSANIX/Inventario/inv_CierreInventarioInicial.aspx?IDBodega=6600&IDTipoIngreso=1&IDOrigen=S9O&TotalUbicaciones=1").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Registros: 0", N.Texto)
               End Sub)
     End Sub
 End Class

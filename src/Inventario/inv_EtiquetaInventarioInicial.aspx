@@ -1,18 +1,18 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.inv_EtiquetaInventarioInicial" %>
 <html>
-<head><title>inv_EtiquetaInventarioInicial</title></head>
+<head><title>Etiquetas de inventario inicial</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtIDBodega" runat="server" />
-    <asp:TextBox id="txtNombreBodega" runat="server" />
-    <asp:TextBox id="txtNumeroEtiquetas" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
-    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <asp:TextBox id="txtNombreCompania" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
+    Bodega: <asp:TextBox id="txtIDBodega" runat="server" /><br />
+    Nombre bodega: <asp:TextBox id="txtNombreBodega" runat="server" /><br />
+    Número de etiquetas: <asp:TextBox id="txtNumeroEtiquetas" runat="server" /><br />
+    <asp:Label id="lblUsuario" runat="server" /><br />
+    <input type="button" value="..." id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="submit" value="Aceptar" id="cmdAceptar" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="history.back()" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="history.back()" />
+    Nombre compañía: <asp:TextBox id="txtNombreCompania" runat="server" /><br />
+    Compañía: <asp:TextBox id="txtIDCompania" runat="server" /><br />
 </form>
 </body>
 </html>
