@@ -41,7 +41,7 @@
         <li><a href="/LORSANIX/MovimientoInterno/mi_DivisionConjunto.aspx">Split a pallet into two.</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_ModificaArmado.aspx">Change a pallet's build</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_ModificaConjunto.aspx">Modify pallet data</a></li>
-        <li><a href="/LORSANIX/MovimientoInterno/mi_Reabasto.aspx">Replenishment tasks</a></li>
+        <li><a href="/LORSANIX/MovimientoInterno/mi_Reabasto.aspx">Tareas de reabasto</a></li>
         <li><a href="/LORSANIX/Contenedor/con_AsociaContenedor.aspx">Containers on the web</a></li>
         <li><a href="/LORSANIX/Contenedor/con_TraspasoContenedor.aspx">Container transfer to another location.</a></li>
         <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Container put-away</a></li>

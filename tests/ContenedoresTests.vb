@@ -1,0 +1,115 @@
+Imports System.Configuration
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Replenishment tasks and the container jobs (associate, transfer, put-away, labels, contents), each
+' run from the physical-handling menu on warehouse 6500 of DatosMovimiento: pallet S8T1 of product
+' S8P1 at location 6500, container S8C1 of type 1, and a second location 6501 (S8-P1-02) of the same
+' aisle. Office user S8USR; each test removes its rows after.
+Public Class ContenedoresTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S8USR"
+    Private Const Menu As String = "men_IndexManejoFisico"
+
+    Private Shared Function Datos(Optional ByVal Contenido As String = "") As String
+        Return DatosMovimiento.Tarima(6500, "S8", Usuario) &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (6500, 6501, 6500, 1, 1, 'P1', 1, 1, 6500, 6500, 1, 1, 1, 2, 1, 10, 'S8-P1-02');" &
+            " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('S8C1', 6500, 1, 1, 'Contenedor S8');" &
+            " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (6500, 1, 1, 6500, 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into ConfiguracionContenedorUbica (IDBodega, IDCompania, IDTipoContenedor, IDUsoUbicacion, Prioridad) Values (6500, 1, 1, 1, 1);" &
+            " Insert Into RangoTipoContenedor (IDBodega, IDCompania, IDTipoContenedor, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad) Values (6500, 1, 1, 6500, 1, 1, 'P1', 1, 1, 5, 1, 5, 1);" &
+            " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+            " Values (6500, 1, 1, 1, 'S8P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI'), (6500, 1, 2, 1, 'S8P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+            DatosMovimiento.Plantilla(6500, 7, Nothing, "^XA", "IDContenedor", "^FD", "NombreTipoContenedor", "^FT") & Contenido
+    End Function
+
+    Private Const Limpia As String = "Delete From Contenedor Where IDBodega = 6500; Delete From ConfiguracionContenedor Where IDBodega = 6500;" &
+        " Delete From ConfiguracionContenedorUbica Where IDBodega = 6500; Delete From RangoTipoContenedor Where IDBodega = 6500;" &
+        " Delete From CriterioAlmacenaje Where IDBodega = 6500;" &
+        " Delete From ConjuntoTarea Where IDBodega = 6500; Delete From PasilloSurtido Where IDBodega = 6500;" &
+        " Delete From DetalleTareaResurtido Where IDBodega = 6500; Delete From Tarea Where IDBodega = 6500; Delete From SecuenciaTarea Where IDBodega = 6500;"
+
+    ' Runs Prueba on the rows of Datos(Contenido), removed again however it ends.
+    Private Sub Corre(ByVal Contenido As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        Dim Borra As String = Limpia & DatosMovimiento.BorraTarima(6500, "S8", Usuario)
+        DB.EjecutaQuery(Borra)
+        Try
+            DB.EjecutaQuery(Datos(Contenido))
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Borra)
+        End Try
+    End Sub
+
+    ' Signs in as S8USR and follows the physical-handling menu's link Liga.
+    Private Shared Function DesdeMenu(ByVal Liga As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu(Menu, Liga)
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Fills the warehouse filter with 6500 and applies it.
+    Private Shared Function Filtra(ByVal N As Navegador) As Navegador
+        N.Llena(N.Nombre("txtIDBodega"), "6500").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The page shows the message Texto (the message it did show, if not).
+    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Assert.True(N.Html.Contains(Texto), Regex.Match(N.Html, "showErrorScript\([^)]*\)").Value)
+    End Sub
+
+    ' Ticks the first row of the list (which shows Fila) and clicks Boton; the page shows Mensaje.
+    Private Shared Sub Marca(ByVal N As Navegador, ByVal Fila As String, ByVal Boton As String, ByVal Mensaje As String)
+        Assert.Contains(Fila, N.Texto)
+        N.Llena(N.Nombre("chkSel"), "on").Clic(N.Nombre(Boton))
+        Assert.Equal("", N.ErrorServidor)
+        Muestra(N, Mensaje)
+    End Sub
+
+    ' Location 6501 as the picking location of S8P1 (minimum 5, reorder 10), tasks numbered 'S8R' + n.
+    Private Const PasilloSurtido As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 6500 And IDUbicacion = 6501;" &
+        " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (6500, 6501, 1, 'S8P1', 2, 5, 10, 1, 'SI');" &
+        " Insert Into SecuenciaTarea (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6500, 1, 6500, 0, '2024-01-01', 'S8R', 0);"
+
+    ' Generates the tasks of all picking locations of warehouse 6500 from the menu; the page shows Mensaje.
+    Private Shared Function GeneraTareas(ByVal Mensaje As String) As Navegador
+        Dim N As Navegador = DesdeMenu("Tareas de reabasto")
+        N.Llena(N.Nombre("txtIDBodega"), "6500").Llena(N.Nombre("rblTipoGeneracionTareas"), "0").Clic(N.Nombre("cmdGeneraTareas"))
+        Assert.Equal("", N.ErrorServidor)
+        Muestra(N, Mensaje)
+        Return N
+    End Function
+
+    ' MOV-07 mi_Reabasto: the picking location 6501 of product S8P1, below its minimum, gets a
+    ' replenishment task from the pallet at 6500; deleting the tasks of warehouse 6500 removes it.
+    <Fact>
+    Public Sub TareasDeReabastoSeGeneranYEliminan()
+        If EnOtroDominio() Then Return
+        Corre(PasilloSurtido,
+            Sub(DB)
+                Dim N As Navegador = GeneraTareas("Se termino de crear las tareas de reabasto")
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaResurtido Where IDBodega = 6500 And IDProducto = 'S8P1'"))
+                N.Llena(N.Nombre("txtIDBodega"), "6500").Clic(N.Nombre("cmdEliminaTareasResurtido"))
+                Assert.Equal("", N.ErrorServidor)
+                Muestra(N, "Se eliminaron las tareas de reabasto")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Tarea Where IDBodega = 6500"))
+            End Sub)
+    End Sub
+
+    ' MOV-07: a warehouse with no picking locations has no tasks to make.
+    <Fact>
+    Public Sub ReabastoSinPasilloDeSurtidoNoTieneQueProcesar()
+        If EnOtroDominio() Then Return
+        Corre("",
+            Sub(DB)
+                GeneraTareas("No existen registros por procesar")
+            End Sub)
+    End Sub
+End Class

@@ -1,0 +1,82 @@
+' The warehouse, location and pallet rows the movement and container tests start from, for warehouse
+' B (its number also keys its nave, location, product type, ...) and key prefix P, with office user U.
+Public Module DatosMovimiento
+
+    ' Label template IDEtiqueta of the given type: one line per (Campo, Valor) pair.
+    Public Function Plantilla(ByVal IDEtiqueta As Integer, ByVal IDTipoEtiqueta As Integer, ByVal ParamArray Lineas As String()) As String
+        Dim Sql As String = " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (" & IDEtiqueta & ", 'Prueba', " & IDTipoEtiqueta & ", '.txt');"
+        For i As Integer = 0 To Lineas.Length - 1 Step 2
+            Sql &= " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (" & IDEtiqueta & ", " & (i \ 2 + 1) & ", " &
+                If(Lineas(i) Is Nothing, "NULL", "'" & Lineas(i) & "'") & ", 'SI', '" & Lineas(i + 1) & "');"
+        Next
+        Return Sql
+    End Function
+
+    ' Warehouse B of company 1, with sequence period B (a sequence on it numbers P + n), and an office
+    ' user U in ADMIN's role (one open session per user: other runs signing in as ADMIN don't end it).
+    Public Function Bodega(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
+        Return " Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+            " Select '" & U & "', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
+            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('" & U & "', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('" & U & "', " & B & ");" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & U & "', " & B & ", 1, 'SI');" &
+            " Insert Into Bodega (IDBodega, NMonico, Nombre, RazonSocial) Values (" & B & ", 'B" & P & "', 'Bodega " & P & "', 'Bodega " & P & "'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (" & B & ", 1);" &
+            " Insert Into PeriodoSecuencia (IDPeriodoSecuencia, IDClasePeriodoSecuencia, Nombre, DiasPeriodo) Values (" & B & ", 8, 'Prefijo " & P & "', 0);"
+    End Function
+
+    ' Removes the rows of Bodega, with label templates B to B + 99.
+    Public Function BorraBodega(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
+        Return " Delete From Usuario Where IDUsuario = '" & U & "'; Delete From UsuarioRol Where IDUsuario = '" & U & "'; Delete From PermisoBodega Where IDUsuario = '" & U & "';" &
+            " Delete From UsuarioBodegaCompania Where IDUsuario = '" & U & "'; Delete From Sesion Where IDUsuario = '" & U & "';" &
+            " Delete From VariablesPC Where IDUsuario = '" & U & "';" &
+            " Delete From Bodega Where IDBodega = " & B & "; Delete From BodegaCompania Where IDBodega = " & B & "; Delete From PeriodoSecuencia Where IDPeriodoSecuencia = " & B & ";" &
+            " Delete From Etiqueta Where IDEtiqueta Between " & B & " And " & (B + 99) & "; Delete From DetalleEtiqueta Where IDEtiqueta Between " & B & " And " & (B + 99) & ";"
+    End Function
+
+    ' The pallet fixture: pallet P & "T1" (6 pieces, build of 2 boxes of 5, lot P & "L1", approved) of
+    ' product P & "P1", received with document P & "DI1" (receipt type 1), at location B (nave B, pasillo
+    ' P1) of warehouse B; internal movement documents numbered P & "M" + n.
+    Public Function Tarima(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
+        Return Bodega(B, P, U) &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (" & B & ", " & B & ", 'Nave " & P & "'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (" & B & ", " & B & ", 1, 'Area " & P & "');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (" & B & ", " & B & ", 1, 1, 'Sector " & P & "');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (" & B & ", " & B & ", 1, 1, 'P1', 'Pasillo " & P & "');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (" & B & ", " & B & ", 1, 1, 'P1', 1);" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (" & B & ", " & B & ", " & B & ", 1, 1, 'P1', 1, 1, " & B & ", " & B & ", 1, 1, 2, 1, 1, 10, '" & P & "-P1-01');" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (" & B & ", 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (" & B & ", 'Grupo " & P & "');" &
+            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (" & B & ", 1, 'Tipo " & P & "'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (" & B & ", 'Linea " & P & "');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('" & P & "U', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (" & B & ", 1, 'Almacenaje " & P & "');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (" & B & ", 30, 60);" &
+            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+            " Values (1, '" & P & "P1', " & B & ", " & B & ", '" & P & "U', " & B & ", " & B & ", 2, 'Producto " & P & "', 1, 1, 'NO', 'NO');" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote," &
+            " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
+            " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+            " Values (1, '" & P & "P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', '1', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into Origen (IDOrigen, IDCompania, Nombre, RazonSocial) Values ('" & P & "O', 1, 'Proveedor " & P & "', 'Proveedor " & P & "');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+            " Values ('" & P & "DI1', " & B & ", 1, 1, 3, 2, '" & P & "O', 1, 'REF-" & P & "', '2024-01-01');" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
+            " IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
+            " Values ('" & P & "T1', 1, '" & P & "P1', " & B & ", " & B & ", 'A', 1, 'PZA', 6, 2, 5, '" & P & "DI1', 1, '" & P & "L1', 'LP1', 'LF1', '2030-01-01', '2030-01-01', '2024-01-01', 1);" &
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
+            " Values (" & B & ", 1, '" & P & "P1', -1, 'A', 'GENERICO', -1, -1, 0, 6);" &
+            " Insert Into SecuenciaMovimientoInterno (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', '" & P & "M', 0);"
+    End Function
+
+    ' Removes the rows of Tarima and the movements made on warehouse B.
+    Public Function BorraTarima(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
+        Return " Delete From Nave Where IDBodega = " & B & "; Delete From Area Where IDBodega = " & B & "; Delete From Sector Where IDBodega = " & B & ";" &
+            " Delete From Pasillo Where IDBodega = " & B & "; Delete From Lado Where IDBodega = " & B & "; Delete From Ubicacion Where IDBodega = " & B & ";" &
+            " Delete From Volumen Where IDVolumen = " & B & "; Delete From GrupoUbicacion Where IDGrupoUbicacion = " & B & ";" &
+            " Delete From TipoProducto Where IDTipoProducto = " & B & "; Delete From LineaVenta Where IDLineaVenta = " & B & "; Delete From UnidadProducto Where IDUnidadProducto = '" & P & "U';" &
+            " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = " & B & "; Delete From Caducidad Where IDCaducidad = " & B & ";" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = '" & P & "P1'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = '" & P & "P1'; Delete From DocumentoIngreso Where IDDocumentoIngreso = '" & P & "DI1';" &
+            " Delete From Origen Where IDOrigen = '" & P & "O';" &
+            " Delete From Conjunto Where IDBodega = " & B & "; Delete From InventarioBodega Where IDBodega = " & B & "; Delete From SecuenciaMovimientoInterno Where IDBodega = " & B & ";" &
+            " Delete From DocumentoMovimientoInterno Where IDBodega = " & B & "; Delete From MovimientoInternoExportacion Where IDBodega = " & B & ";" &
+            " Delete From DoctoMovtoInternoExportacion Where IDBodega = " & B & "; Delete From TransConjunto Where IDBodega = " & B & ";" &
+            " Delete From HistTransConjunto Where IDBodega = " & B & ";" & BorraBodega(B, P, U)
+    End Function
+End Module
