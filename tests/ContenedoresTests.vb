@@ -73,6 +73,40 @@ Public Class ContenedoresTests
         Muestra(N, Mensaje)
     End Sub
 
+    ' MOV-08 con_AsociaContenedor, con_DesasociaContenedor: pallet S8T1 ticked in the list of warehouse
+    ' 6500 goes into container S8C1, and ticked in the dissociate list leaves it again (a pallet on its
+    ' own is its own container).
+    <Fact>
+    Public Sub TarimaSeAsociaYDesasociaDeContenedor()
+        If EnOtroDominio() Then Return
+        Corre("",
+            Sub(DB)
+                Dim N As Navegador = Filtra(DesdeMenu("Asociar pallets a contenedor"))
+                N.Llena(N.Nombre("txtIDContenedor"), "S8C1")
+                Marca(N, "S8T1", "cmdAsociar", "Asociar pallet a contenedor completado con exito")
+                Assert.Equal("S8C1", DB.ObtienePrimerDato("Select IDContenedor From Conjunto Where IDConjunto = 'S8T1'"))
+                Marca(Filtra(DesdeMenu("Desasociar pallets de contenedor")), "S8C1", "cmdDesasociar", "Desasociar pallet a contenedor completado con exito")
+                Assert.Equal("S8T1", DB.ObtienePrimerDato("Select IDContenedor From Conjunto Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
+    ' MOV-08: with no pallet ticked the page asks for one; into a container that does not exist the
+    ' pallet is not associated.
+    <Fact>
+    Public Sub AsociarSinTarimaOAContenedorInexistenteNoAsocia()
+        If EnOtroDominio() Then Return
+        Corre("",
+            Sub(DB)
+                Dim N As Navegador = Filtra(DesdeMenu("Asociar pallets a contenedor"))
+                N.Llena(N.Nombre("txtIDContenedor"), "S8C1").Clic(N.Nombre("cmdAsociar"))
+                Muestra(N, "Debe seleccionar almenos un conjunto")
+                N.Llena(N.Nombre("txtIDContenedor"), "S8CX").Llena(N.Nombre("chkSel"), "on").Clic(N.Nombre("cmdAsociar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("showErrorScript('Error'", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(IDContenedor, '') From Conjunto Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
     ' Location 6501 as the picking location of S8P1 (minimum 5, reorder 10), tasks numbered 'S8R' + n.
     Private Const PasilloSurtido As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 6500 And IDUbicacion = 6501;" &
         " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (6500, 6501, 1, 'S8P1', 2, 5, 10, 1, 'SI');" &

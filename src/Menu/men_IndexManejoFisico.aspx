@@ -42,7 +42,8 @@
         <li><a href="/LORSANIX/MovimientoInterno/mi_ModificaArmado.aspx">Change a pallet's build</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_ModificaConjunto.aspx">Modify pallet data</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_Reabasto.aspx">Tareas de reabasto</a></li>
-        <li><a href="/LORSANIX/Contenedor/con_AsociaContenedor.aspx">Containers on the web</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_AsociaContenedor.aspx">Asociar pallets a contenedor</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_DesasociaContenedor.aspx">Desasociar pallets de contenedor</a></li>
         <li><a href="/LORSANIX/Contenedor/con_TraspasoContenedor.aspx">Container transfer to another location.</a></li>
         <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Container put-away</a></li>
         <li><a href="/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx">Container labels</a></li>
