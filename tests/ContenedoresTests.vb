@@ -107,6 +107,38 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
+    ' Selects the first container of warehouse 6500 in the transfer list and moves it to Destino.
+    Private Shared Function Traspasa(ByVal Destino As String) As Navegador
+        Dim N As Navegador = Filtra(DesdeMenu("Traspaso de contenedor")).LigaDelGrid("Seleccionar")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDUbicacionDestino"), Destino).Clic(N.Nombre("cmdTraspasar"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' MOV-09 con_TraspasoContenedor: container S8C1, selected in the list, moves with its pallet to
+    ' location 6501.
+    <Fact>
+    Public Sub TraspasoDeContenedorLoLlevaAOtraUbicacion()
+        If EnOtroDominio() Then Return
+        Corre(" Update Conjunto Set IDContenedor = 'S8C1' Where IDConjunto = 'S8T1';",
+            Sub(DB)
+                Muestra(Traspasa("6501"), "Traspaso completado con exito")
+                Assert.Equal("6501", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
+    ' MOV-09: to a location that does not exist the container is not moved.
+    <Fact>
+    Public Sub TraspasoAUbicacionInexistenteNoMueveElContenedor()
+        If EnOtroDominio() Then Return
+        Corre(" Update Conjunto Set IDContenedor = 'S8C1' Where IDConjunto = 'S8T1';",
+            Sub(DB)
+                Assert.Contains("showErrorScript('Error'", Traspasa("6599").Html)
+                Assert.Equal("6500", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
     ' Location 6501 as the picking location of S8P1 (minimum 5, reorder 10), tasks numbered 'S8R' + n.
     Private Const PasilloSurtido As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 6500 And IDUbicacion = 6501;" &
         " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (6500, 6501, 1, 'S8P1', 2, 5, 10, 1, 'SI');" &

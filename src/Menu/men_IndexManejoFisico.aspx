@@ -44,7 +44,7 @@
         <li><a href="/LORSANIX/MovimientoInterno/mi_Reabasto.aspx">Tareas de reabasto</a></li>
         <li><a href="/LORSANIX/Contenedor/con_AsociaContenedor.aspx">Asociar pallets a contenedor</a></li>
         <li><a href="/LORSANIX/Contenedor/con_DesasociaContenedor.aspx">Desasociar pallets de contenedor</a></li>
-        <li><a href="/LORSANIX/Contenedor/con_TraspasoContenedor.aspx">Container transfer to another location.</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_TraspasoContenedor.aspx">Traspaso de contenedor</a></li>
         <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Container put-away</a></li>
         <li><a href="/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx">Container labels</a></li>
         <li><a href="/LORSANIX/Contenedor/con_Conjunto.aspx">Container contents inquiry</a></li>
