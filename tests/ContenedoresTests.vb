@@ -139,6 +139,40 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
+    ' Pallet S8T1 waiting for put-away (task type 2), as a receipt leaves it.
+    Private Const PorUbicar As String = " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEquipo, IDEstadoTarea, CantidadTransito, IDUsuario)" &
+        " Values ('S8T1', 2, 6500, 6500, 0, 0, 1, 0, NULL);"
+
+    ' MOV-10 con_AsignacionUbicacion, con_ConfirmacionUbicacion: container S8C1, whose pallet waits
+    ' for put-away, is given a location, then confirmed there.
+    <Fact>
+    Public Sub ContenedorSeAsignaYConfirmaEnUbicacion()
+        If EnOtroDominio() Then Return
+        Corre(" Update Conjunto Set IDContenedor = 'S8C1' Where IDConjunto = 'S8T1';" &
+              PorUbicar,
+            Sub(DB)
+                Marca(Filtra(DesdeMenu("Asignación de ubicación de contenedores")), "S8C1", "cmdAsignaUbicacion", "Asignacion de ubicacion completado con exito")
+                Dim Final As String = DB.ObtienePrimerDato("Select IDUbicacionFinal From ConjuntoTarea Where IDConjunto = 'S8T1' And IDTipoTarea = 3")
+                Assert.NotEqual("", Final)
+                Marca(Filtra(DesdeMenu("Confirmación de ubicación de contenedores")), "S8C1", "cmdConfirmaUbicacion", "Confirmacion de ubicacion completado con exito")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDConjunto = 'S8T1'"))
+                Assert.Equal(Final, DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
+    ' MOV-10: with no container ticked the page asks for one and the pallet keeps waiting for put-away.
+    <Fact>
+    Public Sub AsignacionSinContenedorPideUno()
+        If EnOtroDominio() Then Return
+        Corre(" Update Conjunto Set IDContenedor = 'S8C1' Where IDConjunto = 'S8T1';" & PorUbicar,
+            Sub(DB)
+                Dim N As Navegador = Filtra(DesdeMenu("Asignación de ubicación de contenedores"))
+                N.Clic(N.Nombre("cmdAsignaUbicacion"))
+                Muestra(N, "Seleccionar al menos un contenedor")
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
     ' Location 6501 as the picking location of S8P1 (minimum 5, reorder 10), tasks numbered 'S8R' + n.
     Private Const PasilloSurtido As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 6500 And IDUbicacion = 6501;" &
         " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (6500, 6501, 1, 'S8P1', 2, 5, 10, 1, 'SI');" &

@@ -45,7 +45,8 @@
         <li><a href="/LORSANIX/Contenedor/con_AsociaContenedor.aspx">Asociar pallets a contenedor</a></li>
         <li><a href="/LORSANIX/Contenedor/con_DesasociaContenedor.aspx">Desasociar pallets de contenedor</a></li>
         <li><a href="/LORSANIX/Contenedor/con_TraspasoContenedor.aspx">Traspaso de contenedor</a></li>
-        <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Container put-away</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_AsignacionUbicacion.aspx">Asignación de ubicación de contenedores</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_ConfirmacionUbicacion.aspx">Confirmación de ubicación de contenedores</a></li>
         <li><a href="/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx">Container labels</a></li>
         <li><a href="/LORSANIX/Contenedor/con_Conjunto.aspx">Container contents inquiry</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InicioInventarioCiclico.aspx">Start a cyclic count on a filtered set of locations.</a></li>

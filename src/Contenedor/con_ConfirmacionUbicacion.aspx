@@ -1,0 +1,50 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.con_ConfirmacionUbicacion" %>
+<html>
+<head><title>Confirmación de ubicación de contenedores</title></head>
+<body>
+<form id="Form1" runat="server">
+    Bodega <asp:TextBox id="txtIDBodega" runat="server" />
+    Nombre bodega <asp:TextBox id="txtNombreBodega" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
+    Nombre compañía <asp:TextBox id="txtNombreCompania" runat="server" />
+    Conjunto <asp:TextBox id="txtIDConjunto" runat="server" />
+    Documento ingreso <asp:TextBox id="txtDocumentoIngreso" runat="server" />
+    Documento referencia <asp:TextBox id="txtDocumentoReferencia" runat="server" />
+    Producto <asp:TextBox id="txtIDProducto" runat="server" />
+    Nombre producto <asp:TextBox id="txtNombreProducto" runat="server" />
+    Ubicación <asp:TextBox id="txtIDUbicacion" runat="server" />
+    Lote interno <asp:TextBox id="txtLoteInterno" runat="server" />
+    Contenedor <asp:TextBox id="txtIDContenedor" runat="server" />
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="button" value="..." id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="..." id="cmdConjunto" runat="server" />
+    <input type="button" value="..." id="cmdDocumentoReferencia" runat="server" />
+    <input type="button" value="..." id="cmdProducto" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Producto.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="..." id="cmdUbicacion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=' + document.Form1.txtIDBodega.value, 'Seleccion', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="..." id="cmdLoteInterno" runat="server" />
+    <input type="button" value="..." id="cmdContenedor" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <input type="button" value="Regresar" id="Button3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <input type="submit" value="Confirma ubicación" id="cmdConfirmaUbicacion" runat="server" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <Columns>
+            <asp:BoundColumn DataField="IDContenedor" HeaderText="IDContenedor" SortExpression="IDContenedor" />
+            <asp:BoundColumn DataField="Nombre" HeaderText="Nombre" SortExpression="Nombre" />
+            <asp:BoundColumn DataField="IDTipoContenedor" HeaderText="IDTipoContenedor" SortExpression="IDTipoContenedor" />
+            <asp:BoundColumn DataField="NombreTipoContenedor" HeaderText="NombreTipoContenedor" />
+            <asp:BoundColumn DataField="IDUbicacion" HeaderText="IDUbicacion" SortExpression="IDUbicacion" />
+            <asp:BoundColumn DataField="IDSector" HeaderText="IDSector" />
+            <asp:BoundColumn DataField="IDPasillo" HeaderText="IDPasillo" />
+            <asp:BoundColumn DataField="IDLado" HeaderText="IDLado" />
+            <asp:BoundColumn DataField="PosX" HeaderText="PosX" />
+            <asp:BoundColumn DataField="PosY" HeaderText="PosY" />
+            <asp:TemplateColumn HeaderText="Confirmar">
+                <ItemTemplate> <asp:CheckBox id="chkSel" runat="server" /> </ItemTemplate>
+            </asp:TemplateColumn>
+        </Columns>
+    </asp:DataGrid>
+</form>
+</body>
+</html>
