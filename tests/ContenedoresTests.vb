@@ -173,6 +173,28 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
+    ' MOV-11 con_ReimpresionContenedor (H12): container S8C1 ticked in the list of warehouse 6500 has
+    ' its label written again to the spool folder.
+    <Fact>
+    Public Sub ReimpresionDeContenedorDejaLaEtiquetaEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
+        Dim Borra As Action = Sub() Array.ForEach(Directory.GetFiles(Carpeta, Usuario & "Contenedor*"), Sub(F) File.Delete(F))
+        Borra()
+        Try
+            Corre("",
+                Sub(DB)
+                    Dim N As Navegador = Filtra(DesdeMenu("Reimpresión de etiquetas de contenedor"))
+                    Marca(N.Llena(N.Nombre("txtNumeroEtiquetas"), "1"), "S8C1", "cmdImprimir", "Impresión completada con exito")
+                    Dim Archivos As String() = Directory.GetFiles(Carpeta, Usuario & "Contenedor*")
+                    Assert.Single(Archivos)
+                    Assert.Equal("^XA" & vbCrLf & "^FDS8C1" & vbCrLf & "^FTTarima" & vbCrLf & vbCrLf, File.ReadAllText(Archivos(0)))
+                End Sub)
+        Finally
+            Borra()
+        End Try
+    End Sub
+
     ' Location 6501 as the picking location of S8P1 (minimum 5, reorder 10), tasks numbered 'S8R' + n.
     Private Const PasilloSurtido As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 6500 And IDUbicacion = 6501;" &
         " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (6500, 6501, 1, 'S8P1', 2, 5, 10, 1, 'SI');" &
