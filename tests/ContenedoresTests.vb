@@ -73,6 +73,31 @@ Public Class ContenedoresTests
         Muestra(N, Mensaje)
     End Sub
 
+    ' MOV-12 con_Conjunto: container S8C1 lists its pallet S8T1; the pallet's link opens its detail
+    ' (product, lot, location) and the container's link the lots in it.
+    <Fact>
+    Public Sub ContenidoDeContenedorMuestraTarimasDetalleYLotes()
+        If EnOtroDominio() Then Return
+        Corre(" Update Conjunto Set IDContenedor = 'S8C1' Where IDConjunto = 'S8T1';",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("Consulta de contenido de contenedores")
+                N.Llena(N.Nombre("txtIDBodega"), "6500").Llena(N.Nombre("txtIDContenedor"), "S8C1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Bodega S8", N.Html)
+                Assert.Contains("Producto S8", N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+                N.Sigue("con_ConjuntoDet.aspx?IDConjunto=S8T1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("S8P1|S8L1|6500|6", N.Valor("txtIDProducto") & "|" & N.Valor("txtLoteInterno") & "|" & N.Valor("txtIDUbicacion") & "|" & N.Valor("txtCantidad"))
+                N.DesdeMenu(Menu, "Consulta de contenido de contenedores")
+                N.Llena(N.Nombre("txtIDBodega"), "6500").Llena(N.Nombre("txtIDContenedor"), "S8C1").Clic(N.Nombre("cmdAplicaFiltro"))
+                N.Sigue("con_ContenedorDet.aspx?IDContenedor=S8C1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S8T1", N.Texto)
+                Assert.Contains("S8L1", N.Texto)
+            End Sub)
+    End Sub
+
     ' MOV-08 con_AsociaContenedor, con_DesasociaContenedor: pallet S8T1 ticked in the list of warehouse
     ' 6500 goes into container S8C1, and ticked in the dissociate list leaves it again (a pallet on its
     ' own is its own container).

@@ -49,7 +49,7 @@
         <li><a href="/LORSANIX/Contenedor/con_ConfirmacionUbicacion.aspx">Confirmación de ubicación de contenedores</a></li>
         <li><a href="/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx">Etiquetas de contenedor</a></li>
         <li><a href="/LORSANIX/Contenedor/con_ReimpresionContenedor.aspx">Reimpresión de etiquetas de contenedor</a></li>
-        <li><a href="/LORSANIX/Contenedor/con_Conjunto.aspx">Container contents inquiry</a></li>
+        <li><a href="/LORSANIX/Contenedor/con_Conjunto.aspx">Consulta de contenido de contenedores</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InicioInventarioCiclico.aspx">Start a cyclic count on a filtered set of locations.</a></li>
         <li><a href="/LORSANIX/Inventario/inv_CierreInventarioCiclico.aspx">Close cyclic counts</a></li>
         <li><a href="/LORSANIX/Inventario/inv_MonitoreoInventario.aspx">Count progress monitor</a></li>
