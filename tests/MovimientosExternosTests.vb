@@ -273,7 +273,7 @@ Public Class MovimientosExternosTests
                 " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (9400, 1, 1, 9400, 'NO', 'NO', 'NO', 'NO');" &
                 Plantilla(9400, 7, Nothing, "^XA", "IDContenedor", "^FD", "NombreTipoContenedor", "^FT"))
             Dim N As Navegador = Navegador.Firmado("D7ADMIN")
-            N.Abre("/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx")
+            N.DesdeMenu("men_IndexManejoFisico", "Etiquetas de contenedor")
             N.Llena(N.Nombre("txtIDBodega"), "9400").Llena(N.Nombre("txtIDTipoContenedor"), "1").Llena(N.Nombre("txtNumeroEtiquetas"), "2").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Generacion de etiqueta de contenedor completado con exito", N.Html)
