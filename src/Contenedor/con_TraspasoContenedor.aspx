@@ -29,7 +29,7 @@
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
     Ubicación destino <asp:TextBox id="txtIDUbicacionDestino" runat="server" />
     <input type="button" value="..." id="cmdUbicacionDestino" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=' + document.Form1.txtIDBodega.value, 'Seleccion', 'width=600,height=500,scrollbars=yes')" />
-    <input type="submit" value="Traspasar" id="cmdTraspasar" runat="server" />
+    <input type="submit" value="Traspasar" id="cmdTraspasar" runat="server" disabled="disabled" />
     Contenedor traspasar <asp:TextBox id="txtIDContenedorTraspasar" runat="server" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
         <Columns>
