@@ -2,7 +2,7 @@ Imports System.Data
 Imports Xunit
 
 ' Inventory count jobs (INV-01 to INV-05) run through their pages as a user clicks them, on warehouse
-' 6600 of the pallet fixture (DatosTarima: location 6600 holding pallet S9T1 of product S9P1, 6 pieces)
+' 6600 of the pallet fixture (DatosMovimiento: location 6600 holding pallet S9T1 of product S9P1, 6 pieces)
 ' and user S9USR; counts recorded with the classes the RF count page uses. Each test removes its rows.
 Public Class InventariosTests
     Inherits PruebaEnSitio
@@ -14,11 +14,11 @@ Public Class InventariosTests
         " Delete From UbicacionProductoInventarioSis Where IDBodega = 6600; Delete From HistUbicacionProductoInv Where IDBodega = 6600;" &
         " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600; Delete From InventarioInicial Where IDBodega = 6600; Delete From ConjuntoInventario Where IDBodega = 6600;" &
         " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'S9P1'; Delete From ConfiguracionIngreso Where IDBodega = 6600;" &
-        DatosTarima.BorraTarima(6600, "S9", Usuario)
+        DatosMovimiento.BorraTarima(6600, "S9", Usuario)
 
     ' The pallet fixture with location 6600 counted and adjusted before (state 12), and the count set-up
     ' of product S9P1 (by unit, one count).
-    Private Shared ReadOnly Datos As String = DatosTarima.Tarima(6600, "S9", Usuario) &
+    Private Shared ReadOnly Datos As String = DatosMovimiento.Tarima(6600, "S9", Usuario) &
         " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (6600, 6600, 12);" &
         " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
         " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"

@@ -13,31 +13,21 @@ Public Class MovimientosExternosTests
 
     Private ReadOnly Etiquetas As String = ConfigurationSettings.AppSettings("strRutaEtiqueta")
 
-    ' Label template 9400+n of the given type: one line per (Campo, Valor) pair.
-    Private Shared Function Plantilla(ByVal IDEtiqueta As Integer, ByVal IDTipoEtiqueta As Integer, ByVal ParamArray Lineas As String()) As String
-        Dim Sql As String = " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (" & IDEtiqueta & ", 'Prueba D7', " & IDTipoEtiqueta & ", '.txt');"
-        For i As Integer = 0 To Lineas.Length - 1 Step 2
-            Sql &= " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (" & IDEtiqueta & ", " & (i \ 2 + 1) & ", " &
-                If(Lineas(i) Is Nothing, "NULL", "'" & Lineas(i) & "'") & ", 'SI', '" & Lineas(i + 1) & "');"
-        Next
-        Return Sql
-    End Function
-
-    ' Warehouse 9400 with user D7ADMIN, and the pallet fixture at its location 9400 (DatosTarima).
+    ' The fixtures of DatosMovimiento for warehouse 9400, prefix 'D7' and user D7ADMIN.
     Private Shared Function Bodega() As String
-        Return DatosTarima.Bodega(9400, "D7", "D7ADMIN")
+        Return DatosMovimiento.Bodega(9400, "D7", "D7ADMIN")
     End Function
 
     Private Shared Function BorraBodega() As String
-        Return DatosTarima.BorraBodega(9400, "D7", "D7ADMIN")
+        Return DatosMovimiento.BorraBodega(9400, "D7", "D7ADMIN")
     End Function
 
     Private Shared Function Tarima() As String
-        Return DatosTarima.Tarima(9400, "D7", "D7ADMIN")
+        Return DatosMovimiento.Tarima(9400, "D7", "D7ADMIN")
     End Function
 
     Private Shared Function BorraTarima() As String
-        Return DatosTarima.BorraTarima(9400, "D7", "D7ADMIN")
+        Return DatosMovimiento.BorraTarima(9400, "D7", "D7ADMIN")
     End Function
 
     ' MOV-01 mi_Ajustes (H2): adjusting pallet D7T1 up by 4 pieces makes an internal movement document
@@ -283,7 +273,7 @@ Public Class MovimientosExternosTests
                 " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (9400, 1, 1, 9400, 'NO', 'NO', 'NO', 'NO');" &
                 Plantilla(9400, 7, Nothing, "^XA", "IDContenedor", "^FD", "NombreTipoContenedor", "^FT"))
             Dim N As Navegador = Navegador.Firmado("D7ADMIN")
-            N.Abre("/LORSANIX/Contenedor/con_EtiquetaContenedor.aspx")
+            N.DesdeMenu("men_IndexManejoFisico", "Etiquetas de contenedor")
             N.Llena(N.Nombre("txtIDBodega"), "9400").Llena(N.Nombre("txtIDTipoContenedor"), "1").Llena(N.Nombre("txtNumeroEtiquetas"), "2").Clic(N.Nombre("cmdAceptar"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Generacion de etiqueta de contenedor completado con exito", N.Html)
