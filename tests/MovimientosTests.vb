@@ -1,0 +1,84 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Internal movement jobs (MOV-01 to MOV-06) run from the physical-handling menu on a pallet fixture of
+' their own (TarimaPrueba: pallet S7T1, 6 pieces of product S7P1 at location 6400 of warehouse 6400),
+' signed in as S7USR; each test removes its rows after.
+Public Class MovimientosTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S7USR"
+    Private Const Menu As String = "men_IndexManejoFisico"
+
+    ' The fixture with the user's permission on warehouse 6400 and Extra's rows; Limpia also clears ExtraLimpia.
+    Private Shared Function Datos(Optional ByVal Extra As String = "") As String
+        Return TarimaPrueba.Tarima(Nothing, "S7", 6400) & " Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('" & Usuario & "', 6400);" & Extra
+    End Function
+
+    Private Shared Function Limpia(Optional ByVal Extra As String = "") As String
+        Return Extra & " Delete From PermisoBodega Where IDUsuario = '" & Usuario & "';" & TarimaPrueba.BorraTarima(Nothing, "S7", 6400)
+    End Function
+
+    ' Opens the menu link Liga and lists warehouse 6400's pallets on it.
+    Private Shared Function Lista(ByVal Liga As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu(Menu, Liga)
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "6400").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("S7T1", N.Texto)
+        Return N
+    End Function
+
+    ' Clicks the Seleccionar button of the grid row of pallet IDConjunto.
+    Private Shared Function Selecciona(ByVal N As Navegador, ByVal IDConjunto As String) As Navegador
+        Return N.Clic(Regex.Match(N.Html, IDConjunto & "<.*?name=""(DGDatos\$[^""]+)"" value=""Seleccionar""", RegexOptions.Singleline).Groups(1).Value, "Seleccionar")
+    End Function
+
+    ' The pallet and lot sequences of warehouse 6400 (new pallets S7T2, ...).
+    Private Const Secuencias As String =
+        " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6400, 1, 6400, 1, '2024-01-01', 'S7T', 0);" &
+        " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6400, 1, 6400, 0, '2024-01-01', 'S7N', 0);"
+    Private Const BorraSecuencias As String =
+        " Delete From SecuenciaConjunto Where IDBodega = 6400; Delete From SecuenciaLote Where IDBodega = 6400; Delete From Lote Where IDLote Like 'S7%';"
+
+    ' MOV-04 mi_DivisionConjunto: splitting 2 pieces off pallet S7T1 leaves it with 4 and makes pallet
+    ' S7T2 with 2 at the same location, both logged in TransConjunto, the warehouse stock unchanged;
+    ' the page lists both pallets again.
+    <Fact>
+    Public Sub DivisionDeTarimaDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraSecuencias), Datos(Secuencias),
+            Sub(DB)
+                Dim N As Navegador = Selecciona(Lista("División de pallet"), "S7T1")
+                Assert.Equal("6", N.Valor("txtCantidadDividir"))
+                N.Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlNivelImpresion"), "1").Clic(N.Nombre("cmdDividir"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Division de pallet completado con exito", N.Html)
+                Assert.Contains("S7T2", N.Texto)
+                Assert.Equal("4 6400", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'S7T1'"))
+                Assert.Equal("2 6400 S7P1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDProducto) From Conjunto Where IDConjunto = 'S7T2'"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select Count(Distinct IDConjunto) From TransConjunto Where IDBodega = 6400"))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select Sum(Inventario) From InventarioBodega Where IDBodega = 6400"))
+            End Sub)
+    End Sub
+
+    ' MOV-04: the split quantity must be less than the pallet's (7 and 6 of 6 are refused), and a pallet
+    ' in a blocked location can't be split; the pallet keeps its 6 pieces.
+    <Fact>
+    Public Sub DivisionRechazaCantidadDelPalletYUbicacionBloqueada()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraSecuencias), Datos(Secuencias),
+            Sub(DB)
+                Dim N As Navegador = Lista("División de pallet")
+                For Each Caso As String() In {New String() {"7", "no puede ser mayor a la cantidad del pallet"}, New String() {"6", "no puede ser igual a la cantidad del pallet"}}
+                    Selecciona(N, "S7T1").Llena(N.Nombre("txtCantidad"), Caso(0)).Llena(N.Nombre("ddlNivelImpresion"), "1").Clic(N.Nombre("cmdDividir"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(1), N.Html)
+                Next
+                DB.EjecutaQuery("Update Ubicacion Set IDBloqueo = 2 Where IDBodega = 6400 And IDUbicacion = 6400")
+                Selecciona(N.Clic(N.Nombre("cmdAplicaFiltro")), "S7T1").Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlNivelImpresion"), "1").Clic(N.Nombre("cmdDividir"))
+                Assert.Contains("la ubicacion se encuentra bloqueada", N.Html)
+                Assert.Equal("6", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 6400"))
+            End Sub)
+    End Sub
+End Class
