@@ -81,4 +81,40 @@ Public Class MovimientosTests
                 Assert.Equal("6", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 6400"))
             End Sub)
     End Sub
+    ' Builds 6400 (3 boxes of 4) and 6401 (6 boxes of 1) of product S7P1.
+    Private Const Armados As String =
+        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto, PesoContenedor, LargoContenedor, AnchoContenedor, AltoContenedor, VolumenContenedor, TiempoCarga, TiempoDescarga)" &
+        " Values (6400, 1, 'S7P1', 3, 4, 1, 0, 0, 0, 0, 0, 0, 0), (6401, 1, 'S7P1', 6, 1, 1, 0, 0, 0, 0, 0, 0, 0);"
+
+    ' MOV-05 mi_ModificaArmado: choosing build 6401 for pallet S7T1 shows its 6 boxes of 1; Modificar stores
+    ' it with the observation, and the page lists the pallet again with its new build.
+    <Fact>
+    Public Sub CambioDeArmadoDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(" Delete From Armado Where IDArmado In (6400, 6401);"), Datos(Armados),
+            Sub(DB)
+                Dim N As Navegador = Selecciona(Lista("Modificación de armado"), "S7T1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("ddlArmado"), "6401").Evento(N.Nombre("ddlArmado"))
+                Assert.Equal("6", N.Valor("txtCajaXConjunto"))
+                Assert.Equal("1", N.Valor("txtUnidadXCaja"))
+                N.Llena(N.Nombre("ddlNivelImpresion"), "1").Llena(N.Nombre("txtObservacion"), "Armado S7").Clic(N.Nombre("cmdModificar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Modificacion de armado del pallet completado con exito", N.Html)
+                Assert.Equal("6 1 Armado S7 6", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, ' ', UnidadXCaja, ' ', Observacion, ' ', Cantidad) From Conjunto Where IDConjunto = 'S7T1'"))
+                Assert.Matches("S7T1.*?>6<.*?>1<", N.Html)
+            End Sub)
+    End Sub
+
+    ' MOV-05: a product with no build can't take a new one: the page says so and keeps Modificar disabled.
+    <Fact>
+    Public Sub CambioDeArmadoSinArmadoDelProducto()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(),
+            Sub(DB)
+                Dim N As Navegador = Selecciona(Lista("Modificación de armado"), "S7T1")
+                Assert.Contains("El producto no cuenta con Armado o Armado Origen", N.Html)
+                Assert.Matches("<input[^>]*id=""cmdModificar""[^>]*disabled", N.Html)
+            End Sub)
+    End Sub
 End Class
