@@ -117,4 +117,65 @@ Public Class MovimientosTests
                 Assert.Matches("<input[^>]*id=""cmdModificar""[^>]*disabled", N.Html)
             End Sub)
     End Sub
+    ' MOV-06 mi_ModificaConjunto, mi_ConjuntoDet: new supplier lot, expiry date and note for ticked pallet
+    ' S7T1 are stored and logged (TransConjunto type 65, no movement document: the container type stays);
+    ' the pallet's detail shows them and its Regresar goes back to the list with the same filter.
+    <Fact>
+    Public Sub ModificacionDePalletYSuDetalleDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(),
+            Sub(DB)
+                Dim N As Navegador = Lista("Modificación de pallet")
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtLoteProveedor"), "LPS7").Llena(N.Nombre("txtFechaCaducidad"), "31/12/2031").Llena(N.Nombre("txtNota1"), "Nota S7")
+                N.Clic(N.Nombre("cmdEditar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Edicion completado con exito", N.Html)
+                Assert.Equal("LPS7 2031-12-31 Nota S7", DB.ObtienePrimerDato("Select Concat(LoteProveedor, ' ', Date(FechaCaducidad), ' ', Nota1) From Conjunto Where IDConjunto = 'S7T1'"))
+                Assert.Equal("LPS7", DB.ObtienePrimerDato("Select LoteProveedor From TransConjunto Where IDConjunto = 'S7T1' And IDTipoTransaccion = 65"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoMovimientoInterno Where IDBodega = 6400"))
+
+                N.Sigue("mi_ConjuntoDet.aspx?IDConjunto=S7T1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("LPS7", N.Valor("txtLoteProveedor"))
+                Assert.Equal("Nota S7", N.Valor("txtNota1"))
+                Assert.StartsWith("31/12/2031", N.Valor("txtFechaCaducidad"))
+                Assert.Equal("Producto S7", N.Valor("txtNombreProducto"))
+                N.Abre("/LORSANIX/MovimientoInterno/" & N.Valor("txtUrl"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("6400", N.Valor("txtIDBodega"))
+                Assert.Contains("S7T1", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MOV-06: Editar with no data to change, or with no pallet ticked, changes nothing.
+    <Fact>
+    Public Sub ModificacionDePalletSinDatosNiPallet()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(),
+            Sub(DB)
+                Dim N As Navegador = Lista("Modificación de pallet")
+                N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdEditar"))
+                Assert.Contains("No hay datos para modificar.", N.Html)
+                N.Llena(N.Nombre("chkAsig"), "").Llena(N.Nombre("txtNota1"), "Nota S7").Clic(N.Nombre("cmdEditar"))
+                Assert.Contains("Seleccionar al menos un pallet a modificar", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From TransConjunto Where IDConjunto = 'S7T1'"))
+                Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(Nota1, '') From Conjunto Where IDConjunto = 'S7T1'"))
+            End Sub)
+    End Sub
+
+    ' MOV-06 mi_ConjuntoDet: a pallet no longer in stock (S7T9) shows its creation record from the history.
+    <Fact>
+    Public Sub DetalleDePalletFueraDeInventarioMuestraElHistorico()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(" Insert Into HistTransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, IDContenedor, Posicion, FechaCaducidad)" &
+                                                      " Values ('S7T9', '2024-02-01', 'S7USR', 1, 1, 'S7P1', 6400, 6400, 3, 'A', 'S7L9', 1, 'PZA', 1, 3, 'S7DI1', 1, 'S7C9', 1, '2030-06-30')"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).Abre("/LORSANIX/MovimientoInterno/mi_ConjuntoDet.aspx?IDConjunto=S7T9&IDBodega=6400&Url=mi_ModificaConjunto.aspx")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("S7L9", N.Valor("txtLoteInterno"))
+                Assert.Equal("3 S7C9", N.Valor("txtCantidad") & " " & N.Valor("txtIDContenedor"))
+                Assert.StartsWith("30/06/2030", N.Valor("txtFechaCaducidad"))
+                Assert.Equal("", N.Valor("txtFechaFabricacion"))
+            End Sub)
+    End Sub
 End Class
