@@ -178,4 +178,56 @@ Public Class MovimientosTests
                 Assert.Equal("", N.Valor("txtFechaFabricacion"))
             End Sub)
     End Sub
+    ' Fills the quality change of the list's ticked pallet (Cantidad pieces to state IDEstadoCalidad, reason
+    ' 6400, no label) and clicks Control de calidad.
+    Private Shared Function CambiaCalidad(ByVal N As Navegador, ByVal Cantidad As String, ByVal IDEstadoCalidad As String) As Navegador
+        Return N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtCantidadCalidad"), Cantidad).Llena(N.Nombre("txtIDEstadoCalidad"), IDEstadoCalidad) _
+            .Llena(N.Nombre("txtIDMotivoControlCalidad"), "6400").Llena(N.Nombre("ddlNivelImpresion"), "1").Clic(N.Nombre("cmdControlCalidad"))
+    End Function
+
+    Private Const Motivo As String = " Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (6400, 'Muestreo S7');"
+    Private Const BorraMotivo As String = " Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 6400; Delete From CambiosCalidad Where IDBodega = 6400;"
+
+    ' MOV-02 mi_ControlCalidad: sending 2 of pallet S7T1's 6 pieces to quarantine splits them off into
+    ' pallet S7T2 in state Q with an internal movement document S7M1; S7T1 keeps 4 approved pieces.
+    <Fact>
+    Public Sub ControlCalidadDeParteDelPalletDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraMotivo & BorraSecuencias), Datos(Motivo & Secuencias),
+            Sub(DB)
+                Dim N As Navegador = CambiaCalidad(Lista("Control de calidad"), "2", "Q")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Control de calidad completado con exito con el (los) documento(s): S7M1", N.Html)
+                Assert.Equal("4 A", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'S7T1'"))
+                Assert.Equal("2 Q 6400", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDEstadoCalidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'S7T2'"))
+                Assert.Equal("6400", DB.ObtienePrimerDato("Select IDMotivoControlCalidad From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'S7M1'"))
+                Assert.Contains("S7T2", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MOV-02 mi_ControlCalidad, mi_CambioCalidad: more pieces than the pallet holds are refused (after the
+    ' page's confirmation that the stock falls below what is assigned); a pallet
+    ' in a state with allowed changes (S to Q, listed in the quality-change inquiry) can't go to
+    ' another state (ME); with no pallet ticked nothing is done. The pallet keeps its 6 pieces in S.
+    <Fact>
+    Public Sub ControlCalidadRechazaCantidadYCambioNoPermitido()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraMotivo & BorraSecuencias), Datos(Motivo & Secuencias &
+                " Update Conjunto Set IDEstadoCalidad = 'S' Where IDConjunto = 'S7T1'; Update InventarioBodega Set IDEstadoCalidad = 'S' Where IDBodega = 6400;" &
+                " Insert Into CambiosCalidad (IDEstadoCalidadOrigen, IDEstadoCalidadDestino, IDBodega, IDCompania, TipoMovimiento) Values ('S', 'Q', 6400, 1, 'Suspendido a cuarentena S7');"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu(Menu, "Cambios de calidad")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Matches("6400.*?S.*?Q.*?Suspendido a cuarentena S7", N.Texto)
+
+                N = Lista("Control de calidad")
+                CambiaCalidad(N, "7", "Q").Llena(N.Nombre("txtConfirma"), "SI").Evento("")
+                Assert.Contains("La cantidad para mandar a estado de calidad no puede ser mayor a la cantidad del pallet", N.Html)
+                CambiaCalidad(N, "6", "ME")
+                Assert.Contains("Cambio de Calidad no permitido", N.Html)
+                N.Llena(N.Nombre("chkAsig"), "").Clic(N.Nombre("cmdControlCalidad"))
+                Assert.Contains("Seleccionar al menos un pallet", N.Html)
+                Assert.Equal("6 S", DB.ObtienePrimerDato("Select Concat(Sum(Cantidad), ' ', Max(IDEstadoCalidad)) From Conjunto Where IDBodega = 6400"))
+            End Sub)
+    End Sub
 End Class
