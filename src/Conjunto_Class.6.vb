@@ -15,18 +15,22 @@ Partial Public Class Conjunto_Class
     End Function
 
     ''' <summary>
-    ''' Wraps each dotted part of the sort field in brackets, so C.IDConjunto becomes
-    ''' [C].[IDConjunto]. Brackets already present are stripped first, and a closing bracket inside
-    ''' a part is doubled.
+    ''' Wraps each dotted part of each comma-separated sort field in brackets, so
+    ''' "C.IDConjunto,Cantidad" becomes [C].[IDConjunto], [Cantidad]. Brackets already present are
+    ''' stripped first, and a closing bracket inside a part is doubled.
     ''' </summary>
     Private Function ClausulaOrden(ByVal campo As String, ByVal tipo As String) As String
-        Dim partes As String() = campo.Trim().Split("."c)
-        For i As Integer = 0 To partes.Length - 1
-            partes(i) = "[" & partes(i).Trim().Trim("["c, "]"c).Replace("]", "]]") & "]"
+        Dim campos As String() = campo.Split(","c)
+        For c As Integer = 0 To campos.Length - 1
+            Dim partes As String() = campos(c).Trim().Split("."c)
+            For i As Integer = 0 To partes.Length - 1
+                partes(i) = "[" & partes(i).Trim().Trim("["c, "]"c).Replace("]", "]]") & "]"
+            Next
+            campos(c) = String.Join(".", partes)
         Next
         ' Only DESC (trimmed, any case) gives a descending sort; any other text gives ASC.
         Dim direccion As String = If(String.Equals(tipo.Trim(), "DESC", StringComparison.OrdinalIgnoreCase), "DESC", "ASC")
-        Return " ORDER BY " & String.Join(".", partes) & " " & direccion
+        Return " ORDER BY " & String.Join(", ", campos) & " " & direccion
     End Function
 
     ''' <summary>

@@ -230,4 +230,104 @@ Public Class MovimientosTests
                 Assert.Equal("6 S", DB.ObtienePrimerDato("Select Concat(Sum(Cantidad), ' ', Max(IDEstadoCalidad)) From Conjunto Where IDBodega = 6400"))
             End Sub)
     End Sub
+    ' Free location 6401 next to the pallet's (same aisle, position 2), in the storage range of the
+    ' product's storage definition for approved pallets of receipt type 1, with no mixing of the product; the warehouse's settings are those of warehouse 1.
+    Private Const Destino As String =
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (6400, 6401, 6400, 1, 1, 'P1', 1, 1, 6400, 6400, 1, 1, 1, 2, 1, 10, 'S7-P1-02');" &
+        " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+        " Values (6400, 1, 1, 1, 1, 'A', 1, 1, 1), (6400, 1, 1, 1, 2, 'A', 1, 1, 1);" &
+        " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+        " Values (6400, 1, 6400, 'A', 6400, 1, 1, 'P1', 1, 1, 9, 1, 9, 1);" &
+        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+        " Values (6400, 1, 1, 1, 'S7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+        " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo," &
+        " CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral," &
+        " CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia," &
+        " DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion)" &
+        " Select 6400, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo," &
+        " CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral," &
+        " CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia," &
+        " DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;"
+    Private Const BorraDestino As String =
+        " Delete From ConfiguracionUbicacion Where IDBodega = 6400; Delete From ConfiguracionBodegaCompania Where IDBodega = 6400; Delete From CriterioAlmacenaje Where IDBodega = 6400; Delete From RangoDefinicionAlmacenaje Where IDBodega = 6400;" &
+        " Delete From ConjuntoTarea Where IDBodega = 6400; Delete From ProductoTarea Where IDBodega = 6400;"
+
+    ' MOV-03 mi_Traspasos: ticked pallet S7T1 moves to location 6401; the move is logged and the page
+    ' lists the pallet at its new location.
+    <Fact>
+    Public Sub TraspasoDeTarimaDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraDestino), Datos(Destino),
+            Sub(DB)
+                Dim N As Navegador = Lista("Traspasos")
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDUbicacionDestino"), "6401").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Traspaso completado con exito", N.Html)
+                Assert.Equal("6401 6", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', Cantidad) From Conjunto Where IDConjunto = 'S7T1'"))
+                Assert.Equal("6401", DB.ObtienePrimerDato("Select Max(IDUbicacion) From TransConjunto Where IDConjunto = 'S7T1'"))
+                Assert.Matches("S7T1.*?6401", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MOV-03 mi_Traspasos: a blocked or occupied destination is refused and the pallet stays; with no
+    ' pallet ticked nothing moves.
+    <Fact>
+    Public Sub TraspasoRechazaDestinoBloqueadoUOcupado()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraDestino), Datos(Destino),
+            Sub(DB)
+                Dim N As Navegador = Lista("Traspasos")
+                For Each Caso As String() In {New String() {"IDBloqueo = 2", "La ubicacion destino se encuentra bloqueada"}, New String() {"IDBloqueo = 1, IDEstadoUbicacion = 2", "La ubicacion destino se encuentra ocupada"}}
+                    DB.EjecutaQuery("Update Ubicacion Set " & Caso(0) & " Where IDBodega = 6400 And IDUbicacion = 6401")
+                    N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDUbicacionDestino"), "6401").Clic(N.Nombre("cmdTraspasar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(1), N.Html)
+                Next
+                N.Llena(N.Nombre("chkAsig"), "").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Contains("Seleccionar al menos un pallet a traspasar", N.Html)
+                Assert.Equal("6400", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'S7T1'"))
+            End Sub)
+    End Sub
+
+    ' MOV-03 mi_TraspasosAutomaticos, mi_TraspasoAutomaticoProducto: a ticked pallet gets a transfer task
+    ' (type 6, specified) to location 6401 for its 6 pieces and leaves the list; by product, 2 pieces of
+    ' S7P1 get a product task to 6401.
+    <Fact>
+    Public Sub TraspasosAutomaticosDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraDestino), Datos(Destino),
+            Sub(DB)
+                Dim N As Navegador = Lista("Traspasos automáticos")
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtIDUbicacionDestino"), "6401").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Tareas automaticas, generadas con exito.", N.Html)
+                Assert.Equal("6 6 6400 6401", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', CantidadTransito, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'S7T1'"))
+                Assert.DoesNotContain("S7T1", N.Texto)
+
+                DB.EjecutaQuery("Delete From ConjuntoTarea Where IDBodega = 6400")
+                N = Lista("Traspaso automático por producto")
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtGrid"), "2").Llena(N.Nombre("txtIDUbicacionDestino"), "6401").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Tareas automaticas, generadas con exito.", N.Html)
+                Assert.Equal("S7P1 2 6400 6401", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadTransito, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ProductoTarea Where IDBodega = 6400"))
+            End Sub)
+    End Sub
+
+    ' MOV-03 mi_TraspasosAutomaticos: the destination is required and must be a number; no task is made.
+    <Fact>
+    Public Sub TraspasoAutomaticoSinDestinoValido()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraDestino), Datos(Destino),
+            Sub(DB)
+                Dim N As Navegador = Lista("Traspasos automáticos")
+                N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Contains("Es necesario indicar la ubicacion destino.", N.Html)
+                N.Llena(N.Nombre("txtIDUbicacionDestino"), "S7").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Contains("La ubicacaion destino debe de ser numerica.", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDBodega = 6400"))
+            End Sub)
+    End Sub
 End Class
