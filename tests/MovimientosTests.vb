@@ -10,9 +10,11 @@ Public Class MovimientosTests
     Private Const Usuario As String = "S7USR"
     Private Const Menu As String = "men_IndexManejoFisico"
 
-    ' The fixture with the user's permission on warehouse 6400 and Extra's rows; Limpia also clears ExtraLimpia.
+    ' The fixture with the user's permission on warehouse 6400 (and its company 1) and Extra's rows; Limpia
+    ' also clears Extra's.
     Private Shared Function Datos(Optional ByVal Extra As String = "") As String
-        Return TarimaPrueba.Tarima(Nothing, "S7", 6400) & " Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('" & Usuario & "', 6400);" & Extra
+        Return TarimaPrueba.Tarima(Nothing, "S7", 6400) & " Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('" & Usuario & "', 6400);" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & Usuario & "', 6400, 1, 'SI');" & Extra
     End Function
 
     Private Shared Function Limpia(Optional ByVal Extra As String = "") As String
@@ -328,6 +330,64 @@ Public Class MovimientosTests
                 N.Llena(N.Nombre("txtIDUbicacionDestino"), "S7").Clic(N.Nombre("cmdTraspasar"))
                 Assert.Contains("La ubicacaion destino debe de ser numerica.", N.Html)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDBodega = 6400"))
+            End Sub)
+    End Sub
+    Private Const MotivoAjuste As String = " Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (6400, 1, 'Conteo S7');"
+    Private Const BorraMotivoAjuste As String = " Delete From MotivoAjuste Where IDMotivoAjuste = 6400;"
+
+    ' Fills an adjustment of the list's ticked pallet (type Tipo: 0 to zero, 1 up, 2 down; Cantidad
+    ' pieces; reason 6400 of class 1) and clicks Ajustar.
+    Private Shared Function Ajusta(ByVal N As Navegador, ByVal Tipo As String, ByVal Cantidad As String) As Navegador
+        Return N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("rblTipoAjuste"), Tipo).Llena(N.Nombre("txtCantidad"), Cantidad) _
+            .Llena(N.Nombre("ddlClaseMotivoAjuste"), "1").Llena(N.Nombre("txtIDMotivoAjuste"), "6400").Clic(N.Nombre("cmdAjustar"))
+    End Function
+
+    ' MOV-01 mi_Ajustes, mi_AjustesBloque, mi_AjustesProducto: taking 2 pieces off pallet S7T1 leaves 4
+    ' in the pallet and in the warehouse stock with internal document S7M1; the by-product page lists the
+    ' product's stock; the block adjustment then takes the ticked pallet to zero with document S7M2.
+    <Fact>
+    Public Sub AjustesPorPalletBloqueYProductoDesdeElMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraMotivoAjuste), Datos(MotivoAjuste),
+            Sub(DB)
+                Dim N As Navegador = Ajusta(Lista("Ajustes por pallet"), "2", "2")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Ajuste completado con exito con el documento interno: S7M1", N.Html)
+                Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S7T1'"))
+                Assert.Equal("4", DB.ObtienePrimerDato("Select Sum(Inventario) From InventarioBodega Where IDBodega = 6400"))
+                Assert.Equal("6400", DB.ObtienePrimerDato("Select IDBodega From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'S7M1'"))
+
+                N = Navegador.Firmado(Usuario).DesdeMenu(Menu, "Ajustes por producto")
+                N.Llena(N.Nombre("txtBodegaID"), "6400").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Producto S7", N.Texto)
+
+                N = Lista("Ajustes por bloque")
+                N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdAjustar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Ajuste completado con exito con el documento interno: ", N.Html)
+                Assert.Equal("6400", DB.ObtienePrimerDato("Select IDBodega From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'S7M2'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Coalesce(Sum(Cantidad), 0) From Conjunto Where IDBodega = 6400"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Sum(Inventario) From InventarioBodega Where IDBodega = 6400"))
+
+            End Sub)
+    End Sub
+
+    ' MOV-01 mi_Ajustes: a quantity that is not a number, or more pieces off than the pallet holds, are
+    ' refused, and so is Ajustar with no pallet ticked; the pallet keeps its 6 pieces.
+    <Fact>
+    Public Sub AjusteRechazaCantidadYSinPallet()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraMotivoAjuste), Datos(MotivoAjuste),
+            Sub(DB)
+                Dim N As Navegador = Lista("Ajustes por pallet")
+                N.Llena(N.Nombre("rblTipoAjuste"), "1").Llena(N.Nombre("txtCantidad"), "2").Llena(N.Nombre("ddlClaseMotivoAjuste"), "1").Llena(N.Nombre("txtIDMotivoAjuste"), "6400").Clic(N.Nombre("cmdAjustar"))
+                Assert.Contains("Selecciones un registro.", N.Html)
+                Ajusta(N, "1", "S7")
+                Assert.Contains("La cantidad debe ser numérica.", N.Html)
+                Ajusta(N, "2", "7").Llena(N.Nombre("txtConfirma"), "SI").Evento("")
+                Assert.Contains("La cantidad que desea ajustar es inválida", N.Html)
+                Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S7T1'"))
             End Sub)
     End Sub
 End Class
