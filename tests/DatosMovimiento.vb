@@ -13,21 +13,22 @@ Public Module DatosMovimiento
     End Function
 
     ' Warehouse B of company 1, with sequence period B (a sequence on it numbers P + n), and an office
-    ' user U in ADMIN's role (one open session per user: other runs signing in as ADMIN don't end it).
+    ' user U in ADMIN's role (one open session per user: other runs signing in as ADMIN don't end it;
+    ' none when U is Nothing: the test made its own).
     Public Function Bodega(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
-        Return " Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+        Return If(U Is Nothing, "", " Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
             " Select '" & U & "', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
             " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('" & U & "', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('" & U & "', " & B & ");" &
-            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & U & "', " & B & ", 1, 'SI');" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & U & "', " & B & ", 1, 'SI');") &
             " Insert Into Bodega (IDBodega, NMonico, Nombre, RazonSocial) Values (" & B & ", 'B" & P & "', 'Bodega " & P & "', 'Bodega " & P & "'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (" & B & ", 1);" &
             " Insert Into PeriodoSecuencia (IDPeriodoSecuencia, IDClasePeriodoSecuencia, Nombre, DiasPeriodo) Values (" & B & ", 8, 'Prefijo " & P & "', 0);"
     End Function
 
     ' Removes the rows of Bodega, with label templates B to B + 99.
     Public Function BorraBodega(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
-        Return " Delete From Usuario Where IDUsuario = '" & U & "'; Delete From UsuarioRol Where IDUsuario = '" & U & "'; Delete From PermisoBodega Where IDUsuario = '" & U & "';" &
+        Return If(U Is Nothing, "", " Delete From Usuario Where IDUsuario = '" & U & "'; Delete From UsuarioRol Where IDUsuario = '" & U & "'; Delete From PermisoBodega Where IDUsuario = '" & U & "';" &
             " Delete From UsuarioBodegaCompania Where IDUsuario = '" & U & "'; Delete From Sesion Where IDUsuario = '" & U & "';" &
-            " Delete From VariablesPC Where IDUsuario = '" & U & "';" &
+            " Delete From VariablesPC Where IDUsuario = '" & U & "';") &
             " Delete From Bodega Where IDBodega = " & B & "; Delete From BodegaCompania Where IDBodega = " & B & "; Delete From PeriodoSecuencia Where IDPeriodoSecuencia = " & B & ";" &
             " Delete From Etiqueta Where IDEtiqueta Between " & B & " And " & (B + 99) & "; Delete From DetalleEtiqueta Where IDEtiqueta Between " & B & " And " & (B + 99) & ";"
     End Function
