@@ -205,7 +205,7 @@ Partial Public Class Conjunto_Class
         StrSelect = StrSelect & "                  LEFT JOIN ConjuntoTarea"
         StrSelect = StrSelect & "            ON Conjunto.IDConjunto = ConjuntoTarea.IDConjunto"
         StrSelect = StrSelect & "      WHERE (ConjuntoTarea.IDConjunto IS NULL OR ConjuntoTarea.IDTipoTarea =5)"
-        StrSelect = StrSelect & "       AND   Conjunto.IDDestino IS NOT NULL)"
+        StrSelect = StrSelect & "       AND   Conjunto.IDDestino IS NOT NULL"
 
         'Filtros específicos
         If Me.IDBodega <> 0 Then StrSelect = StrSelect & " AND Conjunto.IDBodega = " & Me.IDBodega.ToString

@@ -142,6 +142,76 @@ Public Class DocumentosSalidaTests
         If Embarque <> "" Then DB.EjecutaQuery("Delete From DetalleEmbarque Where IDEmbarque = '" & Embarque & "'; Delete From Embarque Where IDEmbarque = '" & Embarque & "'")
     End Sub
 
+    ' The cross-dock's own rows (user T1USR, keys starting T1): on the pallet rows of DatosPallet, pallets
+    ' T1C01 (12 S4P for destination S4D) and T1C02 (5 S4P for destination T1D2) received with S4DI08 at
+    ' location 6108, destination S4D in zone 5100 (a shipment takes only documents of a zoned
+    ' destination), and shipment T1E01 (warehouse 1, shipment type 1, picked 05/03/2024) with its
+    ' detail 1 just created.
+    Private Const UsuarioCruce As String = "T1USR"
+    Private Shared Function DatosCruce() As String
+        Return DatosPallet() & "; Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('T1D2', 1, 'Tienda T1');" &
+            " Insert Into Zona (IDZona, Nombre) Values (5100, 'Zona T1'); Update Destino Set IDZona = 5100 Where IDDestino = 'S4D';" &
+            " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDDocumentoIngreso, IDDetalleIngreso, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida, IDDestino)" &
+            " Values ('T1C01', 'T1C01', 1, 1, 'S4P', 'S4DI08', 1, 6108, 12, 'A', 'T1L01', 1, 'PZA', 'S4D'), ('T1C02', 'T1C02', 1, 1, 'S4P', 'S4DI08', 1, 6108, 5, 'A', 'T1L02', 1, 'PZA', 'T1D2');" &
+            " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque, FechaSurtido, FechaEntrega) Values ('T1E01', 1, 1, 1, '2024-03-05 10:00:00', '2024-03-06 10:00:00');" &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega) Values ('T1E01', 1, 1, 1)"
+    End Function
+
+    Private Const LimpiaCruce As String = LimpiaPallet & "; Delete From Conjunto Where IDConjunto Like 'T1C%'; Delete From Destino Where IDDestino = 'T1D2'; Delete From Zona Where IDZona = 5100;" &
+        " Delete From DetalleSalida Where IDDocumentoSalida Like 'T1DS%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'T1DS%';" &
+        " Delete From DetalleEmbarque Where IDEmbarque = 'T1E01'; Delete From Embarque Where IDEmbarque = 'T1E01'"
+
+    ' doc_DoctoCruceAnden opened for shipment T1E01's detail 1 (as the shipment detail's Cruce de andén
+    ' button opens it) and searched by container Pallet (its row shown); with Marca ticked or not,
+    ' output type Tipo, destination S4D and document Documento: Genera salida (done, the page goes on
+    ' to the shipment detail).
+    Private Shared Function CruceDeAnden(ByVal Pallet As String, ByVal Marca As String, ByVal Tipo As String, ByVal Documento As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioCruce)
+        N.Abre("/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx?IDEmbarque=T1E01&IDDetalleEmbarque=1")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDContenedor"), Pallet).Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains(Pallet & " S4DI08 S4P", N.Texto)
+        N.Llena(N.Nombre("Checkbox2"), Marca).Llena(N.Nombre("txtIDTipoSalida"), Tipo).Llena(N.Nombre("txtIDDestinoSalida"), "S4D")
+        Return N.Llena(N.Nombre("txtIDDocumentoSalida"), Documento).Clic(N.Nombre("cmdGeneraSalida"))
+    End Function
+
+    ' DOC-09 doc_DoctoCruceAnden: the menu's Cruce de andén line leads to the page, which opens for a
+    ' shipment detail; pallet T1C01 received for S4D becomes outbound document T1DS01 with a line of
+    ' its 12 units on shipment T1E01's detail 1, now scheduled, and the page goes back to that
+    ' shipment detail (sld_ArmaEmbarqueDet).
+    <Fact>
+    Public Sub CruceDeAndenAgregaDocumentoAlEmbarque()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaCruce, DatosCruce(),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre("/LORSANIX/Menu/men_IndexManejoFisico.aspx")
+                Assert.Contains("<a href=""/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx"">Cruce de andén</a>", N.Html)
+                N = CruceDeAnden("T1C01", "on", "6108", "T1DS01")
+                Assert.StartsWith("Salidas/sld_ArmaEmbarqueDet.aspx?EmbarqueID=T1E01&DetalleEmbarqueID=1&BodegaID=1&TipoEmbarqueID=1&Actualiza=SI", N.Pagina)
+                Assert.Equal("6108 S4D 1", DB.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino, ' ', IDTipoBackOrder) From DocumentoSalida Where IDDocumentoSalida = 'T1DS01'"))
+                Assert.Equal("S4P 12 T1L01 T1E01 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDEmbarque, ' ', IDDetalleEmbarque) From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T1E01' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+
+    ' DOC-09: a pallet of another destination, a pallet already on an outbound document (T1DS02 holds
+    ' T1C01's lot) or an output type that does not make documents from pallets: refused, no document is
+    ' made and the shipment detail stays as it was.
+    <Fact>
+    Public Sub CruceDeAndenOtroDestinoPalletUsadoOTipoQueNoLoAcepta()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaCruce, DatosCruce() & "; Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('T1DS02', 1, 1, 6100, 'S4D');" &
+                          " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, Lote) Values ('T1DS02', 1, 1, 1, 'S4P', 12, 'T1L01')",
+            Sub(DB)
+                Assert.Contains("El pallet/contenedor T1C02 pertenece al destino T1D2 que es diferente al destino del documento de salida a crear que es S4D", CruceDeAnden("T1C02", "on", "6108", "T1DS01").Html)
+                Assert.Contains("El pallet T1C01 ya esta asociado al documento de salida T1DS02", CruceDeAnden("T1C01", "on", "6108", "T1DS01").Html)
+                Assert.Contains("El tipo de salida no acepta crear un documento de salida apartir de un pallet/contenedor", CruceDeAnden("T1C01", "on", "6100", "T1DS01").Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'T1DS01'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T1E01' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+
     ' DOC-08 doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
     ' the ticked container becomes outbound document S4DS08 for destination S4D with a line of its 12
     ' units, on a shipment.
