@@ -135,28 +135,28 @@ Partial Public Class DocumentoSalida_Class
             Case TipoConsulta.SeleccionaTotalDoctosAgrupadoOrigenE
                 cad &= "SELECT NULL AS IDDocumentoSalida, NULL AS DocumentoReferencia, DS.IDOrigen,"
                 cad &= " O.Nombre AS NombreOrigen, NULL AS IDDestino, NULL AS NombreDestino,"
-                cad &= " NULL AS IDDetalleSalida, NULL AS IDProducto, NULL AS NombreProducto, NULL AS IDEmbarque, NULL AS DetS.IDDetalleEmbarque, "
+                cad &= " NULL AS IDDetalleSalida, NULL AS IDProducto, NULL AS NombreProducto, NULL AS IDEmbarque, NULL AS IDDetalleEmbarque, "
                 cad &= " NULL AS Lote, NULL AS Observacion, "
             Case TipoConsulta.SeleccionaTotalDoctosAgrupadoOrigenProductoE
                 cad &= "SELECT NULL AS IDDocumentoSalida, NULL AS DocumentoReferencia, DS.IDOrigen,"
                 cad &= " O.Nombre AS NombreOrigen, NULL AS IDDestino, NULL AS NombreDestino,"
                 cad &= " NULL AS IDDetalleSalida, DetS.IDProducto, P.Nombre AS NombreProducto, NULL AS IDEmbarque, "
-                cad &= " NULL AS DetS.IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
+                cad &= " NULL AS IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
             Case TipoConsulta.SeleccionaTotalDoctosAgrupadoDestinoE
                 cad &= "SELECT NULL AS IDDocumentoSalida, NULL AS DocumentoReferencia, NULL AS IDOrigen,"
                 cad &= " NULL AS NombreOrigen, DS.IDDestino, D.Nombre AS NombreDestino,"
                 cad &= " NULL AS IDDetalleSalida, NULL AS IDProducto, NULL AS NombreProducto, NULL AS IDEmbarque, "
-                cad &= " NULL AS DetS.IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
+                cad &= " NULL AS IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
             Case TipoConsulta.SeleccionaTotalDoctosAgrupadoDestinoProductoE
                 cad &= "SELECT NULL AS IDDocumentoSalida, NULL AS DocumentoReferencia, NULL AS IDOrigen,"
                 cad &= " NULL AS NombreOrigen, DS.IDDestino, D.Nombre AS NombreDestino,"
                 cad &= " NULL AS IDDetalleSalida, DetS.IDProducto, P.Nombre AS NombreProducto, NULL AS IDEmbarque, "
-                cad &= " NULL AS DetS.IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
+                cad &= " NULL AS IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
             Case TipoConsulta.SeleccionaTotalDoctosAgrupadoProductoE
                 cad &= "SELECT NULL AS IDDocumentoSalida, NULL AS DocumentoReferencia, NULL AS IDOrigen,"
                 cad &= " NULL AS NombreOrigen, NULL AS IDDestino, NULL AS NombreDestino,"
                 cad &= " NULL AS IDDetalleSalida, DetS.IDProducto, P.Nombre AS NombreProducto, NULL AS IDEmbarque, "
-                cad &= " NULL AS DetS.IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
+                cad &= " NULL AS IDDetalleEmbarque, NULL AS Lote, NULL AS Observacion, "
         End Select
         Return cad
 
@@ -306,18 +306,23 @@ Partial Public Class DocumentoSalida_Class
 
     End Function
     ''' <summary>
-    ''' Each dotted part is bracketed, and any "]" inside it is doubled, so it is read as an
-    ''' identifier. For example, "DS.Nombre" becomes "[DS].[Nombre]". Existing outer brackets are
-    ''' trimmed first so they are not doubled.
+    ''' Each field of the comma-separated list has each dotted part bracketed, and any "]" inside
+    ''' it doubled, so it is read as an identifier, and takes the direction. For example,
+    ''' "DS.Nombre, DetS.IDProducto" becomes "[DS].[Nombre] ASC, [DetS].[IDProducto] ASC". Existing
+    ''' outer brackets are trimmed first so they are not doubled.
     ''' </summary>
     Private Function _CreaOrdenamiento() As String
-        Dim partes() As String = Me.CampoOrdena.Split("."c)
-        For i As Integer = 0 To partes.Length - 1
-            partes(i) = "[" & partes(i).Trim().TrimStart("["c).TrimEnd("]"c).Replace("]", "]]") & "]"
-        Next
         ' Any direction other than DESC, in any case, becomes ASC.
         Dim direccion As String = If(String.Equals(Me.TipoOrdena.Trim(), "DESC", StringComparison.OrdinalIgnoreCase), "DESC", "ASC")
-        Return " ORDER BY " & String.Join(".", partes) & " " & direccion
+        Dim campos() As String = Me.CampoOrdena.Split(","c)
+        For c As Integer = 0 To campos.Length - 1
+            Dim partes() As String = campos(c).Split("."c)
+            For i As Integer = 0 To partes.Length - 1
+                partes(i) = "[" & partes(i).Trim().TrimStart("["c).TrimEnd("]"c).Replace("]", "]]") & "]"
+            Next
+            campos(c) = String.Join(".", partes) & " " & direccion
+        Next
+        Return " ORDER BY " & String.Join(", ", campos)
     End Function
 #End Region
 

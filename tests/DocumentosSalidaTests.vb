@@ -212,6 +212,67 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
+    ' The shipped outbound document T1DS01: pallet T1C01 taken by the cross-dock onto shipment T1E01
+    ' (picked 05/03/2024), its product S4P of type and sales line 5100 (the inquiry reads both).
+    Private Shared Function Embarcado(ByVal DB As DBNew_Class) As Navegador
+        DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (5100, 'Tipo T1'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (5100, 'Linea T1');" &
+                        " Update Producto Set IDTipoProducto = 5100, IDLineaVenta = 5100 Where IDCompania = 1 And IDProducto = 'S4P'")
+        Dim N As Navegador = CruceDeAnden("T1C01", "on", "6108", "T1DS01")
+        Assert.Equal("T1E01", DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
+        Return N
+    End Function
+
+    Private Const LimpiaEmbarcado As String = LimpiaCruce & "; Delete From TipoProducto Where IDTipoProducto = 5100; Delete From LineaVenta Where IDLineaVenta = 5100"
+
+    ' doc_DoctoSalEmbarcado: warehouse 1, destination S4D, the dates Inicial to Final: Aplicar filtro.
+    Private Shared Function Embarcados(ByVal N As Navegador, ByVal Inicial As String, ByVal Final As String) As Navegador
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDDestino"), "S4D").Llena(N.Nombre("txtFechaInicial"), Inicial).Llena(N.Nombre("txtFechaFinal"), Final)
+        Return N.Clic(N.Nombre("cmdAplicaFiltro"))
+    End Function
+
+    ' DOC-07 doc_DoctoSalEmbarcado: from the menu, the documents shipped to S4D on 05/03/2024 show
+    ' T1DS01 with its 12 units, by document, by line and by destination; with "Con cantidad surtida"
+    ' (nothing picked yet) it is not shown.
+    <Fact>
+    Public Sub DocumentoEmbarcadoPorFechaYAgrupado()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaEmbarcado, DatosCruce(),
+            Sub(DB)
+                Embarcado(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioCruce).DesdeMenu("men_IndexManejoFisico", "Documentos de salida embarcados")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Embarcados(N, "05/03/2024", "05/03/2024")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("T1DS01 T1DS01 Sin Origen S4D Tienda S4 0 12 0 0 0"), N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+                N.Llena(N.Nombre("rblOpcion"), "2").Evento(N.Nombre("rblOpcion") & "$1")
+                Assert.True(N.Texto.Contains("T1DS01 T1DS01 1 Sin Origen S4D Tienda S4 S4P Caja S4 T1E01 1 0 12"), N.Texto)
+                N.Llena(N.Nombre("rblOpcion"), "4").Evento(N.Nombre("rblOpcion") & "$3")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("S4D Tienda S4 0 12"), N.Texto)
+                N.Llena(N.Nombre("rblOpcion1"), "1").Evento(N.Nombre("rblOpcion1") & "$1")
+                Assert.DoesNotContain("showErrorScript", N.Html)
+                Assert.DoesNotContain("Tienda S4 0 12", N.Texto)
+            End Sub)
+    End Sub
+
+    ' DOC-07: a range whose final date is missing or before the initial one is refused with its
+    ' message; a range without the shipment's pick date does not show its document.
+    <Fact>
+    Public Sub RangoDeFechasDeEmbarcadosSeValida()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaEmbarcado, DatosCruce(),
+            Sub(DB)
+                Embarcado(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre("/LORSANIX/Documentos/doc_DoctoSalEmbarcado.aspx")
+                Assert.Contains("Falta la fecha final", Embarcados(N, "05/03/2024", "").Html)
+                Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Embarcados(N, "05/03/2024", "04/03/2024").Html)
+                Embarcados(N, "06/03/2024", "07/03/2024")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.DoesNotContain("T1DS01", N.Texto)
+            End Sub)
+    End Sub
+
     ' DOC-08 doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
     ' the ticked container becomes outbound document S4DS08 for destination S4D with a line of its 12
     ' units, on a shipment.
