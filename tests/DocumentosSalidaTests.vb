@@ -136,9 +136,9 @@ Public Class DocumentosSalidaTests
         Return N
     End Function
 
-    ' The shipment made for the document S4DS08 (found through its line) is removed with it.
-    Private Shared Sub QuitaEmbarque(ByVal DB As DBNew_Class)
-        Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'S4DS08'")
+    ' The shipment made for the document Documento (found through its line) is removed with it.
+    Private Shared Sub QuitaEmbarque(ByVal DB As DBNew_Class, Optional ByVal Documento As String = "S4DS08")
+        Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = '" & Documento & "'")
         If Embarque <> "" Then DB.EjecutaQuery("Delete From DetalleEmbarque Where IDEmbarque = '" & Embarque & "'; Delete From Embarque Where IDEmbarque = '" & Embarque & "'")
     End Sub
 
@@ -161,20 +161,22 @@ Public Class DocumentosSalidaTests
         " Delete From DetalleSalida Where IDDocumentoSalida Like 'T1DS%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'T1DS%';" &
         " Delete From DetalleEmbarque Where IDEmbarque = 'T1E01'; Delete From Embarque Where IDEmbarque = 'T1E01'"
 
-    ' doc_DoctoCruceAnden opened for shipment T1E01's detail 1 (as the shipment detail's Cruce de andén
-    ' button opens it) and searched by container Pallet (its row shown); with Marca ticked or not,
-    ' output type Tipo, destination S4D and document Documento: Genera salida (done, the page goes on
-    ' to the shipment detail).
-    Private Shared Function CruceDeAnden(ByVal Pallet As String, ByVal Marca As String, ByVal Tipo As String, ByVal Documento As String) As Navegador
+    ' The page Pagina of pallets (warehouse 1) searched by container Pallet (its row shown); with Marca
+    ' ticked or not, output type Tipo, destination S4D and document Documento: Genera salida.
+    Private Shared Function SalidaDePallet(ByVal Pagina As String, ByVal Pallet As String, ByVal Marca As String, ByVal Tipo As String, ByVal Documento As String) As Navegador
         Dim N As Navegador = Navegador.Firmado(UsuarioCruce)
-        N.Abre("/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx?IDEmbarque=T1E01&IDDetalleEmbarque=1")
+        N.Abre(Pagina)
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        N.Llena(N.Nombre("txtIDContenedor"), Pallet).Clic(N.Nombre("cmdAceptar"))
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), Pallet).Clic(N.Nombre("cmdAceptar"))
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Assert.Contains(Pallet & " S4DI08 S4P", N.Texto)
         N.Llena(N.Nombre("Checkbox2"), Marca).Llena(N.Nombre("txtIDTipoSalida"), Tipo).Llena(N.Nombre("txtIDDestinoSalida"), "S4D")
-        Return N.Llena(N.Nombre("txtIDDocumentoSalida"), Documento).Clic(N.Nombre("cmdGeneraSalida"))
+        Return N.Llena(N.Nombre("txtIDDocumentoSalida"), Documento).Clic(N.Nombre("cmdGeneraSalida1"))
     End Function
+
+    ' doc_DoctoCruceAnden opened for shipment T1E01's detail 1, as the shipment detail's Cruce de andén
+    ' button opens it (done, the page goes on to that shipment detail).
+    Private Const Cruce As String = "/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx?IDEmbarque=T1E01&IDDetalleEmbarque=1"
 
     ' DOC-09 doc_DoctoCruceAnden: the menu's Cruce de andén line leads to the page, which opens for a
     ' shipment detail; pallet T1C01 received for S4D becomes outbound document T1DS01 with a line of
@@ -187,7 +189,7 @@ Public Class DocumentosSalidaTests
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre("/LORSANIX/Menu/men_IndexManejoFisico.aspx")
                 Assert.Contains("<a href=""/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx"">Cruce de andén</a>", N.Html)
-                N = CruceDeAnden("T1C01", "on", "6108", "T1DS01")
+                N = SalidaDePallet(Cruce, "T1C01", "on", "6108", "T1DS01")
                 Assert.StartsWith("Salidas/sld_ArmaEmbarqueDet.aspx?EmbarqueID=T1E01&DetalleEmbarqueID=1&BodegaID=1&TipoEmbarqueID=1&Actualiza=SI", N.Pagina)
                 Assert.Equal("6108 S4D 1", DB.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino, ' ', IDTipoBackOrder) From DocumentoSalida Where IDDocumentoSalida = 'T1DS01'"))
                 Assert.Equal("S4P 12 T1L01 T1E01 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDEmbarque, ' ', IDDetalleEmbarque) From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
@@ -204,9 +206,9 @@ Public Class DocumentosSalidaTests
         DatosPrueba.Corre(UsuarioCruce, LimpiaCruce, DatosCruce() & "; Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('T1DS02', 1, 1, 6100, 'S4D');" &
                           " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, Lote) Values ('T1DS02', 1, 1, 1, 'S4P', 12, 'T1L01')",
             Sub(DB)
-                Assert.Contains("El pallet/contenedor T1C02 pertenece al destino T1D2 que es diferente al destino del documento de salida a crear que es S4D", CruceDeAnden("T1C02", "on", "6108", "T1DS01").Html)
-                Assert.Contains("El pallet T1C01 ya esta asociado al documento de salida T1DS02", CruceDeAnden("T1C01", "on", "6108", "T1DS01").Html)
-                Assert.Contains("El tipo de salida no acepta crear un documento de salida apartir de un pallet/contenedor", CruceDeAnden("T1C01", "on", "6100", "T1DS01").Html)
+                Assert.Contains("El pallet/contenedor T1C02 pertenece al destino T1D2 que es diferente al destino del documento de salida a crear que es S4D", SalidaDePallet(Cruce, "T1C02", "on", "6108", "T1DS01").Html)
+                Assert.Contains("El pallet T1C01 ya esta asociado al documento de salida T1DS02", SalidaDePallet(Cruce, "T1C01", "on", "6108", "T1DS01").Html)
+                Assert.Contains("El tipo de salida no acepta crear un documento de salida apartir de un pallet/contenedor", SalidaDePallet(Cruce, "T1C01", "on", "6100", "T1DS01").Html)
                 Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'T1DS01'"))
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T1E01' And IDDetalleEmbarque = 1"))
             End Sub)
@@ -217,7 +219,7 @@ Public Class DocumentosSalidaTests
     Private Shared Function Embarcado(ByVal DB As DBNew_Class) As Navegador
         DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (5100, 'Tipo T1'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (5100, 'Linea T1');" &
                         " Update Producto Set IDTipoProducto = 5100, IDLineaVenta = 5100 Where IDCompania = 1 And IDProducto = 'S4P'")
-        Dim N As Navegador = CruceDeAnden("T1C01", "on", "6108", "T1DS01")
+        Dim N As Navegador = SalidaDePallet(Cruce, "T1C01", "on", "6108", "T1DS01")
         Assert.Equal("T1E01", DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
         Return N
     End Function
@@ -270,6 +272,60 @@ Public Class DocumentosSalidaTests
                 Embarcados(N, "06/03/2024", "07/03/2024")
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.DoesNotContain("T1DS01", N.Texto)
+            End Sub)
+    End Sub
+
+    ' On the cross-dock's rows, dock location 5100 (use 3, Anden) holding pallets T1C03 (7 S4P for S4D)
+    ' and T1C04 (3 S4P for T1D2): the pallets a remission takes.
+    Private Shared Function DatosRemision() As String
+        Return DatosCruce() & "; Insert Into Ubicacion (IDBodega, IDUbicacion, IDSector, IDPasillo, IDLado, PosX, PosY, IDUsoUbicacion, NombreUbicacion) Values (1, 5100, 1, 'T1', 1, 1, 1, 3, 'T1-AN-01');" &
+            " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDDocumentoIngreso, IDDetalleIngreso, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida, IDDestino)" &
+            " Values ('T1C03', 'T1C03', 1, 1, 'S4P', 'S4DI08', 1, 5100, 7, 'A', 'T1L03', 1, 'PZA', 'S4D'), ('T1C04', 'T1C04', 1, 1, 'S4P', 'S4DI08', 1, 5100, 3, 'A', 'T1L04', 1, 'PZA', 'T1D2')"
+    End Function
+
+    Private Const LimpiaRemision As String = LimpiaCruce & "; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 5100"
+
+    Private Const Remision As String = "/LORSANIX/Documentos/doc_SalidaPalletXDestinoRemision.aspx"
+
+    ' DOC-08 doc_SalidaPalletXDestinoRemision: only the pallets at a dock are offered (T1C03, T1C04, not
+    ' S4C08 nor T1C01 in a storage location); the ticked T1C03 becomes outbound document T1DS03 for S4D
+    ' with a line of its 7 units, put on a new shipment (output type 6108 builds shipments).
+    <Fact>
+    Public Sub RemisionDePalletEnAnden()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaRemision, DatosRemision(),
+            Sub(DB)
+                Try
+                    Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre(Remision)
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDProducto"), "S4P").Clic(N.Nombre("cmdAceptar"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.True(N.Texto.Contains("T1C03 S4DI08 S4P Caja S4 7 5100 S4D") AndAlso N.Texto.Contains("T1C04"), N.Texto)
+                    Assert.DoesNotContain("S4C08", N.Texto)
+                    Assert.DoesNotContain("T1C01", N.Texto)
+                    N = SalidaDePallet(Remision, "T1C03", "on", "6108", "T1DS03")
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'T1DS03'")
+                    Assert.NotEqual("", Embarque)
+                    Assert.Contains("Exito en la liberacion del embarque: " & Embarque, N.Html)
+                    Assert.Equal("6108 S4D", DB.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino) From DocumentoSalida Where IDDocumentoSalida = 'T1DS03'"))
+                    Assert.Equal("S4P 7 T1L03 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDDetalleEmbarque) From DetalleSalida Where IDDocumentoSalida = 'T1DS03'"))
+                    Assert.Equal("1 1", DB.ObtienePrimerDato("Select Concat(IDBodega, ' ', IDTipoEmbarque) From Embarque Where IDEmbarque = '" & Embarque & "'"))
+                Finally
+                    QuitaEmbarque(DB, "T1DS03")
+                End Try
+            End Sub)
+    End Sub
+
+    ' DOC-08 doc_SalidaPalletXDestinoRemision: nothing ticked, or a pallet of another destination:
+    ' refused, no document is made.
+    <Fact>
+    Public Sub RemisionSinMarcaUOtroDestino()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaRemision, DatosRemision(),
+            Sub(DB)
+                Assert.Contains("Seleccionar al menos un pallet/contenedor", SalidaDePallet(Remision, "T1C03", "", "6108", "T1DS03").Html)
+                Assert.Contains("El pallet/contenedor T1C04 pertenece al destino T1D2 que es diferente al destino del documento de salida a crear que es S4D", SalidaDePallet(Remision, "T1C04", "on", "6108", "T1DS03").Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'T1DS03'"))
             End Sub)
     End Sub
 
