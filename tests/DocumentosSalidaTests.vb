@@ -1,8 +1,9 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Outbound document jobs (DOC-06 to DOC-09) through their pages, as user S4USR: each test makes its
-' own rows (keys starting S4, numbers 6100-6199) and removes them after.
+' Outbound document jobs (DOC-06 to DOC-09) through their pages, as user S4USR (the shipped documents,
+' the cross-dock and the remission as T1USR): each test makes its own rows (keys starting S4, numbers
+' 6100-6199; T1 and 5100-5199) and removes them after.
 Public Class DocumentosSalidaTests
     Inherits PruebaEnSitio
 
@@ -178,7 +179,7 @@ Public Class DocumentosSalidaTests
     ' button opens it (done, the page goes on to that shipment detail).
     Private Const Cruce As String = "/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx?IDEmbarque=T1E01&IDDetalleEmbarque=1"
 
-    ' DOC-09 doc_DoctoCruceAnden: the menu's Cruce de andén line leads to the page, which opens for a
+    ' DOC-09 doc_DoctoCruceAnden: the menu's Cruce de andén line names the page, which opens only for a
     ' shipment detail; pallet T1C01 received for S4D becomes outbound document T1DS01 with a line of
     ' its 12 units on shipment T1E01's detail 1, now scheduled, and the page goes back to that
     ' shipment detail (sld_ArmaEmbarqueDet).
