@@ -1,8 +1,9 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Outbound document jobs (DOC-06 to DOC-09) through their pages, as user S4USR: each test makes its
-' own rows (keys starting S4, numbers 6100-6199) and removes them after.
+' Outbound document jobs (DOC-06 to DOC-09) through their pages, as user S4USR (the shipped documents,
+' the cross-dock and the remission as T1USR): each test makes its own rows (keys starting S4, numbers
+' 6100-6199; T1 and 5100-5199) and removes them after.
 Public Class DocumentosSalidaTests
     Inherits PruebaEnSitio
 
@@ -136,10 +137,197 @@ Public Class DocumentosSalidaTests
         Return N
     End Function
 
-    ' The shipment made for the document S4DS08 (found through its line) is removed with it.
-    Private Shared Sub QuitaEmbarque(ByVal DB As DBNew_Class)
-        Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'S4DS08'")
+    ' The shipment made for the document Documento (found through its line) is removed with it.
+    Private Shared Sub QuitaEmbarque(ByVal DB As DBNew_Class, Optional ByVal Documento As String = "S4DS08")
+        Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = '" & Documento & "'")
         If Embarque <> "" Then DB.EjecutaQuery("Delete From DetalleEmbarque Where IDEmbarque = '" & Embarque & "'; Delete From Embarque Where IDEmbarque = '" & Embarque & "'")
+    End Sub
+
+    ' The cross-dock's own rows (user T1USR, keys starting T1): on the pallet rows of DatosPallet, pallets
+    ' T1C01 (12 S4P for destination S4D) and T1C02 (5 S4P for destination T1D2) received with S4DI08 at
+    ' location 6108, destination S4D in zone 5100 (a shipment takes only documents of a zoned
+    ' destination), and shipment T1E01 (warehouse 1, shipment type 1, picked 05/03/2024) with its
+    ' detail 1 just created.
+    Private Const UsuarioCruce As String = "T1USR"
+    Private Shared Function DatosCruce() As String
+        Return DatosPallet() & "; Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('T1D2', 1, 'Tienda T1');" &
+            " Insert Into Zona (IDZona, Nombre) Values (5100, 'Zona T1'); Update Destino Set IDZona = 5100 Where IDDestino = 'S4D';" &
+            " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDDocumentoIngreso, IDDetalleIngreso, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida, IDDestino)" &
+            " Values ('T1C01', 'T1C01', 1, 1, 'S4P', 'S4DI08', 1, 6108, 12, 'A', 'T1L01', 1, 'PZA', 'S4D'), ('T1C02', 'T1C02', 1, 1, 'S4P', 'S4DI08', 1, 6108, 5, 'A', 'T1L02', 1, 'PZA', 'T1D2');" &
+            " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque, FechaSurtido, FechaEntrega) Values ('T1E01', 1, 1, 1, '2024-03-05 10:00:00', '2024-03-06 10:00:00');" &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega) Values ('T1E01', 1, 1, 1)"
+    End Function
+
+    Private Const LimpiaCruce As String = LimpiaPallet & "; Delete From Conjunto Where IDConjunto Like 'T1C%'; Delete From Destino Where IDDestino = 'T1D2'; Delete From Zona Where IDZona = 5100;" &
+        " Delete From DetalleSalida Where IDDocumentoSalida Like 'T1DS%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'T1DS%';" &
+        " Delete From DetalleEmbarque Where IDEmbarque = 'T1E01'; Delete From Embarque Where IDEmbarque = 'T1E01'"
+
+    ' The page Pagina of pallets (warehouse 1) searched by container Pallet (its row shown); with Marca
+    ' ticked or not, output type Tipo, destination S4D and document Documento: Genera salida.
+    Private Shared Function SalidaDePallet(ByVal Pagina As String, ByVal Pallet As String, ByVal Marca As String, ByVal Tipo As String, ByVal Documento As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioCruce)
+        N.Abre(Pagina)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), Pallet).Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains(Pallet & " S4DI08 S4P", N.Texto)
+        N.Llena(N.Nombre("Checkbox2"), Marca).Llena(N.Nombre("txtIDTipoSalida"), Tipo).Llena(N.Nombre("txtIDDestinoSalida"), "S4D")
+        Return N.Llena(N.Nombre("txtIDDocumentoSalida"), Documento).Clic(N.Nombre("cmdGeneraSalida1"))
+    End Function
+
+    ' doc_DoctoCruceAnden opened for shipment T1E01's detail 1, as the shipment detail's Cruce de andén
+    ' button opens it (done, the page goes on to that shipment detail).
+    Private Const Cruce As String = "/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx?IDEmbarque=T1E01&IDDetalleEmbarque=1"
+
+    ' DOC-09 doc_DoctoCruceAnden: the menu's Cruce de andén line names the page, which opens only for a
+    ' shipment detail; pallet T1C01 received for S4D becomes outbound document T1DS01 with a line of
+    ' its 12 units on shipment T1E01's detail 1, now scheduled, and the page goes back to that
+    ' shipment detail (sld_ArmaEmbarqueDet).
+    <Fact>
+    Public Sub CruceDeAndenAgregaDocumentoAlEmbarque()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaCruce, DatosCruce(),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre("/LORSANIX/Menu/men_IndexManejoFisico.aspx")
+                Assert.Contains("<a href=""/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx"">Cruce de andén</a>", N.Html)
+                N = SalidaDePallet(Cruce, "T1C01", "on", "6108", "T1DS01")
+                Assert.StartsWith("Salidas/sld_ArmaEmbarqueDet.aspx?EmbarqueID=T1E01&DetalleEmbarqueID=1&BodegaID=1&TipoEmbarqueID=1&Actualiza=SI", N.Pagina)
+                Assert.Equal("6108 S4D 1", DB.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino, ' ', IDTipoBackOrder) From DocumentoSalida Where IDDocumentoSalida = 'T1DS01'"))
+                Assert.Equal("S4P 12 T1L01 T1E01 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDEmbarque, ' ', IDDetalleEmbarque) From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T1E01' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+
+    ' DOC-09: a pallet of another destination, a pallet already on an outbound document (T1DS02 holds
+    ' T1C01's lot) or an output type that does not make documents from pallets: refused, no document is
+    ' made and the shipment detail stays as it was.
+    <Fact>
+    Public Sub CruceDeAndenOtroDestinoPalletUsadoOTipoQueNoLoAcepta()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaCruce, DatosCruce() & "; Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('T1DS02', 1, 1, 6100, 'S4D');" &
+                          " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, Lote) Values ('T1DS02', 1, 1, 1, 'S4P', 12, 'T1L01')",
+            Sub(DB)
+                Assert.Contains("El pallet/contenedor T1C02 pertenece al destino T1D2 que es diferente al destino del documento de salida a crear que es S4D", SalidaDePallet(Cruce, "T1C02", "on", "6108", "T1DS01").Html)
+                Assert.Contains("El pallet T1C01 ya esta asociado al documento de salida T1DS02", SalidaDePallet(Cruce, "T1C01", "on", "6108", "T1DS01").Html)
+                Assert.Contains("El tipo de salida no acepta crear un documento de salida apartir de un pallet/contenedor", SalidaDePallet(Cruce, "T1C01", "on", "6100", "T1DS01").Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'T1DS01'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T1E01' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+
+    ' The shipped outbound document T1DS01: pallet T1C01 taken by the cross-dock onto shipment T1E01
+    ' (picked 05/03/2024), its product S4P of type and sales line 5100 (the inquiry reads both).
+    Private Shared Function Embarcado(ByVal DB As DBNew_Class) As Navegador
+        DB.EjecutaQuery("Insert Into TipoProducto (IDTipoProducto, Nombre) Values (5100, 'Tipo T1'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (5100, 'Linea T1');" &
+                        " Update Producto Set IDTipoProducto = 5100, IDLineaVenta = 5100 Where IDCompania = 1 And IDProducto = 'S4P'")
+        Dim N As Navegador = SalidaDePallet(Cruce, "T1C01", "on", "6108", "T1DS01")
+        Assert.Equal("T1E01", DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
+        Return N
+    End Function
+
+    Private Const LimpiaEmbarcado As String = LimpiaCruce & "; Delete From TipoProducto Where IDTipoProducto = 5100; Delete From LineaVenta Where IDLineaVenta = 5100"
+
+    ' doc_DoctoSalEmbarcado: warehouse 1, destination S4D, the dates Inicial to Final: Aplicar filtro.
+    Private Shared Function Embarcados(ByVal N As Navegador, ByVal Inicial As String, ByVal Final As String) As Navegador
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDDestino"), "S4D").Llena(N.Nombre("txtFechaInicial"), Inicial).Llena(N.Nombre("txtFechaFinal"), Final)
+        Return N.Clic(N.Nombre("cmdAplicaFiltro"))
+    End Function
+
+    ' DOC-07 doc_DoctoSalEmbarcado: from the menu, the documents shipped to S4D on 05/03/2024 show
+    ' T1DS01 with its 12 units, by document, by line and by destination; with "Con cantidad surtida"
+    ' (nothing picked yet) it is not shown.
+    <Fact>
+    Public Sub DocumentoEmbarcadoPorFechaYAgrupado()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaEmbarcado, DatosCruce(),
+            Sub(DB)
+                Embarcado(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioCruce).DesdeMenu("men_IndexManejoFisico", "Documentos de salida embarcados")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Embarcados(N, "05/03/2024", "05/03/2024")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("T1DS01 T1DS01 Sin Origen S4D Tienda S4 0 12 0 0 0"), N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+                N.Llena(N.Nombre("rblOpcion"), "2").Evento(N.Nombre("rblOpcion") & "$1")
+                Assert.True(N.Texto.Contains("T1DS01 T1DS01 1 Sin Origen S4D Tienda S4 S4P Caja S4 T1E01 1 0 12"), N.Texto)
+                N.Llena(N.Nombre("rblOpcion"), "4").Evento(N.Nombre("rblOpcion") & "$3")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("S4D Tienda S4 0 12"), N.Texto)
+                N.Llena(N.Nombre("rblOpcion1"), "1").Evento(N.Nombre("rblOpcion1") & "$1")
+                Assert.DoesNotContain("showErrorScript", N.Html)
+                Assert.DoesNotContain("Tienda S4 0 12", N.Texto)
+            End Sub)
+    End Sub
+
+    ' DOC-07: a range whose final date is missing or before the initial one is refused with its
+    ' message; a range without the shipment's pick date does not show its document.
+    <Fact>
+    Public Sub RangoDeFechasDeEmbarcadosSeValida()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaEmbarcado, DatosCruce(),
+            Sub(DB)
+                Embarcado(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre("/LORSANIX/Documentos/doc_DoctoSalEmbarcado.aspx")
+                Assert.Contains("Falta la fecha final", Embarcados(N, "05/03/2024", "").Html)
+                Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Embarcados(N, "05/03/2024", "04/03/2024").Html)
+                Embarcados(N, "06/03/2024", "07/03/2024")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.DoesNotContain("T1DS01", N.Texto)
+            End Sub)
+    End Sub
+
+    ' On the cross-dock's rows, dock location 5100 (use 3, Anden) holding pallets T1C03 (7 S4P for S4D)
+    ' and T1C04 (3 S4P for T1D2): the pallets a remission takes.
+    Private Shared Function DatosRemision() As String
+        Return DatosCruce() & "; Insert Into Ubicacion (IDBodega, IDUbicacion, IDSector, IDPasillo, IDLado, PosX, PosY, IDUsoUbicacion, NombreUbicacion) Values (1, 5100, 1, 'T1', 1, 1, 1, 3, 'T1-AN-01');" &
+            " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDDocumentoIngreso, IDDetalleIngreso, IDUbicacion, Cantidad, IDEstadoCalidad, LoteInterno, IDTipoContenedor, IDUnidadMedida, IDDestino)" &
+            " Values ('T1C03', 'T1C03', 1, 1, 'S4P', 'S4DI08', 1, 5100, 7, 'A', 'T1L03', 1, 'PZA', 'S4D'), ('T1C04', 'T1C04', 1, 1, 'S4P', 'S4DI08', 1, 5100, 3, 'A', 'T1L04', 1, 'PZA', 'T1D2')"
+    End Function
+
+    Private Const LimpiaRemision As String = LimpiaCruce & "; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 5100"
+
+    Private Const Remision As String = "/LORSANIX/Documentos/doc_SalidaPalletXDestinoRemision.aspx"
+
+    ' DOC-08 doc_SalidaPalletXDestinoRemision: only the pallets at a dock are offered (T1C03, T1C04, not
+    ' S4C08 nor T1C01 in a storage location); the ticked T1C03 becomes outbound document T1DS03 for S4D
+    ' with a line of its 7 units, put on a new shipment (output type 6108 builds shipments).
+    <Fact>
+    Public Sub RemisionDePalletEnAnden()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaRemision, DatosRemision(),
+            Sub(DB)
+                Try
+                    Dim N As Navegador = Navegador.Firmado(UsuarioCruce).Abre(Remision)
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDProducto"), "S4P").Clic(N.Nombre("cmdAceptar"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.True(N.Texto.Contains("T1C03 S4DI08 S4P Caja S4 7 5100 S4D") AndAlso N.Texto.Contains("T1C04"), N.Texto)
+                    Assert.DoesNotContain("S4C08", N.Texto)
+                    Assert.DoesNotContain("T1C01", N.Texto)
+                    N = SalidaDePallet(Remision, "T1C03", "on", "6108", "T1DS03")
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'T1DS03'")
+                    Assert.NotEqual("", Embarque)
+                    Assert.Contains("Exito en la liberacion del embarque: " & Embarque, N.Html)
+                    Assert.Equal("6108 S4D", DB.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino) From DocumentoSalida Where IDDocumentoSalida = 'T1DS03'"))
+                    Assert.Equal("S4P 7 T1L03 1", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', Lote, ' ', IDDetalleEmbarque) From DetalleSalida Where IDDocumentoSalida = 'T1DS03'"))
+                    Assert.Equal("1 1", DB.ObtienePrimerDato("Select Concat(IDBodega, ' ', IDTipoEmbarque) From Embarque Where IDEmbarque = '" & Embarque & "'"))
+                Finally
+                    QuitaEmbarque(DB, "T1DS03")
+                End Try
+            End Sub)
+    End Sub
+
+    ' DOC-08 doc_SalidaPalletXDestinoRemision: nothing ticked, or a pallet of another destination:
+    ' refused, no document is made.
+    <Fact>
+    Public Sub RemisionSinMarcaUOtroDestino()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaRemision, DatosRemision(),
+            Sub(DB)
+                Assert.Contains("Seleccionar al menos un pallet/contenedor", SalidaDePallet(Remision, "T1C03", "", "6108", "T1DS03").Html)
+                Assert.Contains("El pallet/contenedor T1C04 pertenece al destino T1D2 que es diferente al destino del documento de salida a crear que es S4D", SalidaDePallet(Remision, "T1C04", "on", "6108", "T1DS03").Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'T1DS03'"))
+            End Sub)
     End Sub
 
     ' DOC-08 doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
