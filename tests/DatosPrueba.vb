@@ -137,4 +137,75 @@ Friend Module DatosPrueba
         Next
         Return Antes
     End Function
+
+    ' Warehouse Numero of company 1, with a sequence period that numbers Tag + n, and an office user
+    ' Usuario in ADMIN's role (one open session per user: other runs signing in as ADMIN don't end it).
+    Public Function BodegaDePrueba(ByVal Usuario As String, ByVal Tag As String, ByVal Numero As Integer) As String
+        Return Llaves(" Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
+            " Select '{U}', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
+            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('{U}', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('{U}', {N});" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('{U}', {N}, 1, 'SI');" &
+            " Insert Into Bodega (IDBodega, NMonico, Nombre, RazonSocial) Values ({N}, 'B{T}', 'Bodega {T}', 'Bodega {T}'); Insert Into BodegaCompania (IDBodega, IDCompania) Values ({N}, 1);" &
+            " Insert Into PeriodoSecuencia (IDPeriodoSecuencia, IDClasePeriodoSecuencia, Nombre, DiasPeriodo) Values ({N}, 8, 'Prefijo {T}', 0);", Usuario, Tag, Numero)
+    End Function
+
+    Public Function BorraBodegaDePrueba(ByVal Usuario As String, ByVal Tag As String, ByVal Numero As Integer) As String
+        Return Llaves(" Delete From Usuario Where IDUsuario = '{U}'; Delete From UsuarioRol Where IDUsuario = '{U}'; Delete From PermisoBodega Where IDUsuario = '{U}';" &
+            " Delete From UsuarioBodegaCompania Where IDUsuario = '{U}'; Delete From Sesion Where IDUsuario = '{U}';" &
+            " Delete From VariablesPC Where IDUsuario = '{U}';" &
+            " Delete From Bodega Where IDBodega = {N}; Delete From BodegaCompania Where IDBodega = {N}; Delete From PeriodoSecuencia Where IDPeriodoSecuencia = {N};" &
+            " Delete From Etiqueta Where IDEtiqueta Between {N} And {M}; Delete From DetalleEtiqueta Where IDEtiqueta Between {N} And {M};", Usuario, Tag, Numero)
+    End Function
+
+    ' The pallet fixture: pallet Tag+T1 (6 pieces, build of 2 boxes of 5, lot Tag+L1, approved) of product Tag+P1,
+    ' received with document Tag+DI1 (receipt type 1), at location Numero of warehouse Numero (with its
+    ' stock row); internal movement documents numbered Tag+M + n.
+    Public Function TarimaDePrueba(ByVal Usuario As String, ByVal Tag As String, ByVal Numero As Integer) As String
+        Return Llaves(BodegaDePrueba(Usuario, Tag, Numero) &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values ({N}, {N}, 'Nave {T}'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values ({N}, {N}, 1, 'Area {T}');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values ({N}, {N}, 1, 1, 'Sector {T}');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values ({N}, {N}, 1, 1, 'P1', 'Pasillo {T}');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values ({N}, {N}, 1, 1, 'P1', 1);" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values ({N}, {N}, {N}, 1, 1, 'P1', 1, 1, {N}, {N}, 1, 1, 2, 1, 1, 10, '{T}-P1-01');" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values ({N}, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values ({N}, 'Grupo {T}');" &
+            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values ({N}, 1, 'Tipo {T}'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values ({N}, 'Linea {T}');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('{T}U', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values ({N}, 1, 'Almacenaje {T}');" &
+            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values ({N}, 30, 60);" &
+            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+            " Values (1, '{T}P1', {N}, {N}, '{T}U', {N}, {N}, 2, 'Producto {T}', 1, 1, 'NO', 'NO');" &
+            " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote," &
+            " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
+            " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+            " Values (1, '{T}P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', '1', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into Origen (IDOrigen, IDCompania, Nombre, RazonSocial) Values ('{T}O', 1, 'Proveedor {T}', 'Proveedor {T}');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+            " Values ('{T}DI1', {N}, 1, 1, 3, 2, '{T}O', 1, 'REF-{T}', '2024-01-01');" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
+            " IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
+            " Values ('{T}T1', 1, '{T}P1', {N}, {N}, 'A', 1, 'PZA', 6, 2, 5, '{T}DI1', 1, '{T}L1', 'LP1', 'LF1', '2030-01-01', '2030-01-01', '2024-01-01', 1);" &
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
+            " Values ({N}, 1, '{T}P1', -1, 'A', 'GENERICO', -1, -1, 0, 6);" &
+            " Insert Into SecuenciaMovimientoInterno (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values ({N}, 1, {N}, 0, '2024-01-01', '{T}M', 0);", Usuario, Tag, Numero)
+    End Function
+
+    Public Function BorraTarimaDePrueba(ByVal Usuario As String, ByVal Tag As String, ByVal Numero As Integer) As String
+        Return Llaves(" Delete From Nave Where IDBodega = {N}; Delete From Area Where IDBodega = {N}; Delete From Sector Where IDBodega = {N};" &
+            " Delete From Pasillo Where IDBodega = {N}; Delete From Lado Where IDBodega = {N}; Delete From Ubicacion Where IDBodega = {N};" &
+            " Delete From Volumen Where IDVolumen = {N}; Delete From GrupoUbicacion Where IDGrupoUbicacion = {N};" &
+            " Delete From TipoProducto Where IDTipoProducto = {N}; Delete From LineaVenta Where IDLineaVenta = {N}; Delete From UnidadProducto Where IDUnidadProducto = '{T}U';" &
+            " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = {N}; Delete From Caducidad Where IDCaducidad = {N};" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto = '{T}P1'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = '{T}P1'; Delete From DocumentoIngreso Where IDDocumentoIngreso = '{T}DI1';" &
+            " Delete From Origen Where IDOrigen = '{T}O';" &
+            " Delete From Conjunto Where IDBodega = {N}; Delete From InventarioBodega Where IDBodega = {N}; Delete From SecuenciaMovimientoInterno Where IDBodega = {N};" &
+            " Delete From DocumentoMovimientoInterno Where IDBodega = {N}; Delete From MovimientoInternoExportacion Where IDBodega = {N};" &
+            " Delete From DoctoMovtoInternoExportacion Where IDBodega = {N}; Delete From TransConjunto Where IDBodega = {N};" &
+            " Delete From HistTransConjunto Where IDBodega = {N};" & BorraBodegaDePrueba(Usuario, Tag, Numero), Usuario, Tag, Numero)
+    End Function
+
+    ' The fixture's keys in Sql: {U}, {T}, {N}, {M} are Usuario, Tag, Numero and Numero + 99.
+    Private Function Llaves(ByVal Sql As String, ByVal Usuario As String, ByVal Tag As String, ByVal Numero As Integer) As String
+        Return Sql.Replace("{U}", Usuario).Replace("{T}", Tag).Replace("{N}", Numero.ToString).Replace("{M}", (Numero + 99).ToString)
+    End Function
 End Module

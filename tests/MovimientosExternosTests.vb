@@ -23,70 +23,21 @@ Public Class MovimientosExternosTests
         Return Sql
     End Function
 
-    ' Warehouse 9400 of company 1, with a sequence period that numbers 'D7' + n, and an office user
-    ' D7ADMIN in ADMIN's role (one open session per user: other runs signing in as ADMIN don't end it).
+    ' The warehouse and pallet fixtures of DatosPrueba for warehouse 9400, 'D7...' and user D7ADMIN.
     Private Shared Function Bodega() As String
-        Return " Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
-            " Select 'D7ADMIN', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
-            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('D7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('D7ADMIN', 9400);" &
-            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('D7ADMIN', 9400, 1, 'SI');" &
-            " Insert Into Bodega (IDBodega, NMonico, Nombre, RazonSocial) Values (9400, 'BD7', 'Bodega D7', 'Bodega D7'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (9400, 1);" &
-            " Insert Into PeriodoSecuencia (IDPeriodoSecuencia, IDClasePeriodoSecuencia, Nombre, DiasPeriodo) Values (9400, 8, 'Prefijo D7', 0);"
+        Return DatosPrueba.BodegaDePrueba("D7ADMIN", "D7", 9400)
     End Function
 
     Private Shared Function BorraBodega() As String
-        Return " Delete From Usuario Where IDUsuario = 'D7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'D7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'D7ADMIN';" &
-            " Delete From UsuarioBodegaCompania Where IDUsuario = 'D7ADMIN'; Delete From Sesion Where IDUsuario = 'D7ADMIN';" &
-            " Delete From VariablesPC Where IDUsuario = 'D7ADMIN';" &
-            " Delete From Bodega Where IDBodega = 9400; Delete From BodegaCompania Where IDBodega = 9400; Delete From PeriodoSecuencia Where IDPeriodoSecuencia = 9400;" &
-            " Delete From Etiqueta Where IDEtiqueta Between 9400 And 9499; Delete From DetalleEtiqueta Where IDEtiqueta Between 9400 And 9499;"
+        Return DatosPrueba.BorraBodegaDePrueba("D7ADMIN", "D7", 9400)
     End Function
 
-    ' The pallet fixture: pallet D7T1 (6 pieces, build of 2 boxes of 5, lot D7L1, approved) of product D7P1,
-    ' received with document D7DI1 (receipt type 1), at location 9400 of warehouse 9400; internal
-    ' movement documents numbered 'D7M' + n.
     Private Shared Function Tarima() As String
-        Return Bodega() &
-            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (9400, 9400, 'Nave D7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (9400, 9400, 1, 'Area D7');" &
-            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (9400, 9400, 1, 1, 'Sector D7');" &
-            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (9400, 9400, 1, 1, 'P1', 'Pasillo D7');" &
-            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (9400, 9400, 1, 1, 'P1', 1);" &
-            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
-            " Values (9400, 9400, 9400, 1, 1, 'P1', 1, 1, 9400, 9400, 1, 1, 2, 1, 1, 10, 'D7-P1-01');" &
-            " Insert Into Volumen (IDVolumen, Volumen) Values (9400, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9400, 'Grupo D7');" &
-            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (9400, 1, 'Tipo D7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9400, 'Linea D7');" &
-            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('D7U', 'PZA', 'PZA', 1, 1);" &
-            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (9400, 1, 'Almacenaje D7');" &
-            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9400, 30, 60);" &
-            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
-            " Values (1, 'D7P1', 9400, 9400, 'D7U', 9400, 9400, 2, 'Producto D7', 1, 1, 'NO', 'NO');" &
-            " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote," &
-            " AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion," &
-            " PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
-            " Values (1, 'D7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', '1', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-            " Insert Into Origen (IDOrigen, IDCompania, Nombre, RazonSocial) Values ('D7O', 1, 'Proveedor D7', 'Proveedor D7');" &
-            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
-            " Values ('D7DI1', 9400, 1, 1, 3, 2, 'D7O', 1, 'REF-D7', '2024-01-01');" &
-            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
-            " IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
-            " Values ('D7T1', 1, 'D7P1', 9400, 9400, 'A', 1, 'PZA', 6, 2, 5, 'D7DI1', 1, 'D7L1', 'LP1', 'LF1', '2030-01-01', '2030-01-01', '2024-01-01', 1);" &
-            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
-            " Values (9400, 1, 'D7P1', -1, 'A', 'GENERICO', -1, -1, 0, 6);" &
-            " Insert Into SecuenciaMovimientoInterno (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (9400, 1, 9400, 0, '2024-01-01', 'D7M', 0);"
+        Return DatosPrueba.TarimaDePrueba("D7ADMIN", "D7", 9400)
     End Function
 
     Private Shared Function BorraTarima() As String
-        Return " Delete From Nave Where IDBodega = 9400; Delete From Area Where IDBodega = 9400; Delete From Sector Where IDBodega = 9400;" &
-            " Delete From Pasillo Where IDBodega = 9400; Delete From Lado Where IDBodega = 9400; Delete From Ubicacion Where IDBodega = 9400;" &
-            " Delete From Volumen Where IDVolumen = 9400; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9400;" &
-            " Delete From TipoProducto Where IDTipoProducto = 9400; Delete From LineaVenta Where IDLineaVenta = 9400; Delete From UnidadProducto Where IDUnidadProducto = 'D7U';" &
-            " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9400; Delete From Caducidad Where IDCaducidad = 9400;" &
-            " Delete From Producto Where IDCompania = 1 And IDProducto = 'D7P1'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'D7P1'; Delete From DocumentoIngreso Where IDDocumentoIngreso = 'D7DI1';" &
-            " Delete From Origen Where IDOrigen = 'D7O';" &
-            " Delete From Conjunto Where IDBodega = 9400; Delete From InventarioBodega Where IDBodega = 9400; Delete From SecuenciaMovimientoInterno Where IDBodega = 9400;" &
-            " Delete From DocumentoMovimientoInterno Where IDBodega = 9400; Delete From MovimientoInternoExportacion Where IDBodega = 9400;" &
-            " Delete From DoctoMovtoInternoExportacion Where IDBodega = 9400; Delete From TransConjunto Where IDBodega = 9400;" &
-            " Delete From HistTransConjunto Where IDBodega = 9400;" & BorraBodega()
+        Return DatosPrueba.BorraTarimaDePrueba("D7ADMIN", "D7", 9400)
     End Function
 
     ' MOV-01 mi_Ajustes (H2): adjusting pallet D7T1 up by 4 pieces makes an internal movement document

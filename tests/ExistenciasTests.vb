@@ -1,0 +1,73 @@
+Imports Xunit
+
+' Stock inquiries and the automated warehouse's stock (INV-06 to INV-10), each run through its page
+' as a user clicks it, from the physical-handling menu. Rows of warehouse 5200 and 'T2...' (the pallet
+' fixture of DatosPrueba), signed in as T2USR; each test removes its rows after.
+Public Class ExistenciasTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "T2USR"
+
+    ' Runs a test on the pallet fixture of warehouse 5200 (and the rows of Mas), signed in as T2USR:
+    ' Limpia (and Quita) before and after.
+    Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = Quita & DatosPrueba.BorraTarimaDePrueba(Usuario, "T2", 5200)
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(DatosPrueba.TarimaDePrueba(Usuario, "T2", 5200) & Mas)
+            Prueba(DB, Navegador.Firmado(Usuario))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' A stock row of product T2P1 in warehouse 5200: quality state, assigned and inventory.
+    Private Shared Function Existencia(ByVal IDEstadoCalidad As String, ByVal Asignado As Integer, ByVal Inventario As Integer) As String
+        Return " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)" &
+            " Values (5200, 1, 'T2P1', -1, '" & IDEstadoCalidad & "', 'GENERICO', -1, -1, " & Asignado & ", " & Inventario & ");"
+    End Function
+
+    ' INV-06 inv_InventarioBodega: from the menu, the stock of warehouse 5200 shows product T2P1 per
+    ' quality state with its inventory, assigned and available quantities; an assignment above the
+    ' inventory shows its available quantity as 0.
+    <Fact>
+    Public Sub ExistenciasPorBodegaYProducto()
+        If EnOtroDominio() Then Return
+        ConTarima(Existencia("Q", 8, 4), "", Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Existencias por bodega y producto")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Inventario/inv_InventarioBodega.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDBodega"), "5200").Llena(N.Nombre("txtIDProducto"), "T2P").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Bodega T2", N.Valor("txtNombreBodega"))
+            Assert.Contains("5200 Bodega T2 T2P1 Producto T2 -1 Generico A Aprobado GENERICO -1 -1 6 0 6", N.Texto)
+            Assert.Contains("5200 Bodega T2 T2P1 Producto T2 -1 Generico Q Cuarentena GENERICO -1 -1 4 8 0", N.Texto)
+            Assert.Contains("Registros: 2", N.Texto)
+            N.Llena(N.Nombre("txtIDEstadoCalidad"), "q").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("Cuarentena", N.Valor("txtNombreEstadoCalidad"))
+            Assert.Contains("Registros: 1", N.Texto)
+            Assert.DoesNotContain("Aprobado", N.Texto)
+        End Sub)
+    End Sub
+
+    ' INV-06 inv_InventarioBodega: a warehouse the user has no permission for is refused with its
+    ' message and the rows shown before are cleared; a product with no stock shows no row.
+    <Fact>
+    Public Sub ExistenciasDeBodegaSinPermisoOSinCoincidencias()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+            N.Abre("/LORSANIX/Inventario/inv_InventarioBodega.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "5200").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("T2P1", N.Texto)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("El usuario no tiene permisos para la bodega indicada", N.Html)
+            Assert.DoesNotContain("T2P1", N.Texto)
+            N.Llena(N.Nombre("txtIDBodega"), "5200").Llena(N.Nombre("txtIDProducto"), "T2X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("T2P1", N.Texto)
+            Assert.Contains("Registros: 0", N.Texto)
+        End Sub)
+    End Sub
+End Class
