@@ -70,4 +70,50 @@ Public Class ExistenciasTests
             Assert.Contains("Registros: 0", N.Texto)
         End Sub)
     End Sub
+
+    ' INV-07 inv_ExistenciaProdEdoCal: from the menu, the approved stock (the state it starts with) of
+    ' warehouse 5200 shows product T2P1 with its inventory, assigned and available quantities and their
+    ' totals; the view of all products shows it too, and the supplier-lot option shows pallet T2T1's lot.
+    <Fact>
+    Public Sub ExistenciasPorProductoYEstadoDeCalidad()
+        If EnOtroDominio() Then Return
+        ConTarima(Existencia("Q", 8, 4), "", Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Existencias por producto y estado de calidad")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Aprobado", N.Valor("txtNombreEstadoCalidad"))
+            N.Llena(N.Nombre("txtBodegaID"), "5200").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Bodega T2", N.Valor("txtBodegaDesc"))
+            Assert.Contains("5200 Bodega T2 T2P1 Producto T2 A Aprobado 6 0 6 Registros: 1 Total: 6 0 6", N.Texto)
+            N.Llena(N.Nombre("rblOpcionVista"), "2").Evento(N.Nombre("rblOpcionVista") & "$1")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("5200 Bodega T2 T2P1 Producto T2 A Aprobado 6 0 6", N.Texto)
+            N.Llena(N.Nombre("rblOpcionVista"), "1").Llena(N.Nombre("rblOpcion"), "4").Evento(N.Nombre("rblOpcion") & "$3")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("5200 T2P1 Producto T2 A Aprobado LP1 6", N.Texto)
+        End Sub)
+    End Sub
+
+    ' INV-07 inv_ExistenciaProdEdoCal: with no quality state, every state of the product shows (an
+    ' assignment above the inventory shows 0 available, and counts 0 in the total); "with available"
+    ' leaves that state out; sorting by state puts Q before A the second time; a product with no stock
+    ' shows no row.
+    <Fact>
+    Public Sub ExistenciasPorEstadoFiltraDisponibleYOrdena()
+        If EnOtroDominio() Then Return
+        ConTarima(Existencia("Q", 8, 4), "", Sub(DB, N)
+            N.Abre("/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx")
+            N.Llena(N.Nombre("txtBodegaID"), "5200").Llena(N.Nombre("txtIDEstadoCalidad"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("T2P1 Producto T2 A Aprobado 6 0 6 5200 Bodega T2 T2P1 Producto T2 Q Cuarentena 4 8 0 Registros: 2 Total: 10 8 6", N.Texto)
+            N.Ordena("IDEstadoCalidad", "Aprobado", "Cuarentena")
+            N.Llena(N.Nombre("rblOpcionDisponible"), "2").Evento(N.Nombre("rblOpcionDisponible") & "$1")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Registros: 1", N.Texto)
+            Assert.DoesNotContain("Cuarentena", N.Texto)
+            N.Llena(N.Nombre("txtIDProducto"), "T2X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("T2P1", N.Texto)
+        End Sub)
+    End Sub
 End Class

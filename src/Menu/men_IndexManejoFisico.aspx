@@ -53,7 +53,7 @@
         <li><a href="/LORSANIX/Inventario/inv_InventarioCiclicoHist.aspx">Cyclic count history</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InicioInventarioInicial.aspx">Initial inventory</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InventarioBodega.aspx">Existencias por bodega y producto</a></li>
-        <li><a href="/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx">Stock per product and quality state</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx">Existencias por producto y estado de calidad</a></li>
         <li><a href="/LORSANIX/Inventario/inv_PorFechaIngreso.aspx">Stock by receipt date</a></li>
         <li><a href="/LORSANIX/Reportes/Rep_InventarioMecalux.aspx">Automated-warehouse</a></li>
         <li><a href="/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx">Suggested replenishment from the automated warehouse</a></li>
