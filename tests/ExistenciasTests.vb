@@ -116,4 +116,65 @@ Public Class ExistenciasTests
             Assert.DoesNotContain("T2P1", N.Texto)
         End Sub)
     End Sub
+
+    ' Pallet IDConjunto of Cantidad pieces of product IDProducto in warehouse 5200, received with line
+    ' IDDetalleIngreso of document T2DI1 Dias days ago (Recibo).
+    Private Shared Function Recibida(ByVal IDConjunto As String, ByVal IDProducto As String, ByVal Cantidad As Integer, ByVal IDDetalleIngreso As Integer, ByVal Dias As Integer) As String
+        Return " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno)" &
+            " Values ('" & IDConjunto & "', 1, '" & IDProducto & "', 5200, 5200, 'A', 1, 'PZA', " & Cantidad & ", 'T2DI1', " & IDDetalleIngreso & ", 'T2L1');" &
+            Recibo(IDProducto, Cantidad, IDDetalleIngreso, Dias)
+    End Function
+
+    ' The receipt transaction of line IDDetalleIngreso of document T2DI1 (Cantidad of IDProducto), Dias days ago.
+    Private Shared Function Recibo(ByVal IDProducto As String, ByVal Cantidad As Integer, ByVal IDDetalleIngreso As Integer, ByVal Dias As Integer) As String
+        Return " Insert Into TransDetalleIngreso (FechaHora, IDUsuario, IDTipoTransaccion, IDDetalleIngreso, IDDocumentoIngreso, IDProducto, IDCompania, IDEstadoIngreso, CantidadPedida, CantidadRecibida, CantidadAduana)" &
+            " Values ('" & Now.AddDays(-Dias).ToString("yyyy-MM-dd") & " 10:00:00', 'T2USR', 1, " & IDDetalleIngreso & ", 'T2DI1', '" & IDProducto & "', 1, 3, " & Cantidad & ", " & Cantidad & ", " & Cantidad & ");"
+    End Function
+
+    ' INV-08 inv_PorFechaIngreso: from the menu, the stock of warehouse 5200 by receipt date: pallet
+    ' T2T1 (6 pieces) received 20 days ago falls in the 15-30 day column, and T2T2 (4 pieces of the
+    ' same product) received 200 days ago in the 180-360 day column, on one row of the product.
+    <Fact>
+    Public Sub ExistenciasPorFechaDeIngreso()
+        If EnOtroDominio() Then Return
+        ConTarima(Recibida("T2T2", "T2P1", 4, 2, 200) & Recibo("T2P1", 6, 1, 20),
+                  " Delete From TransDetalleIngreso Where IDDocumentoIngreso = 'T2DI1';", Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Existencias por fecha de ingreso")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDBodega"), "5200").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Bodega T2", N.Valor("txtNombreBodega"))
+            Assert.Contains("5200 Bodega T2 T2P1 Producto T2 0 6 0 0 4 0 Registros: 1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' INV-08 inv_PorFechaIngreso: a warehouse the user has no permission for is refused with its
+    ' message; eleven received products page by ten; a product with no stock shows no row.
+    <Fact>
+    Public Sub ExistenciasPorFechaDeIngresoPaginaYValidaBodega()
+        If EnOtroDominio() Then Return
+        Dim Productos As String = DatosPrueba.Filas("Producto", "IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta",
+            1, 11, Function(n) "1, 'T2Q" & n.ToString("00") & "', 5200, 5200, 'T2U', 5200, 5200, 2, 'Producto T2 " & n & "', 1, 1, 'NO', 'NO'")
+        For n As Integer = 1 To 11
+            Productos &= Recibida("T2C" & n.ToString("00"), "T2Q" & n.ToString("00"), n, 10 + n, 5)
+        Next
+        ConTarima(Productos, " Delete From TransDetalleIngreso Where IDDocumentoIngreso = 'T2DI1'; Delete From Producto Where IDCompania = 1 And IDProducto Like 'T2Q%';", Sub(DB, N)
+            N.Abre("/LORSANIX/Inventario/inv_PorFechaIngreso.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("El usuario no tiene permisos para la bodega indicada", N.Html)
+            N.Llena(N.Nombre("txtIDBodega"), "5200").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("T2Q11 Producto T2 11 11 0 0 0 0 0 Registros: 11", N.Texto)
+            N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("T2Q10", N.Texto)
+            Assert.DoesNotContain("T2Q11", N.Texto)
+            N.LigaDelGrid("2")
+            Assert.Contains("T2Q11 Producto T2 11 11 0 0 0 0 0 Registros: 1", N.Texto)
+            N.LigaDelGrid("1")
+            N.Llena(N.Nombre("txtIDProducto"), "T2X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("T2Q", N.Texto)
+        End Sub)
+    End Sub
 End Class
