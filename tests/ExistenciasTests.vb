@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' Stock inquiries and the automated warehouse's stock (INV-06 to INV-10), each run through its page
@@ -175,6 +176,67 @@ Public Class ExistenciasTests
             N.Llena(N.Nombre("txtIDProducto"), "T2X").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Equal("", N.ErrorServidor)
             Assert.DoesNotContain("T2Q", N.Texto)
+        End Sub)
+    End Sub
+
+    ' Pallet T2T1 in shrinkage (ME) with its stock row (Asignado of its 6 pieces assigned), received
+    ' once, while an open outbound line asks for 5 pieces of its product: the fixture of the interface
+    ' test of Rep_InventarioMecalux, on warehouse 5200.
+    Private Shared Function EnMerma(ByVal Asignado As Integer) As String
+        Return " Update Conjunto Set IDEstadoCalidad = 'ME' Where IDConjunto = 'T2T1';" & Existencia("ME", Asignado, 6) &
+            " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad) Values ('T2T1', '2024-01-02', 'T2USR', 1, 1, 'T2P1', 5200, 6, 'A');" &
+            " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (5201, 1, 'T2P1', 2, 5, 1);" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadImportada, CantidadRequerida) Values ('T2DS1', 1, 0, 1, 'T2P1', 5, 5);"
+    End Function
+
+    Private Const SinMerma As String = " Delete From DetalleSalida Where IDDocumentoSalida = 'T2DS1'; Delete From Armado Where IDArmado = 5201; Delete From InvTotalLormetix Where IDBodega = 5200;"
+
+    ' INV-09 Rep_InventarioMecalux: from the menu, the user's warehouse is filled in and the pallet in
+    ' shrinkage that the open demand needs is listed; accepting it with an observation returns it to
+    ' approved stock with internal movement document T2M1, which keeps the observation.
+    <Fact>
+    Public Sub InventarioMecaluxDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConTarima(EnMerma(0), SinMerma, Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Inventario Mecalux")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("5200", N.Valor("txtIDBodega"))
+            Assert.Equal("Bodega T2", N.Valor("txtNombreBodega"))
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("T2T1 T2P1 5200 6 ME", N.Texto)
+            N.Llena(Regex.Match(N.Html, "T2T1.*?name=""(DGDatos\$[^""]+\$chkAsig)""", RegexOptions.Singleline).Groups(1).Value, "on")
+            N.Llena(N.Nombre("txtObservacion"), "Regreso T2").Clic(N.Nombre("btnAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Traspaso Interno Estado de Calidad completado con éxito con el (los) documento(s): T2M1", N.Html)
+            Assert.Equal("A", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'T2T1'"))
+            Assert.Equal("Regreso T2", DB.ObtienePrimerDato("Select Observacion From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'T2M1'"))
+            Assert.DoesNotContain("T2T1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' INV-09 Rep_InventarioMecalux: accepting with no pallet ticked asks for one; a pallet whose
+    ' shrinkage stock is assigned asks for confirmation and stays as it was; once approved stock
+    ' covers the demand, the pallet is no longer listed.
+    <Fact>
+    Public Sub InventarioMecaluxSinSeleccionAsignadoOCubierto()
+        If EnOtroDominio() Then Return
+        ConTarima(EnMerma(3), SinMerma, Sub(DB, N)
+            N.Abre("/LORSANIX/Reportes/Rep_InventarioMecalux.aspx")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("T2T1", N.Texto)
+            N.Clic(N.Nombre("btnAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Seleccionar al menos un pallet", N.Html)
+            N.Llena(Regex.Match(N.Html, "T2T1.*?name=""(DGDatos\$[^""]+\$chkAsig)""", RegexOptions.Singleline).Groups(1).Value, "on").Clic(N.Nombre("btnAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("completado", N.Html)
+            Assert.Equal("ME", DB.ObtienePrimerDato("Select IDEstadoCalidad From Conjunto Where IDConjunto = 'T2T1'"))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoMovimientoInterno Where IDBodega = 5200"))
+            DB.EjecutaQuery("Insert Into InvTotalLormetix (Cantidad, IDBodega, IDEstadoCalidad, IDProducto) Values (10, 5200, 'A', 'T2P1')")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("T2T1", N.Texto)
         End Sub)
     End Sub
 End Class
