@@ -1,3 +1,5 @@
+Imports System.Collections.Generic
+Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -237,6 +239,72 @@ Public Class ExistenciasTests
             N.Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Equal("", N.ErrorServidor)
             Assert.DoesNotContain("T2T1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' Outbound document T2DS2 of warehouse 5200, dated Dias days ago, whose line shipped 20 pieces of
+    ' T2P1; pallet T2T3 (8 pieces) in the automated warehouse's location 100000; outbound documents of
+    ' warehouse 5200 numbered 'T2S' + n.
+    Private Shared Function Desplazamiento(ByVal Dias As Integer) As String
+        Return " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, FechaDocumento, FechaInicio, FechaFin)" &
+            " Values ('T2DS2', 5200, 1, 1, 'T2D', 2, '" & Now.AddDays(-Dias).ToString("yyyy-MM-dd") & "', '" & Now.AddDays(-Dias).ToString("yyyy-MM-dd") & "', '" & Now.AddDays(-Dias).ToString("yyyy-MM-dd") & "');" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadImportada, CantidadRequerida, CantidadSurtida, IDEstadoSurtido)" &
+            " Values ('T2DS2', 1, 0, 1, 'T2P1', 20, 20, 20, 3);" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, LoteInterno)" &
+            " Values ('T2T3', 1, 'T2P1', 5200, 100000, 'A', 1, 'PZA', 8, 'T2L1');" &
+            " Insert Into SecuenciaDocumentoSalida (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (5200, 1, 5200, 0, '2024-01-01', 'T2S', 0);"
+    End Function
+
+    Private Const SinDesplazamiento As String = " Delete From DetalleSalida Where IDDocumentoSalida Like 'T2%'; Delete From DocumentoSalida Where IDBodega = 5200; Delete From SecuenciaDocumentoSalida Where IDBodega = 5200;"
+
+    ' INV-10 Rep_InventarioSugerido: from the menu, product T2P1, which shipped 20 pieces this month
+    ' with 6 in general stock and 8 in the automated warehouse, is suggested 14; generating the
+    ' outbound document with it adds document T2S1 with a line of 14 pieces and uploads its order to
+    ' the automated warehouse.
+    <Fact>
+    Public Sub InventarioSugeridoGeneraSalida()
+        If EnOtroDominio() Then Return
+        Dim Ftp As String = "/tmp/lorsanix/ftp/easywms/"
+        ConTarima(Desplazamiento(3), SinDesplazamiento, Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Inventario sugerido")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("5200", N.Valor("txtIDBodega"))
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("T2P1 Producto T2 20 6 8 14", N.Texto)
+            Dim Fila As String = Regex.Match(N.Html, "T2P1</td>.*?name=""(DGDatos\$[^""]+\$)txtCantidad""", RegexOptions.Singleline).Groups(1).Value
+            Assert.Equal("14", N.Valor(Fila & "txtCantidad"))
+            Dim Antes As New List(Of String)(Directory.GetFiles(Ftp, "SOR09*"))
+            N.Llena(Fila & "chkAsig", "on").Clic(N.Nombre("cmdGenerarSalida"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Documento creado satisfactoriamente T2S1", N.Html)
+            Assert.Equal("T2P1 14 A", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida, ' ', IDEstadoCalidad) From DetalleSalida Where IDDocumentoSalida = 'T2S1'"))
+            Dim Pedido As String = Directory.GetFiles(Ftp, "SOR09*").Except(Antes).Single()
+            Assert.Contains("T2S1", File.ReadAllText(Pedido))
+            File.Delete(Pedido)
+        End Sub)
+    End Sub
+
+    ' INV-10 Rep_InventarioSugerido: the list sorts by the suggested quantity; generating with no
+    ' product ticked is refused with its message and adds no line; an outbound document older than
+    ' the chosen period (a week) leaves its product out.
+    <Fact>
+    Public Sub InventarioSugeridoSinSeleccionOFueraDelPeriodo()
+        If EnOtroDominio() Then Return
+        ConTarima(Desplazamiento(20), SinDesplazamiento, Sub(DB, N)
+            N.Abre("/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("T2P1 Producto T2 20 6 8 14", N.Texto)
+            N.LigaDelGrid("Sugerido")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("T2P1 Producto T2 20 6 8 14", N.Texto)
+            N.Clic(N.Nombre("cmdGenerarSalida"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("No hay productos seleccionados..", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleSalida Where IDDocumentoSalida Like 'T2S%'"))
+            N.Llena(N.Nombre("cmbTipoPromedio"), "7").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("T2P1", N.Texto)
         End Sub)
     End Sub
 End Class

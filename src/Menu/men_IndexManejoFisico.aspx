@@ -56,7 +56,7 @@
         <li><a href="/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx">Existencias por producto y estado de calidad</a></li>
         <li><a href="/LORSANIX/Inventario/inv_PorFechaIngreso.aspx">Existencias por fecha de ingreso</a></li>
         <li><a href="/LORSANIX/Reportes/Rep_InventarioMecalux.aspx">Inventario Mecalux</a></li>
-        <li><a href="/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx">Suggested replenishment from the automated warehouse</a></li>
+        <li><a href="/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx">Inventario sugerido</a></li>
         <li><a href="/LORSANIX/Salidas/sld_Embarques.aspx">Shipment building</a></li>
         <li><a href="/LORSANIX/Salidas/asg_AsignacionExistencia.aspx">Stock assignment to outbound documents</a></li>
         <li><a href="/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx">Release shipments for picking</a></li>
