@@ -12,7 +12,7 @@ Public Class ExistenciasTests
     Private Const Usuario As String = "T2USR"
 
     ' Runs a test on the pallet fixture of warehouse 5200 (and the rows of Mas), signed in as T2USR:
-    ' Limpia (and Quita) before and after.
+    ' the fixture's rows and those that Quita deletes are removed before and after.
     Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
         Dim DB As New DBNew_Class
         Dim Limpia As String = Quita & DatosPrueba.BorraTarimaDePrueba(Usuario, "T2", 5200)
