@@ -39,6 +39,73 @@ Friend Module DatosPrueba
             "'NO', 'NO', 'NO', 0, 'NO', 0, 'NO')"
     End Function
 
+    ' A reception at a dock of its own, the rows the receiving tests share (ids starting Tag, numbers
+    ' from Numero): receipt type, pallet label and printer Numero, product <Tag>P1 (unit Numero),
+    ' supplier <Tag>PROV, dock Numero with its location Numero (nave Numero), the truck reception <Tag>RT1
+    ' at that dock, document <Tag>DI1 (line 1: 10 units, all received into pallet <Tag>CJ1) and the
+    ' receipt configuration of the type (ConfiguracionIngreso, lots not asked).
+    Public Function RecepcionEnAnden(ByVal Tag As String, ByVal Numero As Integer) As String
+        Return " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (" & Numero & ", 'Ingreso " & Tag & "');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (" & Numero & ", 'Pallet " & Tag & "', 8, '.txt');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (" & Numero & ", 1, NULL, 'SI', '^XA');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (" & Numero & ", 2, 'IDConjunto', 'SI', '^FD');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (" & Numero & ", 3, 'IDProducto', 'SI', '^FD');" &
+            " Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, " & Numero & ", '" & Tag & "ZEBRA');" &
+            " Insert Into TipoProducto (IDTipoProducto, Nombre) Values (" & Numero & ", 'Terminado " & Tag & "'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (" & Numero & ", 'Linea " & Tag & "');" &
+            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('" & Numero & "', 'PZA', 'PZA', 1, 1);" &
+            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (" & Numero & ", 'Rack " & Tag & "'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (" & Numero & ", 0, 0);" &
+            " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
+            " Values (1, '" & Tag & "P1', 'Caja " & Tag & "', " & Numero & ", " & Numero & ", '" & Numero & "', " & Numero & ", " & Numero & ", 1, 'NO', 'NO');" &
+            " Insert Into Zona (IDZona, Nombre) Values (" & Numero & ", 'Zona " & Tag & "');" &
+            " Insert Into Origen (IDOrigen, IDCompania, IDTipoOrigen, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('" & Tag & "PROV', 1, 1, 1, " & Numero & ", 'Proveedor " & Tag & "', 'Proveedor " & Tag & " SA', 'proveedor." & Tag.ToLower() & "@prueba.local');" &
+            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, " & Numero & ", 'Nave " & Tag & "'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, " & Numero & ", 1, 'Area " & Tag & "');" &
+            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, " & Numero & ", 1, 1, 'Sector " & Tag & "');" &
+            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, " & Numero & ", 1, 1, 'P1', 'Pasillo " & Tag & "');" &
+            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, " & Numero & ", 1, 1, 'P1', 1);" &
+            " Insert Into Volumen (IDVolumen, Volumen) Values (" & Numero & ", 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (" & Numero & ", 'Grupo " & Tag & "');" &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, " & Numero & ", " & Numero & ", 1, 1, 'P1', 1, 1, " & Numero & ", " & Numero & ", 3, 2, 1, 1, 1, 100, 'ANDEN-" & Tag & "');" &
+            " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, " & Numero & ", " & Numero & ");" &
+            " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (1, " & Numero & ", 4, 2, 1, 1, 'Anden " & Tag & "', 'NO');" &
+            " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDCompania, IDAnden, IDTipoRecepcion, IDSubtipoRecepcion, IDEstadoRecepcion, IDEstadoOperacion) Values ('" & Tag & "RT1', 1, 1, " & Numero & ", 1, -1, 1, 1);" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+            " Values ('" & Tag & "DI1', 1, 1, " & Numero & ", 1, 2, '" & Tag & "PROV', 3, 'FAC-" & Tag & "', '2024-03-05', '2024-03-05', '2099-12-31');" &
+            " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja)" &
+            " Values ('" & Tag & "DI1', 1, 1, '" & Tag & "P1', 10, 10, 1, 'A', 1, 10);" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+            " Values ('" & Tag & "CJ1', 1, '" & Tag & "P1', 1, 'A', 10, 1, '" & Tag & "DI1', 1, 1, 10, 'PZA', '" & Tag & "L1');" &
+            ConfiguracionIngreso(Numero, 1, 2, Numero, "NO")
+    End Function
+
+    ' Removes the rows of RecepcionEnAnden and what receiving them made (documents of the supplier,
+    ' pallets, labels, lots, interface rows, labels Numero to Numero + 99).
+    Public Function LimpiaRecepcionEnAnden(ByVal Tag As String, ByVal Numero As Integer) As String
+        Return " Delete From TipoIngreso Where IDTipoIngreso = " & Numero & ";" &
+            " Delete From Impresora Where IDBodega = 1 And IDImpresora = " & Numero & ";" &
+            " Delete From TipoProducto Where IDTipoProducto = " & Numero & "; Delete From LineaVenta Where IDLineaVenta = " & Numero & "; Delete From UnidadProducto Where IDUnidadProducto = '" & Numero & "';" &
+            " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = " & Numero & "; Delete From Caducidad Where IDCaducidad = " & Numero & ";" &
+            " Delete From Producto Where IDCompania = 1 And IDProducto Like '" & Tag & "%'; Delete From Origen Where IDOrigen = '" & Tag & "PROV';" &
+            " Delete From Zona Where IDZona = " & Numero & "; Delete From Anden Where IDBodega = 1 And IDAnden = " & Numero & "; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = " & Numero & ";" &
+            " Delete From Nave Where IDBodega = 1 And IDNave = " & Numero & "; Delete From Area Where IDBodega = 1 And IDNave = " & Numero & "; Delete From Sector Where IDBodega = 1 And IDNave = " & Numero & ";" &
+            " Delete From Pasillo Where IDBodega = 1 And IDNave = " & Numero & "; Delete From Lado Where IDBodega = 1 And IDNave = " & Numero & "; Delete From Ubicacion Where IDBodega = 1 And IDNave = " & Numero & ";" &
+            " Delete From Volumen Where IDVolumen = " & Numero & "; Delete From GrupoUbicacion Where IDGrupoUbicacion = " & Numero & ";" &
+            " Delete From RecepcionTransporte Where IDRecepcionTransporte Like '" & Tag & "%' Or (IDBodega = 1 And IDAnden = " & Numero & ");" &
+            " Delete From RecepcionDoctoIngreso Where IDDocumentoIngreso Like '" & Tag & "%'; Delete From RecepcionDetIngreso Where IDDocumentoIngreso Like '" & Tag & "%';" &
+            " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like '" & Tag & "%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like '" & Tag & "%';" &
+            " Delete From VariablesPC Where IDUsuario = '" & Tag & "ADMIN'; Delete From Preingreso Where IDDocumentoIngreso Like '" & Tag & "%'; Delete From HistRecepcionDetIngreso Where IDDocumentoIngreso Like '" & Tag & "%'; Delete From HistTransRecepcionTransporte Where IDRecepcionTransporte Like '" & Tag & "%';" &
+            " Delete From DocumentoIngreso Where IDDocumentoIngreso Like '" & Tag & "%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like '" & Tag & "%';" &
+            " Delete From ConjuntoTarea Where IDConjunto Like '" & Tag & "%' Or (IDBodega = 1 And IDUbicacionActual = " & Numero & ");" &
+            " Delete From Conjunto Where IDConjunto Like '" & Tag & "%' Or IDDocumentoIngreso Like '" & Tag & "%' Or (IDCompania = 1 And IDProducto = '" & Tag & "P1');" &
+            " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like '" & Tag & "%' Or IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = '" & Tag & "PROV');" &
+            " Delete From DocumentoIngreso Where IDOrigen = '" & Tag & "PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
+            " Delete From DocumentoIngresoExportacion Where IDOrigen = '" & Tag & "PROV'; Delete From DetalleIngresoExportacion Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
+            " Delete From TransConjunto Where IDCompania = 1 And IDProducto = '" & Tag & "P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
+            " Delete From Lote Where IDCompania = 1 And IDProducto = '" & Tag & "P1'; Delete From InventarioBodega Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
+            " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = " & Numero & ";" &
+            " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like '" & Tag & "%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like '" & Tag & "%';" &
+            " Delete From ImpresionEtiquetas Where Referencia Like '" & Tag & "%'; Delete From Etiqueta Where IDEtiqueta Between " & Numero & " And " & (Numero + 99) & "; Delete From DetalleEtiqueta Where IDEtiqueta Between " & Numero & " And " & (Numero + 99) & ""
+    End Function
+
     ' A user of the test's own, IDUsuario, with ADMIN's password, role 1 and warehouse 1/company 1:
     ' signing in as it leaves ADMIN's session (one open session a user) to the other tests.
     Public Sub CreaUsuario(ByVal IDUsuario As String)

@@ -1,0 +1,99 @@
+Imports LORSANIX
+Imports Xunit
+
+' Receiving at the dock (jobs ENT-01 to ENT-06) through their pages, as their user S5USR reaches
+' them from the physical-handling menu, on a reception of the tests' own (DatosPrueba.RecepcionEnAnden:
+' dock 6200, truck reception S5RT1, document S5DI1 with line 1 of 10 units of S5P1, receipt type 6200).
+Public Class EntradasTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S5USR"
+    Private Const Menu As String = "men_IndexManejoFisico"
+    Private Shared ReadOnly Limpia As String = DatosPrueba.LimpiaRecepcionEnAnden("S5", 6200)
+    ' The reception with line 1 of S5DI1 still to receive (its pallet S5CJ1 not made).
+    Private Shared ReadOnly PorRecibir As String = DatosPrueba.RecepcionEnAnden("S5", 6200) &
+        "; Update DetalleIngreso Set CantidadRecibida = 0 Where IDDocumentoIngreso = 'S5DI1'; Delete From Conjunto Where IDConjunto = 'S5CJ1'"
+
+    Private Shared Sub SinError(ByVal N As Navegador)
+        Assert.True(N.ErrorServidor = "", N.Pagina & ": " & N.ErrorServidor)
+    End Sub
+
+    ' Associates S5DI1 with the truck reception S5RT1 at dock 6200, as the dock pages do.
+    Private Shared Sub AsociaAlAnden()
+        Dim Anden As New AndenPatio_Class(AndenPatioComun_Class.TipoConstructor.DocumentoIngreso)
+        Dim Recepcion As String = "S5RT1"
+        Anden.AsociaDoctoAAnden("S5DI1", 1, Usuario, 6200, Recepcion)
+        Assert.False(Anden.Err, Anden.ErrorStr)
+    End Sub
+
+    ' The dock-receiving list of dock 6200, reached from the menu, and the receiving page of S5DI1's
+    ' line 1 reached through the document's lines.
+    Private Shared Function PartidaDesdeElAnden(Optional ByVal N As Navegador = Nothing) As Navegador
+        If N Is Nothing Then N = Navegador.Firmado(Usuario)
+        N.DesdeMenu(Menu, "Recepción de documentos en andén")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6200").Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Assert.Contains("S5DI1 FAC-S5 6200 Ingreso S5", N.Texto)
+        N.Sigue("ent_RecepcionDocto.aspx?IDDocumentoIngreso=S5DI1")
+        SinError(N)
+        Assert.Contains("S5P1 Caja S5 10", N.Texto)
+        N.Sigue("ent_RecepcionPartida.aspx?IDDocto=S5DI1&amp;IDDetalleIngreso=1")
+        SinError(N)
+        Assert.Equal("S5P1", N.Valor("txtProductoID"))
+        Return N
+    End Function
+
+    ' ENT-01: the document at dock 6200 is received line by line: its 10 units make a pallet at the
+    ' dock's location and the line is received; the document's lines show none pending.
+    <Fact>
+    Public Sub RecepcionEnAndenRecibeLaPartida()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            AsociaAlAnden()
+            Dim N As Navegador = PartidaDesdeElAnden()
+            N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
+            N.Llena(N.Nombre("ddlIDImpresora"), "S5ZEBRA").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Contains("Ingreso de producto terminado con exito", N.Html)
+            Assert.Equal("10 6200", DB.ObtienePrimerDato("Select Concat(C.Cantidad, ' ', T.IDUbicacionActual) From Conjunto C Inner Join ConjuntoTarea T On T.IDConjunto = C.IDConjunto Where C.IDDocumentoIngreso = 'S5DI1' And C.IDDetalleIngreso = 1"))
+            Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 1"))
+        End Sub)
+    End Sub
+    ' ENT-01: the receiving page refuses what the receipt type's configuration does not allow, and
+    ' makes no pallet: more than its maximum quantity a reception, and no expiry date where it is asked.
+    <Fact>
+    Public Sub RecepcionPartidaRechazaLoQueLaConfiguracionNoPermite()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            AsociaAlAnden()
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            For Each Caso As String() In {
+                New String() {"CantidadMaximaRecepcion = 5", "La cantidad máxima para la recepción del tipo ingreso 6200 es de: 5"},
+                New String() {"SolicitaFechaCaducidad = 'SI'", "Debe indicar la fecha de caducidad"}}
+                DB.EjecutaQuery("Update ConfiguracionIngreso Set CantidadMaximaRecepcion = 0, SolicitaFechaCaducidad = 'NO' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 6200;" &
+                    " Update ConfiguracionIngreso Set " & Caso(0) & " Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 6200")
+                PartidaDesdeElAnden(N)
+                N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
+                N.Llena(N.Nombre("ddlIDImpresora"), "S5ZEBRA").Clic(N.Nombre("cmdAceptar"))
+                SinError(N)
+                Assert.True(N.Html.Contains(Caso(1)), Caso(0))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDDocumentoIngreso = 'S5DI1'"))
+            Next
+        End Sub)
+    End Sub
+
+    ' ENT-01: a dock with no reception shows no documents and says so.
+    <Fact>
+    Public Sub RecepcionEnAndenSinDocumentosLoDice()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.DesdeMenu(Menu, "Recepción de documentos en andén")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6201").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
+            Assert.Contains("No hay documento(s) asociado(s) al anden seleccionado", N.Html)
+            Assert.DoesNotContain("S5DI1", N.Texto)
+        End Sub)
+    End Sub
+End Class
