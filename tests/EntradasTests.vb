@@ -96,4 +96,52 @@ Public Class EntradasTests
             Assert.DoesNotContain("S5DI1", N.Texto)
         End Sub)
     End Sub
+
+    ' The blind-receipt list of warehouse 1, reached from the menu, searched for S5DI1, and the
+    ' capture of its lines reached through the document's link.
+    Private Shared Function CapturaDesdeLaLista() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu(Menu, "Recepción ciega")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Busca("IDDocumentoIngreso", "S5DI1")
+        SinError(N)
+        Assert.Contains("S5DI1 FAC-S5 6200 Ingreso S5", N.Texto)
+        N.Sigue("ent_CreaIngresoDet.aspx?IDDocumentoIngreso=S5DI1")
+        SinError(N)
+        Assert.Equal("S5DI1", N.Valor("txtDocto"))
+        Return N
+    End Function
+
+    ' ENT-02: a line received blind is captured on the document (line 2, 5 units of S5P1 to
+    ' receive), and Recibe goes on to dock receiving of the document, where the line waits.
+    <Fact>
+    Public Sub RecepcionCiegaCapturaLaPartidaYVaARecibir()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            AsociaAlAnden()
+            Dim N As Navegador = CapturaDesdeLaLista()
+            N.Acepta("txtDetalleIngreso", "2", "txtProductoID", "S5P1", "txtCantidadPedida", "5", "txtLoteProveedor", "S5LP")
+            SinError(N)
+            Assert.Equal("S5P1 5 1 S5LP", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadPedida, ' ', IDEstadoIngreso, ' ', LoteProveedor) From DetalleIngreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 2"))
+            Assert.Contains("2 Seleccionar S5P1", N.Texto)
+            N.Clic(N.Nombre("cmdRecibe"))
+            SinError(N)
+            Assert.StartsWith("Entradas/ent_RecepcionDocto.aspx?IDDocumentoIngreso=S5DI1", N.Pagina)
+            Assert.Contains("S5P1 Caja S5 5", N.Texto)
+        End Sub)
+    End Sub
+
+    ' ENT-02: a captured line with an expiry date in a wrong format is not added.
+    <Fact>
+    Public Sub RecepcionCiegaRechazaFechaInvalida()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            AsociaAlAnden()
+            Dim N As Navegador = CapturaDesdeLaLista()
+            N.Acepta("txtDetalleIngreso", "2", "txtProductoID", "S5P1", "txtCantidadPedida", "5", "txtFechaCaducidad", "31/31/2030")
+            SinError(N)
+            Assert.Contains("El formato de la fecha de caducidad es incorrecto", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleIngreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 2"))
+        End Sub)
+    End Sub
 End Class
