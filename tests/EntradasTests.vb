@@ -144,4 +144,50 @@ Public Class EntradasTests
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleIngreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 2"))
         End Sub)
     End Sub
+
+    ' The documents of dock 6200's reception, reached from the menu, the pending ones searched for S5DI1.
+    Private Shared Function DocumentosDelAnden() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu(Menu, "Documentos en andén")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6200").Clic(N.Nombre("cmdAceptar"))
+        SinError(N)
+        Assert.Equal("S5RT1", N.Valor("txtIDRecepcion"))
+        N.Busca("IDDocumentoIngreso", "S5DI1")
+        SinError(N)
+        Return N
+    End Function
+
+    ' ENT-03: the pending document S5DI1 is associated with the truck reception at dock 6200 and
+    ' dissociated again: the reception's documents hold it, then no more.
+    <Fact>
+    Public Sub DoctosEnAndenAsociaYDesasocia()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            Dim N As Navegador = DocumentosDelAnden()
+            Assert.Contains("S5DI1 FAC-S5", N.Texto)
+            N.Llena(N.Nombre("chkAsocia"), "on").Clic(N.Nombre("cmdAsocia"))
+            SinError(N)
+            Assert.Equal("S5RT1", DB.ObtienePrimerDato("Select IDRecepcionTransporte From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'S5DI1'"))
+            Assert.Contains("S5DI1", N.Texto)
+            N.Llena(N.Nombre("chkAsocia"), "").Llena(N.Nombre("chkDesasocia"), "on").Clic(N.Nombre("cmdDesasocia"))
+            SinError(N)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'S5DI1'"))
+        End Sub)
+    End Sub
+
+    ' ENT-03: associating or dissociating with no document ticked asks for one and changes nothing.
+    <Fact>
+    Public Sub DoctosEnAndenSinDocumentoMarcadoLoPide()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            Dim N As Navegador = DocumentosDelAnden()
+            For Each Boton As String In {"cmdAsocia", "cmdDesasocia"}
+                N.Clic(N.Nombre(Boton))
+                SinError(N)
+                Assert.Contains("Seleccionar al menos un documento de ingreso", N.Html)
+            Next
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'S5DI1'"))
+        End Sub)
+    End Sub
 End Class
