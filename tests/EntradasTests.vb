@@ -190,4 +190,61 @@ Public Class EntradasTests
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'S5DI1'"))
         End Sub)
     End Sub
+
+    ' The pre-receipt page of S5DI1 (pre-receipt on for its receipt type, 10 units imported on line
+    ' 1), reached from the list of dock 6200's documents, the document searched.
+    Private Shared Function PreingresoDesdeElAnden(ByVal DB As DBNew_Class) As Navegador
+        DB.EjecutaQuery("Update ConfiguracionIngreso Set PreIngreso = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 6200;" &
+            " Update DetalleIngreso Set CantidadImportada = 10 Where IDDocumentoIngreso = 'S5DI1'")
+        AsociaAlAnden()
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu(Menu, "Preingreso")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6200").Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Assert.Contains("S5DI1 FAC-S5 6200 Ingreso S5", N.Texto)
+        N.Sigue("ent_PreingresoDoctoIngreso.aspx?IDDocumentoIngreso=S5DI1")
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtBusqueda"), "S5DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+        SinError(N)
+        Assert.Contains("1 S5P1 Caja S5", N.Texto)
+        Return N
+    End Function
+
+    ' ENT-04: pre-receiving 3 units of line 1 takes 3 folios of the line and prints their labels
+    ' (with the receipt configuration of type 1, the one the page prints with, made when missing).
+    <Fact>
+    Public Sub PreingresoRegistraLosFolios()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            Dim TipoUno As Boolean = DB.ObtienePrimerDato("Select Count(*) From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1") = "0"
+            Try
+                If TipoUno Then DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 2, 6200, "NO"))
+                Dim N As Navegador = PreingresoDesdeElAnden(DB)
+                N.Llena(N.Nombre("txtCantidad"), "3").Llena(N.Nombre("ddlIDImpresora"), "S5ZEBRA").Clic(N.Nombre("cmdAceptar"))
+                SinError(N)
+                Assert.Equal("3", DB.ObtienePrimerDato("Select Count(*) From Preingreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 1"))
+                Assert.Equal("3", N.Valor("txtEtiquetasImpresas"))
+            Finally
+                If TipoUno Then DB.EjecutaQuery("Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 1")
+                IO.File.Delete(Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & "S5ZEBRA" & Usuario & "Conjunto00.txt")
+            End Try
+        End Sub)
+    End Sub
+
+    ' ENT-04: more labels than the line's imported units, or a quantity that is not a number, are
+    ' refused and take no folio.
+    <Fact>
+    Public Sub PreingresoRechazaCantidadesQueNoCaben()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
+            Dim N As Navegador = PreingresoDesdeElAnden(DB)
+            For Each Caso As String() In {New String() {"11", "Excede el numero de etiquetas."}, New String() {"dos", "La cantidad debe ser numerica."}}
+                N.Llena(N.Nombre("txtCantidad"), Caso(0)).Llena(N.Nombre("ddlIDImpresora"), "S5ZEBRA").Clic(N.Nombre("cmdAceptar"))
+                SinError(N)
+                Assert.Contains(Caso(1), N.Html)
+            Next
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Preingreso Where IDDocumentoIngreso = 'S5DI1'"))
+        End Sub)
+    End Sub
 End Class
