@@ -26,14 +26,20 @@ Public Class EntradasTests
         Assert.False(Anden.Err, Anden.ErrorStr)
     End Sub
 
+    ' The page of the menu link Texto, with warehouse 1 and dock Anden given and Boton clicked.
+    Private Shared Function EnElAnden(ByVal Texto As String, ByVal Boton As String, Optional ByVal Anden As String = "6200", Optional ByVal N As Navegador = Nothing) As Navegador
+        If N Is Nothing Then N = Navegador.Firmado(Usuario)
+        N.DesdeMenu(Menu, Texto)
+        SinError(N)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), Anden).Clic(N.Nombre(Boton))
+        SinError(N)
+        Return N
+    End Function
+
     ' The dock-receiving list of dock 6200, reached from the menu, and the receiving page of S5DI1's
     ' line 1 reached through the document's lines.
     Private Shared Function PartidaDesdeElAnden(Optional ByVal N As Navegador = Nothing) As Navegador
-        If N Is Nothing Then N = Navegador.Firmado(Usuario)
-        N.DesdeMenu(Menu, "Recepción de documentos en andén")
-        SinError(N)
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6200").Clic(N.Nombre("cmdAplicaFiltro"))
-        SinError(N)
+        N = EnElAnden("Recepción de documentos en andén", "cmdAplicaFiltro", N:=N)
         Assert.Contains("S5DI1 FAC-S5 6200 Ingreso S5", N.Texto)
         N.Sigue("ent_RecepcionDocto.aspx?IDDocumentoIngreso=S5DI1")
         SinError(N)
@@ -88,10 +94,7 @@ Public Class EntradasTests
     Public Sub RecepcionEnAndenSinDocumentosLoDice()
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, Limpia, PorRecibir, Sub(DB)
-            Dim N As Navegador = Navegador.Firmado(Usuario)
-            N.DesdeMenu(Menu, "Recepción de documentos en andén")
-            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6201").Clic(N.Nombre("cmdAplicaFiltro"))
-            SinError(N)
+            Dim N As Navegador = EnElAnden("Recepción de documentos en andén", "cmdAplicaFiltro", "6201")
             Assert.Contains("No hay documento(s) asociado(s) al anden seleccionado", N.Html)
             Assert.DoesNotContain("S5DI1", N.Texto)
         End Sub)
@@ -147,11 +150,7 @@ Public Class EntradasTests
 
     ' The documents of dock 6200's reception, reached from the menu, the pending ones searched for S5DI1.
     Private Shared Function DocumentosDelAnden() As Navegador
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.DesdeMenu(Menu, "Documentos en andén")
-        SinError(N)
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6200").Clic(N.Nombre("cmdAceptar"))
-        SinError(N)
+        Dim N As Navegador = EnElAnden("Documentos en andén", "cmdAceptar")
         Assert.Equal("S5RT1", N.Valor("txtIDRecepcion"))
         N.Busca("IDDocumentoIngreso", "S5DI1")
         SinError(N)
@@ -197,11 +196,7 @@ Public Class EntradasTests
         DB.EjecutaQuery("Update ConfiguracionIngreso Set PreIngreso = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 6200;" &
             " Update DetalleIngreso Set CantidadImportada = 10 Where IDDocumentoIngreso = 'S5DI1'")
         AsociaAlAnden()
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.DesdeMenu(Menu, "Preingreso")
-        SinError(N)
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "6200").Clic(N.Nombre("cmdAplicaFiltro"))
-        SinError(N)
+        Dim N As Navegador = EnElAnden("Preingreso", "cmdAplicaFiltro")
         Assert.Contains("S5DI1 FAC-S5 6200 Ingreso S5", N.Texto)
         N.Sigue("ent_PreingresoDoctoIngreso.aspx?IDDocumentoIngreso=S5DI1")
         SinError(N)
@@ -245,6 +240,72 @@ Public Class EntradasTests
                 Assert.Contains(Caso(1), N.Html)
             Next
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Preingreso Where IDDocumentoIngreso = 'S5DI1'"))
+        End Sub)
+    End Sub
+
+    ' The reception with S5DI1 received whole at dock 6200 (its line's 10 units received and through
+    ' customs, the reception in received state), as the receiving pages leave it.
+    Private Shared ReadOnly Recibida As String = DatosPrueba.RecepcionEnAnden("S5", 6200) &
+        "; Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'S5DI1';" &
+        " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'S5DI1';" &
+        " Update RecepcionTransporte Set IDEstadoRecepcion = 3 Where IDRecepcionTransporte = 'S5RT1';" &
+        " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('S5RT1', 'S5DI1');" &
+        " Insert Into RecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('S5RT1', 'S5DI1', 1, 10, 10, 10)"
+
+    ' The acknowledgement page of dock 6200, reached from the menu.
+    Private Shared Function AcuseDelAnden() As Navegador
+        Dim N As Navegador = EnElAnden("Acuse de recibo", "cmdAplicaFiltro")
+        Assert.Contains("S5DI1 FAC-S5 S5PROV 6200 Ingreso S5", N.Texto)
+        Return N
+    End Function
+
+    ' ENT-05: the acknowledgement of the reception at dock 6200 shows the received line; closing it
+    ' with the dock released writes the document to the interface table and goes back to the
+    ' acknowledgement page.
+    <Fact>
+    Public Sub AcuseReciboCierraLaRecepcion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Recibida, Sub(DB)
+            Dim N As Navegador = AcuseDelAnden()
+            N.Clic(N.Nombre("cmdAcuse"))
+            SinError(N)
+            Assert.StartsWith("Entradas/ent_ReporteAcuseRecibo.aspx?IDRecepcion=S5RT1", N.Pagina)
+            Assert.Contains("S5RT1 S5DI1 1 FAC-S5 S5PROV Proveedor S5 S5P1 Caja S5", N.Texto)
+            N.Llena(N.Nombre("txtLibera"), "SI").Clic(N.Nombre("cmdCerrar"))
+            SinError(N)
+            Assert.Equal("Entradas/ent_AcuseRecibo.aspx?Libera=SI", N.Pagina)
+            Assert.Equal("1 S5PROV FAC-S5", DB.ObtienePrimerDato("Select Concat(IDEstadoInterfaz, ' ', IDOrigen, ' ', DocumentoReferencia) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'S5DI1'"))
+        End Sub)
+    End Sub
+
+    ' ENT-05: a reception whose documents are all still to receive has no acknowledgement.
+    <Fact>
+    Public Sub AcuseReciboSinDocumentoRecibidoLoDice()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, PorRecibir & "; Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('S5RT1', 'S5DI1')", Sub(DB)
+            Dim N As Navegador = AcuseDelAnden()
+            N.Clic(N.Nombre("cmdAcuse"))
+            SinError(N)
+            Assert.Contains("Debe existir al menos un documento de ingreso recibido parcial o total", N.Html)
+        End Sub)
+    End Sub
+
+    ' ENT-05: the reception's auxiliary notes and temperatures, from the acknowledgement's pop-up: a
+    ' temperature that is not a number is refused, numbers are kept on the reception.
+    <Fact>
+    Public Sub AcuseReciboObservacionesGuardaTemperaturas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Recibida, Sub(DB)
+            Dim N As Navegador = AcuseDelAnden()
+            Assert.Contains("return _ingresaObservacionTransporte('S5RT1')", N.Html)
+            N.Abre("/LORSANIX/Entradas/ent_AcuseReciboObservaciones.aspx?IDRecepcionTransporte=S5RT1")
+            SinError(N)
+            N.Acepta("txtTemperaturaIngreso", "frio", "txtObservacion", "Sin danos")
+            Assert.Contains("El campo Temp Ingreso debe de ser numerico.", N.Html)
+            N.Acepta("txtTemperaturaIngreso", "4.5", "txtTemperaturaSalida", "6", "txtObservacion", "Sin danos")
+            SinError(N)
+            Assert.Contains("Informacion agregada.", N.Html)
+            Assert.Equal("4.5 6 Sin danos", DB.ObtienePrimerDato("Select Concat(TemperaturaIngreso, ' ', TemperaturaSalida, ' ', Observacion) From RecepcionTransporte Where IDRecepcionTransporte = 'S5RT1'"))
         End Sub)
     End Sub
 End Class

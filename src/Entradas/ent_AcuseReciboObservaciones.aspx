@@ -1,0 +1,20 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ent_AcuseReciboObservaciones" %>
+<html>
+<head><title>Observaciones del acuse de recibo</title></head>
+<body>
+<form id="Form1" runat="server">
+    <asp:Label id="lblTemperaturaIngreso" runat="server" Text="Temperatura ingreso" />
+    <asp:TextBox id="txtTemperaturaIngreso" runat="server" />
+    <asp:Label id="lblTemperaturaSalida" runat="server" Text="Temperatura salida" />
+    <asp:TextBox id="txtTemperaturaSalida" runat="server" />
+    <asp:Label id="lblNota1" runat="server" Text="Nota 1" />
+    <asp:TextBox id="txtNota1" runat="server" />
+    <asp:Label id="lblNota2" runat="server" Text="Nota 2" />
+    <asp:TextBox id="txtNota2" runat="server" />
+    <asp:Label id="lblObservacion" runat="server" Text="Observacion" />
+    <asp:TextBox id="txtObservacion" runat="server" />
+    <asp:Button id="cmdAceptar" runat="server" Text="Aceptar" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="window.close()" />
+</form>
+</body>
+</html>
