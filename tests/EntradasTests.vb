@@ -308,4 +308,51 @@ Public Class EntradasTests
             Assert.Equal("4.5 6 Sin danos", DB.ObtienePrimerDato("Select Concat(TemperaturaIngreso, ' ', TemperaturaSalida, ' ', Observacion) From RecepcionTransporte Where IDRecepcionTransporte = 'S5RT1'"))
         End Sub)
     End Sub
+
+    ' The reception closed and acknowledged: its line in the history of receptions and its entry
+    ' transaction (37) in the history of the reception's transactions.
+    Private Shared ReadOnly Acusada As String = Recibida &
+        "; Insert Into HistRecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('S5RT1', 'S5DI1', 1, 10, 10, 10);" &
+        " Insert Into HistTransRecepcionTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDRecepcionTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDSubtipoRecepcion, IDEstadoRecepcion, IDEstadoOperacion, IDAnden) Values ('2024-03-05 10:00:00', 'S5USR', 37, 'S5RT1', 1, 1, 1, -1, 3, 1, 6200)"
+
+    ' ENT-06: the acknowledgement of S5DI1 reprinted from the document list, for all its receipts,
+    ' shows its received line; its transactions report opens from the same row.
+    <Fact>
+    Public Sub ReimpresionAcuseReciboPorDocumento()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Acusada, Sub(DB)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.DesdeMenu(Menu, "Reimpresión de acuses de recibo")
+            SinError(N)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("rblTipo"), "1").Busca("IDDocumentoIngreso", "S5DI1")
+            SinError(N)
+            Assert.Contains("S5DI1 Transacciones FAC-S5 6200 Ingreso S5", N.Texto)
+            N.Sigue("ent_ReporteAcuseReciboXDocto.aspx?IDDocumento=S5DI1&amp;Tipo=1")
+            SinError(N)
+            Assert.Contains("S5DI1 FAC-S5 S5PROV Proveedor S5 1 S5P1 Caja S5", N.Texto)
+            N.Abre("/LORSANIX/Entradas/ent_ReimpresionAcuseRecibo.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Busca("IDDocumentoIngreso", "S5DI1")
+            N.Sigue("ent_ReporteAcuseReciboXDoctoTrans.aspx?IDDocumento=S5DI1")
+            SinError(N)
+        End Sub)
+    End Sub
+
+    ' ENT-06: the acknowledgement of the current reception S5RT1 reprinted from the list of
+    ' receptions, as a page (no PDF), shows the document's line.
+    <Fact>
+    Public Sub ReimpresionAcuseReciboPorRecepcion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Acusada, Sub(DB)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Entradas/ent_ReimpresionAcuseReciboRecepcion.aspx")
+            SinError(N)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Busca("IDRecepcionTransporte", "S5RT1")
+            SinError(N)
+            Assert.Contains("S5RT1", N.Texto)
+            N.Sigue("ent_ReporteAcuseReciboXRecepcion.aspx?IDRecepcion=S5RT1&amp;Tipo=Vigente&amp;PDF=False")
+            SinError(N)
+            Assert.Contains("S5DI1", N.Texto)
+            Assert.Contains("S5P1", N.Texto)
+        End Sub)
+    End Sub
 End Class
