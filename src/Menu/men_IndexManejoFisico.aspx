@@ -28,7 +28,7 @@
         <li><a href="/LORSANIX/Entradas/ent_CreaIngresoDetEnAnden.aspx">Pre-receipt</a></li>
         <li><a href="/LORSANIX/Entradas/ent_AcuseRecibo.aspx">Receipt acknowledgement</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionAcuseRecibo.aspx">Reprint receipt acknowledgements</a></li>
-        <li><a href="/LORSANIX/Entradas/ent_ImpresionCargoRuta.aspx">Route charge sheet</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_ImpresionCargoRuta.aspx">Impresión de cargo de ruta</a></li>
         <li><a href="/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx">Put-away on the web</a></li>
         <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Direct stock entry into a location</a></li>
         <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Product weighing</a></li>

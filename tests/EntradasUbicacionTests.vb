@@ -1,0 +1,76 @@
+Imports Xunit
+
+' Receiving jobs from the physical-handling menu (ENT-07 to ENT-13), each run through its pages as a
+' user of its own (S6USR) on the receiving tests' reception (RecepcionPrueba) in its own copy: document
+' S6DI1 (receipt type 6300, product S6P1, supplier S6PROV) with pallet S6CJ1 at dock 6300.
+Public Class EntradasUbicacionTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "S6USR"
+
+    ' The reception's rows and the test's user, removed again however Prueba ends.
+    Private Shared Sub ConRecepcion(ByVal Datos As String, ByVal Prueba As Action(Of DBNew_Class))
+        DatosPrueba.Corre(Usuario, LimpiaRecepcion("S6", "63"), Recepcion("S6", "63") & If(Datos = "", "", ";" & Datos), Prueba)
+    End Sub
+
+    ' The route of destination S6DEST (route 6300, comparative value 250: a cubic unit weighs 250) and
+    ' its rate: 500 for 100 kg between 0 and 1000 kg; the product weighs 12 and measures 0.05 a unit.
+    Private Const Ruta As String = "Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial, CalleNumero, CodigoPostal, RFC)" &
+        " Values ('S6DEST', 1, 1, 1, 6300, 'Destino S6', 'Destino S6 SA', 'Calle S6 1', '06300', 'RFCS6');" &
+        " Insert Into Ruta (IDRuta, IDTipoRuta, Nombre) Values (6300, 1, 'Ruta S6');" &
+        " Insert Into RutaDestino (IDRuta, IDDestino, Secuencia, Kilometros, ValorComparativo) Values (6300, 'S6DEST', 1, 10, 250);" &
+        " Insert Into CostoRuta (IDCostoRuta, IDRuta, Costo, Peso, PesoInicial, PesoFinal) Values (6300, 6300, 500, 100, 0, 1000);" &
+        " Update Producto Set Peso = 12, Volumen = 0.05 Where IDCompania = 1 And IDProducto = 'S6P1';" &
+        " Update DocumentoIngreso Set IDDestino = 'S6DEST' Where IDDocumentoIngreso = 'S6DI1';" &
+        " Update DetalleIngreso Set CantidadAduana = 10 Where IDDocumentoIngreso = 'S6DI1';" &
+        " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('S6RT1', 'S6DI1');" &
+        " Insert Into RecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('S6RT1', 'S6DI1', 1, 10, 10, 10)"
+    Private Const LimpiaRuta As String = "Delete From Destino Where IDDestino = 'S6DEST'; Delete From Ruta Where IDRuta = 6300;" &
+        " Delete From RutaDestino Where IDRuta = 6300; Delete From CostoRuta Where IDCostoRuta = 6300"
+
+    ' ENT-07 ent_ImpresionCargoRuta, ent_ReporteCargoRuta: from the menu, the warehouse's documents
+    ' searched by document; its link opens the charge sheet of its current reception: 10 units of 12 kg
+    ' and 0.05 m3 weigh 120, by volume 125: the rate's 500 a 100 kg gives 625.
+    <Fact>
+    Public Sub CargoRutaCobraElPesoMayor()
+        If EnOtroDominio() Then Return
+        ConRecepcion(LimpiaRuta & ";" & Ruta,
+            Sub(DB)
+                Try
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.DesdeMenu("men_IndexManejoFisico", "Impresión de cargo de ruta")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Busca("IDDocumentoIngreso", "S6DI1")
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("FAC-S6", N.Texto)
+                    N.Sigue("ent_ReporteCargoRuta.aspx?IDDocumento=S6DI1")
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("<option selected=""selected"" value=""S6RT1"">", N.Html)
+                    Assert.Equal("120", N.Valor("txtTotalPeso"))
+                    Assert.Equal("125", N.Valor("txtPesoEstimado"))
+                    Assert.Equal("625", N.Valor("txtImporteTotal"))
+                    Assert.Contains("Calle S6 1", N.Html)
+                Finally
+                    DB.EjecutaQuery(LimpiaRuta)
+                End Try
+            End Sub)
+    End Sub
+
+    ' ENT-07: a document whose destination has no route gets no charge, and the sheet says so.
+    <Fact>
+    Public Sub CargoRutaSinRutaDelDestino()
+        If EnOtroDominio() Then Return
+        ConRecepcion(LimpiaRuta & ";" & Ruta & "; Delete From RutaDestino Where IDRuta = 6300",
+            Sub(DB)
+                Try
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.Abre("/LORSANIX/Entradas/ent_ReporteCargoRuta.aspx?IDDocumento=S6DI1")
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("Falta información en la entidad RutaDestino para el Destino S6DEST", N.Html)
+                    Assert.Equal("", N.Valor("txtImporteTotal"))
+                Finally
+                    DB.EjecutaQuery(LimpiaRuta)
+                End Try
+            End Sub)
+    End Sub
+End Class
