@@ -73,4 +73,29 @@ Public Class EntradasUbicacionTests
                 End Try
             End Sub)
     End Sub
+
+    ' A second pallet of the document's line: S6CJ2, 5 units.
+    Private Const SegundoPallet As String = "Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+        " Values ('S6CJ2', 1, 'S6P1', 1, 'A', 5, 1, 'S6DI1', 1, 1, 5, 'PZA', 'S6L2')"
+
+    ' ENT-11 ent_ReimpresionConjunto: from the menu, the document's pallets filtered by warehouse and
+    ' document and sorted by pallet; printing with no pallet ticked asks for one and writes no label.
+    <Fact>
+    Public Sub ReimpresionConjuntoPideUnPallet()
+        If EnOtroDominio() Then Return
+        ConRecepcion(SegundoPallet,
+            Sub(DB)
+                EtiquetaEnCola("S6ZEBRAS6USRConjunto00.txt")
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Reimpresión de etiquetas de pallet")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Ordena("IDConjunto", "S6CJ1", "S6CJ2")
+                N.Llena(N.Nombre("ddlIDImpresora"), "S6ZEBRA").Clic(N.Nombre("cmdImprimir"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Seleccionar al menos un pallet", N.Html)
+                Assert.Equal("", EtiquetaEnCola("S6ZEBRAS6USRConjunto00.txt"))
+            End Sub)
+    End Sub
 End Class

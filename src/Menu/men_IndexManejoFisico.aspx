@@ -32,7 +32,7 @@
         <li><a href="/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx">Put-away on the web</a></li>
         <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Direct stock entry into a location</a></li>
         <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Product weighing</a></li>
-        <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reprint pallet labels</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reimpresión de etiquetas de pallet</a></li>
         <li><a href="/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx">Packing-label box numbers</a></li>
         <li><a href="/LORSANIX/Entradas/ent_VerificacionProducto.aspx">Verification of received pallets on the web</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_Ajustes.aspx">Stock adjustments</a></li>
