@@ -98,4 +98,54 @@ Public Class EntradasUbicacionTests
                 Assert.Equal("", EtiquetaEnCola("S6ZEBRAS6USRConjunto00.txt"))
             End Sub)
     End Sub
+
+    ' The document received and its pallet S6CJ1 at dock 6300 waiting for verification (task 1).
+    Private Const PorVerificar As String = "Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'S6DI1';" &
+        " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'S6DI1';" &
+        " Update Conjunto Set IDUbicacion = 6300, IDRecepcionTransporte = 'S6RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'S6CJ1';" &
+        " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('S6CJ1', 1, 1, 6300, 4, 0);" &
+        " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('S6RT1', 'S6DI1')"
+
+    ' ENT-13 ent_VerificacionProducto: from the menu (pre-verification, with no choice saved), the
+    ' document's pallet waiting for verification is listed; cancelling it removes the pallet and its task.
+    <Fact>
+    Public Sub VerificacionCancelaElPallet()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorVerificar,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Verificación de producto")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Preverificación de producto", N.Texto)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S6CJ1", N.Texto)
+                N.Clic(N.Nombre("cmdCancela"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Cancelacion de pallet terminado con exito", N.Html)
+                Assert.Equal("0 0", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Conjunto Where IDConjunto = 'S6CJ1'), ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto = 'S6CJ1'))"))
+            End Sub)
+    End Sub
+
+    ' ENT-13 ent_VerificaConjunto: a pallet not waiting for verification is refused, and the dock is
+    ' not released while the document has a pallet to verify.
+    <Fact>
+    Public Sub VerificaConjuntoNoLiberaConPalletsPendientes()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorVerificar & "; " & SegundoPallet,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Recepcion/ent_VerificaConjunto.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S6CJ1", N.Texto)
+                N.Llena(N.Nombre("txtIDConjunto"), "S6CJ2").Evento("txtIDConjunto")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("El pallet no esta pendiente de este proceso", N.Html)
+                N.Clic(N.Nombre("cmdLiberaAnden"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Existe(n) pallet(s) del documento S6DI1 que no se han preverificado o verificado", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'S6DI1'"))
+            End Sub)
+    End Sub
 End Class

@@ -1,65 +1,65 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ent_VerificacionProducto" %>
 <html>
-<head><title>ent_VerificacionProducto</title></head>
+<head><title>Verificación de producto</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtIDBodega" runat="server" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <asp:Label id="lblVerificacion" runat="server" />
+    Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
+    <input type="button" value="Bodega" id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
-    <asp:TextBox id="txtIDConjunto" runat="server" />
-    <asp:TextBox id="txtDocumentoIngreso" runat="server" />
-    <asp:TextBox id="txtDocumentoReferencia" runat="server" />
-    <asp:TextBox id="txtIDProducto" runat="server" />
+    Pallet <asp:TextBox id="txtIDConjunto" runat="server" />
+    <input type="button" value="Pallet" id="cmdConjunto" runat="server" />
+    Documento <asp:TextBox id="txtDocumentoIngreso" runat="server" />
+    Referencia <asp:TextBox id="txtDocumentoReferencia" runat="server" />
+    <input type="button" value="Referencia" id="cmdDocumentoReferencia" runat="server" />
+    Producto <asp:TextBox id="txtIDProducto" runat="server" />
     <asp:TextBox id="txtNombreProducto" runat="server" />
-    <asp:TextBox id="txtIDUbicacion" runat="server" />
-    <asp:TextBox id="txtLoteInterno" runat="server" />
+    <input type="button" value="Producto" id="cmdProducto" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Producto.aspx', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Ubicación <asp:TextBox id="txtIDUbicacion" runat="server" />
+    <input type="button" value="Ubicación" id="cmdUbicacion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_UbicacionDatos.aspx?IDBodega=' + document.Form1.txtIDBodega.value, 'Seleccion', 'width=700,height=500,scrollbars=yes')" />
+    Lote interno <asp:TextBox id="txtLoteInterno" runat="server" />
+    <input type="button" value="Lote interno" id="cmdLoteInterno" runat="server" />
+    Destino <asp:TextBox id="txtIDDestino" runat="server" />
+    <asp:TextBox id="txtNombreDestino" runat="server" />
+    <input type="button" value="Destino" id="cmdDestino" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Destino', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <input type="button" value="Regresar" id="Button3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
         <Columns>
-            <asp:BoundColumn DataField="IDConjunto" HeaderText="Pallet" SortExpression="IDConjunto" />
-            <asp:BoundColumn DataField="IDDocumentoIngreso" HeaderText="Documento" />
-            <asp:BoundColumn DataField="IDDetalleIngreso" HeaderText="Partida" />
-            <asp:BoundColumn DataField="IDProducto" HeaderText="Producto" SortExpression="IDProducto" />
-            <asp:BoundColumn DataField="NombreProducto" HeaderText="Nombre" />
-            <asp:BoundColumn DataField="IDEstadoCalidad" HeaderText="Calidad" SortExpression="IDEstadoCalidad" />
-            <asp:BoundColumn DataField="IDDestino" HeaderText="Destino" SortExpression="IDDestino" />
-            <asp:BoundColumn DataField="NombreDestino" HeaderText="Nombre Destino" />
-            <asp:BoundColumn DataField="LoteInterno" HeaderText="Lote Interno" />
-            <asp:BoundColumn DataField="LoteProveedor" HeaderText="Lote Proveedor" />
+            <asp:BoundColumn DataField="IDConjunto" HeaderText="IDConjunto" SortExpression="IDConjunto" />
+            <asp:BoundColumn DataField="IDDocumentoIngreso" HeaderText="IDDocumentoIngreso" />
+            <asp:BoundColumn DataField="IDDetalleIngreso" HeaderText="IDDetalleIngreso" />
+            <asp:BoundColumn DataField="IDProducto" HeaderText="IDProducto" SortExpression="IDProducto" />
+            <asp:BoundColumn DataField="NombreProducto" HeaderText="NombreProducto" />
+            <asp:BoundColumn DataField="IDEstadoCalidad" HeaderText="IDEstadoCalidad" SortExpression="IDEstadoCalidad" />
+            <asp:BoundColumn DataField="IDDestino" HeaderText="IDDestino" SortExpression="IDDestino" />
+            <asp:BoundColumn DataField="NombreDestino" HeaderText="NombreDestino" />
+            <asp:BoundColumn DataField="LoteInterno" HeaderText="LoteInterno" />
+            <asp:BoundColumn DataField="LoteProveedor" HeaderText="LoteProveedor" />
             <asp:BoundColumn DataField="Cantidad" HeaderText="Cantidad" />
-            <asp:BoundColumn DataField="CajaXConjunto" HeaderText="Cajas" />
-            <asp:BoundColumn DataField="UnidadXCaja" HeaderText="Unidades x Caja" />
-            <asp:BoundColumn DataField="IDUnidadMedida" HeaderText="Unidad" />
-            <asp:BoundColumn DataField="LoteFabricante" HeaderText="Lote Fabricante" />
-            <asp:BoundColumn DataField="FechaCaducidad" HeaderText="Caducidad" />
-            <asp:BoundColumn DataField="IDTipoContenedor" HeaderText="Contenedor" />
-            <asp:BoundColumn DataField="NombreUbicacion" HeaderText="Ubicacion" />
-            <asp:BoundColumn DataField="FacturaOriginal" HeaderText="Factura" />
+            <asp:BoundColumn DataField="CajaXConjunto" HeaderText="CajaXConjunto" />
+            <asp:BoundColumn DataField="UnidadXCaja" HeaderText="UnidadXCaja" />
+            <asp:BoundColumn DataField="IDUnidadMedida" HeaderText="IDUnidadMedida" />
+            <asp:BoundColumn DataField="LoteFabricante" HeaderText="LoteFabricante" />
+            <asp:BoundColumn DataField="FechaCaducidad" HeaderText="FechaCaducidad" />
+            <asp:BoundColumn DataField="IDTipoContenedor" HeaderText="IDTipoContenedor" />
+            <asp:BoundColumn DataField="NombreUbicacion" HeaderText="NombreUbicacion" />
+            <asp:BoundColumn DataField="FacturaOriginal" HeaderText="FacturaOriginal" />
             <asp:BoundColumn DataField="Observacion" HeaderText="Observacion" />
-            <asp:BoundColumn DataField="Nota1" HeaderText="Nota 1" />
-            <asp:BoundColumn DataField="Nota2" HeaderText="Nota 2" />
-            <asp:BoundColumn DataField="IDConjunto" HeaderText="Pallet" />
+            <asp:BoundColumn DataField="Nota1" HeaderText="Nota1" />
+            <asp:BoundColumn DataField="Nota2" HeaderText="Nota2" />
+            <asp:BoundColumn DataField="IDConjunto" HeaderText="IDConjunto" />
         </Columns>
     </asp:DataGrid>
-    <asp:Label id="lblSort" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
-    <input type="submit" value="cmdConjunto" id="cmdConjunto" runat="server" />
-    <input type="submit" value="cmdDocumentoReferencia" id="cmdDocumentoReferencia" runat="server" />
-    <input type="submit" value="cmdProducto" id="cmdProducto" runat="server" />
-    <input type="submit" value="cmdUbicacion" id="cmdUbicacion" runat="server" />
-    <input type="submit" value="cmdLoteInterno" id="cmdLoteInterno" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
-    <input type="submit" value="Button3" id="Button3" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <asp:TextBox id="txtTotalCantidad" runat="server" />
-    <asp:TextBox id="txtPreverificacion" runat="server" />
-    <asp:Label id="lblVerificacion" runat="server" />
-    <asp:TextBox id="txtNombreDestino" runat="server" />
-    <asp:TextBox id="txtIDDestino" runat="server" />
-    <input type="submit" value="cmdDestino" id="cmdDestino" runat="server" />
-    <input type="submit" value="cmdVerifica" id="cmdVerifica" runat="server" />
-    <input type="submit" value="cmdCancela" id="cmdCancela" runat="server" />
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    Total cantidad <asp:TextBox id="txtTotalCantidad" runat="server" />
+    <asp:TextBox id="txtPreverificacion" runat="server" Visible="False" />
+    <input type="submit" value="Verifica" id="cmdVerifica" runat="server" />
+    <input type="submit" value="Cancela" id="cmdCancela" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
 </form>
 </body>
 </html>

@@ -34,7 +34,7 @@
         <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Product weighing</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reimpresión de etiquetas de pallet</a></li>
         <li><a href="/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx">Packing-label box numbers</a></li>
-        <li><a href="/LORSANIX/Entradas/ent_VerificacionProducto.aspx">Verification of received pallets on the web</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_VerificacionProducto.aspx">Verificación de producto</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_Ajustes.aspx">Stock adjustments</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_ControlCalidad.aspx">Quality control</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_Traspasos.aspx">Pallet transfers between locations</a></li>
