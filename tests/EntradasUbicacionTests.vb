@@ -148,4 +148,72 @@ Public Class EntradasUbicacionTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'S6DI1'"))
             End Sub)
     End Sub
+
+    ' Storage location 6301 (rack, free) in the reception's aisle, for the weighed product S6P1.
+    Private Shared ReadOnly Rack As String = Criterio("S6") &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 6301, 6300, 1, 1, 'P1', 1, 1, 6300, 6300, 1, 2, 1, 2, 1, 100, 'RACK-S6')"
+
+    ' Fills the direct entry of 10 (or Cantidad) units of S6P1 from S6PROV into location 6301 with
+    ' receipt type 6300 and no destination, and clicks Ingreso.
+    Private Shared Sub PideIngreso(ByVal N As Navegador, Optional ByVal Cantidad As String = "10")
+        N.Llena(N.Nombre("txtIDUbicacion"), "6301").Llena(N.Nombre("txtIDTipoIngreso"), "6300").Llena(N.Nombre("txtIDOrigen"), "S6PROV")
+        N.Llena(N.Nombre("txtIDDestino"), "").Llena(N.Nombre("txtIDProducto"), "S6P1").Llena(N.Nombre("txtCantidad"), Cantidad).Clic(N.Nombre("cmdIngreso1"))
+    End Sub
+
+    ' ENT-09 ent_IngresoUbicacion, ent_IngresoUbicacionRecepcionPartida: from the menu, 10 units of
+    ' S6P1 asked for location 6301 open the entry window; accepting it there (1 box of 10) makes the
+    ' receipt document and its pallet in the location, which the first page then lists.
+    <Fact>
+    Public Sub IngresoUbicacionDejaElPalletEnLaUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Rack,
+            Sub(DB)
+                EtiquetaEnCola("S6USRIngreso63000.txt")
+                Try
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.DesdeMenu("men_IndexManejoFisico", "Ingreso de producto a una ubicación")
+                    Assert.Equal("", N.ErrorServidor)
+                    PideIngreso(N)
+                    Assert.Equal("", N.ErrorServidor)
+                    Dim Ventana As String = Text.RegularExpressions.Regex.Match(N.Html, "window\.open\(""([^""]*ent_IngresoUbicacionRecepcionPartida\.aspx[^""]*)""").Groups(1).Value
+                    Assert.Contains("IDUbicacion=6301&IDTipoIngreso=6300&IDOrigen=S6PROV&Cantidad=10", Ventana)
+                    N.Abre(Ventana)
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoIngreso From Conjunto Where IDBodega = 1 And IDUbicacion = 6301 And IDProducto = 'S6P1' And Cantidad = 10")
+                    Assert.NotEqual("", Documento)
+                    Assert.Contains("con el documento ingreso " & Documento & " completado con exito", N.Html)
+                    Dim Bandera As String = "Select Valor From VariablesPC Where IDUsuario = 'S6USR' And NombreVariable = '/LORSANIX/Entradas/ent_IngresoUbicacionRecepcionPartida.aspx.Ingreso'"
+                    Assert.Equal("SI", DB.ObtienePrimerDato(Bandera))
+                    ' The entry flags the first page (Ingreso): its next postback starts it over.
+                    N.DesdeMenu("men_IndexManejoFisico", "Ingreso de producto a una ubicación").Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("NO", DB.ObtienePrimerDato(Bandera))
+                    N.Llena(N.Nombre("txtIDUbicacion"), "6301").Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Documento & " S6P1 Caja S6 A 10", N.Texto)
+                Finally
+                    EtiquetaEnCola("S6USRIngreso63000.txt")
+                End Try
+            End Sub)
+    End Sub
+
+    ' ENT-09 ent_IngresoUbicacion: a quantity that is not a number, and (with the receipt type asking
+    ' for an adjustment reason) an entry with no reason, open no entry window.
+    <Fact>
+    Public Sub IngresoUbicacionPideCantidadYMotivo()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Rack,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Entradas/ent_IngresoUbicacion.aspx")
+                PideIngreso(N, "diez")
+                Assert.Contains("La cantidad debe ser mayor a cero", N.Html)
+                DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaMotivoAjuste = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 6300")
+                PideIngreso(N)
+                Assert.Contains("No se ha especificado el IDMotivoAjuste", N.Html)
+                Assert.DoesNotContain("ent_IngresoUbicacionRecepcionPartida.aspx?", N.Html)
+            End Sub)
+    End Sub
 End Class

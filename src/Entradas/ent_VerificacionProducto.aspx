@@ -24,7 +24,7 @@
     <input type="button" value="Lote interno" id="cmdLoteInterno" runat="server" />
     Destino <asp:TextBox id="txtIDDestino" runat="server" />
     <asp:TextBox id="txtNombreDestino" runat="server" />
-    <input type="button" value="Destino" id="cmdDestino" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Destino', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="button" value="Destino" id="cmdDestino" runat="server" />
     <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
     <input type="button" value="Regresar" id="Button3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">

@@ -30,7 +30,7 @@
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionAcuseRecibo.aspx">Reprint receipt acknowledgements</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ImpresionCargoRuta.aspx">Impresión de cargo de ruta</a></li>
         <li><a href="/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx">Put-away on the web</a></li>
-        <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Direct stock entry into a location</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Ingreso de producto a una ubicación</a></li>
         <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Product weighing</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reimpresión de etiquetas de pallet</a></li>
         <li><a href="/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx">Packing-label box numbers</a></li>
