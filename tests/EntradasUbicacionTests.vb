@@ -216,4 +216,42 @@ Public Class EntradasUbicacionTests
                 Assert.DoesNotContain("ent_IngresoUbicacionRecepcionPartida.aspx?", N.Html)
             End Sub)
     End Sub
+
+    ' ENT-10 ent_PesoProducto: from the menu, two weights of the weighed product S6P1 make the list
+    ' and its total; the ticked first one is removed from both; printing with none ticked asks for one.
+    <Fact>
+    Public Sub PesoProductoListaYBorraPesos()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Criterio("S6"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Peso de productos")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtProductoID"), "S6P1")
+                N.Llena(N.Nombre("txtPeso"), "12.5").Clic(N.Nombre("cmdAceptar"))
+                N.Llena(N.Nombre("txtPeso"), "7").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("1 12.5 2 7 Total registros: 2 Total peso: 19.5", N.Texto)
+                N.Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("2 7 Total registros: 1 Total peso: 7", N.Texto)
+                N.Clic(N.Nombre("cmdImprimir"))
+                Assert.Contains("Seleccionar al menos un peso del producto", N.Html)
+            End Sub)
+    End Sub
+
+    ' ENT-10: a product that is not weighed takes no weight.
+    <Fact>
+    Public Sub PesoProductoRechazaProductoQueNoSePesa()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Criterio("S6").Replace("'SI'", "'NO'"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Entradas/ent_PesoProducto.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtProductoID"), "S6P1").Llena(N.Nombre("txtPeso"), "12.5").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("El producto seleccionado no se pesa", N.Html)
+                Assert.Equal("0", N.Valor("txtPesoTotal"))
+            End Sub)
+    End Sub
 End Class
