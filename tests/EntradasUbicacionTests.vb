@@ -13,10 +13,11 @@ Public Class EntradasUbicacionTests
         DatosPrueba.Corre(Usuario, LimpiaRecepcion("S6", "63"), Recepcion("S6", "63") & If(Datos = "", "", ";" & Datos), Prueba)
     End Sub
 
-    ' The route of destination S6DEST (route 6300, comparative value 250: a cubic unit weighs 250) and
+    ' Destination S6DEST (zone 6300) and the route of destination S6DEST (route 6300, comparative value 250: a cubic unit weighs 250) and
     ' its rate: 500 for 100 kg between 0 and 1000 kg; the product weighs 12 and measures 0.05 a unit.
-    Private Const Ruta As String = "Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial, CalleNumero, CodigoPostal, RFC)" &
-        " Values ('S6DEST', 1, 1, 1, 6300, 'Destino S6', 'Destino S6 SA', 'Calle S6 1', '06300', 'RFCS6');" &
+    Private Const Destino As String = "Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial, CalleNumero, CodigoPostal, RFC)" &
+        " Values ('S6DEST', 1, 1, 1, 6300, 'Destino S6', 'Destino S6 SA', 'Calle S6 1', '06300', 'RFCS6');"
+    Private Const Ruta As String = Destino &
         " Insert Into Ruta (IDRuta, IDTipoRuta, Nombre) Values (6300, 1, 'Ruta S6');" &
         " Insert Into RutaDestino (IDRuta, IDDestino, Secuencia, Kilometros, ValorComparativo) Values (6300, 'S6DEST', 1, 10, 250);" &
         " Insert Into CostoRuta (IDCostoRuta, IDRuta, Costo, Peso, PesoInicial, PesoFinal) Values (6300, 6300, 500, 100, 0, 1000);" &
@@ -252,6 +253,57 @@ Public Class EntradasUbicacionTests
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains("El producto seleccionado no se pesa", N.Html)
                 Assert.Equal("0", N.Valor("txtPesoTotal"))
+            End Sub)
+    End Sub
+
+    ' Packing labels S6EMP1 (box 1) and S6EMP2 (box 2) of shipment S6EMB1, picked (state 5) for the
+    ' outbound document S6DS1 to destination S6DEST.
+    Private Const Empaques As String = Destino &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('S6DS1', 1, 1, 1, 'S6DEST');" &
+        " Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque, Peso, CantidadEmpaque) Values ('S6EMP1', 1, 'S6EMB1', 5, 1), ('S6EMP2', 1, 'S6EMB1', 7, 2);" &
+        " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra)" &
+        " Values ('S6DS1', 1, 1, 'S6P1', 'S6EMB1', 1, 5, 5, 'S6EMP1'), ('S6DS1', 2, 1, 'S6P1', 'S6EMB1', 1, 5, 5, 'S6EMP2')"
+    Private Const LimpiaEmpaques As String = "Delete From Destino Where IDDestino = 'S6DEST'; Delete From DocumentoSalida Where IDDocumentoSalida = 'S6DS1';" &
+        " Delete From EtiquetaEmpaque Where IDEmbarque = 'S6EMB1'; Delete From RegistroSurtido Where IDEmbarque = 'S6EMB1'; Delete From HistEtiquetaEmpaque Where IDEmbarque = 'S6EMB1'"
+
+    ' ENT-12 ent_EtiquetaEmpaqueEdicion: from the menu, the shipment's packing labels load with their
+    ' box numbers; box 3 for the first one is saved to the label and its history.
+    <Fact>
+    Public Sub EtiquetaEmpaqueGuardaLaCaja()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaques, Empaques,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Edición de etiquetas de empaque")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEmbarque"), "S6EMB1").Clic(N.Nombre("cmdCargaGrid"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S6DS1 1 General Destino S6 S6EMP1 5 1", N.Texto)
+                Assert.Equal("1", N.Valor("txtCaja"))
+                N.Llena(N.Nombre("txtCaja"), "3").Clic(N.Nombre("cmdGuardar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Proceso terminado correctamente. 1 cajas fueron actualizadas.", N.Html)
+                Assert.Equal("3 2", DB.ObtienePrimerDato("Select Concat((Select CantidadEmpaque From EtiquetaEmpaque Where EtiquetaEmpaque = 'S6EMP1'), ' ', (Select CantidadEmpaque From EtiquetaEmpaque Where EtiquetaEmpaque = 'S6EMP2'))"))
+                Assert.Equal("S6USR 3 UPDATE", DB.ObtienePrimerDato("Select Concat(IDUsuario, ' ', caja, ' ', TipoRegistro) From HistEtiquetaEmpaque Where IDEmbarque = 'S6EMB1' And EtiquetaEmpaque = 'S6EMP1'"))
+            End Sub)
+    End Sub
+
+    ' ENT-12: with no shipment nothing loads; a box left empty, or no box changed, saves nothing.
+    <Fact>
+    Public Sub EtiquetaEmpaquePideEmbarqueYCajas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaques, Empaques,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdCargaGrid"))
+                Assert.Contains("Debe indicar el IDEmbarque", N.Html)
+                N.Llena(N.Nombre("txtIDEmbarque"), "S6EMB1").Clic(N.Nombre("cmdCargaGrid"))
+                N.Llena(N.Nombre("txtCaja"), "").Clic(N.Nombre("cmdGuardar"))
+                Assert.Contains("Debe indicar un numero de caja para todos los registros.", N.Html)
+                N.Clic(N.Nombre("cmdCargaGrid")).Clic(N.Nombre("cmdGuardar"))
+                Assert.Contains("Ningun dato fue afectado.", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From HistEtiquetaEmpaque Where IDEmbarque = 'S6EMB1'"))
             End Sub)
     End Sub
 End Class

@@ -33,7 +33,7 @@
         <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Ingreso de producto a una ubicación</a></li>
         <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Peso de productos</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reimpresión de etiquetas de pallet</a></li>
-        <li><a href="/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx">Packing-label box numbers</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx">Edición de etiquetas de empaque</a></li>
         <li><a href="/LORSANIX/Entradas/ent_VerificacionProducto.aspx">Verificación de producto</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_Ajustes.aspx">Stock adjustments</a></li>
         <li><a href="/LORSANIX/MovimientoInterno/mi_ControlCalidad.aspx">Quality control</a></li>
