@@ -306,4 +306,59 @@ Public Class EntradasUbicacionTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From HistEtiquetaEmpaque Where IDEmbarque = 'S6EMB1'"))
             End Sub)
     End Sub
+
+    ' The received pallet S6CJ1 at dock 6300 waiting for a location (task 2), with rack 6301 free.
+    Private Shared ReadOnly PorUbicar As String = Rack &
+        "; Update Conjunto Set IDUbicacion = 6300, IDRecepcionTransporte = 'S6RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'S6CJ1';" &
+        " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('S6CJ1', 2, 1, 6300, 4, 0)"
+
+    ' ENT-08 ent_AsignacionUbicacion, ent_ConfirmacionUbicacion: from the menu, the pallet waiting
+    ' for a location is listed; the ticked pallet gets the receipt type's default location 6301;
+    ' confirming it there puts it away.
+    <Fact>
+    Public Sub AsignacionYConfirmacionDeUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & "; Update ConfiguracionIngreso Set IDUbicacionDefault = 6301 Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 6300",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Asignación de ubicación")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S6CJ1", N.Texto)
+                N.Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdAsignaUbicacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Asignacion de ubicacion completado con exito", N.Html)
+                Assert.DoesNotContain("S6CJ1", N.Texto)
+                Assert.Equal("3 6300 6301", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'S6CJ1'"))
+                N.Abre("/LORSANIX/Entradas/ent_ConfirmacionUbicacion.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S6CJ1", N.Texto)
+                N.Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdConfirmaUbicacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Confirmacion de ubicacion completado con exito", N.Html)
+                Assert.Equal("6301 0", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto = 'S6CJ1')) From Conjunto Where IDConjunto = 'S6CJ1'"))
+            End Sub)
+    End Sub
+
+    ' ENT-08 ent_AsignacionUbicacion: with no pallet ticked nothing is assigned; with no default
+    ' location and no location rule for its receipt type, container, assembly and quality, the pallet
+    ' gets none and keeps waiting.
+    <Fact>
+    Public Sub AsignacionSinPalletOSinReglaDeUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI1").Clic(N.Nombre("cmdAplicaFiltro"))
+                N.Clic(N.Nombre("cmdAsignaUbicacion"))
+                Assert.Contains("Seleccionar al menos un pallet", N.Html)
+                N.Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdAsignaUbicacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Falta información en la entidad ConfiguracionUbicacion para el IDBodega 1 IDCompania 1 IDTipoIngreso 6300 IDTipoContenedor 1 IDEstadoArmado 1 IDEstadoCalidad A", N.Html)
+                Assert.Equal("2 6300", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual) From ConjuntoTarea Where IDConjunto = 'S6CJ1'"))
+            End Sub)
+    End Sub
 End Class

@@ -29,7 +29,7 @@
         <li><a href="/LORSANIX/Entradas/ent_AcuseRecibo.aspx">Receipt acknowledgement</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionAcuseRecibo.aspx">Reprint receipt acknowledgements</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ImpresionCargoRuta.aspx">Impresión de cargo de ruta</a></li>
-        <li><a href="/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx">Put-away on the web</a></li>
+        <li><a href="/LORSANIX/Entradas/ent_AsignacionUbicacion.aspx">Asignación de ubicación</a></li>
         <li><a href="/LORSANIX/Entradas/ent_IngresoUbicacion.aspx">Ingreso de producto a una ubicación</a></li>
         <li><a href="/LORSANIX/Entradas/ent_PesoProducto.aspx">Peso de productos</a></li>
         <li><a href="/LORSANIX/Entradas/ent_ReimpresionConjunto.aspx">Reimpresión de etiquetas de pallet</a></li>
