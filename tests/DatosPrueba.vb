@@ -111,7 +111,7 @@ Friend Module DatosPrueba
             " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like '" & Tag & "%' Or IDDocumentoIngreso In (Select IDDocumentoIngreso From DocumentoIngreso Where IDOrigen = '" & Tag & "PROV');" &
             " Delete From DocumentoIngreso Where IDOrigen = '" & Tag & "PROV'; Delete From DetalleIngreso Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
             " Delete From DocumentoIngresoExportacion Where IDOrigen = '" & Tag & "PROV'; Delete From DetalleIngresoExportacion Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
-            " Delete From TransConjunto Where IDCompania = 1 And IDProducto = '" & Tag & "P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
+            " Delete From TransConjunto Where IDCompania = 1 And IDProducto = '" & Tag & "P1'; Delete From HistTransConjunto Where IDCompania = 1 And IDProducto = '" & Tag & "P1'; Delete From TransDetalleIngreso Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
             " Delete From Lote Where IDCompania = 1 And IDProducto = '" & Tag & "P1'; Delete From InventarioBodega Where IDCompania = 1 And IDProducto = '" & Tag & "P1';" &
             " Delete From ConfiguracionIngreso Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = " & Numero & ";" &
             " Delete From ConfiguracionProductoIngreso Where IDCompania = 1 And IDProducto Like '" & Tag & "%'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto Like '" & Tag & "%';" &

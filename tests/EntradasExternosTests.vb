@@ -11,59 +11,6 @@ Imports Xunit
 Public Class EntradasExternosTests
     Inherits PruebaEnSitio
 
-    ' The receiving settings a receipt type and a product share (ConfiguracionIngreso, ConfiguracionProductoIngreso).
-    Private Const Configuracion As String = "IDEstadoCalidad, IDTipoContenedor, IDNivelImpresion, " &
-        "IDCondicionIngreso, IDEtiqueta, AplicaModuloCitas, AplicaModuloPatios, CapturaDoctoEnLinea, " &
-        "TomarIDDoctoOriginal, PorcentajeReciboAdicional, GeneraConjuntoEnAduana, SolicitaEstadoCalidad, " &
-        "SolicitaTipoContenedor, SolicitaArmado, SolicitaLoteFabricante, SolicitaLoteProveedor, " &
-        "SolicitaFacturaOriginal, SolicitaFechaFactura, SolicitaFechaCaducidad, SolicitaObservacion, " &
-        "MostrarDatosVerificacion, VerificacionAutomatica, VerificaEstadoCalidad, VerificaLoteFabricante, " &
-        "VerificaLoteProveedor, VerificaLoteInterno, VerificaArmado, VerificaProducto, " &
-        "VerificaFechaCaducidad, UbicacionAutomatica, ConfirmacionAutomatica, PesarProducto, " &
-        "DistribucionIngreso, NuevoLoteArmadoCompleto, NuevoLoteArmadoIncompleto, AplicaPreVerificacion, " &
-        "DiasCaducidad, IngresoConPesos, VerificacionConCajas"
-    Private Const ConfiguracionTipo As String = "LoteDeterminaConjunto, " &
-        "TipoLoteDeterminaConjunto, VerificaFechaFabricacion, AplicaMotivoAjuste, VerificaCantidad, " &
-        "AplicaControlCalidad, ControlCalidadPorcentaje, ControlCalidadIDEstadoCalidad, EnviarAlerta, " &
-        "FactorCaducidad, AplicaFactorCaducidad, PreIngreso, DesgloseFactura, SolicitaLoteProveedorDetalle, " &
-        "SolicitaLoteFabricanteDetalle, SolicitaFechaCaducidadDetalle, SolicitaEstadoCalidadDetalle, " &
-        "SolicitaCantidadDetalle, CantidadMaximaRecepcion, SolicitaPeso, VerificaPeso, ValidaFacturaHist, " &
-        "SolicitaPedimento, SolicitaFechaPedimento, ValidaMes, SolicitaManiobra, RecepcionUnitaria, " &
-        "VerificaCantidadAux, SolicitaCantidadAux, IDTipoIngresoImportacion, IDTipoIngresoExportacion, " &
-        "ReciboCompleto, MuestraProductoRecepcionXPallet, ValidaLoteRecepcion, IDUbicacionDefault, " &
-        "VerificaReciboPC, FactorIngreso, AplicaFactorIngreso"
-
-    Private Shared ReadOnly Recepcion As String = "Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
-        " Values ('C7ADMIN', 1, 1, '20991231', '0B1E70FD850E54B20F79877B2361F7BF', 'Recibo', 'C7');" &
-        " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('C7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('C7ADMIN', 1);" &
-        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('C7ADMIN', 1, 1, 'SI');" & DatosPrueba.RecepcionEnAnden("C7", 9300)
-
-    Private Shared ReadOnly LimpiaRecepcion As String = "Delete From Usuario Where IDUsuario = 'C7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'C7ADMIN';" &
-        " Delete From PermisoBodega Where IDUsuario = 'C7ADMIN'; Delete From UsuarioBodegaCompania Where IDUsuario = 'C7ADMIN'; Delete From Sesion Where IDUsuario = 'C7ADMIN';" & DatosPrueba.LimpiaRecepcionEnAnden("C7", 9300)
-
-    ' The product's picking criteria (a weighed product).
-    Private Const Criterio As String = "Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio," &
-        " AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido," &
-        " VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
-        " Values (1, 'C7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'SI', 'NO', 'NO', 'NO', 'NO');"
-
-    ' The shared reception's rows (after removing what an earlier broken run left).
-    Private Shared Function CreaRecepcion() As DBNew_Class
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(LimpiaRecepcion)
-        DB.EjecutaQuery(Recepcion)
-        Return DB
-    End Function
-
-    ' The text of the label file Nombre in the spool folder (removed after reading), "" when none.
-    Private Shared Function EtiquetaEnCola(ByVal Nombre As String) As String
-        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & Nombre
-        If Not File.Exists(Archivo) Then Return ""
-        Dim Texto As String = File.ReadAllText(Archivo)
-        File.Delete(Archivo)
-        Return Texto
-    End Function
-
     ' The mail the SMTP stand-in wrote with subject Asunto: its headers and parts, each base64 part
     ' decoded; "" when none.
     Private Shared Function Correo(ByVal Asunto As String) As String
