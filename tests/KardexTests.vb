@@ -1,0 +1,158 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Trabajos KAR del kardex: genera el kardex de una bodega, consulta el kardex por fecha (kardex,
+' ingresos, ajustes, salidas y resumen) y el kardex automático con su resumen; cada uno desde su
+' línea del menú de manejo físico. Datos propios: claves "T3..." y números 5300-5399; usuario T3USR.
+Public Class KardexTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioT3 As String = "T3USR"
+    Private Const MenuManejoFisico As String = "men_IndexManejoFisico"
+
+    ' Una fecha y hora escrita como la lee la base de datos.
+    Private Shared Function FechaSQL(ByVal Fecha As Date) As String
+        Return "'" & Fecha.ToString("yyyyMMdd HH:mm:ss") & "'"
+    End Function
+
+    ' Un movimiento de T3P1 en la bodega 5300 y la compañía 1: en Tabla (TransConjunto o
+    ' HistTransConjunto), del tipo de transacción Tipo, a la hora Fecha, por Cantidad piezas, con su
+    ' documento de ingreso o de salida si lo tiene.
+    Private Shared Function Movimiento(ByVal Tabla As String, ByVal Tipo As Integer, ByVal Fecha As Date, ByVal Cantidad As Integer,
+                                       Optional ByVal Ingreso As String = "NULL", Optional ByVal Salida As String = "NULL") As String
+        Return " Insert Into " & Tabla & " (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania, IDProducto, Cantidad," &
+            " IDDocumentoIngreso, IDDocumentoSalida) Values ('T3C1', " & FechaSQL(Fecha) & ", 'T3USR', " & Tipo & ", 5300, 1, 'T3P1', " &
+            Cantidad & ", " & Ingreso & ", " & Salida & ");"
+    End Function
+
+    ' La bodega 5300 con su kardex por ingreso (tipo de ingreso 5300, transacción 5301, suma), por
+    ' ajuste (transacción 5302, resta) y por salida (tipo de salida 5300, transacción 5303, resta); la
+    ' bodega 5301 sin ellos; el producto T3P1 de la compañía 1 y sus movimientos en la 5300: entran 20
+    ' (TransConjunto), se ajustan 3 y salen 5 (HistTransConjunto).
+    Private Shared ReadOnly DatosT3 As String =
+        " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (5300, 'T3 Bodega', 'T3 Bodega');" &
+        " Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (5301, 'T3 Sin kardex', 'T3 Sin kardex');" &
+        " Insert Into TipoProducto (IDTipoProducto, Nombre) Values (5300, 'T3 Tipo'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (5300, 'T3 Linea');" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('T3U', 'PZA', 'PZA', 1, 1);" &
+        " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, Nombre) Values (5300, 'T3 Definicion'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (5300, 0, 0);" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion)" &
+        " Values (1, 'T3P1', 'T3 Producto', 5300, 5300, 'T3U', 5300, 5300, 1);" &
+        " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (5300, 'T3 Ingreso');" &
+        " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (5300, 'T3 Salida');" &
+        " Insert Into TipoTransaccion (IDTipoTransaccion, Nombre) Values (5301, 'T3 Entrada');" &
+        " Insert Into TipoTransaccion (IDTipoTransaccion, Nombre) Values (5302, 'T3 Merma');" &
+        " Insert Into TipoTransaccion (IDTipoTransaccion, Nombre) Values (5303, 'T3 Embarque');" &
+        " Insert Into IngresoTransaccion (IDTipoIngreso, IDTipoTransaccion) Values (5300, 5301);" &
+        " Insert Into SalidaTransaccion (IDTipoSalida, IDTipoTransaccion) Values (5300, 5303);" &
+        " Insert Into CreaKardexIngreso (IDBodega, IDCompania, IDTipoIngreso, IDTipoTransaccion, Tipo) Values (5300, 1, 5300, 5301, '+');" &
+        " Insert Into CreaKardexAjuste (IDBodega, IDCompania, IDTipoTransaccion, Tipo) Values (5300, 1, 5302, '-');" &
+        " Insert Into CreaKardexSalida (IDBodega, IDCompania, IDTipoSalida, IDTipoTransaccion, Tipo) Values (5300, 1, 5300, 5303, '-');" &
+        " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDTipoIngreso) Values ('T3DI1', 5300);" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDTipoSalida) Values ('T3DS1', 5300);"
+
+    Private Shared Function MovimientosT3() As String
+        Return Movimiento("TransConjunto", 5301, Now.AddHours(-1), 20, Ingreso:="'T3DI1'") &
+            Movimiento("HistTransConjunto", 5302, Now.AddMinutes(-50), 3) &
+            Movimiento("HistTransConjunto", 5303, Now.AddMinutes(-40), 5, Salida:="'T3DS1'")
+    End Function
+
+    Private Const LimpiaT3 As String =
+        "Delete From Kardex Where IDBodega Between 5300 And 5399; Delete From KardexIngreso Where IDBodega Between 5300 And 5399;" &
+        " Delete From KardexAjuste Where IDBodega Between 5300 And 5399; Delete From KardexSalida Where IDBodega Between 5300 And 5399;" &
+        " Delete From FechaKardex Where IDBodega Between 5300 And 5399; Delete From AutoKardex Where IDBodega Between 5300 And 5399;" &
+        " Delete From TransConjunto Where IDConjunto Like 'T3%'; Delete From HistTransConjunto Where IDConjunto Like 'T3%';" &
+        " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'T3%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'T3%';" &
+        " Delete From CreaKardexIngreso Where IDBodega Between 5300 And 5399; Delete From CreaKardexAjuste Where IDBodega Between 5300 And 5399;" &
+        " Delete From CreaKardexSalida Where IDBodega Between 5300 And 5399;" &
+        " Delete From IngresoTransaccion Where IDTipoIngreso = 5300; Delete From SalidaTransaccion Where IDTipoSalida = 5300;" &
+        " Delete From TipoTransaccion Where IDTipoTransaccion Between 5300 And 5399; Delete From TipoIngreso Where IDTipoIngreso = 5300;" &
+        " Delete From TipoSalida Where IDTipoSalida = 5300; Delete From Producto Where IDProducto Like 'T3%';" &
+        " Delete From TipoProducto Where IDTipoProducto = 5300; Delete From LineaVenta Where IDLineaVenta = 5300; Delete From UnidadProducto Where IDUnidadProducto = 'T3U';" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 5300; Delete From Caducidad Where IDCaducidad = 5300;" &
+        " Delete From Bodega Where IDBodega Between 5300 And 5399; Delete From VistaReporte Where IDUsuario = 'T3USR'"
+
+    ' Desde el menú de manejo físico, la página que genera el kardex: la bodega Bodega, sus periodos
+    ' (Periodos) y Aceptar.
+    Private Shared Function GeneraKardex(ByVal Bodega As String) As Navegador
+        Dim N As Navegador = DesdeElMenu(UsuarioT3, "Genera kardex", "Kardex/kar_GeneraKardex", MenuManejoFisico)
+        N.Llena(N.Nombre("txtIDBodega"), Bodega).Clic(N.Nombre("cmdPeriodos"))
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' El mensaje que muestra la página (Common_Class.DisplayMsg o DisplayError), o "".
+    Private Shared Function Mensaje(ByVal N As Navegador) As String
+        Return Regex.Match(N.Html, "showErrorScript\('[^']*', '([^']*)'\)").Groups(1).Value
+    End Function
+
+    ' El saldo inicial y final de T3P1 en el kardex de la bodega 5300 que empieza en Inicio.
+    Private Shared Function Saldo(ByVal DB As DBNew_Class, ByVal Inicio As String) As String
+        Return DB.ObtienePrimerDato("Select Concat(InventarioInicial, '|', InventarioFinal) From Kardex Where IDBodega = 5300 And IDCompania = 1" &
+            " And IDProducto = 'T3P1' And FechaInicial = '" & Inicio & "'")
+    End Function
+
+    ' KAR-01: desde el menú, la bodega 5300 sin kardex propone el último año; Aceptar genera su kardex:
+    ' T3P1 abre en 0 y cierra en 12 (entran 20, se ajustan 3, salen 5), con un renglón por ingreso,
+    ' ajuste y salida, y el periodo queda en FechaKardex.
+    <Fact>
+    Public Sub GeneraKardexDeUnaBodega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & MovimientosT3(),
+            Sub(DB)
+                Dim N As Navegador = GeneraKardex("5300")
+                Assert.Equal(Now.AddYears(-1).ToString("dd/MM/yyyy"), N.Valor("txtFechaInicial"))
+                Assert.Equal(Now.ToString("dd/MM/yyyy"), N.Valor("txtFechaFinal"))
+                Assert.Equal("Kardex generado con exito", Mensaje(N))
+                Assert.Equal("T3 Bodega", N.Valor("txtNombreBodega"))
+                Assert.NotEqual("", N.Valor("txtHoraFin"))
+
+                Dim Inicio As String = DB.ObtienePrimerDato("Select FechaInicial From FechaKardex Where IDBodega = 5300 And IDCompania = 1")
+                Assert.Equal("0|12", Saldo(DB, CDate(Inicio).ToString("yyyy-MM-dd HH:mm:ss")))
+                Assert.Equal("20", DB.ObtienePrimerDato("Select Cantidad From KardexIngreso Where IDBodega = 5300 And IDProducto = 'T3P1' And IDTipoIngreso = 5300 And IDTipoTransaccion = 5301"))
+                Assert.Equal("3", DB.ObtienePrimerDato("Select Cantidad From KardexAjuste Where IDBodega = 5300 And IDProducto = 'T3P1' And IDTipoTransaccion = 5302"))
+                Assert.Equal("5", DB.ObtienePrimerDato("Select Cantidad From KardexSalida Where IDBodega = 5300 And IDProducto = 'T3P1' And IDTipoSalida = 5300 And IDTipoTransaccion = 5303"))
+            End Sub)
+    End Sub
+
+    ' KAR-01: con un periodo ya generado, Periodos propone su fin como nuevo inicio; el siguiente
+    ' kardex empieza donde acabó el anterior, abre T3P1 con su cierre (12), no vuelve a contar los
+    ' movimientos ya cerrados y suma sólo la entrada nueva (4): cierra en 16; FechaKardex guarda sólo el
+    ' periodo nuevo.
+    <Fact>
+    Public Sub KardexSiguienteEmpiezaDondeAcaboElAnterior()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & MovimientosT3(),
+            Sub(DB)
+                GeneraKardex("5300")
+                Dim Fin As Date = CDate(DB.ObtienePrimerDato("Select FechaFinal From FechaKardex Where IDBodega = 5300 And IDCompania = 1"))
+                DB.EjecutaQuery(Movimiento("TransConjunto", 5301, Fin, 4, Ingreso:="'T3DI1'"))
+
+                Dim N As Navegador = GeneraKardex("5300")
+                Assert.Equal(Fin.ToString("dd/MM/yyyy"), N.Valor("txtFechaInicial"))
+                Assert.Equal(Fin.ToString("HH:mm:ss"), N.Valor("txtHoraInicial"))
+                Assert.Equal("Kardex generado con exito", Mensaje(N))
+                Dim Inicio As String = Fin.ToString("yyyy-MM-dd HH:mm:ss")
+
+                Assert.Equal("12|16", Saldo(DB, Inicio))
+                Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From KardexIngreso Where IDBodega = 5300 And IDProducto = 'T3P1' And FechaInicial = '" & Inicio & "'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From KardexAjuste Where IDBodega = 5300 And FechaInicial = '" & Inicio & "'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From FechaKardex Where IDBodega = 5300"))
+                Assert.Equal(Inicio, CDate(DB.ObtienePrimerDato("Select FechaInicial From FechaKardex Where IDBodega = 5300")).ToString("yyyy-MM-dd HH:mm:ss"))
+            End Sub)
+    End Sub
+
+    ' KAR-01: una bodega sin kardex por ingreso configurado no se genera: la página muestra qué falta y
+    ' no escribe ningún renglón de kardex ni periodo.
+    <Fact>
+    Public Sub BodegaSinConfiguracionNoGeneraKardex()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3,
+            Sub(DB)
+                Dim N As Navegador = GeneraKardex("5301")
+                Assert.Equal("Falta información en la entidad CreaKardexIngreso para el IDBodega 5301 IDCompania 1", Mensaje(N))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Kardex Where IDBodega = 5301"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From FechaKardex Where IDBodega = 5301"))
+            End Sub)
+    End Sub
+End Class
