@@ -389,15 +389,20 @@ Public Class KardexAjuste_Class
         Return oDataSet
     End Function
     Private Function _OrdenSQL() As String
-        ' Each dotted part is bracketed and any "]" is doubled. "KA.IDProducto" becomes
-        ' [KA].[IDProducto], so the column name cannot end the ORDER BY clause early.
-        Dim partes As String() = CStr(CampoOrdena).Trim().Split("."c)
-        For i As Integer = 0 To partes.Length - 1
-            partes(i) = "[" & partes(i).Trim().TrimStart("["c).TrimEnd("]"c).Replace("]", "]]") & "]"
+        ' Each field of the comma list and each dotted part of it is bracketed and any "]" is
+        ' doubled. "KA.IDProducto" becomes [KA].[IDProducto], so the column name cannot end the
+        ' ORDER BY clause early.
+        Dim campos As String() = CStr(CampoOrdena).Trim().Split(","c)
+        For c As Integer = 0 To campos.Length - 1
+            Dim partes As String() = campos(c).Trim().Split("."c)
+            For i As Integer = 0 To partes.Length - 1
+                partes(i) = "[" & partes(i).Trim().TrimStart("["c).TrimEnd("]"c).Replace("]", "]]") & "]"
+            Next
+            campos(c) = String.Join(".", partes)
         Next
         ' Only DESC or ASC can reach the SQL. "desc" gives DESC, and any other value gives ASC.
         Dim direccion As String = If(String.Equals(CStr(TipoOrdena).Trim(), "DESC", StringComparison.OrdinalIgnoreCase), "DESC", "ASC")
-        Return String.Join(".", partes) & " " & direccion
+        Return String.Join(", ", campos) & " " & direccion
     End Function
     ''' <summary>
     ''' Maps the drop-down index 0 to 4 to a search field name. Any other index returns Nothing.

@@ -72,12 +72,13 @@ Public Class KardexTests
         " Delete From Bodega Where IDBodega Between 5300 And 5399; Delete From VistaReporte Where IDUsuario = 'T3USR'"
 
     ' Desde el menú de manejo físico, la página que genera el kardex: la bodega Bodega, sus periodos
-    ' (Periodos) y Aceptar.
-    Private Shared Function GeneraKardex(ByVal Bodega As String) As Navegador
+    ' (Periodos) y Aceptar; muestra el mensaje Esperado.
+    Private Shared Function GeneraKardex(ByVal Bodega As String, Optional ByVal Esperado As String = "Kardex generado con exito") As Navegador
         Dim N As Navegador = DesdeElMenu(UsuarioT3, "Genera kardex", "Kardex/kar_GeneraKardex", MenuManejoFisico)
         N.Llena(N.Nombre("txtIDBodega"), Bodega).Clic(N.Nombre("cmdPeriodos"))
         N.Clic(N.Nombre("cmdAceptar"))
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal(Esperado, Mensaje(N))
         Return N
     End Function
 
@@ -103,7 +104,6 @@ Public Class KardexTests
                 Dim N As Navegador = GeneraKardex("5300")
                 Assert.Equal(Now.AddYears(-1).ToString("dd/MM/yyyy"), N.Valor("txtFechaInicial"))
                 Assert.Equal(Now.ToString("dd/MM/yyyy"), N.Valor("txtFechaFinal"))
-                Assert.Equal("Kardex generado con exito", Mensaje(N))
                 Assert.Equal("T3 Bodega", N.Valor("txtNombreBodega"))
                 Assert.NotEqual("", N.Valor("txtHoraFin"))
 
@@ -131,7 +131,6 @@ Public Class KardexTests
                 Dim N As Navegador = GeneraKardex("5300")
                 Assert.Equal(Fin.ToString("dd/MM/yyyy"), N.Valor("txtFechaInicial"))
                 Assert.Equal(Fin.ToString("HH:mm:ss"), N.Valor("txtHoraInicial"))
-                Assert.Equal("Kardex generado con exito", Mensaje(N))
                 Dim Inicio As String = Fin.ToString("yyyy-MM-dd HH:mm:ss")
 
                 Assert.Equal("12|16", Saldo(DB, Inicio))
@@ -149,10 +148,98 @@ Public Class KardexTests
         If EnOtroDominio() Then Return
         ConDatos(UsuarioT3, LimpiaT3, DatosT3,
             Sub(DB)
-                Dim N As Navegador = GeneraKardex("5301")
-                Assert.Equal("Falta información en la entidad CreaKardexIngreso para el IDBodega 5301 IDCompania 1", Mensaje(N))
+                GeneraKardex("5301", "Falta información en la entidad CreaKardexIngreso para el IDBodega 5301 IDCompania 1")
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Kardex Where IDBodega = 5301"))
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From FechaKardex Where IDBodega = 5301"))
+            End Sub)
+    End Sub
+    ' Un periodo de kardex automático de T3P1 en la bodega 5300 y la compañía 1, el 15/01/2026 de la
+    ' hora Inicio a la hora Fin, con sus columnas Columnas y valores Valores (los demás sin dato).
+    Private Shared Function AutoKardexT3(ByVal Inicio As Integer, ByVal Fin As Integer, ByVal Columnas As String, ByVal Valores As String) As String
+        Return " Insert Into AutoKardex (IDCompania, IDBodega, FechaInicial, FechaFinal, IDProducto, " & Columnas & ") Values (1, 5300, '20260115 " &
+            Inicio.ToString("00") & ":00:00', '20260115 " & Fin.ToString("00") & ":00:00', 'T3P1', " & Valores & ");"
+    End Function
+
+    ' Dos periodos del kardex automático de T3P1 el 15/01/2026: de 0 a 6 horas abre en 10, entran 5,
+    ' salen 2 y cierra en 13; de 6 a 12 abre en 13, entran 4, se ajusta 1 de merma y cierra en 16.
+    Private Shared ReadOnly AutoKardexDatosT3 As String =
+        AutoKardexT3(0, 6, "InventarioInicial, Entrada, EntradaNac, Salidas, SalidasGral, AjusteMenosMerma, InventarioFinal, InventarioAsignado, InventarioDisponible", "10, 5, 5, 2, 2, 0, 13, 1, 12") &
+        AutoKardexT3(6, 12, "InventarioInicial, Entrada, EntradaNac, Salidas, SalidasGral, AjusteMenosMerma, InventarioFinal, InventarioAsignado, InventarioDisponible", "13, 4, 4, 0, 0, 1, 16, 0, 16")
+
+    ' Desde el menú de manejo físico, la página de fechas Texto (Pagina) con la bodega 5300 y la fecha
+    ' Fecha: Aplica filtro.
+    Private Shared Function FechasDeKardex(ByVal Texto As String, ByVal Pagina As String, ByVal Fecha As String) As Navegador
+        Dim N As Navegador = DesdeElMenu(UsuarioT3, Texto, "Kardex/" & Pagina, MenuManejoFisico)
+        N.Llena(N.Nombre("txtIDBodega"), "5300").Llena(N.Nombre("txtFechaKardex"), Fecha).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("T3 Bodega", N.Valor("txtNombreBodega"))
+        Return N
+    End Function
+
+    ' Abre la dirección del botón Boton (su location.href o su window.open) y revisa que no falle.
+    Private Shared Sub SigueA(ByVal N As Navegador, ByVal Url As String)
+        N.Abre(Url)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' KAR-02: desde el menú, la consulta de kardex de la bodega 5300 del día de hoy lista el periodo
+    ' generado; su liga abre el kardex (T3P1 abre en 0 y cierra en 12, también buscando T3P), y de ahí
+    ' sus ingresos (20 de T3 Entrada, +), ajustes (3 de T3 Merma, -) y salidas (5 de T3 Embarque, -);
+    ' Resumen abre las fechas del kardex automático de la bodega.
+    <Fact>
+    Public Sub ConsultaKardexPorFecha()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & MovimientosT3() & AutoKardexDatosT3,
+            Sub(DB)
+                GeneraKardex("5300")
+                Dim Inicio As Date = CDate(DB.ObtienePrimerDato("Select FechaInicial From FechaKardex Where IDBodega = 5300 And IDCompania = 1"))
+                Dim N As Navegador = FechasDeKardex("Consulta kardex", "kar_FechaKardex", Now.ToString("dd/MM/yyyy"))
+                Assert.Contains(Inicio.ToString("dd/MM/yyyy HH:mm:ss"), N.Texto)
+                Dim Resumen As String = N.Ventana("Button3", "txtFechaKardex", "15/01/2026")
+
+                N.Sigue("kar_Kardex.aspx?")
+                Assert.Equal("Kardex/kar_Kardex.aspx", N.Pagina.Split("?"c)(0))
+                Assert.Contains("T3P1 T3 Producto 0 12 0 0 0", N.Texto)
+                Busca(N, "IDProducto", "T3P")
+                Assert.Contains("T3P1 T3 Producto 0 12", N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+
+                For Each Movimiento As String() In {New String() {"cmdIngreso", "T3P1 T3 Producto 5300 T3 Ingreso 5301 T3 Entrada 20 +"},
+                                                    New String() {"cmdAjuste", "T3P1 T3 Producto 5302 T3 Merma 3 -"},
+                                                    New String() {"cmdSalida", "T3P1 T3 Producto 5300 T3 Salida 5303 T3 Embarque 5 -"}}
+                    Dim Kardex As String = N.Pagina
+                    SigueA(N, N.Destino(Movimiento(0)))
+                    Assert.True(N.Texto.Contains(Movimiento(1)), Mensaje(N) & N.Texto)
+                    Assert.Equal("T3 Bodega", N.Valor("txtNombreBodega"))
+                    SigueA(N, N.Destino("cmdRegresar"))
+                    Assert.Equal(Kardex, N.Pagina)
+                Next
+
+                SigueA(N, Resumen)
+                Assert.Equal("T3 Bodega", N.Valor("txtNombreBodega"))
+                N.Clic(N.Nombre("cmdAplicaFechaFin"))
+                Assert.Contains("<option value=""15/1/2026 0:0:0"">", N.Html)
+                Assert.Contains("<option value=""15/1/2026 12:0:0"">", N.Html)
+                Assert.DoesNotMatch("<input[^>]*id=""cmdAplicaFiltro""[^>]*disabled", N.Html)
+            End Sub)
+    End Sub
+
+    ' KAR-02: un día sin kardex generado no lista ningún periodo, y en el resumen un día sin kardex
+    ' automático no ofrece fechas ni deja aplicar el filtro.
+    <Fact>
+    Public Sub DiaSinKardexNoListaPeriodos()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & MovimientosT3() & AutoKardexDatosT3,
+            Sub(DB)
+                GeneraKardex("5300")
+                Dim N As Navegador = FechasDeKardex("Consulta kardex", "kar_FechaKardex", Now.AddDays(-2).ToString("dd/MM/yyyy"))
+                Assert.DoesNotContain("kar_Kardex.aspx?", N.Html)
+
+                SigueA(N, N.Ventana("Button3", "txtFechaKardex", "16/01/2026"))
+                N.Clic(N.Nombre("cmdAplicaFechaFin"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.DoesNotContain("<option", N.Html)
+                Assert.Matches("<input[^>]*id=""cmdAplicaFiltro""[^>]*disabled", N.Html)
             End Sub)
     End Sub
 End Class

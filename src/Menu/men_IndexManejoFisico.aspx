@@ -85,7 +85,7 @@
         <li><a href="/LORSANIX/Empaque/emp_ReimprimirEtiquetaEmpaqueXContenedor.aspx">Reprint packing labels of packed boxes as one ZPL job on a chosen printer.</a></li>
         <li><a href="/LORSANIX/Empaque/ImpresionEtiquetaEnvioPDF.aspx">Show a carrier</a></li>
         <li><a href="/LORSANIX/Kardex/kar_GeneraKardex.aspx">Genera kardex</a></li>
-        <li><a href="/LORSANIX/Kardex/kar_FechaKardex.aspx">Stock ledger inquiry</a></li>
+        <li><a href="/LORSANIX/Kardex/kar_FechaKardex.aspx">Consulta kardex</a></li>
         <li><a href="/LORSANIX/Kardex/kar_FechaAutoKardex.aspx">Automatic stock ledger</a></li>
     </ul>
 </form>
