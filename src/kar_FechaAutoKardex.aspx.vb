@@ -90,7 +90,7 @@ Public Class kar_FechaAutoKardex
 		_oEX.FechaInicial = CDate(Me.txtFechaKardex.Text.Trim)
 		_oEX.FechaFinal = DateAdd(DateInterval.Day, 1, _oEX.FechaInicial)
 
-		ds = _oEX.Selecciona(Kardex_Class.OpcionConsulta.FechaKardex)
+		ds = _oEX.Selecciona(Kardex_Class.OpcionConsulta.FechaAutoKardex)
 
 		If _oEX.Err Then
 			Common_Class.DisplayError(Me, _oEX.ErrorStr, False)

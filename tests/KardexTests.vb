@@ -242,4 +242,73 @@ Public Class KardexTests
                 Assert.Matches("<input[^>]*id=""cmdAplicaFiltro""[^>]*disabled", N.Html)
             End Sub)
     End Sub
+    ' Desde el menú, el kardex automático de la bodega 5300 del día Fecha.
+    Private Shared Function KardexAutomatico(ByVal Fecha As String) As Navegador
+        Return FechasDeKardex("Kardex automático", "kar_FechaAutoKardex", Fecha)
+    End Function
+
+    ' El resumen del kardex automático de la bodega 5300 del 15/01/2026 (la página de fechas Pagina de
+    ' la que parte, su Resumen): Aplica fechas y Aplica filtro de la hora Inicio a la hora Fin.
+    Private Shared Function ResumenAutoKardex(ByVal N As Navegador, ByVal Inicio As Integer, ByVal Fin As Integer) As Navegador
+        SigueA(N, N.Ventana("Button3", "txtFechaKardex", "15/01/2026"))
+        N.Clic(N.Nombre("cmdAplicaFechaFin"))
+        SigueA(N, N.Ventana("cmdAplicaFiltro", "ddlFechaInicial", "15/1/2026 " & Inicio & ":0:0", "ddlFechaFinal", "15/1/2026 " & Fin & ":0:0"))
+        Assert.Equal("Kardex/kar_SumAutoKardex.aspx", N.Pagina.Split("?"c)(0))
+        Return N
+    End Function
+
+    ' KAR-03: desde el menú, el kardex automático de la bodega 5300 del 15/01/2026 lista sus dos
+    ' periodos, ordenados por fecha final en ambos sentidos; la liga del primero muestra T3P1 (abre en
+    ' 10, entran 5, salen 2, cierra en 13); el resumen de 0 a 12 horas abre con el inicio del primero
+    ' (10), suma entradas (9), salidas (2) y merma (1) y cierra con el final del segundo (16).
+    <Fact>
+    Public Sub KardexAutomaticoYResumen()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & AutoKardexDatosT3,
+            Sub(DB)
+                Dim N As Navegador = KardexAutomatico("15/01/2026")
+                Assert.Contains("15/01/2026 00:00:00 15/01/2026 06:00:00 15/01/2026 06:00:00 15/01/2026 12:00:00", N.Texto)
+                N.Ordena("FechaFinal", "00:00:00", "12:00:00")
+
+                ResumenAutoKardex(N, 0, 12)
+                Assert.Contains("T3P1 T3 Producto 10 9 9 2 2 1 16 0 16", N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+
+                N = KardexAutomatico("15/01/2026")
+                N.Sigue("FechaInicial=15%2f01%2f2026+00%3a00%3a00")
+                Assert.Equal("Kardex/kar_AutoKardex.aspx", N.Pagina.Split("?"c)(0))
+                Assert.Contains("T3P1 T3 Producto 10 5 2 0 13 1 12", N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+            End Sub)
+    End Sub
+
+    ' KAR-03: el resumen deja ver sólo las columnas que el usuario marcó visibles y sólo los productos
+    ' con algo en alguna de ellas: con SalidasGral visible y InventarioAsignado oculto, de 0 a 12 horas
+    ' T3P1 sale (salieron 2) sin la columna oculta; de 6 a 12 horas, sin salidas, no sale.
+    <Fact>
+    Public Sub ResumenSoloConColumnasVisiblesDelUsuario()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & AutoKardexDatosT3 &
+                 " Insert Into VistaReporte (IDUsuario, NombreReporte, Posicion, NombreColumna, Visible) Values" &
+                 " ('T3USR', '/LORSANIX/Kardex/kar_SumAutoKardex.aspx', 20, 'SalidasGral', 'SI')," &
+                 " ('T3USR', '/LORSANIX/Kardex/kar_SumAutoKardex.aspx', 57, 'InventarioAsignado', 'NO')",
+            Sub(DB)
+                Dim N As Navegador = ResumenAutoKardex(KardexAutomatico("15/01/2026"), 0, 12)
+                Assert.Contains("T3P1 T3 Producto 10 9 9 2 2 1 16 16", N.Texto)
+                Assert.DoesNotContain("InventarioAsignado", N.Texto)
+
+                N = ResumenAutoKardex(KardexAutomatico("15/01/2026"), 6, 12)
+                Assert.DoesNotContain("T3P1", N.Texto)
+            End Sub)
+    End Sub
+
+    ' KAR-03: un día sin kardex automático no lista ningún periodo.
+    <Fact>
+    Public Sub DiaSinKardexAutomaticoNoListaPeriodos()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & AutoKardexDatosT3,
+            Sub(DB)
+                Assert.DoesNotContain("kar_AutoKardex.aspx?", KardexAutomatico("16/01/2026").Html)
+            End Sub)
+    End Sub
 End Class

@@ -86,7 +86,7 @@
         <li><a href="/LORSANIX/Empaque/ImpresionEtiquetaEnvioPDF.aspx">Show a carrier</a></li>
         <li><a href="/LORSANIX/Kardex/kar_GeneraKardex.aspx">Genera kardex</a></li>
         <li><a href="/LORSANIX/Kardex/kar_FechaKardex.aspx">Consulta kardex</a></li>
-        <li><a href="/LORSANIX/Kardex/kar_FechaAutoKardex.aspx">Automatic stock ledger</a></li>
+        <li><a href="/LORSANIX/Kardex/kar_FechaAutoKardex.aspx">Kardex automático</a></li>
     </ul>
 </form>
 </body>
