@@ -80,10 +80,10 @@
         <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Outbound labels</a></li>
         <li><a href="/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx">Print batches of blank truck-load labels and packing labels.</a></li>
         <li><a href="/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx">Master labels per shipment</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_RegistraFaltanteCargaCamion.aspx">Truck-loading shortages</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CargaEmbarque.aspx">Loading queue by destination</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CalificaDocumentoSalida.aspx">Outbound document priority</a></li>
-        <li><a href="/LORSANIX/Salidas/transp_Embarque.aspx">Shipment report</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_RegistraFaltanteCargaCamion.aspx">Registro de faltantes de carga de camión</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CargaEmbarque.aspx">Carga de embarque por destino</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CalificaDocumentoSalida.aspx">Calificación de documentos de salida</a></li>
+        <li><a href="/LORSANIX/Salidas/transp_Embarque.aspx">Reporte de embarques</a></li>
         <li><a href="/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx">Packing station by container / master label</a></li>
         <li><a href="/LORSANIX/Empaque/emp_EmpaqueBascula.aspx">Packing with a scale</a></li>
         <li><a href="/LORSANIX/Empaque/emp_EmpaqueSurtido.aspx">Pack picked goods of an outbound document and print their packing labels.</a></li>

@@ -1,0 +1,106 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' SAL jobs of truck loading, the loading queue, the outbound documents' priority and the shipment
+' report, each from its line in the physical-handling menu, on the small shipment of DatosSalida
+' with prefix T7 and number 5700: user T7USR, shipment T7EMB/1 at dock 5700 of warehouse 1,
+' document T7DS (destination T7D) asking 10 of T7P, pallet T7C1 (10 pieces) in location 5701.
+Public Class SalidasCargaColaTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "T7USR"
+    Private Const Menu As String = "men_IndexManejoFisico"
+
+    Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T7", 5700, Usuario) &
+        "; Delete From CargaEmbarque Where IDDestino = 'T7D'"
+
+    ' Writes the shipment and the rows Extra, runs Prueba with user T7USR signed in, and removes
+    ' them all however it ends.
+    Private Shared Sub Corre(ByVal Extra As String, ByVal Prueba As Action(Of Navegador, DBNew_Class))
+        Dim DB As New DBNew_Class
+        Try
+            DB.EjecutaQuery(Limpia)
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery(DatosSalida.Embarque("T7", 5700, Usuario) & If(Extra = "", "", ";" & Extra)))
+            Prueba(Navegador.Firmado(Usuario), DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' The posted names of the text boxes or check boxes Id of a grid's rows, in row order.
+    Private Shared Function DelGrid(ByVal N As Navegador, ByVal Id As String) As List(Of String)
+        Dim Nombres As New List(Of String)
+        For Each M As Match In Regex.Matches(N.Html, "name=""([^""]*\$" & Id & ")""")
+            Nombres.Add(M.Groups(1).Value)
+        Next
+        Return Nombres
+    End Function
+
+    ' Shipment T7EMB/1 loaded by truck (CargaCamion SI), picked (state 5, picking 6), and master
+    ' label T7M1 holding the 10 of T7P picked from pallet T7C1, still to load (record state 5); the
+    ' pallet's task. Detail T7EMB/2 is loaded on the floor.
+    Private Const PorCargar As String =
+        "Update DetalleEmbarque Set IDEstadoEmbarque = 5, IDEstadoSurtido = 6, IDEstadoCarga = 1, CargaCamion = 'SI' Where IDEmbarque = 'T7EMB';" &
+        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado, CargaCamion) Values ('T7EMB', 2, 5, 1, 1, 5700, 'NO', 'NO');" &
+        " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDUsuario, IDEmbarque, IDDetalleEmbarque, IDBodega," &
+        " CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDEstadoCalidad, UnidadXCaja, CajaXConjunto, AsignaExistencias, SurtidoInterno, IDAnden, IDConjunto)" &
+        " Values ('T7DS', 1, 0, '2024-03-05 10:00:00', 1, 'T7P', 'T7USR', 'T7EMB', 1, 1, 10, 5, 'T7M1', 'A', 5, 2, 'NO', 'NO', 5700, 'T7C1');" &
+        " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea) Values ('T7C1', 2, 1, 5701, 4)"
+
+    ' Opens the shortages page from the menu, lists dock 5700 of warehouse 1, follows shipment T7EMB
+    ' to its detail page and shows master label T7M1 there (its Consultar button).
+    Private Shared Function EtiquetaPorCargar(ByVal N As Navegador) As Navegador
+        N.DesdeMenu(Menu, "Registro de faltantes de carga de camión")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "5700").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("IDDetalleEmbarque=1", N.Html)
+        Assert.DoesNotContain("IDDetalleEmbarque=2", N.Html)
+        N.Sigue("IDEmbarque=T7EMB&amp;IDDetalleEmbarque=1")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("5700", N.Valor("txtIDAnden"))
+        N.Abre("/LORSANIX/" & N.Pagina & "&EtiquetaMaestra=T7M1")
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' SAL-16: the truck-loaded detail at dock 5700 is listed (the floor-loaded one is not); on its
+    ' detail page master label T7M1 shows T7P with 10 picked, and registering it loaded as zero
+    ' closes the picking record, takes the pallet's 10 out (adjustment 13, its task back to 1) and
+    ' leaves the detail ready to close (load state 3); the product leaves the list.
+    <Fact>
+    Public Sub FaltanteDeCargaRegistraEtiquetaEnCero()
+        If EnOtroDominio() Then Return
+        Corre(PorCargar,
+            Sub(N, DB)
+                EtiquetaPorCargar(N)
+                Assert.Contains("<td>T7P</td><td>Aceite</td><td>10</td><td>0</td>", N.Html)
+                N.Llena(DelGrid(N, "chkCargaCero")(0), "on").Clic(N.Nombre("cmdRegistraCargaCero"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Exito en el proceso", N.Html)
+                Assert.DoesNotContain("<td>T7P</td>", N.Html)
+                Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'T7M1'"))
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From TransConjunto Where IDConjunto = 'T7C1' And IDTipoTransaccion = 13"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoTarea From ConjuntoTarea Where IDConjunto = 'T7C1'"))
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoCarga From DetalleEmbarque Where IDEmbarque = 'T7EMB' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+
+    ' SAL-16: with no product ticked the page asks for one; when the picked pallet is gone the zero
+    ' load fails and nothing of it stays (the picking record is still to load).
+    <Fact>
+    Public Sub FaltanteDeCargaPideProductoYNoDejaNadaSiFalla()
+        If EnOtroDominio() Then Return
+        Corre(PorCargar,
+            Sub(N, DB)
+                EtiquetaPorCargar(N).Clic(N.Nombre("cmdRegistraCargaCero"))
+                Assert.Contains("Seleccionar al menos un producto", N.Html)
+                DB.EjecutaQuery("Delete From Conjunto Where IDConjunto = 'T7C1'")
+                N.Llena(DelGrid(N, "chkCargaCero")(0), "on").Clic(N.Nombre("cmdRegistraCargaCero"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Ocurrio un error al registrar la carga a cero", N.Html)
+                Assert.Equal("5", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'T7M1'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoCarga From DetalleEmbarque Where IDEmbarque = 'T7EMB' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+End Class
