@@ -103,4 +103,62 @@ Public Class SalidasCargaColaTests
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoCarga From DetalleEmbarque Where IDEmbarque = 'T7EMB' And IDDetalleEmbarque = 1"))
             End Sub)
     End Sub
+
+    ' Master labels of destination T7D in warehouse 1 at location 5701: T7M1 (no priority) and T7M2
+    ' (priority 5) waiting to be loaded, T7M3 loaded by T7USR on 05/03/2024.
+    Private Const EnCola As String =
+        "Insert Into CargaEmbarque (EtiquetaMaestra, IDEstadoCarga, FechaHora, IDBodega, IDDestino, IDUbicacion, Prioridad, IDUsuario, IDEmbarque) Values" &
+        " ('T7M1', 1, '2024-03-05 08:00:00', 1, 'T7D', 5701, NULL, NULL, 'T7EMB'), ('T7M2', 1, '2024-03-05 09:00:00', 1, 'T7D', 5701, 5, NULL, 'T7EMB')," &
+        " ('T7M3', 2, '2024-03-05 11:00:00', 1, 'T7D', 5701, NULL, 'T7USR', 'T7EMB')"
+
+    ' SAL-17: the queue of destination T7D lists T7M2 (priority 5) before T7M1 (none); giving T7M1
+    ' priority 1 saves it and puts it first; the loaded history of 05/03/2024 shows T7M3 and its user.
+    <Fact>
+    Public Sub ColaDeCargaPrioridadEHistorico()
+        If EnOtroDominio() Then Return
+        Corre(EnCola,
+            Sub(N, DB)
+                N.DesdeMenu(Menu, "Carga de embarque por destino")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDDestino"), "T7D").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Tienda Norte", N.Valor("txtNombreDestino"))
+                Assert.True(N.Html.IndexOf("T7M2") < N.Html.IndexOf("T7M1"), N.Html)
+                Assert.Equal("5", N.Valor(DelGrid(N, "txtPrioridad")(0)))
+                N.Llena(DelGrid(N, "txtPrioridad")(1), "1").Clic(N.Nombre("cmdModificar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Prioridad From CargaEmbarque Where EtiquetaMaestra = 'T7M1'"))
+                Assert.Equal("5", DB.ObtienePrimerDato("Select Prioridad From CargaEmbarque Where EtiquetaMaestra = 'T7M2'"))
+                Assert.True(N.Html.IndexOf("T7M1") < N.Html.IndexOf("T7M2"), N.Html)
+                Assert.DoesNotContain("T7M3", N.Html)
+
+                N.Llena(N.Nombre("rblOpcionConsulta"), "Historico").Evento("rblOpcionConsulta$1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtFechaInicial"), "05/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("<td>T7M3</td><td>5701</td>", N.Html)
+                Assert.Contains("<td>T7USR</td>", N.Html)
+                Assert.DoesNotContain("T7M1", N.Html)
+            End Sub)
+    End Sub
+
+    ' SAL-17: the queue asks for a numeric warehouse and a destination, the history for dates.
+    <Fact>
+    Public Sub ColaDeCargaPideBodegaDestinoYFechas()
+        If EnOtroDominio() Then Return
+        Corre(EnCola,
+            Sub(N, DB)
+                N.DesdeMenu(Menu, "Carga de embarque por destino")
+                N.Llena(N.Nombre("txtIDBodega"), "B1").Llena(N.Nombre("txtIDDestino"), "T7D").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("La bodega debe ser numerica", N.Html)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDDestino"), "").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("Debe indicar un IDDestino", N.Html)
+                Assert.DoesNotContain("T7M1", N.Html)
+                N.Llena(N.Nombre("txtIDDestino"), "T7D").Llena(N.Nombre("rblOpcionConsulta"), "Historico").Evento("rblOpcionConsulta$1")
+                N.Llena(N.Nombre("txtFechaInicial"), "32/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Error en el formato de fechas", N.Html)
+                Assert.DoesNotContain("T7M3", N.Html)
+            End Sub)
+    End Sub
 End Class
