@@ -161,4 +161,58 @@ Public Class SalidasCargaColaTests
                 Assert.DoesNotContain("T7M3", N.Html)
             End Sub)
     End Sub
+
+    ' Document T7DS out of its shipment (its line with no shipment) and current: from yesterday to
+    ' tomorrow.
+    Private Shared Function PorEmbarcar() As String
+        Return "Update DetalleSalida Set IDEmbarque = NULL, IDDetalleEmbarque = NULL Where IDDocumentoSalida = 'T7DS';" &
+            " Update DocumentoSalida Set FechaInicio = '" & Today.AddDays(-1).ToString("yyyy-MM-dd") & "', FechaFin = '" & Today.AddDays(1).ToString("yyyy-MM-dd") & "'" &
+            " Where IDDocumentoSalida = 'T7DS'"
+    End Function
+
+    ' Lists warehouse 1's documents to ship searched by T7DS.
+    Private Shared Function Documentos(ByVal N As Navegador) As Navegador
+        N.DesdeMenu(Menu, "Calificación de documentos de salida")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtBodegaID"), "1").Busca("IDDocumentoSalida", "T7DS")
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' SAL-18: document T7DS, to be shipped, is listed with no priority; giving it priority 2 saves it
+    ' and the list shows it with its total priority (2 and its destination's 3).
+    <Fact>
+    Public Sub CalificaPrioridadDelDocumento()
+        If EnOtroDominio() Then Return
+        Corre(PorEmbarcar(),
+            Sub(N, DB)
+                Documentos(N)
+                Assert.Contains("<td>T7DS</td>", N.Html)
+                Assert.Equal("", N.Valor(DelGrid(N, "txtPrioridad")(0)))
+                N.Llena(DelGrid(N, "txtPrioridad")(0), "2").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDPrioridad From DocumentoSalida Where IDDocumentoSalida = 'T7DS'"))
+                Assert.Equal("2", N.Valor(DelGrid(N, "txtPrioridad")(0)))
+                Assert.Contains("<td>T7DS</td><td>2</td>", N.Html)
+                Assert.Contains("<td>3</td><td>5</td>", N.Html)
+            End Sub)
+    End Sub
+
+    ' SAL-18: a priority that is not a number leaves the document as it was; a document already in a
+    ' shipment is not offered.
+    <Fact>
+    Public Sub CalificaIgnoraPrioridadNoNumericaYDocumentosEmbarcados()
+        If EnOtroDominio() Then Return
+        Corre(PorEmbarcar(),
+            Sub(N, DB)
+                Documentos(N)
+                N.Llena(DelGrid(N, "txtPrioridad")(0), "A").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDPrioridad From DocumentoSalida Where IDDocumentoSalida = 'T7DS'"))
+                DB.EjecutaQuery("Update DetalleSalida Set IDEmbarque = 'T7EMB', IDDetalleEmbarque = 1 Where IDDocumentoSalida = 'T7DS'")
+                N.Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("<td>T7DS</td>", N.Html)
+            End Sub)
+    End Sub
 End Class
