@@ -215,4 +215,25 @@ Public Class SalidasCargaColaTests
                 Assert.DoesNotContain("<td>T7DS</td>", N.Html)
             End Sub)
     End Sub
+
+    ' SAL-19: the shipment report of warehouse 1 in state 2 (the fixture's) shows T7EMB/1 with its dock
+    ' and the 10 assigned to it, and counts the rows in its footer; in state 3 it leaves it out.
+    <Fact>
+    Public Sub ReporteDeEmbarquesPorBodegaYEstado()
+        If EnOtroDominio() Then Return
+        Corre("",
+            Sub(N, DB)
+                N.DesdeMenu(Menu, "Reporte de embarques")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("1", N.Valor("txtIDCompania"))
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEstadoEmbarque"), "2").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.NotEqual("", N.Valor("txtNombreEstadoEmbarque"))
+                Assert.Matches("<td>T7EMB</td><td>1</td>(<td>[^<]*</td>){3}<td>5700</td><td>Anden T7</td>(<td>[^<]*</td>){5}<td>10</td>", N.Html)
+                Assert.Matches("<td>Registros:</td><td>[1-9][0-9]*</td>", N.Html)
+                N.Llena(N.Nombre("txtIDEstadoEmbarque"), "3").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("<td>T7EMB</td>", N.Html)
+            End Sub)
+    End Sub
 End Class
