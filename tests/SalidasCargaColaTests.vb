@@ -47,8 +47,9 @@ Public Class SalidasCargaColaTests
         " Values ('T7DS', 1, 0, '2024-03-05 10:00:00', 1, 'T7P', 'T7USR', 'T7EMB', 1, 1, 10, 5, 'T7M1', 'A', 5, 2, 'NO', 'NO', 5700, 'T7C1');" &
         " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea) Values ('T7C1', 2, 1, 5701, 4)"
 
-    ' Opens the shortages page from the menu, lists dock 5700 of warehouse 1, follows shipment T7EMB
-    ' to its detail page and shows master label T7M1 there (its Consultar button).
+    ' Opens the shortages page from the menu, lists dock 5700 of warehouse 1 (sorted by dock),
+    ' follows shipment T7EMB to its detail page and shows master label T7M1 there (its Consultar
+    ' button), sorted by product name.
     Private Shared Function EtiquetaPorCargar(ByVal N As Navegador) As Navegador
         N.DesdeMenu(Menu, "Registro de faltantes de carga de camión")
         Assert.Equal("", N.ErrorServidor)
@@ -56,10 +57,14 @@ Public Class SalidasCargaColaTests
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("IDDetalleEmbarque=1", N.Html)
         Assert.DoesNotContain("IDDetalleEmbarque=2", N.Html)
+        N.LigaDelGrid("IDAnden")
+        Assert.Equal("", N.ErrorServidor)
         N.Sigue("IDEmbarque=T7EMB&amp;IDDetalleEmbarque=1")
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("5700", N.Valor("txtIDAnden"))
         N.Abre("/LORSANIX/" & N.Pagina & "&EtiquetaMaestra=T7M1")
+        Assert.Equal("", N.ErrorServidor)
+        N.LigaDelGrid("NombreProducto")
         Assert.Equal("", N.ErrorServidor)
         Return N
     End Function
@@ -67,7 +72,8 @@ Public Class SalidasCargaColaTests
     ' SAL-16: the truck-loaded detail at dock 5700 is listed (the floor-loaded one is not); on its
     ' detail page master label T7M1 shows T7P with 10 picked, and registering it loaded as zero
     ' closes the picking record, takes the pallet's 10 out (adjustment 13, its task back to 1) and
-    ' leaves the detail ready to close (load state 3); the product leaves the list.
+    ' leaves the detail ready to close (load state 3); the product leaves the list. The dock look-up
+    ' of warehouse 1 offers dock 5700.
     <Fact>
     Public Sub FaltanteDeCargaRegistraEtiquetaEnCero()
         If EnOtroDominio() Then Return
@@ -83,6 +89,8 @@ Public Class SalidasCargaColaTests
                 Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From TransConjunto Where IDConjunto = 'T7C1' And IDTipoTransaccion = 13"))
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoTarea From ConjuntoTarea Where IDConjunto = 'T7C1'"))
                 Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoCarga From DetalleEmbarque Where IDEmbarque = 'T7EMB' And IDDetalleEmbarque = 1"))
+                N.DesdeMenu(Menu, "Registro de faltantes de carga de camión").Abre(N.Ventana("cmdAnden", "txtIDBodega", "1"))
+                Assert.Contains("5700|Anden T7", N.Selecciones())
             End Sub)
     End Sub
 
@@ -217,7 +225,8 @@ Public Class SalidasCargaColaTests
     End Sub
 
     ' SAL-19: the shipment report of warehouse 1 in state 2 (the fixture's) shows T7EMB/1 with its dock
-    ' and the 10 assigned to it, and counts the rows in its footer; in state 3 it leaves it out.
+    ' and the 10 assigned to it, and counts the rows in its footer; in state 3 it leaves it out. The
+    ' state look-up offers state 2.
     <Fact>
     Public Sub ReporteDeEmbarquesPorBodegaYEstado()
         If EnOtroDominio() Then Return
@@ -234,6 +243,9 @@ Public Class SalidasCargaColaTests
                 N.Llena(N.Nombre("txtIDEstadoEmbarque"), "3").Clic(N.Nombre("cmdAplicaFiltro"))
                 Assert.Equal("", N.ErrorServidor)
                 Assert.DoesNotContain("<td>T7EMB</td>", N.Html)
+                N.Abre(N.Ventana("cmdEstadoEmbarque"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("2|" & DB.ObtienePrimerDato("Select Nombre From EstadoEmbarque Where IDEstadoEmbarque = 2"), N.Selecciones())
             End Sub)
     End Sub
 End Class

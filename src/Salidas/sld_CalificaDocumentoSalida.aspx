@@ -6,7 +6,7 @@
     Usuario <asp:Label id="lblUsuario" runat="server" />
     Bodega <asp:TextBox id="txtBodegaID" runat="server" />
     <asp:TextBox id="txtBodegaDesc" runat="server" />
-    <input type="button" value="..." id="cmdBodegaID" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Bodega" id="cmdBodegaID" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
     Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
     <asp:TextBox id="txtBusqueda" runat="server" />
     <input type="submit" value="Aplicar filtro" id="cmdAplicaFiltro" runat="server" />

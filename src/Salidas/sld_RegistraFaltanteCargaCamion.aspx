@@ -6,14 +6,14 @@
     Usuario <asp:Label id="lblUsuario" runat="server" />
     Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    <input type="button" value="..." id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Bodega" id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
     Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
     Andén <asp:TextBox id="txtIDAnden" runat="server" />
     <asp:TextBox id="txtNombreAnden" runat="server" />
-    <input type="button" value="..." id="cmdAnden" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Anden&IDBodega=' + encodeURIComponent(document.Form1.txtIDBodega.value), 'Anden', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Andén" id="cmdAnden" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Anden&IDBodega=' + encodeURIComponent(document.Form1.txtIDBodega.value), 'Anden', 'width=600,height=500,scrollbars=yes')" />
     Embarque <asp:TextBox id="txtIDEmbarque" runat="server" />
-    <input type="button" value="..." id="cmdEmbarque" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Embarque.aspx', 'Embarque', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Embarque" id="cmdEmbarque" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Embarque.aspx', 'Embarque', 'width=600,height=500,scrollbars=yes')" />
     <input type="submit" value="Aplicar filtro" id="cmdAplicaFiltro" runat="server" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <input type="button" value="Imprimir" id="cmdImprimir1" runat="server" onclick="window.print()" />

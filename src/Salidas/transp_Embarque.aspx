@@ -7,12 +7,12 @@
     Fecha <asp:Label id="lblTimeStamp" runat="server" />
     Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    <input type="button" value="..." id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Bodega" id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
     Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
     Estado de embarque <asp:TextBox id="txtIDEstadoEmbarque" runat="server" />
     <asp:TextBox id="txtNombreEstadoEmbarque" runat="server" />
-    <input type="button" value="..." id="cmdEstadoEmbarque" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=EstadoEmbarque', 'EstadoEmbarque', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Estado de embarque" id="cmdEstadoEmbarque" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=EstadoEmbarque', 'EstadoEmbarque', 'width=600,height=500,scrollbars=yes')" />
     <input type="submit" value="Aplicar filtro" id="cmdAplicaFiltro" runat="server" />
     <input type="button" value="Imprimir" id="cmdImprimir1" runat="server" onclick="window.print()" />
     <input type="button" value="Cerrar" id="cmdCerrar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
