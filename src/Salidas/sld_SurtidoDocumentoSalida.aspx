@@ -1,0 +1,33 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.sld_SurtidoDocumentoSalida" %>
+<html>
+<head><title>Surtido de documento de salida</title></head>
+<body>
+<form id="Form1" runat="server">
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    Bodega <asp:TextBox id="txtBodegaID" runat="server" />
+    <asp:TextBox id="txtBodegaDesc" runat="server" />
+    <input type="button" value="Bodega" id="cmdBodegaID" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega')" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:HyperLinkColumn DataTextField="IDDocumentoSalida" HeaderText="IDDocumentoSalida" SortExpression="DS.IDDocumentoSalida" DataNavigateUrlField="IDDocumentoSalida" DataNavigateUrlFormatString="/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida={0}" />
+            <asp:BoundColumn DataField="DocumentoReferencia" HeaderText="DocumentoReferencia" SortExpression="DS.DocumentoReferencia" />
+            <asp:BoundColumn DataField="IDBodega" HeaderText="IDBodega" SortExpression="IDBodega" />
+            <asp:BoundColumn DataField="NombreBodega" HeaderText="NombreBodega" />
+            <asp:BoundColumn DataField="IDTipoSalida" HeaderText="IDTipoSalida" SortExpression="IDTipoSalida" />
+            <asp:BoundColumn DataField="NombreTipoSalida" HeaderText="NombreTipoSalida" />
+            <asp:BoundColumn DataField="IDDestino" HeaderText="IDDestino" SortExpression="IDDestino" />
+            <asp:BoundColumn DataField="NombreDestino" HeaderText="NombreDestino" />
+            <asp:BoundColumn DataField="FechaDocumento" HeaderText="FechaDocumento" DataFormatString="{0:dd/MM/yyyy}" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+</form>
+</body>
+</html>

@@ -1,0 +1,79 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Picking and closing jobs (SAL-06 to SAL-10) through their pages, from the menus, on the shipment of
+' DatosSalida (prefix T5, numbers 5500/5501, user T5USR): document T5DS of 10 T5P on shipment T5EMB/1
+' at dock 5500, all assigned from pallet T5C1 in location 5501 of warehouse 1.
+Public Class SalidasSurtidoTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "T5USR"
+    Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T5", 5500, Usuario)
+
+    ' Runs Prueba on the fixture's shipment, the output type's picking settings changed by Ajuste,
+    ' the rows removed however it ends.
+    Private Shared Sub ConEmbarque(ByVal Ajuste As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        Try
+            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery(DatosSalida.Embarque("T5", 5500, Usuario))
+            DB.EjecutaQuery("Update ConfiguracionSurtido Set " & Ajuste & " Where IDTipoSalida = 5500")
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' The last message the page shows.
+    Private Shared Function Aviso(ByVal N As Navegador) As String
+        Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
+    End Function
+
+    Private Shared Function Estado(ByVal DB As DBNew_Class) As String
+        Return DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T5EMB' And IDDetalleEmbarque = 1")
+    End Function
+
+    ' The document T5DS of the list of documents to pick (Manejo físico menu), searched in warehouse 1.
+    Private Shared Function DocumentoDesdeElMenu() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Surtido de documento de salida")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtBodegaID"), "1").Busca("IDDocumentoSalida", "T5DS")
+        Assert.Equal("", N.ErrorServidor)
+        N.Sigue("sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=T5DS")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("T5EMB", N.Html)
+        Return N
+    End Function
+
+    ' SAL-06: from the menu's list of documents to pick, the document's page releases its planned
+    ' shipment at its dock and picks pallet T5C1 in one step (release and picking on for the output
+    ' type): the shipment is picked (state 6), its line picked in full and the pick registered.
+    <Fact>
+    Public Sub SurtidoDeDocumentoDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = DocumentoDesdeElMenu()
+                Assert.Equal("5500", N.Valor("txtAndenID"))
+                N.Clic(N.Nombre("cmdAceptar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Html.Contains("Liberacion del embarque T5EMB completado con exito"), Aviso(N))
+                Assert.Equal("6", Estado(DB))
+                Assert.Equal("10|1", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', (Select Count(*) From RegistroSurtido Where IDEmbarque = 'T5EMB')) From DetalleSalida Where IDDocumentoSalida = 'T5DS'"))
+            End Sub)
+    End Sub
+
+    ' SAL-06: without a dock the planned shipment is not released ("Falta el anden") and stays planned.
+    <Fact>
+    Public Sub SurtidoDeDocumentoSinAndenNoLibera()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = DocumentoDesdeElMenu()
+                N.Llena(N.Nombre("txtAndenID"), "").Clic(N.Nombre("cmdAceptar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("Falta el anden", N.Html)
+                Assert.Equal("2", Estado(DB))
+            End Sub)
+    End Sub
+End Class
