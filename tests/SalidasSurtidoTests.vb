@@ -11,16 +11,16 @@ Public Class SalidasSurtidoTests
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T5", 5500, Usuario)
 
     ' Runs Prueba on the fixture's shipment, the output type's picking settings changed by Ajuste,
-    ' the rows removed however it ends.
-    Private Shared Sub ConEmbarque(ByVal Ajuste As String, ByVal Prueba As Action(Of DBNew_Class))
+    ' with the rows Filas (removed by Quita); all removed however it ends.
+    Private Shared Sub ConEmbarque(ByVal Ajuste As String, ByVal Prueba As Action(Of DBNew_Class), Optional ByVal Filas As String = "", Optional ByVal Quita As String = "")
         Dim DB As New DBNew_Class
         Try
-            DB.EjecutaQuery(Limpia)
-            DB.EjecutaQuery(DatosSalida.Embarque("T5", 5500, Usuario))
+            DB.EjecutaQuery(Limpia & ";" & Quita)
+            DB.EjecutaQuery(DatosSalida.Embarque("T5", 5500, Usuario) & ";" & Filas)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set " & Ajuste & " Where IDTipoSalida = 5500")
             Prueba(DB)
         Finally
-            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery(Limpia & ";" & Quita)
         End Try
     End Sub
 
@@ -32,6 +32,12 @@ Public Class SalidasSurtidoTests
     Private Shared Function Estado(ByVal DB As DBNew_Class) As String
         Return DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T5EMB' And IDDetalleEmbarque = 1")
     End Function
+
+    ' The shipment picked (state 6): its line picked in full and the pick registered.
+    Private Shared Sub Surtido(ByVal DB As DBNew_Class)
+        Assert.Equal("6", Estado(DB))
+        Assert.Equal("10|1", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', (Select Count(*) From RegistroSurtido Where IDEmbarque = 'T5EMB')) From DetalleSalida Where IDDocumentoSalida = 'T5DS'"))
+    End Sub
 
     ' The document T5DS of the list of documents to pick (Manejo físico menu), searched in warehouse 1.
     Private Shared Function DocumentoDesdeElMenu() As Navegador
@@ -58,8 +64,7 @@ Public Class SalidasSurtidoTests
                 N.Clic(N.Nombre("cmdAceptar"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.True(N.Html.Contains("Liberacion del embarque T5EMB completado con exito"), Aviso(N))
-                Assert.Equal("6", Estado(DB))
-                Assert.Equal("10|1", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', (Select Count(*) From RegistroSurtido Where IDEmbarque = 'T5EMB')) From DetalleSalida Where IDDocumentoSalida = 'T5DS'"))
+                Surtido(DB)
             End Sub)
     End Sub
 
@@ -75,5 +80,52 @@ Public Class SalidasSurtidoTests
                 Assert.Contains("Falta el anden", N.Html)
                 Assert.Equal("2", Estado(DB))
             End Sub)
+    End Sub
+
+    ' Forklift 5500 (type 5500) with document T5DS assigned to it.
+    Private Const Equipo As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (5500, 'Montacargas T5');" &
+        " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (5500, 5500, 1, 'Montacargas T5', 1);" &
+        " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (5500, 'T5DS')"
+
+    Private Const SinEquipo As String = "Delete From Equipo Where IDEquipo = 5500; Delete From EquipoDoctoSalida Where IDEquipo = 5500; Delete From TipoEquipo Where IDTipoEquipo = 5500"
+
+    ' The document's page of the list of documents assigned to forklift 5500 (Manejo físico menu).
+    Private Shared Function ProductoDesdeElMenu() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Surtido de producto seleccionado")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtBodegaID"), "1").Llena(N.Nombre("txtIDEquipo"), "5500").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        N.Sigue("sld_SurtidoProductoSeleccionadoDet.aspx?IDDocumentoSalida=T5DS")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Montacargas T5", N.Html)
+        Return N
+    End Function
+
+    ' SAL-07: from the menu's list of documents of a forklift, accepting the checked line releases the
+    ' document's planned shipment and picks it (state 6, the line picked in full).
+    <Fact>
+    Public Sub SurtidoDeProductoSeleccionadoDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = ProductoDesdeElMenu()
+                N.Llena(N.Nombre("ckbSurtir"), "on").Clic(N.Nombre("cmdAceptar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Surtido(DB)
+            End Sub, Equipo, SinEquipo)
+    End Sub
+
+    ' SAL-07: with no line checked nothing is picked ("Seleccionar al menos un producto").
+    <Fact>
+    Public Sub SurtidoDeProductoSinSeleccionNoSurte()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = ProductoDesdeElMenu()
+                N.Clic(N.Nombre("cmdAceptar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("Seleccionar al menos un producto", N.Html)
+                Assert.Equal("2", Estado(DB))
+            End Sub, Equipo, SinEquipo)
     End Sub
 End Class
