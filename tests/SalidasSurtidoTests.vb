@@ -39,16 +39,32 @@ Public Class SalidasSurtidoTests
         Assert.Equal("10|1", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', (Select Count(*) From RegistroSurtido Where IDEmbarque = 'T5EMB')) From DetalleSalida Where IDDocumentoSalida = 'T5DS'"))
     End Sub
 
-    ' The document T5DS of the list of documents to pick (Manejo físico menu), searched in warehouse 1.
-    Private Shared Function DocumentoDesdeElMenu() As Navegador
-        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Surtido de documento de salida")
+    ' The page of document T5DS from the Manejo físico menu's list Lista, its filter fields Campos
+    ' (id, value, ...) filled and applied; the page shows Visto.
+    Private Shared Function DocumentoDesdeElMenu(ByVal Lista As String, ByVal Detalle As String, ByVal Visto As String, ByVal ParamArray Campos As String()) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", Lista)
         Assert.Equal("", N.ErrorServidor)
-        N.Llena(N.Nombre("txtBodegaID"), "1").Busca("IDDocumentoSalida", "T5DS")
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
-        N.Sigue("sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=T5DS")
+        N.Sigue(Detalle & ".aspx?IDDocumentoSalida=T5DS")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("T5EMB", N.Html)
+        Assert.Contains(Visto, N.Html)
         Return N
+    End Function
+
+    ' Document T5DS searched in warehouse 1 on the list of documents to pick.
+    Private Shared Function Documento() As Navegador
+        Return DocumentoDesdeElMenu("Surtido de documento de salida", "sld_SurtidoDocumentoSalidaDet", "T5EMB",
+                                    "txtBodegaID", "1", "ddlBusqueda", "IDDocumentoSalida", "txtBusqueda", "T5DS")
+    End Function
+
+    ' Document T5DS on the list of documents assigned to forklift 5500.
+    Private Shared Function Producto() As Navegador
+        Return DocumentoDesdeElMenu("Surtido de producto seleccionado", "sld_SurtidoProductoSeleccionadoDet", "Montacargas T5",
+                                    "txtBodegaID", "1", "txtIDEquipo", "5500")
     End Function
 
     ' SAL-06: from the menu's list of documents to pick, the document's page releases its planned
@@ -59,7 +75,7 @@ Public Class SalidasSurtidoTests
         If EnOtroDominio() Then Return
         ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
             Sub(DB)
-                Dim N As Navegador = DocumentoDesdeElMenu()
+                Dim N As Navegador = Documento()
                 Assert.Equal("5500", N.Valor("txtAndenID"))
                 N.Clic(N.Nombre("cmdAceptar"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
@@ -74,7 +90,7 @@ Public Class SalidasSurtidoTests
         If EnOtroDominio() Then Return
         ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
             Sub(DB)
-                Dim N As Navegador = DocumentoDesdeElMenu()
+                Dim N As Navegador = Documento()
                 N.Llena(N.Nombre("txtAndenID"), "").Clic(N.Nombre("cmdAceptar"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Contains("Falta el anden", N.Html)
@@ -89,18 +105,6 @@ Public Class SalidasSurtidoTests
 
     Private Const SinEquipo As String = "Delete From Equipo Where IDEquipo = 5500; Delete From EquipoDoctoSalida Where IDEquipo = 5500; Delete From TipoEquipo Where IDTipoEquipo = 5500"
 
-    ' The document's page of the list of documents assigned to forklift 5500 (Manejo físico menu).
-    Private Shared Function ProductoDesdeElMenu() As Navegador
-        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Surtido de producto seleccionado")
-        Assert.Equal("", N.ErrorServidor)
-        N.Llena(N.Nombre("txtBodegaID"), "1").Llena(N.Nombre("txtIDEquipo"), "5500").Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.Equal("", N.ErrorServidor)
-        N.Sigue("sld_SurtidoProductoSeleccionadoDet.aspx?IDDocumentoSalida=T5DS")
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Montacargas T5", N.Html)
-        Return N
-    End Function
-
     ' SAL-07: from the menu's list of documents of a forklift, accepting the checked line releases the
     ' document's planned shipment and picks it (state 6, the line picked in full).
     <Fact>
@@ -108,7 +112,7 @@ Public Class SalidasSurtidoTests
         If EnOtroDominio() Then Return
         ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
             Sub(DB)
-                Dim N As Navegador = ProductoDesdeElMenu()
+                Dim N As Navegador = Producto()
                 N.Llena(N.Nombre("ckbSurtir"), "on").Clic(N.Nombre("cmdAceptar"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Surtido(DB)
@@ -121,7 +125,7 @@ Public Class SalidasSurtidoTests
         If EnOtroDominio() Then Return
         ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
             Sub(DB)
-                Dim N As Navegador = ProductoDesdeElMenu()
+                Dim N As Navegador = Producto()
                 N.Clic(N.Nombre("cmdAceptar"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Contains("Seleccionar al menos un producto", N.Html)
