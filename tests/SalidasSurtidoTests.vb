@@ -61,6 +61,17 @@ Public Class SalidasSurtidoTests
                                     "txtBodegaID", "1", "ddlBusqueda", "IDDocumentoSalida", "txtBusqueda", "T5DS")
     End Function
 
+    ' SAL-06's pick: on the document's page, at the shipment's dock, Aceptar releases and picks the
+    ' shipment (release and picking on for the output type).
+    Private Shared Sub Surte(ByVal DB As DBNew_Class)
+        Dim N As Navegador = Documento()
+        Assert.Equal("5500", N.Valor("txtAndenID"))
+        N.Clic(N.Nombre("cmdAceptar"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.True(N.Html.Contains("Liberacion del embarque T5EMB completado con exito"), Aviso(N))
+        Surtido(DB)
+    End Sub
+
     ' Document T5DS on the list of documents assigned to forklift 5500.
     Private Shared Function Producto() As Navegador
         Return DocumentoDesdeElMenu("Surtido de producto seleccionado", "sld_SurtidoProductoSeleccionadoDet", "Montacargas T5",
@@ -75,12 +86,7 @@ Public Class SalidasSurtidoTests
         If EnOtroDominio() Then Return
         ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
             Sub(DB)
-                Dim N As Navegador = Documento()
-                Assert.Equal("5500", N.Valor("txtAndenID"))
-                N.Clic(N.Nombre("cmdAceptar"))
-                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-                Assert.True(N.Html.Contains("Liberacion del embarque T5EMB completado con exito"), Aviso(N))
-                Surtido(DB)
+                Surte(DB)
             End Sub)
     End Sub
 
@@ -131,5 +137,71 @@ Public Class SalidasSurtidoTests
                 Assert.Contains("Seleccionar al menos un producto", N.Html)
                 Assert.Equal("2", Estado(DB))
             End Sub, Equipo, SinEquipo)
+    End Sub
+
+    ' The shipment as shipment building leaves it: not closed automatically (the fixture leaves the
+    ' flag empty).
+    Private Const Manual As String = "Update DetalleEmbarque Set CierraEmbarqueAutomatico = 'NO' Where IDEmbarque = 'T5EMB'"
+
+    ' The list of shipments ready to close, from the Transporte menu (Embarques, Cierre de embarques),
+    ' for warehouse 1.
+    Private Shared Function PorCerrar() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Menu/men_IndexTransporte.aspx").ClicImagen(N.Nombre("ImgEmbarque"))
+        N.ClicImagen(N.Nombre("ImgCierreEmbarque"))
+        Assert.Contains("sld_CierreEmbarques.aspx", N.Pagina)
+        N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The shipment's notes pop-up of the closing page: note "Caja sellada" and the exit temperature
+    ' Temperatura, accepted.
+    Private Shared Sub Notas(ByVal N As Navegador, ByVal Temperatura As String)
+        N.Abre("/LORSANIX/Salidas/sld_AcuseSalidaObservaciones.aspx?IDEmbarque=T5EMB")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtNota1"), "Caja sellada").Llena(N.Nombre("txtTemperaturaSalida"), Temperatura).Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' SAL-08: the picked shipment is listed ready to close; its closing page opens its notes and
+    ' temperatures (saved on the document) and closes it (state 7): it leaves the list.
+    <Fact>
+    Public Sub CierreDeEmbarqueDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Surte(DB)
+                Dim N As Navegador = PorCerrar()
+                N.Sigue("sld_CierreSurtido.aspx?embarqueID=T5EMB&amp;detalleEmbarqueID=1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("T5DS", N.Texto)
+                Assert.Contains("_ingresaObservacionEmbarque('T5EMB')", Web.HttpUtility.HtmlDecode(N.Html))
+                Dim Cierre As String = "/LORSANIX/" & N.Pagina
+                Notas(N, "4")
+                Assert.Contains("Informacion agregada.", N.Html)
+                Assert.Equal("Caja sellada|4", DB.ObtienePrimerDato("Select Concat(Nota1, '|', Nota3) From DocumentoSalida Where IDDocumentoSalida = 'T5DS'"))
+                N.Abre(Cierre)
+                N.Clic(N.Nombre("cmdCierre"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+                Assert.Equal("7", Estado(DB))
+                Assert.DoesNotContain("T5EMB", PorCerrar().Html)
+            End Sub, Manual)
+    End Sub
+
+    ' SAL-08: a shipment not yet picked is not listed to close; a temperature that is not a number is
+    ' refused and the document's notes stay as they were.
+    <Fact>
+    Public Sub CierreDeEmbarqueSinSurtirYTemperaturaNoNumerica()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Assert.DoesNotContain("T5EMB", PorCerrar().Html)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                Notas(N, "frio")
+                Assert.Contains("El campo Temp Salida debe de ser numerico.", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(Nota1, '') From DocumentoSalida Where IDDocumentoSalida = 'T5DS'"))
+            End Sub, Manual)
     End Sub
 End Class

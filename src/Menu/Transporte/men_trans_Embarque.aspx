@@ -8,7 +8,7 @@
     <asp:ImageButton id="ImgArmadoEmbarque" runat="server" />
     <asp:ImageButton id="ImgLiberacionPresurtido" runat="server" />
     <asp:ImageButton id="ImgLiberacionSurtido" runat="server" />
-    <asp:ImageButton id="ImgCierreEmbarque" runat="server" />
+    <asp:ImageButton id="ImgCierreEmbarque" runat="server" AlternateText="Cierre de embarques" />
 </form>
 </body>
 </html>
