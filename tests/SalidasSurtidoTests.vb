@@ -204,4 +204,48 @@ Public Class SalidasSurtidoTests
                 Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(Nota1, '') From DocumentoSalida Where IDDocumentoSalida = 'T5DS'"))
             End Sub, Manual)
     End Sub
+
+    ' The list of remission shipments to close (Manejo físico menu) for warehouse 1, shipment T5EMB and
+    ' dock Anden.
+    Private Shared Function Remisiones(ByVal N As Navegador, ByVal Anden As String) As Navegador
+        N.DesdeMenu("men_IndexManejoFisico", "Cierre de embarques de remisión")
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtBodegaID"), "1").Llena(N.Nombre("txtIDEmbarque"), "T5EMB").Llena(N.Nombre("txtIDAnden"), Anden).Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' SAL-09: a shipment whose pick was registered on the web (SAL-06) is not offered on the list of
+    ' remission shipments; its remission closing page (as the list's link opens it) detaches its
+    ' document, removes the shipment and goes back to the list.
+    <Fact>
+    Public Sub CierreDeRemisionDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Surte(DB)
+                Dim N As Navegador = Remisiones(Navegador.Firmado(Usuario), "5500")
+                Assert.Contains("Registros: 0", N.Texto)
+                N.Abre("/LORSANIX/Salidas/sld_CierreSurtidoRemisionII.aspx?embarqueID=T5EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("T5DS", N.Texto)
+                N.Clic(N.Nombre("cmdCierre"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("sld_CierraEmbarqueRemision.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleEmbarque Where IDEmbarque = 'T5EMB'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleSalida Where IDEmbarque = 'T5EMB'"))
+            End Sub, Manual)
+    End Sub
+
+    ' SAL-09: a dock that is not a number is refused on the list ("El Anden debe ser númerico.").
+    <Fact>
+    Public Sub RemisionesConAndenNoNumerico()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = Remisiones(Navegador.Firmado(Usuario), "A1")
+                Assert.Contains("El Anden debe ser númerico.", N.Html)
+                Assert.Equal("", N.Valor("txtIDAnden"))
+            End Sub)
+    End Sub
 End Class

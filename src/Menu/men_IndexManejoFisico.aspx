@@ -73,7 +73,7 @@
         <li><a href="/LORSANIX/Salidas/sld_SurtidoDocumentoSalida.aspx">Surtido de documento de salida</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Surtido de producto seleccionado</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Cierre de embarques</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoRemisionII.aspx">Close remission shipments</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierraEmbarqueRemision.aspx">Cierre de embarques de remisión</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Close picking by transfer</a></li>
         <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Loading guide of a shipment detail, by pallet set</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Container picking</a></li>
