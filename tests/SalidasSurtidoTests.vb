@@ -248,4 +248,23 @@ Public Class SalidasSurtidoTests
                 Assert.Equal("", N.Valor("txtIDAnden"))
             End Sub)
     End Sub
+
+    ' SAL-10: closing picking by transfer stops at the licence check of its list, reached from the menu
+    ' (no licence installed), and of the document's page its links open: nothing is listed, no
+    ' transfer is written and the document keeps its shipment.
+    <Fact>
+    Public Sub CierrePorTraspasoSeDetieneEnLaLicencia()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de surtido por traspaso")
+                Assert.Contains("sld_CierreSurtidoPorTraspaso.Page_Load", N.ErrorServidor)
+                Assert.DoesNotContain("T5DS", N.Html)
+                N.Abre("/LORSANIX/Salidas/sld_CierreSurtidoPorTraspasoDetalle.aspx?IDDocumentoSalida=T5DS")
+                Assert.Contains("sld_CierreSurtidoPorTraspasoDetalle.Page_Load", N.ErrorServidor)
+                Assert.DoesNotContain("cmdAceptar", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleConjuntoTraspaso Where IDDocumentoSalida = 'T5DS'"))
+                Assert.Equal("T5EMB", DB.ObtienePrimerDato("Select IDEmbarque From DetalleSalida Where IDDocumentoSalida = 'T5DS'"))
+            End Sub)
+    End Sub
 End Class

@@ -74,7 +74,7 @@
         <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Surtido de producto seleccionado</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Cierre de embarques</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierraEmbarqueRemision.aspx">Cierre de embarques de remisión</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Close picking by transfer</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Cierre de surtido por traspaso</a></li>
         <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Loading guide of a shipment detail, by pallet set</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Container picking</a></li>
         <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Outbound labels</a></li>

@@ -1,25 +1,37 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.sld_CierreSurtidoPorTraspaso" %>
 <html>
-<head><title>sld_CierreSurtidoPorTraspaso</title></head>
+<head><title>Cierre de surtido por traspaso</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:Label id="lblLicencia" runat="server" />
-    <asp:DropDownList id="ddlBusqueda" runat="server" />
-    <asp:TextBox id="txtBusqueda" runat="server" />
-    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" />
-    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="True"></asp:DataGrid>
-    <asp:Label id="lblSort" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <asp:TextBox id="txtAndenDesc" runat="server" />
-    <asp:TextBox id="txtAndenID" runat="server" />
-    <input type="submit" value="Button1" id="Button1" runat="server" />
-    <input type="submit" value="Submit1" id="Submit1" runat="server" />
-    <asp:TextBox id="txtBodegaID" runat="server" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    Licencia <asp:Label id="lblLicencia" runat="server" />
+    Bodega <asp:TextBox id="txtBodegaID" runat="server" />
     <asp:TextBox id="txtBodegaDesc" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
-    <input type="submit" value="cmdAnden" id="cmdAnden" runat="server" />
+    <input type="button" value="Bodega" id="Button1" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega')" />
+    Andén <asp:TextBox id="txtAndenID" runat="server" />
+    <asp:TextBox id="txtAndenDesc" runat="server" />
+    <input type="button" value="Andén" id="cmdAnden" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Anden&IDBodega=' + document.Form1.txtBodegaID.value)" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
+    <asp:TextBox id="txtBusqueda" runat="server" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
+        <PagerStyle Mode="NumericPages" />
+        <Columns>
+            <asp:HyperLinkColumn DataTextField="IDDocumentoSalida" HeaderText="IDDocumentoSalida" SortExpression="DS.IDDocumentoSalida" DataNavigateUrlField="IDDocumentoSalida" DataNavigateUrlFormatString="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspasoDetalle.aspx?IDDocumentoSalida={0}" />
+            <asp:BoundColumn DataField="DocumentoReferencia" HeaderText="DocumentoReferencia" />
+            <asp:BoundColumn DataField="IDTipoSalida" HeaderText="IDTipoSalida" SortExpression="IDTipoSalida" />
+            <asp:BoundColumn DataField="NombreTipoSalida" HeaderText="NombreTipoSalida" />
+            <asp:BoundColumn DataField="IDDestino" HeaderText="IDDestino" SortExpression="IDDestino" />
+            <asp:BoundColumn DataField="NombreDestino" HeaderText="NombreDestino" />
+            <asp:BoundColumn DataField="IDAnden" HeaderText="IDAnden" />
+            <asp:BoundColumn DataField="FechaDocumento" HeaderText="FechaDocumento" DataFormatString="{0:dd/MM/yyyy}" />
+        </Columns>
+    </asp:DataGrid>
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    <input type="submit" value="Aceptar" id="Submit1" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
 </form>
 </body>
 </html>
