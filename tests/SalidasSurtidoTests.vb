@@ -40,7 +40,7 @@ Public Class SalidasSurtidoTests
     End Sub
 
     ' The page of document T5DS from the Manejo físico menu's list Lista, its filter fields Campos
-    ' (id, value, ...) filled and applied; the page shows Visto.
+    ' (id, value, ...) filled and applied, sorted by document; the page shows Visto.
     Private Shared Function DocumentoDesdeElMenu(ByVal Lista As String, ByVal Detalle As String, ByVal Visto As String, ByVal ParamArray Campos As String()) As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", Lista)
         Assert.Equal("", N.ErrorServidor)
@@ -48,6 +48,8 @@ Public Class SalidasSurtidoTests
             N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
         Next
         N.Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        N.LigaDelGrid("IDDocumentoSalida")
         Assert.Equal("", N.ErrorServidor)
         N.Sigue(Detalle & ".aspx?IDDocumentoSalida=T5DS")
         Assert.Equal("", N.ErrorServidor)
