@@ -1,17 +1,17 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Picking and closing jobs (SAL-06 to SAL-10) through their pages, from the menus, on the shipment of
-' DatosSalida (prefix T5, numbers 5500/5501, user T5USR): document T5DS of 10 T5P on shipment T5EMB/1
-' at dock 5500, all assigned from pallet T5C1 in location 5501 of warehouse 1.
+' Surtido y cierre (SAL-06 a SAL-10) por sus páginas, desde los menús, sobre el embarque de
+' DatosSalida (prefijo T5, números 5500/5501, usuario T5USR): documento T5DS de 10 T5P en el embarque
+' T5EMB/1 del andén 5500, asignado todo del pallet T5C1 en la ubicación 5501 de la bodega 1.
 Public Class SalidasSurtidoTests
     Inherits PruebaEnSitio
 
     Private Const Usuario As String = "T5USR"
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T5", 5500, Usuario)
 
-    ' Runs Prueba on the fixture's shipment, the output type's picking settings changed by Ajuste,
-    ' with the rows Filas (removed by Quita); all removed however it ends.
+    ' Corre Prueba sobre el embarque del fixture, con la configuración de surtido del tipo de salida
+    ' cambiada por Ajuste y las filas Filas (que borra Quita); todo se borra al terminar.
     Private Shared Sub ConEmbarque(ByVal Ajuste As String, ByVal Prueba As Action(Of DBNew_Class), Optional ByVal Filas As String = "", Optional ByVal Quita As String = "")
         Dim DB As New DBNew_Class
         Try
@@ -24,7 +24,7 @@ Public Class SalidasSurtidoTests
         End Try
     End Sub
 
-    ' The last message the page shows.
+    ' El último mensaje que muestra la página.
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
     End Function
@@ -33,14 +33,14 @@ Public Class SalidasSurtidoTests
         Return DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T5EMB' And IDDetalleEmbarque = 1")
     End Function
 
-    ' The shipment picked (state 6): its line picked in full and the pick registered.
+    ' El embarque surtido (estado 6): su partida surtida completa y el surtido registrado.
     Private Shared Sub Surtido(ByVal DB As DBNew_Class)
         Assert.Equal("6", Estado(DB))
         Assert.Equal("10|1", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', (Select Count(*) From RegistroSurtido Where IDEmbarque = 'T5EMB')) From DetalleSalida Where IDDocumentoSalida = 'T5DS'"))
     End Sub
 
-    ' The page of document T5DS from the Manejo físico menu's list Lista, its filter fields Campos
-    ' (id, value, ...) filled and applied, sorted by document; the page shows Visto.
+    ' La página del documento T5DS desde la lista Lista del menú de Manejo físico, con sus campos de
+    ' filtro Campos (id, valor, ...) llenos y aplicados, ordenada por documento; la página muestra Visto.
     Private Shared Function DocumentoDesdeElMenu(ByVal Lista As String, ByVal Detalle As String, ByVal Visto As String, ByVal ParamArray Campos As String()) As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", Lista)
         Assert.Equal("", N.ErrorServidor)
@@ -57,14 +57,14 @@ Public Class SalidasSurtidoTests
         Return N
     End Function
 
-    ' Document T5DS searched in warehouse 1 on the list of documents to pick.
+    ' El documento T5DS buscado en la bodega 1 en la lista de documentos por surtir.
     Private Shared Function Documento() As Navegador
         Return DocumentoDesdeElMenu("Surtido de documento de salida", "sld_SurtidoDocumentoSalidaDet", "T5EMB",
                                     "txtBodegaID", "1", "ddlBusqueda", "IDDocumentoSalida", "txtBusqueda", "T5DS")
     End Function
 
-    ' SAL-06's pick: on the document's page, at the shipment's dock, Aceptar releases and picks the
-    ' shipment (release and picking on for the output type).
+    ' El surtido de SAL-06: en la página del documento, con el andén del embarque, Aceptar libera y
+    ' surte el embarque (liberación y surtido activos para el tipo de salida).
     Private Shared Sub Surte(ByVal DB As DBNew_Class)
         Dim N As Navegador = Documento()
         Assert.Equal("5500", N.Valor("txtAndenID"))
@@ -74,15 +74,15 @@ Public Class SalidasSurtidoTests
         Surtido(DB)
     End Sub
 
-    ' Document T5DS on the list of documents assigned to forklift 5500.
+    ' El documento T5DS en la lista de documentos asignados al montacargas 5500.
     Private Shared Function Producto() As Navegador
         Return DocumentoDesdeElMenu("Surtido de producto seleccionado", "sld_SurtidoProductoSeleccionadoDet", "Montacargas T5",
                                     "txtBodegaID", "1", "txtIDEquipo", "5500")
     End Function
 
-    ' SAL-06: from the menu's list of documents to pick, the document's page releases its planned
-    ' shipment at its dock and picks pallet T5C1 in one step (release and picking on for the output
-    ' type): the shipment is picked (state 6), its line picked in full and the pick registered.
+    ' SAL-06: desde la lista de documentos por surtir del menú, la página del documento libera su
+    ' embarque programado en su andén y surte el pallet T5C1 en un paso (liberación y surtido activos
+    ' para el tipo de salida): el embarque queda surtido (estado 6) y el surtido registrado.
     <Fact>
     Public Sub SurtidoDeDocumentoDesdeElMenu()
         If EnOtroDominio() Then Return
@@ -92,7 +92,7 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
-    ' SAL-06: without a dock the planned shipment is not released ("Falta el anden") and stays planned.
+    ' SAL-06: sin andén el embarque programado no se libera ("Falta el anden") y sigue programado.
     <Fact>
     Public Sub SurtidoDeDocumentoSinAndenNoLibera()
         If EnOtroDominio() Then Return
@@ -106,15 +106,15 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
-    ' Forklift 5500 (type 5500) with document T5DS assigned to it.
+    ' El montacargas 5500 (tipo 5500) con el documento T5DS asignado.
     Private Const Equipo As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (5500, 'Montacargas T5');" &
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (5500, 5500, 1, 'Montacargas T5', 1);" &
         " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (5500, 'T5DS')"
 
     Private Const SinEquipo As String = "Delete From Equipo Where IDEquipo = 5500; Delete From EquipoDoctoSalida Where IDEquipo = 5500; Delete From TipoEquipo Where IDTipoEquipo = 5500"
 
-    ' SAL-07: from the menu's list of documents of a forklift, accepting the checked line releases the
-    ' document's planned shipment and picks it (state 6, the line picked in full).
+    ' SAL-07: desde la lista de documentos de un montacargas del menú, aceptar la partida marcada libera
+    ' el embarque programado del documento y lo surte (estado 6, la partida surtida completa).
     <Fact>
     Public Sub SurtidoDeProductoSeleccionadoDesdeElMenu()
         If EnOtroDominio() Then Return
@@ -127,7 +127,7 @@ Public Class SalidasSurtidoTests
             End Sub, Equipo, SinEquipo)
     End Sub
 
-    ' SAL-07: with no line checked nothing is picked ("Seleccionar al menos un producto").
+    ' SAL-07: sin partida marcada no se surte nada ("Seleccionar al menos un producto").
     <Fact>
     Public Sub SurtidoDeProductoSinSeleccionNoSurte()
         If EnOtroDominio() Then Return
@@ -141,12 +141,12 @@ Public Class SalidasSurtidoTests
             End Sub, Equipo, SinEquipo)
     End Sub
 
-    ' The shipment as shipment building leaves it: not closed automatically (the fixture leaves the
-    ' flag empty).
+    ' El embarque como lo deja el armado de embarques: sin cierre automático (el fixture deja vacío el
+    ' indicador).
     Private Const Manual As String = "Update DetalleEmbarque Set CierraEmbarqueAutomatico = 'NO' Where IDEmbarque = 'T5EMB'"
 
-    ' The list of shipments ready to close, from the Transporte menu (Embarques, Cierre de embarques),
-    ' for warehouse 1.
+    ' La lista de embarques por cerrar, desde el menú de Transporte (Embarques, Cierre de embarques),
+    ' de la bodega 1.
     Private Shared Function PorCerrar() As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario)
         N.Abre("/LORSANIX/Menu/men_IndexTransporte.aspx").ClicImagen(N.Nombre("ImgEmbarque"))
@@ -157,8 +157,8 @@ Public Class SalidasSurtidoTests
         Return N
     End Function
 
-    ' The shipment's notes pop-up of the closing page: note "Caja sellada" and the exit temperature
-    ' Temperatura, accepted.
+    ' La ventana de observaciones del embarque de la página de cierre: nota "Caja sellada" y la
+    ' temperatura de salida Temperatura, aceptadas.
     Private Shared Sub Notas(ByVal N As Navegador, ByVal Temperatura As String)
         N.Abre("/LORSANIX/Salidas/sld_AcuseSalidaObservaciones.aspx?IDEmbarque=T5EMB")
         Assert.Equal("", N.ErrorServidor)
@@ -166,8 +166,8 @@ Public Class SalidasSurtidoTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' SAL-08: the picked shipment is listed ready to close; its closing page opens its notes and
-    ' temperatures (saved on the document) and closes it (state 7): it leaves the list.
+    ' SAL-08: el embarque surtido aparece por cerrar; su página de cierre abre sus observaciones y
+    ' temperaturas (guardadas en el documento) y lo cierra (estado 7): sale de la lista.
     <Fact>
     Public Sub CierreDeEmbarqueDesdeElMenu()
         If EnOtroDominio() Then Return
@@ -192,8 +192,8 @@ Public Class SalidasSurtidoTests
             End Sub, Manual)
     End Sub
 
-    ' SAL-08: a shipment not yet picked is not listed to close; a temperature that is not a number is
-    ' refused and the document's notes stay as they were.
+    ' SAL-08: un embarque sin surtir no aparece por cerrar; una temperatura que no es número se rechaza
+    ' y las notas del documento quedan como estaban.
     <Fact>
     Public Sub CierreDeEmbarqueSinSurtirYTemperaturaNoNumerica()
         If EnOtroDominio() Then Return
@@ -207,8 +207,8 @@ Public Class SalidasSurtidoTests
             End Sub, Manual)
     End Sub
 
-    ' The list of remission shipments to close (Manejo físico menu) for warehouse 1, shipment T5EMB and
-    ' dock Anden.
+    ' La lista de embarques de remisión por cerrar (menú de Manejo físico) de la bodega 1, el embarque
+    ' T5EMB y el andén Anden.
     Private Shared Function Remisiones(ByVal N As Navegador, ByVal Anden As String) As Navegador
         N.DesdeMenu("men_IndexManejoFisico", "Cierre de embarques de remisión")
         Assert.Equal("", N.ErrorServidor)
@@ -217,9 +217,9 @@ Public Class SalidasSurtidoTests
         Return N
     End Function
 
-    ' SAL-09: a shipment whose pick was registered on the web (SAL-06) is not offered on the list of
-    ' remission shipments; its remission closing page (as the list's link opens it) detaches its
-    ' document, removes the shipment and goes back to the list.
+    ' SAL-09: un embarque con surtido registrado en web (SAL-06) no aparece en la lista de embarques de
+    ' remisión; su página de cierre de remisión (como la abre la liga de la lista) desliga su documento,
+    ' borra el embarque y regresa a la lista.
     <Fact>
     Public Sub CierreDeRemisionDesdeElMenu()
         If EnOtroDominio() Then Return
@@ -239,7 +239,7 @@ Public Class SalidasSurtidoTests
             End Sub, Manual)
     End Sub
 
-    ' SAL-09: a dock that is not a number is refused on the list ("El Anden debe ser númerico.").
+    ' SAL-09: la lista rechaza un andén que no es número ("El Anden debe ser númerico.").
     <Fact>
     Public Sub RemisionesConAndenNoNumerico()
         If EnOtroDominio() Then Return
@@ -251,9 +251,9 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
-    ' SAL-10: closing picking by transfer stops at the licence check of its list, reached from the menu
-    ' (no licence installed), and of the document's page its links open: nothing is listed, no
-    ' transfer is written and the document keeps its shipment.
+    ' SAL-10: el cierre de surtido por traspaso se detiene en la revisión de licencia de su lista,
+    ' desde el menú (sin licencia instalada), y en la de la página del documento que abren sus ligas:
+    ' no se lista nada, no se escribe traspaso y el documento conserva su embarque.
     <Fact>
     Public Sub CierrePorTraspasoSeDetieneEnLaLicencia()
         If EnOtroDominio() Then Return
