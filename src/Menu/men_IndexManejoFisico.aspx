@@ -70,11 +70,11 @@
         <li><a href="/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx">Release shipments for picking</a></li>
         <li><a href="/LORSANIX/Salidas/emb_ListaSurtido.aspx">Pick-list views</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Register picking on the web</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_SurtidoDocumentoSalida.aspx">Pick an outbound document directly</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Pick selected products of an outbound document with chosen equipment.</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Close shipments</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoRemisionII.aspx">Close remission shipments</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Close picking by transfer</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoDocumentoSalida.aspx">Surtido de documento de salida</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Surtido de producto seleccionado</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Cierre de embarques</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierraEmbarqueRemision.aspx">Cierre de embarques de remisión</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Cierre de surtido por traspaso</a></li>
         <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Loading guide of a shipment detail, by pallet set</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Container picking</a></li>
         <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Outbound labels</a></li>
