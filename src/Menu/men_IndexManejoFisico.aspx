@@ -60,11 +60,11 @@
         <li><a href="/LORSANIX/Inventario/inv_PorFechaIngreso.aspx">Stock by receipt date</a></li>
         <li><a href="/LORSANIX/Reportes/Rep_InventarioMecalux.aspx">Automated-warehouse</a></li>
         <li><a href="/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx">Suggested replenishment from the automated warehouse</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_Embarques.aspx">Shipment building</a></li>
-        <li><a href="/LORSANIX/Salidas/asg_AsignacionExistencia.aspx">Stock assignment to outbound documents</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx">Release shipments for picking</a></li>
-        <li><a href="/LORSANIX/Salidas/emb_ListaSurtido.aspx">Pick-list views</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Register picking on the web</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_Embarques.aspx">Armado de embarques</a></li>
+        <li><a href="/LORSANIX/Salidas/asg_AsignacionExistencia.aspx">Asignación de existencias</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx">Liberación de embarques</a></li>
+        <li><a href="/LORSANIX/Salidas/emb_ListaSurtido.aspx">Lista de surtido</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Surtido de embarques</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoDocumentoSalida.aspx">Pick an outbound document directly</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Pick selected products of an outbound document with chosen equipment.</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Close shipments</a></li>

@@ -1,0 +1,152 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' SAL jobs (shipments, stock assignment, release, pick lists, web picking) through their pages, on
+' the small shipment of DatosSalida with prefix T4, number 5400 and user T4USR.
+Public Class SalidasTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "T4USR"
+    Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T4", 5400, Usuario) &
+        "; Delete From Embarque Where IDEmbarque = 'T4EMB2'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB2'"
+
+    ' Runs Prueba on the shipment of DatosSalida (after Cambios, SQL on its rows), removing it after.
+    Private Shared Sub ConEmbarque(ByVal Cambios As String, ByVal Prueba As Action(Of DBNew_Class))
+        Dim DB As New DBNew_Class
+        Try
+            DB.EjecutaQuery(Limpia)
+            DB.EjecutaQuery(DatosSalida.Embarque("T4", 5400, Usuario))
+            If Cambios <> "" Then DB.EjecutaQuery(Cambios)
+            Prueba(DB)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' The document T4DS outside any shipment, current (from yesterday to next month) and its output
+    ' type building shipments by hand; the shipment T4EMB removed.
+    Private Const SinEmbarque As String =
+        "Update DetalleSalida Set IDEmbarque = Null, IDDetalleEmbarque = Null, SecuenciaCarga = Null Where IDDocumentoSalida = 'T4DS';" &
+        " Update DocumentoSalida Set FechaInicio = DateAdd(day, -1, GetDate()), FechaFin = DateAdd(day, 30, GetDate()) Where IDDocumentoSalida = 'T4DS';" &
+        " Update ConfiguracionSurtido Set ArmadoEmbarque = 'SI' Where IDTipoSalida = 5400;" &
+        " Delete From Embarque Where IDEmbarque = 'T4EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB'"
+
+    ' The last message the page shows (its errors come this way).
+    Private Shared Function Aviso(ByVal N As Navegador) As String
+        Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
+    End Function
+
+    ' The posted name of the grid control whose id is Id in the row whose text holds Texto.
+    Private Shared Function EnFila(ByVal N As Navegador, ByVal Texto As String, ByVal Id As String) As String
+        For Each Fila As Match In Regex.Matches(N.Html, "<tr\b[\s\S]*?</tr>")
+            If Fila.Value.Contains(Texto) Then
+                Dim M As Match = Regex.Match(Fila.Value, "name=""([^""]*\$" & Id & ")""")
+                If M.Success Then Return M.Groups(1).Value
+                M = Regex.Match(Fila.Value, "__doPostBack\(&#39;([^&]*)&#39;|__doPostBack\('([^']*)'")
+                If M.Success Then Return M.Groups(1).Value & M.Groups(2).Value
+            End If
+        Next
+        Throw New Exception("No hay fila con " & Texto & " en " & N.Pagina & " " & Aviso(N) & N.Texto)
+    End Function
+
+    ' SAL-01: from the transport menu's shipment sub-menu, a new shipment of type 1 in warehouse 1:
+    ' its header, a second detail line added and deleted, the document T4DS added to detail 1 and
+    ' taken out again (assembly report and products on the way), the header changed and deleted.
+    <Fact>
+    Public Sub ArmadoDeEmbarque()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SinEmbarque,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Menu/men_IndexTransporte.aspx").ClicImagen("ImgEmbarque").ClicImagen("ImgArmadoEmbarque")
+                Assert.Contains("sld_Embarques.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Abre(N.Destino("cmdNew"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Con Unidad", N.Texto)
+                ' The type's link takes the warehouse chosen in ddlBodega (its onclick adds it).
+                N.Abre(Web.HttpUtility.HtmlDecode(Regex.Match(N.Html, "href=""([^""]*sld_ArmaEmbarqueHea\.aspx\?IDEmbarque=0[^""]*IDTipoEmbarque=1&[^""]*)""").Groups(1).Value) & "1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Acepta("txtEmbarque", "T4EMB2")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("sld_DetalleEmbarque.aspx?EmbarqueID=T4EMB2&BodegaID=1&TipoEmbarqueID=1", N.Pagina)
+                Assert.Equal("1|1", DB.ObtienePrimerDato("Select Concat(E.IDTipoEmbarque, '|', D.IDEstadoEmbarque) From Embarque E Join DetalleEmbarque D On D.IDEmbarque = E.IDEmbarque Where E.IDEmbarque = 'T4EMB2' And D.IDDetalleEmbarque = 1"))
+
+                ' A second line, then deleted from the grid.
+                N.Acepta("txtDetalleEmbarque", "2", "txtTipoAgrupacionID", "1", "txtPlacas", "T4-PLACA")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("T4-PLACA", DB.ObtienePrimerDato("Select Placas From DetalleEmbarque Where IDEmbarque = 'T4EMB2' And IDDetalleEmbarque = 2"))
+                N.Evento(EnFila(N, "T4-PLACA", "Seleccionar"))
+                Assert.Equal("2", N.Valor("txtDetalleEmbarque"))
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleEmbarque Where IDEmbarque = 'T4EMB2' And IDDetalleEmbarque = 2"))
+
+                ' The document added to line 1.
+                N.Sigue("sld_ArmaEmbarqueDet.aspx?EmbarqueID=T4EMB2&amp;DetalleEmbarqueID=1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(EnFila(N, "T4REF", "chkAgrega"), "on").Clic(N.Nombre("cmdAgrega"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("T4EMB2|1", DB.ObtienePrimerDato("Select Concat(IDEmbarque, '|', IDDetalleEmbarque) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                Dim Armado As String = "/LORSANIX/" & N.Pagina
+                N.Abre(N.Ventana("cmdReporteArmado"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("T4P", N.Texto)
+                N.Abre("/LORSANIX/Salidas/sld_EmbarquesDetProductos.aspx?IDEmbarque=T4EMB2&IDDetalleEmbarque=1")
+                Assert.Contains("T4REF", N.Texto)
+                N.Abre(Armado)
+                N.Evento(EnFila(N, "T4REF", "Quitar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(IDEmbarque, '') From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+
+                ' The header from the list: changed, then deleted.
+                N.Abre("/LORSANIX/Salidas/sld_Embarques.aspx?BodegaID=1").Sigue("sld_ArmaEmbarqueHea.aspx?IDEmbarque=T4EMB2")
+                N.Acepta("txtObs", "Embarque T4")
+                Assert.Equal("Embarque T4", DB.ObtienePrimerDato("Select Observacion From Embarque Where IDEmbarque = 'T4EMB2'"))
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Contains("sld_Embarques.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Embarque Where IDEmbarque = 'T4EMB2'"))
+            End Sub)
+    End Sub
+
+    ' SAL-01: a header whose picking date falls after its delivery date is refused and not saved;
+    ' adding documents with none ticked only asks for one.
+    <Fact>
+    Public Sub ArmadoPideFechasEnOrdenYUnDocumento()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SinEmbarque,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Salidas/sld_ArmaEmbarqueHea.aspx?IDEmbarque=0&IDCompania=1&IDTipoEmbarque=1&NombreTipoEmbarque=Con%20Unidad&IDBodega=1")
+                N.Acepta("txtEmbarque", "T4EMB2", "txtFechaSurtido", "10/03/2024", "txtFechaEntrega", "09/03/2024")
+                Assert.Contains("La fecha de surtido debe ser menor o igual a la fecha de entrega", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Embarque Where IDEmbarque = 'T4EMB2'"))
+                DB.EjecutaQuery("Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('T4EMB2', 1, 1, 1);" &
+                    " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega) Values ('T4EMB2', 1, 1, 1, 1)")
+                N.Abre("/LORSANIX/Salidas/sld_ArmaEmbarqueDet.aspx?EmbarqueID=T4EMB2&DetalleEmbarqueID=1&BodegaID=1&TipoEmbarqueID=1")
+                Assert.Contains("T4REF", N.Texto)
+                N.Clic(N.Nombre("cmdAgrega"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Seleccionar al menos un documento de salida", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(IDEmbarque, '') From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+            End Sub)
+    End Sub
+
+    ' SAL-01: a shipment line already being picked (state 4) is neither changed from the detail list
+    ' nor given documents: its assembly page sends the user back to the list.
+    <Fact>
+    Public Sub DetalleEnSurtidoNoSeModifica()
+        If EnOtroDominio() Then Return
+        ConEmbarque("Update DetalleEmbarque Set IDEstadoEmbarque = 4 Where IDEmbarque = 'T4EMB'",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Salidas/sld_DetalleEmbarque.aspx?EmbarqueID=T4EMB&BodegaID=1&TipoEmbarqueID=1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Evento(EnFila(N, "Surtiendo", "Seleccionar"))
+                Assert.Contains("No se puede modificar el detalle de embarque porque esta surtiendose", N.Html)
+                Assert.DoesNotContain("value=""Modificar""", N.Html)
+                N.Abre("/LORSANIX/Salidas/sld_ArmaEmbarqueDet.aspx?EmbarqueID=T4EMB&DetalleEmbarqueID=1&BodegaID=1&TipoEmbarqueID=1")
+                Assert.Contains("sld_DetalleEmbarque.aspx?EmbarqueID=T4EMB", N.Pagina)
+            End Sub)
+    End Sub
+End Class
