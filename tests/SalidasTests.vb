@@ -31,6 +31,39 @@ Public Class SalidasTests
         " Update ConfiguracionSurtido Set ArmadoEmbarque = 'SI' Where IDTipoSalida = 5400;" &
         " Delete From Embarque Where IDEmbarque = 'T4EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB'"
 
+    ' The document T4DS outside any shipment with nothing assigned, its output type assigning stock
+    ' by hand (the 10 pieces of pallet T4C1 free).
+    Private Const SinAsignar As String = SinEmbarque &
+        "; Update DetalleSalida Set CantidadAsignada = Null, IDEstadoAsignacion = 1 Where IDDocumentoSalida = 'T4DS';" &
+        " Delete From DetalleAsignaExistencia Where IDDocumentoSalida = 'T4DS'; Update InventarioBodega Set Asignado = 0 Where IDBodega = 1 And IDProducto = 'T4P';" &
+        " Update ConfiguracionSurtido Set AsignaExistencias = 'SI' Where IDTipoSalida = 5400"
+
+    ' Runs Prueba with stock assignment on for company 1 (ConfiguracionCompania) and assigning quality
+    ' A stock in warehouse 1 (ConfiguracionBodegaCompania), both restored after.
+    Private Shared Sub ConAsignacion(ByVal DB As DBNew_Class, ByVal Prueba As Action)
+        Dim Asigna As String = DB.ObtienePrimerDato("Select AsignaExistencias From ConfiguracionCompania Where IDCompania = 1")
+        Dim Calidad As String = DB.ObtienePrimerDato("Select EstadoCalidadAsignaExistencia From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+        Try
+            DB.EjecutaQuery("Update ConfiguracionCompania Set AsignaExistencias = 'SI' Where IDCompania = 1;" &
+                " Update ConfiguracionBodegaCompania Set EstadoCalidadAsignaExistencia = 'A' Where IDBodega = 1 And IDCompania = 1")
+            Prueba()
+        Finally
+            DB.EjecutaQuery("Update ConfiguracionCompania Set AsignaExistencias = '" & Asigna & "' Where IDCompania = 1;" &
+                " Update ConfiguracionBodegaCompania Set EstadoCalidadAsignaExistencia = '" & Calidad & "' Where IDBodega = 1 And IDCompania = 1")
+        End Try
+    End Sub
+
+    ' Opens the page Liga of the physical-handling menu for warehouse 1, ticks T4DS and clicks Boton:
+    ' the page says Exito.
+    Private Shared Sub MarcaYProcesa(ByVal N As Navegador, ByVal Liga As String, ByVal Boton As String, ByVal Exito As String)
+        N.DesdeMenu("men_IndexManejoFisico", Liga)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(EnFila(N, "T4REF", "chkSelecciona"), "on").Clic(N.Nombre(Boton))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.True(N.Html.Contains(Exito), Aviso(N))
+    End Sub
+
     ' The last message the page shows (its errors come this way).
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
@@ -147,6 +180,86 @@ Public Class SalidasTests
                 Assert.DoesNotContain("value=""Modificar""", N.Html)
                 N.Abre("/LORSANIX/Salidas/sld_ArmaEmbarqueDet.aspx?EmbarqueID=T4EMB&DetalleEmbarqueID=1&BodegaID=1&TipoEmbarqueID=1")
                 Assert.Contains("sld_DetalleEmbarque.aspx?EmbarqueID=T4EMB", N.Pagina)
+            End Sub)
+    End Sub
+
+    ' SAL-02: from the physical-handling menu, warehouse 1's unassigned document T4DS (its lines on
+    ' the detail page) gets its 10 pieces assigned, then from the unassignment pages its line is
+    ' released again.
+    <Fact>
+    Public Sub AsignacionYDesasignacionDeExistencias()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SinAsignar,
+            Sub(DB) ConAsignacion(DB,
+                Sub()
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.DesdeMenu("men_IndexManejoFisico", "Asignación de existencias")
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Sigue("asg_AsignacionExistenciaDet.aspx?documentoSalidaID=T4DS")
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("T4P", N.Texto)
+                    MarcaYProcesa(N, "Asignación de existencias", "cmdAsigna", "Exito en el proceso de asignación de existencias")
+                    Assert.Equal("10|2", DB.ObtienePrimerDato("Select Concat(CantidadAsignada, '|', IDEstadoAsignacion) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                    Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(CantidadAsignada) From DetalleAsignaExistencia Where IDDocumentoSalida = 'T4DS'"))
+
+                    N.DesdeMenu("men_IndexManejoFisico", "Desasignación de existencias")
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Sigue("asg_DesAsignacionExistenciaDet.aspx?DocumentoSalidaID=T4DS")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Llena(EnFila(N, "T4P", "chkDesasigna"), "on").Clic(N.Nombre("cmdDesasigna"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.True(N.Html.Contains("Exito en el proceso de desasignación de existencias"), Aviso(N))
+                    Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleAsignaExistencia Where IDDocumentoSalida = 'T4DS'"))
+                    Assert.Equal("0|1", DB.ObtienePrimerDato("Select Concat(Coalesce(CantidadAsignada, 0), '|', IDEstadoAsignacion) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                End Sub))
+    End Sub
+
+    ' SAL-02: assigning with no document ticked only asks for one; a whole-document back order (type
+    ' 1) asking 20 pieces when 10 are in stock gets nothing and stays listed to assign.
+    <Fact>
+    Public Sub AsignacionPideUnDocumentoYNoPasaDeLaExistencia()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SinAsignar & "; Update DetalleSalida Set CantidadRequerida = 20 Where IDDocumentoSalida = 'T4DS'",
+            Sub(DB) ConAsignacion(DB,
+                Sub()
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.Abre("/LORSANIX/Salidas/asg_AsignacionExistencia.aspx")
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
+                    N.Clic(N.Nombre("cmdAsigna"))
+                    Assert.Contains("Seleccionar al menos un documento de salida", N.Html)
+                    Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoAsignacion From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                    N.Llena(EnFila(N, "T4REF", "chkSelecciona"), "on").Clic(N.Nombre("cmdAsigna"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.Equal("0|1", DB.ObtienePrimerDato("Select Concat(Coalesce(CantidadAsignada, 0), '|', IDEstadoAsignacion) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                    Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleAsignaExistencia Where IDDocumentoSalida = 'T4DS'"))
+                    Assert.Contains("T4REF", N.Texto)
+                End Sub))
+    End Sub
+
+    ' SAL-02: with warehouse 1 assigning by internal lot, the lot assignment splits T4DS's base line
+    ' (subdetail 1) into a subdetail of lot T4L for the 10 pieces of pallet T4C1; the lot
+    ' unassignment joins them back into the base line.
+    <Fact>
+    Public Sub AsignacionYDesasignacionDeLote()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SinEmbarque & "; Update DetalleSalida Set IDSubDetalleSalida = 1 Where IDDocumentoSalida = 'T4DS'",
+            Sub(DB)
+                Dim Lote As String = DB.ObtienePrimerDato("Select LoteAsignaExistencia From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+                Dim Calidad As String = DB.ObtienePrimerDato("Select EstadoCalidadAsignaExistencia From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+                Try
+                    DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set LoteAsignaExistencia = 'LoteInterno', EstadoCalidadAsignaExistencia = 'A' Where IDBodega = 1 And IDCompania = 1")
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    MarcaYProcesa(N, "Asignación de lote", "cmdAsigna", "Exito en el proceso de asignación de lote")
+                    Assert.Equal("0", DB.ObtienePrimerDato("Select Round(CantidadRequerida, 0) From DetalleSalida Where IDDocumentoSalida = 'T4DS' And IDSubDetalleSalida = 1"))
+                    Assert.Equal("10|T4L", DB.ObtienePrimerDato("Select Concat(Round(CantidadRequerida, 0), '|', Lote) From DetalleSalida Where IDDocumentoSalida = 'T4DS' And IDSubDetalleSalida = 2"))
+
+                    MarcaYProcesa(N, "Desasignación de lote", "cmdAsigna", "Exito en el proceso de desasignación de lote")
+                    Assert.Equal("1|10", DB.ObtienePrimerDato("Select Concat(Count(*), '|', Round(Sum(CantidadRequerida), 0)) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                Finally
+                    DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set LoteAsignaExistencia = '" & Lote & "', EstadoCalidadAsignaExistencia = '" & Calidad & "' Where IDBodega = 1 And IDCompania = 1")
+                End Try
             End Sub)
     End Sub
 End Class

@@ -62,6 +62,9 @@
         <li><a href="/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx">Suggested replenishment from the automated warehouse</a></li>
         <li><a href="/LORSANIX/Salidas/sld_Embarques.aspx">Armado de embarques</a></li>
         <li><a href="/LORSANIX/Salidas/asg_AsignacionExistencia.aspx">Asignación de existencias</a></li>
+        <li><a href="/LORSANIX/Salidas/asg_AsignacionLote.aspx">Asignación de lote</a></li>
+        <li><a href="/LORSANIX/Salidas/asg_DesAsignacionExistencia.aspx">Desasignación de existencias</a></li>
+        <li><a href="/LORSANIX/Salidas/asg_DesAsignacionLote.aspx">Desasignación de lote</a></li>
         <li><a href="/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx">Liberación de embarques</a></li>
         <li><a href="/LORSANIX/Salidas/emb_ListaSurtido.aspx">Lista de surtido</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Surtido de embarques</a></li>
