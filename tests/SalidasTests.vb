@@ -64,6 +64,17 @@ Public Class SalidasTests
         Assert.True(N.Html.Contains(Exito), Aviso(N))
     End Sub
 
+    ' Follows the transport menu to its shipment sub-menu and its image Imagen, which leads to Pagina,
+    ' and lists warehouse 1 there (its button Boton).
+    Private Shared Function DesdeEmbarques(ByVal Imagen As String, ByVal Pagina As String, ByVal Boton As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Menu/men_IndexTransporte.aspx").ClicImagen("ImgEmbarque").ClicImagen(Imagen)
+        Assert.Contains(Pagina, N.Pagina)
+        N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre(Boton))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
     ' The last message the page shows (its errors come this way).
     Private Shared Function Aviso(ByVal N As Navegador) As String
         Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
@@ -90,11 +101,7 @@ Public Class SalidasTests
         If EnOtroDominio() Then Return
         ConEmbarque(SinEmbarque,
             Sub(DB)
-                Dim N As Navegador = Navegador.Firmado(Usuario)
-                N.Abre("/LORSANIX/Menu/men_IndexTransporte.aspx").ClicImagen("ImgEmbarque").ClicImagen("ImgArmadoEmbarque")
-                Assert.Contains("sld_Embarques.aspx", N.Pagina)
-                N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
-                Assert.Equal("", N.ErrorServidor)
+                Dim N As Navegador = DesdeEmbarques("ImgArmadoEmbarque", "sld_Embarques.aspx", "cmdAplicaFiltro")
                 N.Abre(N.Destino("cmdNew"))
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains("Con Unidad", N.Texto)
@@ -260,6 +267,62 @@ Public Class SalidasTests
                 Finally
                     DB.EjecutaQuery("Update ConfiguracionBodegaCompania Set LoteAsignaExistencia = '" & Lote & "', EstadoCalidadAsignaExistencia = '" & Calidad & "' Where IDBodega = 1 And IDCompania = 1")
                 End Try
+            End Sub)
+    End Sub
+
+    ' Opens sld_LiberacionSurtido for T4EMB/1 as its list links it.
+    Private Shared Function AbreLiberacion() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre("/LORSANIX/Salidas/sld_LiberacionSurtido.aspx?embarqueID=T4EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1")
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' SAL-03: from the transport menu's shipment sub-menu, the releasable shipment T4EMB/1 of
+    ' warehouse 1 (grouped as consolidated) is released grouped by sequence instead, with the first
+    ' load sequence type (the page then lists its destinations), destination T4D given load
+    ' sequence 7: the line is released (state 3) at dock 5400 with that sequence and its picking
+    ' task made.
+    <Fact>
+    Public Sub LiberacionPorSecuenciaDeCarga()
+        If EnOtroDominio() Then Return
+        ConEmbarque("",
+            Sub(DB)
+                Dim N As Navegador = DesdeEmbarques("ImgLiberacionSurtido", "sld_LiberacionEmbarques.aspx", "cmdAceptar")
+                N.Sigue("sld_LiberacionSurtido.aspx?embarqueID=T4EMB&amp;detalleEmbarqueID=1")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("ddlTipoAgrupacion"), "2").Evento(N.Nombre("ddlTipoAgrupacion"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("ddlTipoSecuenciaCarga"), "1").Evento(N.Nombre("ddlTipoSecuenciaCarga"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(EnFila(N, "Tienda Norte", "txtSecuenciaCarga"), "7").Clic(N.Nombre("cmdGenerarSurtido"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
+                Assert.Equal("3|2|1|5400", DB.ObtienePrimerDato("Select Concat(IDEstadoEmbarque, '|', IDTipoAgrupacion, '|', IDTipoSecuenciaCarga, '|', IDAnden) From DetalleEmbarque Where IDEmbarque = 'T4EMB' And IDDetalleEmbarque = 1"))
+                Assert.Equal("7", DB.ObtienePrimerDato("Select SecuenciaCarga From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Round(Sum(CantidadRequerida), 0) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+            End Sub)
+    End Sub
+
+    ' SAL-03: a dock with no location is refused and the shipment stays scheduled; a shipment line
+    ' already being picked is no longer listed to release, and releasing it from its page is refused.
+    <Fact>
+    Public Sub LiberacionPideAndenConUbicacionYNoRepiteSurtido()
+        If EnOtroDominio() Then Return
+        ConEmbarque("",
+            Sub(DB)
+                Dim N As Navegador = AbreLiberacion()
+                N.Llena(N.Nombre("txtAndenID"), "5499").Clic(N.Nombre("cmdGenerarSurtido"))
+                Assert.True(N.Html.Contains("Falta ubicacion en la bodega 1, anden 5499"), Aviso(N))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T4EMB' And IDDetalleEmbarque = 1"))
+                DB.EjecutaQuery("Update DetalleEmbarque Set IDEstadoEmbarque = 4 Where IDEmbarque = 'T4EMB'")
+                N.Abre("/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx?BodegaID=1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("T4EMB", N.Texto)
+                N = AbreLiberacion()
+                N.Clic(N.Nombre("cmdGenerarSurtido"))
+                Assert.True(N.Html.Contains("El embarque T4EMB ya se encuentra surtiendo"), Aviso(N))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
             End Sub)
     End Sub
 End Class
