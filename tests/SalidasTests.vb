@@ -8,7 +8,8 @@ Public Class SalidasTests
 
     Private Const Usuario As String = "T4USR"
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T4", 5400, Usuario) &
-        "; Delete From Embarque Where IDEmbarque = 'T4EMB2'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB2'"
+        "; Delete From Embarque Where IDEmbarque = 'T4EMB2'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB2';" &
+        " Delete From Estacion Where IDBodega = 1 And IDEstacion = 5400; Delete From EstacionUbicacion Where IDBodega = 1 And IDEstacion = 5400"
 
     ' Runs Prueba on the shipment of DatosSalida (after Cambios, SQL on its rows), removing it after.
     Private Shared Sub ConEmbarque(ByVal Cambios As String, ByVal Prueba As Action(Of DBNew_Class))
@@ -278,6 +279,14 @@ Public Class SalidasTests
         Return N
     End Function
 
+    ' Releases T4EMB/1 from its sld_LiberacionSurtido as it stands.
+    Private Shared Function Libera() As Navegador
+        Dim N As Navegador = AbreLiberacion()
+        N.Clic(N.Nombre("cmdGenerarSurtido"))
+        Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
+        Return N
+    End Function
+
     ' SAL-03: from the transport menu's shipment sub-menu, the releasable shipment T4EMB/1 of
     ' warehouse 1 (grouped as consolidated) is released grouped by sequence instead, with the first
     ' load sequence type (the page then lists its destinations), destination T4D given load
@@ -323,6 +332,64 @@ Public Class SalidasTests
                 N.Clic(N.Nombre("cmdGenerarSurtido"))
                 Assert.True(N.Html.Contains("El embarque T4EMB ya se encuentra surtiendo"), Aviso(N))
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+            End Sub)
+    End Sub
+
+    ' Station 5400 of warehouse 1 over the pallet's location 5401, and the product's storage class 2
+    ' (one the class list offers).
+    Private Const ConEstacion As String =
+        "Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (1, 5400, 'Estacion T4'); Insert Into EstacionUbicacion (IDBodega, IDEstacion, IDUbicacion) Values (1, 5400, 5401);" &
+        " Update DefinicionAlmacenaje Set IDClaseDefinicionAlmacenaje = 2 Where IDDefinicionAlmacenaje = 5400"
+
+    ' Opens the page Liga of the physical-handling menu and applies its filter for warehouse 1 (and
+    ' the fields Campos: id, value, ...).
+    Private Shared Function Filtra(ByVal N As Navegador, ByVal Liga As String, ByVal ParamArray Campos As String()) As Navegador
+        N.DesdeMenu("men_IndexManejoFisico", Liga)
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "1")
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' SAL-04: once T4EMB/1 is released at dock 5400, the pick list of the dock shows its task (10
+    ' of T4P, with totals), the pending picks of the dock its document, and the pending picks by
+    ' station (tasks without station included) the shipment, whose picking report lists the task.
+    <Fact>
+    Public Sub VistasDeSurtidoDelEmbarqueLiberado()
+        If EnOtroDominio() Then Return
+        ConEmbarque(ConEstacion,
+            Sub(DB)
+                Dim N As Navegador = Libera()
+                Filtra(N, "Lista de surtido", "txtIDAnden", "5400")
+                Assert.Contains("T4P Aceite 10", N.Texto)
+                Assert.Contains("Total:", N.Texto)
+                Filtra(N, "Surtido pendiente por andén", "txtIDAnden", "5400")
+                Assert.Contains("T4DS T4REF T4D Tienda Norte T4P Aceite", N.Texto)
+                Filtra(N, "Surtido pendiente por estación", "chkEstacion", "on")
+                N.Sigue("sld_ReporteSurtido.aspx?EmbarqueID=T4EMB&amp;DetalleEmbarqueID=1&amp;BodegaID=1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("T4P Aceite 10", N.Texto)
+            End Sub)
+    End Sub
+
+    ' SAL-04: asking for chosen storage classes (pending by dock) or chosen stations (pending by
+    ' station) with none chosen lists nothing and says what is missing.
+    <Fact>
+    Public Sub VistasPorSeleccionPidenUnaSeleccion()
+        If EnOtroDominio() Then Return
+        ConEmbarque(ConEstacion,
+            Sub(DB)
+                Dim N As Navegador = Libera()
+                Filtra(N, "Surtido pendiente por andén", "txtIDAnden", "5400", "rblOpcion", "1")
+                Assert.Contains("Falta seleccionar una clase", N.Html)
+                Assert.DoesNotContain("T4REF", N.Texto)
+                Filtra(N, "Surtido pendiente por estación", "chkEstacion", "on", "rblOpcion", "1")
+                Assert.Contains("Falta seleccionar una estacion", N.Html)
+                Assert.DoesNotContain("Tienda Norte", N.Texto)
             End Sub)
     End Sub
 End Class
