@@ -81,6 +81,20 @@ Public Module DatosSalida
         " Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS'", P, B, U)
     End Function
 
+    ' Runs Prueba with the equipment the web picks with (IDEquipo -1): when missing, it is made of
+    ' equipment type B and removed after.
+    Public Sub ConEquipoWeb(ByVal DB As LORSANIX.DBNew_Class, ByVal B As Integer, ByVal Prueba As Action)
+        Dim EquipoWeb As Boolean = DB.ObtienePrimerDato("Select Count(*) From Equipo Where IDEquipo = -1") = "0"
+        Try
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = " & B & "; Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (" & B & ", 'Web')")
+            If EquipoWeb Then DB.EjecutaQuery("Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (-1, " & B & ", 1, 'LORSANIX', 1)")
+            Prueba()
+        Finally
+            If EquipoWeb Then DB.EjecutaQuery("Delete From Equipo Where IDEquipo = -1")
+            DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = " & B)
+        End Try
+    End Sub
+
     ' The fixture's text with its keys E7ADMIN, E7, 9501 and 9500 made U, P, B + 1 and B.
     Private Function Claves(ByVal Sql As String, ByVal P As String, ByVal B As Integer, ByVal U As String) As String
         Return Sql.Replace("E7ADMIN", U).Replace("E7", P).Replace("9501", CStr(B + 1)).Replace("9500", CStr(B))

@@ -9,7 +9,8 @@ Public Class SalidasTests
     Private Const Usuario As String = "T4USR"
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T4", 5400, Usuario) &
         "; Delete From Embarque Where IDEmbarque = 'T4EMB2'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB2';" &
-        " Delete From Estacion Where IDBodega = 1 And IDEstacion = 5400; Delete From EstacionUbicacion Where IDBodega = 1 And IDEstacion = 5400"
+        " Delete From Estacion Where IDBodega = 1 And IDEstacion = 5400; Delete From EstacionUbicacion Where IDBodega = 1 And IDEstacion = 5400;" &
+        " Delete From ConfiguracionSurtidoPC Where IDBodega = 1 And IDProducto = 'T4P'"
 
     ' Runs Prueba on the shipment of DatosSalida (after Cambios, SQL on its rows), removing it after.
     Private Shared Sub ConEmbarque(ByVal Cambios As String, ByVal Prueba As Action(Of DBNew_Class))
@@ -391,5 +392,90 @@ Public Class SalidasTests
                 Assert.Contains("Falta seleccionar una estacion", N.Html)
                 Assert.DoesNotContain("Tienda Norte", N.Texto)
             End Sub)
+    End Sub
+
+    ' Product T4P picked on the PC in warehouse 1: its release leaves the picking task in manual
+    ' process (state 12).
+    Private Const SurtidoEnPC As String = "Insert Into ConfiguracionSurtidoPC (IDBodega, IDCompania, IDProducto) Values (1, 1, 'T4P')"
+
+    ' Opens the released T4EMB/1 from the shipments pending picking by document.
+    Private Shared Function SurtidoPorDocumento() As Navegador
+        Dim N As Navegador = Libera()
+        N.DesdeMenu("men_IndexManejoFisico", "Surtido de embarques por documento")
+        N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre("cmdAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        N.Sigue("sld_SurtidoDetalleSalida.aspx?embarqueID=T4EMB&amp;detalleEmbarqueID=1")
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' SAL-05: the shipment released with T4P picked on the PC is pending picking by document; 6 of
+    ' its 10 pieces are registered as picked, then the line's picking is closed (confirmed): its task
+    ' ends (state 13) with the 6 picked and the line leaves the list.
+    <Fact>
+    Public Sub SurtidoPorDocumentoRegistraYCierra()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SurtidoEnPC,
+            Sub(DB)
+                Dim N As Navegador = SurtidoPorDocumento()
+                Assert.Equal("10", N.Valor(EnFila(N, "T4REF", "txtCantidad")))
+                N.Llena(EnFila(N, "T4REF", "txtCantidad"), "6").Llena(EnFila(N, "T4REF", "chkSelect"), "on").Clic(N.Nombre("cmdRegistraSurtido"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Html.Contains("Surtido de producto completado con exito"), Aviso(N))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select Round(CantidadSurtida, 0) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                N.Evento(EnFila(N, "T4REF", "Cerrar"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtConfirma"), "SI").Evento("")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Html.Contains("Cierre de surtido de producto completado con exito"), Aviso(N))
+                Assert.Equal("13|6", DB.ObtienePrimerDato("Select Concat(IDEstadoTarea, '|', Round(CantidadSurtida, 0)) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+                Assert.DoesNotContain("T4REF", N.Texto)
+            End Sub)
+    End Sub
+
+    ' SAL-05: registering with no line ticked only asks for one; registering more than the line asks
+    ' (11 of 10) is refused and nothing is picked.
+    <Fact>
+    Public Sub SurtidoPorDocumentoPideLineaYNoPasaDeLoRequerido()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SurtidoEnPC,
+            Sub(DB)
+                Dim N As Navegador = SurtidoPorDocumento()
+                N.Clic(N.Nombre("cmdRegistraSurtido"))
+                Assert.Contains("Seleccionar al menos un producto", N.Html)
+                N.Llena(EnFila(N, "T4REF", "txtCantidad"), "11").Llena(EnFila(N, "T4REF", "chkSelect"), "on").Clic(N.Nombre("cmdRegistraSurtido"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("No se puede surtir mas de la cantidad requerida o asignada para el detalle de salida", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Round(Coalesce(CantidadSurtida, 0), 0) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+            End Sub)
+    End Sub
+
+    ' SAL-05: once the automatic processor has given the released shipment's task its location, the
+    ' shipment is pending by pick list (reached from the menu); registering with no task ticked only
+    ' asks for one, and taking 20 when pallet T4C1 holds 10 picks those 10, refuses the rest (no more
+    ' product in the location) and hands the task back to be done (state 4).
+    <Fact>
+    Public Sub SurtidoPorListaPideTareaYNoPasaDelConjunto()
+        If EnOtroDominio() Then Return
+        ConEmbarque("",
+            Sub(DB) DatosSalida.ConEquipoWeb(DB, 5400,
+                Sub()
+                    Dim N As Navegador = Libera()
+                    Dim Procesador As New Salida_Class(Salida_Class.TipoConstructor.ProcesadorAutomatico)
+                    Procesador.ProcesadorAutomatico("T4EMB", 1)
+                    Assert.False(Procesador.Err, Procesador.ErrorStr)
+                    N.DesdeMenu("men_IndexManejoFisico", "Surtido de embarques por lista de surtido")
+                    N.Llena(N.Nombre("txtBodegaID"), "1").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Sigue("sld_SurtidoListaSurtido.aspx?embarqueID=T4EMB&amp;detalleEmbarqueID=1")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Clic(N.Nombre("cmdRegistraSurtido"))
+                    Assert.Contains("Seleccionar al menos un producto", N.Html)
+                    N.Llena(EnFila(N, "T4P", "txtCantidad"), "20").Llena(EnFila(N, "T4P", "chkSelect"), "on").Clic(N.Nombre("cmdRegistraSurtido"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.True(N.Html.Contains("Ya no hay producto disponible en la ubicacion"), Aviso(N))
+                    Assert.Equal("10|4", DB.ObtienePrimerDato("Select Concat(Round(CantidadSurtida, 0), '|', IDEstadoTarea) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+                    Assert.Equal("10", DB.ObtienePrimerDato("Select Round(CantidadSurtida, 0) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                End Sub))
     End Sub
 End Class

@@ -69,7 +69,8 @@
         <li><a href="/LORSANIX/Salidas/emb_ListaSurtido.aspx">Lista de surtido</a></li>
         <li><a href="/LORSANIX/Salidas/emb_SurtidoPorAnden.aspx">Surtido pendiente por andén</a></li>
         <li><a href="/LORSANIX/Salidas/emb_SurtidoPorEstacion.aspx">Surtido pendiente por estación</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Surtido de embarques</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarques.aspx">Surtido de embarques por documento</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoEmbarquesLS.aspx">Surtido de embarques por lista de surtido</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoDocumentoSalida.aspx">Pick an outbound document directly</a></li>
         <li><a href="/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx">Pick selected products of an outbound document with chosen equipment.</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Close shipments</a></li>

@@ -1,11 +1,11 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.sld_SurtidoEmbarquesLS" %>
 <html>
-<head><title>Surtido por Lista de Embarques</title></head>
+<head><title>Surtido de embarques por lista de surtido</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtBodegaID" runat="server" />
+    Bodega <asp:TextBox id="txtBodegaID" runat="server" />
     <asp:TextBox id="txtBodegaDesc" runat="server" />
-    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" />
+    <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
         <Columns>
             <asp:TemplateColumn HeaderText="Embarque" SortExpression="DE.IDEmbarque">
@@ -17,12 +17,12 @@
             <asp:BoundColumn DataField="NombreAnden" HeaderText="Anden" />
         </Columns>
     </asp:DataGrid>
-    <asp:Label id="lblSort" runat="server" Text="DE.IDEmbarque ASC" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdBodegaID" id="cmdBodegaID" runat="server" />
-    <input type="submit" value="cmdAceptar" id="cmdAceptar" runat="server" />
-    <input type="submit" value="cmdRegresar" id="cmdRegresar" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
+    <asp:Label id="lblSort" runat="server" Text="DE.IDEmbarque ASC" Visible="False" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="button" value="Bodega" id="cmdBodegaID" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
+    <input type="submit" value="Aplica filtro" id="cmdAceptar" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
 </form>
 </body>
 </html>

@@ -1,23 +1,23 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.sld_SurtidoListaSurtido" %>
 <html>
-<head><title>Surtido por Lista</title></head>
+<head><title>Surtido por lista de surtido</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtEmbarque" runat="server" />
-    <asp:TextBox id="txtDetEmbarque" runat="server" />
-    <asp:TextBox id="txtIDTipoEmbarque" runat="server" />
+    Embarque <asp:TextBox id="txtEmbarque" runat="server" />
+    Detalle de embarque <asp:TextBox id="txtDetEmbarque" runat="server" />
+    Tipo de embarque <asp:TextBox id="txtIDTipoEmbarque" runat="server" />
     <asp:TextBox id="txtNombreTipoEmbarque" runat="server" />
-    <asp:TextBox id="txtBodegaID" runat="server" />
+    Bodega <asp:TextBox id="txtBodegaID" runat="server" />
     <asp:TextBox id="txtBodegaDesc" runat="server" />
-    <asp:TextBox id="txtAndenID" runat="server" />
+    Andén <asp:TextBox id="txtAndenID" runat="server" />
     <asp:TextBox id="txtAndenDesc" runat="server" />
-    <asp:DropDownList id="ddlTipoAgrupacion" runat="server" />
-    <asp:DropDownList id="ddlTipoSecuenciaCarga" runat="server" />
-    <asp:Label id="lblPesoVolumen" runat="server" />
-    <asp:Label id="lblTipoTransporte" runat="server" />
+    Tipo de agrupación <asp:DropDownList id="ddlTipoAgrupacion" runat="server" />
+    Tipo de secuencia de carga <asp:DropDownList id="ddlTipoSecuenciaCarga" runat="server" />
+    <asp:Label id="lblPesoVolumen" runat="server" Text="Volumen / Peso" />
+    <asp:Label id="lblTipoTransporte" runat="server" Text="Tipo de transporte" />
     <asp:TextBox id="txtTipoUnidadID" runat="server" />
     <asp:TextBox id="txtTipoUnidadDesc" runat="server" />
-    <asp:Label id="lblUnidadTransporte" runat="server" />
+    <asp:Label id="lblUnidadTransporte" runat="server" Text="Unidad de transporte" />
     <asp:TextBox id="txtUnidadID" runat="server" />
     <asp:TextBox id="txtUnidadDesc" runat="server" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
@@ -52,20 +52,20 @@
             <asp:BoundColumn DataField="IDUsuario" HeaderText="Usuario" />
         </Columns>
     </asp:DataGrid>
-    <asp:Label id="lblSort" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdRegistraSurtido" id="cmdRegistraSurtido" runat="server" />
-    <input type="submit" value="cmdRegresar2" id="cmdRegresar2" runat="server" />
-    <input type="submit" value="cmdCerrar3" id="cmdCerrar3" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
-    <asp:TextBox id="txtVolumen" runat="server" />
-    <asp:Label id="lblDiagonal" runat="server" />
-    <asp:TextBox id="txtPeso" runat="server" />
-    <asp:TextBox id="txtIDEstacion" runat="server" />
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="submit" value="Registra surtido" id="cmdRegistraSurtido" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar2" runat="server" onclick="location.href='/LORSANIX/Salidas/sld_SurtidoEmbarquesLS.aspx?BodegaID=' + document.Form1.txtBodegaID.value" />
+    <input type="button" value="Cerrar" id="cmdCerrar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    Volumen <asp:TextBox id="txtVolumen" runat="server" />
+    <asp:Label id="lblDiagonal" runat="server" Text="/" />
+    Peso <asp:TextBox id="txtPeso" runat="server" />
+    Estación <asp:TextBox id="txtIDEstacion" runat="server" />
     <asp:TextBox id="txtNombreEstacion" runat="server" />
-    <asp:TextBox id="txtIDProducto" runat="server" />
-    <asp:TextBox id="txtIDTarea" runat="server" />
-    <asp:TextBox id="txtConfirma" runat="server" />
+    <asp:TextBox id="txtIDProducto" runat="server" style="display:none" />
+    <asp:TextBox id="txtIDTarea" runat="server" style="display:none" />
+    <asp:TextBox id="txtConfirma" runat="server" style="display:none" />
 </form>
 </body>
 </html>
