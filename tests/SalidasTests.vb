@@ -96,8 +96,9 @@ Public Class SalidasTests
     End Function
 
     ' SAL-01: from the transport menu's shipment sub-menu, a new shipment of type 1 in warehouse 1:
-    ' its header, a second detail line added and deleted, the document T4DS added to detail 1 and
-    ' taken out again (assembly report and products on the way), the header changed and deleted.
+    ' its header, a second detail line added and deleted, the detail's inquiry page, the document
+    ' T4DS added to detail 1 and taken out again (assembly report and products on the way), the
+    ' header's inquiry page, the header changed and deleted.
     <Fact>
     Public Sub ArmadoDeEmbarque()
         If EnOtroDominio() Then Return
@@ -124,8 +125,13 @@ Public Class SalidasTests
                 N.Clic(N.Nombre("cmdBorrar"))
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleEmbarque Where IDEmbarque = 'T4EMB2' And IDDetalleEmbarque = 2"))
 
-                ' The document added to line 1.
-                N.Sigue("sld_ArmaEmbarqueDet.aspx?EmbarqueID=T4EMB2&amp;DetalleEmbarqueID=1")
+                ' The detail's inquiry page, then the document added to line 1.
+                Dim Detalles As String = "/LORSANIX/" & N.Pagina
+                N.Sigue("sld_DetalleEmbarqueDet.aspx?IDEmbarque=T4EMB2&amp;DetalleID=1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Consolidado", N.Valor("txtNombreTipoAgrupacion"))
+                Assert.Equal("/LORSANIX/Salidas/sld_DetalleEmbarque.aspx?EmbarqueID=T4EMB2&BodegaID=1&TipoEmbarqueID=1", N.Valor("txtUrl"))
+                N.Abre(Detalles).Sigue("sld_ArmaEmbarqueDet.aspx?EmbarqueID=T4EMB2&amp;DetalleEmbarqueID=1")
                 Assert.Equal("", N.ErrorServidor)
                 N.Llena(EnFila(N, "T4REF", "chkAgrega"), "on").Clic(N.Nombre("cmdAgrega"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
@@ -141,8 +147,12 @@ Public Class SalidasTests
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Equal("", DB.ObtienePrimerDato("Select Coalesce(IDEmbarque, '') From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
 
-                ' The header from the list: changed, then deleted.
-                N.Abre("/LORSANIX/Salidas/sld_Embarques.aspx?BodegaID=1").Sigue("sld_ArmaEmbarqueHea.aspx?IDEmbarque=T4EMB2")
+                ' The header's inquiry page from the list, then the header changed and deleted.
+                N.Abre("/LORSANIX/Salidas/sld_Embarques.aspx?BodegaID=1").Sigue("sld_EmbarquesDet.aspx?IDDocumento=T4EMB2")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Con Unidad", N.Valor("txtTipoEmbarqueDesc"))
+                Assert.Equal("/LORSANIX/Salidas/sld_Embarques.aspx?BodegaID=1", N.Valor("txtUrl"))
+                N.Abre(N.Valor("txtUrl")).Sigue("sld_ArmaEmbarqueHea.aspx?IDEmbarque=T4EMB2")
                 N.Acepta("txtObs", "Embarque T4")
                 Assert.Equal("Embarque T4", DB.ObtienePrimerDato("Select Observacion From Embarque Where IDEmbarque = 'T4EMB2'"))
                 N.Clic(N.Nombre("cmdBorrar"))
