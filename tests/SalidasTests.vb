@@ -10,7 +10,8 @@ Public Class SalidasTests
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("T4", 5400, Usuario) &
         "; Delete From Embarque Where IDEmbarque = 'T4EMB2'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB2';" &
         " Delete From Estacion Where IDBodega = 1 And IDEstacion = 5400; Delete From EstacionUbicacion Where IDBodega = 1 And IDEstacion = 5400;" &
-        " Delete From ConfiguracionSurtidoPC Where IDBodega = 1 And IDProducto = 'T4P'"
+        " Delete From ConfiguracionSurtidoPC Where IDBodega = 1 And IDProducto = 'T4P';" &
+        " Delete From Embarque Where IDEmbarque Like 'T4L%'; Delete From DetalleEmbarque Where IDEmbarque Like 'T4L%'"
 
     ' Runs Prueba on the shipment of DatosSalida (after Cambios, SQL on its rows), removing it after.
     Private Shared Sub ConEmbarque(ByVal Cambios As String, ByVal Prueba As Action(Of DBNew_Class))
@@ -158,6 +159,23 @@ Public Class SalidasTests
                 N.Clic(N.Nombre("cmdBorrar"))
                 Assert.Contains("sld_Embarques.aspx", N.Pagina)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Embarque Where IDEmbarque = 'T4EMB2'"))
+            End Sub)
+    End Sub
+
+    ' SAL-01: the shipments being built in warehouse 1 (T4L01 to T4L11, each with a line just
+    ' created) are searched by their key, sorted and paged; a picking date typed in the wrong format
+    ' is not searched.
+    <Fact>
+    Public Sub ListaDeEmbarquesBuscaOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        ConEmbarque(DatosPrueba.Filas("Embarque", "IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1") &
+                    DatosPrueba.Filas("DetalleEmbarque", "IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1, 1"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Salidas/sld_Embarques.aspx?BodegaID=1")
+                ListaYABC.BuscaOrdenaYPagina(N, "IDEmbarque", "T4L", "IDEmbarque", "T4L", Clics:=1)
+                ListaYABC.Busca(N, "FechaSurtido", "31-31-2024")
+                Assert.Contains("El formato de la fecha de surtido es incorrecto", N.Html)
             End Sub)
     End Sub
 
