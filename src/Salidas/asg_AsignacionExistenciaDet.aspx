@@ -17,7 +17,7 @@
     </asp:DataGrid>
     Usuario <asp:Label id="lblUsuario" runat="server" />
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Salidas/asg_AsignacionExistencia.aspx'" />
-    Tipo <asp:DropDownList id="ddlTipo" runat="server" AutoPostBack="True" />
+    Asignación <asp:DropDownList id="ddlTipo" runat="server" AutoPostBack="True" />
     <asp:TextBox id="txtIDTipoCubicacion" runat="server" Visible="False" />
 </form>
 </body>

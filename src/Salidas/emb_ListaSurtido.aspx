@@ -9,7 +9,7 @@
     <asp:TextBox id="txtNombreColumnas" runat="server" style="display:none" />
     Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    Compania <asp:TextBox id="txtIDCompania" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
     Andén <asp:TextBox id="txtIDAnden" runat="server" />
     <asp:TextBox id="txtNombreAnden" runat="server" />
@@ -42,11 +42,11 @@
     <input type="button" value="Imprimir" id="cmdImprimir1" runat="server" onclick="window.print()" />
     <input type="button" value="Cerrar" id="cmdCerrar" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
     <input type="button" value="Cerrar" id="cmdCerrar2" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
-    Total cantidad requerida <asp:TextBox id="txtTotalCantidadRequerida" runat="server" />
-    Total cantidad asignada <asp:TextBox id="txtTotalCantidadAsignada" runat="server" />
-    Total cantidad surtida <asp:TextBox id="txtTotalCantidadSurtida" runat="server" />
-    Total peso <asp:TextBox id="txtTotalPeso" runat="server" />
-    Total volumen <asp:TextBox id="txtTotalVolumen" runat="server" />
+    Total requerido <asp:TextBox id="txtTotalCantidadRequerida" runat="server" />
+    Total asignado <asp:TextBox id="txtTotalCantidadAsignada" runat="server" />
+    Total surtido <asp:TextBox id="txtTotalCantidadSurtida" runat="server" />
+    Total de peso <asp:TextBox id="txtTotalPeso" runat="server" />
+    Total de volumen <asp:TextBox id="txtTotalVolumen" runat="server" />
     <asp:TextBox id="txtNombreEstacion" runat="server" />
     Estación <asp:TextBox id="txtIDEstacion" runat="server" />
     <input type="button" value="Estación" id="cmdEstacion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Estacion', 'Estacion', 'width=600,height=500,scrollbars=yes')" />

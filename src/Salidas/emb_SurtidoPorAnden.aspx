@@ -6,7 +6,7 @@
     Fecha <asp:Label id="lblTimeStamp" runat="server" />
     Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    Compania <asp:TextBox id="txtIDCompania" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" ShowFooter="True">
         <Columns>

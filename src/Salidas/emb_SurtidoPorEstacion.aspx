@@ -3,7 +3,7 @@
 <head><title>Surtido pendiente por estación</title></head>
 <body>
 <form id="Form1" runat="server">
-    Compania <asp:TextBox id="txtIDCompania" runat="server" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">

@@ -51,14 +51,14 @@
     Usuario <asp:Label id="lblUsuario" runat="server" />
     Bodega <asp:TextBox id="txtBodegaID" runat="server" />
     <input type="button" value="Reporte de armado" id="cmdReporteArmado" runat="server" onclick="window.open('/LORSANIX/Salidas/sld_ReporteArmado.aspx?EmbarqueID=' + document.Form1.txtEmbarque.value + '&DetalleEmbarqueID=' + document.Form1.txtDetalleEmbarque.value, 'ReporteArmado', 'width=800,height=600,scrollbars=yes')" />
-    Tipo embarque <asp:TextBox id="txtIDTipoEmbarque" runat="server" />
+    Tipo de embarque <asp:TextBox id="txtIDTipoEmbarque" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
     <asp:TextBox id="txtNombreTipoEmbarque" runat="server" />
     <asp:Label id="lblPeso" runat="server" />
     <asp:Label id="lblVolumen" runat="server" />
     <asp:TextBox id="txtBusqueda" runat="server" />
     Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
-    Tipo transporte <asp:TextBox id="txtIDTipoTransporte" runat="server" />
+    Tipo de transporte <asp:TextBox id="txtIDTipoTransporte" runat="server" />
     <asp:TextBox id="txtNombreTipoTransporte" runat="server" />
     Volumen <asp:TextBox id="txtVolumen" runat="server" />
     Volumen del embarque <asp:TextBox id="txtVolumenEmb" runat="server" />

@@ -6,7 +6,7 @@
     Embarque <asp:TextBox id="txtEmbarque" runat="server" />
     Bodega <asp:TextBox id="txtBodegaID" runat="server" />
     <asp:TextBox id="txtBodegaDesc" runat="server" />
-    Tipo embarque <asp:TextBox id="txtTipoEmbarqueID" runat="server" />
+    Tipo de embarque <asp:TextBox id="txtTipoEmbarqueID" runat="server" />
     <asp:TextBox id="txtTipoEmbarqueDesc" runat="server" />
     <asp:TextBox id="txtFechaSurtido" runat="server" />
     <asp:TextBox id="txtFechaEntrega" runat="server" />
@@ -20,7 +20,7 @@
     Usuario <asp:Label id="lblUsuario" runat="server" />
     <asp:Label id="lblObsNotas" runat="server" Text="Observaciones y notas" />
     <asp:Label id="lblFechas" runat="server" Text="Fechas" />
-    Compania <asp:TextBox id="txtCompaniaID" runat="server" />
+    Compañía <asp:TextBox id="txtCompaniaID" runat="server" />
     <asp:TextBox id="txtCompaniaDesc" runat="server" />
     <input type="button" value="Fecha de surtido" id="cmdFechaSurtido" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaSurtido', 'Calendario', 'width=400,height=300')" />
     <input type="button" value="Fecha de entrega" id="cmdFechaEntrega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtFechaEntrega', 'Calendario', 'width=400,height=300')" />

@@ -5,7 +5,7 @@
 <form id="Form1" runat="server">
     Embarque <asp:TextBox id="txtDocto" runat="server" />
     Bodega <asp:TextBox id="txtBodegaID" runat="server" />
-    Compania <asp:TextBox id="txtCompaniaID" runat="server" />
+    Compañía <asp:TextBox id="txtCompaniaID" runat="server" />
     <asp:TextBox id="txtCompaniaDesc" runat="server" />
     <asp:Label id="lblObservacion" runat="server" />
     Observación <asp:TextBox id="txtObs" runat="server" />
@@ -47,9 +47,9 @@
     <input type="button" value="Regresar" id="cmdRegresar" runat="server" onclick="location.href='/LORSANIX/Salidas/sld_Embarques.aspx'" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
     <asp:TextBox id="txtNombreTipoEmbarque" runat="server" />
-    Estado embarque <asp:TextBox id="txtEstadoEmbarqueID" runat="server" />
+    Estado del embarque <asp:TextBox id="txtEstadoEmbarqueID" runat="server" />
     <asp:TextBox id="txtNombreEstadoEmbarque" runat="server" />
-    Tipo agrupacion <asp:TextBox id="txtTipoAgrupacionID" runat="server" />
+    Tipo de agrupación <asp:TextBox id="txtTipoAgrupacionID" runat="server" />
     <asp:TextBox id="txtNombreTipoAgrupacion" runat="server" />
     <input type="button" value="Tipo de agrupación" id="cmdTipoAgrupacion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoAgrupacion', 'TipoAgrupacion', 'width=600,height=500,scrollbars=yes')" />
     <asp:Label id="lblPlacas" runat="server" />
@@ -57,40 +57,40 @@
     Placas <asp:TextBox id="txtPlacas" runat="server" />
     Número económico <asp:TextBox id="txtNumeroEconomico" runat="server" />
     Detalle de embarque <asp:TextBox id="txtDetalleEmbarque" runat="server" />
-    Tipo embarque <asp:TextBox id="txtTipoEmbarqueID" runat="server" />
-    Tipo transporte <asp:TextBox id="txtTipoTransporteID" runat="server" />
-    Unidad transporte <asp:TextBox id="txtUnidadTransporteID" runat="server" />
+    Tipo de embarque <asp:TextBox id="txtTipoEmbarqueID" runat="server" />
+    Tipo de transporte <asp:TextBox id="txtTipoTransporteID" runat="server" />
+    Unidad de transporte <asp:TextBox id="txtUnidadTransporteID" runat="server" />
     Recepción <asp:TextBox id="txtIDRecepcion" runat="server" />
-    Tipo secuencia carga <asp:TextBox id="txtIDTipoSecuenciaCarga" runat="server" />
-    Anden <asp:TextBox id="txtIDAnden" runat="server" />
+    Tipo de secuencia de carga <asp:TextBox id="txtIDTipoSecuenciaCarga" runat="server" />
+    Andén <asp:TextBox id="txtIDAnden" runat="server" />
     Ubicación <asp:TextBox id="txtIDUbicacion" runat="server" />
-    Estado empaque <asp:TextBox id="txtIDEstadoEmpaque" runat="server" />
-    Estado presurtido <asp:TextBox id="txtIDEstadoPresurtido" runat="server" />
-    Estado carga <asp:TextBox id="txtIDEstadoCarga" runat="server" />
-    Estado surtido <asp:TextBox id="txtIDEstadoSurtido" runat="server" />
+    Estado de empaque <asp:TextBox id="txtIDEstadoEmpaque" runat="server" />
+    Estado de presurtido <asp:TextBox id="txtIDEstadoPresurtido" runat="server" />
+    Estado de carga <asp:TextBox id="txtIDEstadoCarga" runat="server" />
+    Estado de surtido <asp:TextBox id="txtIDEstadoSurtido" runat="server" />
     Volumen <asp:TextBox id="txtVolumen" runat="server" />
     Peso <asp:TextBox id="txtPeso" runat="server" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     Aplica surtido consolidado <asp:DropDownList id="ddlAplicaSurtidoConsolidado" runat="server" />
-    Libera tareas secuencias <asp:DropDownList id="ddlLiberaTareasSecuencias" runat="server" />
+    Libera tareas por secuencia <asp:DropDownList id="ddlLiberaTareasSecuencias" runat="server" />
     <asp:Label id="lblAplicaSurtidoConsolidado" runat="server" />
     Factor volumen <asp:TextBox id="txtFactorVolumen" runat="server" />
     <asp:Label id="lblFactorVolumen" runat="server" />
     Factor peso <asp:TextBox id="txtFactorPeso" runat="server" />
     <asp:Label id="lblFactorPeso" runat="server" />
-    Multiple anden <asp:DropDownList id="ddlMultipleAnden" runat="server" />
+    Múltiple andén <asp:DropDownList id="ddlMultipleAnden" runat="server" />
     <asp:Label id="lblMultipleAnden" runat="server" />
     <asp:Label id="lblCargaPiso" runat="server" />
-    Carga piso <asp:DropDownList id="ddlCargaPiso" runat="server" />
+    Carga en piso <asp:DropDownList id="ddlCargaPiso" runat="server" />
     <asp:Label id="lblCargaCamion" runat="server" />
-    Carga camion <asp:DropDownList id="ddlCargaCamion" runat="server" />
+    Carga en camión <asp:DropDownList id="ddlCargaCamion" runat="server" />
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Salidas/sld_Embarques.aspx'" />
     <asp:Label id="lblTipoCargaCamion" runat="server" />
-    Tipo carga camion <asp:TextBox id="txtIDTipoCargaCamion" runat="server" />
+    Tipo de carga de camión <asp:TextBox id="txtIDTipoCargaCamion" runat="server" />
     <asp:TextBox id="txtNombreTipoCargaCamion" runat="server" />
     <input type="button" value="Tipo de carga de camión" id="cmdTipoCargaCamion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoCargaCamion', 'TipoCargaCamion', 'width=600,height=500,scrollbars=yes')" />
     <asp:Label id="lblCierraEmbarqueAutomatico" runat="server" />
-    Cierra embarque automatico <asp:DropDownList id="ddlCierraEmbarqueAutomatico" runat="server" />
+    Cierra embarque automático <asp:DropDownList id="ddlCierraEmbarqueAutomatico" runat="server" />
 </form>
 </body>
 </html>

@@ -34,7 +34,7 @@
     </asp:DataGrid>
     <asp:TextBox id="txtBodegaDesc" runat="server" />
     Bodega <asp:TextBox id="txtBodegaID" runat="server" />
-    <input type="button" value="..." id="cmdBodegaID" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
+    <input type="button" value="Bodega" id="cmdBodegaID" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Bodega', 'width=600,height=500,scrollbars=yes')" />
     <asp:CheckBox id="chkPaginacion" runat="server" AutoPostBack="True" Text="Paginación" />
     <input type="button" value="Fecha" id="cmdFecha" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_Calendario.aspx?Campo=txtBusqueda', 'Calendario', 'width=400,height=300')" />
 </form>

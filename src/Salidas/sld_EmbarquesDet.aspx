@@ -5,14 +5,14 @@
 <form id="Form1" runat="server">
     Embarque <asp:TextBox id="txtEmbarque" runat="server" />
     Bodega <asp:TextBox id="txtBodegaID" runat="server" />
-    Bodega desc <asp:TextBox id="txtBodegaDesc" runat="server" />
-    Compania <asp:TextBox id="txtCompaniaID" runat="server" />
-    Compania desc <asp:TextBox id="txtCompaniaDesc" runat="server" />
-    Tipo embarque <asp:TextBox id="txtTipoEmbarqueID" runat="server" />
-    Tipo embarque desc <asp:TextBox id="txtTipoEmbarqueDesc" runat="server" />
+    <asp:TextBox id="txtBodegaDesc" runat="server" />
+    Compañía <asp:TextBox id="txtCompaniaID" runat="server" />
+    <asp:TextBox id="txtCompaniaDesc" runat="server" />
+    Tipo de embarque <asp:TextBox id="txtTipoEmbarqueID" runat="server" />
+    <asp:TextBox id="txtTipoEmbarqueDesc" runat="server" />
     <asp:Label id="lblFechas" runat="server" />
-    Fecha surtido <asp:TextBox id="txtFechaSurtido" runat="server" />
-    Fecha entrega <asp:TextBox id="txtFechaEntrega" runat="server" />
+    Fecha de surtido <asp:TextBox id="txtFechaSurtido" runat="server" />
+    Fecha de entrega <asp:TextBox id="txtFechaEntrega" runat="server" />
     <asp:Label id="lblObsNotas" runat="server" />
     Observación <asp:TextBox id="txtObs" runat="server" />
     Nota 1 <asp:TextBox id="txtNota1" runat="server" />

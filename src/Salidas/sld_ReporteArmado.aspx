@@ -5,7 +5,7 @@
 <form id="Form1" runat="server">
     <asp:Label id="lblTimeStamp" runat="server" />
     Bodega <asp:TextBox id="txtIDBodega" runat="server" />
-    Nombre bodega <asp:TextBox id="txtNombreBodega" runat="server" />
+    <asp:TextBox id="txtNombreBodega" runat="server" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" ShowFooter="True">
         <Columns>
             <asp:BoundColumn DataField="IDDocumentoSalida" HeaderText="IDDocumentoSalida" />
@@ -23,13 +23,13 @@
     <input type="button" value="Cerrar" id="cmdCerrar" runat="server" onclick="window.close()" />
     <input type="button" value="Cerrar" id="cmdCerrar2" runat="server" onclick="window.close()" />
     Embarque <asp:TextBox id="txtEmbarque" runat="server" />
-    Detalle embarque <asp:TextBox id="txtDetalleEmbarque" runat="server" />
-    Compania <asp:TextBox id="txtCompaniaID" runat="server" />
-    Compania desc <asp:TextBox id="txtCompaniaDesc" runat="server" />
-    Estado embarque <asp:TextBox id="txtIDEstadoEmbarque" runat="server" />
-    Nombre estado embarque <asp:TextBox id="txtNombreEstadoEmbarque" runat="server" />
-    Nombre tipo embarque <asp:TextBox id="txtNombreTipoEmbarque" runat="server" />
-    Tipo embarque <asp:TextBox id="txtIDTipoEmbarque" runat="server" />
+    Detalle de embarque <asp:TextBox id="txtDetalleEmbarque" runat="server" />
+    Compañía <asp:TextBox id="txtCompaniaID" runat="server" />
+    <asp:TextBox id="txtCompaniaDesc" runat="server" />
+    Estado del embarque <asp:TextBox id="txtIDEstadoEmbarque" runat="server" />
+    Nombre del estado del embarque <asp:TextBox id="txtNombreEstadoEmbarque" runat="server" />
+    <asp:TextBox id="txtNombreTipoEmbarque" runat="server" />
+    Tipo de embarque <asp:TextBox id="txtIDTipoEmbarque" runat="server" />
     Peso <asp:TextBox id="txtPeso" runat="server" />
     Volumen <asp:TextBox id="txtVolumen" runat="server" />
 </form>

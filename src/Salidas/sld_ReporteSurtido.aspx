@@ -4,7 +4,7 @@
 <body>
 <form id="Form1" runat="server">
     Fecha <asp:Label id="lblTimeStamp" runat="server" />
-    Compania <asp:TextBox id="txtCompaniaID" runat="server" />
+    Compañía <asp:TextBox id="txtCompaniaID" runat="server" />
     <asp:TextBox id="txtCompaniaDesc" runat="server" />
     <input type="button" value="Imprimir" id="cmdImprimir1" runat="server" onclick="window.print()" />
     <input type="button" value="Cerrar" id="cmdCerrar" runat="server" onclick="history.back()" />
