@@ -162,14 +162,18 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-01: the shipments being built in warehouse 1 (T4L01 to T4L11, each with a line just
-    ' created) are searched by their key, sorted and paged; a picking date typed in the wrong format
+    ' Shipments T4L01 to T4L11 of warehouse 1, each with a scheduled line (state 2).
+    Private Shared ReadOnly Programados As String =
+        DatosPrueba.Filas("Embarque", "IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1") &
+        DatosPrueba.Filas("DetalleEmbarque", "IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 2, 1, 1")
+
+    ' SAL-01: the shipments being built in warehouse 1 (T4L01 to T4L11, each with a scheduled
+    ' line) are searched by their key, sorted and paged; a picking date typed in the wrong format
     ' is not searched.
     <Fact>
     Public Sub ListaDeEmbarquesBuscaOrdenaYPagina()
         If EnOtroDominio() Then Return
-        ConEmbarque(DatosPrueba.Filas("Embarque", "IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1") &
-                    DatosPrueba.Filas("DetalleEmbarque", "IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1, 1"),
+        ConEmbarque(Programados,
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(Usuario)
                 N.Abre("/LORSANIX/Salidas/sld_Embarques.aspx?BodegaID=1")
@@ -339,6 +343,27 @@ Public Class SalidasTests
                 Assert.Equal("3|2|1|5400", DB.ObtienePrimerDato("Select Concat(IDEstadoEmbarque, '|', IDTipoAgrupacion, '|', IDTipoSecuenciaCarga, '|', IDAnden) From DetalleEmbarque Where IDEmbarque = 'T4EMB' And IDDetalleEmbarque = 1"))
                 Assert.Equal("7", DB.ObtienePrimerDato("Select SecuenciaCarga From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
                 Assert.Equal("10", DB.ObtienePrimerDato("Select Round(Sum(CantidadRequerida), 0) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+            End Sub)
+    End Sub
+
+    ' SAL-03: the releasable shipments of warehouse 1 (T4L01 to T4L11, scheduled) sorted by shipment
+    ' descending keep that order when paged: T4L11 on the first page, T4L01 on the second.
+    <Fact>
+    Public Sub ListaDeLiberacionOrdenaYPagina()
+        If EnOtroDominio() Then Return
+        ConEmbarque("Delete From Embarque Where IDEmbarque = 'T4EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'T4EMB';" & Programados,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx?BodegaID=1")
+                Assert.Contains("Registros: 11", N.Texto)
+                ListaYABC.ClicEnGrid(N, "IDEmbarque")
+                Assert.True(N.Texto.IndexOf("T4L11") < N.Texto.IndexOf("T4L01"), N.Texto)
+                N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+                Assert.Contains("T4L11", N.Texto)
+                Assert.DoesNotContain("T4L01", N.Texto)
+                ListaYABC.ClicEnGrid(N, "2")
+                Assert.Contains("T4L01", N.Texto)
+                Assert.DoesNotContain("T4L11", N.Texto)
             End Sub)
     End Sub
 
