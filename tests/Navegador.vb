@@ -66,6 +66,14 @@ Public Class Navegador
         Return Pide("GET", Url, "")
     End Function
 
+    ' The posted name of the check box of the grid row that shows Texto in one of its cells.
+    Public Function Casilla(ByVal Texto As String) As String
+        Dim Fila As Match = Regex.Match(Html, "<tr[^>]*>(?:(?!</tr>).)*>" & Texto & "<(?:(?!</tr>).)*</tr>", RegexOptions.Singleline)
+        If Not Fila.Success Then Throw New Exception("El grid no tiene la fila " & Texto)
+        Dim M As Match = Regex.Match(Fila.Value, "type=""checkbox""[^>]*name=""([^""]*)""|name=""([^""]*)""[^>]*type=""checkbox""")
+        Return If(M.Groups(1).Success, M.Groups(1).Value, M.Groups(2).Value)
+    End Function
+
     ' The posted name of the field or button whose id is Id (inside templates the name has its containers' ids before it).
     Public Function Nombre(ByVal Id As String) As String
         Dim M As Match = Regex.Match(Html, "\bname=""([^""]*\$)?" & Id & """")

@@ -169,13 +169,6 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' The posted name of the check box of the block page's grid row that shows IDDestino.
-    Private Shared Function CasillaDeDestino(ByVal N As Navegador, ByVal IDDestino As String) As String
-        Dim Fila As Match = Regex.Match(N.Html, "<tr[^>]*>(?:(?!</tr>).)*>" & IDDestino & "<(?:(?!</tr>).)*</tr>", RegexOptions.Singleline)
-        Assert.True(Fila.Success, N.Texto)
-        Return Regex.Match(Fila.Value, "type=""checkbox""[^>]*name=""([^""]*)""|name=""([^""]*)""[^>]*type=""checkbox""").Groups.Cast(Of Group)().Skip(1).First(Function(G) G.Success).Value
-    End Function
-
     ' PRD-10: Alta en bloque adds the substitute for each destination ticked in the grid, in one
     ' transaction; with none ticked it asks for one and adds nothing.
     <Fact>
@@ -192,7 +185,7 @@ Public Class ProductosConversionTests
                 Assert.Contains("Seleccionar al menos un destino", N.Html)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ProductoSustituto Where IDProductoBase = 'R2P05' And IDProductoSustituto = 'R2P06'"))
 
-                N.Llena(CasillaDeDestino(N, "R2DS1"), "on").Llena(CasillaDeDestino(N, "R2DS2"), "on")
+                N.Llena(N.Casilla("R2DS1"), "on").Llena(N.Casilla("R2DS2"), "on")
                 LlenaYAcepta(N, Campos)
                 Assert.Contains("Información agregada", N.Html)
                 Assert.Equal("R2DS1,R2DS2,2", DB.ObtienePrimerDato("Select Concat(Min(IDDestino), ',', Max(IDDestino), ',', Count(*)) From ProductoSustituto Where IDCompania = 1 And IDProductoBase = 'R2P05' And IDProductoSustituto = 'R2P06'"))

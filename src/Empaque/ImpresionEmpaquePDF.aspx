@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ImpresionEmpaquePDF" %>
 <html>
-<head><title>ImpresionEmpaquePDF</title></head>
+<head><title>Lista de empaque</title></head>
 <body>
 <form id="form1" runat="server">
 

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ImpresionEtiquetaEnvioPDF" %>
 <html>
-<head><title>ImpresionEtiquetaEnvioPDF</title></head>
+<head><title>Etiqueta de envío</title></head>
 <body>
 <form id="form1" runat="server">
 

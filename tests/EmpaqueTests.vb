@@ -1,0 +1,169 @@
+Imports System.IO
+Imports Xunit
+
+' Packing jobs from the physical-handling menu (EMP-01 to EMP-08), each run through its pages as a
+' user of its own (T8USR) on boxes of its own (DatosSalida.CajaEmpacada, ids T8..., numbers 4100-4199).
+Public Class EmpaqueTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "T8USR"
+
+    ' Runs Prueba with the boxes Cajas (number, picking state, weight) made and removed again.
+    Private Shared Sub ConCajas(ByVal Cajas As Object(,), ByVal Prueba As Action(Of DBNew_Class), Optional ByVal Datos As String = "", Optional ByVal Limpia As String = "")
+        Dim Altas As String = Datos, Bajas As String = Limpia
+        For i As Integer = 0 To Cajas.GetLength(0) - 1
+            Altas &= If(Altas = "", "", ";") & DatosSalida.CajaEmpacada("T8", CInt(Cajas(i, 0)), CInt(Cajas(i, 1)), CStr(Cajas(i, 2)))
+            Bajas &= If(Bajas = "", "", ";") & DatosSalida.BorraCajaEmpacada("T8", CInt(Cajas(i, 0)))
+        Next
+        DatosPrueba.Corre(Usuario, Bajas, Altas, Prueba)
+    End Sub
+
+    ' EMP-04 emp_EmpaqueListoCierre: from the menu, the weighed box T8EE4101 of warehouse 1 (picked, in
+    ' packing) is listed and, ticked, marked ready for closing (state 7); the box with no weight is not listed.
+    <Fact>
+    Public Sub ListoCierreMarcaLaCajaPesada()
+        If EnOtroDominio() Then Return
+        ConCajas({{4101, 4, "8.5"}, {4102, 3, "NULL"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Empaque listo para cierre")
+                Assert.Equal("1", N.Valor("txtIDBodega"))
+                N.Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("T8EE4101", N.Texto)
+                Assert.Contains("Libro T8", N.Texto)
+                Assert.DoesNotContain("T8EE4102", N.Texto)
+                N.Llena(N.Casilla("T8EE4101"), "on").Clic(N.Nombre("btnListoCierre"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Exito en el proceso de Empaque Listo Cierre", N.Html)
+                Assert.DoesNotContain("T8EE4101", N.Texto)
+                Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'T8EE4101'"))
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'T8EE4102'"))
+            End Sub)
+    End Sub
+
+    ' EMP-04: with no row ticked the page asks for one and marks nothing.
+    <Fact>
+    Public Sub ListoCierreSinSeleccion()
+        If EnOtroDominio() Then Return
+        ConCajas({{4103, 4, "2"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Empaque/emp_EmpaqueListoCierre.aspx")
+                N.Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Contains("T8EE4103", N.Texto)
+                N.Clic(N.Nombre("btnListoCierre"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Debe seleccionar al menos un documento de salida", N.Html)
+                Assert.Equal("4", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'T8EE4103'"))
+            End Sub)
+    End Sub
+
+    ' EMP-02 emp_EmpaqueBascula: from the menu, undoing packed box T8EE4121 puts its picking row back
+    ' in picking (state 2, master label the box, no packing label), records the unpacking on its pallet
+    ' (transaction 76) and in the box's history.
+    <Fact>
+    Public Sub BasculaDeshaceElEmpaque()
+        If EnOtroDominio() Then Return
+        ConCajas({{4121, 7, "3.5"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Empaque con báscula")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4121").Clic(N.Nombre("cmdDeshacerEmpaque"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Exito en deshacer la etiqueta de empaque T8EE4121", N.Html)
+                Assert.Equal("2|T8EE4121|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', EtiquetaMaestra, '|', IfNull(EtiquetaEmpaque, '')) From RegistroSurtido Where IDEmbarque = 'T8EMB4121'"))
+                Assert.Equal("76", DB.ObtienePrimerDato("Select IDTipoTransaccion From TransConjunto Where IDConjunto = 'T8C4121'"))
+                Assert.Equal("DESEMPAQUE", DB.ObtienePrimerDato("Select TipoRegistro From HistEtiquetaEmpaque Where EtiquetaEmpaque = 'T8EE4121'"))
+            End Sub)
+    End Sub
+
+    ' EMP-02: weighing needs the detail label chosen (with the box label type it records nothing), and a
+    ' box already packed (its picking row closed, state 7) is not found for packing.
+    <Fact>
+    Public Sub BasculaSinEtiquetaDetalleOCajaYaEmpacada()
+        If EnOtroDominio() Then Return
+        ConCajas({{4122, 7, "NULL"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Empaque/emp_EmpaqueBascula.aspx")
+                N.Clic(N.Nombre("cmdBasculas"))
+                N.Llena(N.Nombre("ddlBascula"), "4122").Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4122").Clic(N.Nombre("cmdEmpaque"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("No se encintró IDEtiqueta válido.", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IfNull(Peso, '') From EtiquetaEmpaque Where EtiquetaEmpaque = 'T8EE4122'"))
+                N.Llena(N.Nombre("ddlTipoEtiqueta"), "Etiqueta Detalle").Llena(N.Nombre("ddlIDEtiquetaEmpaqueDetalle"), "4122").Clic(N.Nombre("cmdEmpaque"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("No se encuentra la Etiqueta Empaque", N.Html)
+                Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'T8EE4122'"))
+            End Sub,
+            "Insert Into Bascula (IDBodega, IDBascula, Nombre, Peso, RegistraPesoCero) Values (1, 4122, 'BASC T8', 2.5, 'NO');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (4122, 'Detalle T8', 12, '.txt', 5)",
+            "Delete From Bascula Where IDBodega = 1 And IDBascula = 4122; Delete From Etiqueta Where IDEtiqueta = 4122")
+    End Sub
+
+    ' EMP-07 emp_ReimprimirEtiquetaEmpaqueXContenedor: from the menu, the shipment's boxes are listed;
+    ' reprinting with none ticked reprints nothing and says so.
+    <Fact>
+    Public Sub ReimpresionSinSeleccion()
+        If EnOtroDominio() Then Return
+        ConCajas({{4171, 7, "3.2"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Reimpresión de etiquetas de empaque")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EMB4171").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("T8EE4171", N.Texto)
+                N.Clic(N.Nombre("cmdReimprimeEtiquetas"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("Exito en el proceso de Reimpresion", N.Html)
+                Assert.Contains("showErrorScript", N.Html)
+            End Sub)
+    End Sub
+
+    ' EMP-06 emp_ImpresionEmpXContenedor, ImpresionEmpaquePDF: from the menu the packed shipment is
+    ' listed; a shipment with no packing list gets no PDF (the page stays, no redirect).
+    <Fact>
+    Public Sub ListaDeEmpaqueDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConCajas({{4161, 3, "7.5"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Impresión de empaque por contenedor")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtFiltro"), "T8EMB4161").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("ImpresionEmpaquePDF.aspx?IDDoctoSalida=T8EMB4161", N.Html)
+                N.Abre("/LORSANIX/Empaque/ImpresionEmpaquePDF.aspx?IDDoctoSalida=T8NOHAY")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.StartsWith("Empaque/ImpresionEmpaquePDF.aspx", N.Pagina)
+            End Sub,
+            "Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque, FechaSurtido) Values ('T8EMB4161', 1, 1, 1, '2024-03-05')",
+            "Delete From Embarque Where IDEmbarque = 'T8EMB4161'")
+    End Sub
+
+    ' EMP-08 ImpresionEtiquetaEnvioPDF: the menu's page, given a tracking number, sends the browser to
+    ' the carrier's label PDF; slashes in the number are dropped from the file name.
+    <Fact>
+    Public Sub EtiquetaDeEnvioDesdeElMenu()
+        If EnOtroDominio() Then Return
+        Dim Pdf As String = Path.Combine(Web.HttpRuntime.AppDomainAppPath, "Etiquetas", "EtiquetaFedex", "T8G4181.pdf")
+        Directory.CreateDirectory(Path.GetDirectoryName(Pdf))
+        File.WriteAllText(Pdf, "%PDF-1.4 guia T8G4181")
+        Try
+            DatosPrueba.CreaUsuario(Usuario)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Menu/men_IndexManejoFisico.aspx")
+            Dim Liga As String = Text.RegularExpressions.Regex.Match(N.Html, "<a href=""([^""]+)"">Etiqueta de envío</a>").Groups(1).Value
+            Assert.Equal("/LORSANIX/Empaque/ImpresionEtiquetaEnvioPDF.aspx", Liga)
+            N.Abre(Liga & "?Guia=T8G4181")
+            Assert.Equal("Etiquetas/EtiquetaFedex/T8G4181.pdf", N.Pagina)
+            N.Abre(Liga & "?Guia=../T8G4181")
+            Assert.Equal("Etiquetas/EtiquetaFedex/..T8G4181.pdf", N.Pagina)
+        Finally
+            File.Delete(Pdf)
+            DatosPrueba.BorraUsuario(Usuario)
+        End Try
+    End Sub
+End Class
