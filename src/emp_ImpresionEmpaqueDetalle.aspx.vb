@@ -95,7 +95,7 @@ Public Class emp_ImpresionEmpaqueDetalle
 
         Dim _IDDetalleEmbarque As Long
         strSQL = "SELECT Top 1 IDDetalleEmbarque FROM RegistroSurtido(NOLOCK)WHERE EtiquetaMaestra='" & txtEtiquetaEmpaque.Text.Replace("'", "''") & "'"
-        _IDDetalleEmbarque = CLng(_DB.ObtienePrimerDato(strSQL))
+        _IDDetalleEmbarque = CLng(Val(_DB.ObtienePrimerDato(strSQL)))
         ' A blank shipment ID means no RegistroSurtido row carries this master label.
         If _IDEmbarque.Trim <> "" Then
             ' This counts rows whose master label is one of the packing labels under this master

@@ -166,4 +166,74 @@ Public Class EmpaqueTests
             DatosPrueba.BorraUsuario(Usuario)
         End Try
     End Sub
+    ' EMP-03 emp_EmpaqueSurtido: from the menu, the picked line of master label T8EE4131 is shown; a box
+    ' label the warehouse does not have, and the label of a box already closed (T8EE4132, state 7),
+    ' are refused and nothing is packed.
+    <Fact>
+    Public Sub EmpaqueSurtidoRechazaCajaInexistenteOCerrada()
+        If EnOtroDominio() Then Return
+        ConCajas({{4131, 2, "NULL"}, {4132, 7, "1"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Empaque de surtido")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtEtiquetaMaestra"), "T8EE4131").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Libro T8", N.Texto)
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8NOHAY").Llena(N.Nombre("Checkbox2"), "on").Clic(N.Nombre("cmdEmpaque"))
+                Assert.Contains("La etiqueta de empaque T8NOHAY no existe para la bodega 1", N.Html)
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4132").Llena(N.Nombre("Checkbox2"), "on").Clic(N.Nombre("cmdEmpaque"))
+                Assert.Contains("La etiqueta de empaque se encuentra cerrada", N.Html)
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where IDEmbarque = 'T8EMB4131'"))
+            End Sub)
+    End Sub
+
+    ' EMP-05 emp_ImpresionEmpaqueDetalle: from the menu, packed box T8EE4151 (no line left in picking)
+    ' shows its lines and prints its detail label (template 4151, the box and its products) to the spool.
+    <Fact>
+    Public Sub EtiquetaDetalleDeLaCaja()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & Usuario & "EmpaqueDetalleT8EE4151.txt"
+        File.Delete(Archivo)
+        ConCajas({{4151, 7, "4.5"}},
+            Sub(DB)
+                Try
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.DesdeMenu("men_IndexManejoFisico", "Impresión de etiqueta de empaque detalle")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4151").Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("Libro T8", N.Texto)
+                    N.Llena(N.Nombre("txtIDEtiquetaEmpaque"), "4151").Clic(N.Nombre("cmdImprimir"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("Impresión de etiqueta detalle realizado correctamente.", N.Html)
+                    Assert.Equal("^FET8EE4151" & vbCrLf & "^FXT8P4151" & vbCrLf, File.ReadAllText(Archivo))
+                Finally
+                    File.Delete(Archivo)
+                End Try
+            End Sub,
+            "Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (4151, 'Detalle T8', 12, '.txt', 5);" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (4151, 1, 'EtiquetaMaestra', 'SI', '^FE');" &
+            " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor, Detalle, DetalleNum) Values (4151, 2, 'IDProducto', 'NO', '^FX', 'SI', 1)",
+            "Delete From Etiqueta Where IDEtiqueta = 4151; Delete From DetalleEtiqueta Where IDEtiqueta = 4151")
+    End Sub
+
+    ' EMP-05: a box label no picking row carries shows nothing to print, and printing with no template
+    ' chosen asks for one.
+    <Fact>
+    Public Sub EtiquetaDetalleSinCajaOSinPlantilla()
+        If EnOtroDominio() Then Return
+        ConCajas({{4152, 7, "4.5"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Empaque/emp_ImpresionEmpaqueDetalle.aspx")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8NOHAY").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Contains("No Existen registros para la Etiqueta de Empaque.", N.Html)
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4152").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Contains("Libro T8", N.Texto)
+                N.Clic(N.Nombre("cmdImprimir"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Selecciona un IDEtiqueta válido.", N.Html)
+            End Sub)
+    End Sub
 End Class

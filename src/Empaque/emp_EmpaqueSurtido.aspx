@@ -1,27 +1,27 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.emp_EmpaqueSurtido" %>
 <html>
-<head><title>emp_EmpaqueSurtido</title></head>
+<head><title>Empaque de surtido</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtIDBodega" runat="server" />
+    Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
+    <input type="button" value="Bodega" id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
-    <asp:TextBox id="txtEtiquetaMaestra" runat="server" />
-    <asp:TextBox id="txtIDTipoProducto" runat="server" />
+    Etiqueta maestra <asp:TextBox id="txtEtiquetaMaestra" runat="server" />
+    Tipo de producto <asp:TextBox id="txtIDTipoProducto" runat="server" />
     <asp:TextBox id="txtNombreTipo" runat="server" />
-    <input type="submit" value="cmdTipo" id="cmdTipo" runat="server" />
-    <asp:DropDownList id="ddlIDDocumentoSalida" runat="server" AutoPostBack="True" />
-    <asp:TextBox id="txtIDTipoSalida" runat="server" />
+    <input type="button" value="Tipo de producto" id="cmdTipo" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=TipoProducto', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Documento de salida <asp:DropDownList id="ddlIDDocumentoSalida" runat="server" AutoPostBack="True" />
+    Tipo de salida <asp:TextBox id="txtIDTipoSalida" runat="server" />
     <asp:TextBox id="txtNombreTipoSalida" runat="server" />
-    <asp:TextBox id="txtIDDestino" runat="server" />
+    Destino <asp:TextBox id="txtIDDestino" runat="server" />
     <asp:TextBox id="txtNombreDestino" runat="server" />
-    <asp:TextBox id="txtNumeroEtiquetas" runat="server" />
-    <asp:Button id="cmdImprimeEtiquetas" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
+    Número de etiquetas <asp:TextBox id="txtNumeroEtiquetas" runat="server" />
+    <asp:Button id="cmdImprimeEtiquetas" runat="server" Text="Imprime etiquetas" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
     <asp:Label id="LblSubtitulos" runat="server" />
-    <asp:CheckBox id="ckbTodos" runat="server" AutoPostBack="True" />
+    <asp:CheckBox id="ckbTodos" runat="server" AutoPostBack="True" Text="Todos" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" ShowFooter="True">
         <Columns>
             <asp:BoundColumn DataField="IDDocumentoSalida" HeaderText="IDDocumentoSalida" SortExpression="RS.IDDocumentoSalida" />
@@ -54,14 +54,14 @@
             </asp:TemplateColumn>
         </Columns>
     </asp:DataGrid>
-    <input type="submit" value="Button3" id="Button3" runat="server" />
-    <asp:Label id="lblSort" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <input type="submit" value="cmdGeneraEtiquetas" id="cmdGeneraEtiquetas" runat="server" />
-    <input type="submit" value="cmdEmpaque" id="cmdEmpaque" runat="server" />
+    <input type="button" value="Regresar" id="Button3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <input type="submit" value="Genera etiquetas" id="cmdGeneraEtiquetas" runat="server" />
+    <input type="submit" value="Empaque" id="cmdEmpaque" runat="server" />
     <asp:Label id="lblDestino" runat="server" />
-    <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
+    Etiqueta empaque <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
 </form>
 </body>
 </html>

@@ -1,20 +1,20 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.emp_ImpresionEmpaque" %>
 <html>
-<head><title>emp_ImpresionEmpaque</title></head>
+<head><title>Impresión de empaque</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:TextBox id="txtIDBodega" runat="server" />
+    Bodega <asp:TextBox id="txtIDBodega" runat="server" />
     <asp:TextBox id="txtNombreBodega" runat="server" />
-    <input type="submit" value="cmdBodega" id="cmdBodega" runat="server" />
-    <asp:TextBox id="txtIDCompania" runat="server" />
+    <input type="button" value="Bodega" id="cmdBodega" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Bodega', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    Compañía <asp:TextBox id="txtIDCompania" runat="server" />
     <asp:TextBox id="txtNombreCompania" runat="server" />
-    <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
-    <asp:TextBox id="txtIDEtiquetaEmpaqueReimpresion" runat="server" />
+    Etiqueta empaque <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
+    Etiqueta de reimpresión <asp:TextBox id="txtIDEtiquetaEmpaqueReimpresion" runat="server" />
     <asp:TextBox id="txtNombreEtiquetaReimpresion" runat="server" />
-    <input type="submit" value="cmdEtiquetaReimpresion" id="cmdEtiquetaReimpresion" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
-    <input type="submit" value="cmdImprimir" id="cmdImprimir" runat="server" />
-    <input type="submit" value="cmdImprimirListaEmpaque" id="cmdImprimirListaEmpaque" runat="server" />
+    <input type="button" value="Etiqueta" id="cmdEtiquetaReimpresion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Etiqueta', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />
+    <input type="submit" value="Aplica filtro" id="cmdAplicaFiltro" runat="server" />
+    <input type="submit" value="Imprimir" id="cmdImprimir" runat="server" />
+    <input type="submit" value="Imprimir lista de empaque" id="cmdImprimirListaEmpaque" runat="server" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" ShowFooter="True">
         <Columns>
             <asp:BoundColumn DataField="IDDOCUMENTOSALIDA" HeaderText="IDDOCUMENTOSALIDA" />
@@ -50,10 +50,10 @@
             </asp:TemplateColumn>
         </Columns>
     </asp:DataGrid>
-    <input type="submit" value="Button3" id="Button3" runat="server" />
-    <asp:Label id="lblSort" runat="server" />
-    <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
+    <input type="button" value="Regresar" id="Button3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
+    <asp:Label id="lblSort" runat="server" Visible="False" />
+    Usuario <asp:Label id="lblUsuario" runat="server" />
+    <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="location.href='/LORSANIX/Menu/men_IndexManejoFisico.aspx'" />
 </form>
 </body>
 </html>
