@@ -236,4 +236,31 @@ Public Class EmpaqueTests
                 Assert.Contains("Selecciona un IDEtiqueta válido.", N.Html)
             End Sub)
     End Sub
+    ' EMP-01 emp_EmpaqueXcontenedor2: from the menu, scanning master label T8EE4111 starts packing its
+    ' shipment T8EMB4111 for its destination; the same label again, a label of another shipment
+    ' (T8EE4112) and a label with nothing to pack are each refused with their reason.
+    <Fact>
+    Public Sub EmpaqueXContenedorEscaneaEtiquetasMaestras()
+        If EnOtroDominio() Then Return
+        ConCajas({{4111, 2, "NULL"}, {4112, 2, "NULL"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Empaque por contenedor")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtEtiquetaMaestraEscaneo"), "T8EE4111").Clic(N.Nombre("cmdEtiqMaestraEscaneo"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("T8EMB4111", N.Valor("txtIDEmbarque"))
+                Assert.Contains("<option value=""T8EE4111"">T8EE4111</option>", N.Html)
+                Assert.Contains("value=""T8D4111""", N.Html)
+                Assert.Equal("T8EMB4111", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = '" & Usuario & "' And NombreVariable = '/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx.IDEmbarque'"))
+                For Each Caso As String() In {New String() {"T8EE4111", "La EtiquetaMaestra ya fue agregada anteriormente."},
+                                              New String() {"T8EE4112", "La EtiquetaMaestra no corresponde al presente IDEmbarque."},
+                                              New String() {"T8NOHAY", "La EtiquetaMaestra no contiene registros para empacar."}}
+                    N.Llena(N.Nombre("txtEtiquetaMaestraEscaneo"), Caso(0)).Clic(N.Nombre("cmdEtiqMaestraEscaneo"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(1), N.Html)
+                Next
+                Assert.DoesNotContain(">T8EE4112</option>", N.Html)
+            End Sub)
+    End Sub
 End Class
