@@ -78,7 +78,7 @@ Public Class emp_ImpresionEmpaque
         _IDEmbarque = DB.ObtienePrimerDato(strSQL)
         strSQL = "SELECT Top 1 IDDetalleEmbarque FROM RegistroSurtido(NOLOCK)WHERE EtiquetaMaestra='" & Replace(txtEtiquetaEmpaque.Text, "'", "''") & "'"
         Dim lIDDetalleEmbarque As Long
-        lIDDetalleEmbarque = DB.ObtienePrimerDato(strSQL)
+        lIDDetalleEmbarque = Val(DB.ObtienePrimerDato(strSQL))
         If Not _IDEmbarque.Trim = "" Then
             ' Counts registros whose master label is one of this master label's packages in state
             ' 2. Only a count of zero makes this function return True.

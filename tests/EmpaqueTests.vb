@@ -263,4 +263,20 @@ Public Class EmpaqueTests
                 Assert.DoesNotContain(">T8EE4112</option>", N.Html)
             End Sub)
     End Sub
+    ' EMP-05 emp_ImpresionEmpaque: from the menu, a box label no picking row carries lists nothing and
+    ' the page says so.
+    <Fact>
+    Public Sub ImpresionEmpaqueSinCaja()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Impresión de empaque")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8NOHAY").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("No Existen registros para la Etiqueta de Empaque.", N.Html)
+                Assert.DoesNotContain("Registros:", N.Texto)
+            End Sub)
+    End Sub
 End Class
