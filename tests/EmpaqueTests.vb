@@ -79,6 +79,26 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
+    ' EMP-02: with scale 4124 chosen, Aplica filtro shows its reading and the lines of box T8EE4124
+    ' waiting to be weighed (state 4).
+    <Fact>
+    Public Sub BasculaListaLaCajaYSuPeso()
+        If EnOtroDominio() Then Return
+        ConCajas({{4124, 4, "NULL"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Empaque/emp_EmpaqueBascula.aspx")
+                N.Clic(N.Nombre("cmdBasculas"))
+                N.Llena(N.Nombre("ddlBascula"), "4124").Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4124").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("6.75KG", N.Valor("txtPeso"))
+                Assert.Contains("T8P4124", N.Texto)
+                Assert.Contains("T8DS4124", N.Texto)
+            End Sub,
+            "Insert Into Bascula (IDBodega, IDBascula, Nombre, Peso, RegistraPesoCero) Values (1, 4124, 'BASC T8', 6.75, 'NO')",
+            "Delete From Bascula Where IDBodega = 1 And IDBascula = 4124")
+    End Sub
+
     ' EMP-02: weighing needs the detail label chosen (with the box label type it records nothing), and a
     ' box already packed (its picking row closed, state 7) is not found for packing.
     <Fact>
@@ -189,11 +209,12 @@ Public Class EmpaqueTests
     End Sub
 
     ' EMP-05 emp_ImpresionEmpaqueDetalle: from the menu, packed box T8EE4151 (no line left in picking)
-    ' shows its lines and prints its detail label (template 4151, the box and its products) to the spool.
+    ' shows its lines and prints its detail label (template 4151, the box and its products) to the spool
+    ' under the chosen printer T8ZEBRA.
     <Fact>
     Public Sub EtiquetaDetalleDeLaCaja()
         If EnOtroDominio() Then Return
-        Dim Archivo As String = Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & Usuario & "EmpaqueDetalleT8EE4151.txt"
+        Dim Archivo As String = Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & "T8ZEBRA" & Usuario & "EmpaqueDetalleT8EE4151.txt"
         File.Delete(Archivo)
         ConCajas({{4151, 7, "4.5"}},
             Sub(DB)
@@ -204,7 +225,7 @@ Public Class EmpaqueTests
                     N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4151").Clic(N.Nombre("cmdAplicaFiltro"))
                     Assert.Equal("", N.ErrorServidor)
                     Assert.Contains("Libro T8", N.Texto)
-                    N.Llena(N.Nombre("txtIDEtiquetaEmpaque"), "4151").Clic(N.Nombre("cmdImprimir"))
+                    N.Llena(N.Nombre("txtIDEtiquetaEmpaque"), "4151").Llena(N.Nombre("ddlIDImpresora"), "T8ZEBRA").Clic(N.Nombre("cmdImprimir"))
                     Assert.Equal("", N.ErrorServidor)
                     Assert.Contains("Impresión de etiqueta detalle realizado correctamente.", N.Html)
                     Assert.Equal("^FET8EE4151" & vbCrLf & "^FXT8P4151" & vbCrLf, File.ReadAllText(Archivo))
@@ -212,10 +233,11 @@ Public Class EmpaqueTests
                     File.Delete(Archivo)
                 End Try
             End Sub,
-            "Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (4151, 'Detalle T8', 12, '.txt', 5);" &
+            "Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 4151, 'T8ZEBRA');" &
+            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension, LineasDetalle) Values (4151, 'Detalle T8', 12, '.txt', 5);" &
             " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (4151, 1, 'EtiquetaMaestra', 'SI', '^FE');" &
             " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor, Detalle, DetalleNum) Values (4151, 2, 'IDProducto', 'NO', '^FX', 'SI', 1)",
-            "Delete From Etiqueta Where IDEtiqueta = 4151; Delete From DetalleEtiqueta Where IDEtiqueta = 4151")
+            "Delete From Impresora Where IDBodega = 1 And IDImpresora = 4151; Delete From Etiqueta Where IDEtiqueta = 4151; Delete From DetalleEtiqueta Where IDEtiqueta = 4151")
     End Sub
 
     ' EMP-05: a box label no picking row carries shows nothing to print, and printing with no template
@@ -278,5 +300,27 @@ Public Class EmpaqueTests
                 Assert.Contains("No Existen registros para la Etiqueta de Empaque.", N.Html)
                 Assert.DoesNotContain("Registros:", N.Texto)
             End Sub)
+    End Sub
+    ' EMP-01: unpacking product T8P4114 from box T8CAJA4114 (4 packed of master label T8EE4114, 6 more
+    ' still to pack) puts its picking row back under the master label in picking (state 2), and the
+    ' product shows nothing packed; with no product typed the page asks for one.
+    <Fact>
+    Public Sub EmpaqueXContenedorDesempaca()
+        If EnOtroDominio() Then Return
+        ConCajas({{4114, 2, "NULL"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx")
+                N.Llena(N.Nombre("txtEtiquetaMaestraEscaneo"), "T8EE4114").Clic(N.Nombre("cmdEtiqMaestraEscaneo"))
+                Assert.Contains("T8P4114 Libro T8 10 4 40", N.Texto)
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8CAJA4114").Clic(N.Nombre("cmdDesempaca"))
+                Assert.Contains("Indique el producto a desempacar.", N.Html)
+                N.Llena(N.Nombre("txtDesempacaProducto"), "T8P4114").Clic(N.Nombre("cmdDesempaca"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("2|T8EE4114|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', EtiquetaMaestra, '|', IfNull(EtiquetaEmpaque, '')) From RegistroSurtido Where IDEmbarque = 'T8EMB4114' And IDDetalleSalida = 2"))
+                Assert.Contains("T8P4114 Libro T8 10 0 0", N.Texto)
+            End Sub,
+            "Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, EtiquetaEmpaque, IDConjunto)" &
+            " Values ('T8DS4114', 2, 0, '2024-03-05 10:00:00', 1, 'T8P4114', 'T8EMB4114', 1, 1, 1, 4, 3, 'T8CAJA4114', 'T8EE4114', 'T8C4114')")
     End Sub
 End Class
