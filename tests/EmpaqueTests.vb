@@ -188,7 +188,7 @@ Public Class EmpaqueTests
     End Sub
     ' EMP-03 emp_EmpaqueSurtido: from the menu, the picked line of master label T8EE4131 is shown; a box
     ' label the warehouse does not have, and the label of a box already closed (T8EE4132, state 7),
-    ' are refused and nothing is packed.
+    ' are refused and nothing is packed; printing labels asks how many.
     <Fact>
     Public Sub EmpaqueSurtidoRechazaCajaInexistenteOCerrada()
         If EnOtroDominio() Then Return
@@ -204,6 +204,8 @@ Public Class EmpaqueTests
                 Assert.Contains("La etiqueta de empaque T8NOHAY no existe para la bodega 1", N.Html)
                 N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4132").Llena(N.Nombre("Checkbox2"), "on").Clic(N.Nombre("cmdEmpaque"))
                 Assert.Contains("La etiqueta de empaque se encuentra cerrada", N.Html)
+                N.Llena(N.Nombre("txtNumeroEtiquetas"), "").Clic(N.Nombre("cmdImprimeEtiquetas"))
+                Assert.Contains("Indicar el numero de etiquetas a imprimir.", N.Html)
                 Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where IDEmbarque = 'T8EMB4131'"))
             End Sub)
     End Sub
