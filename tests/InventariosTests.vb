@@ -143,4 +143,43 @@ Public Class InventariosTests
                   Assert.Contains("Registros: 0", N.Texto)
               End Sub)
     End Sub
+    ' INV-03: location 6600 started and counted with 4 pieces (inventoried): the monitor from the menu
+    ' counts it among the inventoried locations; its button lists the location, whose link shows
+    ' S9P1 counted 4 against 6 in the system (adjust down) and whose pallet link opens the pallet
+    ' detail; both reports open from their pages.
+    <Fact>
+    Public Sub MonitoreoInventarioDesglosaUbicacionesProductosYPallets()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Cuenta(4)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  Assert.Equal("Inventario/inv_MonitoreoInventario.aspx", N.Pagina)
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Bodega S9", N.Valor("txtNombreBodega"))
+                  Assert.Equal("1", N.Valor("txtTotalUbicaciones5"))
+                  Assert.Equal("0", N.Valor("txtTotalUbicaciones1"))
+                  Assert.Equal("100%", N.Valor("txtPorcentajeUbicaciones5"))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdInventariada"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Registros: 1", N.Texto)
+                  Dim Reporte As String = N.Ventana("cmdReporte")
+                  Dim Lista As String = N.Pagina
+                  N.Sigue("inv_DetalleProducto.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("S9P1 Producto S9 4 6 2 Ajuste a menos", N.Texto)
+                  N.Abre("/LORSANIX/" & Lista).Sigue("inv_DetalleConjunto.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("6600", N.Valor("txtIDUbicacion"))
+                  Dim ReporteConjunto As String = N.Ventana("cmdReporte")
+                  N.Abre("/LORSANIX/Inventario/" & Reporte)
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("6600 6600 Nave S9 1 Area S9 1 Sector S9 P1 1", N.Texto)
+                  Assert.Contains("S9USR", N.Texto)
+                  N.Abre("/LORSANIX/Inventario/" & ReporteConjunto)
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("6600", N.Valor("txtIDUbicacion"))
+              End Sub)
+    End Sub
 End Class
