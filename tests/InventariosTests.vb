@@ -14,11 +14,19 @@ Public Class InventariosTests
         " Delete From UbicacionProductoInventarioSis Where IDBodega = 6600; Delete From HistUbicacionProductoInv Where IDBodega = 6600;" &
         " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600; Delete From InventarioInicial Where IDBodega = 6600; Delete From ConjuntoInventario Where IDBodega = 6600;" &
         " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'S9P1'; Delete From ConfiguracionIngreso Where IDBodega = 6600;" &
+        " Delete From DocumentoIngreso Where IDBodega = 6600; Delete From Lote Where IDBodega = 6600; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S9D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S9D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From UnidadProducto Where IDUnidadProducto = '6600'; Delete From Armado Where IDArmado = 6600; Delete From ArmadoOrigen Where IDArmado = 6600; Delete From SecuenciaDocumentoIngreso Where IDBodega = 6600; Delete From SecuenciaConjunto Where IDBodega = 6600; Delete From SecuenciaLote Where IDBodega = 6600;" &
         DatosTarima.BorraTarima(6600, "S9", Usuario)
 
-    ' The pallet fixture with location 6600 counted and adjusted before (state 12), and the count set-up
-    ' of product S9P1 (by unit, one count).
+    ' The pallet fixture with location 6600 counted and adjusted before (state 12), product S9P1 with a
+    ' numeric unit id (the inventory classes read it as a number) and a build of 2 boxes of 5 for
+    ' supplier S9O (for the pallets a close creates), and its count set-up (by unit, one count).
     Private Shared ReadOnly Datos As String = DatosTarima.Tarima(6600, "S9", Usuario) &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('6600', 'PZA', 'PZA', 1, 1);" &
+        " Update Producto Set IDUnidadProducto = '6600' Where IDCompania = 1 And IDProducto = 'S9P1';" &
+        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (6600, 1, 'S9P1', 2, 5, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (6600, 'S9O');" &
         " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (6600, 6600, 12);" &
         " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
         " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
@@ -53,14 +61,27 @@ Public Class InventariosTests
     ' Location 6600 started (INV-01), counted with Cantidad pieces of S9P1 as the RF count page records
     ' it (Cuenta), and closed from the menu (INV-02).
     Private Shared Function CuentaYCierra(ByVal DB As DBNew_Class, ByVal Cantidad As Double) As Navegador
+        Dim N As Navegador = Contada(DB, Cantidad)
+        MarcaYAcepta(N, "Cierre de inventario ciclico completado con exito")
+        Return N
+    End Function
+
+    ' Location 6600 started and counted with Cantidad pieces of S9P1, and the close page shown (Cierre).
+    Private Shared Function Contada(ByVal DB As DBNew_Class, ByVal Cantidad As Double, Optional ByVal Pagina As String = Nothing) As Navegador
         DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
         MarcaYAcepta(Inicio(), Iniciado)
         Cuenta(Cantidad)
+        Return Cierre(Pagina)
+    End Function
+
+    ' The close page reached from the menu (or its second version, Pagina, which nothing links)
+    ' filtered on warehouse 6600, receipt type 1 and supplier S9O.
+    Private Shared Function Cierre(Optional ByVal Pagina As String = Nothing) As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario cíclico")
+        If Pagina IsNot Nothing Then N.Abre("/LORSANIX/Inventario/" & Pagina)
         N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Bodega S9", N.Texto)
-        MarcaYAcepta(N, "Cierre de inventario ciclico completado con exito")
         Return N
     End Function
 
@@ -135,6 +156,7 @@ Public Class InventariosTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Equal("1", N.Valor("txtTotalUbicaciones"))
                   N.Clic(N.Nombre("cmdAceptar"))
+                  Console.WriteLine(Left(N.ErrorServidor, 3000))
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
                   Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
@@ -180,6 +202,40 @@ Public Class InventariosTests
                   N.Abre("/LORSANIX/Inventario/" & ReporteConjunto)
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Equal("6600", N.Valor("txtIDUbicacion"))
+              End Sub)
+    End Sub
+    ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
+    ' there: the close page's differences link shows them to be made into a pallet; its adjust link
+    ' (a pop-up) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own, and the
+    ' location's count ends adjusted.
+    <Fact>
+    Public Sub CierreInventarioCiclicoCreaLaTarimaFaltante()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" &
+                      " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9D', 0);" &
+                      " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9C', 0);" &
+                      " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9N', 0)")
+                  Dim N As Navegador = Contada(DB, 2).Sigue("inv_CierreInventarioCiclicoDet.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste 2 0 -2 4 Creación pallet", N.Texto)
+                  N.Sigue("inv_CierreInventarioCiclicoDetRecepcionPartida.aspx").Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Cierre de inventario ciclico del producto en la ubicacion completado con exito", N.Html)
+                  Assert.Equal("2 6600 S9D1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDDocumentoIngreso) From Conjunto Where IDConjunto = 'S9C1'"))
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+
+    ' INV-02: the second version of the close page (opened by its address: nothing links it) closes
+    ' location 6600 counted with 4 pieces: pallet S9T1 goes from 6 to 4 pieces.
+    <Fact>
+    Public Sub CierreInventarioCiclico2AjustaLaTarimaAlConteo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  MarcaYAcepta(Contada(DB, 4, "inv_CierreInventarioCiclico2.aspx"), "Cierre de inventario ciclico completado con exito")
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
               End Sub)
     End Sub
 End Class

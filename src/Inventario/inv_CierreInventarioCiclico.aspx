@@ -34,6 +34,9 @@
             <asp:BoundColumn DataField="IDNave" HeaderText="IDNave" />
             <asp:BoundColumn DataField="IDUbicacion" HeaderText="IDUbicacion" SortExpression="U.IDUbicacion" />
             <asp:BoundColumn DataField="IDPasillo" HeaderText="IDPasillo" />
+            <asp:TemplateColumn HeaderText="Diferencias">
+                <ItemTemplate><asp:HyperLink id="hlDiferencias" runat="server" Text="Diferencias" NavigateUrl='<%# "inv_CierreInventarioCiclicoDet.aspx?IDBodega=" + DataBinder.Eval(Container.DataItem, "IDBodega") + "&IDCompania=" + txtIDCompania.Text + "&IDUbicacion=" + DataBinder.Eval(Container.DataItem, "IDUbicacion") + "&IDNave=" + DataBinder.Eval(Container.DataItem, "IDNave") + "&IDArea=" + DataBinder.Eval(Container.DataItem, "IDArea") + "&IDSector=" + DataBinder.Eval(Container.DataItem, "IDSector") + "&IDPasillo=" + DataBinder.Eval(Container.DataItem, "IDPasillo") + "&IDLado=" + DataBinder.Eval(Container.DataItem, "IDLado") + "&IDTipoIngreso=" + txtIDTipoIngreso.Text + "&IDOrigen=" + txtIDOrigen.Text %>' /></ItemTemplate>
+            </asp:TemplateColumn>
             <asp:TemplateColumn HeaderText="Seleccionar">
                 <ItemTemplate> <asp:CheckBox id="chkAsig" runat="server" /> </ItemTemplate>
             </asp:TemplateColumn>
