@@ -17,6 +17,7 @@ Public Class InventariosTests
         " Delete From DocumentoIngreso Where IDBodega = 6600; Delete From Lote Where IDBodega = 6600; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
         " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S9D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S9D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From CuentaInventario Where IDBodega = 6600; Delete From PermisoNave Where IDBodega = 6600; Delete From ConfiguracionBodegaCompania Where IDBodega = 6600;" &
         " Delete From UnidadProducto Where IDUnidadProducto = '6600'; Delete From Armado Where IDArmado = 6600; Delete From ArmadoOrigen Where IDArmado = 6600; Delete From SecuenciaDocumentoIngreso Where IDBodega = 6600; Delete From SecuenciaConjunto Where IDBodega = 6600; Delete From SecuenciaLote Where IDBodega = 6600;" &
         DatosTarima.BorraTarima(6600, "S9", Usuario)
 
@@ -30,6 +31,14 @@ Public Class InventariosTests
         " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (6600, 6600, 12);" &
         " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
         " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+
+    ' The warehouse's inbound document (S9D), lot (S9N) and pallet sequences, the pallets numbered in
+    ' period PeriodoConjunto with prefix PrefijoConjunto: for the pallets and documents a close creates.
+    Private Shared Function Secuencias(ByVal PeriodoConjunto As Integer, ByVal PrefijoConjunto As String) As String
+        Return " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9D', 0);" &
+            " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, " & PeriodoConjunto & ", 0, '2024-01-01', '" & PrefijoConjunto & "', 0);" &
+            " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9N', 0)"
+    End Function
 
     Private Shared Sub Corre(ByVal Prueba As Action(Of DBNew_Class))
         Dim DB As New DBNew_Class
@@ -146,7 +155,8 @@ Public Class InventariosTests
     End Sub
 
     ' INV-05: starting the initial inventory of warehouse 6600 from the menu (one storage location)
-    ' leaves location 6600 ready for its first count; the close page then lists no counted pallet.
+    ' leaves location 6600 ready for its first count; the close page then lists no counted pallet and
+    ' refuses to close.
     <Fact>
     Public Sub InicioInventarioInicialDejaLasUbicacionesParaElPrimerConteo()
         If EnOtroDominio() Then Return
@@ -160,9 +170,11 @@ Public Class InventariosTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
                   Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
-                  N.Abre("/LORSANIX/Inventario/inv_CierreInventarioInicial.aspx?IDBodega=6600&IDTipoIngreso=1&IDOrigen=S9O&TotalUbicaciones=1").Clic(N.Nombre("cmdAplicaFiltro"))
-                  Assert.Equal("", N.ErrorServidor)
+                  N = CierreInicial()
                   Assert.Contains("Registros: 0", N.Texto)
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("No puede cerrarse el inventario inicial porque no hay pallets existentes", N.Html)
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngreso Where IDBodega = 6600 And IDDocumentoIngreso <> 'S9DI1'"))
               End Sub)
     End Sub
     ' INV-03: location 6600 started and counted with 4 pieces (inventoried): the monitor from the menu
@@ -212,10 +224,7 @@ Public Class InventariosTests
     Public Sub CierreInventarioCiclicoCreaLaTarimaFaltante()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" &
-                      " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9D', 0);" &
-                      " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9C', 0);" &
-                      " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9N', 0)")
+                  DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" & Secuencias(6600, "S9C"))
                   Dim N As Navegador = Contada(DB, 2).Sigue("inv_CierreInventarioCiclicoDet.aspx")
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste 2 0 -2 4 Creación pallet", N.Texto)
@@ -238,4 +247,69 @@ Public Class InventariosTests
                   Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
               End Sub)
     End Sub
+    ' INV-05: the initial inventory of warehouse 6600 (one count, by the warehouse's set-up) started from
+    ' the menu, location 6600 counted as the RF page records it (a pallet of 6 pieces under a new
+    ' label), and closed from the menu's close page: the counted pallet is listed, and the close makes
+    ' it a pallet of 6 pieces of S9P1 in location 6600 received with an inbound document of its own.
+    <Fact>
+    Public Sub InventarioInicialContadoYCerradoCreaLaTarima()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(Secuencias(1, "S9") & "; " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) &
+                      " Insert Into ConfiguracionBodegaCompania Select 6600, 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, 'SI', CancelarDoctoEnCierreEmbarque," &
+                      " GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto," &
+                      " LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+                      " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+                      " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('" & Usuario & "', 6600, 6600);" &
+                      " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, IDEstadoCalidad, SolicitaTipoContenedor, IDTipoContenedor, SolicitaLoteFabricante, LoteFabricante," &
+                      " SolicitaLoteProveedor, LoteProveedor, SolicitaArmado, UnidadXCaja, CajaXConjunto, SolicitaFechaCaducidad, IDCriterioFechaCaducidad, FechaCaducidad, SolicitaFechaReanalisis, IDCriterioFechaReanalisis, FechaReanalisis," &
+                      " InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 1, 'NO', 'A', 'NO', 1, 'NO', 'LF9', 'NO', 'LP9', 'NO', 5, 2, 'NO', 2, '2031-01-01', 'NO', 2, '2031-01-01', 'NO', 'NO')")
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Inventario inicial")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro")).Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
+                  Dim Etiqueta As String = CuentaInicial(6)
+                  N = CierreInicial()
+                  Assert.Contains(Etiqueta & " S9P1 Producto S9 6600 Tarima Aprobado LF9 LP9 6 Registros: 1", N.Texto)
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Cierre de inventario inicial completado con exito", N.Html)
+                  Assert.Equal("6 6600 S9P1 S9D1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDProducto, ' ', IDDocumentoIngreso) From Conjunto Where IDConjunto = '" & Etiqueta & "'"))
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+
+    ' Menu → inv_CierreInventarioInicial filtered on warehouse 6600, receipt type 1 and supplier S9O.
+    Private Shared Function CierreInicial() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario inicial")
+        N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The first count of location 6600 in the initial inventory as the RF count page records it: the
+    ' user takes the location, gives a new pallet label (numbered by the warehouse's pallet sequence, as
+    ' the page does when none is typed), records Cantidad pieces of S9P1 with the rest from the product's
+    ' initial-count set-up, and the location's count ends (one count for the warehouse: inventoried).
+    ' Returns the label.
+    Private Shared Function CuentaInicial(ByVal Cantidad As Double) As String
+        Dim Conteo As New Inventario_Class
+        Assert.True(Conteo.ValidaUbicacion(Usuario, 6600, 6600, 1), Conteo.ErrorStr)
+        Conteo.ApartaUbicacion(Usuario, 6600, 6600, 1)
+        Assert.False(Conteo.Err, Conteo.ErrorStr)
+        Dim Secuencia As New Secuencia_Class(Secuencia_Class.Entidad.SecuenciaConjunto) With {.IDBodega = 6600, .IDCompania = 1}
+        Dim Etiqueta As String = Secuencia.GeneraSecuencia()
+        Assert.Equal(15, Etiqueta.Length)
+        Assert.True(Conteo.ValidaEtiqueta(Usuario, 6600, 1, Etiqueta, 1), Conteo.ErrorStr)
+        Dim Configuracion As New ConfiguracionInventario_Class With {.IDCompania = 1, .IDProducto = "S9P1", .IDTipoInventario = 1}
+        Configuracion.SeleccionaProceso()
+        Conteo.CierraConteoConjunto(New DatosInventario_Class With {.IDUsuario = Usuario, .IDBodega = 6600, .IDCompania = 1, .IDUbicacion = 6600, .NumeroConteo = 1,
+            .EtiquetaConjunto = Etiqueta, .IDProducto = "S9P1", .Cantidad = Cantidad, .IDEstadoCalidad = Configuracion.IDEstadoCalidad, .IDTipoContenedor = Configuracion.IDTipoContenedor,
+            .LoteFabricante = Configuracion.LoteFabricante, .LoteProveedor = Configuracion.LoteProveedor, .UnidadXCaja = Configuracion.UnidadXCaja, .CajaXConjunto = Configuracion.CajaXConjunto,
+            .FechaCaducidad = Configuracion.FechaCaducidad, .FechaReanalisis = Configuracion.FechaReanalisis})
+        Assert.False(Conteo.Err, Conteo.ErrorStr)
+        Dim Ubicacion As New UbicacionInventario_Class With {.IDBodega = 6600, .IDUbicacion = 6600, .IDEstadoInventario = 10}
+        Ubicacion.Modifica(UbicacionInventario_Class.TipoModificacion.EstadoInventario)
+        Assert.False(Ubicacion.Err, Ubicacion.ErrorStr)
+        Return Etiqueta
+    End Function
 End Class

@@ -52,6 +52,7 @@
         <li><a href="/LORSANIX/Inventario/inv_MonitoreoInventario.aspx">Monitoreo de inventario</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InventarioCiclicoHist.aspx">Histórico de inventario cíclico</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InicioInventarioInicial.aspx">Inventario inicial</a></li>
+        <li><a href="/LORSANIX/Inventario/inv_CierreInventarioInicial.aspx">Cierre de inventario inicial</a></li>
         <li><a href="/LORSANIX/Inventario/inv_InventarioBodega.aspx">Stock per warehouse and product.</a></li>
         <li><a href="/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx">Stock per product and quality state</a></li>
         <li><a href="/LORSANIX/Inventario/inv_PorFechaIngreso.aspx">Stock by receipt date</a></li>
