@@ -32,6 +32,19 @@ Public Class InventariosTests
         " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
         " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
 
+    ' The initial inventory's set-up: one count for warehouse 6600, user S9USR allowed in nave 6600, pallet
+    ' labels numbered yearly with prefix S9 (15 characters, as the RF page asks), and the initial-count
+    ' set-up of S9P1 (quality A, container 1, lots LF9/LP9, 2 boxes of 5, expiry 2031-01-01).
+    Private Shared ReadOnly DatosInicial As String = Secuencias(1, "S9") & "; " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) &
+        " Insert Into ConfiguracionBodegaCompania Select 6600, 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, 'SI', CancelarDoctoEnCierreEmbarque," &
+        " GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto," &
+        " LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+        " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('" & Usuario & "', 6600, 6600);" &
+        " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, IDEstadoCalidad, SolicitaTipoContenedor, IDTipoContenedor, SolicitaLoteFabricante, LoteFabricante," &
+        " SolicitaLoteProveedor, LoteProveedor, SolicitaArmado, UnidadXCaja, CajaXConjunto, SolicitaFechaCaducidad, IDCriterioFechaCaducidad, FechaCaducidad, SolicitaFechaReanalisis, IDCriterioFechaReanalisis, FechaReanalisis," &
+        " InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 1, 'NO', 'A', 'NO', 1, 'NO', 'LF9', 'NO', 'LP9', 'NO', 5, 2, 'NO', 2, '2031-01-01', 'NO', 2, '2031-01-01', 'NO', 'NO')"
+
     ' The warehouse's inbound document (S9D), lot (S9N) and pallet sequences, the pallets numbered in
     ' period PeriodoConjunto with prefix PrefijoConjunto: for the pallets and documents a close creates.
     Private Shared Function Secuencias(ByVal PeriodoConjunto As Integer, ByVal PrefijoConjunto As String) As String
@@ -80,7 +93,9 @@ Public Class InventariosTests
         DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
         MarcaYAcepta(Inicio(), Iniciado)
         Cuenta(Cantidad)
-        Return Cierre(Pagina)
+        Dim N As Navegador = Cierre(Pagina)
+        Assert.Contains("Bodega S9", N.Texto)
+        Return N
     End Function
 
     ' The close page reached from the menu (or its second version, Pagina, which nothing links)
@@ -90,7 +105,6 @@ Public Class InventariosTests
         If Pagina IsNot Nothing Then N.Abre("/LORSANIX/Inventario/" & Pagina)
         N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Bodega S9", N.Texto)
         Return N
     End Function
 
@@ -255,15 +269,7 @@ Public Class InventariosTests
     Public Sub InventarioInicialContadoYCerradoCreaLaTarima()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  DB.EjecutaQuery(Secuencias(1, "S9") & "; " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) &
-                      " Insert Into ConfiguracionBodegaCompania Select 6600, 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, 'SI', CancelarDoctoEnCierreEmbarque," &
-                      " GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto," &
-                      " LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
-                      " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
-                      " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('" & Usuario & "', 6600, 6600);" &
-                      " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, IDEstadoCalidad, SolicitaTipoContenedor, IDTipoContenedor, SolicitaLoteFabricante, LoteFabricante," &
-                      " SolicitaLoteProveedor, LoteProveedor, SolicitaArmado, UnidadXCaja, CajaXConjunto, SolicitaFechaCaducidad, IDCriterioFechaCaducidad, FechaCaducidad, SolicitaFechaReanalisis, IDCriterioFechaReanalisis, FechaReanalisis," &
-                      " InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 1, 'NO', 'A', 'NO', 1, 'NO', 'LF9', 'NO', 'LP9', 'NO', 5, 2, 'NO', 2, '2031-01-01', 'NO', 2, '2031-01-01', 'NO', 'NO')")
+                  DB.EjecutaQuery(DatosInicial)
                   Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Inventario inicial")
                   N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro")).Clic(N.Nombre("cmdAceptar"))
                   Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
@@ -312,4 +318,69 @@ Public Class InventariosTests
         Assert.False(Ubicacion.Err, Ubicacion.ErrorStr)
         Return Etiqueta
     End Function
+    ' INV-01, INV-02: neither the start nor the close of a cyclic count acts without a ticked location;
+    ' a location in count (started, not yet counted) is not offered again for a start, nor for a close.
+    <Fact>
+    Public Sub InventarioCiclicoSinUbicacionMarcadaOEnConteoNoSeIniciaNiSeCierra()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
+                  Dim N As Navegador = Inicio()
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("Seleccionar al menos una ubicacion", N.Html)
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Assert.Contains("Registros: 0", Inicio().Texto)
+                  N = Cierre()
+                  Assert.Contains("Registros: 0", N.Texto)
+                  Cuenta(4)
+                  N = Cierre()
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("Seleccionar al menos una ubicacion", N.Html)
+                  Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+
+    ' INV-03: with a second location (6601) never counted next to the adjusted 6600, the monitor
+    ' counts one adjusted and one uncounted location of two (50% each), and the uncounted button lists
+    ' 6601 alone.
+    <Fact>
+    Public Sub MonitoreoInventarioSeparaLasUbicacionesSinContar()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                      " Values (6600, 6601, 6600, 1, 1, 'P1', 1, 1, 6600, 6600, 1, 1, 2, 2, 1, 10, 'S9-P1-02')")
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("1 1 1 2 50% 50%", String.Join(" ", N.Valor("txtTotalUbicaciones6"), N.Valor("txtTotalUbicaciones"), N.Valor("txtTotalUbicacionesSC"), N.Valor("txtTotalUbicacionesB"), N.Valor("txtPorcentajeUbicacionesSC"), N.Valor("txtPorcentajeIC")))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdTodasSC"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Registros: 1", N.Texto)
+                  Assert.Contains("inv_DetalleProducto.aspx?IDEstadoInventario=-1&amp;IDUbicacion=6601", N.Html)
+              End Sub)
+    End Sub
+
+    ' INV-05: the RF initial count refuses a location not started for the inventory, a location outside
+    ' the naves the user may count, and a pallet label already counted.
+    <Fact>
+    Public Sub ConteoInicialRechazaUbicacionNoPreparadaFueraDeNaveYEtiquetaRepetida()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosInicial & "; Delete From UbicacionInventario Where IDBodega = 6600")
+                  Dim Conteo As New Inventario_Class
+                  Assert.False(Conteo.ValidaUbicacion(Usuario, 6600, 6600, 1))
+                  Assert.Equal("La ubicación indicada no se encuentra preparada para inventario.  ", Conteo.ErrorStr)
+                  Dim Inventario As New Inventario_Class
+                  Inventario.IniciaInventarioInicial(6600)
+                  Assert.False(Inventario.Err, Inventario.ErrorStr)
+                  Dim Etiqueta As String = CuentaInicial(6)
+                  Assert.False(Conteo.ValidaEtiqueta(Usuario, 6600, 1, Etiqueta, 1))
+                  Assert.Equal("La etiqueta ya existe asociada a un conjunto", Conteo.ErrorStr)
+                  DB.EjecutaQuery("Delete From PermisoNave Where IDBodega = 6600")
+                  Assert.False(Conteo.ValidaUbicacion(Usuario, 6600, 6600, 1))
+                  Assert.Equal("La ubicación indicada se encuentra fuera de la nave en donde se esta trabajando", Conteo.ErrorStr)
+              End Sub)
+    End Sub
 End Class
