@@ -180,7 +180,6 @@ Public Class InventariosTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Equal("1", N.Valor("txtTotalUbicaciones"))
                   N.Clic(N.Nombre("cmdAceptar"))
-                  Console.WriteLine(Left(N.ErrorServidor, 3000))
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
                   Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
@@ -232,22 +231,49 @@ Public Class InventariosTests
     End Sub
     ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
     ' there: the close page's differences link shows them to be made into a pallet; its adjust link
-    ' (a pop-up) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own, and the
-    ' location's count ends adjusted.
+    ' (a pop-up, accepted) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own,
+    ' and the location's count ends adjusted.
     <Fact>
     Public Sub CierreInventarioCiclicoCreaLaTarimaFaltante()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
                   DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" & Secuencias(6600, "S9C"))
-                  Dim N As Navegador = Contada(DB, 2).Sigue("inv_CierreInventarioCiclicoDet.aspx")
-                  Assert.Equal("", N.ErrorServidor)
-                  Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste 2 0 -2 4 Creación pallet", N.Texto)
-                  N.Sigue("inv_CierreInventarioCiclicoDetRecepcionPartida.aspx").Clic(N.Nombre("cmdAceptar"))
-                  Assert.Equal("", N.ErrorServidor)
-                  Assert.Contains("Cierre de inventario ciclico del producto en la ubicacion completado con exito", N.Html)
+                  Dim N As Navegador = Ajuste(DB, 2, "2 0 -2 4 Creación pallet")
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Ajustada(DB, N)
                   Assert.Equal("2 6600 S9D1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDDocumentoIngreso) From Conjunto Where IDConjunto = 'S9C1'"))
-                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
               End Sub)
+    End Sub
+
+    ' INV-02: location 6600 counted with 4 pieces against 6: its differences page shows S9P1 to adjust
+    ' down by 2, and opening the product's adjust pop-up adjusts pallet S9T1 to the 4 counted and ends
+    ' the location's count (adjusted).
+    <Fact>
+    Public Sub CierreInventarioCiclicoPorProductoAjustaAMenos()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Ajustada(DB, Ajuste(DB, 4, "4 6 2 1 Ajuste a menos"))
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+              End Sub)
+    End Sub
+
+    ' Location 6600 counted with Cantidad pieces: the close page's link opens its differences page,
+    ' whose S9P1 row ends with Diferencia (counted, system, difference, action), and that row's link
+    ' opens the product's adjust pop-up.
+    Private Shared Function Ajuste(ByVal DB As DBNew_Class, ByVal Cantidad As Double, ByVal Diferencia As String) As Navegador
+        Dim N As Navegador = Contada(DB, Cantidad).Sigue("inv_CierreInventarioCiclicoDet.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste " & Diferencia, N.Texto)
+        N.Sigue("inv_CierreInventarioCiclicoDetRecepcionPartida.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The pop-up N closed the product's count, and with it the location's (adjusted).
+    Private Shared Sub Ajustada(ByVal DB As DBNew_Class, ByVal N As Navegador)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Cierre de inventario ciclico del producto en la ubicacion completado con exito", N.Html)
+        Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
     End Sub
 
     ' INV-02: the second version of the close page (opened by its address: nothing links it) closes
