@@ -192,8 +192,7 @@ Public Class InventariosTests
     End Sub
     ' INV-03: location 6600 started and counted with 4 pieces (inventoried): the monitor from the menu
     ' counts it among the inventoried locations; its button lists the location, whose link shows
-    ' S9P1 counted 4 against 6 in the system (adjust down) and whose pallet link opens the pallet
-    ' detail; both reports open from their pages.
+    ' S9P1 counted 4 against 6 in the system (adjust down); the list's report shows the location.
     <Fact>
     Public Sub MonitoreoInventarioDesglosaUbicacionesProductosYPallets()
         If EnOtroDominio() Then Return
@@ -212,21 +211,36 @@ Public Class InventariosTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("Registros: 1", N.Texto)
                   Dim Reporte As String = N.Ventana("cmdReporte")
-                  Dim Lista As String = N.Pagina
                   N.Sigue("inv_DetalleProducto.aspx")
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("S9P1 Producto S9 4 6 2 Ajuste a menos", N.Texto)
-                  N.Abre("/LORSANIX/" & Lista).Sigue("inv_DetalleConjunto.aspx")
-                  Assert.Equal("", N.ErrorServidor)
-                  Assert.Equal("6600", N.Valor("txtIDUbicacion"))
-                  Dim ReporteConjunto As String = N.Ventana("cmdReporte")
                   N.Abre("/LORSANIX/Inventario/" & Reporte)
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("6600 6600 Nave S9 1 Area S9 1 Sector S9 P1 1", N.Texto)
                   Assert.Contains("S9USR", N.Texto)
-                  N.Abre("/LORSANIX/Inventario/" & ReporteConjunto)
+              End Sub)
+    End Sub
+
+    ' INV-03: location 6600 counted in the initial inventory (a pallet of 6 under a new label, not
+    ' closed): the monitor's inventoried button lists it, its pallet link shows the counted pallet and
+    ' the pallet report opened there shows it too.
+    <Fact>
+    Public Sub MonitoreoInventarioMuestraLosPalletsContados()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosInicial)
+                  Dim Inventario As New Inventario_Class
+                  Inventario.IniciaInventarioInicial(6600)
+                  Dim Etiqueta As String = CuentaInicial(6)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdInventariada")).Sigue("inv_DetalleConjunto.aspx")
                   Assert.Equal("", N.ErrorServidor)
-                  Assert.Equal("6600", N.Valor("txtIDUbicacion"))
+                  Dim Pallet As String = Etiqueta & " 1 S9P1 Producto S9 Tarima Aprobado LF9 LP9 Inventariada Lista Para Ajuste 6 S9USR 01/01/2031"
+                  Assert.Contains(Pallet & " Registros: 1", N.Texto)
+                  N.Abre("/LORSANIX/Inventario/" & N.Ventana("cmdReporte"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(Pallet, N.Texto)
               End Sub)
     End Sub
     ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
