@@ -382,23 +382,24 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-03: with a second location (6601) never counted next to the adjusted 6600, the monitor
-    ' counts one adjusted and one uncounted location of two (50% each), and the uncounted button lists
-    ' 6601 alone.
+    ' INV-03: with two locations (6601, 6602) never counted next to the adjusted 6600, the monitor
+    ' counts one adjusted location and two uncounted of three (66.67%; 33.33% in inventory), and the
+    ' uncounted button lists 6601 and 6602 alone, sorted either way by location.
     <Fact>
     Public Sub MonitoreoInventarioSeparaLasUbicacionesSinContar()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
                   DB.EjecutaQuery("Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
-                      " Values (6600, 6601, 6600, 1, 1, 'P1', 1, 1, 6600, 6600, 1, 1, 2, 2, 1, 10, 'S9-P1-02')")
+                      " Values (6600, 6601, 6600, 1, 1, 'P1', 1, 1, 6600, 6600, 1, 1, 2, 2, 1, 10, 'S9-P1-02'), (6600, 6602, 6600, 1, 1, 'P1', 1, 1, 6600, 6600, 1, 1, 2, 3, 1, 10, 'S9-P1-03')")
                   Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
                   N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
                   Assert.Equal("", N.ErrorServidor)
-                  Assert.Equal("1 1 1 2 50% 50%", String.Join(" ", N.Valor("txtTotalUbicaciones6"), N.Valor("txtTotalUbicaciones"), N.Valor("txtTotalUbicacionesSC"), N.Valor("txtTotalUbicacionesB"), N.Valor("txtPorcentajeUbicacionesSC"), N.Valor("txtPorcentajeIC")))
+                  Assert.Equal("1 1 2 3 66.67% 33.33%", String.Join(" ", N.Valor("txtTotalUbicaciones6"), N.Valor("txtTotalUbicaciones"), N.Valor("txtTotalUbicacionesSC"), N.Valor("txtTotalUbicacionesB"), N.Valor("txtPorcentajeUbicacionesSC"), N.Valor("txtPorcentajeIC")))
                   N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdTodasSC"))
                   Assert.Equal("", N.ErrorServidor)
-                  Assert.Contains("Registros: 1", N.Texto)
+                  Assert.Contains("Registros: 2", N.Texto)
                   Assert.Contains("inv_DetalleProducto.aspx?IDEstadoInventario=-1&amp;IDUbicacion=6601", N.Html)
+                  N.Ordena("IDUbicacion", "IDUbicacion=6601", "IDUbicacion=6602")
               End Sub)
     End Sub
 
