@@ -290,6 +290,20 @@ Public Class InventariosTests
         Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
     End Sub
 
+    ' INV-02: location 6600 counted with the 6 pieces the system holds: opening its differences page
+    ' closes S9P1 with no adjustment (shown as finished) and with it the location's count.
+    <Fact>
+    Public Sub CierreInventarioCiclicoSinDiferenciaSeCierraAlRevisarla()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Contada(DB, 6).Sigue("inv_CierreInventarioCiclicoDet.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("S9P1 Producto S9 1 12 Ajuste inventario terminado 6 6 0 0 Ninguna acción", N.Texto)
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+              End Sub)
+    End Sub
+
     ' INV-02: the second version of the close page (opened by its address: nothing links it) closes
     ' location 6600 counted with 4 pieces: pallet S9T1 goes from 6 to 4 pieces.
     <Fact>
