@@ -18,7 +18,7 @@ Public Class InventariosTests
         " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S9D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
         " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S9D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S9D%';" &
         " Delete From CuentaInventario Where IDBodega = 6600; Delete From PermisoNave Where IDBodega = 6600; Delete From ConfiguracionBodegaCompania Where IDBodega = 6600;" &
-        " Delete From UnidadProducto Where IDUnidadProducto = '6600'; Delete From Armado Where IDArmado = 6600; Delete From ArmadoOrigen Where IDArmado = 6600; Delete From SecuenciaDocumentoIngreso Where IDBodega = 6600; Delete From SecuenciaConjunto Where IDBodega = 6600; Delete From SecuenciaLote Where IDBodega = 6600;" &
+        " Delete From UnidadProducto Where IDUnidadProducto = '6600'; Delete From Producto Where IDCompania = 1 And IDProducto = 'S9P2'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'S9P2'; Delete From Armado Where IDArmado In (6600, 6601); Delete From ArmadoOrigen Where IDArmado In (6600, 6601); Delete From SecuenciaDocumentoIngreso Where IDBodega = 6600; Delete From SecuenciaConjunto Where IDBodega = 6600; Delete From SecuenciaLote Where IDBodega = 6600;" &
         DatosTarima.BorraTarima(6600, "S9", Usuario)
 
     ' The pallet fixture with location 6600 counted and adjusted before (state 12), product S9P1 with a
@@ -138,13 +138,18 @@ Public Class InventariosTests
     End Sub
 
     ' The count of location 6600 as the RF count page records it: the user takes the location,
-    ' registers Cantidad pieces of S9P1 (no lot, expiry or build: its count set-up asks none) and closes it.
-    Private Shared Sub Cuenta(ByVal Cantidad As Double)
+    ' registers Cantidad pieces of S9P1 (no lot, expiry or build: its count set-up asks none), and
+    ' CantidadS9P2 pieces of S9P2 when given, and closes it.
+    Private Shared Sub Cuenta(ByVal Cantidad As Double, Optional ByVal CantidadS9P2 As Double = 0)
         Dim Conteo As New InventarioCiclico_Class
         Conteo.PreparaInventarioUbicacion(6600, 6600, Usuario)
         Assert.Equal(Nothing, Conteo.ErrorStr)
         Conteo.RegistraProducto(6600, 6600, 1, "S9P1", Cantidad, Nothing, "0", "0")
         Assert.Equal(Nothing, Conteo.ErrorStr)
+        If CantidadS9P2 > 0 Then
+            Conteo.RegistraProducto(6600, 6600, 1, "S9P2", CantidadS9P2, Nothing, "0", "0")
+            Assert.Equal(Nothing, Conteo.ErrorStr)
+        End If
         Conteo.CierraConteoUbicacion(6600, 6600, Usuario)
         Assert.Equal(Nothing, Conteo.ErrorStr)
     End Sub
@@ -301,6 +306,43 @@ Public Class InventariosTests
                   Assert.Contains("S9P1 Producto S9 1 12 Ajuste inventario terminado 6 6 0 0 Ninguna acción", N.Texto)
                   Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
                   Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+              End Sub)
+    End Sub
+
+    ' INV-02: location 6600 counted with 4 pieces of S9P1 (6 in the system) and 3 of S9P2 (none): the
+    ' pallet of S9P2 is not created from its adjust pop-up while S9P1 still awaits its adjustment down;
+    ' once S9P1 is adjusted (the location still in adjustment), it is: pallet S9C1 of 3 pieces, and the
+    ' location's count ends.
+    <Fact>
+    Public Sub CierreInventarioCiclicoCreaTarimasDespuesDeAjustarAMenos()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) & Secuencias(6600, "S9C") & ";" &
+                      " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+                      " Values (1, 'S9P2', 6600, 6600, '6600', 6600, 6600, 2, 'Producto S9 2', 1, 1, 'NO', 'NO');" &
+                      " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, " &
+                      " GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion, PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+                      " Select IDCompania, 'S9P2', AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, " &
+                      " GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion, PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga From CriterioSurtido Where IDCompania = 1 And IDProducto = 'S9P1';" &
+                      " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (6601, 1, 'S9P2', 1, 3, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (6601, 'S9O')")
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Cuenta(4, 3)
+                  Dim N As Navegador = Cierre().Sigue("inv_CierreInventarioCiclicoDet.aspx")
+                  Assert.Contains("S9P2 Producto S9 2 1 10 Inventariada Lista Para Ajuste 3 0 -3 4 Creación pallet", N.Texto)
+                  Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste 4 6 2 1 Ajuste a menos", N.Texto)
+                  Dim Diferencias As String = N.Pagina
+                  N.Sigue("IDProducto=S9P2")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Debe realizar primero los ajustes a menos o cero.", N.Html)
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDProducto = 'S9P2'"))
+                  N.Abre("/LORSANIX/" & Diferencias).Sigue("IDProducto=S9P1")
+                  Assert.Contains("Cierre de inventario ciclico del producto en la ubicacion completado con exito", N.Html)
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  N.Abre("/LORSANIX/" & Diferencias).Sigue("IDProducto=S9P2")
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Ajustada(DB, N)
+                  Assert.Equal("S9P2 3 6600", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'S9C1'"))
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
               End Sub)
     End Sub
 
