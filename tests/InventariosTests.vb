@@ -161,14 +161,36 @@ Public Class InventariosTests
     Public Sub HistoricoInventarioCiclicoMuestraLaDiferencia()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  CuentaYCierra(DB, 4)
-                  MarcaYAcepta(Inicio(), Iniciado)
-                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Histórico de inventario cíclico")
+                  Dim N As Navegador = Historico(DB)
                   For Each Pagina As String In {"inv_InventarioCiclicoHist.aspx", "inv_InventarioCiclicoH.aspx"}
                       N.Abre("/LORSANIX/Inventario/" & Pagina).Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
                       Assert.Equal("", N.ErrorServidor)
                       Assert.Contains("S9P1 Producto S9", N.Texto)
                       Assert.Contains("Total: 6 4 2", N.Texto)
+                  Next
+              End Sub)
+    End Sub
+
+    ' Location 6600 counted with 4 pieces against 6, closed and started again (its count goes to the
+    ' history), and the history page opened from the menu.
+    Private Shared Function Historico(ByVal DB As DBNew_Class) As Navegador
+        CuentaYCierra(DB, 4)
+        MarcaYAcepta(Inicio(), Iniciado)
+        Return Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Histórico de inventario cíclico")
+    End Function
+
+    ' INV-04: the history's date range takes whole days: a range ending today lists the count closed
+    ' and restarted today, a range ending yesterday does not.
+    <Fact>
+    Public Sub HistoricoInventarioCiclicoFiltraPorDiasCompletos()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Historico(DB)
+                  For Each Caso As KeyValuePair(Of Date, String) In {New KeyValuePair(Of Date, String)(Today, "Registros: 1 Total: 6 4 2"), New KeyValuePair(Of Date, String)(Today.AddDays(-1), "Registros: 0 Total: 0 0 0")}
+                      Dim Dia As String = Caso.Key.ToString("dd/MM/yyyy")
+                      N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtFechaInicial"), Dia).Llena(N.Nombre("txtFechaFinal"), Dia).Clic(N.Nombre("cmdAplicaFiltro"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Contains(Caso.Value, N.Texto)
                   Next
               End Sub)
     End Sub
