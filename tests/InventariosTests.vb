@@ -14,14 +14,44 @@ Public Class InventariosTests
         " Delete From UbicacionProductoInventarioSis Where IDBodega = 6600; Delete From HistUbicacionProductoInv Where IDBodega = 6600;" &
         " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600; Delete From InventarioInicial Where IDBodega = 6600; Delete From ConjuntoInventario Where IDBodega = 6600;" &
         " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'S9P1'; Delete From ConfiguracionIngreso Where IDBodega = 6600;" &
+        " Delete From DocumentoIngreso Where IDBodega = 6600; Delete From Lote Where IDBodega = 6600; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S9D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S9D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S9D%';" &
+        " Delete From CuentaInventario Where IDBodega = 6600; Delete From PermisoNave Where IDBodega = 6600; Delete From ConfiguracionBodegaCompania Where IDBodega = 6600;" &
+        " Delete From UnidadProducto Where IDUnidadProducto = '6600'; Delete From Producto Where IDCompania = 1 And IDProducto = 'S9P2'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'S9P2'; Delete From Armado Where IDArmado In (6600, 6601); Delete From ArmadoOrigen Where IDArmado In (6600, 6601); Delete From SecuenciaDocumentoIngreso Where IDBodega = 6600; Delete From SecuenciaConjunto Where IDBodega = 6600; Delete From SecuenciaLote Where IDBodega = 6600;" &
         DatosMovimiento.BorraTarima(6600, "S9", Usuario)
 
-    ' The pallet fixture with location 6600 counted and adjusted before (state 12), and the count set-up
-    ' of product S9P1 (by unit, one count).
+    ' The pallet fixture with location 6600 counted and adjusted before (state 12), product S9P1 with a
+    ' numeric unit id (the inventory classes read it as a number) and a build of 2 boxes of 5 for
+    ' supplier S9O (for the pallets a close creates), and its count set-up (by unit, one count).
     Private Shared ReadOnly Datos As String = DatosMovimiento.Tarima(6600, "S9", Usuario) &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('6600', 'PZA', 'PZA', 1, 1);" &
+        " Update Producto Set IDUnidadProducto = '6600' Where IDCompania = 1 And IDProducto = 'S9P1';" &
+        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (6600, 1, 'S9P1', 2, 5, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (6600, 'S9O');" &
         " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (6600, 6600, 12);" &
         " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
         " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+
+    ' The initial inventory's set-up: one count for warehouse 6600, user S9USR allowed in nave 6600, pallet
+    ' labels numbered yearly with prefix S9 (15 characters, as the RF page asks), and the initial-count
+    ' set-up of S9P1 (quality A, container 1, lots LF9/LP9, 2 boxes of 5, expiry 2031-01-01).
+    Private Shared ReadOnly DatosInicial As String = Secuencias(1, "S9") & "; " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) &
+        " Insert Into ConfiguracionBodegaCompania Select 6600, 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, 'SI', CancelarDoctoEnCierreEmbarque," &
+        " GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto," &
+        " LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+        " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('" & Usuario & "', 6600, 6600);" &
+        " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, IDEstadoCalidad, SolicitaTipoContenedor, IDTipoContenedor, SolicitaLoteFabricante, LoteFabricante," &
+        " SolicitaLoteProveedor, LoteProveedor, SolicitaArmado, UnidadXCaja, CajaXConjunto, SolicitaFechaCaducidad, IDCriterioFechaCaducidad, FechaCaducidad, SolicitaFechaReanalisis, IDCriterioFechaReanalisis, FechaReanalisis," &
+        " InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 1, 'NO', 'A', 'NO', 1, 'NO', 'LF9', 'NO', 'LP9', 'NO', 5, 2, 'NO', 2, '2031-01-01', 'NO', 2, '2031-01-01', 'NO', 'NO')"
+
+    ' The warehouse's inbound document (S9D), lot (S9N) and pallet sequences, the pallets numbered in
+    ' period PeriodoConjunto with prefix PrefijoConjunto: for the pallets and documents a close creates.
+    Private Shared Function Secuencias(ByVal PeriodoConjunto As Integer, ByVal PrefijoConjunto As String) As String
+        Return " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9D', 0);" &
+            " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, " & PeriodoConjunto & ", 0, '2024-01-01', '" & PrefijoConjunto & "', 0);" &
+            " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9N', 0)"
+    End Function
 
     Private Shared Sub Corre(ByVal Prueba As Action(Of DBNew_Class))
         Dim DB As New DBNew_Class
@@ -53,14 +83,28 @@ Public Class InventariosTests
     ' Location 6600 started (INV-01), counted with Cantidad pieces of S9P1 as the RF count page records
     ' it (Cuenta), and closed from the menu (INV-02).
     Private Shared Function CuentaYCierra(ByVal DB As DBNew_Class, ByVal Cantidad As Double) As Navegador
+        Dim N As Navegador = Contada(DB, Cantidad)
+        MarcaYAcepta(N, "Cierre de inventario ciclico completado con exito")
+        Return N
+    End Function
+
+    ' Location 6600 started and counted with Cantidad pieces of S9P1, and the close page shown (Cierre).
+    Private Shared Function Contada(ByVal DB As DBNew_Class, ByVal Cantidad As Double, Optional ByVal Pagina As String = Nothing) As Navegador
         DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
         MarcaYAcepta(Inicio(), Iniciado)
         Cuenta(Cantidad)
+        Dim N As Navegador = Cierre(Pagina)
+        Assert.Contains("Bodega S9", N.Texto)
+        Return N
+    End Function
+
+    ' The close page reached from the menu (or its second version, Pagina, which nothing links)
+    ' filtered on warehouse 6600, receipt type 1 and supplier S9O.
+    Private Shared Function Cierre(Optional ByVal Pagina As String = Nothing) As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario cíclico")
+        If Pagina IsNot Nothing Then N.Abre("/LORSANIX/Inventario/" & Pagina)
         N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Bodega S9", N.Texto)
-        MarcaYAcepta(N, "Cierre de inventario ciclico completado con exito")
         Return N
     End Function
 
@@ -94,13 +138,18 @@ Public Class InventariosTests
     End Sub
 
     ' The count of location 6600 as the RF count page records it: the user takes the location,
-    ' registers Cantidad pieces of S9P1 (no lot, expiry or build: its count set-up asks none) and closes it.
-    Private Shared Sub Cuenta(ByVal Cantidad As Double)
+    ' registers Cantidad pieces of S9P1 (no lot, expiry or build: its count set-up asks none), and
+    ' CantidadS9P2 pieces of S9P2 when given, and closes it.
+    Private Shared Sub Cuenta(ByVal Cantidad As Double, Optional ByVal CantidadS9P2 As Double = 0)
         Dim Conteo As New InventarioCiclico_Class
         Conteo.PreparaInventarioUbicacion(6600, 6600, Usuario)
         Assert.Equal(Nothing, Conteo.ErrorStr)
         Conteo.RegistraProducto(6600, 6600, 1, "S9P1", Cantidad, Nothing, "0", "0")
         Assert.Equal(Nothing, Conteo.ErrorStr)
+        If CantidadS9P2 > 0 Then
+            Conteo.RegistraProducto(6600, 6600, 1, "S9P2", CantidadS9P2, Nothing, "0", "0")
+            Assert.Equal(Nothing, Conteo.ErrorStr)
+        End If
         Conteo.CierraConteoUbicacion(6600, 6600, Usuario)
         Assert.Equal(Nothing, Conteo.ErrorStr)
     End Sub
@@ -112,9 +161,7 @@ Public Class InventariosTests
     Public Sub HistoricoInventarioCiclicoMuestraLaDiferencia()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  CuentaYCierra(DB, 4)
-                  MarcaYAcepta(Inicio(), Iniciado)
-                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Histórico de inventario cíclico")
+                  Dim N As Navegador = Historico(DB)
                   For Each Pagina As String In {"inv_InventarioCiclicoHist.aspx", "inv_InventarioCiclicoH.aspx"}
                       N.Abre("/LORSANIX/Inventario/" & Pagina).Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
                       Assert.Equal("", N.ErrorServidor)
@@ -124,8 +171,33 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
+    ' Location 6600 counted with 4 pieces against 6, closed and started again (its count goes to the
+    ' history), and the history page opened from the menu.
+    Private Shared Function Historico(ByVal DB As DBNew_Class) As Navegador
+        CuentaYCierra(DB, 4)
+        MarcaYAcepta(Inicio(), Iniciado)
+        Return Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Histórico de inventario cíclico")
+    End Function
+
+    ' INV-04: the history's date range takes whole days: a range ending today lists the count closed
+    ' and restarted today, a range ending yesterday does not.
+    <Fact>
+    Public Sub HistoricoInventarioCiclicoFiltraPorDiasCompletos()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Historico(DB)
+                  For Each Caso As KeyValuePair(Of Date, String) In {New KeyValuePair(Of Date, String)(Today, "Registros: 1 Total: 6 4 2"), New KeyValuePair(Of Date, String)(Today.AddDays(-1), "Registros: 0 Total: 0 0 0")}
+                      Dim Dia As String = Caso.Key.ToString("dd/MM/yyyy")
+                      N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtFechaInicial"), Dia).Llena(N.Nombre("txtFechaFinal"), Dia).Clic(N.Nombre("cmdAplicaFiltro"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Contains(Caso.Value, N.Texto)
+                  Next
+              End Sub)
+    End Sub
+
     ' INV-05: starting the initial inventory of warehouse 6600 from the menu (one storage location)
-    ' leaves location 6600 ready for its first count; the close page then lists no counted pallet.
+    ' leaves location 6600 ready for its first count; the close page then lists no counted pallet and
+    ' refuses to close.
     <Fact>
     Public Sub InicioInventarioInicialDejaLasUbicacionesParaElPrimerConteo()
         If EnOtroDominio() Then Return
@@ -138,9 +210,296 @@ Public Class InventariosTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
                   Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
-                  N.Abre("/LORSANIX/Inventario/inv_CierreInventarioInicial.aspx?IDBodega=6600&IDTipoIngreso=1&IDOrigen=S9O&TotalUbicaciones=1").Clic(N.Nombre("cmdAplicaFiltro"))
-                  Assert.Equal("", N.ErrorServidor)
+                  N = CierreInicial()
                   Assert.Contains("Registros: 0", N.Texto)
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("No puede cerrarse el inventario inicial porque no hay pallets existentes", N.Html)
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngreso Where IDBodega = 6600 And IDDocumentoIngreso <> 'S9DI1'"))
+              End Sub)
+    End Sub
+    ' INV-03: location 6600 started and counted with 4 pieces (inventoried): the monitor from the menu
+    ' counts it among the inventoried locations; its button lists the location, whose link shows
+    ' S9P1 counted 4 against 6 in the system (adjust down); the list's report shows the location.
+    <Fact>
+    Public Sub MonitoreoInventarioDesglosaUbicacionesProductosYPallets()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Cuenta(4)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  Assert.Equal("Inventario/inv_MonitoreoInventario.aspx", N.Pagina)
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Bodega S9", N.Valor("txtNombreBodega"))
+                  Assert.Equal("1", N.Valor("txtTotalUbicaciones5"))
+                  Assert.Equal("0", N.Valor("txtTotalUbicaciones1"))
+                  Assert.Equal("100%", N.Valor("txtPorcentajeUbicaciones5"))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdInventariada"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Registros: 1", N.Texto)
+                  Dim Reporte As String = N.Ventana("cmdReporte")
+                  N.Sigue("inv_DetalleProducto.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("S9P1 Producto S9 4 6 2 Ajuste a menos", N.Texto)
+                  N.Abre("/LORSANIX/Inventario/" & Reporte)
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("6600 6600 Nave S9 1 Area S9 1 Sector S9 P1 1", N.Texto)
+                  Assert.Contains("S9USR", N.Texto)
+              End Sub)
+    End Sub
+
+    ' INV-03: location 6600 counted in the initial inventory (a pallet of 6 under a new label, not
+    ' closed): the monitor's inventoried button lists it, its pallet link shows the counted pallet and
+    ' the pallet report opened there shows it too.
+    <Fact>
+    Public Sub MonitoreoInventarioMuestraLosPalletsContados()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosInicial)
+                  Dim Inventario As New Inventario_Class
+                  Inventario.IniciaInventarioInicial(6600)
+                  Dim Etiqueta As String = CuentaInicial(6)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdInventariada")).Sigue("inv_DetalleConjunto.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Dim Pallet As String = Etiqueta & " 1 S9P1 Producto S9 Tarima Aprobado LF9 LP9 Inventariada Lista Para Ajuste 6 S9USR 01/01/2031"
+                  Assert.Contains(Pallet & " Registros: 1", N.Texto)
+                  N.Abre("/LORSANIX/Inventario/" & N.Ventana("cmdReporte"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(Pallet, N.Texto)
+              End Sub)
+    End Sub
+    ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
+    ' there: the close page's differences link shows them to be made into a pallet; its adjust link
+    ' (a pop-up, accepted) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own,
+    ' and the location's count ends adjusted.
+    <Fact>
+    Public Sub CierreInventarioCiclicoCreaLaTarimaFaltante()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" & Secuencias(6600, "S9C"))
+                  Dim N As Navegador = Ajuste(DB, 2, "2 0 -2 4 Creación pallet")
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Ajustada(DB, N)
+                  Assert.Equal("2 6600 S9D1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDDocumentoIngreso) From Conjunto Where IDConjunto = 'S9C1'"))
+              End Sub)
+    End Sub
+
+    ' INV-02: location 6600 counted with 4 pieces against 6: its differences page shows S9P1 to adjust
+    ' down by 2, and opening the product's adjust pop-up adjusts pallet S9T1 to the 4 counted and ends
+    ' the location's count (adjusted).
+    <Fact>
+    Public Sub CierreInventarioCiclicoPorProductoAjustaAMenos()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Ajustada(DB, Ajuste(DB, 4, "4 6 2 1 Ajuste a menos"))
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+              End Sub)
+    End Sub
+
+    ' Location 6600 counted with Cantidad pieces: the close page's link opens its differences page,
+    ' whose S9P1 row ends with Diferencia (counted, system, difference, action), and that row's link
+    ' opens the product's adjust pop-up.
+    Private Shared Function Ajuste(ByVal DB As DBNew_Class, ByVal Cantidad As Double, ByVal Diferencia As String) As Navegador
+        Dim N As Navegador = Contada(DB, Cantidad).Sigue("inv_CierreInventarioCiclicoDet.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste " & Diferencia, N.Texto)
+        N.Sigue("inv_CierreInventarioCiclicoDetRecepcionPartida.aspx")
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The pop-up N closed the product's count, and with it the location's (adjusted).
+    Private Shared Sub Ajustada(ByVal DB As DBNew_Class, ByVal N As Navegador)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Cierre de inventario ciclico del producto en la ubicacion completado con exito", N.Html)
+        Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+    End Sub
+
+    ' INV-02: location 6600 counted with the 6 pieces the system holds: opening its differences page
+    ' closes S9P1 with no adjustment (shown as finished) and with it the location's count.
+    <Fact>
+    Public Sub CierreInventarioCiclicoSinDiferenciaSeCierraAlRevisarla()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Contada(DB, 6).Sigue("inv_CierreInventarioCiclicoDet.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("S9P1 Producto S9 1 12 Ajuste inventario terminado 6 6 0 0 Ninguna acción", N.Texto)
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+              End Sub)
+    End Sub
+
+    ' INV-02: location 6600 counted with 4 pieces of S9P1 (6 in the system) and 3 of S9P2 (none): the
+    ' pallet of S9P2 is not created from its adjust pop-up while S9P1 still awaits its adjustment down;
+    ' once S9P1 is adjusted (the location still in adjustment), it is: pallet S9C1 of 3 pieces, and the
+    ' location's count ends.
+    <Fact>
+    Public Sub CierreInventarioCiclicoCreaTarimasDespuesDeAjustarAMenos()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) & Secuencias(6600, "S9C") & ";" &
+                      " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+                      " Values (1, 'S9P2', 6600, 6600, '6600', 6600, 6600, 2, 'Producto S9 2', 1, 1, 'NO', 'NO');" &
+                      " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, " &
+                      " GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion, PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga)" &
+                      " Select IDCompania, 'S9P2', AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, " &
+                      " GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, PorcentajeCancelacion, PorcentajeSurtidoAdicional, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido, SolicitaLoteEmpaque, NumeroSerieEmpaque, CapturaSeriesCarga From CriterioSurtido Where IDCompania = 1 And IDProducto = 'S9P1';" &
+                      " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (6601, 1, 'S9P2', 1, 3, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (6601, 'S9O')")
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Cuenta(4, 3)
+                  Dim N As Navegador = Cierre().Sigue("inv_CierreInventarioCiclicoDet.aspx")
+                  Assert.Contains("S9P2 Producto S9 2 1 10 Inventariada Lista Para Ajuste 3 0 -3 4 Creación pallet", N.Texto)
+                  Assert.Contains("S9P1 Producto S9 1 10 Inventariada Lista Para Ajuste 4 6 2 1 Ajuste a menos", N.Texto)
+                  Dim Diferencias As String = N.Pagina
+                  N.Sigue("IDProducto=S9P2")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Debe realizar primero los ajustes a menos o cero.", N.Html)
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDProducto = 'S9P2'"))
+                  N.Abre("/LORSANIX/" & Diferencias).Sigue("IDProducto=S9P1")
+                  Assert.Contains("Cierre de inventario ciclico del producto en la ubicacion completado con exito", N.Html)
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  N.Abre("/LORSANIX/" & Diferencias).Sigue("IDProducto=S9P2")
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Ajustada(DB, N)
+                  Assert.Equal("S9P2 3 6600", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'S9C1'"))
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+              End Sub)
+    End Sub
+
+    ' INV-02: the second version of the close page (opened by its address: nothing links it) closes
+    ' location 6600 counted with 4 pieces: pallet S9T1 goes from 6 to 4 pieces.
+    <Fact>
+    Public Sub CierreInventarioCiclico2AjustaLaTarimaAlConteo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  MarcaYAcepta(Contada(DB, 4, "inv_CierreInventarioCiclico2.aspx"), "Cierre de inventario ciclico completado con exito")
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+    ' INV-05: the initial inventory of warehouse 6600 (one count, by the warehouse's set-up) started from
+    ' the menu, location 6600 counted as the RF page records it (a pallet of 6 pieces under a new
+    ' label), and closed from the menu's close page: the counted pallet is listed, and the close makes
+    ' it a pallet of 6 pieces of S9P1 in location 6600 received with an inbound document of its own.
+    <Fact>
+    Public Sub InventarioInicialContadoYCerradoCreaLaTarima()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosInicial)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Inventario inicial")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro")).Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("Inicialización de inventario inicial completado con exito", N.Html)
+                  Dim Etiqueta As String = CuentaInicial(6)
+                  N = CierreInicial()
+                  Assert.Contains(Etiqueta & " S9P1 Producto S9 6600 Tarima Aprobado LF9 LP9 6 Registros: 1", N.Texto)
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Cierre de inventario inicial completado con exito", N.Html)
+                  Assert.Equal("6 6600 S9P1 S9D1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDProducto, ' ', IDDocumentoIngreso) From Conjunto Where IDConjunto = '" & Etiqueta & "'"))
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+
+    ' Menu → inv_CierreInventarioInicial filtered on warehouse 6600, receipt type 1 and supplier S9O.
+    Private Shared Function CierreInicial() As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario inicial")
+        N.Llena(N.Nombre("txtIDBodega"), "6600").Llena(N.Nombre("txtIDTipoIngreso"), "1").Llena(N.Nombre("txtIDOrigen"), "S9O").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The first count of location 6600 in the initial inventory as the RF count page records it: the
+    ' user takes the location, gives a new pallet label (numbered by the warehouse's pallet sequence, as
+    ' the page does when none is typed), records Cantidad pieces of S9P1 with the rest from the product's
+    ' initial-count set-up, and the location's count ends (one count for the warehouse: inventoried).
+    ' Returns the label.
+    Private Shared Function CuentaInicial(ByVal Cantidad As Double) As String
+        Dim Conteo As New Inventario_Class
+        Assert.True(Conteo.ValidaUbicacion(Usuario, 6600, 6600, 1), Conteo.ErrorStr)
+        Conteo.ApartaUbicacion(Usuario, 6600, 6600, 1)
+        Assert.False(Conteo.Err, Conteo.ErrorStr)
+        Dim Secuencia As New Secuencia_Class(Secuencia_Class.Entidad.SecuenciaConjunto) With {.IDBodega = 6600, .IDCompania = 1}
+        Dim Etiqueta As String = Secuencia.GeneraSecuencia()
+        Assert.Equal(15, Etiqueta.Length)
+        Assert.True(Conteo.ValidaEtiqueta(Usuario, 6600, 1, Etiqueta, 1), Conteo.ErrorStr)
+        Dim Configuracion As New ConfiguracionInventario_Class With {.IDCompania = 1, .IDProducto = "S9P1", .IDTipoInventario = 1}
+        Configuracion.SeleccionaProceso()
+        Conteo.CierraConteoConjunto(New DatosInventario_Class With {.IDUsuario = Usuario, .IDBodega = 6600, .IDCompania = 1, .IDUbicacion = 6600, .NumeroConteo = 1,
+            .EtiquetaConjunto = Etiqueta, .IDProducto = "S9P1", .Cantidad = Cantidad, .IDEstadoCalidad = Configuracion.IDEstadoCalidad, .IDTipoContenedor = Configuracion.IDTipoContenedor,
+            .LoteFabricante = Configuracion.LoteFabricante, .LoteProveedor = Configuracion.LoteProveedor, .UnidadXCaja = Configuracion.UnidadXCaja, .CajaXConjunto = Configuracion.CajaXConjunto,
+            .FechaCaducidad = Configuracion.FechaCaducidad, .FechaReanalisis = Configuracion.FechaReanalisis})
+        Assert.False(Conteo.Err, Conteo.ErrorStr)
+        Dim Ubicacion As New UbicacionInventario_Class With {.IDBodega = 6600, .IDUbicacion = 6600, .IDEstadoInventario = 10}
+        Ubicacion.Modifica(UbicacionInventario_Class.TipoModificacion.EstadoInventario)
+        Assert.False(Ubicacion.Err, Ubicacion.ErrorStr)
+        Return Etiqueta
+    End Function
+    ' INV-01, INV-02: neither the start nor the close of a cyclic count acts without a ticked location;
+    ' a location in count (started, not yet counted) is not offered again for a start, nor for a close.
+    <Fact>
+    Public Sub InventarioCiclicoSinUbicacionMarcadaOEnConteoNoSeIniciaNiSeCierra()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600))
+                  Dim N As Navegador = Inicio()
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("Seleccionar al menos una ubicacion", N.Html)
+                  Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+                  MarcaYAcepta(Inicio(), Iniciado)
+                  Assert.Contains("Registros: 0", Inicio().Texto)
+                  N = Cierre()
+                  Assert.Contains("Registros: 0", N.Texto)
+                  Cuenta(4)
+                  N = Cierre()
+                  N.Clic(N.Nombre("cmdAceptar"))
+                  Assert.Contains("Seleccionar al menos una ubicacion", N.Html)
+                  Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S9T1'"))
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
+              End Sub)
+    End Sub
+
+    ' INV-03: with two locations (6601, 6602) never counted next to the adjusted 6600, the monitor
+    ' counts one adjusted location and two uncounted of three (66.67%; 33.33% in inventory), and the
+    ' uncounted button lists 6601 and 6602 alone, sorted either way by location.
+    <Fact>
+    Public Sub MonitoreoInventarioSeparaLasUbicacionesSinContar()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                      " Values (6600, 6601, 6600, 1, 1, 'P1', 1, 1, 6600, 6600, 1, 1, 2, 2, 1, 10, 'S9-P1-02'), (6600, 6602, 6600, 1, 1, 'P1', 1, 1, 6600, 6600, 1, 1, 2, 3, 1, 10, 'S9-P1-03')")
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("1 1 2 3 66.67% 33.33%", String.Join(" ", N.Valor("txtTotalUbicaciones6"), N.Valor("txtTotalUbicaciones"), N.Valor("txtTotalUbicacionesSC"), N.Valor("txtTotalUbicacionesB"), N.Valor("txtPorcentajeUbicacionesSC"), N.Valor("txtPorcentajeIC")))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdTodasSC"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Registros: 2", N.Texto)
+                  Assert.Contains("inv_DetalleProducto.aspx?IDEstadoInventario=-1&amp;IDUbicacion=6601", N.Html)
+                  N.Ordena("IDUbicacion", "IDUbicacion=6601", "IDUbicacion=6602")
+              End Sub)
+    End Sub
+
+    ' INV-05: the RF initial count refuses a location not started for the inventory, a location outside
+    ' the naves the user may count, and a pallet label already counted.
+    <Fact>
+    Public Sub ConteoInicialRechazaUbicacionNoPreparadaFueraDeNaveYEtiquetaRepetida()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery(DatosInicial & "; Delete From UbicacionInventario Where IDBodega = 6600")
+                  Dim Conteo As New Inventario_Class
+                  Assert.False(Conteo.ValidaUbicacion(Usuario, 6600, 6600, 1))
+                  Assert.Equal("La ubicación indicada no se encuentra preparada para inventario.  ", Conteo.ErrorStr)
+                  Dim Inventario As New Inventario_Class
+                  Inventario.IniciaInventarioInicial(6600)
+                  Assert.False(Inventario.Err, Inventario.ErrorStr)
+                  Dim Etiqueta As String = CuentaInicial(6)
+                  Assert.False(Conteo.ValidaEtiqueta(Usuario, 6600, 1, Etiqueta, 1))
+                  Assert.Equal("La etiqueta ya existe asociada a un conjunto", Conteo.ErrorStr)
+                  DB.EjecutaQuery("Delete From PermisoNave Where IDBodega = 6600")
+                  Assert.False(Conteo.ValidaUbicacion(Usuario, 6600, 6600, 1))
+                  Assert.Equal("La ubicación indicada se encuentra fuera de la nave en donde se esta trabajando", Conteo.ErrorStr)
               End Sub)
     End Sub
 End Class
