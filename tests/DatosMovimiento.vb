@@ -66,6 +66,21 @@ Public Module DatosMovimiento
             " Insert Into SecuenciaMovimientoInterno (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', '" & P & "M', 0);"
     End Function
 
+    ' Runs Prueba on the pallet fixture (Tarima) of warehouse B and prefix P, with the rows of Mas,
+    ' signed in as U: the fixture's rows and those that Quita deletes are removed before and after.
+    Public Sub ConTarima(ByVal B As Integer, ByVal P As String, ByVal U As String, ByVal Mas As String, ByVal Quita As String,
+                         ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
+        Dim DB As New LORSANIX.DBNew_Class
+        Dim Limpia As String = Quita & BorraTarima(B, P, U)
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(Tarima(B, P, U) & Mas)
+            Prueba(DB, Navegador.Firmado(U))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' Removes the rows of Tarima and the movements made on warehouse B.
     Public Function BorraTarima(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
         Return " Delete From Nave Where IDBodega = " & B & "; Delete From Area Where IDBodega = " & B & "; Delete From Sector Where IDBodega = " & B & ";" &

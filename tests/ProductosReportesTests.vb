@@ -1,0 +1,139 @@
+Imports Xunit
+
+' Informes de análisis de producto (PRO-07 a PRO-11), cada uno por su página como lo usa el usuario,
+' desde el menú de visualización. Filas de la bodega 4500 y 'U3...' (el fixture de pallet de
+' DatosMovimiento), firmado como U3USR; cada prueba borra sus filas al terminar.
+Public Class ProductosReportesTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "U3USR"
+
+    ' Las filas que las pruebas agregan al fixture de pallet (datos de compra, líneas de documento,
+    ' destino U3D).
+    Private Const Quita As String = " Delete From DetalleIngreso Where IDDocumentoIngreso = 'U3DI1'; Delete From TransDetalleIngreso Where IDDocumentoIngreso = 'U3DI1';" &
+        " Delete From Destino Where IDDestino = 'U3D'; Delete From DocumentoSalida Where IDDocumentoSalida = 'U3DS'; Delete From DetalleSalida Where IDDocumentoSalida = 'U3DS';" &
+        " Delete From CalendarioCompra Where IDBodega = 4500; Delete From ConfiguracionProducto Where IDBodega = 4500;" &
+        " Delete From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'; Delete From DivisionProducto Where IDDivisionProducto = 4500;" &
+        " Delete From ProductoSustituto Where IDCompania = 1 And IDProductoSustituto = 'U3P1'; Delete From Producto Where IDCompania = 1 And IDProducto = 'U3P0';"
+
+    ' Corre Prueba sobre el pallet de la bodega 4500 (y las filas de Mas), firmado como U3USR: las
+    ' filas del fixture y las de Quita se borran antes y después.
+    Private Shared Sub ConTarima(ByVal Mas As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        DatosMovimiento.ConTarima(4500, "U3", Usuario, Mas, Quita, Prueba)
+    End Sub
+
+    ' La fecha de hoy más n días, como texto SQL.
+    Private Shared Function Dia(ByVal n As Integer) As String
+        Return "'" & Date.Today.AddDays(n).ToString("yyyy-MM-dd") & "'"
+    End Function
+
+    ' Los datos de compra de U3P1 (división 4500): su calendario de hoy (9 días atrás, promedio
+    ' diario de lo requerido), 3 días de inventario seguro y 2 de entrega del proveedor, 20
+    ' requeridas ayer por U3DS, 4 por recibir en U3DI1 y un pallet U3T2 de Disponible piezas sin
+    ' ubicar.
+    Private Shared Function Compra(ByVal Disponible As Integer) As String
+        Return " Insert Into DivisionProducto (IDDivisionProducto, Nombre) Values (4500, 'Division U3');" &
+            " Update Producto Set IDDivisionProducto = 4500 Where IDCompania = 1 And IDProducto = 'U3P1';" &
+            " Insert Into CalendarioCompra (IDBodega, IDCompania, IDDivisionProducto, Dia, DiasCalculo, TipoPromedio, TipoCalculo)" &
+            " Values (4500, 1, 4500, '" & Hoy() & "', 9, 'Diario', 'Requerido');" &
+            " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, DiasInventarioSeguro, DiasEntregaProveedor) Values (4500, 1, 'U3P1', 3, 2);" &
+            " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, FechaDocumento) Values ('U3DS', 4500, 1, " & Dia(-1) & ");" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, CantidadRequerida, CantidadAsignada)" &
+            " Values ('U3DS', 1, 0, 1, 'U3P1', 'A', 20, 0);" &
+            " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida) Values ('U3DI1', 1, 1, 'U3P1', 10, 6);" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno)" &
+            " Values ('U3T2', 1, 'U3P1', 4500, 'A', 1, 'PZA', " & Disponible & ", 1, " & Disponible & ", 'U3DI1', 1, 'U3L2');"
+    End Function
+
+    ' El día de hoy como lo nombra el calendario de compra.
+    Private Shared Function Hoy() As String
+        Return Common_Class.DiaDeSemana(Weekday(Date.Now, FirstDayOfWeek.Sunday))
+    End Function
+
+    ' PRO-07 prod_CompraProducto: desde el menú, el cálculo de hoy en la bodega 4500 registra la
+    ' compra de U3P1 (promedio 2 al día, mínimo 10, máximo 20, 8 disponibles y 4 por recibir: 8 por
+    ' ordenar), lleva las fechas del calendario a los 9 días que tomó y muestra la fila, que se ordena;
+    ' la bodega queda para la siguiente visita.
+    <Fact>
+    Public Sub SugerenciaDeCompra()
+        If EnOtroDominio() Then Return
+        ConTarima(Compra(8), Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Sugerencia de compra")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Productividad/prod_CompraProducto.aspx", N.Pagina)
+            Assert.Equal(Hoy(), N.Valor("txtDia"))
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdCalcular"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("U3P1 Producto U3 Diario Requerido " & Date.Today.AddDays(-9).ToString("dd/MM/yyyy") & " " & Date.Today.ToString("dd/MM/yyyy") &
+                            " 3 2 2 10 10 20 8 4 8 NO", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            Assert.Equal("8", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            N.LigaDelGrid("IDProducto")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("U3P1 Producto U3", N.Texto)
+            N.DesdeMenu("men_IndexVisualizacion", "Sugerencia de compra")
+            Assert.Equal("4500", N.Valor("txtIDBodega"))
+            Assert.Equal("Bodega U3", N.Valor("txtNombreBodega"))
+            Assert.Contains("U3P1 Producto U3", N.Texto)
+        End Sub)
+    End Sub
+
+    ' PRO-07 prod_CompraProducto: con 1 pieza disponible lo que hay que ordenar (15) pasa del mínimo y
+    ' no se registra nada; sin calendario para el día el cálculo se rechaza con su mensaje y los
+    ' requerimientos registrados antes se quedan.
+    <Fact>
+    Public Sub CompraSinRequerimientoOSinCalendario()
+        If EnOtroDominio() Then Return
+        ConTarima(Compra(1), Sub(DB, N)
+            N.Abre("/LORSANIX/Productividad/prod_CompraProducto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdCalcular"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("U3P1", N.Texto)
+            Assert.Equal("0", CStr(DB.ObtienePrimerDato("Select Count(*) From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            DB.EjecutaQuery("Insert Into RequerimientoProducto (IDCompania, IDProducto, CantidadPorOrdenar, EsProductoSustituto) Values (1, 'U3P1', 5, 'NO');" &
+                            " Delete From CalendarioCompra Where IDBodega = 4500")
+            N.Clic(N.Nombre("cmdCalcular"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Falta información en la entidad CalendarioCompra para el IDBodega 4500 IDCompania 1 Dia " & Hoy(), N.Html)
+            Assert.Equal("5", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+        End Sub)
+    End Sub
+
+    ' PRO-07 prod_CompraProducto: un producto sustituto de otro (U3P0, para el destino U3D) se
+    ' registra con su producto base; sin el destino de la sustitución el cálculo se rechaza con su
+    ' mensaje.
+    <Fact>
+    Public Sub CompraDeProductoSustituto()
+        If EnOtroDominio() Then Return
+        ConTarima(Compra(8) & " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'U3P0', 'Base U3');" &
+                  " Insert Into Destino (IDDestino, IDCompania, Nombre, RazonSocial) Values ('U3D', 1, 'Tienda U3', 'Tienda U3');" &
+                  " Insert Into ProductoSustituto (IDDestino, IDCompania, IDProductoBase, IDProductoSustituto) Values ('U3D', 1, 'U3P0', 'U3P1');", Sub(DB, N)
+            N.Abre("/LORSANIX/Productividad/prod_CompraProducto.aspx")
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdCalcular"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("20 8 4 8 SI U3P0 Base U3", N.Texto)
+            DB.EjecutaQuery("Delete From Destino Where IDDestino = 'U3D'")
+            N.Clic(N.Nombre("cmdCalcular"))
+            Assert.Contains("Falta información en la entidad ProductoSustituto para el IDCompania 1 IDProductoSustituto U3P1", N.Html)
+        End Sub)
+    End Sub
+
+    ' PRO-07 prod_CompraProducto: en la página cargada un sábado, un día anterior de la semana se
+    ' rechaza con su mensaje y el día vuelve a sábado; uno posterior pone la fecha esos días adelante.
+    <Fact>
+    Public Sub CompraDiaAnteriorSeRechaza()
+        If EnOtroDominio() Then Return
+        ConTarima("", Sub(DB, N)
+            N.Abre("/LORSANIX/Productividad/prod_CompraProducto.aspx")
+            Dim Antes As String = If(Hoy() = "Lunes", "Martes", "Lunes")
+            N.Llena(N.Nombre("txtDiaHoy"), "Sabado").Llena(N.Nombre("ddlDia"), Antes).Evento(N.Nombre("ddlDia"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("No se puede seleccionar el " & Antes, N.Html)
+            Assert.Equal("Sabado", N.Valor("txtDia"))
+            Assert.Contains("<option selected=""selected"" value=""Sabado"">", N.Html)
+            N.Llena(N.Nombre("ddlDia"), "Domingo").Evento(N.Nombre("ddlDia"))
+            Assert.Equal("Domingo", N.Valor("txtDia"))
+            Assert.Equal(Date.Today.AddDays(1).ToString("dd/MM/yyyy"), N.Valor("txtFecha"))
+        End Sub)
+    End Sub
+End Class
