@@ -136,4 +136,54 @@ Public Class ProductosReportesTests
             Assert.Equal(Date.Today.AddDays(1).ToString("dd/MM/yyyy"), N.Valor("txtFecha"))
         End Sub)
     End Sub
+
+    ' PRO-08 prod_ProductoSinMovimiento: desde el menú, U3P1 (6 piezas en la bodega 4500) sale sin
+    ' movimiento desde 2024, por producto y por fecha de caducidad; con una salida (transacción 7) en
+    ' el periodo ya no sale.
+    <Fact>
+    Public Sub ProductosSinMovimiento()
+        If EnOtroDominio() Then Return
+        ConTarima("", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Productos sin movimiento")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Productividad/prod_ProductoSinMovimiento.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Llena(N.Nombre("txtFechaInicial"), "01/01/2024").Llena(N.Nombre("txtFechaFinal"), Date.Today.ToString("dd/MM/yyyy"))
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Bodega U3", N.Valor("txtNombreBodega"))
+            Assert.Contains("U3P1 Producto U3 6 Registros: 1", N.Texto)
+            N.Llena(N.Nombre("rblTipoReporte"), "1").Evento(N.Nombre("rblTipoReporte"))
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("U3P1 Producto U3 6 01/01/2030", N.Texto)
+            DB.EjecutaQuery("Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad, IDUnidadMedida)" &
+                            " Values ('U3T1', " & Dia(-1) & ", 'U3USR', 7, 1, 'U3P1', 4500, 1, 'A', 'PZA')")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.DoesNotContain("U3P1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' Abre Pagina y pide la bodega 4500 con solo la fecha Puesta (01/01/2024): sale Falta; luego con la
+    ' fecha Otra del día siguiente si Otra es la inicial, del anterior si es la final: sale Desorden.
+    ' Ninguna vez muestra filas.
+    Private Shared Sub PeriodoRechazado(ByVal N As Navegador, ByVal Pagina As String, ByVal Puesta As String, ByVal Otra As String,
+                                        ByVal Falta As String, ByVal Desorden As String)
+        N.Abre("/LORSANIX/Productividad/" & Pagina)
+        N.Llena(N.Nombre("txtIDBodega"), "4500").Llena(N.Nombre(Puesta), "01/01/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(Falta, N.Html)
+        Assert.DoesNotContain("U3P1", N.Texto)
+        N.Llena(N.Nombre(Otra), If(Otra = "txtFechaInicial", "02/01/2024", "31/12/2023")).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Contains(Desorden, N.Html)
+        Assert.DoesNotContain("U3P1", N.Texto)
+    End Sub
+
+    ' PRO-08 prod_ProductoSinMovimiento: el periodo es obligatorio y no puede terminar antes de
+    ' empezar; cada caso se rechaza con su mensaje y sin filas.
+    <Fact>
+    Public Sub ProductosSinMovimientoSinPeriodo()
+        If EnOtroDominio() Then Return
+        ConTarima("", Sub(DB, N) PeriodoRechazado(N, "prod_ProductoSinMovimiento.aspx", "txtFechaFinal", "txtFechaInicial",
+                                                  "No se ha indicado la fecha inicial", "La fecha de final debe ser mayor o igual a la fecha inicial"))
+    End Sub
 End Class
