@@ -186,4 +186,39 @@ Public Class ProductosReportesTests
         ConTarima("", Sub(DB, N) PeriodoRechazado(N, "prod_ProductoSinMovimiento.aspx", "txtFechaFinal", "txtFechaInicial",
                                                   "No se ha indicado la fecha inicial", "La fecha de final debe ser mayor o igual a la fecha inicial"))
     End Sub
+
+    ' Movimientos del pallet U3T1 por U3USR: ubicado hoy (actual) y creado en 2024 (histórico).
+    Private Const Movimientos As String =
+        " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad, IDUnidadMedida, CajaXConjunto, UnidadXCaja)" &
+        " Values ('U3T1', CURRENT_TIMESTAMP, 'U3USR', 3, 1, 'U3P1', 4500, 6, 'A', 'PZA', 2, 5);" &
+        " Insert Into HistTransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad, IDUnidadMedida, CajaXConjunto, UnidadXCaja)" &
+        " Values ('U3T1', '2024-01-01 10:00:00', 'U3USR', 1, 1, 'U3P1', 4500, 6, 'A', 'PZA', 2, 5);"
+
+    ' PRO-09 prod_MovimientoProducto: desde el menú, los movimientos de U3P1 en la bodega 4500: el
+    ' actual (ubicación), el histórico (creación), ambos, y el histórico de un día.
+    <Fact>
+    Public Sub MovimientosDeProducto()
+        If EnOtroDominio() Then Return
+        ConTarima(Movimientos, Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Movimientos de producto")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Productividad/prod_MovimientoProducto.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Llena(N.Nombre("txtIDProducto"), "U3P1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Producto U3", N.Valor("txtNombreProducto"))
+            Assert.Contains("3 Asigna Ubicacion 4500 Bodega U3 U3P1 Producto U3 A Aprobado 2 5 PZA Pieza 6 Registros: 1", N.Texto)
+            N.Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("1 Crea Conjunto 4500 Bodega U3 U3P1 Producto U3 A Aprobado 2 5 PZA Pieza 6 Registros: 1", N.Texto)
+            N.Llena(N.Nombre("ddlTipo"), "Transacción/Histórico").Evento(N.Nombre("ddlTipo"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Asigna Ubicacion", N.Texto)
+            Assert.Contains("Crea Conjunto", N.Texto)
+            Assert.Contains("Registros: 2", N.Texto)
+            N.Llena(N.Nombre("ddlTipo"), "Histórico").Llena(N.Nombre("txtFecha"), "01/01/2024").Evento(N.Nombre("ddlTipo"))
+            Assert.Contains("Crea Conjunto", N.Texto)
+            N.Llena(N.Nombre("txtFecha"), "02/01/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.DoesNotContain("Crea Conjunto", N.Texto)
+        End Sub)
+    End Sub
 End Class
