@@ -221,4 +221,27 @@ Public Class ProductosReportesTests
             Assert.DoesNotContain("Crea Conjunto", N.Texto)
         End Sub)
     End Sub
+
+    ' PRO-10 prod_Conjunto: desde el menú, los pallets de la bodega 4500 muestran U3T1 con su
+    ' producto, ubicación, documento, lote y cantidad; filtrados por producto, estado y lote.
+    <Fact>
+    Public Sub ConjuntosPorProducto()
+        If EnOtroDominio() Then Return
+        ConTarima("", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Conjuntos por producto")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Productividad/prod_Conjunto.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Bodega U3", N.Valor("txtNombreBodega"))
+            Assert.Contains("U3T1 4500 Bodega U3 U3P1 Producto U3 A 4500 U3-P1-01 U3DI1 1 U3L1 LP1 LF1 2 5 6 PZA 01/01/2030 Registros: 1", N.Texto)
+            N.Llena(N.Nombre("txtIDProducto"), "U3P1").Llena(N.Nombre("txtIDEstadoCalidad"), "a").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("Producto U3", N.Valor("txtNombreProducto"))
+            Assert.Equal("Aprobado", N.Valor("txtNombreEstadoCalidad"))
+            Assert.Contains("U3T1", N.Texto)
+            N.Llena(N.Nombre("txtLoteInterno"), "U3X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.DoesNotContain("U3T1", N.Texto)
+            Assert.Contains("Registros: 0", N.Texto)
+        End Sub)
+    End Sub
 End Class

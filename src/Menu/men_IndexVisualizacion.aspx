@@ -31,7 +31,7 @@
         <li><a href="/LORSANIX/Productividad/prod_CompraProducto.aspx">Sugerencia de compra</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx">Productos sin movimiento</a></li>
         <li><a href="/LORSANIX/Productividad/prod_MovimientoProducto.aspx">Movimientos de producto</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_Conjunto.aspx">Pallets per product inquiry.</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_Conjunto.aspx">Conjuntos por producto</a></li>
         <li><a href="/LORSANIX/Productividad/prod_CantidadConjuntoAgrupado.aspx">Pallet quantities grouped by document, line, origin or destination.</a></li>
     </ul>
 </form>
