@@ -183,25 +183,9 @@ Partial Public Class Conjunto_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cad += " ORDER BY DI.IDDocumentoIngreso"
         Else
-            cad += " ORDER BY " & _FormateaOrden(CampoOrdena.ToString, TipoOrdena.ToString)
+            cad += " ORDER BY " & _CreaOrdenamiento(CampoOrdena.ToString, TipoOrdena.ToString)
         End If
         Return cad
-    End Function
-
-    ''' <summary>
-    ''' Quotes each dotted part of the column name and limits the direction to ASC or DESC. Any
-    ''' other direction becomes ASC. For example, "DI.IDDocumentoIngreso" with "desc" gives
-    ''' "[DI].[IDDocumentoIngreso] DESC".
-    ''' </summary>
-    Private Function _FormateaOrden(ByVal campo As String, ByVal tipo As String) As String
-        Dim partes() As String = campo.Trim().Split("."c)
-        For i As Integer = 0 To partes.Length - 1
-            ' Outer brackets are stripped before re-quoting and inner "]" is doubled, so "a]b"
-            ' becomes "[a]]b]".
-            partes(i) = "[" & partes(i).Trim().Trim("["c, "]"c).Replace("]", "]]") & "]"
-        Next
-        Dim direccion As String = If(String.Equals(tipo.Trim(), "DESC", StringComparison.OrdinalIgnoreCase), "DESC", "ASC")
-        Return String.Join(".", partes) & " " & direccion
     End Function
 
     ''' <summary>

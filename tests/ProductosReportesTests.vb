@@ -244,4 +244,62 @@ Public Class ProductosReportesTests
             Assert.Contains("Registros: 0", N.Texto)
         End Sub)
     End Sub
+
+    ' La línea 1 de U3DI1 (10 pedidas, 6 recibidas) recibida ayer, con destino U3D.
+    Private Shared ReadOnly Recibido As String =
+        " Insert Into Destino (IDDestino, IDCompania, Nombre, RazonSocial) Values ('U3D', 1, 'Tienda U3', 'Tienda U3');" &
+        " Update DocumentoIngreso Set IDDestino = 'U3D' Where IDDocumentoIngreso = 'U3DI1';" &
+        " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida) Values ('U3DI1', 1, 1, 'U3P1', 10, 6);" &
+        " Insert Into TransDetalleIngreso (FechaHora, IDUsuario, IDTipoTransaccion, IDDetalleIngreso, IDDocumentoIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida)" &
+        " Values (" & Dia(-1) & ", 'U3USR', 1, 1, 'U3DI1', 'U3P1', 1, 10, 6);"
+
+    ' PRO-09 a PRO-11: una bodega sin permiso del usuario se rechaza con su mensaje y sin filas.
+    <Fact>
+    Public Sub ReportesDeBodegaSinPermiso()
+        If EnOtroDominio() Then Return
+        ConTarima(Movimientos & Recibido, Sub(DB, N)
+            For Each Pagina As String In {"prod_MovimientoProducto.aspx", "prod_Conjunto.aspx", "prod_CantidadConjuntoAgrupado.aspx"}
+                N.Abre("/LORSANIX/Productividad/" & Pagina)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("El usuario no tiene permisos para la bodega indicada", N.Html)
+                Assert.DoesNotContain("U3P1", N.Texto)
+            Next
+        End Sub)
+    End Sub
+
+    ' PRO-11 prod_CantidadConjuntoAgrupado: desde el menú, el pallet recibido U3T1 (6 piezas, peso y
+    ' volumen 1 cada una) agrupado por cada opción muestra su documento, línea, origen, destino o
+    ' producto con los totales; recibido fuera del periodo no sale.
+    <Fact>
+    Public Sub CantidadDeConjuntosAgrupada()
+        If EnOtroDominio() Then Return
+        ConTarima(Recibido, Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Cantidad de conjuntos agrupada")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("Productividad/prod_CantidadConjuntoAgrupado.aspx", N.Pagina)
+            N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("U3DI1 REF-U3 U3O Proveedor U3 U3D Tienda U3 6 6 6 Registros: 1 Total: 6 6 6", N.Texto)
+            For Each Opcion As String() In {New String() {"2", "U3DI1 REF-U3 1 U3O Proveedor U3 U3D Tienda U3 U3P1 Producto U3 6 6 6"},
+                                            New String() {"3", "U3O Proveedor U3 6 6 6"}, New String() {"4", "U3D Tienda U3 6 6 6"},
+                                            New String() {"5", "U3P1 Producto U3 6 6 6"}, New String() {"6", "U3O Proveedor U3 U3P1 Producto U3 6 6 6"},
+                                            New String() {"7", "U3D Tienda U3 U3P1 Producto U3 6 6 6"}}
+                N.Llena(N.Nombre("rblOpcion"), Opcion(0)).Evento(N.Nombre("rblOpcion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains(Opcion(1), N.Texto)
+            Next
+            N.Llena(N.Nombre("txtFechaInicial"), Date.Today.ToString("dd/MM/yyyy")).Llena(N.Nombre("txtFechaFinal"), Date.Today.ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.DoesNotContain("U3P1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' PRO-11 prod_CantidadConjuntoAgrupado: un periodo lleva ambas fechas, en orden; cada caso se
+    ' rechaza con su mensaje.
+    <Fact>
+    Public Sub CantidadAgrupadaConPeriodoIncompleto()
+        If EnOtroDominio() Then Return
+        ConTarima(Recibido, Sub(DB, N) PeriodoRechazado(N, "prod_CantidadConjuntoAgrupado.aspx", "txtFechaInicial", "txtFechaFinal",
+                                                        "Falta la fecha final", "La fecha inicial debe ser menor o igual a la fecha final"))
+    End Sub
 End Class

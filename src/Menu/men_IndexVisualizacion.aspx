@@ -32,7 +32,7 @@
         <li><a href="/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx">Productos sin movimiento</a></li>
         <li><a href="/LORSANIX/Productividad/prod_MovimientoProducto.aspx">Movimientos de producto</a></li>
         <li><a href="/LORSANIX/Productividad/prod_Conjunto.aspx">Conjuntos por producto</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_CantidadConjuntoAgrupado.aspx">Pallet quantities grouped by document, line, origin or destination.</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_CantidadConjuntoAgrupado.aspx">Cantidad de conjuntos agrupada</a></li>
     </ul>
 </form>
 </body>
