@@ -7,11 +7,10 @@ Imports Xunit
 Public Class CatalogosUbicacionTests
     Inherits PruebaEnSitio
 
-    ' A browser signed in as the tests' own user Q7ADMIN (DatosPrueba.CreaUsuario, with permission on
+    ' A browser signed in as the tests' own user Q7ADMIN (DatosPrueba.CreaUsuario: ADMIN's permission on
     ' warehouse 1), so that no other sign-in of ADMIN closes its session halfway.
     Private Shared Function Firmado() As Navegador
         DatosPrueba.CreaUsuario("Q7ADMIN")
-        Call New DBNew_Class().EjecutaQuery("Delete From PermisoBodega Where IDUsuario = 'Q7ADMIN'; Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('Q7ADMIN', 1)")
         Return Navegador.Firmado("Q7ADMIN")
     End Function
 

@@ -118,20 +118,22 @@ Friend Module DatosPrueba
             " Delete From ImpresionEtiquetas Where Referencia Like '" & Tag & "%'; Delete From Etiqueta Where IDEtiqueta Between " & Numero & " And " & (Numero + 99) & "; Delete From DetalleEtiqueta Where IDEtiqueta Between " & Numero & " And " & (Numero + 99) & ""
     End Function
 
-    ' A user of the test's own, IDUsuario, with ADMIN's password, role 1 and warehouse 1/company 1:
-    ' signing in as it leaves ADMIN's session (one open session a user) to the other tests.
-    Public Sub CreaUsuario(ByVal IDUsuario As String)
+    ' A user of the test's own, IDUsuario, a copy of Modelo (ADMIN, or OPERADOR for the hand-held) with its
+    ' password, role, warehouse/company and warehouse permissions: signing in as it leaves Modelo's session
+    ' (one open session a user) to the other tests.
+    Public Sub CreaUsuario(ByVal IDUsuario As String, Optional ByVal Modelo As String = "ADMIN")
         BorraUsuario(IDUsuario)
         Call New LORSANIX.DBNew_Class().EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-            " Select '" & IDUsuario & "', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
-            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('" & IDUsuario & "', 1);" &
-            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & IDUsuario & "', 1, 1, 'SI')")
+            " Select '" & IDUsuario & "', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = '" & Modelo & "';" &
+            " Insert Into UsuarioRol (IDUsuario, IDRol) Select '" & IDUsuario & "', IDRol From UsuarioRol Where IDUsuario = '" & Modelo & "';" &
+            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Select '" & IDUsuario & "', IDBodega, IDCompania, EsSupervisor From UsuarioBodegaCompania Where IDUsuario = '" & Modelo & "';" &
+            " Insert Into PermisoBodega (IDUsuario, IDBodega) Select '" & IDUsuario & "', IDBodega From PermisoBodega Where IDUsuario = '" & Modelo & "'")
     End Sub
 
     ' Removes the user of CreaUsuario with its sessions and saved page choices.
     Public Sub BorraUsuario(ByVal IDUsuario As String)
         Dim DB As New LORSANIX.DBNew_Class
-        For Each Tabla As String In New String() {"UsuarioBodegaCompania", "UsuarioRol", "Usuario", "Sesion", "VariablesPC"}
+        For Each Tabla As String In New String() {"UsuarioBodegaCompania", "UsuarioRol", "PermisoBodega", "Usuario", "Sesion", "VariablesPC", "VariablesRF"}
             DB.EjecutaQuery("Delete From " & Tabla & " Where IDUsuario = '" & IDUsuario & "'")
         Next
     End Sub
