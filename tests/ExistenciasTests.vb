@@ -11,18 +11,9 @@ Public Class ExistenciasTests
 
     Private Const Usuario As String = "T2USR"
 
-    ' Runs a test on the pallet fixture of warehouse 5200 (and the rows of Mas), signed in as T2USR:
-    ' the fixture's rows and those that Quita deletes are removed before and after.
+    ' Runs a test on the pallet fixture of warehouse 5200 (and the rows of Mas), signed in as T2USR.
     Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
-        Dim DB As New DBNew_Class
-        Dim Limpia As String = Quita & DatosMovimiento.BorraTarima(5200, "T2", Usuario)
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(DatosMovimiento.Tarima(5200, "T2", Usuario) & Mas)
-            Prueba(DB, Navegador.Firmado(Usuario))
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
+        DatosMovimiento.ConTarima(5200, "T2", Usuario, Mas, Quita, Prueba)
     End Sub
 
     ' A stock row of product T2P1 in warehouse 5200: quality state, assigned and inventory.
