@@ -9,10 +9,24 @@ Public Class MonitoreoTests
     Private Const Usuario As String = "T9USR"
     Private Const B As Integer = 4200
 
-    ' Runs a test on the pallet fixture of warehouse 4200 (and the rows of Mas), signed in as T9USR.
+    ' Runs a test on the pallet fixture of warehouse 4200, with line 1 of its document T9DI1 (the
+    ' pallet's), and the rows of Mas, signed in as T9USR.
     Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
-        DatosMovimiento.ConTarima(B, "T9", Usuario, Mas, Quita, Prueba)
+        DatosMovimiento.ConTarima(B, "T9", Usuario,
+            " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja)" &
+            " Values ('T9DI1', 1, 1, 'T9P1', 6, 6, 3, 'A', 2, 5);" & Mas, Quita & " Delete From DetalleIngreso Where IDDocumentoIngreso = 'T9DI1';", Prueba)
     End Sub
+
+    ' A transaction of pallet IDConjunto (product T9P1, lot T9L1, warehouse 4200, location 4200) in
+    ' Tabla (TransConjunto or HistTransConjunto): its time, type, quantity, outbound document and
+    ' container.
+    Private Shared Function Transaccion(ByVal Tabla As String, ByVal IDConjunto As String, ByVal FechaHora As String, ByVal IDTipoTransaccion As Integer,
+                                        ByVal Cantidad As Integer, Optional ByVal IDDocumentoSalida As String = Nothing, Optional ByVal IDContenedor As String = "") As String
+        Return " Insert Into " & Tabla & " (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDDocumentoSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDUbicacion, IDContenedor," &
+            " IDDocumentoIngreso, IDDetalleIngreso, IDEstadoCalidad, IDUnidadMedida, IDTipoContenedor, CajaXConjunto, UnidadXCaja, LoteProveedor, LoteInterno, Posicion, FechaCaducidad)" &
+            " Values ('" & IDConjunto & "', '" & FechaHora & "', '" & Usuario & "', " & IDTipoTransaccion & ", " & If(IDDocumentoSalida Is Nothing, "NULL", "'" & IDDocumentoSalida & "'") &
+            ", 1, 'T9P1', " & B & ", " & Cantidad & ", " & B & ", '" & IDContenedor & "', 'T9DI1', 1, 'A', 'PZA', 1, 2, 5, 'LP1', 'T9L1', 1, '2030-01-01');"
+    End Function
 
     ' MON-05: from the menu (no warehouse yet: no rows), warehouse 4200 lists product T9P1, which has
     ' no picking location there; once it has one it is no longer listed.
@@ -21,17 +35,75 @@ Public Class MonitoreoTests
         If EnOtroDominio() Then Return
         ConTarima("", "Delete From PasilloSurtido Where IDBodega = " & B & ";", Sub(DB, N)
             N.DesdeMenu("men_IndexVisualizacion", "Productos sin ubicación de surtido")
-            Assert.Equal("", N.ErrorServidor)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Equal("Monitoreo/mon_MonitoreoProductoSinPicking.aspx", N.Pagina)
             Assert.DoesNotContain("Registros:", N.Texto)
             N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal("", N.ErrorServidor)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
             Assert.Contains("T9P1 Producto T9 " & B & " Tipo T9 " & B & " Linea T9 Almacenaje T9", N.Texto)
             DB.EjecutaQuery("Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, Minimo, Reordenar, Prioridad) Values (" & B & ", " & B & ", 1, 'T9P1', 1, 1, 1)")
             N.Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.Equal("", N.ErrorServidor)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.DoesNotContain("T9P1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' MON-06: from the menu, the current pallets of warehouse 4200 show pallet T9T1 with its
+    ' quantity and total, and its transactions; the history of created pallets shows pallet T9T2
+    ' (gone), the history of pallets shipped shows it with its outbound document, and its detail shows
+    ' its transactions from the history.
+    <Fact>
+    Public Sub PalletsVigentesEHistoricosConSusTransacciones()
+        If EnOtroDominio() Then Return
+        ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6) &
+                  Transaccion("HistTransConjunto", "T9T2", "2024-01-10 09:00:00", 1, 4) & Transaccion("HistTransConjunto", "T9T2", "2024-01-12 09:00:00", 7, 4, "T9DS1"), "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("1", N.Valor("txtIDBodega"))
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9P1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Producto T9", N.Valor("txtNombreProducto"))
+            Assert.Contains("T9T1 T9P1 Producto T9 A T9DI1 " & B & " P1 LP1 01/01/2030 6", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            Assert.DoesNotContain("T9T2", N.Texto)
+            N.Sigue("mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains(Usuario, N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9T2 T9P1 Producto T9 A T9DI1 " & B & " P1 LP1 01/01/2030 4", N.Texto)
+            Assert.DoesNotContain("T9DS1", N.Texto)
+            N.Llena(N.Nombre("ddlTipoTransaccion"), "Salida Pallet").Evento(N.Nombre("ddlTipoTransaccion"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9T2 T9P1 Producto T9 A T9DS1", N.Texto)
+            N.Sigue("mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T2")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains("Registros: 2", N.Texto)
+        End Sub)
+    End Sub
+
+    ' MON-06: a product with no pallet shows none; in the history a period whose start is after its
+    ' end, or a date not written as a date, is refused with its message.
+    <Fact>
+    Public Sub PalletsSinCoincidenciasOPeriodoInvalido()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9T1", N.Texto)
+            N.Llena(N.Nombre("txtIDProducto"), "").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            N.Llena(N.Nombre("txtFechaInicial"), "31/12/2024").Llena(N.Nombre("txtFechaFinal"), "01/01/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", N.Html)
+            N.Llena(N.Nombre("txtFechaInicial"), "xx").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("El formato de la fecha inicial es incorrecto", N.Html)
         End Sub)
     End Sub
 

@@ -12,7 +12,7 @@
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Stock-by-product monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Product monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProductoSinPicking.aspx">Productos sin ubicación de surtido</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Pallet monitor</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Monitoreo de pallets</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoContenedor.aspx">Container monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjuntoTarea.aspx">Pallets with pending tasks and their transactions.</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocEntEnProcesoDocEnt.aspx">Inbound documents in process</a></li>
