@@ -107,4 +107,55 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' Pallet T9T1's pending task of type IDTipoTarea (state 4, to be done by a user) in its location.
+    Private Shared Function Tarea(ByVal IDTipoTarea As Integer) As String
+        Return " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, IDUsuario) Values ('T9T1', " & IDTipoTarea & ", " & B & ", " & B & ", 4, '" & Usuario & "');"
+    End Function
+
+    Private Const SinTareas As String = " Delete From ConjuntoTarea Where IDConjunto Like 'T9%';"
+
+    ' MON-08: from the menu, warehouse 4200 lists pallet T9T1 with its pending location task, and the
+    ' pallet's transactions; the warehouse chosen is kept for the next visit.
+    <Fact>
+    Public Sub PalletConTareaPendienteYSusTransacciones()
+        If EnOtroDominio() Then Return
+        ConTarima(Tarea(2) & Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6), SinTareas, Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Pallets con tareas pendientes")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9T1", N.Texto)
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains("T9T1 T9P1 Producto T9 " & B & " T9-P1-01 2 Por Asignar Ubicacion Por Ejecutar Por Usuario 6", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            N.Sigue("mon_MonitoreoConjuntoTareaDet.aspx?IDConjunto=T9T1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains(Usuario, N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            N.DesdeMenu("men_IndexVisualizacion", "Pallets con tareas pendientes")
+            Assert.Equal(B.ToString(), N.Valor("txtIDBodega"))
+            Assert.Contains("T9T1", N.Texto)
+        End Sub)
+    End Sub
+
+    ' MON-08: a pallet whose task is a picking reservation (type 5) is not pending; a pallet filter
+    ' with no match shows none.
+    <Fact>
+    Public Sub PalletConTareaDeSurtidoOSinCoincidencias()
+        If EnOtroDominio() Then Return
+        ConTarima(Tarea(5), SinTareas, Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Pallets con tareas pendientes")
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9T1", N.Texto)
+            DB.EjecutaQuery(SinTareas & Tarea(2))
+            N.Llena(N.Nombre("txtIDConjunto"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9T1", N.Texto)
+            N.Llena(N.Nombre("txtIDConjunto"), "T9T").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("T9T1", N.Texto)
+        End Sub)
+    End Sub
+
 End Class
