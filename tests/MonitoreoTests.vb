@@ -28,6 +28,16 @@ Public Class MonitoreoTests
             ", 1, 'T9P1', " & B & ", " & Cantidad & ", " & B & ", '" & IDContenedor & "', 'T9DI1', 1, 'A', 'PZA', 1, 2, 5, 'LP1', 'T9L1', 1, '2030-01-01');"
     End Function
 
+    ' Follows the link to a pallet's transactions (Liga: page and pallet) and checks that it shows
+    ' warehouse 4200 and Registros transactions, made by T9USR.
+    Private Shared Sub SigueATransacciones(ByVal N As Navegador, ByVal Liga As String, ByVal Registros As Integer)
+        N.Sigue(Liga)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+        Assert.Contains(Usuario, N.Texto)
+        Assert.Contains("Registros: " & Registros, N.Texto)
+    End Sub
+
     ' MON-05: from the menu (no warehouse yet: no rows), warehouse 4200 lists product T9P1, which has
     ' no picking location there; once it has one it is no longer listed.
     <Fact>
@@ -67,11 +77,7 @@ Public Class MonitoreoTests
             Assert.Contains("T9T1 T9P1 Producto T9 A T9DI1 " & B & " P1 LP1 01/01/2030 6", N.Texto)
             Assert.Contains("Registros: 1", N.Texto)
             Assert.DoesNotContain("T9T2", N.Texto)
-            N.Sigue("mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T1")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
-            Assert.Contains(Usuario, N.Texto)
-            Assert.Contains("Registros: 1", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T1", 1)
 
             N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
             N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
@@ -81,10 +87,7 @@ Public Class MonitoreoTests
             N.Llena(N.Nombre("ddlTipoTransaccion"), "Salida Pallet").Evento(N.Nombre("ddlTipoTransaccion"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Contains("T9T2 T9P1 Producto T9 A T9DS1", N.Texto)
-            N.Sigue("mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T2")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
-            Assert.Contains("Registros: 2", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T2", 2)
         End Sub)
     End Sub
 
@@ -128,11 +131,7 @@ Public Class MonitoreoTests
             Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
             Assert.Contains("T9T1 T9P1 Producto T9 " & B & " T9-P1-01 2 Por Asignar Ubicacion Por Ejecutar Por Usuario 6", N.Texto)
             Assert.Contains("Registros: 1", N.Texto)
-            N.Sigue("mon_MonitoreoConjuntoTareaDet.aspx?IDConjunto=T9T1")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
-            Assert.Contains(Usuario, N.Texto)
-            Assert.Contains("Registros: 1", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoConjuntoTareaDet.aspx?IDConjunto=T9T1", 1)
             N.DesdeMenu("men_IndexVisualizacion", "Pallets con tareas pendientes")
             Assert.Equal(B.ToString(), N.Valor("txtIDBodega"))
             Assert.Contains("T9T1", N.Texto)
