@@ -157,4 +157,62 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' Container T9C1 of warehouse 4200 holding pallet T9T1 and pallet T9T3 (4 pieces, same location).
+    Private Const Contenedor As String = " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('T9C1', 4200, 1, 1, 'Contenedor T9');" &
+        " Update Conjunto Set IDContenedor = 'T9C1' Where IDConjunto = 'T9T1';" &
+        " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
+        " IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, LoteProveedor, FechaCaducidad, Posicion, IDContenedor)" &
+        " Values ('T9T3', 1, 'T9P1', 4200, 4200, 'A', 1, 'PZA', 4, 2, 5, 'T9DI1', 1, 'T9L1', 'LP1', '2030-01-01', 1, 'T9C1');"
+
+    Private Const SinContenedor As String = " Delete From Contenedor Where IDContenedor Like 'T9%';"
+
+    ' MON-07: from the menu, warehouse 4200 shows container T9C1 with the total of its two pallets;
+    ' its detail lists both pallets, the pallets of the container list them again, and pallet T9T1
+    ' leads to its transactions.
+    <Fact>
+    Public Sub ContenedorConSusPalletsYTransacciones()
+        If EnOtroDominio() Then Return
+        ConTarima(Contenedor & Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6, Nothing, "T9C1"), SinContenedor, Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de contenedores")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains("T9C1 MultiProducto Consolidado " & B & " 10 P1 1", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            N.Sigue("mon_MonitoreoContenedorDet.aspx?IDContenedor=T9C1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains("T9T1 T9C1 T9P1 Producto T9 A T9DI1 " & B & " P1 LP1 6", N.Texto)
+            Assert.Contains("T9T3 T9C1 T9P1 Producto T9 A T9DI1 " & B & " P1 LP1 4", N.Texto)
+            Assert.Contains("Registros: 2 Total:", N.Texto)
+            N.Sigue("mon_MonitoreoContenedorDetConjunto.aspx?IDContenedor=T9C1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9T1 T9P1 Producto T9 A T9DI1 " & B & " 6 T9-P1-01 LP1 T9L1", N.Texto)
+            Assert.Contains("T9T3 T9P1 Producto T9 A T9DI1 " & B & " 4 T9-P1-01 LP1 T9L1", N.Texto)
+            Assert.Contains("Registros: 2 Total:", N.Texto)
+            Assert.Contains(" 10 ", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T1", 1)
+        End Sub)
+    End Sub
+
+    ' MON-07: a container filter with no match shows none; the detail of a key that is no container
+    ' (pallet T9T1) goes to that pallet's transactions.
+    <Fact>
+    Public Sub ContenedorSinCoincidenciasOQueEsPallet()
+        If EnOtroDominio() Then Return
+        ConTarima(Contenedor & Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6), SinContenedor, Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de contenedores")
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDContenedor"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9C1", N.Texto)
+            N.Llena(N.Nombre("txtIDContenedor"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("T9C1", N.Texto)
+            N.Abre("/LORSANIX/Monitoreo/mon_MonitoreoContenedorDet.aspx?IDContenedor=T9T1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.StartsWith("Monitoreo/mon_MonitoreoConjuntoDet.aspx?IDConjunto=T9T1", N.Pagina)
+            Assert.Contains("Registros: 1", N.Texto)
+        End Sub)
+    End Sub
+
 End Class

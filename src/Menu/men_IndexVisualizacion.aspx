@@ -13,7 +13,7 @@
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Product monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProductoSinPicking.aspx">Productos sin ubicación de surtido</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Monitoreo de pallets</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoContenedor.aspx">Container monitor</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoContenedor.aspx">Monitoreo de contenedores</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjuntoTarea.aspx">Pallets con tareas pendientes</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocEntEnProcesoDocEnt.aspx">Inbound documents in process</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocSalEnProceso.aspx">Outbound documents in process</a></li>

@@ -48,9 +48,9 @@
     Tipo <asp:DropDownList id="ddlTipo" runat="server" AutoPostBack="True" />
     <input type="button" value="Imprimir" id="cmdImprimir1" runat="server" onclick="window.print()" />
     <input type="button" value="Configuración" id="cmdConfiguracion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=' + encodeURIComponent(document.getElementById('lblUsuario').innerHTML) + '&NombreReporte=' + encodeURIComponent(document.Form1.txtNombreReporte.value) + '&Posiciones=' + encodeURIComponent(document.Form1.txtPosiciones.value) + '&NombreColumnas=' + encodeURIComponent(document.Form1.txtNombreColumnas.value), 'Configuracion', 'width=500,height=500,scrollbars=yes')" />
-    <asp:TextBox id="txtNombreColumnas" runat="server" ReadOnly="True" />
+    <asp:TextBox id="txtNombreColumnas" runat="server" style="display:none" />
     <asp:TextBox id="txtPosiciones" runat="server" style="display:none" />
-    <asp:TextBox id="txtNombreReporte" runat="server" ReadOnly="True" />
+    <asp:TextBox id="txtNombreReporte" runat="server" style="display:none" />
     <asp:TextBox id="txtNombreOrigen" runat="server" ReadOnly="True" />
     Origen <asp:TextBox id="txtIDOrigen" runat="server" />
     <input type="button" value="Origen" id="cmdOrigen" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_EntidadIDNom.aspx?Entidad=Origen', 'Seleccion', 'width=500,height=500,scrollbars=yes')" />

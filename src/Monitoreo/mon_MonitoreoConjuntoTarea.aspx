@@ -43,9 +43,9 @@
     <input type="button" value="Regresar" id="cmdRegresar3" runat="server" onclick="history.back()" />
     <input type="button" value="Imprimir" id="cmdImprimir1" runat="server" onclick="window.print()" />
     <input type="button" value="Configuración" id="cmdConfiguracion" runat="server" onclick="window.open('/LORSANIX/Catalogos/comm_VistaReporte.aspx?IDUsuario=' + encodeURIComponent(document.getElementById('lblUsuario').innerHTML) + '&NombreReporte=' + encodeURIComponent(document.Form1.txtNombreReporte.value) + '&Posiciones=' + encodeURIComponent(document.Form1.txtPosiciones.value) + '&NombreColumnas=' + encodeURIComponent(document.Form1.txtNombreColumnas.value), 'Configuracion', 'width=500,height=500,scrollbars=yes')" />
-    <asp:TextBox id="txtNombreColumnas" runat="server" ReadOnly="True" />
+    <asp:TextBox id="txtNombreColumnas" runat="server" style="display:none" />
     <asp:TextBox id="txtPosiciones" runat="server" style="display:none" />
-    <asp:TextBox id="txtNombreReporte" runat="server" ReadOnly="True" />
+    <asp:TextBox id="txtNombreReporte" runat="server" style="display:none" />
     Origen <asp:TextBox id="txtIDOrigen" runat="server" />
     <asp:TextBox id="txtNombreOrigen" runat="server" ReadOnly="True" />
     Destino <asp:TextBox id="txtIDDestino" runat="server" />
