@@ -215,4 +215,44 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-02: from the menu, warehouse 4200 lists its location 4200 with its coordinates; the location
+    ' shows pallet T9T1 at it, and the pallet its transactions.
+    <Fact>
+    Public Sub UbicacionConSuPalletYTransacciones()
+        If EnOtroDominio() Then Return
+        ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6), "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de ubicaciones")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Contains(B & " T9-P1-01 " & B & " 1 1 P1 1 ", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            N.Sigue("mon_MonitoreoUbicacionDet.aspx?IDBodega=" & B)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Equal("10", N.Valor("txtCapacidad"))
+            Assert.Contains("T9T1 T9P1 Producto T9 A 6 T9L1 T9DI1 01/01/2030", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoUbicacionDetConjunto.aspx?IDBodega=" & B, 1)
+        End Sub)
+    End Sub
+
+    ' MON-02: a warehouse the user has no permission for is refused with its message; an aisle with
+    ' no location shows none.
+    <Fact>
+    Public Sub UbicacionSinPermisoOSinCoincidencias()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de ubicaciones")
+            N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("El usuario no tiene permisos para la bodega indicada", N.Html)
+            Assert.DoesNotContain("Registros:", N.Texto)
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDPasillo"), "PX").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9-P1-01", N.Texto)
+        End Sub)
+    End Sub
+
 End Class

@@ -8,7 +8,7 @@
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <ul class="menu">
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoAnden.aspx">Dock monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoUbicacion.aspx">Location monitor</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoUbicacion.aspx">Monitoreo de ubicaciones</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Stock-by-product monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Product monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProductoSinPicking.aspx">Productos sin ubicación de surtido</a></li>
