@@ -66,8 +66,7 @@ Public Class MonitoreoTests
     <Fact>
     Public Sub PalletsVigentesEHistoricosConSusTransacciones()
         If EnOtroDominio() Then Return
-        ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6) &
-                  Transaccion("HistTransConjunto", "T9T2", "2024-01-10 09:00:00", 1, 4) & Transaccion("HistTransConjunto", "T9T2", "2024-01-12 09:00:00", 7, 4, "T9DS1"), "", Sub(DB, N)
+        ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6) & Historia, "", Sub(DB, N)
             N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.Equal("1", N.Valor("txtIDBodega"))
@@ -252,6 +251,53 @@ Public Class MonitoreoTests
             N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDPasillo"), "PX").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.DoesNotContain("T9-P1-01", N.Texto)
+        End Sub)
+    End Sub
+
+    ' Pallet T9T2 of product T9P1, gone: created and shipped with document T9DS1.
+    Private Shared ReadOnly Historia As String = Transaccion("HistTransConjunto", "T9T2", "2024-01-10 09:00:00", 1, 4) & Transaccion("HistTransConjunto", "T9T2", "2024-01-12 09:00:00", 7, 4, "T9DS1")
+
+    ' MON-04: from the menu, product T9P1 of warehouse 4200 shows its current pallet T9T1 and the
+    ' pallet's transactions; in the history it shows pallet T9T2, created and gone, with its
+    ' transactions from the history.
+    <Fact>
+    Public Sub ProductoConSusPalletsVigentesEHistoricos()
+        If EnOtroDominio() Then Return
+        ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6) & Historia, "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de productos")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9P1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Producto T9", N.Valor("txtNombreProducto"))
+            Assert.Contains("T9P1 Producto T9 " & B & " Tipo T9 " & B & " Linea T9 Almacenaje T9 Registros: 1", N.Texto)
+            N.Sigue("mon_MonitoreoProductoDet.aspx?IDBodega=" & B)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Producto T9", N.Valor("txtNombreProducto"))
+            Assert.Contains("T9T1 T9P1 A " & B & " 6 T9L1 T9DI1 01/01/2030", N.Texto)
+            Assert.DoesNotContain("T9T2", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoProductoDetConjunto.aspx?IDBodega=" & B, 1)
+
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de productos")
+            N.Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9P1").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Sigue("mon_MonitoreoProductoDet.aspx?IDBodega=" & B)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9T2 T9P1 A " & B & " 4 T9L1 T9DI1 01/01/2030", N.Texto)
+            Assert.DoesNotContain("T9T1", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoProductoDetConjunto.aspx?IDBodega=" & B, 2)
+        End Sub)
+    End Sub
+
+    ' MON-04: a product filter with no match shows no product.
+    <Fact>
+    Public Sub ProductoSinCoincidencias()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de productos")
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9P1", N.Texto)
+            Assert.DoesNotContain("Registros:", N.Texto)
         End Sub)
     End Sub
 
