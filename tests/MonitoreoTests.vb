@@ -28,6 +28,19 @@ Public Class MonitoreoTests
             ", 1, 'T9P1', " & B & ", " & Cantidad & ", " & B & ", '" & IDContenedor & "', 'T9DI1', 1, 'A', 'PZA', 1, 2, 5, 'LP1', 'T9L1', 1, '2030-01-01');"
     End Function
 
+    ' Opens the monitor Liga from the visualization menu, fills warehouse 4200 and the fields Campos
+    ' (id, value, ...) and applies the filter.
+    Private Shared Sub Filtra(ByVal N As Navegador, ByVal Liga As String, ByVal ParamArray Campos As String())
+        N.DesdeMenu("men_IndexVisualizacion", Liga)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), B.ToString())
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
     ' Follows the link to a pallet's transactions (Liga: page and pallet) and checks that it shows
     ' warehouse 4200 and Registros transactions, made by T9USR.
     Private Shared Sub SigueATransacciones(ByVal N As Navegador, ByVal Liga As String, ByVal Registros As Integer)
@@ -96,9 +109,7 @@ Public Class MonitoreoTests
     Public Sub PalletsSinCoincidenciasOPeriodoInvalido()
         If EnOtroDominio() Then Return
         ConTarima("", "", Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Monitoreo de pallets", "txtIDProducto", "T9X")
             Assert.DoesNotContain("T9T1", N.Texto)
             N.Llena(N.Nombre("txtIDProducto"), "").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
             N.Llena(N.Nombre("txtFechaInicial"), "31/12/2024").Llena(N.Nombre("txtFechaFinal"), "01/01/2024").Clic(N.Nombre("cmdAplicaFiltro"))
@@ -143,9 +154,7 @@ Public Class MonitoreoTests
     Public Sub PalletConTareaDeSurtidoOSinCoincidencias()
         If EnOtroDominio() Then Return
         ConTarima(Tarea(5), SinTareas, Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Pallets con tareas pendientes")
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Pallets con tareas pendientes")
             Assert.DoesNotContain("T9T1", N.Texto)
             DB.EjecutaQuery(SinTareas & Tarea(2))
             N.Llena(N.Nombre("txtIDConjunto"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
@@ -172,10 +181,7 @@ Public Class MonitoreoTests
     Public Sub ContenedorConSusPalletsYTransacciones()
         If EnOtroDominio() Then Return
         ConTarima(Contenedor & Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6, Nothing, "T9C1"), SinContenedor, Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de contenedores")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Monitoreo de contenedores")
             Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
             Assert.Contains("T9C1 MultiProducto Consolidado " & B & " 10 P1 1", N.Texto)
             Assert.Contains("Registros: 1", N.Texto)
@@ -201,9 +207,7 @@ Public Class MonitoreoTests
     Public Sub ContenedorSinCoincidenciasOQueEsPallet()
         If EnOtroDominio() Then Return
         ConTarima(Contenedor & Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6), SinContenedor, Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de contenedores")
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDContenedor"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Monitoreo de contenedores", "txtIDContenedor", "T9X")
             Assert.DoesNotContain("T9C1", N.Texto)
             N.Llena(N.Nombre("txtIDContenedor"), "").Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Contains("T9C1", N.Texto)
@@ -220,10 +224,7 @@ Public Class MonitoreoTests
     Public Sub UbicacionConSuPalletYTransacciones()
         If EnOtroDominio() Then Return
         ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6), "", Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de ubicaciones")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Monitoreo de ubicaciones")
             Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
             Assert.Contains(B & " T9-P1-01 " & B & " 1 1 P1 1 ", N.Texto)
             Assert.Contains("Registros: 1", N.Texto)
@@ -264,10 +265,7 @@ Public Class MonitoreoTests
     Public Sub ProductoConSusPalletsVigentesEHistoricos()
         If EnOtroDominio() Then Return
         ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6) & Historia, "", Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de productos")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9P1").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Monitoreo de productos", "txtIDProducto", "T9P1")
             Assert.Equal("Producto T9", N.Valor("txtNombreProducto"))
             Assert.Contains("T9P1 Producto T9 " & B & " Tipo T9 " & B & " Linea T9 Almacenaje T9 Registros: 1", N.Texto)
             N.Sigue("mon_MonitoreoProductoDet.aspx?IDBodega=" & B)
@@ -293,9 +291,7 @@ Public Class MonitoreoTests
     Public Sub ProductoSinCoincidencias()
         If EnOtroDominio() Then Return
         ConTarima("", "", Sub(DB, N)
-            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de productos")
-            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9X").Clic(N.Nombre("cmdAplicaFiltro"))
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Filtra(N, "Monitoreo de productos", "txtIDProducto", "T9X")
             Assert.DoesNotContain("T9P1", N.Texto)
             Assert.DoesNotContain("Registros:", N.Texto)
         End Sub)
