@@ -297,4 +297,39 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-03: from the menu, the stock of product T9P1 in warehouse 4200 (6 approved pieces), by use
+    ' and type of location, its pallet T9T1 there, and the pallet's transactions.
+    <Fact>
+    Public Sub InventarioDeProductoHastaTransaccionesDelPallet()
+        If EnOtroDominio() Then Return
+        ConTarima(Transaccion("TransConjunto", "T9T1", "2024-02-01 10:00:00", 1, 6), "", Sub(DB, N)
+            Filtra(N, "Monitoreo de inventario por producto", "txtIDProducto", "T9P1")
+            Assert.Equal("Producto T9", N.Valor("txtNombreProducto"))
+            Assert.Contains(B & " Bodega T9 T9P1 Producto T9 A Aprobado 6 0 6 Registros: 1", N.Texto)
+            N.Sigue("mon_MonitoreoInventarioProductoDet.aspx?IDBodega=" & B)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal("Bodega T9", N.Valor("txtNombreBodega"))
+            Assert.Matches("T9P1 Producto T9 1 [^0-9]+ 1 [^0-9]+ A Aprobado 6", N.Texto)
+            N.Sigue("mon_MonitoreoInventarioProductoDetConjunto.aspx?IDBodega=" & B)
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9T1 " & B & " T9-P1-01 A 6 T9L1 T9DI1 01/01/2030", N.Texto)
+            SigueATransacciones(N, "mon_MonitoreoInventarioProductoDetConjuntoDet.aspx?IDBodega=" & B, 1)
+        End Sub)
+    End Sub
+
+    ' MON-03: a warehouse the user has no permission for is refused with its message; a quality state
+    ' with no stock of the product shows none.
+    <Fact>
+    Public Sub InventarioDeProductoSinPermisoOSinExistencia()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+            Filtra(N, "Monitoreo de inventario por producto", "txtIDBodega", "1")
+            Assert.Contains("El usuario no tiene permisos para la bodega indicada", N.Html)
+            Assert.DoesNotContain("Registros:", N.Texto)
+            N.Llena(N.Nombre("txtIDBodega"), B.ToString()).Llena(N.Nombre("txtIDProducto"), "T9P1").Llena(N.Nombre("txtIDEstadoCalidad"), "Q").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.DoesNotContain("T9P1 Producto T9", N.Texto)
+        End Sub)
+    End Sub
+
 End Class

@@ -9,7 +9,7 @@
     <ul class="menu">
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoAnden.aspx">Dock monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoUbicacion.aspx">Monitoreo de ubicaciones</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Stock-by-product monitor</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Monitoreo de inventario por producto</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Monitoreo de productos</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProductoSinPicking.aspx">Productos sin ubicación de surtido</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Monitoreo de pallets</a></li>
