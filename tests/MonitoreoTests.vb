@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports Xunit
 
 ' The monitoring inquiries (MON-01 to MON-08), each opened from the visualization menu and followed
@@ -330,6 +331,72 @@ Public Class MonitoreoTests
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.DoesNotContain("T9P1 Producto T9", N.Texto)
         End Sub)
+    End Sub
+
+    ' Dock IDAnden of warehouse 4200 for company 1: its use (1 unloading, 2 loading) and state (1 free,
+    ' 2 occupied).
+    Private Shared Function Anden(ByVal IDAnden As Integer, ByVal IDUsoAnden As Integer, ByVal IDEstadoAnden As Integer) As String
+        Return " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (" & B & ", " & IDAnden & ", 4, " & IDEstadoAnden & ", " & IDUsoAnden & ", 1, 'Anden T9-" & IDAnden & "', 'NO');" &
+            " Insert Into BodegaCompaniaAnden (IDBodega, IDCompania, IDAnden, Prioridad) Values (" & B & ", 1, " & IDAnden & ", 1);"
+    End Function
+
+    Private Const SinAndenes As String = " Delete From Anden Where IDBodega = 4200; Delete From BodegaCompaniaAnden Where IDBodega = 4200;"
+
+    ' MON-01: from the menu, warehouse 4200 counts its two unloading docks (one free, one occupied:
+    ' 50% each) and its free loading dock (100% free, 0% occupied); the group of docks for both has
+    ' none and shows no percentage. The occupied unloading docks open in the dock list, and the free
+    ' loading dock, with no reception, shows its outbound activity (no shipment).
+    <Fact>
+    Public Sub AndenesPorUsoYEstado()
+        If EnOtroDominio() Then Return
+        ConTarima(Anden(1, 1, 2) & Anden(2, 1, 1) & Anden(3, 2, 1), SinAndenes, Sub(DB, N)
+            Filtra(N, "Monitoreo de andenes")
+            Assert.Equal("2", N.Valor("txtDescarga"))
+            Assert.Equal("100%", N.Valor("txtPorcentajeDescarga"))
+            Assert.Equal("1", N.Valor("txtDescargaLibre"))
+            Assert.Equal("50%", N.Valor("txtPorcentajeDescargaLibre"))
+            Assert.Equal("1", N.Valor("txtDescargaOcupado"))
+            Assert.Equal("50%", N.Valor("txtPorcentajeDescargaOcupado"))
+            Assert.Equal("1", N.Valor("txtCarga"))
+            Assert.Equal("100%", N.Valor("txtPorcentajeCargaLibre"))
+            Assert.Equal("0", N.Valor("txtCargaOcupado"))
+            Assert.Equal("0%", N.Valor("txtPorcentajeCargaOcupado"))
+            Assert.Equal("0", N.Valor("txtCargaDescarga"))
+            Assert.Equal("", N.Valor("txtPorcentajeCargaDescarga"))
+            Assert.Equal("", N.Valor("txtPorcentajeCargaDescargaLibre"))
+
+            N.Abre(N.Ventana("cmdDescargaOcupado"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal(New List(Of String) From {"1|Anden T9-1"}, N.Selecciones())
+
+            N.Abre("/LORSANIX/Monitoreo/mon_MonitoreoAndenDetEntrada.aspx?IDBodega=" & B & "&IDAnden=3&IDUsoAnden=2&IDEstadoAnden=1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.StartsWith("Monitoreo/mon_MonitoreoAndenDetSalida.aspx", N.Pagina)
+            Assert.Equal("Anden T9-3", N.Valor("txtNombreAnden"))
+            Assert.Equal("", N.Valor("txtIDEmbarque"))
+        End Sub)
+    End Sub
+
+    ' MON-01: the inbound activity at the occupied dock of a reception (DatosPrueba.RecepcionEnAnden,
+    ' warehouse 1, dock 4201): its document T9DI1, and the document's line received there.
+    <Fact>
+    Public Sub ActividadDeEntradaDelAnden()
+        If EnOtroDominio() Then Return
+        Dim Limpia As String = DatosPrueba.LimpiaRecepcionEnAnden("T9", 4201)
+        DatosPrueba.Corre(Usuario, Limpia, DatosPrueba.RecepcionEnAnden("T9", 4201) &
+            " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('T9RT1', 'T9DI1');" &
+            " Insert Into RecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida) Values ('T9RT1', 'T9DI1', 1, 10, 4);",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Monitoreo/mon_MonitoreoAndenDetEntrada.aspx?IDBodega=1&IDAnden=4201&IDUsoAnden=1&IDEstadoAnden=2")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Anden T9", N.Valor("txtNombreAnden"))
+                Assert.Equal("T9RT1", N.Valor("txtIDRecepcion"))
+                Assert.Equal("T9DI1", N.Valor("txtIDDocumentoIngreso"))
+                Assert.Contains("T9DI1 FAC-T9 1", N.Texto)
+                Assert.Contains("Proveedor T9 05/03/2024", N.Texto)
+                Assert.Contains("T9DI1 1 T9P1 Caja T9 10 4", N.Texto)
+            End Sub)
     End Sub
 
 End Class

@@ -7,7 +7,7 @@
     <asp:ImageButton id="ImgRegresar" runat="server" />
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoAnden.aspx">Dock monitor</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoAnden.aspx">Monitoreo de andenes</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoUbicacion.aspx">Monitoreo de ubicaciones</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Monitoreo de inventario por producto</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Monitoreo de productos</a></li>
