@@ -340,30 +340,42 @@ Public Class MonitoreoTests
             " Insert Into BodegaCompaniaAnden (IDBodega, IDCompania, IDAnden, Prioridad) Values (" & B & ", 1, " & IDAnden & ", 1);"
     End Function
 
-    Private Const SinAndenes As String = " Delete From Anden Where IDBodega = 4200; Delete From BodegaCompaniaAnden Where IDBodega = 4200;"
+    Private Const SinAndenes As String = " Delete From Anden Where IDBodega = 4200; Delete From BodegaCompaniaAnden Where IDBodega = 4200;" &
+        " Delete From DetalleEmbarque Where IDEmbarque = 'T9E1'; Delete From DocumentoSalida Where IDDocumentoSalida = 'T9DS1'; Delete From DetalleSalida Where IDDocumentoSalida = 'T9DS1';"
+
+    ' Shipment T9E1 (created) at dock 3 of warehouse 4200 with outbound document T9DS1, its line of 5
+    ' pieces of product T9P1.
+    Private Const Embarque As String = " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque, IDTipoAgrupacion, Placas) Values ('T9E1', 1, 4200, 3, 1, 1, 'T9-PLACA');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, DocumentoReferencia) Values ('T9DS1', 4200, 1, 1, 'REF-T9S');" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, IDEmbarque, IDDetalleEmbarque) Values ('T9DS1', 1, 1, 1, 'T9P1', 5, 'T9E1', 1);"
 
     ' MON-01: from the menu, warehouse 4200 counts its two unloading docks (one free, one occupied:
     ' 50% each) and its free loading dock (100% free, 0% occupied); the group of docks for both has
     ' none and shows no percentage. The occupied unloading docks open in the dock list, and the free
-    ' loading dock, with no reception, shows its outbound activity (no shipment).
+    ' loading dock, with no reception, shows its outbound activity: shipment T9E1, its document and
+    ' the document's line.
     <Fact>
     Public Sub AndenesPorUsoYEstado()
         If EnOtroDominio() Then Return
-        ConTarima(Anden(1, 1, 2) & Anden(2, 1, 1) & Anden(3, 2, 1), SinAndenes, Sub(DB, N)
+        ConTarima(Anden(1, 1, 2) & Anden(2, 1, 1) & Anden(3, 2, 1) & Embarque, SinAndenes, Sub(DB, N)
             Filtra(N, "Monitoreo de andenes")
-            Assert.Equal("2", N.Valor("txtDescarga"))
-            Assert.Equal("100%", N.Valor("txtPorcentajeDescarga"))
-            Assert.Equal("1", N.Valor("txtDescargaLibre"))
-            Assert.Equal("50%", N.Valor("txtPorcentajeDescargaLibre"))
-            Assert.Equal("1", N.Valor("txtDescargaOcupado"))
-            Assert.Equal("50%", N.Valor("txtPorcentajeDescargaOcupado"))
-            Assert.Equal("1", N.Valor("txtCarga"))
-            Assert.Equal("100%", N.Valor("txtPorcentajeCargaLibre"))
-            Assert.Equal("0", N.Valor("txtCargaOcupado"))
-            Assert.Equal("0%", N.Valor("txtPorcentajeCargaOcupado"))
-            Assert.Equal("0", N.Valor("txtCargaDescarga"))
-            Assert.Equal("", N.Valor("txtPorcentajeCargaDescarga"))
-            Assert.Equal("", N.Valor("txtPorcentajeCargaDescargaLibre"))
+            Dim Cuentas(,) As String = {
+                {"txtDescarga", "2"},
+                {"txtPorcentajeDescarga", "100%"},
+                {"txtDescargaLibre", "1"},
+                {"txtPorcentajeDescargaLibre", "50%"},
+                {"txtDescargaOcupado", "1"},
+                {"txtPorcentajeDescargaOcupado", "50%"},
+                {"txtCarga", "1"},
+                {"txtPorcentajeCargaLibre", "100%"},
+                {"txtCargaOcupado", "0"},
+                {"txtPorcentajeCargaOcupado", "0%"},
+                {"txtCargaDescarga", "0"},
+                {"txtPorcentajeCargaDescarga", ""},
+                {"txtPorcentajeCargaDescargaLibre", ""}}
+            For i As Integer = 0 To Cuentas.GetUpperBound(0)
+                Assert.True(Cuentas(i, 1) = N.Valor(Cuentas(i, 0)), Cuentas(i, 0) & ": " & N.Valor(Cuentas(i, 0)))
+            Next
 
             N.Abre(N.Ventana("cmdDescargaOcupado"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
@@ -373,12 +385,20 @@ Public Class MonitoreoTests
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.StartsWith("Monitoreo/mon_MonitoreoAndenDetSalida.aspx", N.Pagina)
             Assert.Equal("Anden T9-3", N.Valor("txtNombreAnden"))
-            Assert.Equal("", N.Valor("txtIDEmbarque"))
+            Assert.Equal("T9E1", N.Valor("txtIDEmbarque"))
+            Assert.Contains("T9E1 Creado 1 T9-PLACA", N.Texto)
+            Assert.Equal("T9DS1", N.Valor("txtIDDocumentoSalida"))
+            Assert.Contains("T9DS1 General REF-T9S Seleccionar Registros: 1", N.Texto)
+            Assert.Contains("T9DS1 1 1 1 Compania 1 T9P1 Producto T9 T9E1 1 5", N.Texto)
+            N.LigaDelGrid("Seleccionar", "DGDatos1")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9DS1 1 1 1 Compania 1 T9P1 Producto T9 T9E1 1 5", N.Texto)
         End Sub)
     End Sub
 
     ' MON-01: the inbound activity at the occupied dock of a reception (DatosPrueba.RecepcionEnAnden,
-    ' warehouse 1, dock 4201): its document T9DI1, and the document's line received there.
+    ' warehouse 1, dock 4201): its document T9DI1, and the document's line received there, also when
+    ' the document is chosen.
     <Fact>
     Public Sub ActividadDeEntradaDelAnden()
         If EnOtroDominio() Then Return
@@ -395,6 +415,9 @@ Public Class MonitoreoTests
                 Assert.Equal("T9DI1", N.Valor("txtIDDocumentoIngreso"))
                 Assert.Contains("T9DI1 FAC-T9 1", N.Texto)
                 Assert.Contains("Proveedor T9 05/03/2024", N.Texto)
+                Assert.Contains("T9DI1 1 T9P1 Caja T9 10 4", N.Texto)
+                N.LigaDelGrid("Seleccionar")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Contains("T9DI1 1 T9P1 Caja T9 10 4", N.Texto)
             End Sub)
     End Sub
