@@ -11,8 +11,7 @@ Public Class ExistenciasTests
 
     Private Const Usuario As String = "T2USR"
 
-    ' Runs a test on the pallet fixture of warehouse 5200 (and the rows of Mas), signed in as T2USR:
-    ' the fixture's rows and those that Quita deletes are removed before and after.
+    ' Runs a test on the pallet fixture of warehouse 5200 (and the rows of Mas), signed in as T2USR.
     Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
         DatosMovimiento.ConTarima(5200, "T2", Usuario, Mas, Quita, Prueba)
     End Sub

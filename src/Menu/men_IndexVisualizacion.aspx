@@ -7,14 +7,14 @@
     <asp:ImageButton id="ImgRegresar" runat="server" />
     <asp:ImageButton id="ImgSalirSistema" runat="server" />
     <ul class="menu">
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoAnden.aspx">Dock monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoUbicacion.aspx">Location monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Stock-by-product monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Product monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProductoSinPicking.aspx">Products without a picking location.</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Pallet monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoContenedor.aspx">Container monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjuntoTarea.aspx">Pallets with pending tasks and their transactions.</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoAnden.aspx">Monitoreo de andenes</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoUbicacion.aspx">Monitoreo de ubicaciones</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoInventarioProducto.aspx">Monitoreo de inventario por producto</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProducto.aspx">Monitoreo de productos</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoProductoSinPicking.aspx">Productos sin ubicación de surtido</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Monitoreo de pallets</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoContenedor.aspx">Monitoreo de contenedores</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjuntoTarea.aspx">Pallets con tareas pendientes</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocEntEnProcesoDocEnt.aspx">Inbound documents in process</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocSalEnProceso.aspx">Outbound documents in process</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx">Shipment monitor</a></li>
