@@ -95,19 +95,4 @@ Public Module DatosMovimiento
             " Delete From DoctoMovtoInternoExportacion Where IDBodega = " & B & "; Delete From TransConjunto Where IDBodega = " & B & ";" &
             " Delete From HistTransConjunto Where IDBodega = " & B & ";" & BorraBodega(B, P, U)
     End Function
-
-    ' Runs Prueba on the pallet fixture of warehouse B (prefix P, user U) and the rows of Mas, signed in
-    ' as U: the fixture's rows and those that Quita deletes are removed before and after.
-    Public Sub ConTarima(ByVal B As Integer, ByVal P As String, ByVal U As String, ByVal Mas As String, ByVal Quita As String,
-                         ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
-        Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = Quita & BorraTarima(B, P, U)
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(Tarima(B, P, U) & Mas)
-            Prueba(DB, Navegador.Firmado(U))
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
-    End Sub
 End Module
