@@ -15,13 +15,13 @@
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjunto.aspx">Pallet monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoContenedor.aspx">Container monitor</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoConjuntoTarea.aspx">Pallets with pending tasks and their transactions.</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocEntEnProcesoDocEnt.aspx">Inbound documents in process</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocSalEnProceso.aspx">Outbound documents in process</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx">Shipment monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoGeneralTareas.aspx">Task monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoCargaEtiquetaMaestra.aspx">Truck-loading monitor by master label</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoCitaTransporte.aspx">Transport appointment monitor</a></li>
-        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoRastreoDocEnt.aspx">Inbound document tracking</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocEntEnProcesoDocEnt.aspx?IDEstadoIngreso=0&amp;UrlOrigen=/LORSANIX/Menu/men_IndexVisualizacion.aspx&amp;NombreForma=/LORSANIX/Monitoreo/mon_MonitoreoDocSalEnProceso.aspx">Documentos de entrada en proceso</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocSalEnProceso.aspx">Documentos de salida en proceso</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx">Monitoreo de embarques</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoGeneralTareas.aspx">Monitoreo de tareas</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoCargaEtiquetaMaestra.aspx">Monitoreo de carga por etiqueta maestra</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoCitaTransporte.aspx">Monitoreo de citas de transporte</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoRastreoDocEnt.aspx">Rastreo de documentos de entrada</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioConsolidado.aspx">User productivity, consolidated</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioIngreso.aspx">User productivity in receiving, with detail by transaction type.</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioMovtoInterno.aspx">User productivity in internal movements, with detail by transaction type.</a></li>

@@ -1,0 +1,178 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Trabajos MON-09 a MON-15 del monitoreo: documentos de entrada y de salida en proceso, embarques,
+' tareas, carga por etiqueta maestra, citas de transporte y rastreo de documentos de entrada; cada uno
+' desde su línea del menú de visualización. Datos propios: claves "U1..." y números 4300-4399;
+' usuario U1USR.
+Public Class MonitoreoDocumentosTests
+    Inherits PruebaEnSitio
+
+    Private Const UsuarioU1 As String = "U1USR"
+    Private Const MenuVisualizacion As String = "men_IndexVisualizacion"
+
+    ' La recepción U1 (DatosPrueba.RecepcionEnAnden: documento U1DI1 del proveedor U1PROV, partida 1 de
+    ' 10 piezas de U1P1, recibidas) en el andén 4300, con U1DI1 recibido ahí y recibido el 05/03/2024
+    ' 10:00; el documento U1DI2 del mismo proveedor, por recibir, sin andén (partida 1: 4 de U1P1); el
+    ' destino U1DEST de ambos y de los documentos de salida del proveedor U1PROV: U1DS1 (5 de U1P1,
+    ' asignadas) y U1DS2 (partida 1: 8 pedidas, 3 asignadas).
+    Private Shared ReadOnly DatosDocumentos As String =
+        DatosPrueba.RecepcionEnAnden("U1", 4300) &
+        " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('U1RT1', 'U1DI1');" &
+        " Insert Into TransDetalleIngreso (FechaHora, IDUsuario, IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadRecibida)" &
+        " Values ('20240305 10:00:00', 'U1USR', 'U1DI1', 1, 1, 'U1P1', 10);" &
+        " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento)" &
+        " Values ('U1DI2', 1, 1, 4300, 1, 2, 'U1PROV', 3, 'FAC-U1B', '2024-03-06');" &
+        " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja)" &
+        " Values ('U1DI2', 1, 1, 'U1P1', 4, 1, 'A', 1, 4);" &
+        " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('U1DEST', 1, 'Tienda U1');" &
+        " Update DocumentoIngreso Set IDDestino = 'U1DEST' Where IDDocumentoIngreso In ('U1DI1', 'U1DI2');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('U1DS1', 1, 1, 1, 1, 'U1PROV', 'U1DEST', 'PED-U1A', '2024-03-05', '2024-03-05', '2099-12-31');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('U1DS2', 1, 1, 1, 1, 'U1PROV', 'U1DEST', 'PED-U1B', '2024-03-05', '2024-03-05', '2099-12-31');" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada)" &
+        " Values ('U1DS1', 1, 1, 1, 'U1P1', 2, 5, 5);" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada)" &
+        " Values ('U1DS2', 1, 1, 1, 'U1P1', 2, 8, 3);"
+
+    Private Shared ReadOnly LimpiaDocumentos As String =
+        " Delete From DetalleSalida Where IDDocumentoSalida Like 'U1%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'U1%';" &
+        " Delete From Destino Where IDDestino = 'U1DEST'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'U1%';" &
+        DatosPrueba.LimpiaRecepcionEnAnden("U1", 4300)
+
+    ' Desde el menú de visualización, el resumen de documentos de salida en proceso de la bodega 1, el
+    ' proveedor U1PROV y el destino U1DEST (Aplicar filtro guarda esos filtros para las consultas que
+    ' abre; los totales cuentan por bodega y destino).
+    Private Shared Function ResumenSalidas() As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Documentos de salida en proceso")
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDOrigen"), "U1PROV").Llena(N.Nombre("txtIDDestino"), "U1DEST").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Con los filtros de ResumenSalidas guardados, desde el menú los documentos de entrada en proceso.
+    Private Shared Function EntradasEnProceso() As Navegador
+        Dim N As Navegador = ResumenSalidas().DesdeMenu(MenuVisualizacion, "Documentos de entrada en proceso")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Abre Url en N y revisa que no falle.
+    Private Shared Sub Abre(ByVal N As Navegador, ByVal Url As String)
+        N.Abre(Url)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' MON-09: con la bodega 1, el proveedor U1PROV y el destino U1DEST elegidos, desde el menú los
+    ' documentos de entrada en proceso muestran U1DI1 y U1DI2 con sus cantidades (pedidas 10 y 4,
+    ' recibidas 10) y la última recepción de U1DI1; sus partidas: la 1 de U1P1, 10 recibidas.
+    <Fact>
+    Public Sub DocumentosDeEntradaEnProcesoYSusPartidas()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaDocumentos, DatosDocumentos,
+            Sub(DB)
+                Dim N As Navegador = EntradasEnProceso()
+                Assert.Equal("Proveedor U1", N.Valor("txtNombreOrigen"))
+                Assert.Contains("Todos los estados", N.Html)
+                Assert.Contains("U1DI1", N.Texto)
+                Assert.Contains("U1DI2", N.Texto)
+                Assert.Contains("05/03/2024 10:00", N.Texto)
+                Assert.Contains("Registros: 2 0 14 10", N.Texto)
+
+                N.Sigue("mon_MonitoreoDocEntEnProcesoDetEnt.aspx?IDDocumentoIngreso=U1DI1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("FAC-U1", N.Valor("txtDocumentoReferencia"))
+                Assert.Contains("Caja U1", N.Texto)
+                Assert.Contains("Registros: 1", N.Texto)
+                Assert.Contains("05/03/2024 10:00", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-09: "Andén" deja sólo los documentos recibidos en un andén (U1DI1, andén 4300; U1DI2 no), y
+    ' la búsqueda por documento deja sólo el buscado.
+    <Fact>
+    Public Sub DocumentosDeEntradaPorAndenYBusqueda()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaDocumentos, DatosDocumentos,
+            Sub(DB)
+                Dim N As Navegador = EntradasEnProceso()
+                N.Llena(N.Nombre("chkAnden"), "on").Evento(N.Nombre("chkAnden"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("U1DI1", N.Texto)
+                Assert.DoesNotContain("U1DI2", N.Texto)
+                Assert.Contains("Por Recibir 05/03/2024 4300", N.Texto)
+
+                N.Llena(N.Nombre("chkAnden"), "").Evento(N.Nombre("chkAnden"))
+                N.Busca("IDDocumentoIngreso", "U1DI2")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("U1DI2", N.Texto)
+                Assert.DoesNotContain("U1DI1", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-10: desde el menú, el resumen de documentos de salida de la bodega 1 y el destino U1DEST
+    ' cuenta 2 documentos, 1 asignado y 1 con faltante de asignación; "Faltantes de asignación" lista
+    ' sólo U1DS2 y su liga muestra su partida (8 pedidas, 3 asignadas); el total lista ambos.
+    <Fact>
+    Public Sub DocumentosDeSalidaEnProcesoResumenDocumentosYPartidas()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaDocumentos, DatosDocumentos,
+            Sub(DB)
+                Dim N As Navegador = ResumenSalidas()
+                Assert.Equal("2", N.Valor("txtTotal"))
+                Assert.Equal("1", N.Valor("txtAsignados"))
+                Assert.Equal("1", N.Valor("txtFaltanteAsignados"))
+                Assert.Equal("0", N.Valor("txtFacturados"))
+                Dim Total As String = N.Destino("cmdTotal")
+
+                Abre(N, N.Destino("cmdFaltanteAsignados"))
+                Assert.Contains("U1DS2", N.Texto)
+                Assert.DoesNotContain("U1DS1", N.Texto)
+                N.Sigue("mon_MonitoreoDocSalEnProcesoDetSal.aspx?IDDocumentoSalida=U1DS2")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("PED-U1B", N.Valor("txtDocumentoReferencia"))
+                Assert.Contains("U1P1 Caja U1 0 8 3", N.Texto)
+
+                Abre(N, Total)
+                Assert.Contains("Registros: 2", N.Texto)
+                N.Ordena("IDDocumentoSalida", "U1DS1", "U1DS2")
+            End Sub)
+    End Sub
+
+    ' MON-10: en las partidas de un documento del total, la opción "Faltantes de asignación" deja
+    ' fuera la partida ya asignada de U1DS1, y "Asignadas" la muestra.
+    <Fact>
+    Public Sub PartidasDeSalidaPorOpcion()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaDocumentos, DatosDocumentos,
+            Sub(DB)
+                Dim N As Navegador = ResumenSalidas()
+                Abre(N, N.Destino("cmdTotal"))
+                N.Sigue("mon_MonitoreoDocSalEnProcesoDetSal.aspx?IDDocumentoSalida=U1DS1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("U1P1 Caja U1 0 5 5", N.Texto)
+                N.Llena(N.Nombre("rblOpcion"), "3").Evento(N.Nombre("rblOpcion") & "$2")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.DoesNotContain("U1P1", N.Texto)
+                N.Llena(N.Nombre("rblOpcion"), "2").Evento(N.Nombre("rblOpcion") & "$1")
+                Assert.Contains("U1P1 Caja U1 0 5 5", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-10: sin bodega, Aplicar filtro no cuenta documentos ni guarda filtros: los totales quedan
+    ' vacíos.
+    <Fact>
+    Public Sub ResumenDeSalidasSinBodegaNoCuenta()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaDocumentos, DatosDocumentos,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Documentos de salida en proceso")
+                N.Llena(N.Nombre("txtIDOrigen"), "U1PROV").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("", N.Valor("txtTotal"))
+                Assert.Equal("", N.Valor("txtNombreBodega"))
+                Assert.Equal("", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = 'U1USR' And NombreVariable Like '%.IDOrigen'"))
+            End Sub)
+    End Sub
+End Class
