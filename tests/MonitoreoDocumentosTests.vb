@@ -41,6 +41,32 @@ Public Class MonitoreoDocumentosTests
         " Delete From Destino Where IDDestino = 'U1DEST'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'U1%';" &
         DatosPrueba.LimpiaRecepcionEnAnden("U1", 4300)
 
+    ' El embarque U1E1 de la bodega 4300 (DatosMovimiento.Bodega), partida 1 surtiendo (por cargar, placas
+    ' U1-PLACA), con el documento de salida U1DS3 al destino U1DEST (partida 1: 6 de U1P1 asignadas, 4
+    ' surtidas); la tarima U1CJ1 de U1DI1 surtió 4 piezas a U1DS3 el 07/03/2024 09:00 y salió a las 10:00.
+    Private Shared ReadOnly DatosEmbarque As String =
+        DatosMovimiento.Bodega(4300, "U1", Nothing) &
+        " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('U1E1', 4300, 1, 1);" &
+        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDEstadoEmbarque, IDEstadoSurtido, IDEstadoCarga, Placas)" &
+        " Values ('U1E1', 1, 4300, 4, 5, 1, 'U1-PLACA');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('U1DS3', 4300, 1, 1, 1, 'U1PROV', 'U1DEST', 'PED-U1C', '2024-03-07', '2024-03-07', '2099-12-31');" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada, CantidadSurtida, IDEmbarque, IDDetalleEmbarque)" &
+        " Values ('U1DS3', 1, 1, 1, 'U1P1', 2, 6, 6, 4, 'U1E1', 1);" &
+        MovimientoU1CJ1(5, "09:00") & MovimientoU1CJ1(7, "10:00")
+
+    Private Shared ReadOnly LimpiaEmbarque As String =
+        " Delete From DetalleEmbarque Where IDEmbarque Like 'U1%'; Delete From Embarque Where IDEmbarque Like 'U1%';" &
+        LimpiaDocumentos & DatosMovimiento.BorraBodega(4300, "U1", Nothing)
+
+    ' La transacción Tipo de la tarima U1CJ1 (4 piezas de U1P1, de U1DI1 partida 1, para U1DS3) el
+    ' 07/03/2024 a la hora Hora.
+    Private Shared Function MovimientoU1CJ1(ByVal Tipo As Integer, ByVal Hora As String) As String
+        Return " Insert Into HistTransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso," &
+            " IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDEstadoCalidad, IDProducto, IDUnidadMedida, IDDestino, Cantidad)" &
+            " Values ('U1CJ1', '20240307 " & Hora & ":00', 'U1USR', " & Tipo & ", 1, 1, 1, 'U1DI1', 1, 'U1DS3', 1, 1, 'A', 'U1P1', 'PZA', 'U1DEST', 4);"
+    End Function
+
     ' Desde el menú de visualización, el resumen de documentos de salida en proceso de la bodega 1, el
     ' proveedor U1PROV y el destino U1DEST (Aplicar filtro guarda esos filtros para las consultas que
     ' abre; los totales cuentan por bodega y destino).
@@ -173,6 +199,70 @@ Public Class MonitoreoDocumentosTests
                 Assert.Equal("", N.Valor("txtTotal"))
                 Assert.Equal("", N.Valor("txtNombreBodega"))
                 Assert.Equal("", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = 'U1USR' And NombreVariable Like '%.IDOrigen'"))
+            End Sub)
+    End Sub
+
+    ' Desde el menú, el rastreo de documentos de entrada de la bodega 1 con los filtros Filtros
+    ' (campo, valor, ...): Aplicar filtro.
+    Private Shared Function Rastreo(ByVal ParamArray Filtros As String()) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Rastreo de documentos de entrada")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "1")
+        For i As Integer = 0 To Filtros.Length - 1 Step 2
+            N.Llena(N.Nombre(Filtros(i)), Filtros(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' MON-15: desde el menú, el rastreo de U1DI1 muestra el documento y sus partidas; la partida 1 lleva
+    ' a su tarima U1CJ1 (10 piezas), a dónde se surtió (4 a U1DS3, destino U1DEST, embarque U1E1 con
+    ' placas U1-PLACA) y a sus movimientos: el surtido de las 09:00 y, con "Salida de tarimas", la
+    ' salida de las 10:00.
+    <Fact>
+    Public Sub RastreoDeDocumentoDeEntradaHastaSuSurtido()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = Rastreo("txtDocumentoIngresoID", "U1DI1")
+                Assert.Equal("U1DI1", N.Valor("txtIDDocumentoIngreso"))
+                Assert.Contains("FAC-U1", N.Texto)
+                Assert.Contains("Caja U1 Por Recibir 10 10", N.Texto)
+
+                N.Sigue("mon_MonitoreoRastreoDocEntSurtido.aspx?IDDocumentoIngreso=U1DI1&amp;IDDetalleIngreso=1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("U1P1", N.Valor("txtIDProducto"))
+                Assert.Equal("Proveedor U1", N.Valor("txtNombreOrigen"))
+                Assert.Contains("U1CJ1 1 U1P1 U1L1", N.Texto)
+                Assert.Contains("U1DS3 1 U1DEST Tienda U1 U1E1 U1-PLACA 4", N.Texto)
+                Assert.Contains("07/03/2024 09:00 U1USR Surtido U1DS3", N.Texto)
+                Assert.DoesNotContain("10:00", N.Texto)
+
+                N.Llena(N.Nombre("rblTipo"), "1").Evento(N.Nombre("rblTipo") & "$1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("07/03/2024 10:00 U1USR Salida U1DS3", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-15: por proveedor el rastreo lista U1DI1 y U1DI2 y muestra las partidas del primero;
+    ' "Partidas" de U1DI2 muestra las suyas (4 pedidas); los filtros se recuerdan en la siguiente visita.
+    <Fact>
+    Public Sub RastreoPorProveedorEligeDocumentoYRecuerdaFiltros()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos,
+            Sub(DB)
+                Dim N As Navegador = Rastreo("txtIDOrigen", "U1PROV")
+                Assert.Contains("U1DI2", N.Texto)
+                Assert.Equal("U1DI1", N.Valor("txtIDDocumentoIngreso"))
+                N.Evento(Regex.Match(N.Html, "U1DI2</td>\s*<td>\s*<a[^>]*__doPostBack\((?:'|&#39;)([^'&]*)").Groups(1).Value)
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("U1DI2", N.Valor("txtIDDocumentoIngreso"))
+                Assert.Contains("Caja U1 Por Recibir 4", N.Texto)
+
+                N = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Rastreo de documentos de entrada")
+                Assert.Equal("U1PROV", N.Valor("txtIDOrigen"))
+                Assert.Contains("U1DI2", N.Texto)
             End Sub)
     End Sub
 End Class
