@@ -373,6 +373,7 @@ Public Class mon_MonitoreoCitaTransporteDet
     End Sub
 
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
+        If _CampoOrdena = Nothing Then HistTransCitaTransporte() Else HistTransCitaTransporte(_CampoOrdena)
     End Sub
 
 

@@ -265,4 +265,81 @@ Public Class MonitoreoDocumentosTests
                 Assert.Contains("U1DI2", N.Texto)
             End Sub)
     End Sub
+
+    ' En la bodega 4300 (DatosMovimiento.Bodega) las citas de descarga U1CT1, programada el 08/03/2024
+    ' 09:00 en el andén 4300, y U1CT2, cumplida a tiempo (entró a las 10:05, placas U1-TRACTO), con su
+    ' historial: programada el 07/03/2024 y cumplida el 08/03/2024.
+    Private Shared ReadOnly DatosCitas As String =
+        DatosMovimiento.Bodega(4300, "U1", Nothing) &
+        " Insert Into CitaTransporte (IDCitaTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDEstadoCita, IDAnden, FechaHoraInicio, FechaHoraFin)" &
+        " Values ('U1CT1', 4300, 1, 1, 1, 4300, '20240308 09:00:00', '20240308 10:00:00');" &
+        " Insert Into CitaTransporte (IDCitaTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDEstadoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada, PlacaTractor)" &
+        " Values ('U1CT2', 4300, 1, 1, 2, '20240308 10:00:00', '20240308 11:00:00', '20240308 10:05:00', 'U1-TRACTO');" &
+        " Insert Into HistTransCitaTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDCitaTransporte, IDBodega, IDCompania, IDEstadoCita, IDTipoRecepcion, FechaHoraInicio)" &
+        " Values ('20240307 12:00:00', 'U1USR', 44, 'U1CT2', 4300, 1, 1, 1, '20240308 10:00:00');" &
+        " Insert Into HistTransCitaTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDCitaTransporte, IDBodega, IDCompania, IDEstadoCita, IDTipoRecepcion, FechaHoraInicio, FechaHoraEntrada)" &
+        " Values ('20240308 10:05:00', 'U1USR', 45, 'U1CT2', 4300, 1, 2, 1, '20240308 10:00:00', '20240308 10:05:00');"
+
+    Private Shared ReadOnly LimpiaCitas As String =
+        " Delete From HistTransCitaTransporte Where IDCitaTransporte Like 'U1%'; Delete From CitaTransporte Where IDCitaTransporte Like 'U1%';" &
+        DatosMovimiento.BorraBodega(4300, "U1", Nothing)
+
+    ' Desde el menú, el monitoreo de citas de la bodega 4300 del tipo Tipo (Vigente o Histórico).
+    Private Shared Function MonitoreoCitas(ByVal Tipo As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Monitoreo de citas de transporte")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "4300").Llena(N.Nombre("ddlTipo"), Tipo).Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("Bodega U1", N.Valor("txtNombreBodega"))
+        Return N
+    End Function
+
+    ' MON-14: desde el menú, las citas vigentes de la bodega 4300 son 2: 1 programada (50%) y 1
+    ' cumplida a tiempo; las cumplidas a tiempo llevan a U1CT2 (con su entrada y placas) y al historial
+    ' de la bodega (U1CT2 programada y cumplida); las programadas, a U1CT1 en el andén 4300.
+    <Fact>
+    Public Sub CitasPorEstadoYSuHistorial()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaCitas, DatosCitas,
+            Sub(DB)
+                Dim N As Navegador = MonitoreoCitas("Vigente")
+                Assert.Equal("2", N.Valor("txtGeneral"))
+                Assert.Equal("1", N.Valor("txtProgramadas"))
+                Assert.Equal("50%", N.Valor("txtPorcentajeProgramadas"))
+                Assert.Equal("1", N.Valor("txtCumplidasATiempo"))
+                Assert.Equal("0", N.Valor("txtCanceladas"))
+                Dim Programadas As String = N.Ventana("cmdProgramada")
+
+                Abre(N, N.Ventana("cmdCumplidaATiempo"))
+                Assert.Equal("Cumplida ATiempo", N.Valor("txtNombreEstadoCita"))
+                Assert.Contains("U1CT2 Descarga Cumplida ATiempo 08/03/2024 10:00 08/03/2024 11:00 08/03/2024 10:05 U1-TRACTO", N.Texto)
+                Assert.Contains("U1CT2 Descarga Programada 08/03/2024 10:00", N.Texto)
+                Assert.Contains("Registros: 3", N.Texto)
+                Assert.DoesNotContain("U1CT1", N.Texto)
+
+                Abre(N, Programadas)
+                Assert.Contains("U1CT1 Descarga Programada 4300 08/03/2024 09:00", N.Texto)
+                Assert.Contains("U1CT2 Descarga Programada", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-14: el histórico cuenta las citas con historial (sólo U1CT2, programada y cumplida a tiempo),
+    ' y la bodega y el tipo elegidos se recuerdan en la siguiente visita.
+    <Fact>
+    Public Sub CitasHistoricasYFiltrosRecordados()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaCitas, DatosCitas,
+            Sub(DB)
+                Dim N As Navegador = MonitoreoCitas("Histórico")
+                Assert.Equal("1", N.Valor("txtGeneral"))
+                Assert.Equal("1", N.Valor("txtProgramadas"))
+                Assert.Equal("1", N.Valor("txtCumplidasATiempo"))
+                Assert.Equal("100%", N.Valor("txtPorcentajeCumplidasATiempo"))
+
+                N = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Monitoreo de citas de transporte")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("4300", N.Valor("txtIDBodega"))
+                Assert.Equal("1", N.Valor("txtGeneral"))
+            End Sub)
+    End Sub
 End Class
