@@ -42,21 +42,34 @@ Public Class MonitoreoDocumentosTests
         DatosPrueba.LimpiaRecepcionEnAnden("U1", 4300)
 
     ' El embarque U1E1 de la bodega 4300 (DatosMovimiento.Bodega), partida 1 surtiendo (por cargar, placas
-    ' U1-PLACA), con el documento de salida U1DS3 al destino U1DEST (partida 1: 6 de U1P1 asignadas, 4
-    ' surtidas); la tarima U1CJ1 de U1DI1 surtió 4 piezas a U1DS3 el 07/03/2024 09:00 y salió a las 10:00.
+    ' U1-PLACA) en su andén 4300, con el documento de salida U1DS3 al destino U1DEST (partida 1: 6 de U1P1
+    ' asignadas, 4 surtidas); la tarima U1CJ1 de U1DI1 surtió 4 piezas a U1DS3 el 07/03/2024 09:00 y salió
+    ' a las 10:00; la tarea de surtido U1T1 de U1USR (en proceso: 6 requeridas, 4 surtidas) y su registro
+    ' de surtido de las 09:00 en la etiqueta maestra U1EM1, por cargar.
     Private Shared ReadOnly DatosEmbarque As String =
         DatosMovimiento.Bodega(4300, "U1", Nothing) &
         " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('U1E1', 4300, 1, 1);" &
-        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDEstadoEmbarque, IDEstadoSurtido, IDEstadoCarga, Placas)" &
-        " Values ('U1E1', 1, 4300, 4, 5, 1, 'U1-PLACA');" &
+        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDTipoAgrupacion, IDEstadoEmbarque, IDEstadoSurtido, IDEstadoCarga, Placas)" &
+        " Values ('U1E1', 1, 4300, 1, 4, 5, 1, 'U1-PLACA');" &
         " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
         " Values ('U1DS3', 4300, 1, 1, 1, 'U1PROV', 'U1DEST', 'PED-U1C', '2024-03-07', '2024-03-07', '2099-12-31');" &
         " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada, CantidadSurtida, IDEmbarque, IDDetalleEmbarque)" &
         " Values ('U1DS3', 1, 1, 1, 'U1P1', 2, 6, 6, 4, 'U1E1', 1);" &
-        MovimientoU1CJ1(5, "09:00") & MovimientoU1CJ1(7, "10:00")
+        MovimientoU1CJ1(5, "09:00") & MovimientoU1CJ1(7, "10:00") &
+        " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (4300, 4300, 4, 2, 2, 1, 'Anden U1', 'NO');" &
+        " Update DetalleEmbarque Set IDAnden = 4300 Where IDEmbarque = 'U1E1';" &
+        " Insert Into Tarea (IDTarea, IDBodega, IDCompania, IDTipoTarea, IDEstadoTarea, IDUsuario, FechaHora) Values ('U1T1', 4300, 1, 5, 5, 'U1USR', '20240307 08:30:00');" &
+        " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDTipoMovimiento, IDEstadoTarea, IDProducto, CantidadRequerida, CantidadSurtida, IDUsuario, IDDocumentoSalida," &
+        " IDEmbarque, IDDetalleEmbarque, IDUbicacionOrigen, IDAnden, EtiquetaMaestra) Values ('U1T1', 4300, 1, 1, 5, 'U1P1', 6, 4, 'U1USR', 'U1DS3', 'U1E1', 1, 4300, 4300, 'U1EM1');" &
+        " Insert Into DesgloseDetalleTareaSurtido (IDTarea, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, CantidadRequerida, CantidadSurtida) Values ('U1T1', 'U1DS3', 1, 1, 6, 4);" &
+        " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDUsuario, IDEmbarque, IDDetalleEmbarque," &
+        " IDBodega, CantidadSurtida, CantidadCargada, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden, IDUbicacionDestino)" &
+        " Values ('U1DS3', 1, 1, '20240307 09:00:00', 1, 'U1P1', 'U1USR', 'U1E1', 1, 4300, 4, 0, 5, 'U1EM1', 4300, 4300);"
 
     Private Shared ReadOnly LimpiaEmbarque As String =
         " Delete From DetalleEmbarque Where IDEmbarque Like 'U1%'; Delete From Embarque Where IDEmbarque Like 'U1%';" &
+        " Delete From Tarea Where IDTarea Like 'U1%'; Delete From DetalleTareaSurtido Where IDTarea Like 'U1%'; Delete From DesgloseDetalleTareaSurtido Where IDTarea Like 'U1%';" &
+        " Delete From RegistroSurtido Where IDDocumentoSalida Like 'U1%'; Delete From Anden Where IDBodega = 4300;" &
         LimpiaDocumentos & DatosMovimiento.BorraBodega(4300, "U1", Nothing)
 
     ' La transacción Tipo de la tarima U1CJ1 (4 piezas de U1P1, de U1DI1 partida 1, para U1DS3) el
@@ -83,6 +96,13 @@ Public Class MonitoreoDocumentosTests
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Return N
     End Function
+
+    ' Clic en el botón Boton de la página de N: no falla y la página muestra Mensaje.
+    Private Shared Sub ClicConMensaje(ByVal N As Navegador, ByVal Boton As String, ByVal Mensaje As String)
+        N.Clic(N.Nombre(Boton))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains(Mensaje, N.Html)
+    End Sub
 
     ' Abre Url en N y revisa que no falle.
     Private Shared Sub Abre(ByVal N As Navegador, ByVal Url As String)
@@ -340,6 +360,84 @@ Public Class MonitoreoDocumentosTests
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Equal("4300", N.Valor("txtIDBodega"))
                 Assert.Equal("1", N.Valor("txtGeneral"))
+            End Sub)
+    End Sub
+
+    ' Desde el menú, el monitoreo de embarques de la bodega 4300.
+    Private Shared Function MonitoreoEmbarques() As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Monitoreo de embarques")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "4300").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Del monitoreo de embarques de la bodega 4300, los embarques surtiendo y de ahí los documentos y
+    ' tareas de U1E1.
+    Private Shared Function DocumentosDelEmbarque() As Navegador
+        Dim N As Navegador = MonitoreoEmbarques()
+        Abre(N, N.Ventana("cmdSurtiendo"))
+        N.Sigue("mon_MonitoreoEmbarqueDetDocumento.aspx?IDBodega=4300&amp;IDEmbarque=U1E1")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' MON-11: desde el menú, la bodega 4300 tiene 1 embarque, surtiendo (100%); su lista muestra U1E1 en
+    ' el andén 4300 con placas U1-PLACA y 6 asignadas; de ahí su documento U1DS3, su partida (6
+    ' asignadas, 4 surtidas), la tarea U1T1 de U1USR, su detalle y el registro de surtido en U1EM1.
+    <Fact>
+    Public Sub EmbarqueHastaSusDocumentosYTareas()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = MonitoreoEmbarques()
+                Assert.Equal("1", N.Valor("txtGeneral"))
+                Assert.Equal("1", N.Valor("txtSurtiendo"))
+                Assert.Equal("100%", N.Valor("txtPorcentajeSurtiendo"))
+                Assert.Equal("0", N.Valor("txtCreados"))
+
+                Abre(N, N.Ventana("cmdSurtiendo"))
+                Assert.Contains("U1E1 1 Surtiendo Surtiendo Por Cargar 4300 Anden U1 U1-PLACA 6", N.Texto)
+                N.Sigue("mon_MonitoreoEmbarqueDetDocumento.aspx?IDBodega=4300&amp;IDEmbarque=U1E1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Anden U1", N.Valor("txtNombreAnden"))
+                Assert.Contains("U1DS3 Partidas PED-U1C U1DEST Tienda U1", N.Texto)
+                Assert.Contains("U1P1 Caja U1", N.Texto)
+                Assert.Contains("6 6 4 0", N.Texto)
+                Assert.Contains("U1T1 Tarea", N.Texto)
+                Assert.Contains("Surtido Apartado XSurtido En Proceso Usuario U1USR", N.Texto)
+                Assert.Contains("U1P1 Caja U1 En Proceso Usuario 6 4 4300 Anden U1 U1EM1", N.Texto)
+                Assert.Contains("07/03/2024 09:00 U1USR", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-11: mientras la tarea surte, "Revisa estado" no pasa el embarque a listo para cierre; con la
+    ' tarea terminada (estado 8) lo pasa (estado 6).
+    <Fact>
+    Public Sub EmbarqueSurtiendoNoPasaAListoParaCierre()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = DocumentosDelEmbarque()
+                ClicConMensaje(N, "cmdRevisaEstado", "todavia surtiendo, no puede pasar a listo para cierre")
+                Assert.Equal("4", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'U1E1'"))
+
+                DB.EjecutaQuery("Update DetalleTareaSurtido Set IDEstadoTarea = 8 Where IDTarea = 'U1T1'")
+                ClicConMensaje(N, "cmdRevisaEstado", "El embarque paso al estado listo para cierre con exito")
+                Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'U1E1'"))
+            End Sub)
+    End Sub
+
+    ' MON-11: "Cancela surtido" cancela la tarea de surtido del embarque y su detalle (estado 13).
+    <Fact>
+    Public Sub CancelaElSurtidoDelEmbarque()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = DocumentosDelEmbarque()
+                ClicConMensaje(N, "cmdCancelaSurtido", "Se cancelo el surtido del embarque con exito")
+                Assert.DoesNotContain("id=""cmdCancelaSurtido""", N.Html)
+                Assert.Equal("13|13", DB.ObtienePrimerDato("Select Concat(T.IDEstadoTarea, '|', D.IDEstadoTarea) From Tarea T, DetalleTareaSurtido D Where T.IDTarea = 'U1T1' And D.IDTarea = 'U1T1'"))
             End Sub)
     End Sub
 End Class
