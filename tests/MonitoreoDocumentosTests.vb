@@ -45,7 +45,7 @@ Public Class MonitoreoDocumentosTests
     ' U1-PLACA) en su andén 4300, con el documento de salida U1DS3 al destino U1DEST (partida 1: 6 de U1P1
     ' asignadas, 4 surtidas); la tarima U1CJ1 de U1DI1 surtió 4 piezas a U1DS3 el 07/03/2024 09:00 y salió
     ' a las 10:00; la tarea de surtido U1T1 de U1USR (en proceso: 6 requeridas, 4 surtidas) y su registro
-    ' de surtido de las 09:00 en la etiqueta maestra U1EM1, por cargar.
+    ' de surtido de las 09:00 en la etiqueta maestra U1EM1, por cargar (ya sin usuario).
     Private Shared ReadOnly DatosEmbarque As String =
         DatosMovimiento.Bodega(4300, "U1", Nothing) &
         " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('U1E1', 4300, 1, 1);" &
@@ -53,8 +53,8 @@ Public Class MonitoreoDocumentosTests
         " Values ('U1E1', 1, 4300, 1, 4, 5, 1, 'U1-PLACA');" &
         " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
         " Values ('U1DS3', 4300, 1, 1, 1, 'U1PROV', 'U1DEST', 'PED-U1C', '2024-03-07', '2024-03-07', '2099-12-31');" &
-        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada, CantidadSurtida, IDEmbarque, IDDetalleEmbarque)" &
-        " Values ('U1DS3', 1, 1, 1, 'U1P1', 2, 6, 6, 4, 'U1E1', 1);" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada, CantidadSurtida, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga)" &
+        " Values ('U1DS3', 1, 1, 1, 'U1P1', 2, 6, 6, 4, 'U1E1', 1, 1);" &
         MovimientoU1CJ1(5, "09:00") & MovimientoU1CJ1(7, "10:00") &
         " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (4300, 4300, 4, 2, 2, 1, 'Anden U1', 'NO');" &
         " Update DetalleEmbarque Set IDAnden = 4300 Where IDEmbarque = 'U1E1';" &
@@ -64,7 +64,7 @@ Public Class MonitoreoDocumentosTests
         " Insert Into DesgloseDetalleTareaSurtido (IDTarea, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, CantidadRequerida, CantidadSurtida) Values ('U1T1', 'U1DS3', 1, 1, 6, 4);" &
         " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDUsuario, IDEmbarque, IDDetalleEmbarque," &
         " IDBodega, CantidadSurtida, CantidadCargada, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden, IDUbicacionDestino)" &
-        " Values ('U1DS3', 1, 1, '20240307 09:00:00', 1, 'U1P1', 'U1USR', 'U1E1', 1, 4300, 4, 0, 5, 'U1EM1', 4300, 4300);"
+        " Values ('U1DS3', 1, 1, '20240307 09:00:00', 1, 'U1P1', NULL, 'U1E1', 1, 4300, 4, 0, 5, 'U1EM1', 4300, 4300);"
 
     Private Shared ReadOnly LimpiaEmbarque As String =
         " Delete From DetalleEmbarque Where IDEmbarque Like 'U1%'; Delete From Embarque Where IDEmbarque Like 'U1%';" &
@@ -363,9 +363,9 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' Desde el menú, el monitoreo de embarques de la bodega 4300.
-    Private Shared Function MonitoreoEmbarques() As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Monitoreo de embarques")
+    ' Desde la línea Linea del menú, el monitoreo de embarques de la bodega 4300.
+    Private Shared Function MonitoreoEmbarques(Optional ByVal Linea As String = "Monitoreo de embarques") As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, Linea)
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         N.Llena(N.Nombre("txtIDBodega"), "4300").Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
@@ -407,7 +407,7 @@ Public Class MonitoreoDocumentosTests
                 Assert.Contains("U1T1 Tarea", N.Texto)
                 Assert.Contains("Surtido Apartado XSurtido En Proceso Usuario U1USR", N.Texto)
                 Assert.Contains("U1P1 Caja U1 En Proceso Usuario 6 4 4300 Anden U1 U1EM1", N.Texto)
-                Assert.Contains("07/03/2024 09:00 U1USR", N.Texto)
+                Assert.Contains("07/03/2024 09:00 U1P1 Caja U1 Estado Registro Surtido 5 U1EM1 1 4", N.Texto)
             End Sub)
     End Sub
 
@@ -438,6 +438,49 @@ Public Class MonitoreoDocumentosTests
                 ClicConMensaje(N, "cmdCancelaSurtido", "Se cancelo el surtido del embarque con exito")
                 Assert.DoesNotContain("id=""cmdCancelaSurtido""", N.Html)
                 Assert.Equal("13|13", DB.ObtienePrimerDato("Select Concat(T.IDEstadoTarea, '|', D.IDEstadoTarea) From Tarea T, DetalleTareaSurtido D Where T.IDTarea = 'U1T1' And D.IDTarea = 'U1T1'"))
+            End Sub)
+    End Sub
+
+    ' Del monitoreo de embarques de la bodega 4300 (línea del menú de MON-13), las etiquetas maestras
+    ' de U1E1 en su andén y el detalle de U1EM1.
+    Private Shared Function DetalleDeEtiqueta() As Navegador
+        Dim N As Navegador = MonitoreoEmbarques("Monitoreo de carga por etiqueta maestra")
+        Abre(N, N.Ventana("cmdSurtiendo"))
+        N.Sigue("mon_MonitoreoCargaEtiquetaMaestra.aspx?IDBodega=4300&amp;IDAnden=4300&amp;IDEmbarque=U1E1")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("Anden U1", N.Valor("txtNombreAnden"))
+        Assert.Contains("U1EM1 Estado Registro Surtido 5 U1DEST Tienda U1 1", N.Texto)
+        N.Sigue("mon_MonitoreoCargaEtiquetaMaestraDet.aspx?")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("U1EM1", N.Valor("txtEtiquetaMaestra"))
+        Return N
+    End Function
+
+    ' MON-13: la línea del menú lleva a los embarques de la bodega 4300; del embarque U1E1 en su andén,
+    ' sus etiquetas maestras: U1EM1 por cargar (estado 5) al destino U1DEST, secuencia 1; su detalle,
+    ' 4 surtidas de U1P1, 0 cargadas, con "Registra carga" disponible y "Llevar al andén" no.
+    <Fact>
+    Public Sub CargaPorEtiquetaMaestraDelEmbarque()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = DetalleDeEtiqueta()
+                Assert.Contains("U1P1 Caja U1 4300 4 0 5 Estado Registro Surtido 5 U1DS3", N.Texto)
+                Assert.DoesNotMatch("id=""cmdRegistraCarga""[^>]*disabled", N.Html)
+                Assert.Matches("id=""cmdLlevarAnden""[^>]*disabled", N.Html)
+            End Sub)
+    End Sub
+
+    ' MON-13: una etiqueta maestra que el surtidor aún tiene (su registro con usuario) no se registra
+    ' como cargada: la página lo dice y el registro sigue por cargar, sin cantidad cargada.
+    <Fact>
+    Public Sub EtiquetaEnSurtidoNoSeRegistraCarga()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque & " Update RegistroSurtido Set IDUsuario = 'U1USR' Where EtiquetaMaestra = 'U1EM1';",
+            Sub(DB)
+                Dim N As Navegador = DetalleDeEtiqueta()
+                ClicConMensaje(N, "cmdRegistraCarga", "La etiqueta no pertenece al surtido del anden indicado o aun esta en proceso de surtido")
+                Assert.Equal("5|0", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada) From RegistroSurtido Where EtiquetaMaestra = 'U1EM1'"))
             End Sub)
     End Sub
 End Class
