@@ -80,14 +80,25 @@ Public Class MonitoreoDocumentosTests
             " Values ('U1CJ1', '20240307 " & Hora & ":00', 'U1USR', " & Tipo & ", 1, 1, 1, 'U1DI1', 1, 'U1DS3', 1, 1, 'A', 'U1P1', 'PZA', 'U1DEST', 4);"
     End Function
 
-    ' Desde el menú de visualización, el resumen de documentos de salida en proceso de la bodega 1, el
-    ' proveedor U1PROV y el destino U1DEST (Aplicar filtro guarda esos filtros para las consultas que
-    ' abre; los totales cuentan por bodega y destino).
-    Private Shared Function ResumenSalidas() As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Documentos de salida en proceso")
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDOrigen"), "U1PROV").Llena(N.Nombre("txtIDDestino"), "U1DEST").Clic(N.Nombre("cmdAplicaFiltro"))
+    ' Desde la línea Linea del menú de visualización, la página con la bodega Bodega y los campos Campos
+    ' (id, valor, ...): Aplicar filtro.
+    Private Shared Function DesdeMenuConBodega(ByVal Linea As String, ByVal Bodega As String, ByVal ParamArray Campos As String()) As Navegador
+        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, Linea)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), Bodega)
+        For i As Integer = 0 To Campos.Length - 1 Step 2
+            N.Llena(N.Nombre(Campos(i)), Campos(i + 1))
+        Next
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Return N
+    End Function
+
+    ' El resumen de documentos de salida en proceso de la bodega 1, el proveedor U1PROV y el destino
+    ' U1DEST (Aplicar filtro guarda esos filtros para las consultas que abre; los totales cuentan por
+    ' bodega y destino).
+    Private Shared Function ResumenSalidas() As Navegador
+        Return DesdeMenuConBodega("Documentos de salida en proceso", "1", "txtIDOrigen", "U1PROV", "txtIDDestino", "U1DEST")
     End Function
 
     ' Con los filtros de ResumenSalidas guardados, desde el menú los documentos de entrada en proceso.
@@ -222,18 +233,9 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' Desde el menú, el rastreo de documentos de entrada de la bodega 1 con los filtros Filtros
-    ' (campo, valor, ...): Aplicar filtro.
+    ' El rastreo de documentos de entrada de la bodega 1 con los filtros Filtros (campo, valor, ...).
     Private Shared Function Rastreo(ByVal ParamArray Filtros As String()) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Rastreo de documentos de entrada")
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        N.Llena(N.Nombre("txtIDBodega"), "1")
-        For i As Integer = 0 To Filtros.Length - 1 Step 2
-            N.Llena(N.Nombre(Filtros(i)), Filtros(i + 1))
-        Next
-        N.Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        Return N
+        Return DesdeMenuConBodega("Rastreo de documentos de entrada", "1", Filtros)
     End Function
 
     ' MON-15: desde el menú, el rastreo de U1DI1 muestra el documento y sus partidas; la partida 1 lleva
@@ -304,12 +306,9 @@ Public Class MonitoreoDocumentosTests
         " Delete From HistTransCitaTransporte Where IDCitaTransporte Like 'U1%'; Delete From CitaTransporte Where IDCitaTransporte Like 'U1%';" &
         DatosMovimiento.BorraBodega(4300, "U1", Nothing)
 
-    ' Desde el menú, el monitoreo de citas de la bodega 4300 del tipo Tipo (Vigente o Histórico).
+    ' El monitoreo de citas de la bodega 4300 del tipo Tipo (Vigente o Histórico).
     Private Shared Function MonitoreoCitas(ByVal Tipo As String) As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, "Monitoreo de citas de transporte")
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        N.Llena(N.Nombre("txtIDBodega"), "4300").Llena(N.Nombre("ddlTipo"), Tipo).Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Dim N As Navegador = DesdeMenuConBodega("Monitoreo de citas de transporte", "4300", "ddlTipo", Tipo)
         Assert.Equal("Bodega U1", N.Valor("txtNombreBodega"))
         Return N
     End Function
@@ -365,11 +364,7 @@ Public Class MonitoreoDocumentosTests
 
     ' Desde la línea Linea del menú, el monitoreo de embarques de la bodega 4300.
     Private Shared Function MonitoreoEmbarques(Optional ByVal Linea As String = "Monitoreo de embarques") As Navegador
-        Dim N As Navegador = Navegador.Firmado(UsuarioU1).DesdeMenu(MenuVisualizacion, Linea)
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        N.Llena(N.Nombre("txtIDBodega"), "4300").Clic(N.Nombre("cmdAplicaFiltro"))
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        Return N
+        Return DesdeMenuConBodega(Linea, "4300")
     End Function
 
     ' Del monitoreo de embarques de la bodega 4300, los embarques surtiendo y de ahí los documentos y
@@ -481,6 +476,50 @@ Public Class MonitoreoDocumentosTests
                 Dim N As Navegador = DetalleDeEtiqueta()
                 ClicConMensaje(N, "cmdRegistraCarga", "La etiqueta no pertenece al surtido del anden indicado o aun esta en proceso de surtido")
                 Assert.Equal("5|0", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada) From RegistroSurtido Where EtiquetaMaestra = 'U1EM1'"))
+            End Sub)
+    End Sub
+
+    ' MON-12: desde el menú, las tareas de la bodega 4300 cuentan 1 tarea en proceso de surtido, ninguna
+    ' por surtir ni por reabastecer, y 1 tarima por cargar; sus detalles muestran la tarea U1T1 de U1USR
+    ' y la etiqueta maestra U1EM1 por cargar.
+    <Fact>
+    Public Sub TareasPorTipoYSuDetalle()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenuConBodega("Monitoreo de tareas", "4300")
+                Assert.Equal("1", N.Valor("txtTareasProcesoSurtido"))
+                Assert.Equal("0", N.Valor("txtTareasPorSurtir"))
+                Assert.Equal("0", N.Valor("txtTareasPorReabastecer"))
+                Assert.Equal("1", N.Valor("txtConjuntosPorCargar"))
+                Dim PorCargar As String = N.Ventana("cmdConjuntosPorCargar")
+
+                Abre(N, N.Ventana("cmdTareasProcesoSurtido"))
+                Assert.Contains("Actividades en proceso de surtido", N.Texto)
+                Assert.Contains("U1T1 Surtir En Unidades En Proceso Usuario U1P1 Caja U1 2 4300 Registros: 1", N.Texto)
+                Abre(N, PorCargar)
+                Assert.Contains("Pallets en proceso por cargar", N.Texto)
+                Assert.Contains("U1EM1 U1P1 Caja U1 4300 4 0 Registros: 1", N.Texto)
+                N.Busca("EtiquetaMaestra", "U1EM9")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.DoesNotContain("U1EM1", N.Texto)
+            End Sub)
+    End Sub
+
+    ' MON-12: la lista de tareas de la bodega 4300 muestra sólo las tareas con mensaje: U1T1 aparece
+    ' cuando lleva uno, con su producto, embarque y andén.
+    <Fact>
+    Public Sub ListaDeTareasConMensaje()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenuConBodega("Lista de tareas", "4300")
+                Assert.Equal("Bodega U1", N.Valor("txtNombreBodega"))
+                Assert.DoesNotContain("U1T1", N.Texto)
+
+                DB.EjecutaQuery("Update Tarea Set Mensaje = 'Ubicacion vacia U1' Where IDTarea = 'U1T1'")
+                N.Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Contains("U1T1 07/03/2024 08:30 Ubicacion vacia U1 En Proceso Usuario U1P1 6 U1E1 1 4300", N.Texto)
             End Sub)
     End Sub
 End Class

@@ -19,6 +19,7 @@
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoDocSalEnProceso.aspx">Documentos de salida en proceso</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx">Monitoreo de embarques</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoGeneralTareas.aspx">Monitoreo de tareas</a></li>
+        <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoTareas.aspx">Lista de tareas</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx">Monitoreo de carga por etiqueta maestra</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoCitaTransporte.aspx">Monitoreo de citas de transporte</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoRastreoDocEnt.aspx">Rastreo de documentos de entrada</a></li>
