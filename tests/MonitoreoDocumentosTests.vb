@@ -12,7 +12,7 @@ Public Class MonitoreoDocumentosTests
     Private Const MenuVisualizacion As String = "men_IndexVisualizacion"
 
     ' La recepción U1 (DatosPrueba.RecepcionEnAnden: documento U1DI1 del proveedor U1PROV, partida 1 de
-    ' 10 piezas de U1P1, recibidas) en el andén 4300, con U1DI1 recibido ahí y recibido el 05/03/2024
+    ' 10 piezas de U1P1, recibidas) en el andén 4300, con U1DI1 recibido en ese andén el 05/03/2024
     ' 10:00; el documento U1DI2 del mismo proveedor, por recibir, sin andén (partida 1: 4 de U1P1); el
     ' destino U1DEST de ambos y de los documentos de salida del proveedor U1PROV: U1DS1 (5 de U1P1,
     ' asignadas) y U1DS2 (partida 1: 8 pedidas, 3 asignadas).
