@@ -16,30 +16,7 @@ Public Class SalidasExternosTests
     Private Const Usuario As String = "E7ADMIN"
     Private Const Liberacion As String = "/LORSANIX/Salidas/sld_LiberacionSurtido.aspx?embarqueID=E7EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1"
 
-    Private Shared ReadOnly Limpia As String =
-        "Delete From Usuario Where IDUsuario = 'E7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'E7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'E7ADMIN';" &
-        " Delete From UsuarioBodegaCompania Where IDUsuario = 'E7ADMIN'; Delete From Sesion Where IDUsuario = 'E7ADMIN'; Delete From VariablesPC Where IDUsuario = 'E7ADMIN';" &
-        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
-        " Delete From TipoSalida Where IDTipoSalida = 9500; Delete From ConfiguracionSurtido Where IDTipoSalida = 9500; Delete From Etiqueta Where IDEtiqueta = 9500;" &
-        " Delete From Producto Where IDCompania = 1 And IDProducto = 'E7P'; Delete From Armado Where IDArmado = 9500;" &
-        " Delete From TipoProducto Where IDTipoProducto = 9500; Delete From LineaVenta Where IDLineaVenta = 9500; Delete From UnidadProducto Where IDUnidadProducto = '9500';" &
-        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 9500; Delete From Caducidad Where IDCaducidad = 9500;" &
-        " Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'E7P';" &
-        " Delete From DocumentoSalida Where IDDocumentoSalida = 'E7DS';" &
-        " Delete From DetalleAsignaExistencia Where IDDocumentoSalida = 'E7DS';" &
-        " Delete From Embarque Where IDEmbarque = 'E7EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'E7EMB';" &
-        " Delete From Anden Where IDBodega = 1 And IDAnden = 9500; Delete From UbicacionAnden Where IDBodega = 1 And IDAnden = 9500;" &
-        " Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (9500, 9501); Delete From Nave Where IDBodega = 1 And IDNave = 9500;" &
-        " Delete From Area Where IDBodega = 1 And IDNave = 9500; Delete From Sector Where IDBodega = 1 And IDNave = 9500; Delete From Pasillo Where IDBodega = 1 And IDNave = 9500;" &
-        " Delete From Lado Where IDBodega = 1 And IDNave = 9500; Delete From Volumen Where IDVolumen = 9500; Delete From GrupoUbicacion Where IDGrupoUbicacion = 9500;" &
-        " Delete From InventarioBodega Where IDBodega = 1 And IDProducto = 'E7P'; Delete From TransConjunto Where IDConjunto = 'E7C1'; Delete From HistTransConjunto Where IDConjunto = 'E7C1';" &
-        " Delete From RegistroSurtido Where IDEmbarque = 'E7EMB'; Delete From HistRegistroSurtido Where IDEmbarque = 'E7EMB'; Delete From DocumentoSalidaExportacion Where IDDocumentoSalida = 'E7DS'; Delete From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS';" &
-        " Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From DetalleSalida Where IDDocumentoSalida = 'E7DS');" &
-        " Delete From DocumentoIngreso Where IDDocumentoIngreso = 'E7DI'; Delete From Conjunto Where IDConjunto = 'E7C1'; Delete From ConjuntoTarea Where IDConjunto = 'E7C1';" &
-        " Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From DetalleTareaSurtido Where IDEmbarque = 'E7EMB');" &
-        " Delete From Tarea Where IDTarea In (Select IDTarea From DetalleTareaSurtido Where IDEmbarque = 'E7EMB');" &
-        " Delete From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'E7DS'; Delete From DetalleTareaSurtido Where IDEmbarque = 'E7EMB';" &
-        " Delete From DetalleSalida Where IDDocumentoSalida = 'E7DS'"
+    Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("E7", 9500, Usuario)
 
     ' User E7ADMIN (a copy of ADMIN) and the shipment E7EMB/1 ready for release at dock 9500:
     ' document E7DS (destination E7D, mail cliente@localhost, output type 9500 with alerts on) asks
@@ -50,51 +27,7 @@ Public Class SalidasExternosTests
         For Each Archivo As String In Directory.GetFiles(Correo, "*.eml")
             If File.ReadAllText(Archivo).Contains("Subject: Documento E7DS ") Then File.Delete(Archivo)
         Next
-        DB.EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno)" &
-            " Select 'E7ADMIN', IDEstadoUsuario, IDTipoUsuario, FechaCaducidad, Password, Nombre, ApellidoPaterno From Usuario Where IDUsuario = 'ADMIN';" &
-            " Insert Into UsuarioRol (IDUsuario, IDRol) Values ('E7ADMIN', 1); Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('E7ADMIN', 1);" &
-            " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('E7ADMIN', 1, 1, 'SI');" &
-            " Insert Into Zona (IDZona, Nombre) Values (9500, 'Zona E7');" &
-            " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial, CorreoElectronico) Values ('E7D', 1, 4, 3, 9500, 'Tienda Norte', 'Tienda Norte SA', 'cliente@localhost');" &
-            " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (9500, 'Salida E7');" &
-            " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9500, 'Salida E7', 5, '.txt');" &
-            " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDEstadoCalidad, IDTipoSurtido, IDEtiqueta, IDTipoEmbarque, EnviarAlerta, AplicaModuloCitas, AplicaModuloPatios," &
-            " CreaDocumentoAutomatico, AsignaExistencias, ArmadoEmbarque, LiberacionEmbarque, SurtidoInterno, SurtidoEmbarque, VerificacionUbicacion, VerificacionSurtido, SeleccionaPrioridad," &
-            " CancelaSurtido, CierreEmbarque, AsignaExistenciaAutomatico, ArmaEmbarqueAutomatico, LiberaEmbarqueAutomatico, SurteEmbarqueAutomatico, CierraEmbarqueAutomatico, DistribucionSalida," &
-            " ForzarReabastoEnSurtido, Empaque, VerificaEquipo, EmpaqueMultipleEtiqueta, SolicitaDatosTransporteEmb)" &
-            " Values (1, 1, 9500, 'A', 2, 9500, 1, 'SI', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-            " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (9500, 1, 'Tipo E7'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (9500, 'Linea E7');" &
-            " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('9500', 'PZA', 'PZA', 1, 1);" &
-            " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (9500, 1, 'Almacenaje E7');" &
-            " Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (9500, 30, 60);" &
-            " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta, ProductoActivo)" &
-            " Values (1, 'E7P', 9500, 9500, '9500', 9500, 9500, 2, 'Aceite', 1, 0.5, 'NO', 'NO', 'ACTIVO');" &
-            " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja) Values (9500, 1, 'E7P', 2, 5);" &
-            " Insert Into CriterioSurtido (IDCompania, IDProducto, Pesar, GeneraMovPiezas, SurtidoConCajas, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad," &
-            " EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, VerificaProductoSurtido, VerificaProductoCarga," &
-            " SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido) Values (1, 'E7P', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-            " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
-            " Values ('E7DS', 1, 1, 9500, 'E7D', 1, 'E7REF', '2024-03-05', '2024-03-05', '2024-03-06');" &
-            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada)" &
-            " Values ('E7DS', 1, 0, 1, 'E7P', 'A', 2, 5, 2, 'E7EMB', 1, 1, 10, 10);" &
-            " Insert Into DetalleAsignaExistencia (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDDetalleAsignaExistencia, IDBodega, IDCompania, IDProducto, IDEstadoCalidad, UnidadXCaja, CajaXConjunto, CantidadAsignada)" &
-            " Values ('E7DS', 1, 0, 1, 1, 1, 'E7P', 'A', 5, 2, 10);" &
-            " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('E7EMB', 1, 1, 1);" &
-            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado, CargaCamion) Values ('E7EMB', 1, 2, 1, 1, 9500, 'NO', 'NO');" &
-            " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (1, 9500, 4, 1, 2, 1, 'Anden E7', 1000, 1000, 'NO');" &
-            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
-            " Values (1, 9500, 9500, 1, 1, 'AN', 1, 1, 9500, 9500, 1, 1, 1, 1, 1, 10, 'ANDEN-E7'), (1, 9501, 9500, 1, 1, 'E7', 1, 1, 9500, 9500, 1, 1, 1, 3, 4, 10, 'RACK-E7-01');" &
-            " Insert Into Volumen (IDVolumen, Volumen) Values (9500, 1); Insert Into GrupoUbicacion (IDGrupoUbicacion, Nombre) Values (9500, 'Grupo E7');" &
-            " Insert Into Lado (IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado) Values (1, 9500, 1, 1, 'E7', 1), (1, 9500, 1, 1, 'AN', 1);" &
-            " Insert Into Nave (IDBodega, IDNave, Nombre) Values (1, 9500, 'Nave E7'); Insert Into Area (IDBodega, IDNave, IDArea, Nombre) Values (1, 9500, 1, 'Area E7');" &
-            " Insert Into Sector (IDBodega, IDNave, IDArea, IDSector, Nombre) Values (1, 9500, 1, 1, 'Sector E7');" &
-            " Insert Into Pasillo (IDBodega, IDNave, IDArea, IDSector, IDPasillo, Nombre) Values (1, 9500, 1, 1, 'E7', 'Pasillo E7'), (1, 9500, 1, 1, 'AN', 'Andenes E7');" &
-            " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (1, 9500, 9500);" &
-            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario) Values (1, 1, 'E7P', -1, 'A', 'GENERICO', -1, -1, 10, 10);" &
-            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, DocumentoReferencia, FechaDocumento) Values ('E7DI', 1, 1, 1, 3, 'REF-E7', '2024-01-01');" &
-            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso," &
-            " LoteInterno, LoteProveedor, LoteFabricante, FechaCaducidad, FechaReanalisis, FechaFabricacion, Posicion)" &
-            " Values ('E7C1', 1, 'E7P', 1, 9501, 'A', 1, 'PZA', 10, 5, 2, 'E7DI', 1, 'E7L', 'E7LP', 'E7LF', '2030-01-01', '2030-01-01', '2024-01-01', 1)")
+        DB.EjecutaQuery(DatosSalida.Embarque("E7", 9500, Usuario))
     End Sub
 
     ' The message the SMTP stand-in wrote whose text holds Texto, "" when none; its base64 parts
@@ -152,22 +85,7 @@ Public Class SalidasExternosTests
         Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
     End Sub
 
-    ' The last message the page shows (its errors come this way).
-    Private Shared Function Aviso(ByVal N As Navegador) As String
-        Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
-    End Function
 
-    ' Releases the shipment on sld_LiberacionSurtido as the user does, checking the page's answer.
-    Private Shared Function Libera() As Navegador
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.Abre(Liberacion)
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("E7P", N.Texto)
-        N.Clic(N.Nombre("cmdGenerarSurtido"))
-        Assert.Equal("", N.ErrorServidor)
-        Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
-        Return N
-    End Function
 
     ' SAL-03 sld_LiberacionSurtido (H9): releasing the shipment makes its picking task and, with
     ' alerts on for the output type, mails the destination the document's lines to be picked.
@@ -177,7 +95,7 @@ Public Class SalidasExternosTests
         Dim DB As New DBNew_Class
         Try
             CreaEmbarque(DB)
-            Libera()
+            DatosSalida.Libera("E7", Usuario)
             Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(CantidadRequerida) From DetalleTareaSurtido Where IDEmbarque = 'E7EMB'"))
             Dim Recibido As String = MensajeCon("Documento E7DS Por Surtir")
@@ -204,7 +122,7 @@ Public Class SalidasExternosTests
             DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = 'GALVAREL' Where IDCompania = 1;" &
                 " Update Producto Set DUN14 = '17501234569500' Where IDCompania = 1 And IDProducto = 'E7P';" &
                 " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto) Values (1, 9501, 1, 'E7P')")
-            Dim N As Navegador = Libera()
+            Dim N As Navegador = DatosSalida.Libera("E7", Usuario)
             Assert.Equal("9500|10|1|0", Interfaz.ObtienePrimerDato("Select Concat(IDAnden, '|', CantidadRequerida, '|', IDEstadoInterfaz, '|', CantidadSurtida) From Embarque" &
                 " Where IDEmbarque = 'E7EMB' And CodigoDeBarras = '17501234569500'"))
             N.Clic(N.Nombre("cmdGenerarSurtido"))
@@ -232,7 +150,7 @@ Public Class SalidasExternosTests
             DB.EjecutaQuery("Update ConfiguracionSurtido Set CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
             DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = 9500; Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Web E8')")
             If EquipoWeb Then DB.EjecutaQuery("Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (-1, 9500, 1, 'LORSANIX', 1)")
-            Libera()
+            DatosSalida.Libera("E7", Usuario)
             Dim Procesador As New Salida_Class(Salida_Class.TipoConstructor.ProcesadorAutomatico)
             Procesador.ProcesadorAutomatico("E7EMB", 1)
             Assert.False(Procesador.Err, Procesador.ErrorStr)
@@ -246,7 +164,7 @@ Public Class SalidasExternosTests
             N.Llena(N.Nombre("chkSelect"), "on")
             N.Clic(N.Nombre("cmdRegistraSurtido"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Surtido de producto completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Surtido de producto completado con exito"), DatosSalida.Aviso(N))
             CerradoYExportado(DB)
         Finally
             QuitaClaves(Puestas)
@@ -256,18 +174,6 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
-    ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
-    Private Shared Sub Surte(ByVal Antes As Action)
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=E7DS")
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("E7EMB", N.Html)
-        Antes()
-        N.Clic(N.Nombre("cmdAceptar"))
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
-    End Sub
 
     ' SAL-06 sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
     ' picking and closing on in the output type's settings, accepting picks the pallet, closes the
@@ -280,8 +186,8 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Puestas = ClavesSalida())
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Puestas = ClavesSalida())
             Assert.Equal("0", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'E7C1'"))
             CerradoYExportado(DB)
         Finally
@@ -305,7 +211,7 @@ Public Class SalidasExternosTests
                 " Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Montacargas E8');" &
                 " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (9500, 9500, 1, 'Montacargas E8', 1);" &
                 " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (9500, 'E7DS')")
-            Libera()
+            DatosSalida.Libera("E7", Usuario)
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre("/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx")
             Assert.Equal("", N.ErrorServidor)
@@ -319,7 +225,7 @@ Public Class SalidasExternosTests
             N.Llena(N.Nombre("ckbSurtir"), "on")
             N.Clic(N.Nombre("cmdAceptar"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), DatosSalida.Aviso(N))
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From EquipoDoctoSalida Where IDEquipo = 9500"))
             CerradoYExportado(DB)
         Finally
@@ -345,8 +251,8 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Return)
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Return)
             Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
             Dim N As Navegador = Navegador.Firmado(Usuario)
@@ -356,7 +262,7 @@ Public Class SalidasExternosTests
             Puestas = ClavesSalida()
             N.Clic(N.Nombre("cmdCierre"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Cierre completado con exito"), DatosSalida.Aviso(N))
             Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             Dim Recibido As String = MensajeCon("Documento E7DS Surtido. Supplied")
             Assert.Contains("X-Envelope-To: cliente@localhost", Recibido)
@@ -391,8 +297,8 @@ Public Class SalidasExternosTests
             CreaEmbarque(DB)
             DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB';" &
                 " Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Return)
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Return)
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
             Assert.Equal("", N.ErrorServidor)
@@ -400,7 +306,7 @@ Public Class SalidasExternosTests
             Puestas = ClavesSalida()
             N.Clic(N.Nombre("cmdCierre"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Cierre completado con exito"), DatosSalida.Aviso(N))
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From t_remision_camion Where idembarque = 'E7EMB' And fechatermino Is Not Null"))
             Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
         Finally
@@ -424,8 +330,8 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Return)
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Return)
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtidoRemisionII"))
             Assert.Equal("", N.ErrorServidor)

@@ -75,11 +75,12 @@
         <li><a href="/LORSANIX/Salidas/sld_CierreEmbarques.aspx">Close shipments</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoRemisionII.aspx">Close remission shipments</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Close picking by transfer</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Loading guide of a shipment detail, by pallet set</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Container picking</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Outbound labels</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx">Print batches of blank truck-load labels and packing labels.</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx">Master labels per shipment</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Guía de embarque por conjunto</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Surtido de contenedores</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Etiquetas de salida</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx">Etiquetas de carga de camión</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaEmpaque.aspx">Etiquetas de empaque</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx">Etiquetas maestras por embarque</a></li>
         <li><a href="/LORSANIX/Salidas/sld_RegistraFaltanteCargaCamion.aspx">Truck-loading shortages</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CargaEmbarque.aspx">Loading queue by destination</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CalificaDocumentoSalida.aspx">Outbound document priority</a></li>
