@@ -679,9 +679,9 @@ Public Class SurteContenedor_Class
             _DocumentoSalida.IDDestino = IDDestino
             _DocumentoSalida.IDTipoBackOrder = TipoBackorder.PedidosCompletos 'constante que se usa para el tipo de backorder en la tabla de TipoDocumentoSalida
             _DocumentoSalida.DocumentoReferencia = DocumentoReferencia
-            _DocumentoSalida.FechaDocumento = FormateaFecha(Now)
-            _DocumentoSalida.FechaInicio = FormateaFecha(Now)
-            _DocumentoSalida.FechaFin = FormateaFecha(Now)
+            _DocumentoSalida.FechaDocumento = Today
+            _DocumentoSalida.FechaInicio = Today
+            _DocumentoSalida.FechaFin = Today
 
             _DocumentoSalida.Agrega()
 
@@ -739,7 +739,7 @@ Public Class SurteContenedor_Class
             _Embarque.IDBodega = IDBodega
             _Embarque.IDCompania = IDCompania
             _Embarque.IDTipoEmbarque = IDTipoEmbarque
-            _Embarque.FechaSurtido = FormateaFecha(Date.Now)
+            _Embarque.FechaSurtido = Today
             _Embarque.Observacion = IDContenedor & "," & DocumentoReferencia
             ' Under VB string comparison Nothing equals an empty string, so plates that are
             ' Nothing or empty add no trailing field. The note reads container,reference or

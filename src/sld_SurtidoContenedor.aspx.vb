@@ -185,11 +185,11 @@ Public Class sld_SurtidoContenedor
             ' A whole-container shipment is sent with IDTipoEmbarque=2, and shipping in units with
             ' 1.
             Case TipoMovimiento.SurtirContenedor '"0"
-                Response.Redirect("/LORSANIX/salidas/sld_SurtidoContenedorSC.aspx?IDConjunto=" & Me.txtIDConjuntoASurtir.Text & "&IDTipoEmbarque=2")
+                Response.Redirect("/LORSANIX/Salidas/sld_SurtidoContenedorSC.aspx?IDConjunto=" & Me.txtIDConjuntoASurtir.Text & "&IDTipoEmbarque=2")
             Case TipoMovimiento.SurtirEnUnidades '"1"
-                Response.Redirect("/LORSANIX/salidas/sld_SurtidoContenedorSC.aspx?IDConjunto=" & Me.txtIDConjuntoASurtir.Text & "&IDTipoEmbarque=1")
+                Response.Redirect("/LORSANIX/Salidas/sld_SurtidoContenedorSC.aspx?IDConjunto=" & Me.txtIDConjuntoASurtir.Text & "&IDTipoEmbarque=1")
             Case TipoMovimiento.IngresoAlmacen '"2"
-                Response.Redirect("/LORSANIX/salidas/sld_SurtidoContenedorIA.aspx?IDConjunto=" & Me.txtIDConjuntoASurtir.Text)
+                Response.Redirect("/LORSANIX/Salidas/sld_SurtidoContenedorIA.aspx?IDConjunto=" & Me.txtIDConjuntoASurtir.Text)
         End Select
     End Sub
 End Class

@@ -199,7 +199,7 @@ Public Class sld_SurtidoContenedorSC
                 Common_Class.DisplayMsg(Me, "Surtido contenedor", "Surtido contenedor completado con exito", False)
                 ' Response.Redirect ends the response by default, so the code after it does not
                 ' run on success.
-                Response.Redirect("/LORSANIX/salidas/sld_SurtidoContenedor.aspx")
+                Response.Redirect("/LORSANIX/Salidas/sld_SurtidoContenedor.aspx")
             End If
         End If
 

@@ -39,6 +39,16 @@ Public Class SalidasCargaTests
         Return Regex.Replace(Web.HttpUtility.HtmlDecode(Regex.Replace(Filas(Filas.Count - 1).Value, "<[^>]+>", " ")), "\s+", " ").Trim()
     End Function
 
+    ' Opens the loading guide Pagina (by pallet set or by container) of shipment Embarque/1 as the
+    ' closing page opens it, and checks it shows the row starting with Fila and, in its footer, one
+    ' row and the total Total.
+    Private Shared Sub Guia(ByVal N As Navegador, ByVal Pagina As String, ByVal Embarque As String, ByVal Fila As String, ByVal Total As String)
+        N.Abre("/LORSANIX/Salidas/" & Pagina & ".aspx?IDEmbarque=" & Embarque & "&IDDetalleEmbarque=1&Vista=SI")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains(Fila, N.Html)
+        Assert.Equal("Registros: 1 Total: " & Total, Pie(N))
+    End Sub
+
     ' SAL-11: the loading guide of the picked shipment, from the menu's page with the shipment the
     ' closing page passes: by pallet set the pallet T6C1 picked for document T6DS with its quantity
     ' and total; by container the same pallet as its own container.
@@ -49,17 +59,10 @@ Public Class SalidasCargaTests
         Try
             EmbarqueSurtido(DB, False)
             Dim N As Navegador = Navegador.Firmado(Usuario)
-            Dim Pagina As String = Liga(N, "Guía de embarque por conjunto")
-            Assert.Equal("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx", Pagina)
-            N.Abre(Pagina & "?IDEmbarque=T6EMB&IDDetalleEmbarque=1&Vista=SI")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Contains("<td>T6C1</td><td>T6DS</td><td>1</td>", N.Html)
+            Assert.Equal("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx", Liga(N, "Guía de embarque por conjunto"))
+            Guia(N, "sld_ReporteGuiaEmbarqueXConjunto", "T6EMB", "<td>T6C1</td><td>T6DS</td><td>1</td>", "10")
             Assert.Contains("Anden T6", N.Html)
-            Assert.Equal("Registros: 1 Total: 10", Pie(N))
-            N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarquexContenedor.aspx?IDEmbarque=T6EMB&IDDetalleEmbarque=1&Vista=SI")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Contains("<td>T6C1</td><td>T6DS</td><td>T6REF</td>", N.Html)
-            Assert.Equal("Registros: 1 Total: 10", Pie(N))
+            Guia(N, "sld_ReporteGuiaEmbarquexContenedor", "T6EMB", "<td>T6C1</td><td>T6DS</td><td>T6REF</td>", "10")
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
@@ -74,10 +77,7 @@ Public Class SalidasCargaTests
         Try
             EmbarqueSurtido(DB, True)
             Dim N As Navegador = Navegador.Firmado(Usuario)
-            N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=T6EMB&IDDetalleEmbarque=1&Vista=SI")
-            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Contains("<td>T6C1</td><td>T6DS</td><td>1</td>", N.Html)
-            Assert.Equal("Registros: 1 Total: 10", Pie(N))
+            Guia(N, "sld_ReporteGuiaEmbarqueXConjunto", "T6EMB", "<td>T6C1</td><td>T6DS</td><td>1</td>", "10")
             N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=T6EMB&IDDetalleEmbarque=2&Vista=SI")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
             Assert.DoesNotContain("T6C1", N.Html)
@@ -85,5 +85,116 @@ Public Class SalidasCargaTests
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
+    End Sub
+    ' The yard of warehouse 5650 (DatosMovimiento's pallet fixture): pallet T6T1 (6 of
+    ' T6P1) in container T6K1 at yard location 5650, free dock 1 at location 5651, output type 5650,
+    ' destination T6DC, and the warehouse's shipment, outbound document, master label and pallet
+    ' sequences.
+    Private Shared ReadOnly Patio As String = DatosMovimiento.Tarima(5650, "T6", Nothing) &
+        " Update Ubicacion Set IDUsoUbicacion = 5 Where IDBodega = 5650; Update Conjunto Set IDContenedor = 'T6K1' Where IDConjunto = 'T6T1';" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (5650, 5651, 5650, 1, 1, 'P1', 1, 1, 5650, 5650, 2, 1, 1, 2, 1, 10, 'ANDEN-T6');" &
+        " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (5650, 1, 4, 1, 2, 1, 'Anden T6', 1000, 1000, 'NO');" &
+        " Insert Into UbicacionAnden (IDBodega, IDUbicacion, IDAnden) Values (5650, 5651, 1);" &
+        " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (5650, 'Salida T6'); Insert Into Destino (IDDestino, IDCompania, Nombre, RazonSocial) Values ('T6DC', 1, 'Cliente T6', 'Cliente T6');" &
+        " Insert Into SecuenciaEmbarque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (5650, 1, 5650, 0, '2024-01-01', 'T6E', 0);" &
+        " Insert Into SecuenciaDocumentoSalida (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (5650, 1, 5650, 0, '2024-01-01', 'T6S', 0);" &
+        " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (5650, 1, 5650, 0, '2024-01-01', 'T6N', 0);" &
+        " Insert Into SecuenciaEtiquetaMaestra (IDBodega, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (5650, 1, 0, '2024-01-01', 'T6M', 0)"
+
+    ' Removes the yard of Patio and what container picking made in warehouse 5650.
+    Private Shared ReadOnly BorraPatio As String = DatosMovimiento.BorraTarima(5650, "T6", Nothing) &
+        " Delete From Anden Where IDBodega = 5650; Delete From UbicacionAnden Where IDBodega = 5650; Delete From TipoSalida Where IDTipoSalida = 5650; Delete From Destino Where IDDestino = 'T6DC';" &
+        " Delete From SecuenciaEmbarque Where IDBodega = 5650; Delete From SecuenciaDocumentoSalida Where IDBodega = 5650; Delete From SecuenciaConjunto Where IDBodega = 5650;" &
+        " Delete From SecuenciaEtiquetaMaestra Where IDBodega = 5650; Delete From EtiquetaMaestra Where IDBodega = 5650; Delete From ConjuntoTarea Where IDBodega = 5650;" &
+        " Delete From RegistroSurtido Where IDBodega = 5650; Delete From DetalleSalida Where IDDocumentoSalida In (Select IDDocumentoSalida From DocumentoSalida Where IDBodega = 5650);" &
+        " Delete From DocumentoSalida Where IDBodega = 5650; Delete From DetalleEmbarque Where IDBodega = 5650; Delete From Embarque Where IDBodega = 5650"
+
+    ' From the menu's container picking, the yard of warehouse 5650 filtered, container T6K1 chosen
+    ' with the movement Movimiento (0 whole container, 1 in units, 2 into storage) and applied.
+    Private Shared Function EligeContenedor(ByVal Movimiento As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.Abre(Liga(N, "Surtido de contenedores"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "5650").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains("<td>T6T1</td><td>T6P1</td>", N.Html)
+        N.LigaDelGrid("T6K1")
+        Assert.Equal("T6T1", N.Valor("txtIDConjuntoASurtir"))
+        N.Llena(N.Nombre("rblTipoMovimiento"), Movimiento).Clic(N.Nombre("cmdAplicaMovimiento"))
+        Return N
+    End Function
+
+    ' SAL-12: container T6K1 picked in units on the web with plates and dock 1: a shipment in state 6
+    ' (picked, loading) with its outbound document, the pallet taken to the dock under a new master
+    ' label, the dock occupied and the yard empty; the loading guide by container shows it.
+    <Fact>
+    Public Sub SurtidoDeContenedorHastaLaGuia()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraPatio, Patio,
+            Sub(DB)
+                Dim N As Navegador = EligeContenedor("1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Salidas/sld_SurtidoContenedorSC.aspx?IDConjunto=T6T1&IDTipoEmbarque=1", N.Pagina)
+                Assert.Equal("6", N.Valor("txtCantidad"))
+                N.Acepta("txtIDTipoSalida", "5650", "txtIDDestino", "T6DC", "txtDoctoReferencia", "T6REF", "txtPlacas", "T6PLACA", "txtIDAnden", "1")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.True(N.Pagina = "Salidas/sld_SurtidoContenedor.aspx", DatosSalida.Aviso(N))
+                Assert.DoesNotContain("T6T1", N.Html)
+                Dim Embarque As String = DB.ObtienePrimerDato("Select IDEmbarque From Embarque Where IDBodega = 5650")
+                Assert.Equal("6|T6K1,T6REF,T6PLACA|1", DB.ObtienePrimerDato("Select Concat(IDEstadoEmbarque, '|', Observacion, '|', IDAnden) From DetalleEmbarque Where IDEmbarque = '" & Embarque & "'"))
+                Assert.Equal("T6REF|5650|T6DC|6", DB.ObtienePrimerDato("Select Concat(DS.DocumentoReferencia, '|', DS.IDTipoSalida, '|', DS.IDDestino, '|', D.CantidadSurtida) From DocumentoSalida DS Join DetalleSalida D On D.IDDocumentoSalida = DS.IDDocumentoSalida Where D.IDEmbarque = '" & Embarque & "'"))
+                Dim Etiqueta As String = DB.ObtienePrimerDato("Select EtiquetaMaestra From EtiquetaMaestra Where IDBodega = 5650")
+                Assert.StartsWith("T6M", Etiqueta)
+                Assert.Equal("5651|" & Etiqueta & "|8|9", DB.ObtienePrimerDato("Select Concat(C.IDUbicacion, '|', C.EtiquetaMaestra, '|', T.IDTipoTarea, '|', T.IDEstadoTarea) From Conjunto C Join ConjuntoTarea T On T.IDConjunto = C.IDConjunto Where C.IDConjunto = 'T6T1'"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoAnden From Anden Where IDBodega = 5650 And IDAnden = 1"))
+                Guia(N, "sld_ReporteGuiaEmbarquexContenedor", Embarque, "<td>T6K1</td>", "6")
+            End Sub)
+    End Sub
+
+    ' SAL-12: picking 4 of the 6 in units splits the pallet: a new pallet of 4 (from the warehouse's
+    ' pallet sequence) goes to dock 1 and T6T1 keeps 2 in the yard; picking the rest as a whole
+    ' container (no dock, quantity fixed) makes a shipment of type 2 with no dock and leaves the yard
+    ' list empty.
+    <Fact>
+    Public Sub SurtidoParcialYContenedorCompleto()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraPatio, Patio,
+            Sub(DB)
+                Dim N As Navegador = EligeContenedor("1")
+                N.Acepta("txtCantidad", "4", "txtIDTipoSalida", "5650", "txtIDDestino", "T6DC", "txtDoctoReferencia", "T6REF", "txtIDAnden", "1")
+                Assert.True(N.Pagina = "Salidas/sld_SurtidoContenedor.aspx", DatosSalida.Aviso(N))
+                Assert.Equal("4|5651|T6T1", DB.ObtienePrimerDato("Select Concat(Cantidad, '|', IDUbicacion, '|', ConjuntoOrigen) From Conjunto Where IDConjunto = 'T6N1'"))
+                Assert.Equal("2|5650", DB.ObtienePrimerDato("Select Concat(Cantidad, '|', IDUbicacion) From Conjunto Where IDConjunto = 'T6T1'"))
+                N = EligeContenedor("0")
+                Assert.Equal("Salidas/sld_SurtidoContenedorSC.aspx?IDConjunto=T6T1&IDTipoEmbarque=2", N.Pagina)
+                Assert.Equal("2", N.Valor("txtCantidad"))
+                N.Acepta("txtIDTipoSalida", "5650", "txtIDDestino", "T6DC", "txtDoctoReferencia", "T6REF2")
+                Assert.True(N.Pagina = "Salidas/sld_SurtidoContenedor.aspx", DatosSalida.Aviso(N))
+                Assert.DoesNotContain("T6T1", N.Html)
+                Assert.Equal("2|0|6|2", DB.ObtienePrimerDato("Select Concat(E.IDTipoEmbarque, '|', Coalesce(D.IDAnden, 0), '|', D.IDEstadoEmbarque, '|', R.CantidadSurtida) From Embarque E Join DetalleEmbarque D On D.IDEmbarque = E.IDEmbarque" &
+                    " Join RegistroSurtido R On R.IDEmbarque = E.IDEmbarque Where E.IDBodega = 5650 And D.Observacion = 'T6K1,T6REF2'"))
+            End Sub)
+    End Sub
+
+    ' SAL-12: a dock that does not exist, or one that is occupied, stops the pick on its page with
+    ' nothing made; moving the container into storage goes to sld_SurtidoContenedorIA, a page the
+    ' sources lack (not written).
+    <Fact>
+    Public Sub SurtidoDeContenedorConAndenNoValido()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraPatio, Patio,
+            Sub(DB)
+                Dim N As Navegador = EligeContenedor("1")
+                N.Acepta("txtIDTipoSalida", "5650", "txtIDDestino", "T6DC", "txtDoctoReferencia", "T6REF", "txtIDAnden", "9")
+                Assert.Contains("No existe el anden", DatosSalida.Aviso(N))
+                DB.EjecutaQuery("Update Anden Set IDEstadoAnden = 2 Where IDBodega = 5650 And IDAnden = 1")
+                N.Acepta("txtIDAnden", "1")
+                Assert.Contains("El anden indicado se encuentra ocupado", DatosSalida.Aviso(N))
+                Assert.Equal("0|6|5650", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Embarque Where IDBodega = 5650), '|', Cantidad, '|', IDUbicacion) From Conjunto Where IDConjunto = 'T6T1'"))
+                N = EligeContenedor("2")
+                Assert.Equal("Salidas/sld_SurtidoContenedorIA.aspx?IDConjunto=T6T1", N.Pagina)
+                Assert.Contains("does not exist", N.ErrorServidor)
+            End Sub)
     End Sub
 End Class
