@@ -197,4 +197,57 @@ Public Class SalidasCargaTests
                 Assert.Contains("does not exist", N.ErrorServidor)
             End Sub)
     End Sub
+    ' Outbound documents T601 to T611 of warehouse 1 (output type 5610, destination T6D13), each with
+    ' a line of T6P13 on the closed shipment T6E13/1 (state 7), and T6A01 on the shipment T6E14/1 still
+    ' being picked (state 5).
+    Private Shared ReadOnly Documentos As String =
+        DatosPrueba.Filas("DocumentoSalida", "IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin", 1, 11,
+                          Function(n) "'T6" & n.ToString("00") & "', 1, 1, 5610, 'T6D13', 1, 'T6R" & n.ToString("00") & "', '2024-03-05', '2024-03-05', '2024-03-06'") &
+        DatosPrueba.Filas("DetalleSalida", "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, CantidadSurtida, IDEmbarque, IDDetalleEmbarque", 1, 11,
+                          Function(n) "'T6" & n.ToString("00") & "', 1, 1, 1, 'T6P13', 10, 10, 'T6E13', 1") &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin) Values ('T6A01', 1, 1, 5610, 'T6D13', 1, 'T6RA', '2024-03-05', '2024-03-05', '2024-03-06');" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, IDEmbarque, IDDetalleEmbarque) Values ('T6A01', 1, 1, 1, 'T6P13', 10, 'T6E14', 1);" &
+        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, IDAnden) Values ('T6E13', 1, 7, 1, 5610), ('T6E14', 1, 5, 1, 5610);" &
+        " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (5610, 'Salida T6'); Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('T6D13', 1, 'Tienda T6');" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'T6P13', 'Caja T6')"
+    Private Const BorraDocumentos As String = "Delete From DetalleSalida Where IDDocumentoSalida Like 'T6%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'T6%';" &
+        " Delete From DetalleEmbarque Where IDEmbarque In ('T6E13', 'T6E14'); Delete From TipoSalida Where IDTipoSalida = 5610; Delete From Destino Where IDDestino = 'T6D13';" &
+        " Delete From Producto Where IDCompania = 1 And IDProducto = 'T6P13'"
+
+    ' SAL-13: from the menu, the outbound documents of warehouse 1 whose shipment is closed, searched
+    ' by reference, sorted and paged (T6A01, still being picked, is not among them); a document's link
+    ' opens its label page with its line and its shipment.
+    <Fact>
+    Public Sub EtiquetasDeSalidaDeDocumentosCerrados()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraDocumentos, Documentos,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Etiquetas de salida")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                N.Llena(N.Nombre("txtBodegaID"), "1")
+                ListaYABC.BuscaOrdenaYPagina(N, "IDDestino", "T6D13", "DocumentoReferencia", "T6")
+                Assert.DoesNotContain("T6A01", N.Texto)
+                ListaYABC.Busca(N, "DocumentoReferencia", "T6R07")
+                Assert.Contains("Registros: 1", N.Texto)
+                ListaYABC.SigueLiga(N, "IDDocumentoSalida=T607")
+                Assert.Contains("<td>1</td><td>1</td><td>T6P13</td><td>Caja T6</td><td>10</td><td>10</td>", N.Html)
+                Assert.Contains("<option selected=""selected"" value=""T6E13"">", N.Html)
+            End Sub)
+    End Sub
+
+    ' SAL-13: a label date that is not a date is refused and the document is left as it was.
+    <Fact>
+    Public Sub EtiquetaDeSalidaConFechaNoValida()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraDocumentos, Documentos,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Salidas/sld_EtiquetaSalidaDet.aspx?IDDocumentoSalida=T601")
+                Assert.True(N.Pagina.StartsWith("Salidas/sld_EtiquetaSalidaDet.aspx"), N.Pagina & N.ErrorServidor)
+                N.Acepta("txtFactura", "FAC-T6", "txtFecha", "5 de marzo")
+                Assert.True(DatosSalida.Aviso(N).Contains("El formato de la fecha es incorrecto"), N.ErrorServidor & N.Texto)
+                Assert.Equal("T6R01", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoSalida Where IDDocumentoSalida = 'T601'"))
+            End Sub)
+    End Sub
 End Class
