@@ -250,4 +250,43 @@ Public Class SalidasCargaTests
                 Assert.Equal("T6R01", DB.ObtienePrimerDato("Select DocumentoReferencia From DocumentoSalida Where IDDocumentoSalida = 'T601'"))
             End Sub)
     End Sub
+    ' Fills a blank-label page (truck-load or packing) with warehouse Bodega and Numero labels, a
+    ' truck-load page with master label type 1 too, and accepts: the message the page shows.
+    Private Shared Function EtiquetasEnBlanco(ByVal N As Navegador, ByVal Bodega As String, ByVal Numero As String) As String
+        If N.Html.Contains("txtIDTipoEtiquetaMaestra") Then N.Llena(N.Nombre("txtIDTipoEtiquetaMaestra"), "1")
+        N.Acepta("txtIDBodega", Bodega, "txtNumeroEtiquetas", Numero)
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Return DatosSalida.Aviso(N)
+    End Function
+
+    ' SAL-14: from the menu, the truck-load and the packing label pages show the user's company; for
+    ' warehouse 5660, which has no warehouse configuration, neither makes a label.
+    <Fact>
+    Public Sub EtiquetasEnBlancoSinConfiguracionDeBodega()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraBodega(5660, "T6", Nothing), DatosMovimiento.Bodega(5660, "T6", Nothing),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                For Each Pagina As String In New String() {"Etiquetas de carga de camión", "Etiquetas de empaque"}
+                    N.DesdeMenu("men_IndexManejoFisico", Pagina)
+                    Assert.Equal("1", N.Valor("txtIDCompania"))
+                    Assert.Contains("Falta información en la entidad ConfiguracionBodega", EtiquetasEnBlanco(N, "5660", "2"))
+                Next
+                Assert.Equal("0", DB.ObtienePrimerDato("Select (Select Count(*) From EtiquetaMaestra Where IDBodega = 5660) + (Select Count(*) From EtiquetaEmpaque Where IDBodega = 5660)"))
+            End Sub)
+    End Sub
+
+    ' SAL-14: asking for no labels is refused on both pages.
+    <Fact>
+    Public Sub EtiquetasEnBlancoSinNumero()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                For Each Pagina As String In New String() {"sld_EtiquetaCargaCamion", "sld_EtiquetaEmpaque"}
+                    N.Abre("/LORSANIX/Salidas/" & Pagina & ".aspx")
+                    Assert.Contains("Falta el NumeroEtiquetas", EtiquetasEnBlanco(N, "1", "0"))
+                Next
+            End Sub)
+    End Sub
 End Class
