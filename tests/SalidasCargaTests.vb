@@ -289,4 +289,56 @@ Public Class SalidasCargaTests
                 Next
             End Sub)
     End Sub
+    ' Shipments of warehouse 1 at dock 5670 (named Anden T6): T6M01/1 and T6M02/1 consolidated and
+    ' released (state 4), T6M02 with master labels T6ML1 and T6ML2 (loading sequence 2 and 1);
+    ' T6M03/1 not consolidated and T6M04/1 closed (state 7).
+    Private Const Maestras As String = "Insert Into Anden (IDBodega, IDAnden, Nombre) Values (1, 5670, 'Anden T6');" &
+        " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('T6M01', 1, 1, 1), ('T6M02', 1, 1, 1), ('T6M03', 1, 1, 1), ('T6M04', 1, 1, 1);" &
+        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, AplicaSurtidoConsolidado) Values" &
+        " ('T6M01', 1, 4, 1, 1, 5670, 'SI'), ('T6M02', 1, 4, 1, 1, 5670, 'SI'), ('T6M03', 1, 4, 1, 1, 5670, 'NO'), ('T6M04', 1, 7, 1, 1, 5670, 'SI');" &
+        " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDEmbarque, IDDetalleEmbarque, EtiquetaMaestra, SecuenciaCarga) Values (5671, 1, 1, 'T6M02', 1, 'T6ML1', 2), (5672, 1, 1, 'T6M02', 1, 'T6ML2', 1)"
+    Private Const BorraMaestras As String = "Delete From Anden Where IDBodega = 1 And IDAnden = 5670; Delete From Embarque Where IDEmbarque Like 'T6M0%';" &
+        " Delete From DetalleEmbarque Where IDEmbarque Like 'T6M0%'; Delete From DetalleTareaSurtido Where IDEmbarque Like 'T6M0%'"
+
+    ' SAL-15: from the menu, the consolidated shipments being picked at dock 5670 (not the one
+    ' picked without consolidation, nor the closed one), sorted by shipment; T6M02's link opens its
+    ' master labels, sorted by loading sequence, and Regresar goes back to the dock's list.
+    <Fact>
+    Public Sub EtiquetasMaestrasPorEmbarqueDelAnden()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraMaestras, Maestras,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.DesdeMenu("men_IndexManejoFisico", "Etiquetas maestras por embarque")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "5670").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Contains(">T6M01</a>", N.Html)
+                Assert.DoesNotContain("T6M03", N.Html)
+                Assert.DoesNotContain("T6M04", N.Html)
+                N.Ordena("IDEmbarque", "T6M01", "T6M02")
+                ListaYABC.SigueLiga(N, "IDEmbarque=T6M02&amp;IDDetalleEmbarque=1")
+                Assert.Contains("Registros: 2", N.Texto)
+                Assert.True(N.Html.IndexOf("T6ML1") < N.Html.IndexOf("T6ML2"))
+                N.LigaDelGrid("SecuenciaCarga")
+                Assert.True(N.Html.IndexOf("T6ML2") < N.Html.IndexOf("T6ML1"))
+                N.Abre(N.Destino("cmdRegresar"))
+                Assert.Equal("5670", N.Valor("txtIDAnden"))
+                Assert.Contains(">T6M02</a>", N.Html)
+            End Sub)
+    End Sub
+
+    ' SAL-15: printing with no master label ticked asks for one and writes no label file.
+    <Fact>
+    Public Sub EtiquetasMaestrasSinSeleccion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraMaestras, Maestras,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarqueDet.aspx?IDBodega=1&IDAnden=5670&IDEmbarque=T6M02&IDDetalleEmbarque=1")
+                N.Clic(N.Nombre("cmdImprimirEtiqueta"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("Seleccionar al menos una etiqueta", DatosSalida.Aviso(N))
+                Assert.False(IO.File.Exists(System.Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & Usuario & "CargaCamion00.txt"))
+            End Sub)
+    End Sub
 End Class
