@@ -474,6 +474,35 @@ Public Class Translator
         Return n.SchemaObject.BaseIdentifier.Value
     End Function
 
+    ' The name a DML target binds to in its FROM clause: the target itself when the FROM names it (alias
+    ' or unaliased table), else the alias of the one FROM reference to the same table (SQL Server binds
+    ' "UPDATE T ... FROM T AS A" to A), else Nothing (the target is a table of its own).
+    Private Shared Function TargetInFrom(refs As IList(Of TableReference), target As TableReference) As String
+        Dim name = TargetName(target)
+        If name Is Nothing Then Return Nothing
+        If FromHas(refs, name) Then Return name
+        Dim found As New List(Of NamedTableReference)
+        For Each t In refs
+            SameTable(t, name, found)
+        Next
+        If found.Count = 1 AndAlso found(0).Alias IsNot Nothing Then Return found(0).Alias.Value
+        Return Nothing
+    End Function
+
+    Private Shared Sub SameTable(t As TableReference, name As String, found As List(Of NamedTableReference))
+        Select Case True
+            Case TypeOf t Is JoinTableReference
+                Dim j = CType(t, JoinTableReference)
+                SameTable(j.FirstTableReference, name, found)
+                SameTable(j.SecondTableReference, name, found)
+            Case TypeOf t Is JoinParenthesisTableReference
+                SameTable(CType(t, JoinParenthesisTableReference).Join, name, found)
+            Case TypeOf t Is NamedTableReference
+                Dim n = CType(t, NamedTableReference)
+                If n.SchemaObject.BaseIdentifier.Value.Equals(name, StringComparison.OrdinalIgnoreCase) Then found.Add(n)
+        End Select
+    End Sub
+
     Private Shared Function FromHas(refs As IList(Of TableReference), name As String) As Boolean
         For Each t In refs
             If FromHasOne(t, name) Then Return True
@@ -507,11 +536,12 @@ Public Class Translator
             PopScope()
             Return r0
         End If
-        Dim tname = TargetName(sp.Target)
         Dim refs = sp.FromClause.TableReferences.ToList()
+        Dim tname = TargetInFrom(refs, sp.Target)
         Dim tables = refs.Select(Function(t) Rx(t)).ToList()
         PushScope(refs)
-        If tname Is Nothing OrElse Not FromHas(refs, tname) Then
+        If tname Is Nothing Then
+            tname = TargetName(sp.Target)
             tables.Insert(0, Rx(sp.Target))
         End If
         Dim sets2 = String.Join(", ", sp.SetClauses.Select(Function(c) SetClause(c, tname)))
@@ -556,14 +586,15 @@ Public Class Translator
             PopScope()
             Return r0
         End If
-        Dim tname = TargetName(sp.Target)
         Dim refs = sp.FromClause.TableReferences.ToList()
+        Dim tname = TargetInFrom(refs, sp.Target)
         Dim tables = refs.Select(Function(t) Rx(t)).ToList()
         PushScope(refs)
         Dim target As String
-        If tname IsNot Nothing AndAlso FromHas(refs, tname) Then
+        If tname IsNot Nothing Then
             target = Qt(tname)
         Else
+            tname = TargetName(sp.Target)
             tables.Insert(0, Rx(sp.Target))
             target = If(tname Is Nothing, Rx(sp.Target), Qt(tname))
         End If
