@@ -58,7 +58,7 @@ Public Module DatosSalida
     Public Function BorraEmbarque(ByVal P As String, ByVal B As Integer, ByVal U As String) As String
         Return Claves("Delete From Usuario Where IDUsuario = 'E7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'E7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'E7ADMIN';" &
         " Delete From UsuarioBodegaCompania Where IDUsuario = 'E7ADMIN'; Delete From Sesion Where IDUsuario = 'E7ADMIN'; Delete From VariablesPC Where IDUsuario = 'E7ADMIN';" &
-        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
+        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D'; Delete From CargaEmbarque Where IDDestino = 'E7D';" &
         " Delete From TipoSalida Where IDTipoSalida = 9500; Delete From ConfiguracionSurtido Where IDTipoSalida = 9500; Delete From Etiqueta Where IDEtiqueta = 9500;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto = 'E7P'; Delete From Armado Where IDArmado = 9500;" &
         " Delete From TipoProducto Where IDTipoProducto = 9500; Delete From LineaVenta Where IDLineaVenta = 9500; Delete From UnidadProducto Where IDUnidadProducto = '9500';" &

@@ -107,7 +107,7 @@ Public Class SalidasCargaTests
         " Delete From Anden Where IDBodega = 5650; Delete From UbicacionAnden Where IDBodega = 5650; Delete From TipoSalida Where IDTipoSalida = 5650; Delete From Destino Where IDDestino = 'T6DC';" &
         " Delete From SecuenciaEmbarque Where IDBodega = 5650; Delete From SecuenciaDocumentoSalida Where IDBodega = 5650; Delete From SecuenciaConjunto Where IDBodega = 5650;" &
         " Delete From SecuenciaEtiquetaMaestra Where IDBodega = 5650; Delete From EtiquetaMaestra Where IDBodega = 5650; Delete From ConjuntoTarea Where IDBodega = 5650;" &
-        " Delete From RegistroSurtido Where IDBodega = 5650; Delete From DetalleSalida Where IDDocumentoSalida In (Select IDDocumentoSalida From DocumentoSalida Where IDBodega = 5650);" &
+        " Delete From RegistroSurtido Where IDEmbarque In (Select IDEmbarque From Embarque Where IDBodega = 5650); Delete From DetalleSalida Where IDDocumentoSalida In (Select IDDocumentoSalida From DocumentoSalida Where IDBodega = 5650);" &
         " Delete From DocumentoSalida Where IDBodega = 5650; Delete From DetalleEmbarque Where IDBodega = 5650; Delete From Embarque Where IDBodega = 5650"
 
     ' From the menu's container picking, the yard of warehouse 5650 filtered, container T6K1 chosen
