@@ -58,7 +58,7 @@ Public Module DatosSalida
     Public Function BorraEmbarque(ByVal P As String, ByVal B As Integer, ByVal U As String) As String
         Return Claves("Delete From Usuario Where IDUsuario = 'E7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'E7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'E7ADMIN';" &
         " Delete From UsuarioBodegaCompania Where IDUsuario = 'E7ADMIN'; Delete From Sesion Where IDUsuario = 'E7ADMIN'; Delete From VariablesPC Where IDUsuario = 'E7ADMIN';" &
-        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D';" &
+        " Delete From Zona Where IDZona = 9500; Delete From Destino Where IDDestino = 'E7D'; Delete From CargaEmbarque Where IDDestino = 'E7D';" &
         " Delete From TipoSalida Where IDTipoSalida = 9500; Delete From ConfiguracionSurtido Where IDTipoSalida = 9500; Delete From Etiqueta Where IDEtiqueta = 9500;" &
         " Delete From Producto Where IDCompania = 1 And IDProducto = 'E7P'; Delete From Armado Where IDArmado = 9500;" &
         " Delete From TipoProducto Where IDTipoProducto = 9500; Delete From LineaVenta Where IDLineaVenta = 9500; Delete From UnidadProducto Where IDUnidadProducto = '9500';" &
@@ -93,6 +93,38 @@ Public Module DatosSalida
             If EquipoWeb Then DB.EjecutaQuery("Delete From Equipo Where IDEquipo = -1")
             DB.EjecutaQuery("Delete From TipoEquipo Where IDTipoEquipo = " & B)
         End Try
+    End Sub
+
+    ' The last message a page shows (its errors come this way).
+    Public Function Aviso(ByVal N As Navegador) As String
+        Return Text.RegularExpressions.Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", Text.RegularExpressions.RegexOptions.RightToLeft).Value
+    End Function
+
+    ' Releases the shipment of Embarque (prefix P) on sld_LiberacionSurtido signed in as U, as the user
+    ' does, checking the page's answer.
+    Public Function Libera(ByVal P As String, ByVal U As String) As Navegador
+        Dim N As Navegador = Navegador.Firmado(U)
+        N.Abre("/LORSANIX/Salidas/sld_LiberacionSurtido.aspx?embarqueID=" & P & "EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1")
+        Xunit.Assert.Equal("", N.ErrorServidor)
+        Xunit.Assert.Contains(P & "P", N.Texto)
+        N.Clic(N.Nombre("cmdGenerarSurtido"))
+        Xunit.Assert.Equal("", N.ErrorServidor)
+        Xunit.Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
+        Return N
+    End Function
+
+    ' Picks the released shipment (prefix P) from sld_SurtidoDocumentoSalidaDet as user U does: the
+    ' automatic processor reserves pallet P & "C1" and the pick registers it (closing too when the
+    ' output type says so); Antes runs just before Aceptar.
+    Public Sub Surte(ByVal P As String, ByVal U As String, ByVal Antes As Action)
+        Dim N As Navegador = Navegador.Firmado(U)
+        N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=" & P & "DS")
+        Xunit.Assert.Equal("", N.ErrorServidor)
+        Xunit.Assert.Contains(P & "EMB", N.Html)
+        Antes()
+        N.Clic(N.Nombre("cmdAceptar"))
+        Xunit.Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Xunit.Assert.True(N.Html.Contains("Surtido del embarque " & P & "EMB completado con exito"), Aviso(N))
     End Sub
 
     ' The fixture's text with its keys E7ADMIN, E7, 9501 and 9500 made U, P, B + 1 and B.

@@ -85,22 +85,7 @@ Public Class SalidasExternosTests
         Assert.Equal("E7EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'E7DS' And IDProducto = 'E7P' And CantidadRequerida = 10"))
     End Sub
 
-    ' The last message the page shows (its errors come this way).
-    Private Shared Function Aviso(ByVal N As Navegador) As String
-        Return Regex.Match(N.Html, "<script[^>]*>[\s\S]{0,3000}?</script>", RegexOptions.RightToLeft).Value
-    End Function
 
-    ' Releases the shipment on sld_LiberacionSurtido as the user does, checking the page's answer.
-    Private Shared Function Libera() As Navegador
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.Abre(Liberacion)
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("E7P", N.Texto)
-        N.Clic(N.Nombre("cmdGenerarSurtido"))
-        Assert.Equal("", N.ErrorServidor)
-        Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
-        Return N
-    End Function
 
     ' SAL-03 sld_LiberacionSurtido (H9): releasing the shipment makes its picking task and, with
     ' alerts on for the output type, mails the destination the document's lines to be picked.
@@ -110,7 +95,7 @@ Public Class SalidasExternosTests
         Dim DB As New DBNew_Class
         Try
             CreaEmbarque(DB)
-            Libera()
+            DatosSalida.Libera("E7", Usuario)
             Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(CantidadRequerida) From DetalleTareaSurtido Where IDEmbarque = 'E7EMB'"))
             Dim Recibido As String = MensajeCon("Documento E7DS Por Surtir")
@@ -137,7 +122,7 @@ Public Class SalidasExternosTests
             DB.EjecutaQuery("Update ConfiguracionCompania Set IDSubProyecto = 'GALVAREL' Where IDCompania = 1;" &
                 " Update Producto Set DUN14 = '17501234569500' Where IDCompania = 1 And IDProducto = 'E7P';" &
                 " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto) Values (1, 9501, 1, 'E7P')")
-            Dim N As Navegador = Libera()
+            Dim N As Navegador = DatosSalida.Libera("E7", Usuario)
             Assert.Equal("9500|10|1|0", Interfaz.ObtienePrimerDato("Select Concat(IDAnden, '|', CantidadRequerida, '|', IDEstadoInterfaz, '|', CantidadSurtida) From Embarque" &
                 " Where IDEmbarque = 'E7EMB' And CodigoDeBarras = '17501234569500'"))
             N.Clic(N.Nombre("cmdGenerarSurtido"))
@@ -164,7 +149,7 @@ Public Class SalidasExternosTests
             DB.EjecutaQuery("Update ConfiguracionSurtido Set CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
             DatosSalida.ConEquipoWeb(DB, 9500,
                 Sub()
-                    Libera()
+                    DatosSalida.Libera("E7", Usuario)
                     Dim Procesador As New Salida_Class(Salida_Class.TipoConstructor.ProcesadorAutomatico)
                     Procesador.ProcesadorAutomatico("E7EMB", 1)
                     Assert.False(Procesador.Err, Procesador.ErrorStr)
@@ -178,7 +163,7 @@ Public Class SalidasExternosTests
                     N.Llena(N.Nombre("chkSelect"), "on")
                     N.Clic(N.Nombre("cmdRegistraSurtido"))
                     Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-                    Assert.True(N.Html.Contains("Surtido de producto completado con exito"), Aviso(N))
+                    Assert.True(N.Html.Contains("Surtido de producto completado con exito"), DatosSalida.Aviso(N))
                     CerradoYExportado(DB)
                 End Sub)
         Finally
@@ -187,18 +172,6 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' Picks the released shipment from sld_SurtidoDocumentoSalidaDet as the user does: the automatic
-    ' processor reserves pallet E7C1 and the pick registers it (closing too when the output type says so).
-    Private Shared Sub Surte(ByVal Antes As Action)
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=E7DS")
-        Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("E7EMB", N.Html)
-        Antes()
-        N.Clic(N.Nombre("cmdAceptar"))
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-        Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
-    End Sub
 
     ' SAL-06 sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
     ' picking and closing on in the output type's settings, accepting picks the pallet, closes the
@@ -211,8 +184,8 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'SI' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Puestas = ClavesSalida())
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Puestas = ClavesSalida())
             Assert.Equal("0", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'E7C1'"))
             CerradoYExportado(DB)
         Finally
@@ -236,7 +209,7 @@ Public Class SalidasExternosTests
                 " Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (9500, 'Montacargas E8');" &
                 " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (9500, 9500, 1, 'Montacargas E8', 1);" &
                 " Insert Into EquipoDoctoSalida (IDEquipo, IDDocumentoSalida) Values (9500, 'E7DS')")
-            Libera()
+            DatosSalida.Libera("E7", Usuario)
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre("/LORSANIX/Salidas/sld_SurtidoProductoSeleccionado.aspx")
             Assert.Equal("", N.ErrorServidor)
@@ -250,7 +223,7 @@ Public Class SalidasExternosTests
             N.Llena(N.Nombre("ckbSurtir"), "on")
             N.Clic(N.Nombre("cmdAceptar"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Surtido del embarque E7EMB completado con exito"), DatosSalida.Aviso(N))
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From EquipoDoctoSalida Where IDEquipo = 9500"))
             CerradoYExportado(DB)
         Finally
@@ -276,8 +249,8 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Return)
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Return)
             Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             DB.EjecutaQuery("Update ConfiguracionCompania Set VinculadoTMS = 'SI' Where IDCompania = 1")
             Dim N As Navegador = Navegador.Firmado(Usuario)
@@ -287,7 +260,7 @@ Public Class SalidasExternosTests
             Puestas = ClavesSalida()
             N.Clic(N.Nombre("cmdCierre"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Cierre completado con exito"), DatosSalida.Aviso(N))
             Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
             Dim Recibido As String = MensajeCon("Documento E7DS Surtido. Supplied")
             Assert.Contains("X-Envelope-To: cliente@localhost", Recibido)
@@ -322,8 +295,8 @@ Public Class SalidasExternosTests
             CreaEmbarque(DB)
             DB.EjecutaQuery("Delete From t_remision_camion Where idembarque = 'E7EMB';" &
                 " Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Return)
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Return)
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtido"))
             Assert.Equal("", N.ErrorServidor)
@@ -331,7 +304,7 @@ Public Class SalidasExternosTests
             Puestas = ClavesSalida()
             N.Clic(N.Nombre("cmdCierre"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
+            Assert.True(N.Html.Contains("Cierre completado con exito"), DatosSalida.Aviso(N))
             Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From t_remision_camion Where idembarque = 'E7EMB' And fechatermino Is Not Null"))
             Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'E7EMB' And IDDetalleEmbarque = 1"))
         Finally
@@ -355,8 +328,8 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update ConfiguracionSurtido Set SurtidoEmbarque = 'SI', CierreEmbarque = 'NO' Where IDTipoSalida = 9500")
-            Libera()
-            Surte(Sub() Return)
+            DatosSalida.Libera("E7", Usuario)
+            DatosSalida.Surte("E7", Usuario, Sub() Return)
             Dim N As Navegador = Navegador.Firmado(Usuario)
             N.Abre(Liberacion.Replace("sld_LiberacionSurtido", "sld_CierreSurtidoRemisionII"))
             Assert.Equal("", N.ErrorServidor)

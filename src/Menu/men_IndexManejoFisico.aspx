@@ -82,11 +82,12 @@
         <li><a href="/LORSANIX/Salidas/sld_CierraEmbarqueRemision.aspx">Cierre de embarques de remisión</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CierreSurtidoPorTraspaso.aspx">Cierre de surtido por traspaso</a></li>
         <li><a href="/LORSANIX/Inventario/inv_CierreInventarioInicial.aspx">Cierre de inventario inicial</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Loading guide of a shipment detail, by pallet set</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Container picking</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Outbound labels</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx">Print batches of blank truck-load labels and packing labels.</a></li>
-        <li><a href="/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx">Master labels per shipment</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx">Guía de embarque por conjunto</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_SurtidoContenedor.aspx">Surtido de contenedores</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaSalida.aspx">Etiquetas de salida</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaCargaCamion.aspx">Etiquetas de carga de camión</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_EtiquetaEmpaque.aspx">Etiquetas de empaque</a></li>
+        <li><a href="/LORSANIX/Salidas/sld_ImpresionEtqtaMtraEmbarque.aspx">Etiquetas maestras por embarque</a></li>
         <li><a href="/LORSANIX/Salidas/sld_RegistraFaltanteCargaCamion.aspx">Registro de faltantes de carga de camión</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CargaEmbarque.aspx">Carga de embarque por destino</a></li>
         <li><a href="/LORSANIX/Salidas/sld_CalificaDocumentoSalida.aspx">Calificación de documentos de salida</a></li>
