@@ -1,0 +1,112 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' PRO jobs of user productivity and product consumption, each from its line in the visualisation
+' menu, on warehouse 4400 (DatosMovimiento.Tarima with prefix U2: pallet U2T1 of product U2P1 at
+' location 4400) and the transactions there of users U2USR (who signs in) and U2OPE.
+Public Class ProductividadTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "U2USR"
+    Private Const Menu As String = "men_IndexVisualizacion"
+
+    ' A transaction of type Tipo of pallet IDConjunto (6 pieces of U2P1 received with U2DI1, at location
+    ' 4400, approved) by user IDUsuario at FechaHora, in TransConjunto or its history HistTransConjunto.
+    Private Shared Function Transaccion(ByVal Tabla As String, ByVal IDConjunto As String, ByVal FechaHora As String, ByVal IDUsuario As String, ByVal Tipo As Integer) As String
+        Return " Insert Into " & Tabla & " (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania, IDProducto, IDUbicacion, IDEstadoCalidad, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
+            " IDTipoContenedor, IDContenedor, IDDocumentoIngreso, IDDetalleIngreso, Posicion, LoteInterno, FechaCaducidad)" &
+            " Values ('" & IDConjunto & "', '" & FechaHora & "', '" & IDUsuario & "', " & Tipo & ", 4400, 1, 'U2P1', 4400, 'A', 'PZA', 6, 2, 5, 1, '', 'U2DI1', 1, 1, 'U2L1', '2030-01-01');"
+    End Function
+
+    ' In March 2024, U2USR: receipts (types 1, 1 and 3, one in history), internal movements (11, and
+    ' 8 in history) and one picking (5); U2OPE: one shipment (7). In May 2024, U2OPE: one receipt.
+    Private Shared ReadOnly Transacciones As String =
+        Transaccion("TransConjunto", "U2T1", "2024-03-05 08:00:00", Usuario, 1) &
+        Transaccion("TransConjunto", "U2T1", "2024-03-05 08:10:00", Usuario, 3) &
+        Transaccion("HistTransConjunto", "U2T2", "2024-03-06 09:00:00", Usuario, 1) &
+        Transaccion("TransConjunto", "U2T1", "2024-03-07 10:00:00", Usuario, 11) &
+        Transaccion("HistTransConjunto", "U2T2", "2024-03-07 11:00:00", Usuario, 8) &
+        Transaccion("TransConjunto", "U2T1", "2024-03-08 12:00:00", Usuario, 5) &
+        Transaccion("TransConjunto", "U2T1", "2024-03-09 13:00:00", "U2OPE", 7) &
+        Transaccion("TransConjunto", "U2T3", "2024-05-02 13:00:00", "U2OPE", 1)
+
+    ' Writes warehouse 4400, its pallet, user U2OPE and the transactions, runs Prueba with U2USR
+    ' signed in, and removes them all however it ends.
+    Private Shared Sub Corre(ByVal Prueba As Action(Of Navegador))
+        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE"), DatosMovimiento.Tarima(4400, "U2", "U2OPE") & Transacciones,
+            Sub(DB) Prueba(Navegador.Firmado(Usuario)))
+    End Sub
+
+    ' Fills warehouse 4400 and the period of a productivity page and applies the filter.
+    Private Shared Function Filtra(ByVal N As Navegador, ByVal FechaInicial As String, ByVal FechaFinal As String) As Navegador
+        N.Llena(N.Nombre("txtIDBodega"), "4400").Llena(N.Nombre("txtFechaInicial"), FechaInicial).Llena(N.Nombre("txtFechaFinal"), FechaFinal)
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' PRO-01: from the menu, the consolidated productivity of warehouse 4400 in March 2024 counts the
+    ' transactions of each class, the users who made them and each class's share; the receipts go
+    ' to their users (U2USR alone) and U2USR's to their transaction types.
+    <Fact>
+    Public Sub ConsolidadoCuentaYDesglosaPorUsuarioYTipo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
+                  Assert.Equal("", N.ErrorServidor)
+                  Filtra(N, "01/03/2024", "31/03/2024")
+                  Assert.Equal("Bodega U2", N.Valor("txtNombreBodega"))
+                  For Each Fila As String() In {New String() {"General", "7", "2", "100%"}, New String() {"Recibo", "3", "1", "42.86%"},
+                                                New String() {"MovtoInterno", "2", "1", "28.57%"}, New String() {"Salida", "2", "2", "28.57%"}}
+                      Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
+                      Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "U"))
+                      Assert.Equal(Fila(3), N.Valor("txt" & Fila(0) & "P"))
+                  Next
+
+                  N.Abre(N.Destino("cmdRecibo"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Recibo", N.Valor("txtNombreClaseTransaccion"))
+                  Assert.Contains(">U2USR</a>", N.Html)
+                  Assert.DoesNotContain("U2OPE", N.Html)
+                  Assert.Contains("Registros: 1", N.Texto)
+
+                  N.Sigue("IDUsuario=U2USR")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Matches(">1</a>\s*</td><td>Crea Conjunto</td><td>2</td>", N.Html)
+                  Assert.Matches(">3</a>\s*</td><td>Asigna Ubicacion</td><td>1</td>", N.Html)
+                  Assert.Contains("Total: 3", N.Texto)
+              End Sub)
+    End Sub
+
+    ' PRO-01: a period with no transactions counts zero everywhere (no shares written) and its
+    ' drill-down lists no user; dates in the wrong order or format are refused; over March the
+    ' users of the general class sort by their transactions both ways.
+    <Fact>
+    Public Sub ConsolidadoPeriodoVacioFechasErroneasYOrden()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
+                  Filtra(N, "01/01/2023", "31/01/2023")
+                  For Each Clase As String In {"General", "Recibo", "MovtoInterno", "Salida"}
+                      Assert.Equal("0", N.Valor("txt" & Clase))
+                      Assert.Equal("0", N.Valor("txt" & Clase & "U"))
+                      Assert.Equal("", N.Valor("txt" & Clase & "P"))
+                  Next
+                  N.Abre(N.Destino("cmdGeneral"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.DoesNotContain("IDUsuario=", N.Html)
+
+                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
+                  Assert.Equal("01/01/2023", N.Valor("txtFechaInicial"))
+                  Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "31/03/2024", "01/03/2024").Html)
+                  Assert.Contains("El formato de la fecha inicial es incorrecto", Filtra(N, "2024-03-01", "31/03/2024").Html)
+                  Assert.Contains("El formato de la fecha final es incorrecto", Filtra(N, "01/03/2024", "31/13/2024").Html)
+
+                  Filtra(N, "01/03/2024", "31/03/2024")
+                  N.Abre(N.Destino("cmdGeneral"))
+                  Assert.Equal("General", N.Valor("txtNombreClaseTransaccion"))
+                  Assert.Contains("Registros: 2", N.Texto)
+                  N.Ordena("Unidades", "IDUsuario=U2OPE", "IDUsuario=U2USR")
+              End Sub)
+    End Sub
+End Class
