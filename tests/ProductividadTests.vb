@@ -109,4 +109,56 @@ Public Class ProductividadTests
                   N.Ordena("Unidades", "IDUsuario=U2OPE", "IDUsuario=U2USR")
               End Sub)
     End Sub
+
+    ' PRO-05: from U2USR's receipts by type, the transactions of type 1 (current and history), each
+    ' source alone, sorted by pallet; each one's detail (from history or current) and back to the
+    ' list; a row's movements of the product; a transaction gone since it was listed is missing.
+    <Fact>
+    Public Sub TransaccionesDeUnTipoYSuDetalle()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
+                  Filtra(N, "01/03/2024", "31/03/2024")
+                  N.Abre(N.Destino("cmdRecibo")).Sigue("IDUsuario=U2USR").Sigue("IDTipoTransaccion=1&amp;")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Crea Conjunto", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Equal("4400", N.Valor("txtIDBodega"))
+                  Assert.Contains(">U2T1</a>", N.Html)
+                  Assert.Contains(">U2T2</a>", N.Html)
+                  Assert.Matches("Registros:\s*</td>(<td>[^<]*</td>){2}<td>2</td>", N.Html)
+                  N.Ordena("IDConjunto", ">U2T1<", ">U2T2<")
+
+                  For Each Fuente As String() In {New String() {"Vigente", "U2T1", "U2T2"}, New String() {"Histórico", "U2T2", "U2T1"}}
+                      N.Llena(N.Nombre("ddlTipo"), Fuente(0)).Evento(N.Nombre("ddlTipo"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Contains(">" & Fuente(1) & "</a>", N.Html)
+                      Assert.DoesNotContain(">" & Fuente(2) & "</a>", N.Html)
+                  Next
+
+                  For Each Fuente As String() In {New String() {"U2T2", "Histórico transacción pallet"}, New String() {"U2T1", "Transacción pallet"}}
+                      N.Sigue("IDConjunto=" & Fuente(0))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Contains(Fuente(1), N.Texto)
+                      Assert.Equal("U2P1", N.Valor("txtIDProducto"))
+                      Assert.Equal("Producto U2", N.Valor("txtNombreProducto"))
+                      Assert.Equal("6", N.Valor("txtCantidad"))
+                      Assert.Equal("4400", N.Valor("txtIDUbicacion"))
+                      N.Abre(N.Valor("txtUrl"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Contains(">U2T1</a>", N.Html)
+                      Assert.Contains(">U2T2</a>", N.Html)
+                  Next
+                  Dim Lista As String = N.Pagina
+                  N.Sigue("usu_MovimientoUsuarioDet.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Transacción/Histórico", N.Valor("txtTipo"))
+                  Assert.Equal(2, Regex.Matches(N.Html, "<td>U2T[12]</td>").Count)
+
+                  N.Abre("/LORSANIX/" & Lista)
+                  Call New DBNew_Class().EjecutaQuery("Delete From TransConjunto Where IDConjunto = 'U2T1' And IDTipoTransaccion = 1")
+                  N.Sigue("IDConjunto=U2T1")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Falta información en la entidad HistTransConjunto para el IDConjunto U2T1", N.Html)
+              End Sub)
+    End Sub
 End Class

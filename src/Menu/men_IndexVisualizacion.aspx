@@ -26,7 +26,6 @@
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioIngreso.aspx">User productivity in receiving, with detail by transaction type.</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioMovtoInterno.aspx">User productivity in internal movements, with detail by transaction type.</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioSalida.aspx">User productivity in shipping, with detail by transaction type.</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioTransaccion.aspx">A user's transactions of one type -> one transaction's detail</a></li>
         <li><a href="/LORSANIX/Reportes/prod_ConsumoProducto.aspx">Product consumption</a></li>
         <li><a href="/LORSANIX/Productividad/prod_CompraProducto.aspx">Purchase suggestion</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx">Products without movement.</a></li>
