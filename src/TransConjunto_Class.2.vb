@@ -607,9 +607,13 @@ Partial Public Class TransConjunto_Class
     ''' an outer bracket pair, the pair is removed and its doubled "]]" is undone. Then every "]" is
     ''' doubled and the part is wrapped again, so "Trans.[Uni]]dades]" and "Trans.Uni]dades" both
     ''' give "[Trans].[Uni]]dades]". A dot always splits, even inside brackets, and an empty part
-    ''' gives "[]". The only caller passes a name that is neither Nothing nor empty.
+    ''' gives "[]". The only caller passes a name that is neither Nothing nor empty. A list such as
+    ''' "Trans.IDUsuario, Trans.IDTipoTransaccion" is quoted one column at a time.
     ''' </summary>
     Private Function _IdentificadorOrdena(ByVal campo As String) As String
+        If campo.Contains(",") Then
+            Return String.Join(", ", Array.ConvertAll(campo.Split(","c), AddressOf _IdentificadorOrdena))
+        End If
         Dim partes() As String = campo.Trim().Split("."c)
         For i As Integer = 0 To partes.Length - 1
             Dim parte As String = partes(i).Trim()

@@ -30,12 +30,26 @@ Public Class ProductividadTests
         Transaccion("TransConjunto", "U2T1", "2024-03-09 13:00:00", "U2OPE", 7) &
         Transaccion("TransConjunto", "U2T3", "2024-05-02 13:00:00", "U2OPE", 1)
 
-    ' Writes warehouse 4400, its pallet, user U2OPE and the transactions, runs Prueba with U2USR
+    ' Inbound documents of warehouse 4400 dated in March 2024: U2DI2 to receive, U2DI3 partly received,
+    ' U2DI4 received (the pallet's U2DI1 is dated January).
+    Private Shared ReadOnly Documentos As String = DatosPrueba.Filas("DocumentoIngreso",
+        "IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento", 2, 4,
+        Function(n) "'U2DI" & n & "', 4400, 1, 1, " & (n - 1) & ", 2, 'U2O', 1, 'REF-U2-" & n & "', '2024-03-0" & (n + 3) & "'")
+
+    ' Writes warehouse 4400, its pallet, user U2OPE, the transactions and documents, runs Prueba with U2USR
     ' signed in, and removes them all however it ends.
     Private Shared Sub Corre(ByVal Prueba As Action(Of Navegador))
-        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE"), DatosMovimiento.Tarima(4400, "U2", "U2OPE") & Transacciones,
+        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE") & " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'U2DI%';",
+                          DatosMovimiento.Tarima(4400, "U2", "U2OPE") & Transacciones & Documentos,
             Sub(DB) Prueba(Navegador.Firmado(Usuario)))
     End Sub
+
+    ' Opens the productivity page of the menu line Texto and filters it on warehouse 4400 and the period.
+    Private Shared Function Abre(ByVal N As Navegador, ByVal Texto As String, ByVal FechaInicial As String, ByVal FechaFinal As String) As Navegador
+        N.DesdeMenu(Menu, Texto)
+        Assert.Equal("", N.ErrorServidor)
+        Return Filtra(N, FechaInicial, FechaFinal)
+    End Function
 
     ' Fills warehouse 4400 and the period of a productivity page and applies the filter.
     Private Shared Function Filtra(ByVal N As Navegador, ByVal FechaInicial As String, ByVal FechaFinal As String) As Navegador
@@ -52,9 +66,7 @@ Public Class ProductividadTests
     Public Sub ConsolidadoCuentaYDesglosaPorUsuarioYTipo()
         If EnOtroDominio() Then Return
         Corre(Sub(N)
-                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
-                  Assert.Equal("", N.ErrorServidor)
-                  Filtra(N, "01/03/2024", "31/03/2024")
+                  Abre(N, "Productividad de usuario consolidada", "01/03/2024", "31/03/2024")
                   Assert.Equal("Bodega U2", N.Valor("txtNombreBodega"))
                   For Each Fila As String() In {New String() {"General", "7", "2", "100%"}, New String() {"Recibo", "3", "1", "42.86%"},
                                                 New String() {"MovtoInterno", "2", "1", "28.57%"}, New String() {"Salida", "2", "2", "28.57%"}}
@@ -85,8 +97,7 @@ Public Class ProductividadTests
     Public Sub ConsolidadoPeriodoVacioFechasErroneasYOrden()
         If EnOtroDominio() Then Return
         Corre(Sub(N)
-                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
-                  Filtra(N, "01/01/2023", "31/01/2023")
+                  Abre(N, "Productividad de usuario consolidada", "01/01/2023", "31/01/2023")
                   For Each Clase As String In {"General", "Recibo", "MovtoInterno", "Salida"}
                       Assert.Equal("0", N.Valor("txt" & Clase))
                       Assert.Equal("0", N.Valor("txt" & Clase & "U"))
@@ -117,8 +128,7 @@ Public Class ProductividadTests
     Public Sub TransaccionesDeUnTipoYSuDetalle()
         If EnOtroDominio() Then Return
         Corre(Sub(N)
-                  N.DesdeMenu(Menu, "Productividad de usuario consolidada")
-                  Filtra(N, "01/03/2024", "31/03/2024")
+                  Abre(N, "Productividad de usuario consolidada", "01/03/2024", "31/03/2024")
                   N.Abre(N.Destino("cmdRecibo")).Sigue("IDUsuario=U2USR").Sigue("IDTipoTransaccion=1&amp;")
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Equal("Crea Conjunto", N.Valor("txtNombreTipoTransaccion"))
@@ -159,6 +169,70 @@ Public Class ProductividadTests
                   N.Sigue("IDConjunto=U2T1")
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains("Falta información en la entidad HistTransConjunto para el IDConjunto U2T1", N.Html)
+              End Sub)
+    End Sub
+    ' PRO-02: from the menu, the receiving productivity of warehouse 4400 in March 2024 counts the
+    ' documents by state and the receiving transactions by type (warehouse, users, shares); the
+    ' received pallets and all receiving types go to their users with each one's share, and a user
+    ' to the transactions.
+    <Fact>
+    Public Sub IngresoCuentaDocumentosYTransaccionesPorTipo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  Abre(N, "Productividad de usuario en recibo", "01/03/2024", "31/03/2024")
+                  For Each Fila As String() In {New String() {"Total", "3", "100%"}, New String() {"PorRecibir", "1", "33.33%"},
+                                                New String() {"RecibidosParcial", "1", "33.33%"}, New String() {"Recibidos", "1", "33.33%"}}
+                      Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
+                      Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "P"))
+                  Next
+                  For Each Fila As String() In {New String() {"General", "3", "1", "100%"}, New String() {"Recibida", "2", "1", "66.67%"},
+                                                New String() {"Aduanada", "0", "0", "0%"}, New String() {"PorConfirmar", "1", "1", "33.33%"},
+                                                New String() {"PorSubir", "0", "0", "0%"}, New String() {"Ubicada", "0", "0", "0%"},
+                                                New String() {"IngresoProductoUbicacion", "0", "0", "0%"}}
+                      Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
+                      Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "U"))
+                      Assert.Equal(Fila(3), N.Valor("txt" & Fila(0) & "P"))
+                  Next
+
+                  Dim Tipos As String = N.Pagina
+                  N.Abre(N.Destino("cmdRecibidas") & N.Valor("txtGeneral"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Crea Conjunto", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Matches(">U2USR</a>\s*</td>(<td>[^<]*</td>){3}<td>Crea Conjunto</td><td>2</td><td>66.67</td>", N.Html)
+                  Assert.Contains("Total: 3", N.Texto)
+
+                  N.Abre("/LORSANIX/" & Tipos)
+                  N.Abre(N.Destino("cmdGeneral") & N.Valor("txtGeneral"))
+                  Assert.Equal("Todas las transacciones", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Matches("<td>Crea Conjunto</td><td>2</td><td>66.67</td>", N.Html)
+                  Assert.Matches("<td>Asigna Ubicacion</td><td>1</td><td>33.33</td>", N.Html)
+                  Assert.Matches("Registros: 2</td>(<td>[^<]*</td>){4}<td>Total: 3</td><td>100</td>", N.Html)
+                  N.Ordena("Unidades", "Asigna Ubicacion", "Crea Conjunto")
+
+                  N.Sigue("IDTipoTransaccion=3&amp;")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Asigna Ubicacion", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Contains(">U2T1</a>", N.Html)
+                  Assert.DoesNotContain(">U2T2</a>", N.Html)
+              End Sub)
+    End Sub
+    ' PRO-02: a period with nothing counts zero documents and transactions with no shares, and its
+    ' drill-down lists no user; dates in the wrong order are refused.
+    <Fact>
+    Public Sub IngresoPeriodoVacioYFechasEnDesorden()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  Abre(N, "Productividad de usuario en recibo", "01/01/2023", "31/01/2023")
+                  For Each Campo As String In {"Total", "PorRecibir", "Recibidos", "General", "Recibida", "PorConfirmar"}
+                      Assert.Equal("0", N.Valor("txt" & Campo))
+                      Assert.Equal("", N.Valor("txt" & Campo & "P"))
+                  Next
+                  N.Abre(N.Destino("cmdGeneral") & N.Valor("txtGeneral"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.DoesNotContain("IDUsuario=", N.Html)
+
+                  Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final",
+                                  Abre(N, "Productividad de usuario en recibo", "31/03/2024", "01/03/2024").Html)
               End Sub)
     End Sub
 End Class
