@@ -36,11 +36,15 @@ Public Class ProductividadTests
         "IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento", 2, 4,
         Function(n) "'U2DI" & n & "', 4400, 1, 1, " & (n - 1) & ", 2, 'U2O', 1, 'REF-U2-" & n & "', '2024-03-0" & (n + 3) & "'")
 
+    ' Outbound document U2DS1 of warehouse 4400.
+    Private Const Salida As String = " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('U2DS1', 4400, 1, 1, 'U2D', 1, 'REF-U2', '2024-03-08', '2024-03-08', '2024-03-09');"
+
     ' Writes warehouse 4400, its pallet, user U2OPE, the transactions and documents, runs Prueba with U2USR
     ' signed in, and removes them all however it ends.
     Private Shared Sub Corre(ByVal Prueba As Action(Of Navegador))
-        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE") & " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'U2DI%';",
-                          DatosMovimiento.Tarima(4400, "U2", "U2OPE") & Transacciones & Documentos,
+        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE") & " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'U2DI%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'U2DS%';",
+                          DatosMovimiento.Tarima(4400, "U2", "U2OPE") & Transacciones & Documentos & Salida,
             Sub(DB) Prueba(Navegador.Firmado(Usuario)))
     End Sub
 
@@ -59,6 +63,26 @@ Public Class ProductividadTests
         Return N
     End Function
 
+    ' Checks a productivity page's counts: for each row, the field's name, its warehouse count, its
+    ' users' count and its share.
+    Private Shared Sub Cuentas(ByVal N As Navegador, ByVal ParamArray Filas As String())
+        For Each Fila As String In Filas
+            Dim Valores As String() = Fila.Split(" "c)
+            Assert.Equal(Valores(1), N.Valor("txt" & Valores(0)))
+            Assert.Equal(Valores(2), N.Valor("txt" & Valores(0) & "U"))
+            Assert.Equal(Valores(3), N.Valor("txt" & Valores(0) & "P"))
+        Next
+    End Sub
+
+    ' From the productivity page Tipos, follows the type button Boton to its users (the class total,
+    ' txtGeneral, the base of their shares).
+    Private Shared Function Desglose(ByVal N As Navegador, ByVal Tipos As String, ByVal Boton As String) As Navegador
+        N.Abre("/LORSANIX/" & Tipos)
+        N.Abre(N.Destino(Boton) & N.Valor("txtGeneral"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
     ' PRO-01: from the menu, the consolidated productivity of warehouse 4400 in March 2024 counts the
     ' transactions of each class, the users who made them and each class's share; the receipts go
     ' to their users (U2USR alone) and U2USR's to their transaction types.
@@ -68,12 +92,7 @@ Public Class ProductividadTests
         Corre(Sub(N)
                   Abre(N, "Productividad de usuario consolidada", "01/03/2024", "31/03/2024")
                   Assert.Equal("Bodega U2", N.Valor("txtNombreBodega"))
-                  For Each Fila As String() In {New String() {"General", "7", "2", "100%"}, New String() {"Recibo", "3", "1", "42.86%"},
-                                                New String() {"MovtoInterno", "2", "1", "28.57%"}, New String() {"Salida", "2", "2", "28.57%"}}
-                      Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
-                      Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "U"))
-                      Assert.Equal(Fila(3), N.Valor("txt" & Fila(0) & "P"))
-                  Next
+                  Cuentas(N, "General 7 2 100%", "Recibo 3 1 42.86%", "MovtoInterno 2 1 28.57%", "Salida 2 2 28.57%")
 
                   N.Abre(N.Destino("cmdRecibo"))
                   Assert.Equal("", N.ErrorServidor)
@@ -98,11 +117,7 @@ Public Class ProductividadTests
         If EnOtroDominio() Then Return
         Corre(Sub(N)
                   Abre(N, "Productividad de usuario consolidada", "01/01/2023", "31/01/2023")
-                  For Each Clase As String In {"General", "Recibo", "MovtoInterno", "Salida"}
-                      Assert.Equal("0", N.Valor("txt" & Clase))
-                      Assert.Equal("0", N.Valor("txt" & Clase & "U"))
-                      Assert.Equal("", N.Valor("txt" & Clase & "P"))
-                  Next
+                  Cuentas(N, "General 0 0 ", "Recibo 0 0 ", "MovtoInterno 0 0 ", "Salida 0 0 ")
                   N.Abre(N.Destino("cmdGeneral"))
                   Assert.Equal("", N.ErrorServidor)
                   Assert.DoesNotContain("IDUsuario=", N.Html)
@@ -185,24 +200,16 @@ Public Class ProductividadTests
                       Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
                       Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "P"))
                   Next
-                  For Each Fila As String() In {New String() {"General", "3", "1", "100%"}, New String() {"Recibida", "2", "1", "66.67%"},
-                                                New String() {"Aduanada", "0", "0", "0%"}, New String() {"PorConfirmar", "1", "1", "33.33%"},
-                                                New String() {"PorSubir", "0", "0", "0%"}, New String() {"Ubicada", "0", "0", "0%"},
-                                                New String() {"IngresoProductoUbicacion", "0", "0", "0%"}}
-                      Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
-                      Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "U"))
-                      Assert.Equal(Fila(3), N.Valor("txt" & Fila(0) & "P"))
-                  Next
+                  Cuentas(N, "General 3 1 100%", "Recibida 2 1 66.67%", "Aduanada 0 0 0%", "PorConfirmar 1 1 33.33%", "PorSubir 0 0 0%",
+                          "Ubicada 0 0 0%", "IngresoProductoUbicacion 0 0 0%")
 
                   Dim Tipos As String = N.Pagina
-                  N.Abre(N.Destino("cmdRecibidas") & N.Valor("txtGeneral"))
-                  Assert.Equal("", N.ErrorServidor)
+                  Desglose(N, Tipos, "cmdRecibidas")
                   Assert.Equal("Crea Conjunto", N.Valor("txtNombreTipoTransaccion"))
                   Assert.Matches(">U2USR</a>\s*</td>(<td>[^<]*</td>){3}<td>Crea Conjunto</td><td>2</td><td>66.67</td>", N.Html)
                   Assert.Contains("Total: 3", N.Texto)
 
-                  N.Abre("/LORSANIX/" & Tipos)
-                  N.Abre(N.Destino("cmdGeneral") & N.Valor("txtGeneral"))
+                  Desglose(N, Tipos, "cmdGeneral")
                   Assert.Equal("Todas las transacciones", N.Valor("txtNombreTipoTransaccion"))
                   Assert.Matches("<td>Crea Conjunto</td><td>2</td><td>66.67</td>", N.Html)
                   Assert.Matches("<td>Asigna Ubicacion</td><td>1</td><td>33.33</td>", N.Html)
@@ -227,12 +234,49 @@ Public Class ProductividadTests
                       Assert.Equal("0", N.Valor("txt" & Campo))
                       Assert.Equal("", N.Valor("txt" & Campo & "P"))
                   Next
-                  N.Abre(N.Destino("cmdGeneral") & N.Valor("txtGeneral"))
-                  Assert.Equal("", N.ErrorServidor)
+                  Desglose(N, N.Pagina, "cmdGeneral")
                   Assert.DoesNotContain("IDUsuario=", N.Html)
 
                   Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final",
                                   Abre(N, "Productividad de usuario en recibo", "31/03/2024", "01/03/2024").Html)
+              End Sub)
+    End Sub
+    ' PRO-03: from the menu, the internal-movement productivity of warehouse 4400 in March 2024
+    ' counts each movement type (warehouse, users, shares); the transfers go to their user with its
+    ' share, all types to each user's, and a user to the transactions.
+    <Fact>
+    Public Sub MovimientoInternoCuentaYDesglosaPorTipo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  Abre(N, "Productividad de usuario en movimientos internos", "01/03/2024", "31/03/2024")
+                  Cuentas(N, "General 2 1 100%", "TraspasoInterno 1 1 50%", "AjusteCero 1 1 50%", "IngresoProductoUbicacion 0 0 0%",
+                          "TraspasoInternoPiezas 0 0 0%", "ResurtidoPasilloSurtido 0 0 0%", "AjusteMas 0 0 0%", "AjusteMenos 0 0 0%",
+                          "AjusteDiferenciaCargaCamion 0 0 0%", "EntraCalidad 0 0 0%", "SaleCalidad 0 0 0%")
+
+                  Dim Tipos As String = N.Pagina
+                  Desglose(N, Tipos, "cmdTraspasoInterno")
+                  Assert.Equal("Traspaso Interno", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Matches(">U2USR</a>\s*</td>(<td>[^<]*</td>){3}<td>Traspaso Interno</td><td>1</td><td>50</td>", N.Html)
+                  Assert.Contains("Registros: 1", N.Texto)
+
+                  Desglose(N, Tipos, "cmdGeneral")
+                  Assert.Matches("<td>Ajuste Cero</td><td>1</td><td>50</td>", N.Html)
+                  Assert.Matches("Registros: 2</td>(<td>[^<]*</td>){4}<td>Total: 2</td><td>100</td>", N.Html)
+                  N.Sigue("IDTipoTransaccion=8&amp;")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Ajuste Cero", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Contains(">U2T2</a>", N.Html)
+              End Sub)
+    End Sub
+
+    ' PRO-03: a period with nothing counts zero with no shares; a date in the wrong format is
+    ' refused.
+    <Fact>
+    Public Sub MovimientoInternoPeriodoVacioYFechaErronea()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  Cuentas(Abre(N, "Productividad de usuario en movimientos internos", "01/01/2023", "31/01/2023"), "General 0 0 ", "TraspasoInterno 0 0 ", "AjusteCero 0 0 ")
+                  Assert.Contains("El formato de la fecha final es incorrecto", Filtra(N, "01/03/2024", "31-03-2024").Html)
               End Sub)
     End Sub
 End Class
