@@ -279,4 +279,53 @@ Public Class ProductividadTests
                   Assert.Contains("El formato de la fecha final es incorrecto", Filtra(N, "01/03/2024", "31-03-2024").Html)
               End Sub)
     End Sub
+
+    ' PRO-04: from the menu, the shipping productivity of warehouse 4400 in March 2024 counts the
+    ' outbound documents and each shipping type (warehouse, users who shipped, shares); the
+    ' shipments go to their user with its share, all types to each user's, and a user to the
+    ' transactions.
+    <Fact>
+    Public Sub SalidaCuentaDocumentosYDesglosaPorTipo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  Abre(N, "Productividad de usuario en salida", "01/03/2024", "31/03/2024")
+                  Assert.Equal("1", N.Valor("txtTotal"))
+                  Assert.Equal("2", N.Valor("txtGeneralU"))
+                  For Each Fila As String() In {New String() {"General", "2", "100%"}, New String() {"Surtido", "1", "50%"},
+                                                New String() {"VerificaCarga", "0", "0%"}, New String() {"Salida", "1", "50%"}}
+                      Assert.Equal(Fila(1), N.Valor("txt" & Fila(0)))
+                      Assert.Equal(Fila(2), N.Valor("txt" & Fila(0) & "P"))
+                  Next
+
+                  Dim Tipos As String = N.Pagina
+                  Desglose(N, Tipos, "cmdSalida")
+                  Assert.Equal("Salida", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Matches(">U2OPE</a>\s*</td>(<td>[^<]*</td>){3}<td>Salida</td><td>1</td><td>50</td>", N.Html)
+                  Assert.DoesNotContain(">U2USR</a>", N.Html)
+
+                  Desglose(N, Tipos, "cmdGeneral")
+                  Assert.Matches(">U2USR</a>\s*</td>(<td>[^<]*</td>){3}<td>Surtido</td><td>1</td><td>50</td>", N.Html)
+                  Assert.Matches("Registros: 2</td>(<td>[^<]*</td>){4}<td>Total: 2</td><td>100</td>", N.Html)
+                  N.Ordena("IDUsuario", "IDUsuario=U2OPE", "IDUsuario=U2USR")
+                  N.Sigue("IDUsuario=U2OPE")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Salida", N.Valor("txtNombreTipoTransaccion"))
+                  Assert.Contains(">U2T1</a>", N.Html)
+              End Sub)
+    End Sub
+
+    ' PRO-04: a period with no transactions counts zero with no shares; dates in the wrong order are
+    ' refused.
+    <Fact>
+    Public Sub SalidaPeriodoVacioYFechasEnDesorden()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  Abre(N, "Productividad de usuario en salida", "01/01/2023", "31/01/2023")
+                  For Each Campo As String In {"General", "Surtido", "Salida"}
+                      Assert.Equal("0", N.Valor("txt" & Campo))
+                      Assert.Equal("", N.Valor("txt" & Campo & "P"))
+                  Next
+                  Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "31/03/2024", "01/03/2024").Html)
+              End Sub)
+    End Sub
 End Class
