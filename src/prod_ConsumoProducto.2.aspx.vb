@@ -893,9 +893,7 @@ Public Class prod_ConsumoProductoEstadistico
                         DatosEstadisticos(Renglon2)
                         If regreso Then
                             ' IDP is the table's primary key, so a product that appears twice in
-                            ' the list throws here; the Catch reports it and stops the build. IDP
-                            ' is Long, so a non-numeric IDProducto fails earlier, when column 2 is
-                            ' assigned.
+                            ' the list throws here; the Catch reports it and stops the build.
                             TablaDatosAux.Rows.Add(Renglon2)
                             I += 1
                         Else
@@ -1113,7 +1111,7 @@ Public Class prod_ConsumoProductoEstadistico
             TablaDatos.Columns.Add(Columna)
 
             'IDP (Alterno para Usar en la comparación del Producto)
-            Columna = New DataColumn("IDP", GetType(Long))
+            Columna = New DataColumn("IDP", GetType(String))
             TablaDatos.Columns.Add(Columna)
 
             'Establece las llaves primarias.

@@ -36,14 +36,24 @@ Public Class ProductividadTests
         "IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso, DocumentoReferencia, FechaDocumento", 2, 4,
         Function(n) "'U2DI" & n & "', 4400, 1, 1, " & (n - 1) & ", 2, 'U2O', 1, 'REF-U2-" & n & "', '2024-03-0" & (n + 3) & "'")
 
-    ' Outbound document U2DS1 of warehouse 4400.
-    Private Const Salida As String = " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
-        " Values ('U2DS1', 4400, 1, 1, 'U2D', 1, 'REF-U2', '2024-03-08', '2024-03-08', '2024-03-09');"
+    ' Outbound documents of warehouse 4400 to destination U2D, each with one line of U2P1: U2DS1 of
+    ' 8 March (12 required, 10 assigned, 9 picked and loaded) and U2DS2 of 20 March (6 required,
+    ' assigned and picked); U2P1 still to receive: 15 of U2DI2 (20 ordered, 5 received); U2USR may
+    ' see warehouse 4400.
+    Private Const Salida As String = " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('U2D', 1, 'Cliente U2');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino, IDTipoBackOrder, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('U2DS1', 4400, 1, 1, 'U2D', 1, 'REF-U2', '2024-03-08', '2024-03-08', '2024-03-09'), ('U2DS2', 4400, 1, 1, 'U2D', 1, 'REF-U2', '2024-03-20', '2024-03-20', '2024-03-21');" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, CantidadRequerida, CantidadAsignada, CantidadSurtida, CantidadCargada)" &
+        " Values ('U2DS1', 1, 0, 1, 'U2P1', 'A', 12, 10, 9, 9), ('U2DS2', 1, 0, 1, 'U2P1', 'A', 6, 6, 6, 0);" &
+        " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad)" &
+        " Values ('U2DI2', 1, 1, 'U2P1', 20, 5, 1, 'A');" &
+        " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('U2USR', 4400, 1, 'SI');"
 
     ' Writes warehouse 4400, its pallet, user U2OPE, the transactions and documents, runs Prueba with U2USR
     ' signed in, and removes them all however it ends.
     Private Shared Sub Corre(ByVal Prueba As Action(Of Navegador))
-        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE") & " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'U2DI%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'U2DS%';",
+        DatosPrueba.Corre(Usuario, DatosMovimiento.BorraTarima(4400, "U2", "U2OPE") & " Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'U2DI%'; Delete From DocumentoSalida Where IDDocumentoSalida Like 'U2DS%';" &
+                          " Delete From DetalleSalida Where IDDocumentoSalida Like 'U2DS%'; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'U2DI%'; Delete From Destino Where IDDestino = 'U2D';",
                           DatosMovimiento.Tarima(4400, "U2", "U2OPE") & Transacciones & Documentos & Salida,
             Sub(DB) Prueba(Navegador.Firmado(Usuario)))
     End Sub
@@ -289,7 +299,7 @@ Public Class ProductividadTests
         If EnOtroDominio() Then Return
         Corre(Sub(N)
                   Abre(N, "Productividad de usuario en salida", "01/03/2024", "31/03/2024")
-                  Assert.Equal("1", N.Valor("txtTotal"))
+                  Assert.Equal("2", N.Valor("txtTotal"))
                   Assert.Equal("2", N.Valor("txtGeneralU"))
                   For Each Fila As String() In {New String() {"General", "2", "100%"}, New String() {"Surtido", "1", "50%"},
                                                 New String() {"VerificaCarga", "0", "0%"}, New String() {"Salida", "1", "50%"}}
@@ -326,6 +336,68 @@ Public Class ProductividadTests
                       Assert.Equal("", N.Valor("txt" & Campo & "P"))
                   Next
                   Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "31/03/2024", "01/03/2024").Html)
+              End Sub)
+    End Sub
+    ' PRO-06: from the menu, the consumption of warehouse 4400 in March 2024 by month: U2P1's units
+    ' required, their monthly average, stock, available and still to receive; its outbound lines,
+    ' the receipts to come, its months (one, with its statistics) and the statistical report; picked
+    ' instead of required.
+    <Fact>
+    Public Sub ConsumoPorProductoYSusDesgloses()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  N.DesdeMenu(Menu, "Consumo de producto")
+                  Assert.Equal("", N.ErrorServidor)
+                  N.Llena(N.Nombre("ddlTipoPromedio"), "Mensual")
+                  Filtra(N, "01/03/2024", "31/03/2024")
+                  Assert.Equal("1", N.Valor("txtValorPeriodo"))
+                  Assert.Matches(">U2P1</a></td><td>Producto U2</td><td><a[^>]*>18</a></td><td>18</td><td>6</td><td>[^<]*</td><td[^>]*>-12</td><td>5</td>", N.Html)
+                  Assert.Matches("IDProducto=U2P1"">15</a>", N.Html)
+                  Dim Reporte As String = N.Pagina
+
+                  N.Sigue("prod_ConsumoProductoDet.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("<td>U2DS1</td><td>U2D</td><td>Cliente U2</td><td>&nbsp;</td><td>12</td><td>10</td><td>9</td><td>9</td>", N.Html)
+                  Assert.Contains("<td>U2DS2</td><td>U2D</td><td>Cliente U2</td><td>&nbsp;</td><td>6</td><td>6</td><td>6</td><td>0</td>", N.Html)
+                  Assert.Matches("Total:</td><td>18</td><td>16</td><td>15</td><td>9</td>", N.Html)
+
+                  N.Abre("/LORSANIX/" & Reporte).Sigue("prod_ConsumoProductoDetIngreso.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Matches("<td>U2DI2</td><td>U2O</td><td>Proveedor U2</td><td>05/03/2024</td>(<td>[^<]*</td>){2}<td>20</td><td>5</td><td>0</td><td>15</td>", N.Html)
+
+                  N.Abre("/LORSANIX/" & Reporte).Sigue("prod_ConsumoProductoDetPorPeriodo.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Matches("<td>1</td><td>01/03/2024</td><td>31/03/2024</td><td>18</td><td>16</td><td>15</td><td>9</td>", N.Html)
+                  Assert.Equal("18", N.Valor("txtTotal"))
+                  Assert.Equal("18", N.Valor("txtPromedio"))
+                  N.Abre("/LORSANIX/Reportes/" & N.Ventana("cmdDetalle"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("<td>U2DS1</td>", N.Html)
+
+                  N.Abre("/LORSANIX/" & Reporte)
+                  N.Abre(N.Destino("cmdEstadistico"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("1/3/2024 --> 31/3/2024", N.Texto)
+                  Assert.Contains("<td>U2P1</td><td>Producto U2</td><td>18</td><td>15</td><td>18</td><td>18</td><td>18</td>", N.Html)
+
+                  N.Abre("/LORSANIX/" & Reporte)
+                  N.Llena(N.Nombre("rblTipo"), "1").Evento("rblTipo$1")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Matches(">U2P1</a></td><td>Producto U2</td><td><a[^>]*>15</a></td><td>15</td>", N.Html)
+              End Sub)
+    End Sub
+    ' PRO-06: a period with nothing lists no product; dates in the wrong order or format are refused,
+    ' and so is a period shorter than one unit of the average (a month of one day).
+    <Fact>
+    Public Sub ConsumoPeriodoVacioFechasYPeriodoCero()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  N.DesdeMenu(Menu, "Consumo de producto")
+                  Assert.DoesNotContain("U2P1", Filtra(N, "01/01/2023", "31/01/2023").Html)
+                  Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "31/03/2024", "01/03/2024").Html)
+                  Assert.Contains("El formato de la fecha inicial es incorrecto", Filtra(N, "1 de marzo", "31/03/2024").Html)
+                  N.Llena(N.Nombre("ddlTipoPromedio"), "Mensual")
+                  Assert.Contains("El valor del periodo no puede ser igual a cero", Filtra(N, "05/03/2024", "05/03/2024").Html)
               End Sub)
     End Sub
 End Class

@@ -26,7 +26,7 @@
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioIngreso.aspx">Productividad de usuario en recibo</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioMovtoInterno.aspx">Productividad de usuario en movimientos internos</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioSalida.aspx">Productividad de usuario en salida</a></li>
-        <li><a href="/LORSANIX/Reportes/prod_ConsumoProducto.aspx">Product consumption</a></li>
+        <li><a href="/LORSANIX/Reportes/prod_ConsumoProducto.aspx">Consumo de producto</a></li>
         <li><a href="/LORSANIX/Productividad/prod_CompraProducto.aspx">Purchase suggestion</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx">Products without movement.</a></li>
         <li><a href="/LORSANIX/Productividad/prod_MovimientoProducto.aspx">Stock movements of a product</a></li>
