@@ -23,12 +23,11 @@
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx">Monitoreo de carga por etiqueta maestra</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoCitaTransporte.aspx">Monitoreo de citas de transporte</a></li>
         <li><a href="/LORSANIX/Monitoreo/mon_MonitoreoRastreoDocEnt.aspx">Rastreo de documentos de entrada</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioConsolidado.aspx">User productivity, consolidated</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioIngreso.aspx">User productivity in receiving, with detail by transaction type.</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioMovtoInterno.aspx">User productivity in internal movements, with detail by transaction type.</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioSalida.aspx">User productivity in shipping, with detail by transaction type.</a></li>
-        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioTransaccion.aspx">A user's transactions of one type -> one transaction's detail</a></li>
-        <li><a href="/LORSANIX/Reportes/prod_ConsumoProducto.aspx">Product consumption</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioConsolidado.aspx">Productividad de usuario consolidada</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioIngreso.aspx">Productividad de usuario en recibo</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioMovtoInterno.aspx">Productividad de usuario en movimientos internos</a></li>
+        <li><a href="/LORSANIX/Productividad/prod_ProductividadUsuarioSalida.aspx">Productividad de usuario en salida</a></li>
+        <li><a href="/LORSANIX/Reportes/prod_ConsumoProducto.aspx">Consumo de producto</a></li>
         <li><a href="/LORSANIX/Productividad/prod_CompraProducto.aspx">Sugerencia de compra</a></li>
         <li><a href="/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx">Productos sin movimiento</a></li>
         <li><a href="/LORSANIX/Productividad/prod_MovimientoProducto.aspx">Movimientos de producto</a></li>
