@@ -15,6 +15,8 @@
       <mobile:Label id="lblPlacasID" runat="server" />
       <mobile:TextBox id="txtPlacasID" runat="server" />
       <mobile:TextBox id="txtAndenID" runat="server" />
+      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -22,8 +24,8 @@
   <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
-      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -52,11 +54,6 @@
       <mobile:Command id="cmdAceptaCantidadConPeso" runat="server" OnClick="cmdAceptaCantidadConPeso_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCantidadConPeso" runat="server" Text="Cancelar" />
       <mobile:Command id="cmdCierraCargaProducto" runat="server" OnClick="cmdCierraCargaProducto_Click" Text="CierraCargaProducto" />
-      <mobile:Command id="cmdAceptaValProducto" runat="server" OnClick="cmdAceptaValProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAjuste" runat="server" OnClick="cmdCancelaAjuste_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaValProducto" runat="server" OnClick="cmdCancelaValProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -64,6 +61,8 @@
   <mobile:Panel id="PanelConfirmaCantidad" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtConfirmaCantidad" runat="server" />
+      <mobile:Command id="cmdAceptaConfirmaCantidad" runat="server" OnClick="cmdAceptaConfirmaCantidad_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConfirmaCantidad" runat="server" OnClick="cmdCancelaConfirmaCantidad_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -75,6 +74,8 @@
   <mobile:Panel id="PanelConfirmaAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblPreguntaConfirmacion" runat="server" />
+      <mobile:Command id="cmdAceptaAjuste" runat="server" OnClick="cmdAceptaAjuste_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAjuste" runat="server" OnClick="cmdCancelaAjuste_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -84,8 +85,6 @@
       <mobile:TextBox id="txtIDUsuarioSup" runat="server" />
       <mobile:TextBox id="txtPasswordSup" runat="server" Password="True" />
       <mobile:Command id="cmdAceptarPsw" runat="server" OnClick="cmdAceptarPsw_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaConfirmaCantidad" runat="server" OnClick="cmdAceptaConfirmaCantidad_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaConfirmaCantidad" runat="server" OnClick="cmdCancelaConfirmaCantidad_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -96,9 +95,11 @@
   </mobile:Panel>
   <mobile:Panel id="PanelValidaProducto" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtValProducto" runat="server" />
-      <mobile:Label id="lblValProdDesc" runat="server" />
       <mobile:Label id="lblValProdCod" runat="server" />
+      <mobile:Label id="lblValProdDesc" runat="server" />
+      <mobile:TextBox id="txtValProducto" runat="server" />
+      <mobile:Command id="cmdAceptaValProducto" runat="server" OnClick="cmdAceptaValProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaValProducto" runat="server" OnClick="cmdCancelaValProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -106,7 +107,6 @@
   <mobile:Panel id="PanelSeleccionaDocto" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDoctos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDoctos_command" />
-      <mobile:Command id="cmdAceptaAjuste" runat="server" OnClick="cmdAceptaAjuste_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

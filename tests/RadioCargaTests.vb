@@ -1,0 +1,160 @@
+Imports Xunit
+
+' RF truck loading (RF-18 to RF-22): the RF user V4RF signs in at ra_Index2, reaches the job by option
+' numbers of the Carga/Empaque menu, and loads the master label of a picked shipment (DatosSalida.Embarque
+' "V4" at dock 3400) form by form.
+Public Class RadioCargaTests
+    Inherits PruebaEnSitio
+
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+    Private Const Usuario As String = "V4RF"
+    Private Const Supervisor As String = "V4SUP"
+
+    ' The shipment V4EMB picked: its detail (truck loading, picking ended) and master label V4EM1 with the
+    ' 10 of V4P from pallet V4C1 placed at dock 3400, pending load; supervisor V4SUP (a copy of ADMIN).
+    Private Shared ReadOnly Surtido As String = DatosSalida.Embarque("V4", 3400, Supervisor) & ";" &
+        " Update DetalleEmbarque Set IDEstadoEmbarque = 6, IDEstadoSurtido = 6, IDEstadoCarga = 1, CargaCamion = 'SI' Where IDEmbarque = 'V4EMB';" &
+        " Update DetalleSalida Set CantidadSurtida = 10 Where IDDocumentoSalida = 'V4DS';" &
+        " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEquipo, IDEmbarque, IDDetalleEmbarque, IDBodega," &
+        " CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDEstadoCalidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, IDAnden, IDConjunto, AsignaExistencias, SurtidoInterno)" &
+        " Values ('V4DS', 1, 0, '2024-03-05 10:00:00', 1, 'V4P', 1, 'V4EMB', 1, 1, 10, 5, 'V4EM1', 'A', 1, 5, 2, 3400, 'V4C1', 'SI', 'NO')"
+    Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("V4", 3400, Supervisor)
+
+    ' Runs Prueba on the picked shipment (Surtido and Mas) with the RF user V4RF (a copy of OPERADOR),
+    ' all removed again (Limpia and Quita) however it ends.
+    Private Shared Sub ConSurtido(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+        DatosPrueba.Corre(Usuario, Limpia & Quita, Surtido & Mas, Prueba, "OPERADOR")
+    End Sub
+
+    ' The RF user, signed out and with no task pending, signs in at ra_Index2 and opens option Opcion of
+    ' the Carga/Empaque menu (main menu option 5).
+    Private Shared Function CargaDesdeMenu(ByVal Opcion As String) As Navegador
+        Call New LORSANIX.Usuario_Class().LogOut(Usuario)
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), Usuario).Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
+        Assert.Equal(Usuario, N.Usuario)
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "5").Clic(N.Nombre("cmdAceptaOpcionMain"))
+        N.Llena(N.Nombre("txtOpcionMenuCargaCamion"), Opcion).Clic(N.Nombre("cmdAceptaOpcionCargaCamion"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Fills field Campo with Valor and clicks command Comando of the form shown.
+    Private Shared Function Teclea(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Comando As String) As Navegador
+        N.Llena(N.Nombre(Campo), Valor).Clic(N.Nombre(Comando))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' Accepts the message shown (frmError).
+    Private Shared Function Acepta(ByVal N As Navegador) As Navegador
+        N.Clic(N.Nombre("cmdErrorAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    ' The label V4EM1 loaded by V4RF with Cantidad: its picking row loaded (state 7), the order line's
+    ' and the pallet's load (transaction 6) of Cantidad.
+    Private Shared Sub EtiquetaCargada(ByVal DB As LORSANIX.DBNew_Class, ByVal Cantidad As String)
+        Assert.Equal("7|" & Cantidad, DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1' And IDUsuario = 'V4RF'"))
+        Assert.Equal(Cantidad, DB.ObtienePrimerDato("Select CantidadCargada From DetalleSalida Where IDDocumentoSalida = 'V4DS'"))
+        Assert.Equal(Cantidad, DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C1' And IDTipoTransaccion = 6 And IDDocumentoSalida = 'V4DS'"))
+    End Sub
+
+    ' RF-18: carga dirigida (ra_Carga): dock, master label and the quantity picked load the label and
+    ' leave the shipment detail loaded (state 3); the page then says so and asks for the dock again.
+    <Fact>
+    Public Sub CargaDirigidaCargaLaEtiquetaMaestra()
+        If EnOtroDominio() Then Return
+        ConSurtido("", "",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("1")
+                Assert.Equal("Radio/Carga/ra_Carga.aspx", N.Pagina)
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Assert.Contains("V4P", N.Texto)
+                Assert.Contains("Aceite", N.Texto)
+                Teclea(N, "txtCantidad", "10", "cmdAceptaCantidadProducto")
+                Assert.Contains("Producto validado", N.Texto)
+                Acepta(N)
+                Assert.Contains("La etiqueta ya se termino de validar", N.Texto)
+                Acepta(N)
+                Assert.Contains("El embarque en el andén ya se termino de cargar", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtAndenID"), N.Html)
+                EtiquetaCargada(DB, "10")
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoCarga From DetalleEmbarque Where IDEmbarque = 'V4EMB'"))
+            End Sub)
+    End Sub
+
+    ' RF-18: segunda versión (ra_Carga2, in no menu: opened by its address): 8 of the 10 picked, typed
+    ' twice, need the supervisor; the user V4RF is no supervisor, a wrong password is refused, V4SUP
+    ' approves, and the 8 typed again load: the pallet gives 8 to the truck (transaction 6) and the 2
+    ' missing are adjusted out of it (transaction 13).
+    <Fact>
+    Public Sub Carga2ConFaltanteRequiereAlSupervisor()
+        If EnOtroDominio() Then Return
+        ConSurtido("", "",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("9")
+                N.Abre("/LORSANIX/Radio/Carga/ra_Carga2.aspx")
+                Assert.Equal("", N.ErrorServidor)
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Teclea(N, "txtCantidad", "8", "cmdAceptaCantidadProducto")
+                Teclea(N, "txtConfirmaCantidad", "8", "cmdAceptaConfirmaCantidad")
+                Assert.Contains("Se requiere la presencia del supervisor", N.Texto)
+                Acepta(N)
+                N.Llena(N.Nombre("txtIDUsuarioSup"), Usuario)
+                Teclea(N, "txtPasswordSup", "Lorsanix2024", "cmdAceptarPsw")
+                Assert.Contains("no es supervisor", N.Texto)
+                Acepta(N)
+                N.Llena(N.Nombre("txtIDUsuarioSup"), Supervisor)
+                Teclea(N, "txtPasswordSup", "Otra2024", "cmdAceptarPsw")
+                Assert.Contains("El password es incorrecto", N.Texto)
+                Acepta(N)
+                N.Llena(N.Nombre("txtIDUsuarioSup"), Supervisor)
+                Teclea(N, "txtPasswordSup", "Lorsanix2024", "cmdAceptarPsw")
+                Teclea(N, "txtCantidad", "8", "cmdAceptaCantidadProducto")
+                Teclea(N, "txtConfirmaCantidad", "8", "cmdAceptaConfirmaCantidad")
+                Assert.Contains("Faltan 2 unidades para el producto V4P", N.Texto)
+                N.Clic(N.Nombre("cmdAceptaAjuste"))
+                Assert.Contains("Producto validado", N.Texto)
+                EtiquetaCargada(DB, "8")
+                Assert.Equal("2", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C1' And IDTipoTransaccion = 13"))
+                Assert.Equal("8", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V4C1'"))
+            End Sub)
+    End Sub
+
+    ' RF-18: ra_Carga refuses a dock whose shipment is not loading by truck, a label of another
+    ' shipment and a label already loaded, each time back at the form that asked for it.
+    <Fact>
+    Public Sub CargaDirigidaRechazaAndenYEtiquetaAjenos()
+        If EnOtroDominio() Then Return
+        ConSurtido(";" &
+            " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden)" &
+            " Values ('V4DS', 1, 0, '2024-03-05 11:00:00', 1, 'V4P', 'V4EMB2', 1, 1, 3, 5, 'V4EM2', 3401);" &
+            " Update RegistroSurtido Set IDEstadoRegistroSurtido = 7 Where EtiquetaMaestra = 'V4EM1';" &
+            " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden)" &
+            " Values ('V4DS', 1, 0, '2024-03-05 12:00:00', 1, 'V4P', 'V4EMB', 1, 1, 1, 5, 'V4EM3', 3400);" &
+            " Update DetalleEmbarque Set CargaCamion = 'NO' Where IDEmbarque = 'V4EMB'",
+            "; Delete From RegistroSurtido Where IDEmbarque = 'V4EMB2'",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("1")
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Assert.Contains("no esta configurado para carga de camión", N.Texto)
+                Acepta(N)
+                DB.EjecutaQuery("Update DetalleEmbarque Set CargaCamion = 'SI' Where IDEmbarque = 'V4EMB'")
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM2", "cmdAceptaEtiquetaM")
+                Assert.Contains("La etiqueta no pertenece al surtido del anden indicado", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Assert.Contains("La etiqueta ya fue validada para carga", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtEtiquetaM"), N.Html)
+                Assert.Equal("5|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', IfNull(IDUsuario, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM2'"))
+            End Sub)
+    End Sub
+End Class
