@@ -157,4 +157,52 @@ Public Class RadioCargaTests
                 Assert.Equal("5|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', IfNull(IDUsuario, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM2'"))
             End Sub)
     End Sub
+
+    ' RF-19: carga por producto (ra_CargaProducto, menu Carga 2): at the label the product is scanned;
+    ' "Cantidad" loads 6, a plain scan loads one unit (the code is no box's DUN14) and 3 more close the
+    ' label's row; more than is left is refused.
+    <Fact>
+    Public Sub CargaPorProductoCargaLoEscaneado()
+        If EnOtroDominio() Then Return
+        ConSurtido("", "",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("2")
+                Assert.Equal("Radio/Carga/ra_CargaProducto.aspx?TipoProceso=Producto", N.Pagina)
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Teclea(N, "txtIDProducto", "V4P", "cmdCantidadProducto")
+                Assert.Contains("Aceite", N.Texto)
+                Teclea(N, "txtCantidad", "6", "cmdAceptaCantidadProducto")
+                Teclea(N, "txtIDProducto", "V4P", "cmdAceptaProducto")
+                Assert.Equal("5|7", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
+                Teclea(N, "txtIDProducto", "V4P", "cmdCantidadProducto")
+                Teclea(N, "txtCantidad", "4", "cmdAceptaCantidadProducto")
+                Assert.Contains("es menor a la cantidad indicada para cargar", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtCantidad", "3", "cmdAceptaCantidadProducto")
+                Assert.Contains(N.Nombre("txtIDProducto"), N.Html)
+                Assert.Equal("7|10", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
+                Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadCargada From DetalleSalida Where IDDocumentoSalida = 'V4DS'"))
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoCarga From DetalleEmbarque Where IDEmbarque = 'V4EMB'"))
+            End Sub)
+    End Sub
+
+    ' RF-19: carga por etiqueta (ra_CargaProducto, menu Carga 3): the master label alone loads all it
+    ' holds, and the page asks for the next label.
+    <Fact>
+    Public Sub CargaPorEtiquetaCargaLaEtiquetaCompleta()
+        If EnOtroDominio() Then Return
+        ConSurtido("", "",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("3")
+                Assert.Equal("Radio/Carga/ra_CargaProducto.aspx?TipoProceso=Etiqueta", N.Pagina)
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Assert.Contains("Registro de carga de etiqueta con éxito", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtEtiquetaM"), N.Html)
+                Assert.Equal("7|10", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C1' And IDTipoTransaccion = 6"))
+            End Sub)
+    End Sub
 End Class

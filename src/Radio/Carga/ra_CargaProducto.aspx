@@ -7,6 +7,8 @@
       <mobile:Label id="lblPlacasID" runat="server" />
       <mobile:TextBox id="txtPlacasID" runat="server" />
       <mobile:TextBox id="txtAndenID" runat="server" />
+      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -15,9 +17,7 @@
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelOtra" runat="server">
@@ -35,7 +35,6 @@
       <mobile:Command id="cmdAceptaCantidadProducto" runat="server" OnClick="cmdAceptaCantidadProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCantidadProducto" runat="server" OnClick="cmdCancelaCantidadProducto_Click" Text="Cancelar" />
       <mobile:TextBox id="txtCantidad" runat="server" />
-      <mobile:Command id="cmdCantidadProducto" runat="server" OnClick="cmdCantidadProducto_Click" Text="CantidadProducto" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -92,6 +91,7 @@
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCantidadProducto" runat="server" OnClick="cmdCantidadProducto_Click" Text="Cantidad" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
