@@ -205,4 +205,80 @@ Public Class RadioCargaTests
                 Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C1' And IDTipoTransaccion = 6"))
             End Sub)
     End Sub
+
+    ' Destinations V4D20 (labels V4EM20A and V4EM20B to load) and V4D21 (V4EM21 loaded, V4EM22 to load)
+    ' of zone 3420; the loads they send to the interface DB are removed with them.
+    Private Const Destinos As String = "Insert Into Zona (IDZona, Nombre) Values (3420, 'Zona V4');" &
+        " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial) Values ('V4D20', 1, 4, 3, 3420, 'Tienda V4', 'Tienda V4'), ('V4D21', 1, 4, 3, 3420, 'Bodega V4', 'Bodega V4');" &
+        " Insert Into CargaEmbarque (EtiquetaMaestra, IDEstadoCarga, IDBodega, IDDestino, Prioridad) Values ('V4EM20A', 1, 1, 'V4D20', 1), ('V4EM20B', 1, 1, 'V4D20', 2), ('V4EM22', 1, 1, 'V4D21', 1);" &
+        " Insert Into CargaEmbarque (EtiquetaMaestra, IDEstadoCarga, IDBodega, IDDestino, IDEmbarque) Values ('V4EM21', 2, 1, 'V4D21', 'V4CAR21')"
+    Private Const QuitaDestinos As String = "Delete From CargaEmbarque Where IDDestino In ('V4D20', 'V4D21'); Delete From Destino Where IDDestino In ('V4D20', 'V4D21'); Delete From Zona Where IDZona = 3420"
+
+    ' Runs Prueba on Destinos with the RF user, removing them and their exported loads however it ends.
+    Private Shared Sub ConDestinos(ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+        Dim Interfaz As New LORSANIX.DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Try
+            DatosPrueba.Corre(Usuario, QuitaDestinos, Destinos, Prueba, "OPERADOR")
+        Finally
+            Interfaz.EjecutaQuery("Delete From DetalleCargaExportacion Where EtiquetaMaestra Like 'V4EM2%'")
+        End Try
+    End Sub
+
+    ' RF-20: carga por destino (ra_CargaEmbarque, menu Carga 8): the destination shows its next label by
+    ' priority; both labels load under one new load number, and with none left the page asks for the
+    ' destination again.
+    <Fact>
+    Public Sub CargaEmbarqueCargaLasEtiquetasDelDestino()
+        If EnOtroDominio() Then Return
+        ConDestinos(
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("8")
+                Assert.Equal("Radio/Carga/ra_CargaEmbarque.aspx", N.Pagina)
+                Teclea(N, "txtIDDestino", "V4D20", "cmdAceptaDestino")
+                Assert.Contains("Tienda V4", N.Texto)
+                Assert.Contains("V4EM20A", N.Texto)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM20A", "cmdAceptaEtiqueta")
+                Assert.Contains("V4EM20B", N.Texto)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM20B", "cmdAceptaEtiqueta")
+                Assert.Contains("No existen Etiquetas para el destino por cargar", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtIDDestino"), N.Html)
+                Dim Carga As String = DB.ObtienePrimerDato("Select IDEmbarque From CargaEmbarque Where EtiquetaMaestra = 'V4EM20A' And IDEstadoCarga = 2 And IDUsuario = 'V4RF'")
+                Assert.NotNull(Carga)
+                Assert.Equal(Carga, DB.ObtienePrimerDato("Select IDEmbarque From CargaEmbarque Where EtiquetaMaestra = 'V4EM20B' And IDEstadoCarga = 2 And IDUsuario = 'V4RF'"))
+            End Sub)
+    End Sub
+
+    ' RF-20: ra_CargaEmbarque refuses an unknown destination, a destination with nothing to load, a
+    ' label already loaded, one of another destination and one that does not exist, each time back
+    ' at the form that asked for it.
+    <Fact>
+    Public Sub CargaEmbarqueRechazaDestinoYEtiquetaAjenos()
+        If EnOtroDominio() Then Return
+        ConDestinos(
+            Sub(DB)
+                DB.EjecutaQuery("Update CargaEmbarque Set IDEstadoCarga = 2 Where EtiquetaMaestra = 'V4EM22'")
+                Dim N As Navegador = CargaDesdeMenu("8")
+                Teclea(N, "txtIDDestino", "V4D99", "cmdAceptaDestino")
+                Assert.Contains("Falta información en la entidad Destino", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtIDDestino", "V4D21", "cmdAceptaDestino")
+                Assert.Contains("No existen etiquetas por cargar", N.Texto)
+                Acepta(N)
+                DB.EjecutaQuery("Update CargaEmbarque Set IDEstadoCarga = 1 Where EtiquetaMaestra = 'V4EM22'")
+                Teclea(N, "txtIDDestino", "V4D20", "cmdAceptaDestino")
+                Teclea(N, "txtEtiquetaMaestra", "V4EM21", "cmdAceptaEtiqueta")
+                Assert.Contains("La etiqueta ya fue cargada", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM22", "cmdAceptaEtiqueta")
+                Assert.Contains("La etiqueta maestra no corresponde al destino seleccionado", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM99", "cmdAceptaEtiqueta")
+                Assert.Contains("La etiqueta maestra no existe", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtEtiquetaMaestra"), N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CargaEmbarque Where IDDestino In ('V4D20', 'V4D21') And IDEstadoCarga = 2 And IDUsuario = 'V4RF'"))
+            End Sub)
+    End Sub
 End Class
