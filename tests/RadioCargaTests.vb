@@ -21,9 +21,9 @@ Public Class RadioCargaTests
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("V4", 3400, Supervisor)
 
     ' Runs Prueba on the picked shipment (Surtido and Mas) with the RF user V4RF (a copy of OPERADOR),
-    ' all removed again (Limpia and Quita) however it ends.
+    ' all removed again (Quita, then Limpia) however it ends.
     Private Shared Sub ConSurtido(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
-        DatosPrueba.Corre(Usuario, Limpia & Quita, Surtido & Mas, Prueba, "OPERADOR")
+        DatosPrueba.Corre(Usuario, Quita & Limpia, Surtido & Mas, Prueba, "OPERADOR")
     End Sub
 
     ' The RF user, signed out and with no task pending, signs in at ra_Index2 and opens option Opcion of
@@ -139,7 +139,7 @@ Public Class RadioCargaTests
             " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden)" &
             " Values ('V4DS', 1, 0, '2024-03-05 12:00:00', 1, 'V4P', 'V4EMB', 1, 1, 1, 5, 'V4EM3', 3400);" &
             " Update DetalleEmbarque Set CargaCamion = 'NO' Where IDEmbarque = 'V4EMB'",
-            "; Delete From RegistroSurtido Where IDEmbarque = 'V4EMB2'",
+            "Delete From RegistroSurtido Where IDEmbarque = 'V4EMB2';",
             Sub(DB)
                 Dim N As Navegador = CargaDesdeMenu("1")
                 Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
@@ -279,6 +279,79 @@ Public Class RadioCargaTests
                 Acepta(N)
                 Assert.Contains(N.Nombre("txtEtiquetaMaestra"), N.Html)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CargaEmbarque Where IDDestino In ('V4D20', 'V4D21') And IDEstadoCarga = 2 And IDUsuario = 'V4RF'"))
+            End Sub)
+    End Sub
+
+    ' The remission truck at dock 3402 (free of shipments) for the label V4EM1 picked at dock 3400 for
+    ' destination 3403 (remission keys destinations by number); what the remission makes is removed
+    ' with it: the new exit document (its reference V4DS), the dock's documents and the logical
+    ' container V4EM1.
+    Private Const Remision As String = "; Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial) Values ('3403', 1, 4, 3, 3400, 'Tienda 3403', 'Tienda 3403');" &
+        " Update DocumentoSalida Set IDDestino = '3403' Where IDDocumentoSalida = 'V4DS';" &
+        " Update RegistroSurtido Set IDUbicacionDestino = 3400 Where EtiquetaMaestra = 'V4EM1';" &
+        " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, PesoMaximo, VolumenMaximo, CargaPiso) Values (1, 3402, 4, 1, 2, 1, 'Camion V4', 1000, 1000, 'NO')"
+    Private Const QuitaRemision As String = "Delete From DetalleSalida Where IDDocumentoSalida In (Select IDDocumentoSalida From DocumentoSalida Where DocumentoReferencia = 'V4DS');" &
+        " Delete From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno In (Select IDDocumentoMovimientoInterno From TransConjunto Where IDConjunto = 'V4C1');" &
+        " Delete From DetalleConjuntoTraspaso Where IDConjunto = 'V4C1'; Delete From AndenDoctoSalida Where IDAnden = 3402;" &
+        " Delete From DocumentoSalida Where DocumentoReferencia = 'V4DS'; Delete From Anden Where IDBodega = 1 And IDAnden = 3402;" &
+        " Delete From Contenedor Where IDContenedor = 'V4EM1'; Delete From Destino Where IDDestino = '3403';"
+
+    ' RF-21: carga de camión de remisión (ra_CamionRemision, in no menu: opened by its address): the
+    ' truck's dock and a master label picked at another dock move the label's pallet to a new exit
+    ' document of the truck's dock; back at the dock, Remisionar closes the truck: the document's line
+    ' is picked from the pallet and the dock's document is loaded.
+    <Fact>
+    Public Sub CamionRemisionCargaYCierraElCamion()
+        If EnOtroDominio() Then Return
+        ConSurtido(Remision, QuitaRemision,
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("9")
+                N.Abre("/LORSANIX/Radio/Carga/ra_CamionRemision.aspx")
+                Assert.Equal("", N.ErrorServidor)
+                Teclea(N, "txtAndenID", "3402", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Assert.Contains("Se registro la Carga del Contenedor al Camión", N.Texto)
+                Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where DocumentoReferencia = 'V4DS'")
+                Assert.NotNull(Documento)
+                Assert.Equal("V4P|10|V4C1", DB.ObtienePrimerDato("Select Concat(IDProducto, '|', CantidadRequerida, '|', EtiquetaMaestra) From DetalleSalida Where IDDocumentoSalida = '" & Documento & "'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
+                N.Clic(N.Nombre("cmdRegresar"))
+                Teclea(N, "txtAndenID", "3402", "cmdAceptaAnden")
+                N.Clic(N.Nombre("cmdRemisiona"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Se Cerró la Carga del Camión", N.Texto)
+                Assert.Equal("10|3", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', IDEstadoSurtido) From DetalleSalida Where IDDocumentoSalida = '" & Documento & "'"))
+                Assert.Equal("3402|SI", DB.ObtienePrimerDato("Select Concat(IDAnden, '|', CargaCamion) From AndenDoctoSalida Where IDDocumentoSalida = '" & Documento & "'"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoAnden From Anden Where IDBodega = 1 And IDAnden = 3402"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleConjuntoTraspaso Where IDConjunto = 'V4C1' And IDDocumentoSalida = '" & Documento & "'"))
+                N.Clic(N.Nombre("cmdRegresar"))
+                Teclea(N, "txtAndenID", "3402", "cmdAceptaAnden")
+                Assert.Contains("El anden ya se encuentra cerrado, proceda al remisionado", N.Texto)
+            End Sub)
+    End Sub
+
+    ' RF-21: ra_CamionRemision refuses a dock a shipment is using, a label not waiting at a dock and
+    ' closing a truck with nothing loaded, each time back at the form that asked for it.
+    <Fact>
+    Public Sub CamionRemisionRechazaAndenEnUsoYEtiquetaAjena()
+        If EnOtroDominio() Then Return
+        ConSurtido(Remision, QuitaRemision,
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("9")
+                N.Abre("/LORSANIX/Radio/Carga/ra_CamionRemision.aspx")
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Assert.Contains("El Anden seleccionado esta en uso por otro proceso", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtAndenID", "3402", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM9", "cmdAceptaEtiquetaM")
+                Assert.Contains("La etiqueta proporcionada no es valida o no se encuentra en el anden es espera de ser cargada", N.Texto)
+                Acepta(N)
+                N.Clic(N.Nombre("cmdRemisiona"))
+                Assert.Contains("El andén no puede remisionarse por que no contiene tarimas cargadas", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtEtiquetaM"), N.Html)
+                Assert.Equal("5", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From AndenDoctoSalida Where IDAnden = 3402"))
             End Sub)
     End Sub
 End Class
