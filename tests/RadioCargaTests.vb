@@ -354,4 +354,61 @@ Public Class RadioCargaTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From AndenDoctoSalida Where IDAnden = 3402"))
             End Sub)
     End Sub
+
+    ' The staging location 3410 (use 7, for master labels) and the storage location 3411 (use 1) of
+    ' nave 3410.
+    Private Const Ubicaciones As String = "; Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 3410, 3410, 1, 1, 'V4', 1, 1, 1, 1, 7, 1, 1, 2, 5, 10, 'PREEMB-V4'), (1, 3411, 3410, 1, 1, 'V4', 2, 1, 1, 1, 1, 1, 1, 3, 1, 10, 'RACK-V4')"
+    Private Const QuitaUbicaciones As String = "; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (3410, 3411)"
+
+    ' RF-22: traspaso de etiqueta maestra (ra_UbicaEtiquetaMaestra, menu Carga 7): a label to load shows
+    ' its destination and is staged at a location for master labels; the page asks for the next label,
+    ' and the destination's loading (ra_CargaEmbarque) then shows the label's aisle and position.
+    <Fact>
+    Public Sub UbicaEtiquetaMaestraLaDejaEnLaUbicacion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, QuitaDestinos & QuitaUbicaciones, Destinos & Ubicaciones,
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("7")
+                Assert.Equal("Radio/Carga/ra_UbicaEtiquetaMaestra.aspx", N.Pagina)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM20A", "cmdAceptaEtiqueta")
+                Assert.Contains("Tienda V4", N.Texto)
+                Teclea(N, "txtIDUbicacion", "3410", "cmdAceptaUbicacion")
+                Assert.Contains(N.Nombre("txtEtiquetaMaestra"), N.Html)
+                Assert.Equal("3410|1", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '|', IDEstadoCarga) From CargaEmbarque Where EtiquetaMaestra = 'V4EM20A'"))
+                N.Clic(N.Nombre("cmdCancelaEtiqueta"))
+                N.Llena(N.Nombre("txtOpcionMenuCargaCamion"), "8").Clic(N.Nombre("cmdAceptaOpcionCargaCamion"))
+                Teclea(N, "txtIDDestino", "V4D20", "cmdAceptaDestino")
+                Assert.Contains("V4EM20A V4 1 2, 5", N.Texto)
+            End Sub, "OPERADOR")
+    End Sub
+
+    ' RF-22: ra_UbicaEtiquetaMaestra refuses a label already loaded, one that does not exist, and a
+    ' location that is not a number, does not exist or is not for master labels.
+    <Fact>
+    Public Sub UbicaEtiquetaMaestraRechazaEtiquetaYUbicacion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, QuitaDestinos & QuitaUbicaciones, Destinos & Ubicaciones,
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("7")
+                Teclea(N, "txtEtiquetaMaestra", "V4EM21", "cmdAceptaEtiqueta")
+                Assert.Contains("La etiqueta ya fue cargada", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM99", "cmdAceptaEtiqueta")
+                Assert.Contains("La etiqueta maestra no existe", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtEtiquetaMaestra", "V4EM20B", "cmdAceptaEtiqueta")
+                Teclea(N, "txtIDUbicacion", "A1", "cmdAceptaUbicacion")
+                Assert.Contains("La ubicacion debe ser numerica", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtIDUbicacion", "3499", "cmdAceptaUbicacion")
+                Assert.Contains("La ubicacion no existe", N.Texto)
+                Acepta(N)
+                Teclea(N, "txtIDUbicacion", "3411", "cmdAceptaUbicacion")
+                Assert.Contains("no corresponde para este modulo", N.Texto)
+                Acepta(N)
+                Assert.Contains(N.Nombre("txtIDUbicacion"), N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CargaEmbarque Where IDDestino In ('V4D20', 'V4D21') And IDUbicacion Is Not Null"))
+            End Sub, "OPERADOR")
+    End Sub
 End Class
