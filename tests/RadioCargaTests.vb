@@ -15,10 +15,16 @@ Public Class RadioCargaTests
     Private Shared ReadOnly Surtido As String = DatosSalida.Embarque("V4", 3400, Supervisor) & ";" &
         " Update DetalleEmbarque Set IDEstadoEmbarque = 6, IDEstadoSurtido = 6, IDEstadoCarga = 1, CargaCamion = 'SI' Where IDEmbarque = 'V4EMB';" &
         " Update DetalleSalida Set CantidadSurtida = 10 Where IDDocumentoSalida = 'V4DS';" &
-        " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEquipo, IDEmbarque, IDDetalleEmbarque, IDBodega," &
-        " CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDEstadoCalidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, IDAnden, IDConjunto, AsignaExistencias, SurtidoInterno)" &
-        " Values ('V4DS', 1, 0, '2024-03-05 10:00:00', 1, 'V4P', 1, 'V4EMB', 1, 1, 10, 5, 'V4EM1', 'A', 1, 5, 2, 3400, 'V4C1', 'SI', 'NO')"
+        Surtida(1, "10:00", 10, "V4C1")
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("V4", 3400, Supervisor)
+
+    ' The picking row of line Linea of V4DS, picked at Hora: Cantidad of V4P from pallet Conjunto under
+    ' label V4EM1, placed at dock 3400 and pending load.
+    Private Shared Function Surtida(ByVal Linea As Integer, ByVal Hora As String, ByVal Cantidad As Integer, ByVal Conjunto As String) As String
+        Return " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEquipo, IDEmbarque, IDDetalleEmbarque, IDBodega," &
+            " CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDEstadoCalidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, IDAnden, IDConjunto, AsignaExistencias, SurtidoInterno)" &
+            " Values ('V4DS', " & Linea & ", 0, '2024-03-05 " & Hora & ":00', 1, 'V4P', 1, 'V4EMB', 1, 1, " & Cantidad & ", 5, 'V4EM1', 'A', 1, 5, 2, 3400, '" & Conjunto & "', 'SI', 'NO')"
+    End Function
 
     ' Runs Prueba on the picked shipment (Surtido and Mas) with the RF user V4RF (a copy of OPERADOR),
     ' all removed again (Quita, then Limpia) however it ends.
@@ -52,6 +58,12 @@ Public Class RadioCargaTests
         N.Clic(N.Nombre("cmdErrorAceptar"))
         Assert.Equal("", N.ErrorServidor)
         Return N
+    End Function
+
+    ' The supervisor IDUsuario gives Password at the supervisor form.
+    Private Shared Function Autoriza(ByVal N As Navegador, ByVal IDUsuario As String, ByVal Password As String) As Navegador
+        N.Llena(N.Nombre("txtIDUsuarioSup"), IDUsuario)
+        Return Teclea(N, "txtPasswordSup", Password, "cmdAceptarPsw")
     End Function
 
     ' The label V4EM1 loaded by V4RF with Cantidad: its picking row loaded (state 7), the order line's
@@ -106,16 +118,13 @@ Public Class RadioCargaTests
                 Teclea(N, "txtConfirmaCantidad", "8", "cmdAceptaConfirmaCantidad")
                 Assert.Contains("Se requiere la presencia del supervisor", N.Texto)
                 Acepta(N)
-                N.Llena(N.Nombre("txtIDUsuarioSup"), Usuario)
-                Teclea(N, "txtPasswordSup", "Lorsanix2024", "cmdAceptarPsw")
+                Autoriza(N, Usuario, "Lorsanix2024")
                 Assert.Contains("no es supervisor", N.Texto)
                 Acepta(N)
-                N.Llena(N.Nombre("txtIDUsuarioSup"), Supervisor)
-                Teclea(N, "txtPasswordSup", "Otra2024", "cmdAceptarPsw")
+                Autoriza(N, Supervisor, "Otra2024")
                 Assert.Contains("El password es incorrecto", N.Texto)
                 Acepta(N)
-                N.Llena(N.Nombre("txtIDUsuarioSup"), Supervisor)
-                Teclea(N, "txtPasswordSup", "Lorsanix2024", "cmdAceptarPsw")
+                Autoriza(N, Supervisor, "Lorsanix2024")
                 Teclea(N, "txtCantidad", "8", "cmdAceptaCantidadProducto")
                 Teclea(N, "txtConfirmaCantidad", "8", "cmdAceptaConfirmaCantidad")
                 Assert.Contains("Faltan 2 unidades para el producto V4P", N.Texto)
@@ -124,6 +133,43 @@ Public Class RadioCargaTests
                 EtiquetaCargada(DB, "8")
                 Assert.Equal("2", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C1' And IDTipoTransaccion = 13"))
                 Assert.Equal("8", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V4C1'"))
+            End Sub)
+    End Sub
+
+    ' RF-18: ra_Carga with a weighed product (Pesar): the label holds 14 of V4P on two lines of V4DS (10
+    ' from V4C1, 4 from V4C2); 6 and 5 weighed and closed short need the supervisor, and the 3 missing
+    ' are charged to the line chosen from the list (line 2), so 10 load on line 1 and 1 on line 2.
+    <Fact>
+    Public Sub CargaConPesoCargaElFaltanteALaLineaElegida()
+        If EnOtroDominio() Then Return
+        ConSurtido("; Update CriterioSurtido Set Pesar = 'SI' Where IDCompania = 1 And IDProducto = 'V4P';" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada, CantidadSurtida)" &
+            " Values ('V4DS', 2, 0, 1, 'V4P', 'A', 2, 5, 2, 'V4EMB', 1, 1, 4, 4, 4);" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso)" &
+            " Values ('V4C2', 1, 'V4P', 1, 3400, 'A', 1, 'PZA', 4, 5, 2, 'V4DI', 1);" & Surtida(2, "10:05", 4, "V4C2"),
+            "Delete From Conjunto Where IDConjunto = 'V4C2'; Delete From TransConjunto Where IDConjunto = 'V4C2'; Delete From HistTransConjunto Where IDConjunto = 'V4C2';",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("1")
+                Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
+                Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Teclea(N, "txtCantidad", "6", "cmdAceptaCantidadConPeso")
+                Teclea(N, "txtCantidad", "5", "cmdAceptaCantidadConPeso")
+                Assert.Contains("11", N.Texto)
+                N.Clic(N.Nombre("cmdCierraCargaProducto"))
+                Assert.Contains("Se requiere la presencia del supervisor", N.Texto)
+                Acepta(N)
+                Autoriza(N, Supervisor, "Lorsanix2024")
+                Assert.Contains("Faltan 3 unidades para el producto", N.Texto)
+                N.Clic(N.Nombre("cmdAceptaAjuste"))
+                N.Clic(N.Nombre("olDoctos"), "s1")
+                Assert.Contains("IDDetalleSalida 2", N.Texto)
+                N.Clic(N.Nombre("olDoctos"), "c1:Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Producto validado", N.Texto)
+                Assert.Equal("7|10|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada, '|', IfNull(CantidadFaltante, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1' And IDDetalleSalida = 1"))
+                Assert.Equal("7|1|3", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada, '|', IfNull(CantidadFaltante, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1' And IDDetalleSalida = 2"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select CantidadCargada From DetalleSalida Where IDDocumentoSalida = 'V4DS' And IDDetalleSalida = 2"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C2' And IDTipoTransaccion = 6"))
             End Sub)
     End Sub
 
