@@ -174,9 +174,11 @@ Public Class RadioCargaTests
     End Sub
 
     ' RF-18: ra_Carga refuses a dock whose shipment is not loading by truck, a label of another
-    ' shipment and a label already loaded, each time back at the form that asked for it.
+    ' shipment and a label already loaded, each time back at the form that asked for it; a product
+    ' checked at loading (VerificaProductoCarga) must be scanned, an unknown code is refused, and
+    ' cancelling there releases the label and goes back to the menu.
     <Fact>
-    Public Sub CargaDirigidaRechazaAndenYEtiquetaAjenos()
+    Public Sub CargaDirigidaRechazaAndenEtiquetaYProducto()
         If EnOtroDominio() Then Return
         ConSurtido(";" &
             " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden)" &
@@ -184,7 +186,8 @@ Public Class RadioCargaTests
             " Update RegistroSurtido Set IDEstadoRegistroSurtido = 7 Where EtiquetaMaestra = 'V4EM1';" &
             " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDAnden)" &
             " Values ('V4DS', 1, 0, '2024-03-05 12:00:00', 1, 'V4P', 'V4EMB', 1, 1, 1, 5, 'V4EM3', 3400);" &
-            " Update DetalleEmbarque Set CargaCamion = 'NO' Where IDEmbarque = 'V4EMB'",
+            " Update DetalleEmbarque Set CargaCamion = 'NO' Where IDEmbarque = 'V4EMB';" &
+            " Update CriterioSurtido Set VerificaProductoCarga = 'SI' Where IDCompania = 1 And IDProducto = 'V4P'",
             "Delete From RegistroSurtido Where IDEmbarque = 'V4EMB2';",
             Sub(DB)
                 Dim N As Navegador = CargaDesdeMenu("1")
@@ -199,7 +202,14 @@ Public Class RadioCargaTests
                 Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
                 Assert.Contains("La etiqueta ya fue validada para carga", N.Texto)
                 Acepta(N)
-                Assert.Contains(N.Nombre("txtEtiquetaM"), N.Html)
+                Teclea(N, "txtEtiquetaM", "V4EM3", "cmdAceptaEtiquetaM")
+                Assert.Equal("6|V4RF", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', IDUsuario) From RegistroSurtido Where EtiquetaMaestra = 'V4EM3'"))
+                Teclea(N, "txtValProducto", "V4X", "cmdAceptaValProducto")
+                Assert.Contains("El producto indicado no existe en el sistema", N.Texto)
+                Acepta(N)
+                N.Clic(N.Nombre("cmdCancelaValProducto"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Carga", N.Pagina)
+                Assert.Equal("5|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', IfNull(IDUsuario, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM3'"))
                 Assert.Equal("5|", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', IfNull(IDUsuario, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM2'"))
             End Sub)
     End Sub
