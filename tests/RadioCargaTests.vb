@@ -214,9 +214,9 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-19: carga por producto (ra_CargaProducto, menu Carga 2): at the label the product is scanned;
-    ' "Cantidad" loads 6, a plain scan loads one unit (the code is no box's DUN14) and 3 more close the
-    ' label's row; more than is left is refused.
+    ' RF-19: carga por producto (ra_CargaProducto, menu Carga 2): at the label the product is scanned
+    ' (an unknown code is refused); "Cantidad" loads 6, a plain scan loads one unit (the code is no
+    ' box's DUN14) and 3 more close the label's row; more than is left is refused.
     <Fact>
     Public Sub CargaPorProductoCargaLoEscaneado()
         If EnOtroDominio() Then Return
@@ -226,6 +226,9 @@ Public Class RadioCargaTests
                 Assert.Equal("Radio/Carga/ra_CargaProducto.aspx?TipoProceso=Producto", N.Pagina)
                 Teclea(N, "txtAndenID", "3400", "cmdAceptaAnden")
                 Teclea(N, "txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+                Teclea(N, "txtIDProducto", "V4X", "cmdCantidadProducto")
+                Assert.Contains("El producto indicado no existe en el sistema", N.Texto)
+                Acepta(N)
                 Teclea(N, "txtIDProducto", "V4P", "cmdCantidadProducto")
                 Assert.Contains("Aceite", N.Texto)
                 Teclea(N, "txtCantidad", "6", "cmdAceptaCantidadProducto")
