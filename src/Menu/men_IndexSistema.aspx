@@ -70,16 +70,22 @@
         <li><a href="/LORSANIX/Catalogos/Prioridad.aspx">Prioridades</a></li>
         <li><a href="/LORSANIX/Catalogos/PrioridadReabasto.aspx">Prioridades de reabasto</a></li>
         <li><a href="/LORSANIX/Catalogos/PrioridadSurtido.aspx">Prioridades de surtido</a></li>
-        <li><a href="/LORSANIX/Diagnostico/diag_AnalizadorConsultasGenPass.aspx">SQL query analyser behind a generated password</a></li>
-        <li><a href="/LORSANIX/Diagnostico/diag_VariablesRF.aspx">RF session variables per user</a></li>
-        <li><a href="/LORSANIX/Diagnostico/diag_DiferenciasInventario.aspx">Stock consistency checks</a></li>
-        <li><a href="/LORSANIX/Diagnostico/diag_ProdSinCriterioSurtido.aspx">Products without picking criteria</a></li>
-        <li><a href="/LORSANIX/Diagnostico/bit_Bitacora.aspx">Activity log search</a></li>
-        <li><a href="/LORSANIX/Diagnostico/bit_BitacoraWebService.aspx">Web-service call log search.</a></li>
-        <li><a href="/LORSANIX/WebServices/ifz_BitacoraInterfazDocto.aspx">Re-run the host-interface export of one document</a></li>
-        <li><a href="/LORSANIX/WebServices/ifz_ExportacionArchivoXML.aspx">Export documents to XML files and upload them by FTP.</a></li>
-        <li><a href="/LORSANIX/WebServices/ifz_InterfazArchivoXML.aspx">Import outbound documents from an XML file.</a></li>
-        <li><a href="/LORSANIX/WebServices/ifz_ProcesadorManual.aspx">Manual interface processor</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_AnalizadorConsultasGenPass.aspx">Generar password del analizador de consultas</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_AnalizadorConsultas.aspx">Analizador de consultas</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_VariablesRF.aspx">Variables de RF por usuario</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_DiferenciasInventario.aspx">Diferencias de inventario</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_DiferenciasAsignado.aspx">Diferencias de asignado</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_DiferenciaCierreConteoCiclico.aspx">Diferencias de cierre de conteo cíclico</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_ConjSurtidosEnAlmacen.aspx">Conjuntos surtidos en almacén</a></li>
+        <li><a href="/LORSANIX/Diagnostico/diag_ProdSinCriterioSurtido.aspx">Productos sin criterio de surtido</a></li>
+        <li><a href="/LORSANIX/Diagnostico/bit_Bitacora.aspx">Bitácora</a></li>
+        <li><a href="/LORSANIX/Diagnostico/bit_BitacoraWebService.aspx">Bitácora de web service</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_BitacoraInterfazDocto.aspx?IDTipoInterfaz=0">Interfaz de documento de ingreso</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_BitacoraInterfazDocto.aspx?IDTipoInterfaz=2">Interfaz de embarque</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_BitacoraInterfazDocto.aspx?IDTipoInterfaz=4">Interfaz de movimiento interno</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_ExportacionArchivoXML.aspx">Exportación de archivos XML</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_InterfazArchivoXML.aspx">Interfaz por archivo XML</a></li>
+        <li><a href="/LORSANIX/WebServices/ifz_ProcesadorManual.aspx">Procesador manual de interfaz</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=DirectorioArchivo">Directorios de archivo</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Proceso">Procesos</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx?Entidad=Servidor">Servidores</a></li>
