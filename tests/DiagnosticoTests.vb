@@ -72,4 +72,49 @@ Public Class DiagnosticoTests
                 Assert.Contains("showErrorScript('Error'", N.Html)
             End Sub)
     End Sub
+
+    ' DIA-02: the hand-held user's RF variables left by its sign-in are listed by user and sorted;
+    ' Reiniciar removes them all.
+    <Fact>
+    Public Sub VariablesRFSeListanYSeReinician()
+        If EnOtroDominio() Then Return
+        DatosPrueba.CreaUsuario("U4RF", "OPERADOR")
+        Try
+        DatosPrueba.Corre(Usuario, "", "Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('U4RF', 'U4Forma', 'U4 paso 1'), ('U4RF', 'U4Zeta', 'U4 paso 2')",
+            Sub(DB)
+                Dim RF As New Navegador("")
+                RF.Abre("/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx")
+                RF.Llena(RF.Nombre("txtIDUsuario"), "u4rf").Llena(RF.Nombre("txtPassword"), "Lorsanix2024").Clic(RF.Nombre("cmdAceptaDatos"))
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Variables de RF por usuario")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDUsuario"), "U4RF").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("U4 paso 2", N.Texto)
+                Assert.Equal("Operador LORSANIX", N.Valor("txtNombreUsuario").Trim())
+                Assert.Contains("Registros: " & DB.ObtienePrimerDato("Select Count(*) From VariablesRF Where IDUsuario = 'U4RF'"), N.Texto)
+                N.Ordena("Valor", "U4 paso 1", "U4 paso 2")
+                N.Clic(N.Nombre("cmdReiniciar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Reinicio de las variables de radio frecuencia completado con exito", N.Html)
+                Assert.DoesNotContain("U4 paso", N.Texto)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From VariablesRF Where IDUsuario = 'U4RF'"))
+            End Sub)
+        Finally
+            DatosPrueba.BorraUsuario("U4RF")
+        End Try
+    End Sub
+
+    ' DIA-02: a user that does not exist shows the user's error and lists nothing.
+    <Fact>
+    Public Sub VariablesRFDeUsuarioInexistenteMuestraElError()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Variables de RF por usuario")
+                N.Llena(N.Nombre("txtIDUsuario"), "U4NADIE").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Falta información en la entidad Usuario para el IDUsuario U4NADIE", N.Html)
+                Assert.DoesNotContain("Registros:", N.Texto)
+            End Sub)
+    End Sub
 End Class
