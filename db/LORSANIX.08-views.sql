@@ -89,7 +89,7 @@ GO
 CREATE VIEW dbo.vDiferenciaUbicacionProductoInventario AS
 SELECT UPI.IDBodega, UPI.IDUbicacion, UPI.IDCompania, UPI.IDProducto, UPI.IDEstadoInventario, B.Nombre AS NombreBodega, Cia.Nombre AS NombreCompania,
   P.Nombre AS NombreProducto, EI.Nombre AS NombreEstadoInventario, UPI.LoteProveedor, UPI.LoteFabricante, UPI.FechaCaducidad,
-  UPI.Cantidad AS CantidadCC, ISNULL(UPIS.Cantidad, 0) AS CantidadSis, UPI.FechaCaducidad AS FechaCaducidadCC, UPIS.FechaCaducidad AS FechaCaducidadSis
+  UPI.Cantidad AS CantidadCC, ISNULL(UPIS.Cantidad, 0) AS CantidadSis, ISNULL(UPIS.Cantidad, 0) AS CantidadInventario, ISNULL(UPI.Cantidad, 0) AS CantidadConjunto, UPI.FechaCaducidad AS FechaCaducidadCC, UPIS.FechaCaducidad AS FechaCaducidadSis
 FROM UbicacionProductoInventario AS UPI INNER JOIN Bodega AS B ON UPI.IDBodega = B.IDBodega
 INNER JOIN Compania AS Cia ON UPI.IDCompania = Cia.IDCompania
 INNER JOIN Producto AS P ON UPI.IDCompania = P.IDCompania AND UPI.IDProducto = P.IDProducto

@@ -117,4 +117,67 @@ Public Class DiagnosticoTests
                 Assert.DoesNotContain("Registros:", N.Texto)
             End Sub)
     End Sub
+
+    ' Warehouse 4600 of the pallet fixture (DatosMovimiento.Tarima, prefix U4) with the rows of Mas, as
+    ' U4USR; the rows of Quita removed too.
+    Private Const QuitaExistencias As String = "Delete From DocumentoSalida Where IDDocumentoSalida = 'U4DS1'; Delete From DetalleSalida Where IDDocumentoSalida = 'U4DS1';" &
+        " Delete From UbicacionProductoInventario Where IDBodega = 4600; Delete From UbicacionProductoInventarioSis Where IDBodega = 4600; Delete From ConjuntoTarea Where IDConjunto = 'U4T1'"
+
+    ' The check Texto of the system menu, for warehouse 4600.
+    Private Shared Function Chequeo(ByVal N As Navegador, ByVal Texto As String) As Navegador
+        N.DesdeMenu("men_IndexSistema", Texto)
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "4600").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Bodega U4", N.Valor("txtNombreBodega"))
+        Return N
+    End Function
+
+    ' DIA-03: stock that does not agree shows on each check: inventory of 9 against a pallet of 6
+    ' (and the generic row of 6 against none), 4 assigned against 3 pending on an outbound line,
+    ' 5 counted against 6 in the system, and the pallet left in a picking location.
+    <Fact>
+    Public Sub ChequeosDeExistenciasMuestranLasDiferencias()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario,
+            " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario) Values (4600, 1, 'U4P1', 1, 'A', 'U4L1', 2, 5, 4, 9);" &
+            " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania) Values ('U4DS1', 4600, 1);" &
+            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, CantidadRequerida, CantidadAsignada, CantidadSurtida) Values ('U4DS1', 1, 0, 1, 'U4P1', 'A', 3, 3, 0);" &
+            " Insert Into UbicacionProductoInventario (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad) Values (4600, 4600, 1, 'U4P1', 12, 5);" &
+            " Insert Into UbicacionProductoInventarioSis (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad) Values (4600, 4600, 1, 'U4P1', 12, 6);" &
+            " Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 4600", QuitaExistencias,
+            Sub(DB, N)
+                Chequeo(N, "Diferencias de inventario")
+                Assert.Contains("U4P1 Producto U4 A", N.Texto)
+                Assert.Contains(" 1 9 6 3 ", N.Texto)
+                Assert.Contains(" -1 6 0 6 ", N.Texto)
+                N.Ordena("Diferencia", ">9</td>", ">0</td>")
+                Chequeo(N, "Diferencias de asignado")
+                Assert.Contains("U4P1 Producto U4 A", N.Texto)
+                Assert.Contains(" 4 3 1 ", N.Texto)
+                Chequeo(N, "Diferencias de cierre de conteo cíclico")
+                Assert.Contains("4600 Bodega U4 4600 1 U4P1 Producto U4 6 5 1 ", N.Texto)
+                Chequeo(N, "Conjuntos surtidos en almacén")
+                Assert.Contains("U4T1 1 U4P1 Producto U4 4600 U4-P1-01", N.Texto)
+            End Sub)
+    End Sub
+
+    ' DIA-03: stock that agrees shows on no check, and a pallet in a picking location with a task
+    ' pending is not one left behind.
+    <Fact>
+    Public Sub ChequeosDeExistenciasSinDiferenciasNoMuestranNada()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario,
+            " Update InventarioBodega Set IDTipoContenedor = 1 Where IDBodega = 4600;" &
+            " Insert Into UbicacionProductoInventario (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad) Values (4600, 4600, 1, 'U4P1', 12, 6);" &
+            " Insert Into UbicacionProductoInventarioSis (IDBodega, IDUbicacion, IDCompania, IDProducto, IDEstadoInventario, Cantidad) Values (4600, 4600, 1, 'U4P1', 12, 6);" &
+            " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual) Values ('U4T1', 1, 4600, 4600);" &
+            " Update Ubicacion Set IDUsoUbicacion = 3 Where IDBodega = 4600", QuitaExistencias,
+            Sub(DB, N)
+                For Each Texto As String In {"Diferencias de inventario", "Diferencias de asignado", "Diferencias de cierre de conteo cíclico", "Conjuntos surtidos en almacén"}
+                    Chequeo(N, Texto)
+                    Assert.DoesNotContain("U4P1", N.Texto)
+                Next
+            End Sub)
+    End Sub
 End Class
