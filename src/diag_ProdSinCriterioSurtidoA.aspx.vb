@@ -75,9 +75,8 @@ Public Class diag_ProdSinCriterioSurtidoA
 
     Private Sub Actualiza()
         Dim _CriterioSurtido As New CriterioSurtido_Class()
-        AsignaPropiedades(_CriterioSurtido)
-
         Dim Valido As Boolean = ValidaAgrega()
+        AsignaPropiedades(_CriterioSurtido)
         If Valido Then
             With _CriterioSurtido
                 .IDCompania = txtIDCompania.Text

@@ -180,4 +180,69 @@ Public Class DiagnosticoTests
                 Next
             End Sub)
     End Sub
+
+    ' Products U4P1 (of the pallet fixture) and U4P2 of warehouse 4600 without picking criteria.
+    Private Const SinCriterio As String = " Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P1';" &
+        " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+        " Values (1, 'U4P2', 4600, 4600, 'U4U', 4600, 4600, 2, 'Producto U4 dos', 1, 1, 'NO', 'NO')"
+    Private Const QuitaSinCriterio As String = "Delete From Producto Where IDCompania = 1 And IDProducto = 'U4P2'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P2';"
+
+    ' The ticked products of the list get the default picking criteria once the confirmation is
+    ' accepted (txtConfirma SI, as the confirm window posts it).
+    Private Shared Sub CreaCriterios(ByVal N As Navegador, ByVal ParamArray Productos As String())
+        For Each Producto As String In Productos
+            N.Llena(N.Casilla(Producto), "on")
+        Next
+        N.Clic(N.Nombre("cmdAceptar"))
+        N.Llena(N.Nombre("txtConfirma"), "SI").Evento("")
+    End Sub
+
+    ' DIA-04: the products without picking criteria are listed; the ticked one gets the default
+    ' criteria and leaves the list; the other one's criteria are given on its own page.
+    <Fact>
+    Public Sub ProductosSinCriterioDeSurtidoRecibenElCriterio()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario, SinCriterio, QuitaSinCriterio,
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Productos sin criterio de surtido")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Producto U4 dos", N.Texto)
+                CreaCriterios(N, "U4P1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Alta de criterio surtido completado con exito", N.Html)
+                Assert.Equal("SI SI Ninguno NO", DB.ObtienePrimerDato("Select Concat(AplicaEstadoCalidad, ' ', EstadoCalidadObligatorio, ' ', IDTipoLote, ' ', AplicaLote) From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P1'"))
+                Assert.DoesNotContain("Producto U4 ", N.Texto.Replace("Producto U4 dos", ""))
+                N.Sigue("IDProducto=U4P2")
+                Assert.Equal("Producto U4 dos", N.Valor("txtNombreProducto"))
+                N.Llena(N.Nombre("ddlAplicaLote"), "SI").Llena(N.Nombre("ddlTipoLote"), "LoteProveedor").Llena(N.Nombre("ddlGeneraMovPiezas"), "SI")
+                N.Llena(N.Nombre("txtDiasCaducidad"), "15").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Diagnostico/diag_ProdSinCriterioSurtido.aspx", N.Pagina)
+                Assert.DoesNotContain("Producto U4 dos", N.Texto)
+                ' With no picking aisle by pieces for the product, it generates no piece movements.
+                Assert.Equal("SI LoteProveedor 15 NO", DB.ObtienePrimerDato("Select Concat(AplicaLote, ' ', IDTipoLote, ' ', DiasCaducidad, ' ', GeneraMovPiezas) From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P2'"))
+            End Sub)
+    End Sub
+
+    ' DIA-04: with nothing ticked no criteria are made; the criteria page of a product that has
+    ' them already shows the duplicate's error.
+    <Fact>
+    Public Sub ProductosSinCriterioSinSeleccionODuplicadoNoAgregan()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario, SinCriterio, QuitaSinCriterio,
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Productos sin criterio de surtido")
+                CreaCriterios(N)
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("Alta de criterio surtido completado con exito", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CriterioSurtido Where IDCompania = 1 And IDProducto In ('U4P1', 'U4P2')"))
+                Assert.Contains("Producto U4 dos", N.Texto)
+                DB.EjecutaQuery("Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaLote) Values (1, 'U4P2', 'NO')")
+                N.Abre("/LORSANIX/Diagnostico/diag_ProdSinCriterioSurtidoA.aspx?IDProducto=U4P2")
+                N.Llena(N.Nombre("ddlAplicaLote"), "SI").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("showErrorScript('Error'", N.Html)
+                Assert.Equal("NO", DB.ObtienePrimerDato("Select AplicaLote From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P2'"))
+            End Sub)
+    End Sub
 End Class
