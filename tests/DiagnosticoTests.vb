@@ -245,4 +245,65 @@ Public Class DiagnosticoTests
                 Assert.Equal("NO", DB.ObtienePrimerDato("Select AplicaLote From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P2'"))
             End Sub)
     End Sub
+
+    ' Process type 4600 with 25 entries of U4USR in warehouse 1 on 05/03/2024 (U4B01..U4B25, one a
+    ' minute) and one on 04/03/2024 (U4B00).
+    Private Const QuitaBitacora As String = "Delete From Bitacora Where IDBitacora Like 'U4B%'; Delete From TipoProcesoBitacora Where IDTipoProcesoBitacora = 4600"
+    Private Shared ReadOnly Bitacora As String = "Insert Into TipoProcesoBitacora (IDTipoProcesoBitacora, Nombre, Activo) Values (4600, 'U4 proceso', 'SI');" &
+        DatosPrueba.Filas("Bitacora", "IDBitacora, IDBodega, IDTipoProcesoBitacora, IDUsuario, FechaHora, SentenciaSQL, FormaClase, Mensaje, MensajeError", 0, 25,
+            Function(i) "'U4B" & i.ToString("00") & "', 1, 4600, 'U4USR', '" & If(i = 0, "2024-03-04 10:00:00", "2024-03-05 10:" & i.ToString("00") & ":00") &
+                "', 'U4 sentencia " & i.ToString("00") & "', 'U4Forma', 'U4 mensaje " & i.ToString("00") & "', 'U4 error " & i.ToString("00") & "'")
+
+    ' DIA-05: the log searched by process type, user and day shows that day's entries in its five
+    ' grids (entry, statement, form, message, error), sorted and in pages; a grid can be hidden and
+    ' the warehouse columns go when a warehouse is chosen.
+    <Fact>
+    Public Sub BitacoraBuscaPorTipoUsuarioYDia()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, QuitaBitacora, Bitacora,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Bitácora")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDTipoProcesoBitacora"), "4600").Llena(N.Nombre("txtIDUsuario"), Usuario)
+                N.Llena(N.Nombre("txtFechaInicial"), "05/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("U4 proceso", N.Valor("txtNombreTipoProcesoBitacora"))
+                For Each Texto As String In {"U4 sentencia 12", "U4Forma", "U4 mensaje 12", "U4 error 12", "Bodega"}
+                    Assert.Contains(Texto, N.Texto)
+                Next
+                Assert.DoesNotContain("U4B00", N.Texto)
+                Assert.Contains("Registros: 25", N.Texto)
+                N.Ordena("FechaHora", "U4B01", "U4B25")
+                ' The log's grids page by the second minimum page size (20).
+                N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+                Assert.Contains("Registros: 20", N.Texto)
+                N.LigaDelGrid("2")
+                Assert.Contains("Registros: 5", N.Texto)
+                N.Llena(N.Nombre("chkVisible3"), "").Evento(N.Nombre("chkVisible3"))
+                Assert.DoesNotContain("U4 mensaje", N.Texto)
+                Assert.Contains("U4 error", N.Texto)
+                N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.DoesNotContain("NombreBodega", N.Texto)
+            End Sub)
+    End Sub
+
+    ' DIA-05: the day's range is checked before the search: both ends, their format and their order.
+    <Fact>
+    Public Sub BitacoraValidaLasFechas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, QuitaBitacora, Bitacora,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Bitácora")
+                For Each Caso As String() In {New String() {"05/03/2024", "", "No se ha especificado la fecha final"},
+                                               New String() {"", "05/03/2024", "No se ha especificado la fecha inicial"},
+                                               New String() {"32/13/2024", "05/03/2024", "El formato de la fecha inicial es incorrecto"},
+                                               New String() {"05/03/2024", "5 de marzo", "El formato de la fecha final es incorrecto"},
+                                               New String() {"06/03/2024", "05/03/2024", "La fecha inicial debe ser menor o igual a la fecha final"}}
+                    N.Llena(N.Nombre("txtIDTipoProcesoBitacora"), "4600").Llena(N.Nombre("txtFechaInicial"), Caso(0)).Llena(N.Nombre("txtFechaFinal"), Caso(1)).Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(2), N.Html)
+                    Assert.DoesNotContain("U4 mensaje", N.Texto)
+                Next
+            End Sub)
+    End Sub
 End Class
