@@ -287,23 +287,73 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-05: the day's range is checked before the search: both ends, their format and their order.
+    ' The day's range of a log page is checked before its search (button Boton): both ends, their
+    ' format and their order; nothing is listed (no text Ausente, when given).
+    Private Shared Sub FechasRechazadas(ByVal N As Navegador, ByVal Boton As String, Optional ByVal Ausente As String = Nothing)
+        For Each Caso As String() In {New String() {"05/03/2024", "", "No se ha especificado la fecha final"},
+                                       New String() {"", "05/03/2024", "No se ha especificado la fecha inicial"},
+                                       New String() {"32/13/2024", "05/03/2024", "El formato de la fecha inicial es incorrecto"},
+                                       New String() {"05/03/2024", "5 de marzo", "El formato de la fecha final es incorrecto"},
+                                       New String() {"06/03/2024", "05/03/2024", "La fecha inicial debe ser menor o igual a la fecha final"}}
+            N.Llena(N.Nombre("txtFechaInicial"), Caso(0)).Llena(N.Nombre("txtFechaFinal"), Caso(1)).Clic(N.Nombre(Boton))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains(Caso(2), N.Html)
+            If Ausente IsNot Nothing Then Assert.DoesNotContain(Ausente, N.Texto)
+        Next
+    End Sub
+
+    ' DIA-05: the day's range is checked before the search.
     <Fact>
     Public Sub BitacoraValidaLasFechas()
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, QuitaBitacora, Bitacora,
             Sub(DB)
                 Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Bitácora")
-                For Each Caso As String() In {New String() {"05/03/2024", "", "No se ha especificado la fecha final"},
-                                               New String() {"", "05/03/2024", "No se ha especificado la fecha inicial"},
-                                               New String() {"32/13/2024", "05/03/2024", "El formato de la fecha inicial es incorrecto"},
-                                               New String() {"05/03/2024", "5 de marzo", "El formato de la fecha final es incorrecto"},
-                                               New String() {"06/03/2024", "05/03/2024", "La fecha inicial debe ser menor o igual a la fecha final"}}
-                    N.Llena(N.Nombre("txtIDTipoProcesoBitacora"), "4600").Llena(N.Nombre("txtFechaInicial"), Caso(0)).Llena(N.Nombre("txtFechaFinal"), Caso(1)).Clic(N.Nombre("cmdAplicaFiltro"))
-                    Assert.Equal("", N.ErrorServidor)
-                    Assert.Contains(Caso(2), N.Html)
-                    Assert.DoesNotContain("U4 mensaje", N.Texto)
-                Next
+                FechasRechazadas(N.Llena(N.Nombre("txtIDTipoProcesoBitacora"), "4600"), "cmdAplicaFiltro", "U4 mensaje")
             End Sub)
+    End Sub
+
+    ' The web-service log's calls (order-to-receipt interface, type 4) in the interface database: 12
+    ' calls "U4 llamada 01..12" on 05/03/2024, one a minute; Prueba runs on it as U4USR.
+    Private Shared Sub ConLlamadas(ByVal Prueba As Action(Of Navegador))
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Limpia As String = "Delete From BitacoraWebService Where Mensaje Like 'U4 llamada%'"
+        Interfaz.EjecutaQuery(Limpia)
+        Try
+            Interfaz.EjecutaQuery(DatosPrueba.Filas("BitacoraWebService", "IDTipoInterfaz, FechaHora, Mensaje", 1, 12,
+                Function(i) "4, '2024-03-05 11:" & i.ToString("00") & ":00', 'U4 llamada " & i.ToString("00") & "'"))
+            DatosPrueba.Corre(Usuario, "", "", Sub(DB) Prueba(Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Bitácora de web service")))
+        Finally
+            Interfaz.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
+    ' DIA-06: the web-service log opens on the user's warehouse with the calls newest first, and
+    ' pages them.
+    <Fact>
+    Public Sub BitacoraWebServicePaginaLasLlamadas()
+        If EnOtroDominio() Then Return
+        ConLlamadas(
+            Sub(N)
+                Assert.Equal("", N.ErrorServidor)
+                Assert.NotEqual("", N.Valor("txtNombreBodega"))
+                N.Llena(N.Nombre("txtFechaInicial"), "05/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("BtnAplicaFiltro"))
+                Assert.True(N.Html.IndexOf("U4 llamada 12") < N.Html.IndexOf("U4 llamada 01"))
+                N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("U4 llamada 03", N.Texto)
+                Assert.DoesNotContain("U4 llamada 02", N.Texto)
+                N.LigaDelGrid("2")
+                Assert.Contains("U4 llamada 01", N.Texto)
+                Assert.DoesNotContain("U4 llamada 03", N.Texto)
+            End Sub)
+    End Sub
+
+    ' DIA-06: the day's range is checked before the log is searched (the list shown stays).
+    <Fact>
+    Public Sub BitacoraWebServiceValidaLasFechas()
+        If EnOtroDominio() Then Return
+        ConLlamadas(Sub(N) FechasRechazadas(N, "BtnAplicaFiltro"))
     End Sub
 End Class
