@@ -356,4 +356,83 @@ Public Class DiagnosticoTests
         If EnOtroDominio() Then Return
         ConLlamadas(Sub(N) FechasRechazadas(N, "BtnAplicaFiltro"))
     End Sub
+
+    ' The host-interface page of one document of kind Tipo (its link in the system menu, Texto),
+    ' run on document Documento (and Campo = Valor).
+    Private Shared Function InterfazDeDocumento(ByVal N As Navegador, ByVal Texto As String, ByVal Documento As String, ByVal ParamArray Campos As String()) As Navegador
+        N.DesdeMenu("men_IndexSistema", Texto)
+        Assert.Equal("", N.ErrorServidor)
+        Return N.Acepta(New String() {"txtDocumento", Documento}.Concat(Campos).ToArray())
+    End Function
+
+    ' DIA-07: an internal movement document made by an adjustment (mi_Ajustes) whose export was lost
+    ' is exported again to the interface tables from the menu's internal-movement interface.
+    <Fact>
+    Public Sub InterfazDeMovimientoInternoLoVuelveAExportar()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario, " Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (4600, 1, 'Conteo U4')",
+            "Delete From MotivoAjuste Where IDMotivoAjuste = 4600;",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/MovimientoInterno/mi_Ajustes.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "4600").Clic(N.Nombre("cmdAplicaFiltro"))
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("rblTipoAjuste"), "1").Llena(N.Nombre("txtCantidad"), "4")
+                N.Llena(N.Nombre("ddlClaseMotivoAjuste"), "1").Llena(N.Nombre("txtIDMotivoAjuste"), "4600").Clic(N.Nombre("cmdAjustar"))
+                Assert.Contains("Ajuste completado con exito con el documento interno: U4M1", N.Html)
+                DB.EjecutaQuery("Delete From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'U4M1'; Delete From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'U4M1'")
+                InterfazDeDocumento(N, "Interfaz de movimiento interno", "U4M1")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Interfaz ejecutada con exito", N.Html)
+                Assert.Equal("4600", DB.ObtienePrimerDato("Select IDBodega From DoctoMovtoInternoExportacion Where IDDocumentoMovimientoInterno = 'U4M1'"))
+                Assert.Equal("U4P1 4 4600", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad, ' ', IDMotivoAjuste) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'U4M1'"))
+            End Sub)
+    End Sub
+
+    ' DIA-07: the line of shipment U4EMB (DatosSalida.Embarque) is not exported while the shipment is
+    ' open; once closed (state 7, its 10 pieces loaded) it is exported with its outbound document.
+    <Fact>
+    Public Sub InterfazDeEmbarqueCerradoExportaSuDocumento()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Limpia As String = DatosSalida.BorraEmbarque("U4", 4610, "U4EMBUSR")
+        Dim LimpiaInterfaz As String = "Delete From DocumentoSalidaExportacion Where IDDocumentoSalida = 'U4DS'; Delete From DetalleSalidaExportacion Where IDDocumentoSalida = 'U4DS'"
+        DB.EjecutaQuery(Limpia)
+        Interfaz.EjecutaQuery(LimpiaInterfaz)
+        Try
+            DB.EjecutaQuery(DatosSalida.Embarque("U4", 4610, "U4EMBUSR"))
+            Dim N As Navegador = InterfazDeDocumento(Navegador.Firmado("U4EMBUSR"), "Interfaz de embarque", "U4EMB", "txtIDDetalleEmbarque", "1")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("el embarque no se encuentra al menos cerrado", N.Html)
+            Assert.Equal("0", Interfaz.ObtienePrimerDato("Select Count(*) From DocumentoSalidaExportacion Where IDDocumentoSalida = 'U4DS'"))
+            DB.EjecutaQuery("Update DetalleEmbarque Set IDEstadoEmbarque = 7 Where IDEmbarque = 'U4EMB'; Update DetalleSalida Set CantidadSurtida = 10, CantidadCargada = 10 Where IDDocumentoSalida = 'U4DS'")
+            InterfazDeDocumento(N, "Interfaz de embarque", "U4EMB", "txtIDDetalleEmbarque", "1")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.True(N.Html.Contains("Interfaz ejecutada con exito"), Text.RegularExpressions.Regex.Match(N.Html, "showErrorScript\(.*?\);").Value)
+            Assert.Equal("4610 U4D", Interfaz.ObtienePrimerDato("Select Concat(IDTipoSalida, ' ', IDDestino) From DocumentoSalidaExportacion Where IDDocumentoSalida = 'U4DS'"))
+            Assert.Equal("U4EMB", Interfaz.ObtienePrimerDato("Select IDEmbarque From DetalleSalidaExportacion Where IDDocumentoSalida = 'U4DS' And IDProducto = 'U4P'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            Interfaz.EjecutaQuery(LimpiaInterfaz)
+        End Try
+    End Sub
+
+    ' DIA-07: a document of each kind that does not exist, and an inbound document with a reception
+    ' it does not have, are refused with their message and nothing is exported.
+    <Fact>
+    Public Sub InterfazDeDocumentoInexistenteSeRechaza()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario, "", "",
+            Sub(DB, N)
+                For Each Caso As String() In {New String() {"Interfaz de documento de ingreso", "U4NODI", "No existe el documento de ingreso"},
+                                               New String() {"Interfaz de documento de ingreso", "U4DI1", "No existe la recepcion de transporte con el documento de ingreso", "txtIDRecepcion", "U4NOREC"},
+                                               New String() {"Interfaz de embarque", "U4NOEMB", "No existe el embarque", "txtIDDetalleEmbarque", "1"},
+                                               New String() {"Interfaz de movimiento interno", "U4NOM", "No existe el documento movimiento interno"}}
+                    InterfazDeDocumento(N, Caso(0), Caso(1), Caso.Skip(3).ToArray())
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(2), N.Html)
+                Next
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'U4%'"))
+            End Sub)
+    End Sub
 End Class
