@@ -1,3 +1,4 @@
+Imports System.Configuration
 Imports Xunit
 
 ' DIA jobs: diagnostics, logs and interface tools, each reached from the system menu.
@@ -433,6 +434,83 @@ Public Class DiagnosticoTests
                     Assert.Contains(Caso(2), N.Html)
                 Next
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'U4%'"))
+            End Sub)
+    End Sub
+
+    ' XML layout 4600 "U4 XML" of the inbound documents pending in the interface tables (U4XML1 of
+    ' 05/03/2024, U4XML2 of 04/03/2024), each written as <Documento><Encabezado><Referencia>; the
+    ' interface settings enviaXML-FTP and serverFTP set to Envia and Servidor for Prueba, then put back.
+    Private Shared Sub ConExportacionXML(ByVal Envia As String, ByVal Servidor As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        Dim Config As String = ConfigurationSettings.AppSettings("InterfazConfig")
+        Dim Antes As String() = {Persistencia_Class._LeerConfiguracion(Config, "enviaXML-FTP"), Persistencia_Class._LeerConfiguracion(Config, "serverFTP")}
+        Dim Limpia As String = "Delete From ConfiguracionImportacionXML Where IDConfiguracionImportacionXML = 4600; Delete From DetalleImportacionXML Where IDConfiguracionImportacionXML = 4600;" &
+            " Delete From CamposImportacionXML Where IDDetalleImportacionXML = 4600; Delete From DetalleCamposImportacionXML Where IDCampoImportacionXML = 4600;" &
+            " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'U4XML%'"
+        Dim Ruta As String = Persistencia_Class._LeerConfiguracion(Config, "rutaXML")
+        IO.Directory.CreateDirectory(Ruta)
+        Try
+            Persistencia_Class._ModificarConfiguracion(Config, "enviaXML-FTP", Envia)
+            Persistencia_Class._ModificarConfiguracion(Config, "serverFTP", Servidor)
+            DatosPrueba.Corre(Usuario, Limpia,
+                "Insert Into ConfiguracionImportacionXML (IDConfiguracionImportacionXML, Nombre, QueryListado, CampoFiltro3, CampoLlave, HeaderText, FooterText, Tabla)" &
+                " Values (4600, 'U4 XML', 'SELECT IDDocumentoIngreso AS ID FROM DocumentoIngresoExportacion WHERE IDEstadoInterfaz = 1 AND IDDocumentoIngreso LIKE ''U4XML%''', 'FechaDocumento', 'IDDocumentoIngreso', '<Documentos>', '</Documentos>', 'DocumentoIngresoExportacion');" &
+                " Insert Into DetalleImportacionXML (IDConfiguracionImportacionXML, IDDetalleImportacionXML, Orden, TagAbre, TagCierra) Values (4600, 4600, '1', '<Documento>', '</Documento>');" &
+                " Insert Into CamposImportacionXML (IDCamposImportacionXMLTabla, IDDetalleImportacionXML, Tabla, CampoLlave, AbreTag, CierraTag, Base)" &
+                " Values (4600, 4600, 'DocumentoIngresoExportacion', 'IDDocumentoIngreso', '<Encabezado>', '</Encabezado>', 'Interfaz');" &
+                " Insert Into DetalleCamposImportacionXML (IDCampoImportacionXML, Campo, AbreTag, CierraTag, Orden) Values (4600, 'DocumentoReferencia', '<Referencia>', '</Referencia>', '1');" &
+                " Insert Into DocumentoIngresoExportacion (IDDocumentoIngreso, IDEstadoInterfaz, DocumentoReferencia, FechaDocumento) Values ('U4XML1', 1, 'FAC-U41', '2024-03-05'), ('U4XML2', 1, 'FAC-U42', '2024-03-04')",
+                Sub(DB)
+                    Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Exportación de archivos XML")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Llena(N.Nombre("DDLTipoDocumento"), "4600").Evento(N.Nombre("DDLTipoDocumento"))
+                    Assert.Contains("U4XML2", N.Texto)
+                    Prueba(DB, N)
+                End Sub)
+        Finally
+            Persistencia_Class._ModificarConfiguracion(Config, "enviaXML-FTP", Antes(0))
+            Persistencia_Class._ModificarConfiguracion(Config, "serverFTP", Antes(1))
+            For Each Viejo As String In IO.Directory.GetFiles(Ruta, "U4_XML_*")
+                IO.File.Delete(Viejo)
+            Next
+        End Try
+    End Sub
+
+    ' DIA-08: the day's pending documents of the layout are listed; the ticked one is written as XML
+    ' in rutaXML (no upload with enviaXML-FTP off), marked exported and leaves the list.
+    <Fact>
+    Public Sub ExportacionXMLEscribeElDocumentoDelDia()
+        If EnOtroDominio() Then Return
+        ConExportacionXML("0", "ftp://127.0.0.1:2121/xml/",
+            Sub(DB, N)
+                N.Llena(N.Nombre("fecdel"), "05/03/2024").Llena(N.Nombre("fecal"), "05/03/2024").Clic(N.Nombre("cmdAplicar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("U4XML1", N.Texto)
+                Assert.DoesNotContain("U4XML2", N.Texto)
+                N.Llena(N.Casilla("U4XML1"), "on").Clic(N.Nombre("cmdEjecuta"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Se generaron los XML con exito", N.Html)
+                Dim Archivo As String = Persistencia_Class._LeerConfiguracion(ConfigurationSettings.AppSettings("InterfazConfig"), "rutaXML") & "U4_XML_U4XML1.xml"
+                Assert.Contains(vbTab & vbTab & vbTab & "<Referencia>FAC-U41</Referencia>", IO.File.ReadAllText(Archivo))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'U4XML1'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'U4XML2'"))
+                Assert.DoesNotContain("U4XML1", N.Texto)
+            End Sub)
+    End Sub
+
+    ' DIA-08: with nothing ticked nothing is written; with the FTP server down the upload's error is
+    ' shown and the document stays pending.
+    <Fact>
+    Public Sub ExportacionXMLSinSeleccionOSinFtpNoExporta()
+        If EnOtroDominio() Then Return
+        ConExportacionXML("1", "ftp://127.0.0.1:1/xml/",
+            Sub(DB, N)
+                N.Clic(N.Nombre("cmdEjecuta"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Empty(IO.Directory.GetFiles(Persistencia_Class._LeerConfiguracion(ConfigurationSettings.AppSettings("InterfazConfig"), "rutaXML"), "U4_XML_*"))
+                N.Llena(N.Casilla("U4XML2"), "on").Clic(N.Nombre("cmdEjecuta"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Error al subir los documentos vía ftp", N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'U4XML2'"))
             End Sub)
     End Sub
 End Class
