@@ -207,7 +207,8 @@ CREATE TABLE dbo.DetalleIngresoImportacion (
     IDEstadoCalidad varchar(50),
     DocumentoAlternativo varchar(100),
     cajaxconjunto bigint,
-    unidadxcaja float
+    unidadxcaja float,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DetallePresentaciones (
@@ -425,7 +426,8 @@ CREATE TABLE dbo.DocumentoIngresoImportacion (
     Observacion varchar(500),
     Nota1 varchar(500),
     Nota2 varchar(500),
-    IDEstadoInterfaz int
+    IDEstadoInterfaz int,
+    DateTime datetime
 )
 GO
 CREATE TABLE dbo.DocumentoSalidaExportacion (

@@ -513,4 +513,95 @@ Public Class DiagnosticoTests
                 Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInterfaz From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'U4XML2'"))
             End Sub)
     End Sub
+
+    ' Warehouse 4600 (DatosMovimiento.Bodega, user U4USR) with output type 4600 and receipt type 4600,
+    ' each accepting files of type 1, and their XML layouts in the interface database: an order
+    ' <U4Encabezado> (folio, destination, type) with lines //U4Partida (line, product, quantity); a
+    ' receipt <U4Entrada> (folio, origin, type) with lines //U4Linea (line, product, quantity). Prueba
+    ' runs on the page reached from the menu with warehouse 4600.
+    Private Shared Sub ConArchivoXML(ByVal Prueba As Action(Of DBNew_Class, DBNew_Class, Navegador))
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Limpia As String = "Delete From TipoSalida Where IDTipoSalida = 4600; Delete From ConfiguracionSurtido Where IDBodega = 4600;" &
+            " Delete From TipoIngreso Where IDTipoIngreso = 4600; Delete From ConfiguracionIngreso Where IDBodega = 4600;" & DatosMovimiento.BorraBodega(4600, "U4", Usuario)
+        Dim LimpiaInterfaz As String = "Delete From ConfiguracionInterfazXML Where IDBodega = 4600; Delete From DocumentoSalidaImportacion Where IDBodega = 4600; Delete From DetalleSalidaImportacion Where IDBodega = 4600;" &
+            " Delete From DocumentoIngresoImportacion Where IDBodega = 4600; Delete From DetalleIngresoImportacion Where IDBodega = 4600"
+        DB.EjecutaQuery(Limpia)
+        Interfaz.EjecutaQuery(LimpiaInterfaz)
+        Try
+            DB.EjecutaQuery(DatosMovimiento.Bodega(4600, "U4", Usuario) &
+                " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (4600, 'Pedido XML U4');" &
+                " Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, IDTipoSalidaImportacion) Values (4600, 1, 4600, '1');" &
+                " Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (4600, 'Entrada XML U4');" &
+                " Insert Into ConfiguracionIngreso (IDBodega, IDCompania, IDTipoIngreso, IDTipoIngresoImportacion) Values (4600, 1, 4600, '1')")
+            Interfaz.EjecutaQuery("Insert Into ConfiguracionInterfazXML (IDInterfaz, IDBodega, IDCompania, Tabla, Posicion, Entidad, Nodo, Valor) Values" &
+                " (3, 4600, 1, 'DocumentoSalidaImportacion', 0, 'IDDocumentoSalida', 'SI', 'U4Encabezado'), (3, 4600, 1, 'DocumentoSalidaImportacion', 1, 'IDDestino', 'SI', 'U4Encabezado')," &
+                " (3, 4600, 1, 'DocumentoSalidaImportacion', 2, 'IDTipoSalida', 'SI', 'U4Encabezado'), (4, 4600, 1, 'DetalleSalidaImportacion', 0, 'IDDetalleSalida', 'SI', '//U4Partida')," &
+                " (4, 4600, 1, 'DetalleSalidaImportacion', 1, 'IDProducto', 'SI', '//U4Partida'), (4, 4600, 1, 'DetalleSalidaImportacion', 2, 'CantidadRequerida', 'SI', '//U4Partida')," &
+                " (1, 4600, 1, 'DocumentoIngresoImportacion', 0, 'IDDocumentoIngreso', 'SI', 'U4Entrada'), (1, 4600, 1, 'DocumentoIngresoImportacion', 1, 'IDOrigen', 'SI', 'U4Entrada')," &
+                " (1, 4600, 1, 'DocumentoIngresoImportacion', 2, 'IDTipoIngreso', 'SI', 'U4Entrada'), (2, 4600, 1, 'DetalleIngresoImportacion', 0, 'IDDetalleIngreso', 'SI', '//U4Linea')," &
+                " (2, 4600, 1, 'DetalleIngresoImportacion', 1, 'IDProducto', 'SI', '//U4Linea'), (2, 4600, 1, 'DetalleIngresoImportacion', 2, 'CantidadPedida', 'SI', '//U4Linea')")
+            Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexSistema", "Interfaz por archivo XML")
+            Assert.Equal("", N.ErrorServidor)
+            Prueba(DB, Interfaz, N)
+        Finally
+            DB.EjecutaQuery(Limpia)
+            Interfaz.EjecutaQuery(LimpiaInterfaz)
+            For Each Archivo As String In IO.Directory.GetFiles(ConfigurationSettings.AppSettings("strRutaTemp"), "U4XML*.xml")
+                IO.File.Delete(Archivo)
+            Next
+        End Try
+    End Sub
+
+    ' The document kind Tipo (1 receipt, 2 order) and the warehouse's type 4600 chosen, the file Archivo
+    ' with Contenido uploaded.
+    Private Shared Sub SubeArchivo(ByVal N As Navegador, ByVal Tipo As String, ByVal Archivo As String, ByVal Contenido As String)
+        N.Llena(N.Nombre("txtIDBodega"), "4600").Llena(N.Nombre("DDLTipoDocumento"), Tipo).Evento(N.Nombre("txtIDBodega"))
+        Assert.Contains(If(Tipo = "2", "Pedido XML U4", "Entrada XML U4"), N.Texto)
+        N.Llena(N.Nombre("DDLTipoIngreso"), "4600")
+        If Archivo Is Nothing Then
+            N.Clic(N.Nombre("cmdEjecuta"))
+        Else
+            N.Sube(N.Nombre("cmdEjecuta"), N.Nombre("File1"), Archivo, Contenido)
+        End If
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
+
+    ' DIA-09: an order file of two lines and a receipt file of one line, each read with its
+    ' warehouse's layout, are left pending import in the interface database.
+    <Fact>
+    Public Sub ArchivoXMLDejaPedidoYEntradaEnLaInterfaz()
+        If EnOtroDominio() Then Return
+        ConArchivoXML(
+            Sub(DB, Interfaz, N)
+                SubeArchivo(N, "2", "U4XML1.xml", "<?xml version=""1.0""?><U4Pedido><U4Encabezado><Folio>U4XML1</Folio><Tienda>U4DES</Tienda><Tipo>1</Tipo></U4Encabezado>" &
+                    "<U4Partidas><U4Partida><Linea>1</Linea><Producto>U4P1</Producto><Cantidad>24</Cantidad></U4Partida><U4Partida><Linea>2</Linea><Producto>U4P2</Producto><Cantidad>6</Cantidad></U4Partida></U4Partidas></U4Pedido>")
+                Assert.Contains("DOCUMENTO U4XML1 IMPORTADO CON EXITO.", N.Html)
+                Assert.Equal("U4DES 4600 1", Interfaz.ObtienePrimerDato("Select Concat(IDDestino, ' ', IDTipoSalida, ' ', IDEstadoInterfaz) From DocumentoSalidaImportacion Where IDDocumentoSalida = 'U4XML1' And IDBodega = 4600"))
+                Assert.Equal("1 U4P1 24", Interfaz.ObtienePrimerDato("Select Concat(IDDetalleSalida, ' ', IDProducto, ' ', CantidadRequerida) From DetalleSalidaImportacion Where IDDocumentoSalida = 'U4XML1' And IDDetalleSalida = 1"))
+                Assert.Equal("2 U4P2 6", Interfaz.ObtienePrimerDato("Select Concat(IDDetalleSalida, ' ', IDProducto, ' ', CantidadRequerida) From DetalleSalidaImportacion Where IDDocumentoSalida = 'U4XML1' And IDDetalleSalida = 2"))
+                SubeArchivo(N, "1", "U4XML2.xml", "<?xml version=""1.0""?><U4Recibo><U4Entrada><Folio>U4XML2</Folio><Proveedor>U4ORI</Proveedor><Tipo>1</Tipo></U4Entrada>" &
+                    "<U4Lineas><U4Linea><Linea>1</Linea><Producto>U4P1</Producto><Cantidad>40</Cantidad></U4Linea></U4Lineas></U4Recibo>")
+                Assert.Contains("DOCUMENTO U4XML2 IMPORTADO CON EXITO.", N.Html)
+                Assert.Equal("U4ORI 4600 1", Interfaz.ObtienePrimerDato("Select Concat(IDOrigen, ' ', IDTipoIngreso, ' ', IDEstadoInterfaz) From DocumentoIngresoImportacion Where IDDocumentoIngreso = 'U4XML2' And IDBodega = 4600"))
+                Assert.Equal("1 U4P1 40", Interfaz.ObtienePrimerDato("Select Concat(IDDetalleIngreso, ' ', IDProducto, ' ', CantidadPedida) From DetalleIngresoImportacion Where IDDocumentoIngreso = 'U4XML2'"))
+            End Sub)
+    End Sub
+
+    ' DIA-09: without a file nothing is read; a file of a type the output type does not accept is
+    ' refused and nothing is left in the interface.
+    <Fact>
+    Public Sub ArchivoXMLSinArchivoODeOtroTipoNoSeImporta()
+        If EnOtroDominio() Then Return
+        ConArchivoXML(
+            Sub(DB, Interfaz, N)
+                SubeArchivo(N, "2", Nothing, Nothing)
+                Assert.Contains("Seleccione un archivo XML para subir.", N.Html)
+                SubeArchivo(N, "2", "U4XML3.xml", "<?xml version=""1.0""?><U4Pedido><U4Encabezado><Folio>U4XML3</Folio><Tienda>U4DES</Tienda><Tipo>7</Tipo></U4Encabezado>" &
+                    "<U4Partidas><U4Partida><Linea>1</Linea><Producto>U4P1</Producto><Cantidad>24</Cantidad></U4Partida></U4Partidas></U4Pedido>")
+                Assert.Contains("El tipo de documento no corresponde al del archivo.", N.Html)
+                Assert.Equal("0", Interfaz.ObtienePrimerDato("Select Count(*) From DocumentoSalidaImportacion Where IDBodega = 4600"))
+            End Sub)
+    End Sub
 End Class
