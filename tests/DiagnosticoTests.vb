@@ -604,4 +604,43 @@ Public Class DiagnosticoTests
                 Assert.Equal("0", Interfaz.ObtienePrimerDato("Select Count(*) From DocumentoSalidaImportacion Where IDBodega = 4600"))
             End Sub)
     End Sub
+
+    ' DIA-10: the shipped pallet U4T1 (its task of leaving by loading, to attend) is confirmed out by
+    ' the manual processor: its movements go to history, its location is free again, and the pallet
+    ' and its task are gone, with no error in the page's messages.
+    <Fact>
+    Public Sub ProcesadorManualConfirmaLaSalidaDelConjunto()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario,
+            " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, IDUsuario) Values ('U4T1', 8, 4600, 4600, 1, 'U4USR');" &
+            " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad) Values ('U4T1', '2024-03-05', 'U4USR', 1, 1, 'U4P1', 4600, 6, 'A')",
+            "Delete From ConjuntoTarea Where IDConjunto Like 'U4T%';",
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Procesador manual de interfaz")
+                Assert.Equal("", N.ErrorServidor)
+                N.Clic(N.Nombre("cmdConfirmaSalidaConjuntos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("ConfirmaSalidaConjuntos: Error", N.Texto)
+                Assert.Equal("0 0 0", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Conjunto Where IDConjunto = 'U4T1'), ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto = 'U4T1'), ' ', (Select Count(*) From TransConjunto Where IDConjunto = 'U4T1'))"))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From HistTransConjunto Where IDConjunto = 'U4T1'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoUbicacion From Ubicacion Where IDBodega = 4600 And IDUbicacion = 4600"))
+            End Sub)
+    End Sub
+
+    ' DIA-10: a pallet whose task is not to attend (state 2) is not confirmed out, and a task whose
+    ' pallet no longer exists is left as it is.
+    <Fact>
+    Public Sub ProcesadorManualDejaLasTareasQueNoSonPorConfirmar()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(4600, "U4", Usuario,
+            " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, IDUsuario) Values ('U4T1', 8, 4600, 4600, 2, 'U4USR'), ('U4T9', 9, 4600, 4600, 1, 'U4USR')",
+            "Delete From ConjuntoTarea Where IDConjunto Like 'U4T%';",
+            Sub(DB, N)
+                N.DesdeMenu("men_IndexSistema", "Procesador manual de interfaz")
+                N.Clic(N.Nombre("cmdConfirmaSalidaConjuntos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("1 2", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Conjunto Where IDConjunto = 'U4T1'), ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto Like 'U4T%'))"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoUbicacion From Ubicacion Where IDBodega = 4600 And IDUbicacion = 4600"))
+            End Sub)
+    End Sub
 End Class
