@@ -11,9 +11,11 @@ Public Class DiagnosticoTests
     ' analyser's form is posted with the analysis type and the statement, as cmdEjecuta does when
     ' the pop-up closes.
     Private Shared Sub Ejecuta(ByVal N As Navegador, ByVal Password As String, ByVal Tipo As String, ByVal Sentencia As String)
-        N.Abre("/LORSANIX/Diagnostico/diag_AnalizadorConsultasPass.aspx")
+        N.DesdeMenu("men_IndexSistema", "Analizador de consultas")
+        Dim Analizador As String = N.Pagina
+        N.Abre(Text.RegularExpressions.Regex.Match(Web.HttpUtility.HtmlDecode(N.Html), "showModalDialog\('([^']*)'").Groups(1).Value)
         N.Llena(N.Nombre("txtPassword"), Password).Clic(N.Nombre("cmdAceptar"))
-        N.Abre("/LORSANIX/Diagnostico/diag_AnalizadorConsultas.aspx")
+        N.Abre("/LORSANIX/" & Analizador)
         N.Llena(N.Nombre("rblTipoAnalisis"), Tipo).Llena(N.Nombre("txtSentenciaSQL"), Sentencia).Evento("")
     End Sub
 
@@ -269,7 +271,7 @@ Public Class DiagnosticoTests
                 N.Llena(N.Nombre("txtFechaInicial"), "05/03/2024").Llena(N.Nombre("txtFechaFinal"), "05/03/2024").Clic(N.Nombre("cmdAplicaFiltro"))
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Equal("U4 proceso", N.Valor("txtNombreTipoProcesoBitacora"))
-                For Each Texto As String In {"U4 sentencia 12", "U4Forma", "U4 mensaje 12", "U4 error 12", "Bodega"}
+                For Each Texto As String In {"U4 sentencia 12", "U4Forma", "U4 mensaje 12", "U4 error 12", "NombreBodega"}
                     Assert.Contains(Texto, N.Texto)
                 Next
                 Assert.DoesNotContain("U4B00", N.Texto)
