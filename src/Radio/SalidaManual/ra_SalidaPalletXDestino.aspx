@@ -6,6 +6,7 @@
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDContenedor" runat="server" />
       <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCerrarDocumento" runat="server" OnClick="cmdCerrarDocumento_Click" Text="Cerrar Documento" />
       <mobile:Command id="cmdCancelaContenedor" runat="server" OnClick="cmdCancelaContenedor_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -14,7 +15,6 @@
   <mobile:Panel id="PanelSelTipoSalida" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olTipoSalida" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olTipoSalida_command" />
-      <mobile:Command id="cmdCerrarDocumento" runat="server" OnClick="cmdCerrarDocumento_Click" Text="CerrarDocumento" />
       <mobile:Command id="cmdCancelarTipoSalida" runat="server" OnClick="cmdCancelarTipoSalida_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
