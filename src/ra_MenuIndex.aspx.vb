@@ -928,6 +928,8 @@ Public Class ra_MenuIndex
         ' path. Uri.TryCreate does not treat these as absolute, so they are refused before that
         ' check.
         If _url.StartsWith("//") OrElse _url.StartsWith("\") OrElse _url.StartsWith("/\") Then Return False
+        ' Mono reads a path from the root ("/LORSANIX/...") as an absolute file URI: it is local.
+        If _url.StartsWith("/") Then Return True
         Return Not System.Uri.TryCreate(_url, System.UriKind.Absolute, _uri)
     End Function
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

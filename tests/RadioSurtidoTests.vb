@@ -9,22 +9,27 @@ Public Class RadioSurtidoTests
     Private Const Usuario As String = "V3RF"
     Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
 
-    ' The RF user V3RF (a copy of OPERADOR) signs in at ra_Index2 and types the options of ra_Index:
-    ' the main menu's, then each submenu's (its option box and command named by Submenu).
-    Private Shared Function DesdeElMenu(ByVal Principal As String, ByVal Submenu As String, ByVal Opcion As String) As Navegador
+    ' The RF user V3RF (a copy of OPERADOR) signs in at ra_Index2.
+    Private Shared Function FirmaRF() As Navegador
         DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
         Dim N As New Navegador("")
         N.Abre(Entrada)
-        N.Llena(N.Nombre("txtIDUsuario"), Usuario.ToLower()).Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
+        Return N.Llena(N.Nombre("txtIDUsuario"), Usuario.ToLower()).Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
+    ' Signed in (FirmaRF), types the options of ra_Index: the main menu's, then the submenu's (its
+    ' option box and command named by Submenu).
+    Private Shared Function DesdeElMenu(ByVal Principal As String, ByVal Submenu As String, ByVal Opcion As String) As Navegador
+        Dim N As Navegador = FirmaRF()
         N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Principal).Clic(N.Nombre("cmdAceptaOpcionMain"))
         N.Llena(N.Nombre("txtOpcionMenu" & Submenu), Opcion).Clic(N.Nombre("cmdAceptaOpcion" & Submenu))
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
         Return N
     End Function
 
-    ' Chooses the item of ObjectList Lista that shows Texto and raises its command Comando.
+    ' Chooses the item of ObjectList Lista whose text starts with the word Texto and raises its command Comando.
     Private Shared Sub Elige(ByVal N As Navegador, ByVal Lista As String, ByVal Texto As String, ByVal Comando As String)
-        Dim Item As String = System.Text.RegularExpressions.Regex.Match(N.Html, "value=""s(\d+)"">" & Texto & "<").Groups(1).Value
+        Dim Item As String = System.Text.RegularExpressions.Regex.Match(N.Html, "value=""s(\d+)"">" & Texto & "[ <]").Groups(1).Value
         Assert.NotEqual("", Item)
         N.Clic(N.Nombre(Lista), "s" & Item)
         N.Clic(N.Nombre(Lista), "c" & Item & ":" & Comando)
@@ -88,6 +93,37 @@ Public Class RadioSurtidoTests
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Contains("El pallet V3C1 ya esta asociado al documento de salida V3DS", N.Texto)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoSalida Where IDDestino = 'V3D' And IDDocumentoSalida <> 'V3DS'"))
+            End Sub)
+    End Sub
+
+    ' RF-16 ra_SurtidoAjuste (ra_MenuIndex: Surtido, Surtido General, 4): a location with no stock (the dock) is
+    ' refused; on the pallet of the location, a quantity above the pallet's or not a number is
+    ' refused and the pallet keeps its 10.
+    <Fact>
+    Public Sub SurtidoAjusteRechazaUbicacionSinInventarioYCantidadDeMas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos,
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                N.Abre("/LORSANIX/Radio/ra_MenuIndex.aspx")
+                For Each Opcion As String In {"2", "1", "4"}
+                    N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Opcion).Clic(N.Nombre("cmdAceptaOpcionMain"))
+                Next
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Radio/SalidaManual/ra_SurtidoAjuste.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtUbicacionID"), "3300").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Assert.Contains("La ubicación no contiene inventario en la bodega", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtUbicacionID"), "3301").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Elige(N, "olProductos", "V3P", "Surtir")
+                Elige(N, "olConjuntos", "V3C1", "Registrar")
+                N.Llena(N.Nombre("txtCantidad"), "12").Clic(N.Nombre("cmdAceptaSurtido"))
+                Assert.Contains("La cantidad debe ser menor o igual a la cantidad del pallet", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtCantidad"), "dos").Clic(N.Nombre("cmdAceptaSurtido"))
+                Assert.Contains("La cantidad debe ser numerica", N.Texto)
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V3C1'"))
             End Sub)
     End Sub
 End Class
