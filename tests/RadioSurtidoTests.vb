@@ -42,7 +42,8 @@ Public Class RadioSurtidoTests
         " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida) Values ('V3DI', 1, 1, 'V3P', 10);" &
         " Update Conjunto Set IDContenedor = 'V3C1', IDDestino = 'V3D' Where IDConjunto = 'V3C1';" &
         " Update ConfiguracionSurtido Set CreaDocumentoAutomatico = 'SI', DistribucionSalida = 'SI', ArmadoEmbarque = 'SI' Where IDTipoSalida = 3300"
-    Private Shared ReadOnly Limpia As String = "Delete From Embarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
+    Private Shared ReadOnly Limpia As String = "Delete From Equipo Where IDEquipo = 3300; Delete From TipoEquipo Where IDTipoEquipo = 3300;" &
+        " Delete From ConfiguracionEquipo Where IDEquipo = 3300; Delete From PermisoNave Where IDUsuario = 'V3RF';Delete From Embarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
         " Delete From DetalleEmbarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
         DatosSalida.BorraEmbarque("V3", 3300, "V3ADM") & "; Delete From DetalleIngreso Where IDDocumentoIngreso = 'V3DI';" &
         " Delete From DocumentoSalida Where IDDestino = 'V3D'; Delete From DetalleSalida Where IDProducto = 'V3P'"
@@ -124,6 +125,123 @@ Public Class RadioSurtidoTests
                 Assert.Contains("La cantidad debe ser numerica", N.Texto)
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V3C1'"))
+            End Sub)
+    End Sub
+
+    ' RF-13 ra_Surtido (tareas automáticas, opción 4: surtido de documento): a document left empty, or
+    ' one whose shipment is not released for picking (V3DS), is refused with its message.
+    <Fact>
+    Public Sub SurtidoDeDocumentoRechazaDocumentoSinLiberar()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos,
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("1", "TareaAuto", "4")
+                Assert.Equal("Radio/TareaAutomatica/ra_Surtido.aspx?tipoEmb=Doc", N.Pagina)
+                N.Clic(N.Nombre("cmdAceptaDocumento"))
+                Assert.Contains("No ha indicado el documento a surtir", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtIDDocumento"), "V3DS").Clic(N.Nombre("cmdAceptaDocumento"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("No esta en condiciones para ser surtido por este proceso", N.Texto)
+            End Sub)
+    End Sub
+
+    ' The shipment V3EMB released for picking at its dock 3300 from its release page (sld_LiberacionSurtido),
+    ' as its office user V3ADM does, and its tasks processed as the automatic processor does
+    ' (ColaTarea_Class.ProcesaTareas): its picking task takes the 10 of pallet V3C1.
+    Private Shared Sub LiberaEmbarque(ByVal DB As DBNew_Class)
+        Dim N As Navegador = Navegador.Firmado("V3ADM")
+        N.Abre("/LORSANIX/Salidas/sld_LiberacionSurtido.aspx?embarqueID=V3EMB&detalleEmbarqueID=1&tipoEmbarqueID=1&BodegaID=1")
+        N.Clic(N.Nombre("cmdGenerarSurtido"))
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Equal("10", DB.ObtienePrimerDato("Select Round(Sum(CantidadRequerida), 0) From DetalleTareaSurtido Where IDEmbarque = 'V3EMB'"))
+        Dim Procesador As New ColaTarea_Class
+        Procesador.ProcesaTareas("V3EMB", 1)
+        Assert.True(Not Procesador.Err, Procesador.ErrorStr)
+    End Sub
+
+    ' The picker's equipment 3300 (type 3300), available and set up for picking tasks (task type 5) of
+    ' every movement type of the product's sales line 3300; the picker V3RF may work in nave 3300.
+    Private Const Equipo As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (3300, 'Montacargas V3');" &
+        " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (3300, 3300, 1, 'Montacargas V3', 1);" &
+        " Insert Into ConfiguracionEquipo (IDConfiguracionEquipo, IDEquipo, IDLineaVenta, IDTipoTarea, IDTipoMovimiento) Values (1, 3300, 3300, 5, 1), (2, 3300, 3300, 5, 2), (3, 3300, 3300, 5, 3);" &
+        " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('V3RF', 1, 3300)"
+
+    ' RF-13 ra_Surtido (tareas automáticas, opción 5: surtido de embarque por andén): on the released
+    ' shipment, the picker gives the dock and his equipment, confirms the start location, scans the
+    ' pallet (the whole 10 asked) and confirms the dock: the task is picked, the pallet (master label
+    ' V3C1) stands at the dock's location, the line is picked and the shipment is done picking.
+    <Fact>
+    Public Sub SurtidoDeEmbarquePorAnden()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos & ";" & Equipo,
+            Sub(DB)
+                LiberaEmbarque(DB)
+                Dim N As Navegador = DesdeElMenu("1", "TareaAuto", "5")
+                N.Llena(N.Nombre("txtAndenID"), "3300").Clic(N.Nombre("cmdAceptaAnden"))
+                N.Llena(N.Nombre("txtEquipoID"), "3300").Clic(N.Nombre("cmdAceptaEquipo"))
+                Assert.Contains("RACK-V3-01", N.Texto)
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3301").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Assert.Contains("V3P Aceite", N.Texto)
+                N.Llena(N.Nombre("txtPalletConf"), "V3C1").Clic(N.Nombre("cmdAceptaSurtido"))
+                Assert.Contains("etiqueta maestra V3C1", N.Texto)
+                N.Llena(N.Nombre("txtAndenConf"), "3300").Clic(N.Nombre("cmdConfirmaAnden"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("El embarque en el anden ya se termino de surtir", N.Texto)
+                Assert.Equal("8", DB.ObtienePrimerDato("Select IDEstadoTarea From DetalleTareaSurtido Where IDEmbarque = 'V3EMB'"))
+                Assert.Equal("7 3300 V3C1 10", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, ' ', IDAnden, ' ', EtiquetaMaestra, ' ', Round(CantidadSurtida, 0)) From RegistroSurtido Where IDEmbarque = 'V3EMB'"))
+                Assert.Equal("3300 10", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', Round(Cantidad, 0)) From Conjunto Where IDConjunto = 'V3C1'"))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'V3EMB'"))
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Round(CantidadSurtida, 0) From DetalleSalida Where IDDocumentoSalida = 'V3DS'"))
+                ' Accepted, the equipment is free again and the form asks for the next dock.
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains(N.Nombre("txtAndenID"), N.Html)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoEquipo From Equipo Where IDEquipo = 3300"))
+            End Sub)
+    End Sub
+
+    ' RF-13 ra_Surtido (tareas automáticas, opción 4: surtido de documento): the document V3DS of the
+    ' released shipment (by document, type 3) takes the picker to its task; a start location other than
+    ' the task's and a pallet that does not exist are refused, and the form asks again; nothing is picked.
+    <Fact>
+    Public Sub SurtidoDeDocumentoRechazaUbicacionYPalletEquivocados()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos & ";" & Equipo & "; Update Embarque Set IDTipoEmbarque = 3 Where IDEmbarque = 'V3EMB'",
+            Sub(DB)
+                LiberaEmbarque(DB)
+                Dim N As Navegador = DesdeElMenu("1", "TareaAuto", "4")
+                N.Llena(N.Nombre("txtIDDocumento"), "V3DS").Clic(N.Nombre("cmdAceptaDocumento"))
+                N.Llena(N.Nombre("txtEquipoID"), "3300").Clic(N.Nombre("cmdAceptaEquipo"))
+                Assert.Contains("RACK-V3-01", N.Texto)
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3300").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Assert.Contains("La ubicación confirmada no corresponde a la ubicación indicada", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3301").Clic(N.Nombre("cmdAceptaUbicacion"))
+                N.Llena(N.Nombre("txtPalletConf"), "V3NOHAY").Clic(N.Nombre("cmdAceptaSurtido"))
+                Assert.Contains("El conjunto indicado no existe en el sistema", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains("V3P Aceite", N.Texto)
+                Assert.Contains(N.Nombre("txtPalletConf"), N.Html)
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RegistroSurtido Where IDEmbarque = 'V3EMB'"))
+                Assert.Equal("3301", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V3C1'"))
+            End Sub)
+    End Sub
+
+    ' RF-13 ra_Surtido from the interleaving menu (andén/patio 7, interleaving 2): it asks for the dock;
+    ' cancelled, it goes back to the interleaving menu.
+    <Fact>
+    Public Sub SurtidoDesdeInterleavingRegresaASuMenu()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu("4", "AndenPatio", "7")
+                N.Llena(N.Nombre("txtOpcionMenuInterleaving"), "2").Clic(N.Nombre("cmdAceptaOpcionInterleaving"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Radio/TareaAutomatica/ra_Surtido.aspx?tipoEmb=Emb&FormaSubMenu=Interleaving", N.Pagina)
+                N.Clic(N.Nombre("cmdCancelaAnden"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Interleaving", N.Pagina)
+                Assert.Contains("2.- Surtido de Embarque por Andén", N.Texto)
             End Sub)
     End Sub
 End Class

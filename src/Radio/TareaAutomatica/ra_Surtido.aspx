@@ -5,12 +5,8 @@
   <mobile:Panel id="PanelSeleccionEquipo" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEquipoID" runat="server" />
-      <mobile:Command id="cmdAceptaDocumento" runat="server" OnClick="cmdAceptaDocumento_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaEquipo" runat="server" OnClick="cmdAceptaEquipo_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaDocumento" runat="server" OnClick="cmdCancelaDocumento_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -19,8 +15,9 @@
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtAndenID" runat="server" />
       <mobile:Command id="cmdVistaSorter" runat="server" OnClick="cmdVistaSorter_Click" Text="VistaSorter" />
-      <mobile:Command id="CmdCancelarEstaciones" runat="server" OnClick="CmdCancelarEstaciones_Click" Text="Cancelar" />
       <mobile:Command id="cmdVista" runat="server" OnClick="cmdVista_Click" Text="Vista" />
+      <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -28,6 +25,8 @@
   <mobile:Panel id="PanelEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
+      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -44,12 +43,9 @@
       <mobile:Label id="lblXY" runat="server" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
       <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
-      <mobile:Command id="CmdCancelarVista" runat="server" OnClick="CmdCancelarVista_Click" Text="Cancelar" />
-      <mobile:Command id="CmdCancelarVistaSorter" runat="server" OnClick="CmdCancelarVistaSorter_Click" Text="Cancelar" />
       <mobile:Command id="CmdCancelarVistaDocumentos" runat="server" OnClick="CmdCancelarVistaDocumentos_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelarDestino" runat="server" OnClick="cmdCancelarDestino_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -104,16 +100,9 @@
       <mobile:Label id="lblLoteConf" runat="server" />
       <mobile:Label id="lblDocumentoSalida" runat="server" />
       <mobile:Label id="lblIDDocumentoSalida" runat="server" />
-      <mobile:Command id="cmdAceptaPallet" runat="server" OnClick="cmdAceptaPallet_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaCierre" runat="server" OnClick="cmdCancelaCierre_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaSalirSurtido" runat="server" OnClick="cmdCancelaSalirSurtido_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaValProducto" runat="server" OnClick="cmdAceptaValProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCambioUbicacion" runat="server" OnClick="cmdCancelaCambioUbicacion_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptaCambioUbicacion" runat="server" OnClick="cmdAceptaCambioUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaPallet" runat="server" OnClick="cmdCancelaPallet_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaValProducto" runat="server" OnClick="cmdCancelaValProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaTarea" runat="server" OnClick="cmdCancelaTarea_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -139,6 +128,8 @@
       <mobile:Label id="lblValProdDesc" runat="server" />
       <mobile:Label id="lblValProdCod" runat="server" />
       <mobile:TextBox id="txtValProducto" runat="server" />
+      <mobile:Command id="cmdAceptaValProducto" runat="server" OnClick="cmdAceptaValProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaValProducto" runat="server" OnClick="cmdCancelaValProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -146,6 +137,7 @@
   <mobile:Panel id="PanelSeleccionaDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDestinos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDestinos_command" />
+      <mobile:Command id="cmdCancelarDestino" runat="server" OnClick="cmdCancelarDestino_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -160,6 +152,8 @@
   <mobile:Panel id="PanelSeleccionSorterVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olSorterVista" runat="server" />
+      <mobile:Command id="CmdCancelarVista" runat="server" OnClick="CmdCancelarVista_Click" Text="Cancelar" />
+      <mobile:Command id="CmdCancelarVistaSorter" runat="server" OnClick="CmdCancelarVistaSorter_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -167,6 +161,7 @@
   <mobile:Panel id="PanelDetalleSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific12" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductos" runat="server" />
+      <mobile:Command id="cmdCancelarDetSurt" runat="server" OnClick="cmdCancelarDetSurt_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -174,6 +169,7 @@
   <mobile:Panel id="PanelConfirmaSalirSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
       <mobile:Command id="cmdAceptaSalirSurtido" runat="server" OnClick="cmdAceptaSalirSurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaSalirSurtido" runat="server" OnClick="cmdCancelaSalirSurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -181,7 +177,7 @@
   <mobile:Panel id="PanelSeleccionEstacionVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific14" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olEstacionesVista" runat="server" OnShowItemCommands="addCommandEstaciones" OnItemCommand="olEstacionesVista_command" />
-      <mobile:Command id="cmdCancelarDetSurt" runat="server" OnClick="cmdCancelarDetSurt_Click" Text="Cancelar" />
+      <mobile:Command id="CmdCancelarEstaciones" runat="server" OnClick="CmdCancelarEstaciones_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -197,6 +193,8 @@
   <mobile:Panel id="PanelSolicitaDocumento" runat="server">
     <mobile:DeviceSpecific id="Devicespecific16" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDDocumento" runat="server" />
+      <mobile:Command id="cmdAceptaDocumento" runat="server" OnClick="cmdAceptaDocumento_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaDocumento" runat="server" OnClick="cmdCancelaDocumento_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -207,6 +205,8 @@
       <mobile:Label id="lblIDProductoSP" runat="server" />
       <mobile:Label id="lblNombreProductoSP" runat="server" />
       <mobile:Label id="LblCantidadSP" runat="server" />
+      <mobile:Command id="cmdAceptaPallet" runat="server" OnClick="cmdAceptaPallet_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaPallet" runat="server" OnClick="cmdCancelaPallet_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -234,7 +234,6 @@
       <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
       <mobile:Command id="cmdLlevaAnden" runat="server" OnClick="cmdLlevaAnden_Click" Text="LlevaAnden" />
       <mobile:ObjectList id="olTareasReprocesando" runat="server" />
-      <mobile:Command id="cmdCancelaTarea" runat="server" OnClick="cmdCancelaTarea_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -263,6 +262,7 @@
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblMensaje" runat="server" />
       <mobile:Command id="cmdAceptaCierre" runat="server" OnClick="cmdAceptaCierre_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCierre" runat="server" OnClick="cmdCancelaCierre_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
