@@ -38,9 +38,11 @@ GO
 -- first label/priority/cubing ids, PEPS rotation, no sub-project.
 INSERT INTO dbo.ConfiguracionCompania (IDCompania, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado, ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, MultipleEmpaque, EmpacaFraccion, EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen, SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz, longitudconjunto, vistavisible, IDSubProyecto)
 VALUES (1, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 1, 'NO', 'NO', 'NO', 'NO', 'PEPS', 'NO', 'NO', 'NO', 'NO', 'NO', '15', 'NO', '');
--- The label and replenishment priority the warehouse configuration names (its look-up joins them).
+-- The label, replenishment and picking priorities the warehouse configuration names (its look-up joins
+-- them; the RF picking reads its picking priority).
 INSERT INTO dbo.Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) VALUES (1, 'Etiqueta 1', 1, '.txt');
 INSERT INTO dbo.PrioridadReabasto (IDPrioridadReabasto, Nombre) VALUES (1, 'Prioridad 1');
+INSERT INTO dbo.PrioridadSurtido (IDPrioridadSurtido, Nombre, TipoBaseDatos, CadenaPrioridad) VALUES (1, 'Prioridad 1', 'SQL', '');
 INSERT INTO dbo.ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtirPorEstacion, ProcesadorEnArrastre, ProcesadorAsignaUbicacion, ReabastecerPorEstacion, UtilizarContenedorReabasto, ModoUbicarReabasto, SurtidoConsConEtiqMtra, ValidaVolumenEnEtiqMtra, ValidaPesoEnEtiqMtra, ConfirmaEnAndenConUbicacion)
 VALUES (1, 1, 1, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');
 INSERT INTO dbo.ConfiguracionBodegaCompania (IDBodega, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion)

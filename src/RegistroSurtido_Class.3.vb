@@ -13,12 +13,17 @@ Partial Public Class RegistroSurtido_Class
         CadSql = "UPDATE RegistroSurtido SET "
         Select Case TipoMod
             Case TipoModificacion.UbicaEnAnden
-                ' New state depends on the exit type and shipment line. Empaque 'SI' gives 2,
-                ' otherwise CargaCamion 'SI' gives 5, otherwise 7.
-                CadSql &= " IDEstadoRegistroSurtido=" _
-                    & "CASE CS.Empaque " _
-                    & "when 'SI' THEN 2 ELSE " _
-                    & "CASE DE.CargaCamion WHEN 'SI' THEN 5 ELSE 7 END END,"
+                ' A state given by the caller (8: left in staging by the consolidated picking) is
+                ' written as is. Otherwise the new state depends on the exit type and shipment line:
+                ' Empaque 'SI' gives 2, otherwise CargaCamion 'SI' gives 5, otherwise 7.
+                If Me.IDEstadoRegistroSurtido <> 0 Then
+                    CadSql &= " IDEstadoRegistroSurtido=" & Me.IDEstadoRegistroSurtido.ToString() & ","
+                Else
+                    CadSql &= " IDEstadoRegistroSurtido=" _
+                        & "CASE CS.Empaque " _
+                        & "when 'SI' THEN 2 ELSE " _
+                        & "CASE DE.CargaCamion WHEN 'SI' THEN 5 ELSE 7 END END,"
+                End If
                 'Dic 3
                 CadSql &= " IDUsuario = NULL,"      'Libera al Usuario
                 ' No trailing comma here. Each optional assignment below starts with its own

@@ -42,8 +42,11 @@ Public Class RadioSurtidoTests
         " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida) Values ('V3DI', 1, 1, 'V3P', 10);" &
         " Update Conjunto Set IDContenedor = 'V3C1', IDDestino = 'V3D' Where IDConjunto = 'V3C1';" &
         " Update ConfiguracionSurtido Set CreaDocumentoAutomatico = 'SI', DistribucionSalida = 'SI', ArmadoEmbarque = 'SI' Where IDTipoSalida = 3300"
-    Private Shared ReadOnly Limpia As String = "Delete From Equipo Where IDEquipo = 3300; Delete From TipoEquipo Where IDTipoEquipo = 3300;" &
-        " Delete From ConfiguracionEquipo Where IDEquipo = 3300; Delete From PermisoNave Where IDUsuario = 'V3RF';Delete From Embarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
+    ' Removes what Datos, Equipo and Consolidado wrote and what the jobs made of them (master labels,
+    ' documents and shipments of the pallet).
+    Private Shared ReadOnly Limpia As String = "Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From RegistroSurtido Where IDEmbarque = 'V3EMB');" &
+        " Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 3302; Delete From Equipo Where IDEquipo = 3300; Delete From TipoEquipo Where IDTipoEquipo = 3300;" &
+        " Delete From ConfiguracionEquipo Where IDEquipo = 3300; Delete From PermisoNave Where IDUsuario = 'V3RF'; Delete From Embarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
         " Delete From DetalleEmbarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
         DatosSalida.BorraEmbarque("V3", 3300, "V3ADM") & "; Delete From DetalleIngreso Where IDDocumentoIngreso = 'V3DI';" &
         " Delete From DocumentoSalida Where IDDestino = 'V3D'; Delete From DetalleSalida Where IDProducto = 'V3P'"
@@ -242,6 +245,58 @@ Public Class RadioSurtidoTests
                 N.Clic(N.Nombre("cmdCancelaAnden"))
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Interleaving", N.Pagina)
                 Assert.Contains("2.- Surtido de Embarque por Andén", N.Texto)
+            End Sub)
+    End Sub
+
+    ' The shipment picked consolidated, and the staging location 3302 (use 6) of nave 3300.
+    Private Const Consolidado As String = "Update DetalleEmbarque Set AplicaSurtidoConsolidado = 'SI' Where IDEmbarque = 'V3EMB';" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 3302, 3300, 1, 1, 'V3', 1, 1, 3300, 3300, 6, 1, 1, 5, 1, 10, 'STAGING-V3')"
+
+    ' RF-14 ra_SurtidoCons (tareas automáticas, opción 7) and ra_UbicaEnAnden (opción 8): the
+    ' consolidated picker takes the pallet's 10 and leaves them at a staging location (not at a rack
+    ' location, refused); at the staging location the 10 are taken (not 12, refused) to the dock under
+    ' the master label the page gives: the picks stand at dock 3300 under it, the shipment picked.
+    <Fact>
+    Public Sub SurtidoConsolidadoYUbicacionEnAnden()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos & ";" & Equipo & ";" & Consolidado,
+            Sub(DB)
+                LiberaEmbarque(DB)
+                Dim N As Navegador = DesdeElMenu("1", "TareaAuto", "7")
+                N.Llena(N.Nombre("txtEquipoID"), "3300").Clic(N.Nombre("cmdAceptaEquipo"))
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3301").Clic(N.Nombre("cmdAceptaUbicacion"))
+                N.Llena(N.Nombre("txtPalletConf"), "V3C1").Clic(N.Nombre("cmdAceptaSurtido"))
+                Assert.Contains("Por el momento no hay tareas listas para surtir", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains("Llevar el producto al area de staging", N.Texto)
+                N.Llena(N.Nombre("txtUbicacionFinal"), "3301").Clic(N.Nombre("cmdAceptaUbicacionFinal"))
+                Assert.Contains("La ubicacion indicada no es de staging", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtUbicacionFinal"), "3302").Clic(N.Nombre("cmdAceptaUbicacionFinal"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("8 3302 10", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, ' ', IDUbicacionActual, ' ', Round(CantidadSurtida, 0)) From RegistroSurtido Where IDEmbarque = 'V3EMB'"))
+                ' Accepted, back to the automatic tasks menu; its option 8 drops the picks at the dock.
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=TareaAutomatica", N.Pagina)
+                N.Llena(N.Nombre("txtOpcionMenuTareaAuto"), "8").Clic(N.Nombre("cmdAceptaOpcionTareaAuto"))
+                Assert.Equal("Radio/TareaAutomatica/ra_UbicaEnAnden.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDUbicacion"), "3302").Clic(N.Nombre("cmdAceptaUbicacionEtiqueta"))
+                N.Llena(N.Nombre("txtIDProducto"), "V3P").Clic(N.Nombre("cmdAceptaProducto"))
+                Assert.Contains("V3DS", N.Texto)
+                N.Llena(N.Nombre("txtCantidadConf"), "12").Clic(N.Nombre("cmdAceptaCantidad"))
+                Assert.Contains("No puede tomar mas cantidad de la indicada", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtCantidadConf"), "10").Clic(N.Nombre("cmdAceptaCantidad"))
+                N.Clic(N.Nombre("cmdCancelaProducto"))
+                N.Clic(N.Nombre("cmdUbicarEnAnden"))
+                Dim Etiqueta As String = System.Text.RegularExpressions.Regex.Match(N.Texto, "etiqueta 3300 Anden V3 3300 (\w+)").Groups(1).Value
+                Assert.NotEqual("", Etiqueta)
+                N.Llena(N.Nombre("txtEtiquetaSecuencia"), Etiqueta).Clic(N.Nombre("cmdAceptaEtiquetaSec"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=TareaAutomatica", N.Pagina)
+                Assert.Equal("7 3300 " & Etiqueta & " 10", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, ' ', IDAnden, ' ', EtiquetaMaestra, ' ', Round(CantidadSurtida, 0)) From RegistroSurtido Where IDEmbarque = 'V3EMB'"))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'V3EMB'"))
             End Sub)
     End Sub
 End Class

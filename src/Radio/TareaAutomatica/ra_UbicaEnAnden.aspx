@@ -28,7 +28,6 @@
 <mobile:Form id="frmConfirmaSalirSurtido" runat="server">
   <mobile:Panel id="PanelConfirmaSalirSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific15" runat="server"><Choice><ContentTemplate>
-      <mobile:Command id="cmdAceptaSalirSurtido" runat="server" OnClick="cmdAceptaSalirSurtido_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -100,7 +99,8 @@
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
       <mobile:Label id="lblEtiqueta" runat="server" />
       <mobile:Label id="lblConjuncion" runat="server" />
-      <mobile:Command id="cmdCancelaSalirSurtido" runat="server" OnClick="cmdCancelaSalirSurtido_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaUbicacionEtiqueta" runat="server" OnClick="cmdAceptaUbicacionEtiqueta_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacionEtiqueta" runat="server" OnClick="cmdCancelaUbicacionEtiqueta_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -109,8 +109,7 @@
     <mobile:DeviceSpecific id="Devicespecific14" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaUbicacionEtiqueta" runat="server" OnClick="cmdAceptaUbicacionEtiqueta_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaUbicacionEtiqueta" runat="server" OnClick="cmdCancelaUbicacionEtiqueta_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -121,10 +120,8 @@
       <mobile:Command id="cmdAceptaSalirProceso" runat="server" Text="Aceptar" />
       <mobile:Command id="cmdCancelaSalirProceso" runat="server" Text="Cancelar" />
       <mobile:Command id="cmdUbicarEnAnden" runat="server" OnClick="cmdUbicarEnAnden_Click" Text="UbicarEnAnden" />
-      <mobile:Command id="cmdCancelaSelProductoAUbicar" runat="server" OnClick="cmdCancelaSelProductoAUbicar_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelarDestino" runat="server" OnClick="cmdCancelarDestino_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaEtiquetaSec" runat="server" OnClick="cmdCancelaEtiquetaSec_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaSalirSurtido" runat="server" OnClick="cmdAceptaSalirSurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaSalirSurtido" runat="server" OnClick="cmdCancelaSalirSurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -132,6 +129,7 @@
   <mobile:Panel id="PanelSeleccionaDestino" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDestinos" runat="server" OnShowItemCommands="addCommandDestinos" OnItemCommand="olDestinos_command" />
+      <mobile:Command id="cmdCancelarDestino" runat="server" OnClick="cmdCancelarDestino_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -139,6 +137,7 @@
   <mobile:Panel id="PanelSelProductoAUbicar" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP3" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommandProductos" OnItemCommand="olProductos_command" />
+      <mobile:Command id="cmdCancelaSelProductoAUbicar" runat="server" OnClick="cmdCancelaSelProductoAUbicar_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -151,6 +150,7 @@
       <mobile:Label id="lblEtiquetaSecuencia" runat="server" />
       <mobile:TextBox id="txtEtiquetaSecuencia" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaSec" runat="server" OnClick="cmdAceptaEtiquetaSec_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEtiquetaSec" runat="server" OnClick="cmdCancelaEtiquetaSec_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
