@@ -42,14 +42,15 @@ Public Class RadioSurtidoTests
         " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida) Values ('V3DI', 1, 1, 'V3P', 10);" &
         " Update Conjunto Set IDContenedor = 'V3C1', IDDestino = 'V3D' Where IDConjunto = 'V3C1';" &
         " Update ConfiguracionSurtido Set CreaDocumentoAutomatico = 'SI', DistribucionSalida = 'SI', ArmadoEmbarque = 'SI' Where IDTipoSalida = 3300"
-    ' Removes what Datos, Equipo and Consolidado wrote and what the jobs made of them (master labels,
-    ' documents and shipments of the pallet).
-    Private Shared ReadOnly Limpia As String = "Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From RegistroSurtido Where IDEmbarque = 'V3EMB');" &
-        " Delete From Ubicacion Where IDBodega = 1 And IDUbicacion = 3302; Delete From Equipo Where IDEquipo = 3300; Delete From TipoEquipo Where IDTipoEquipo = 3300;" &
+    ' Removes what Datos, Equipo, Consolidado and PorSeleccion wrote and what the jobs made of them
+    ' (master labels, documents, shipments and pallets of the product).
+    Private Shared ReadOnly Limpia As String = "Delete From EtiquetaMaestra Where EtiquetaMaestra In (Select EtiquetaMaestra From RegistroSurtido Where IDEmbarque = 'V3EMB') Or EtiquetaMaestra Like 'V3%';" &
+        " Delete From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra = 3300; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (3302, 3303); Delete From EquipoUbicacion Where IDEquipo = 3300; Delete From Equipo Where IDEquipo = 3300; Delete From TipoEquipo Where IDTipoEquipo = 3300;" &
         " Delete From ConfiguracionEquipo Where IDEquipo = 3300; Delete From PermisoNave Where IDUsuario = 'V3RF'; Delete From Embarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
         " Delete From DetalleEmbarque Where IDEmbarque In (Select IDEmbarque From DetalleSalida Where IDProducto = 'V3P');" &
         DatosSalida.BorraEmbarque("V3", 3300, "V3ADM") & "; Delete From DetalleIngreso Where IDDocumentoIngreso = 'V3DI';" &
-        " Delete From DocumentoSalida Where IDDestino = 'V3D'; Delete From DetalleSalida Where IDProducto = 'V3P'"
+        " Delete From DocumentoSalida Where IDDestino = 'V3D'; Delete From DetalleSalida Where IDProducto = 'V3P'; Delete From Conjunto Where IDProducto = 'V3P';" &
+        " Delete From TransConjunto Where IDProducto = 'V3P'; Delete From HistTransConjunto Where IDProducto = 'V3P'"
 
     ' RF-17 ra_SalidaPalletXDestino (movimientos internos, opción 3): the pallet scanned, the document
     ' closed and output type 3300 chosen make an outbound document for the pallet's destination with
@@ -298,5 +299,58 @@ Public Class RadioSurtidoTests
                 Assert.Equal("7 3300 " & Etiqueta & " 10", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, ' ', IDAnden, ' ', EtiquetaMaestra, ' ', Round(CantidadSurtida, 0)) From RegistroSurtido Where IDEmbarque = 'V3EMB'"))
                 Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'V3EMB'"))
             End Sub)
+    End Sub
+
+    ' The selection picking of warehouse 1 set to output type 3300 (the seeded value is restored after),
+    ' the pallet's stock free, master label V3EM15 (type 3300) and the equipment's location 3303.
+    Private Const PorSeleccion As String = "Insert Into TipoEtiquetaMaestra (IDTipoEtiquetaMaestra, Nombre, Tolerancia, Peso, Largo, Ancho, Alto, Volumen) Values (3300, 'Tarima V3', 0, 1000, 1, 1, 1, 1000);" &
+        " Insert Into EtiquetaMaestra (EtiquetaMaestra, IDTipoEtiquetaMaestra, IDBodega) Values ('V3EM15', 3300, 1);" &
+        " Update ConfiguracionBodegaCompania Set IDSurtidoSeleccion = 3300 Where IDBodega = 1 And IDCompania = 1; Update InventarioBodega Set Asignado = 0 Where IDProducto = 'V3P';" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 3303, 3300, 1, 1, 'V3', 1, 1, 3300, 3300, 1, 1, 1, 6, 1, 10, 'EQUIPO-V3'); Insert Into EquipoUbicacion (IDBodega, IDEquipo, IDUbicacion) Values (1, 3300, 3303)"
+
+    ' RF-15 ra_SurtidoSeleccion (tareas automáticas, opción 6): with the selection picking of warehouse
+    ' 1 set to output type 3300, the picker with his equipment 3300 (its location 3303) chooses
+    ' destination V3D, master label V3EM15 (one not in the system, refused), location 3301 and product
+    ' V3P, and takes 4 of the pallet's 10 (not 12, refused): a new outbound document for V3D holds the
+    ' 4 under the label, a pallet of 4 stands at the equipment's location; closed, the form asks for the
+    ' next destination.
+    <Fact>
+    Public Sub SurtidoPorSeleccionDejaElProductoEnElEquipo()
+        If EnOtroDominio() Then Return
+        Dim Seleccion As String = New DBNew_Class().ObtienePrimerDato("Select IDSurtidoSeleccion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+        Try
+            DatosPrueba.Corre(Usuario, Limpia, Datos & ";" & Equipo & ";" & PorSeleccion,
+                Sub(DB)
+                    Dim N As Navegador = DesdeElMenu("1", "TareaAuto", "6")
+                    N.Llena(N.Nombre("txtEquipoID"), "3300").Clic(N.Nombre("cmdAceptaEquipo"))
+                    N.Llena(N.Nombre("txtDestinoID"), "V3D").Clic(N.Nombre("cmdAceptaDestino"))
+                    N.Llena(N.Nombre("txtEtiquetaM"), "V3NOHAY").Clic(N.Nombre("cmdAceptaEtiquetaM"))
+                    Assert.Contains("La etiqueta no es valida para el sistema", N.Texto)
+                    N.Clic(N.Nombre("cmdErrorAceptar"))
+                    N.Llena(N.Nombre("txtEtiquetaM"), "V3EM15").Clic(N.Nombre("cmdAceptaEtiquetaM"))
+                    N.Llena(N.Nombre("txtUbicacionID"), "3301").Clic(N.Nombre("cmdAceptaUbicacion"))
+                    N.Llena(N.Nombre("txtProductoID"), "V3P").Clic(N.Nombre("cmdAceptaProducto"))
+                    Assert.Contains("Producto: V3P Aceite", N.Texto)
+                    N.Llena(N.Nombre("txtCantidad"), "12").Clic(N.Nombre("cmdAceptaSurtidoSeleccion"))
+                    Assert.Contains("La cantidad es mayor a la del total del producto seleccionado", N.Texto)
+                    N.Clic(N.Nombre("cmdErrorAceptar"))
+                    N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaSurtidoSeleccion"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Dim Documento As String = DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDestino = 'V3D' And IDTipoSalida = 3300 And IDDocumentoSalida <> 'V3DS'")
+                    Assert.Equal("V3P 4 V3EM15", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Round(CantidadRequerida, 0), ' ', EtiquetaMaestra) From DetalleSalida Where IDDocumentoSalida = '" & Documento & "'"))
+                    Assert.Equal("3303 4", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', Round(Cantidad, 0)) From Conjunto Where IDProducto = 'V3P' And IDConjunto <> 'V3C1'"))
+                    Assert.Equal("6", DB.ObtienePrimerDato("Select Round(Cantidad, 0) From Conjunto Where IDConjunto = 'V3C1'"))
+                    N.Clic(N.Nombre("cmdCancelaProducto"))
+                    N.Clic(N.Nombre("cmdCierraDocumento"))
+                    Assert.Contains("¿Desea cerrar el documento de salida?", N.Texto)
+                    N.Clic(N.Nombre("cmdAceptaAvisoCierre"))
+                    Assert.Contains("Se cerro el documento de salida de surtido " & Documento, N.Texto)
+                    N.Clic(N.Nombre("cmdErrorAceptar"))
+                    Assert.Contains(N.Nombre("txtDestinoID"), N.Html)
+                End Sub)
+        Finally
+            Call New DBNew_Class().EjecutaQuery("Update ConfiguracionBodegaCompania Set IDSurtidoSeleccion = " & Seleccion & " Where IDBodega = 1 And IDCompania = 1")
+        End Try
     End Sub
 End Class

@@ -5,6 +5,8 @@
   <mobile:Panel id="PanelSeleccionEquipo" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEquipoID" runat="server" />
+      <mobile:Command id="cmdAceptaEquipo" runat="server" OnClick="cmdAceptaEquipo_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -13,6 +15,9 @@
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtDestinoID" runat="server" />
       <mobile:Command id="cmdBuscaDestino" runat="server" OnClick="cmdBuscaDestino_Click" Text="BuscaDestino" />
+      <mobile:Command id="cmdSalir" runat="server" OnClick="cmdSalir_Click" Text="Salir" />
+      <mobile:Command id="cmdAceptaDestino" runat="server" OnClick="cmdAceptaDestino_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaDestino" runat="server" OnClick="cmdCancelaDestino_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -20,6 +25,8 @@
   <mobile:Panel id="PanelBuscaDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtNombreDestino" runat="server" />
+      <mobile:Command id="cmdAceptaBuscaDestino" runat="server" OnClick="cmdAceptaBuscaDestino_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaDestino" runat="server" OnClick="cmdCancelaBuscaDestino_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -27,6 +34,7 @@
   <mobile:Panel id="PanelSeleccionDestinoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDestinosVista" runat="server" OnShowItemCommands="addCommandDestinosVista" OnItemCommand="olDestinosVista_command" />
+      <mobile:Command id="cmdCancelaDestinosVista" runat="server" OnClick="cmdCancelaDestinosVista_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -39,6 +47,9 @@
       <mobile:Label id="lblDocumentoSalidaU" runat="server" />
       <mobile:Label id="lblPesoU" runat="server" />
       <mobile:Label id="lblVolumenU" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCierraDocumento" runat="server" OnClick="cmdCierraDocumento_Click" Text="CierraDocumento" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -63,31 +74,12 @@
       <mobile:Label id="lblDocumentoSalidaP" runat="server" />
       <mobile:Label id="lblPesoP" runat="server" />
       <mobile:Label id="lblVolumenP" runat="server" />
-      <mobile:Command id="cmdAceptaSurtidoSeleccion" runat="server" OnClick="cmdAceptaSurtidoSeleccion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaSurtidoSeleccion" runat="server" OnClick="cmdCancelaSurtidoSeleccion_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelaConsultaConjunto" runat="server" OnClick="cmdCancelaConsultaConjunto_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelaConsultaProducto" runat="server" OnClick="cmdCancelaConsultaProducto_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
       <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
       <mobile:Command id="cmdVistaConjunto" runat="server" OnClick="cmdVistaConjunto_Click" Text="VistaConjunto" />
-      <mobile:Command id="cmdAceptaAvisoCierre" runat="server" OnClick="cmdAceptaAvisoCierre_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAvisoCierre" runat="server" OnClick="cmdCancelaAvisoCierre_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaAvisoUbicacion" runat="server" OnClick="cmdAceptaAvisoUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAvisoUbicacion" runat="server" OnClick="cmdCancelaAvisoUbicacion_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCierraDocumento" runat="server" OnClick="cmdCierraDocumento_Click" Text="CierraDocumento" />
-      <mobile:Command id="cmdCancelaDestinosVista" runat="server" OnClick="cmdCancelaDestinosVista_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaBuscaDestino" runat="server" OnClick="cmdAceptaBuscaDestino_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaBuscaDestino" runat="server" OnClick="cmdCancelaBuscaDestino_Click" Text="Cancelar" />
-      <mobile:Command id="cmdSalir" runat="server" OnClick="cmdSalir_Click" Text="Salir" />
-      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaDestino" runat="server" OnClick="cmdAceptaDestino_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaDestino" runat="server" OnClick="cmdCancelaDestino_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaEquipo" runat="server" OnClick="cmdAceptaEquipo_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -113,6 +105,8 @@
       <mobile:Label id="lblNombreProducto" runat="server" />
       <mobile:Label id="lblUnidadMedida" runat="server" />
       <mobile:Label id="lblUnidadMedidaDesc" runat="server" />
+      <mobile:Command id="cmdAceptaSurtidoSeleccion" runat="server" OnClick="cmdAceptaSurtidoSeleccion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaSurtidoSeleccion" runat="server" OnClick="cmdCancelaSurtidoSeleccion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -123,6 +117,8 @@
       <mobile:Label id="lblPesoAU" runat="server" />
       <mobile:Label id="lblVolumenAU" runat="server" />
       <mobile:Label id="lblAvisoAU" runat="server" />
+      <mobile:Command id="cmdAceptaAvisoUbicacion" runat="server" OnClick="cmdAceptaAvisoUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAvisoUbicacion" runat="server" OnClick="cmdCancelaAvisoUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -133,6 +129,8 @@
       <mobile:Label id="lblPesoC" runat="server" />
       <mobile:Label id="lblVolumenC" runat="server" />
       <mobile:Label id="lblAvisoC" runat="server" />
+      <mobile:Command id="cmdAceptaAvisoCierre" runat="server" OnClick="cmdAceptaAvisoCierre_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAvisoCierre" runat="server" OnClick="cmdCancelaAvisoCierre_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -140,6 +138,8 @@
   <mobile:Panel id="PanelEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific15" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
+      <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
