@@ -7,7 +7,6 @@ Imports Xunit
 Public Class RadioExternosTests
     Inherits PruebaEnSitio
 
-    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
     ' The tests' own RF user, a copy of the seeded OPERADOR (same role, warehouse and password), so that
     ' its RF variables are its own.
     Private Const QuitaOperador As String = "Delete From Usuario Where IDUsuario = 'G7OPERADOR'; Delete From UsuarioRol Where IDUsuario = 'G7OPERADOR';" &
@@ -23,10 +22,7 @@ Public Class RadioExternosTests
             " Insert Into UsuarioRol (IDUsuario, IDRol) Select 'G7OPERADOR', IDRol From UsuarioRol Where IDUsuario = 'OPERADOR';" &
             " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('G7OPERADOR', 1, 1, 'NO');" &
             " Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('G7OPERADOR', 1)")
-        Dim N As New Navegador("")
-        N.Abre(Entrada)
-        N.Llena(N.Nombre("txtIDUsuario"), "g7operador").Llena(N.Nombre("txtPassword"), "Lorsanix2024")
-        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+        Return Navegador.FirmadoRF("G7OPERADOR")
     End Function
 
     ' One pallet G7C1 of 10 pieces of product G7P at location 9701 of warehouse 1 (company 1, approved).

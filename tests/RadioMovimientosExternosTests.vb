@@ -8,21 +8,6 @@ Imports Xunit
 Public Class RadioMovimientosExternosTests
     Inherits PruebaEnSitio
 
-    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
-
-    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
-    Private Shared Function FirmaRF() As Navegador
-        Dim Usuario As New LORSANIX.Usuario_Class
-        Usuario.LogOut("OPERADOR")
-        Dim Variables As New LORSANIX.VariablesRF_Class
-        Variables.IDUsuario = "OPERADOR"
-        Variables.Elimina(LORSANIX.VariablesRF_Class.TipoEliminacion.PorUsuario)
-        Dim N As New Navegador("")
-        N.Abre(Entrada)
-        N.Llena(N.Nombre("txtIDUsuario"), "operador").Llena(N.Nombre("txtPassword"), "Lorsanix2024")
-        Return N.Clic(N.Nombre("cmdAceptaDatos"))
-    End Function
-
     ' The rows the RF moves need, all in this class's key range: product H7P1 with its catalogues and
     ' storage criteria, free locations 9801 and 9802 (general storage) in nave 9801, and pallet H7C1
     ' of 10 pieces in 9801 received with document H7DI1, whose receipt type 9801 prints pallet labels
@@ -119,7 +104,7 @@ Public Class RadioMovimientosExternosTests
                 " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9841, 'Producto H7', 6, '.txt');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9841, 1, 'IDProducto', 'SI', '^FD');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9841, 2, 'NombreProducto', 'NO', '^FN')")
-            Dim N As Navegador = FirmaRF()
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             N.Abre("/LORSANIX/Radio/Utilerias/ra_EtiquetaProducto.aspx")
             N.Llena(N.Nombre("txtProductoID"), "H7P1").Clic(N.Nombre("cmdAceptaProducto"))
             SinError(N)
@@ -144,7 +129,7 @@ Public Class RadioMovimientosExternosTests
         Try
             CreaTarima(DB)
             DB.EjecutaQuery("Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (9832, 'Muestreo H7')")
-            Dim N As Navegador = FirmaRF()
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             N.Abre("/LORSANIX/Radio/MovimientoInterno/ra_ControlCalidad.aspx")
             N.Llena("txtConjunto", "H7C1").Clic("cmdAceptarConjunto")
             Muestra(N, "Jabon H7")
@@ -174,7 +159,7 @@ Public Class RadioMovimientosExternosTests
         Try
             CreaTarima(DB)
             DB.EjecutaQuery("Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (9831, 1, 'Merma H7')")
-            Dim N As Navegador = FirmaRF()
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             N.Abre("/LORSANIX/Radio/MovimientoInterno/ra_AjusteDePallet.aspx")
             N.Llena("txtPallet", "H7C1").Clic("cmdAceptarPallet")
             Muestra(N, "Ajuste a Menos")
@@ -205,7 +190,7 @@ Public Class RadioMovimientosExternosTests
         Dim DB As New DBNew_Class
         Try
             CreaTarima(DB)
-            Dim N As Navegador = FirmaRF()
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             N.Abre("/LORSANIX/Radio/Traspasos/ra_TraspasosPiezaCalidad.aspx")
             N.Llena("txtIDUbicacion", "9801").Clic("cmdAceptarUbicacion")
             N.Llena("txtProducto", "H7P1").Clic("cmdAceptarProducto")
@@ -242,7 +227,7 @@ Public Class RadioMovimientosExternosTests
                 " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9827, 'Contenedor H7', 7, '.txt');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9827, 1, 'IDContenedor', 'SI', '^FD');" &
                 " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (9827, 2, 'NombreTipoContenedor', 'NO', '^FT')")
-            Dim N As Navegador = FirmaRF()
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             N.Abre("/LORSANIX/Radio/Traspasos/ra_ExtraccionProduccionAMP.aspx")
             N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlIDTipoContenedor\$\w+\$cmdTipoContenedor(?=[^>]*>Caja H7<)").Value)
             N.Llena("txtProducto", "H7P1").Clic("cmdAceptarProducto")
@@ -293,7 +278,7 @@ Public Class RadioMovimientosExternosTests
                 " Insert Into ProductoConversion (IDCompania, IDBodega, IDProductoOrigen, IDProductoDestino, FactorConversion, Cantidad) Values (1, 1, 'H7P1', 'H8P1', '*', 2);" &
                 " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito, IDUsuario) Values ('H7C1', 6, 1, 9801, 9802, 4, 0, 'OPERADOR');" &
                 " Update ConfiguracionBodegaCompania Set ProductoConversionTipoIngreso = 9801 Where IDBodega = 1 And IDCompania = 1")
-            Dim N As Navegador = FirmaRF()
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             DB.EjecutaQuery("Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'URL', '/LORSANIX/Radio/Traspasos/ra_ResurtidoSustituto.aspx');" &
                 " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'FormaActual', 'frmConfirmaUbicacion');" &
                 " Insert Into VariablesRF (IDUsuario, NombreVariable, Valor) Values ('OPERADOR', 'IDBodega', '1');" &

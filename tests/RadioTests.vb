@@ -4,25 +4,10 @@ Imports Xunit
 Public Class RadioTests
     Inherits PruebaEnSitio
 
-    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
-
-    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
-    Private Shared Function FirmaRF(ByVal Password As String) As Navegador
-        Dim Usuario As New LORSANIX.Usuario_Class
-        Usuario.LogOut("OPERADOR")
-        Dim Variables As New LORSANIX.VariablesRF_Class
-        Variables.IDUsuario = "OPERADOR"
-        Variables.Elimina(LORSANIX.VariablesRF_Class.TipoEliminacion.PorUsuario)
-        Dim N As New Navegador("")
-        N.Abre(Entrada)
-        N.Llena(N.Nombre("txtIDUsuario"), "operador").Llena(N.Nombre("txtPassword"), Password)
-        Return N.Clic(N.Nombre("cmdAceptaDatos"))
-    End Function
-
     <Fact>
     Public Sub FirmaRFLlevaAlMenuConCompaniaYRol()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("OPERADOR", N.Usuario)
         Assert.Equal("Radio/ra_Index.aspx", N.Pagina)
@@ -34,7 +19,7 @@ Public Class RadioTests
     <Fact>
     Public Sub FirmaRFConPasswordErroneoMuestraElError()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Otra2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR", "Otra2024")
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("", N.Usuario)
         Assert.Equal("Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx", N.Pagina)
@@ -44,7 +29,7 @@ Public Class RadioTests
     <Fact>
     Public Sub MenuRFNavegaPorNumeroDeOpcion()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
         N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "7").Clic(N.Nombre("cmdAceptaOpcionMain"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("1.- Resurtido Manual", N.Texto)
@@ -60,7 +45,7 @@ Public Class RadioTests
     <Fact>
     Public Sub MenuIndexRFMuestraSuListaYSubmenus()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
         N.Abre("/LORSANIX/Radio/ra_MenuIndex.aspx")
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Menú Principal Radio Frecuencia", N.Texto)
@@ -73,7 +58,7 @@ Public Class RadioTests
     <Fact>
     Public Sub SalirRFCierraLaSesion()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
         N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "9").Clic(N.Nombre("cmdAceptaOpcionMain"))
         Assert.Equal("", N.ErrorServidor)
         Assert.Equal("Radio/ra_LogOut.aspx", N.Pagina)
@@ -99,7 +84,7 @@ Public Class RadioTests
                 " Insert Into Etiqueta (IDEtiqueta, Nombre) Values (9001, 'Etiqueta Ingreso');" &
                 " Insert Into NivelImpresionEtiqueta (IDNivelImpresion, Nombre) Values (9001, 'Pallet');" &
                 DatosPrueba.ConfiguracionIngreso(2, 9001, 9001, 9001))
-            Dim N As Navegador = FirmaRF("Lorsanix2024")
+            Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
             N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "3").Clic(N.Nombre("cmdAceptaOpcionMain"))
             N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "1").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
             Assert.Equal("", N.ErrorServidor)
@@ -124,7 +109,7 @@ Public Class RadioTests
     <Fact>
     Public Sub ExtraccionProduccionAMPEligeTipoDeContenedor()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
         N.Abre("/LORSANIX/Radio/Traspasos/ra_ExtraccionProduccionAMP.aspx")
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains("Tarima", N.Texto)
@@ -139,7 +124,7 @@ Public Class RadioTests
     <Fact>
     Public Sub ResurtidoSustitutoPideLaEstacion()
         If EnOtroDominio() Then Return
-        Dim N As Navegador = FirmaRF("Lorsanix2024")
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
         N.Abre("/LORSANIX/Radio/Traspasos/ra_ResurtidoSustituto.aspx")
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains(N.Nombre("txtIDEstacion"), N.Html)

@@ -1,0 +1,99 @@
+Imports Xunit
+
+' RF put-away jobs: containerising by destination (RF-10), task-driven put-away (RF-11) and manual
+' put-away (RF-12), each reached from the hand-held's menus by option number as its RF user V2RF and
+' carried through on a reception of its own (DatosPrueba.RecepcionEnAnden "V2", numbers from 3200).
+Public Class RadioUbicacionTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "V2RF"
+
+    ' The reception's rows, and where its pallets may be stored: rack positions 1 to 2 of the dock's
+    ' aisle for the product's storage definition, by its storage criterion (location rule of the
+    ' receipt type for general storage).
+    Private Const Recepcion As String = " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+        " Values (1, 1, 3200, 1, 1, 'A', 1, 1, 1);" &
+        " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+        " Values (1, 1, 3200, 'A', 3200, 1, 1, 'P1', 1, 1, 3, 1, 1, 1);" &
+        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+        " Values (1, 1, 1, 2, 'V2P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
+    Private Const LimpiaRecepcion As String = " Delete From ConfiguracionUbicacion Where IDTipoIngreso = 3200; Delete From RangoDefinicionAlmacenaje Where IDDefinicionAlmacenaje = 3200;" &
+        " Delete From CriterioAlmacenaje Where IDProducto Like 'V2%';"
+
+    ' The received pallet V2CJ1 (10 pieces) at dock 3200 waiting for a location (task 2), and rack
+    ' 3201 (general storage, room for 2 pallets) free in the dock's nave.
+    Private Const PorUbicar As String = " Update Conjunto Set IDUbicacion = 3200, IDRecepcionTransporte = 'V2RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'V2CJ1';" &
+        " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('V2CJ1', 2, 1, 3200, 4, 0);" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 3201, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 1, 2, 1, 2, 'RACK-V2');"
+
+    ' Runs Prueba signed in at the hand-held as V2RF on the reception's rows and those of Datos.
+    Private Shared Sub ConRecepcion(ByVal Datos As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        DatosPrueba.Corre(Usuario, LimpiaRecepcion & DatosPrueba.LimpiaRecepcionEnAnden("V2", 3200), DatosPrueba.RecepcionEnAnden("V2", 3200) & ";" & RecepcionPrueba.Criterio("V2") & Recepcion & Datos,
+            Sub(DB)
+                DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
+                Prueba(DB, Navegador.FirmadoRF(Usuario))
+            End Sub)
+    End Sub
+
+    ' Takes option Opcion of the main RF menu and option Subopcion of its submenu (its text box and
+    ' command end in Submenu).
+    Private Shared Sub Menu(ByVal N As Navegador, ByVal Opcion As String, ByVal Submenu As String, ByVal Subopcion As String)
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Opcion).Clic(N.Nombre("cmdAceptaOpcionMain"))
+        N.Llena(N.Nombre("txtOpcionMenu" & Submenu), Subopcion).Clic(N.Nombre("cmdAceptaOpcion" & Submenu))
+    End Sub
+
+    ' The page ran without a server error and shows Texto (the whole page text in the failure).
+    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
+    End Sub
+
+    ' RF-12 ra_ArrastreManualPS: from the automatic tasks menu (1, 2), the pallet scanned at the dock
+    ' goes to the rack typed: it is placed there, its task is gone, the move is in the history, and
+    ' the page shows the rack's room left before asking for the next pallet.
+    <Fact>
+    Public Sub ArrastreManualUbicaElPallet()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar,
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "2")
+                Assert.Equal("Radio/TareaAutomatica/ra_ArrastreManualPS.aspx", N.Pagina)
+                Muestra(N, "Pallet o contenedor")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "V2CJ1")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "Capacidad disponible de la ubicación: 1")
+                Assert.Equal("3201 0", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto = 'V2CJ1')) From Conjunto Where IDConjunto = 'V2CJ1'"))
+                Assert.Equal("V2RF", DB.ObtienePrimerDato("Select IDUsuario From TransConjunto Where IDConjunto = 'V2CJ1' And IDUbicacion = 3201"))
+                N.Clic(N.Nombre("cmdAceptarCapacidadUbicacion"))
+                Muestra(N, "Pallet o contenedor")
+            End Sub)
+    End Sub
+
+    ' RF-12 ra_ArrastreManualPS: a code that is no pallet or container is refused and scanning starts
+    ' again; a location typed as text, or a rack that is not free, is refused and
+    ' the pallet stays at the dock with its task, asking for the location again.
+    <Fact>
+    Public Sub ArrastreManualRechazaPalletOUbicacionErroneos()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 3202, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 2, 3, 1, 2, 'RACK-V2-OCUPADO');",
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "2")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2NOEXISTE").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "No existe ningún pallet o contenedor con la información indicada")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "Pallet o contenedor")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                N.Llena(N.Nombre("txtIDUbicacion"), "RACK").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "La ubicación debe ser un valor numérico")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "V2CJ1")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3202").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "La ubicacion no se encuentra libre")
+                Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ1')) From Conjunto Where IDConjunto = 'V2CJ1'"))
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "V2CJ1")
+            End Sub)
+    End Sub
+End Class
