@@ -48,6 +48,12 @@ Public Class RadioUbicacionTests
         Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
     End Sub
 
+    ' The pallet is at the location with no task left, and the history has its move there by V2RF.
+    Private Shared Sub Ubicado(ByVal DB As DBNew_Class, ByVal IDConjunto As String, ByVal IDUbicacion As Integer)
+        Assert.Equal(IDUbicacion & " 0", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto = '" & IDConjunto & "')) From Conjunto Where IDConjunto = '" & IDConjunto & "'"))
+        Assert.Equal(Usuario, DB.ObtienePrimerDato("Select IDUsuario From TransConjunto Where IDConjunto = '" & IDConjunto & "' And IDUbicacion = " & IDUbicacion))
+    End Sub
+
     ' RF-12 ra_ArrastreManualPS: from the automatic tasks menu (1, 2), the pallet scanned at the dock
     ' goes to the rack typed: it is placed there, its task is gone, the move is in the history, and
     ' the page shows the rack's room left before asking for the next pallet.
@@ -63,8 +69,7 @@ Public Class RadioUbicacionTests
                 Muestra(N, "V2CJ1")
                 N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
                 Muestra(N, "Capacidad disponible de la ubicación: 1")
-                Assert.Equal("3201 0", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select Count(*) From ConjuntoTarea Where IDConjunto = 'V2CJ1')) From Conjunto Where IDConjunto = 'V2CJ1'"))
-                Assert.Equal("V2RF", DB.ObtienePrimerDato("Select IDUsuario From TransConjunto Where IDConjunto = 'V2CJ1' And IDUbicacion = 3201"))
+                Ubicado(DB, "V2CJ1", 3201)
                 N.Clic(N.Nombre("cmdAceptarCapacidadUbicacion"))
                 Muestra(N, "Pallet o contenedor")
             End Sub)
@@ -94,6 +99,49 @@ Public Class RadioUbicacionTests
                 Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ1')) From Conjunto Where IDConjunto = 'V2CJ1'"))
                 N.Clic(N.Nombre("cmdErrorAceptar"))
                 Muestra(N, "V2CJ1")
+            End Sub)
+    End Sub
+
+    ' RF-11 ra_Arrastre: from the automatic tasks menu (1, 1), the pallet scanned at the dock gets
+    ' the free rack of its storage range; confirming that rack places the pallet there, its task is
+    ' gone, the move is in the history, and the page asks for the next pallet.
+    <Fact>
+    Public Sub ArrastreAutomaticoUbicaElPalletEnLaUbicacionAsignada()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar,
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "1")
+                Assert.Equal("Radio/TareaAutomatica/ra_Arrastre.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaInicio"))
+                Muestra(N, "Ubicación: RACK-V2")
+                Assert.Equal("3 3201", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
+                N.Clic(N.Nombre("cmdAceptaUbicacionIni"))
+                Muestra(N, "Confirme la ubicación")
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3201").Clic(N.Nombre("cmdAceptaConfirmacionFin"))
+                Muestra(N, "Arrastre automático de pallet")
+                Ubicado(DB, "V2CJ1", 3201)
+            End Sub)
+    End Sub
+
+    ' RF-11 ra_Arrastre: a code that is no pallet is refused; confirming another rack than the
+    ' one assigned is refused and the assigned rack is shown again, the task still waiting for its
+    ' confirmation at the dock.
+    <Fact>
+    Public Sub ArrastreAutomaticoRechazaPalletSinTareaOUbicacionDistinta()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar,
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "1")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2NOEXISTE").Clic(N.Nombre("cmdAceptaInicio"))
+                Muestra(N, "Falta información en la entidad Conjunto para el IDConjunto V2NOEXISTE")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaInicio"))
+                N.Clic(N.Nombre("cmdAceptaUbicacionIni"))
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3200").Clic(N.Nombre("cmdAceptaConfirmacionFin"))
+                Muestra(N, "Ubicacion erronea")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "Ubicación: RACK-V2")
+                Assert.Equal("3 3200 3201", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
             End Sub)
     End Sub
 End Class
