@@ -8,11 +8,11 @@ Public Class RadioUbicacionTests
 
     Private Const Usuario As String = "V2RF"
 
-    ' The reception's rows, and where its pallets may be stored: rack positions 1 to 2 of the dock's
+    ' The reception's rows, and where its pallets may be stored: rack positions 1 to 3 of the dock's
     ' aisle for the product's storage definition, by its storage criterion (location rule of the
-    ' receipt type for general storage).
+    ' receipt type for general storage, for complete and incomplete builds).
     Private Const Recepcion As String = " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
-        " Values (1, 1, 3200, 1, 1, 'A', 1, 1, 1);" &
+        " Values (1, 1, 3200, 1, 1, 'A', 1, 1, 1), (1, 1, 3200, 1, 2, 'A', 1, 1, 1);" &
         " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
         " Values (1, 1, 3200, 'A', 3200, 1, 1, 'P1', 1, 1, 3, 1, 1, 1);" &
         " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
@@ -20,16 +20,18 @@ Public Class RadioUbicacionTests
     Private Const LimpiaRecepcion As String = " Delete From ConfiguracionUbicacion Where IDTipoIngreso = 3200; Delete From RangoDefinicionAlmacenaje Where IDDefinicionAlmacenaje = 3200;" &
         " Delete From CriterioAlmacenaje Where IDProducto Like 'V2%';"
 
-    ' The received pallet V2CJ1 (10 pieces) at dock 3200 waiting for a location (task 2), and rack
-    ' 3201 (general storage, room for 2 pallets) free in the dock's nave.
+    ' Rack 3201 (general storage, room for 2 pallets), free, in the dock's nave.
+    Private Const Rack As String = " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 3201, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 1, 2, 1, 2, 'RACK-V2');"
+
+    ' The received pallet V2CJ1 (10 pieces) at dock 3200 waiting for a location (task 2), and the rack.
     Private Const PorUbicar As String = " Update Conjunto Set IDUbicacion = 3200, IDRecepcionTransporte = 'V2RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'V2CJ1';" &
         " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('V2CJ1', 2, 1, 3200, 4, 0);" &
-        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
-        " Values (1, 3201, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 1, 2, 1, 2, 'RACK-V2');"
+        Rack
 
     ' Runs Prueba signed in at the hand-held as V2RF on the reception's rows and those of Datos.
     Private Shared Sub ConRecepcion(ByVal Datos As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
-        DatosPrueba.Corre(Usuario, LimpiaRecepcion & DatosPrueba.LimpiaRecepcionEnAnden("V2", 3200), DatosPrueba.RecepcionEnAnden("V2", 3200) & ";" & RecepcionPrueba.Criterio("V2") & Recepcion & Datos,
+        DatosPrueba.Corre(Usuario, LimpiaRecepcion & LimpiaPorDestino & DatosPrueba.LimpiaRecepcionEnAnden("V2", 3200), DatosPrueba.RecepcionEnAnden("V2", 3200) & ";" & RecepcionPrueba.Criterio("V2") & Recepcion & Datos,
             Sub(DB)
                 DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
                 Prueba(DB, Navegador.FirmadoRF(Usuario))
@@ -142,6 +144,77 @@ Public Class RadioUbicacionTests
                 N.Clic(N.Nombre("cmdErrorAceptar"))
                 Muestra(N, "Ubicación: RACK-V2")
                 Assert.Equal("3 3200 3201", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
+            End Sub)
+    End Sub
+
+    ' The pallet V2CJ1 (10 pieces) received at dock 3200 for destination V2DEST (which takes
+    ' containers of type 3200, set up to hold one destination), rack 3201 free, and the empty
+    ' container V2CONT1 of that type.
+    Private Const PorDestino As String = " Insert Into Destino (IDDestino, IDCompania, IDTipoDestino, IDPrioridad, IDZona, Nombre, RazonSocial) Values ('V2DEST', 1, 1, 1, 3200, 'Destino V2', 'Destino V2 SA');" &
+        " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (3200, 'Caja V2'); Insert Into DestinoTipoContenedor (IDDestino, IDTipoContenedor) Values ('V2DEST', 3200);" &
+        " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 3200, 3200, 'SI', 'NO', 'SI', 'NO');" &
+        " Update Conjunto Set IDUbicacion = 3200, IDDestino = 'V2DEST', FechaCaducidad = '2099-12-31' Where IDConjunto = 'V2CJ1';" &
+        Rack &
+        " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V2CONT1', 1, 1, 3200, 'Contenedor V2');"
+    Private Const LimpiaPorDestino As String = " Delete From Destino Where IDDestino = 'V2DEST'; Delete From DestinoTipoContenedor Where IDDestino = 'V2DEST';" &
+        " Delete From TipoContenedor Where IDTipoContenedor = 3200; Delete From ConfiguracionContenedor Where IDTipoContenedor = 3200; Delete From Contenedor Where IDContenedor Like 'V2%';"
+
+    ' RF-10 ra_AsociaContenedorXDestino: from the dock/yard menu (4, 5), 4 of the 10 pieces the dock
+    ' holds of the product for destination V2DEST go to rack 3201 in container V2CONT1: the pallet is
+    ' split, the new pallet of 4 is in the rack in the container, 6 stay at the dock, and the page
+    ' asks for the next product.
+    <Fact>
+    Public Sub ContenerizaPorDestinoLlevaLaCantidadAlContenedor()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorDestino,
+            Sub(DB, N)
+                Menu(N, "4", "AndenPatio", "5")
+                Assert.Equal("Radio/Contenedor/ra_AsociaContenedorXDestino.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3200").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+                N.Llena(N.Nombre("txtIDProducto"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
+                Muestra(N, "Destino V2")
+                N.Clic(N.Nombre("olDestinos"), "s0").Clic(N.Nombre("olDestinos"), "c0:Seleccionar")
+                Assert.Equal("10", N.Valor("txtCantidad"))
+                N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
+                N.Llena(N.Nombre("txtIDUbicacionDestino"), "3201").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
+                N.Llena(N.Nombre("txtIDContenedor"), "V2CONT1").Clic(N.Nombre("cmdAceptaContenedor"))
+                Muestra(N, "Producto:")
+                Assert.Contains(N.Nombre("txtIDProducto"), N.Html)
+                Assert.Equal("6 3200", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V2CJ1'"))
+                Assert.Equal("4 3201 V2DEST", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDDestino) From Conjunto Where IDContenedor = 'V2CONT1'"))
+            End Sub)
+    End Sub
+
+    ' RF-10 ra_AsociaContenedorXDestino: a location without stock for a destination, a quantity that is
+    ' not a number, a destination location equal to the origin and a container holding another
+    ' destination's goods are each refused, the form asked again; nothing moves.
+    <Fact>
+    Public Sub ContenerizaPorDestinoRechazaDatosErroneos()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorDestino & " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V2CONT2', 1, 1, 3200, 'Contenedor V2 otro');" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDContenedor, IDDestino, IDUnidadMedida)" &
+            " Values ('V2CJ9', 1, 'V2P1', 1, 3201, 'A', 1, 3200, 'V2CONT2', 'V2OTRO', 'PZA');",
+            Sub(DB, N)
+                Menu(N, "4", "AndenPatio", "5")
+                N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3201").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+                Muestra(N, "La ubicación no contiene inventario en la bodega")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3200").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+                N.Llena(N.Nombre("txtIDProducto"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
+                N.Clic(N.Nombre("olDestinos"), "c0:Seleccionar")
+                N.Llena(N.Nombre("txtCantidad"), "cuatro").Clic(N.Nombre("cmdAceptaCantidad"))
+                Muestra(N, "La cantidad debe ser numerica")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
+                N.Llena(N.Nombre("txtIDUbicacionDestino"), "3200").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
+                Muestra(N, "Debe ser diferente a la ubicacion origen a la destino")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtIDUbicacionDestino"), "3201").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
+                N.Llena(N.Nombre("txtIDContenedor"), "V2CONT2").Clic(N.Nombre("cmdAceptaContenedor"))
+                Muestra(N, "El contenedor esta en uso para el IDDestino V2OTRO")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "Contenedor:")
+                Assert.Equal("10 3200", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V2CJ1'"))
             End Sub)
     End Sub
 End Class
