@@ -10,14 +10,14 @@ Public Class RadioUbicacionTests
 
     ' The reception's rows, and where its pallets may be stored: rack positions 1 to 3 of the dock's
     ' aisle for the product's storage definition, by its storage criterion (location rule of the
-    ' receipt type for general storage, for complete and incomplete builds).
+    ' receipt type for general storage and fixed picking, for complete and incomplete builds).
     Private Const Recepcion As String = " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
-        " Values (1, 1, 3200, 1, 1, 'A', 1, 1, 1), (1, 1, 3200, 1, 2, 'A', 1, 1, 1);" &
+        " Values (1, 1, 3200, 1, 1, 'A', 1, 1, 1), (1, 1, 3200, 1, 2, 'A', 1, 1, 1), (1, 1, 3200, 1, 1, 'A', 2, 1, 1), (1, 1, 3200, 1, 2, 'A', 2, 1, 1);" &
         " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
         " Values (1, 1, 3200, 'A', 3200, 1, 1, 'P1', 1, 1, 3, 1, 1, 1);" &
         " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
-        " Values (1, 1, 1, 2, 'V2P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
-    Private Const LimpiaRecepcion As String = " Delete From ConfiguracionUbicacion Where IDTipoIngreso = 3200; Delete From RangoDefinicionAlmacenaje Where IDDefinicionAlmacenaje = 3200;" &
+        " Values (1, 1, 1, 2, 'V2P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI'), (1, 1, 2, 2, 'V2P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
+    Private Const LimpiaRecepcion As String = " Delete From PasilloSurtido Where IDProducto Like 'V2%'; Delete From ConfiguracionUbicacion Where IDTipoIngreso = 3200; Delete From RangoDefinicionAlmacenaje Where IDDefinicionAlmacenaje = 3200;" &
         " Delete From CriterioAlmacenaje Where IDProducto Like 'V2%';"
 
     ' Rack 3201 (general storage, room for 2 pallets), free, in the dock's nave.
@@ -215,6 +215,57 @@ Public Class RadioUbicacionTests
                 N.Clic(N.Nombre("cmdErrorAceptar"))
                 Muestra(N, "Contenedor:")
                 Assert.Equal("10 3200", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V2CJ1'"))
+            End Sub)
+    End Sub
+
+    ' A second pallet V2CJ2 (8 pieces) of the product received at the dock, also waiting for a location.
+    Private Const OtroPorUbicar As String = " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno, IDRecepcionTransporte, FechaCaducidad)" &
+        " Values ('V2CJ2', 1, 'V2P1', 1, 3200, 'A', 8, 1, 'V2DI1', 1, 1, 10, 'PZA', 'V2L1', 'V2RT1', '2099-12-31');" &
+        " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('V2CJ2', 2, 1, 3200, 4, 0);"
+
+    ' RF-12 ra_ArrastreMultipleXProducto: from the automatic tasks menu (1, 3), one of the product's two
+    ' pallets waiting at the dock (the lowest id) goes to the rack typed, which becomes the product's
+    ' fixed picking location (box replenishment); the other keeps waiting, and the page asks for the
+    ' next location.
+    <Fact>
+    Public Sub ArrastreMultipleXProductoUbicaLosPallets()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & OtroPorUbicar,
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "3")
+                Assert.Equal("Radio/TareaAutomatica/ra_ArrastreMultipleXProducto.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                N.Llena(N.Nombre("txtProductoID"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
+                N.Llena(N.Nombre("txtCantidad"), "1").Clic(N.Nombre("cmdAceptaCantidad"))
+                Muestra(N, "Arrastre múltiple por producto")
+                Ubicado(DB, "V2CJ1", 3201)
+                Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ2')) From Conjunto Where IDConjunto = 'V2CJ2'"))
+                Assert.Equal("2 2", DB.ObtienePrimerDato("Select Concat(U.IDUsoUbicacion, ' ', P.IDTipoReposicion) From Ubicacion U, PasilloSurtido P Where U.IDBodega = 1 And U.IDUbicacion = 3201 And P.IDBodega = 1 And P.IDUbicacion = 3201 And P.IDProducto = 'V2P1'"))
+            End Sub)
+    End Sub
+
+    ' RF-12 ra_ArrastreMultipleXProducto: more pallets than the product has waiting, or none, are
+    ' refused; asking for both into a rack that takes one pallet (warehouse 1 counts a location's
+    ' capacity by none of pallets, pieces or volume, so one pallet fills it) places the first and
+    ' refuses the second, which keeps waiting at the dock.
+    <Fact>
+    Public Sub ArrastreMultipleXProductoRechazaCantidadesYUbicacionLlena()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & OtroPorUbicar,
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "3")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                N.Llena(N.Nombre("txtProductoID"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
+                N.Llena(N.Nombre("txtCantidad"), "3").Clic(N.Nombre("cmdAceptaCantidad"))
+                Muestra(N, "La cantidad seleccionada es mayor a la cantidad disponible pendiente de arrastrar")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtCantidad"), "0").Clic(N.Nombre("cmdAceptaCantidad"))
+                Muestra(N, "El valor debe ser mayor a cero")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtCantidad"), "2").Clic(N.Nombre("cmdAceptaCantidad"))
+                Muestra(N, "La ubicacion no se encuentra libre")
+                Ubicado(DB, "V2CJ1", 3201)
+                Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ2')) From Conjunto Where IDConjunto = 'V2CJ2'"))
             End Sub)
     End Sub
 End Class
