@@ -104,6 +104,30 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
+    ' RF-12 ra_ArrastreManualPS: the product has an empty fixed picking location 3203 (box
+    ' replenishment, minimum 5), so the pallet scanned is sent there: another location confirmed is
+    ' refused and the picking location shown again; confirming 3203 places the pallet there and the
+    ' page asks for the next pallet.
+    <Fact>
+    Public Sub ArrastreManualAlPasilloDeSurtido()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 3203, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 2, 2, 1, 3, 1, 2, 'PICKING-V2');" &
+            " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (1, 3203, 1, 'V2P1', 2, 5, 10, 1, 'SI');",
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "2")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "PICKING-V2")
+                N.Llena(N.Nombre("txtIDUbicacionPS"), "3201").Clic(N.Nombre("cmdAceptaUbicacionPS"))
+                Muestra(N, "La ubicación confirmada no corresponde con la ubicación indicada")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "PICKING-V2")
+                N.Llena(N.Nombre("txtIDUbicacionPS"), "3203").Clic(N.Nombre("cmdAceptaUbicacionPS"))
+                Muestra(N, "Pallet o contenedor")
+                Ubicado(DB, "V2CJ1", 3203)
+            End Sub)
+    End Sub
+
     ' RF-11 ra_Arrastre: from the automatic tasks menu (1, 1), the pallet scanned at the dock gets
     ' the free rack of its storage range; confirming that rack places the pallet there, its task is
     ' gone, the move is in the history, and the page asks for the next pallet.
