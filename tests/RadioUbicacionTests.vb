@@ -56,6 +56,11 @@ Public Class RadioUbicacionTests
         Assert.Equal(Usuario, DB.ObtienePrimerDato("Select IDUsuario From TransConjunto Where IDConjunto = '" & IDConjunto & "' And IDUbicacion = " & IDUbicacion))
     End Sub
 
+    ' The pallet is still at the dock waiting for a location (task 2).
+    Private Shared Sub EsperaEnAnden(ByVal DB As DBNew_Class, ByVal IDConjunto As String)
+        Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & IDConjunto & "')) From Conjunto Where IDConjunto = '" & IDConjunto & "'"))
+    End Sub
+
     ' RF-12 ra_ArrastreManualPS: from the automatic tasks menu (1, 2), the pallet scanned at the dock
     ' goes to the rack typed: it is placed there, its task is gone, the move is in the history, and
     ' the page shows the rack's room left before asking for the next pallet.
@@ -98,7 +103,7 @@ Public Class RadioUbicacionTests
                 Muestra(N, "V2CJ1")
                 N.Llena(N.Nombre("txtIDUbicacion"), "3202").Clic(N.Nombre("cmdAceptaUbicacion"))
                 Muestra(N, "La ubicacion no se encuentra libre")
-                Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ1')) From Conjunto Where IDConjunto = 'V2CJ1'"))
+                EsperaEnAnden(DB, "V2CJ1")
                 N.Clic(N.Nombre("cmdErrorAceptar"))
                 Muestra(N, "V2CJ1")
             End Sub)
@@ -125,6 +130,47 @@ Public Class RadioUbicacionTests
                 N.Llena(N.Nombre("txtIDUbicacionPS"), "3203").Clic(N.Nombre("cmdAceptaUbicacionPS"))
                 Muestra(N, "Pallet o contenedor")
                 Ubicado(DB, "V2CJ1", 3203)
+            End Sub)
+    End Sub
+
+    ' RF-12 ra_ArrastreManual (no RF menu offers it: opened at its address): the pallet scanned at the
+    ' dock and the rack typed show the rack for confirmation; accepting places the pallet there and
+    ' the page asks for the next pallet.
+    <Fact>
+    Public Sub ArrastreManualDeUnPalletConConfirmacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreManual.aspx")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "Ubicación: 3201 Área: 1 Sector: 1 Pasillo: P1 Lado: 1 Posición X, Y: 2, 1")
+                N.Clic(N.Nombre("cmdAceptaConfirmaUbicacion"))
+                Muestra(N, "Arrastre manual de pallet")
+                Ubicado(DB, "V2CJ1", 3201)
+            End Sub)
+    End Sub
+
+    ' RF-12 ra_ArrastreManualMultiple (no RF menu offers it: opened at its address): the rack typed
+    ' first shows its room (2 pallets); the pallet scanned is placed there at once, the rack becoming
+    ' the product's fixed picking location, and the page asks for the next pallet for the same rack,
+    ' whose room now shows 1; a second pallet does not fit the rack the first one
+    ' filled (warehouse 1 counts a location's capacity by none of pallets, pieces or volume).
+    <Fact>
+    Public Sub ArrastreManualDeVariosPalletsAUnaUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & OtroPorUbicar,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreManualMultiple.aspx")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "Capacidad disponible de la ubicación: 2")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "Capacidad disponible de la ubicación: 1")
+                Ubicado(DB, "V2CJ1", 3201)
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDUsoUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 3201"))
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ2").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "La ubicacion no se encuentra libre")
+                EsperaEnAnden(DB, "V2CJ2")
             End Sub)
     End Sub
 
@@ -263,7 +309,7 @@ Public Class RadioUbicacionTests
                 N.Llena(N.Nombre("txtCantidad"), "1").Clic(N.Nombre("cmdAceptaCantidad"))
                 Muestra(N, "Arrastre múltiple por producto")
                 Ubicado(DB, "V2CJ1", 3201)
-                Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ2')) From Conjunto Where IDConjunto = 'V2CJ2'"))
+                EsperaEnAnden(DB, "V2CJ2")
                 Assert.Equal("2 2", DB.ObtienePrimerDato("Select Concat(U.IDUsoUbicacion, ' ', P.IDTipoReposicion) From Ubicacion U, PasilloSurtido P Where U.IDBodega = 1 And U.IDUbicacion = 3201 And P.IDBodega = 1 And P.IDUbicacion = 3201 And P.IDProducto = 'V2P1'"))
             End Sub)
     End Sub
@@ -289,7 +335,7 @@ Public Class RadioUbicacionTests
                 N.Llena(N.Nombre("txtCantidad"), "2").Clic(N.Nombre("cmdAceptaCantidad"))
                 Muestra(N, "La ubicacion no se encuentra libre")
                 Ubicado(DB, "V2CJ1", 3201)
-                Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = 'V2CJ2')) From Conjunto Where IDConjunto = 'V2CJ2'"))
+                EsperaEnAnden(DB, "V2CJ2")
             End Sub)
     End Sub
 End Class

@@ -19,10 +19,10 @@
 <mobile:Form id="frmSeleccionConjunto" runat="server">
   <mobile:Panel id="PanelSeleccionConjunto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Label id="lblTituloCapacidad" runat="server" Text="Capacidad disponible de la ubicación:" />
       <mobile:Label id="lblCapacidadDisponible" runat="server" />
-      <mobile:Command id="cmdAceptaConfirmaUbicacion" runat="server" OnClick="cmdAceptaConfirmaUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Label id="lblConjunto" runat="server" Text="Pallet:" />
+      <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -31,21 +31,31 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblTituloUbicacion" runat="server" Text="Arrastre manual de varios pallets" />
+      <mobile:Label id="lblUbicacionDestino" runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmConfirmaUbicacion" runat="server">
   <mobile:Panel id="PanelConfirmaUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblTituloUbicacionC" runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicacion" runat="server" />
+      <mobile:Label id="lblTituloArea" runat="server" Text="Área:" />
       <mobile:Label id="lblArea" runat="server" />
+      <mobile:Label id="lblTituloSector" runat="server" Text="Sector:" />
       <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label id="lblTituloPasillo" runat="server" Text="Pasillo:" />
       <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label id="lblTituloLado" runat="server" Text="Lado:" />
       <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label id="lblTituloXY" runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Command id="cmdAceptaConfirmaUbicacion" runat="server" OnClick="cmdAceptaConfirmaUbicacion_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
