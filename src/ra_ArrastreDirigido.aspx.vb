@@ -317,16 +317,13 @@ Public Class ra_ArrastreDirigido
     Private Sub _RechazaConjunto(ByVal _Ubica As Ubica_Class)
         Dim txtIDConjunto As TextBox = PanelSeleccionConjunto.Content.FindControl("txtIDConjunto")
         Dim lblErrorMsg As Label = PanelError.Content.FindControl("lblErrorMsg")
-        Dim lblErrorMsg2 As Label = PanelError.Content.FindControl("lblErrorMsg")
 
         'Rechaza el conjunto
+        ' A fresh instance: the one that assigned the location has let go of its pallet data.
+        _Ubica = New Ubica_Class
         _Ubica.RechazaConjuntoParaUbica(txtIDConjunto.Text, User.Identity.Name)
-        If Not _Ubica.Err Then
-            lblErrorMsg.Text = _Ubica.ErrorStr
-        Else
-            lblErrorMsg2.Text = _Ubica.ErrorStr
-            lblErrorMsg.Text += lblErrorMsg2.Text
-        End If
+        ' The reason the pallet is handed back stays shown; a failed release is added to it.
+        If _Ubica.Err Then lblErrorMsg.Text += _Ubica.ErrorStr
 
     End Sub
     ''' <summary>
@@ -539,7 +536,6 @@ Public Class ra_ArrastreDirigido
         Resultado = False
         If Trim(txtIDUbicacion.Text) <> Nothing Then
             Resultado = True
-            myVariablesRF.Escribe(User.Identity.Name, "IDUbicacion", Trim(txtIDUbicacion.Text))
         Else
             lblErrorMsg.Text = "Falta la ubicacion"
         End If
@@ -1105,8 +1101,7 @@ Public Class ra_ArrastreDirigido
         Dim myVariablesRF As New VariablesRF_Class
 
         If _ValidaForma("frmConfirmaUbicacion") Then
-            ' Checked before _ValidaUbicacion, so the stored and compared location is always
-            ' numeric text.
+            ' Checked before _ConsultaUbicacion, so the compared location is always numeric text.
             If IsNumeric(Trim(txtIDUbicacion.Text)) Then
                 If _ValidaUbicacion() Then
                     _ConsultaUbicacion()

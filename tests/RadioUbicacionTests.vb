@@ -31,7 +31,7 @@ Public Class RadioUbicacionTests
 
     ' Runs Prueba signed in at the hand-held as V2RF on the reception's rows and those of Datos.
     Private Shared Sub ConRecepcion(ByVal Datos As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
-        DatosPrueba.Corre(Usuario, LimpiaRecepcion & LimpiaPorDestino & DatosPrueba.LimpiaRecepcionEnAnden("V2", 3200), DatosPrueba.RecepcionEnAnden("V2", 3200) & ";" & RecepcionPrueba.Criterio("V2") & Recepcion & Datos,
+        DatosPrueba.Corre(Usuario, LimpiaRecepcion & LimpiaPorDestino & LimpiaMontacargas & DatosPrueba.LimpiaRecepcionEnAnden("V2", 3200), DatosPrueba.RecepcionEnAnden("V2", 3200) & ";" & RecepcionPrueba.Criterio("V2") & Recepcion & Datos,
             Sub(DB)
                 DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
                 Prueba(DB, Navegador.FirmadoRF(Usuario))
@@ -45,9 +45,16 @@ Public Class RadioUbicacionTests
         N.Llena(N.Nombre("txtOpcionMenu" & Submenu), Subopcion).Clic(N.Nombre("cmdAceptaOpcion" & Submenu))
     End Sub
 
-    ' The page ran without a server error and shows Texto (the whole page text in the failure).
+    ' The page ran without a server error and shows Texto (it and the whole page text in the failure).
     Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
-        Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
+        Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains(Texto), Texto & " / " & N.Pagina & ": " & N.Texto & N.ErrorServidor)
+    End Sub
+
+    ' Typing Valor in Campo and pressing Boton shows the error Mensaje, which the operator accepts.
+    Private Shared Sub Rechazado(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Boton As String, ByVal Mensaje As String)
+        N.Llena(N.Nombre(Campo), Valor).Clic(N.Nombre(Boton))
+        Muestra(N, Mensaje)
+        N.Clic(N.Nombre("cmdErrorAceptar"))
     End Sub
 
     ' The pallet is at the location with no task left, and the history has its move there by V2RF.
@@ -92,14 +99,10 @@ Public Class RadioUbicacionTests
             " Values (1, 3202, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 2, 3, 1, 2, 'RACK-V2-OCUPADO');",
             Sub(DB, N)
                 Menu(N, "1", "TareaAuto", "2")
-                N.Llena(N.Nombre("txtIDConjunto"), "V2NOEXISTE").Clic(N.Nombre("cmdAceptaConjunto"))
-                Muestra(N, "No existe ningún pallet o contenedor con la información indicada")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDConjunto", "V2NOEXISTE", "cmdAceptaConjunto", "No existe ningún pallet o contenedor con la información indicada")
                 Muestra(N, "Pallet o contenedor")
                 N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
-                N.Llena(N.Nombre("txtIDUbicacion"), "RACK").Clic(N.Nombre("cmdAceptaUbicacion"))
-                Muestra(N, "La ubicación debe ser un valor numérico")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDUbicacion", "RACK", "cmdAceptaUbicacion", "La ubicación debe ser un valor numérico")
                 Muestra(N, "V2CJ1")
                 N.Llena(N.Nombre("txtIDUbicacion"), "3202").Clic(N.Nombre("cmdAceptaUbicacion"))
                 Muestra(N, "La ubicacion no se encuentra libre")
@@ -123,9 +126,7 @@ Public Class RadioUbicacionTests
                 Menu(N, "1", "TareaAuto", "2")
                 N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
                 Muestra(N, "PICKING-V2")
-                N.Llena(N.Nombre("txtIDUbicacionPS"), "3201").Clic(N.Nombre("cmdAceptaUbicacionPS"))
-                Muestra(N, "La ubicación confirmada no corresponde con la ubicación indicada")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDUbicacionPS", "3201", "cmdAceptaUbicacionPS", "La ubicación confirmada no corresponde con la ubicación indicada")
                 Muestra(N, "PICKING-V2")
                 N.Llena(N.Nombre("txtIDUbicacionPS"), "3203").Clic(N.Nombre("cmdAceptaUbicacionPS"))
                 Muestra(N, "Pallet o contenedor")
@@ -204,14 +205,10 @@ Public Class RadioUbicacionTests
         ConRecepcion(PorUbicar,
             Sub(DB, N)
                 Menu(N, "1", "TareaAuto", "1")
-                N.Llena(N.Nombre("txtIDConjunto"), "V2NOEXISTE").Clic(N.Nombre("cmdAceptaInicio"))
-                Muestra(N, "Falta información en la entidad Conjunto para el IDConjunto V2NOEXISTE")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDConjunto", "V2NOEXISTE", "cmdAceptaInicio", "Falta información en la entidad Conjunto para el IDConjunto V2NOEXISTE")
                 N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaInicio"))
                 N.Clic(N.Nombre("cmdAceptaUbicacionIni"))
-                N.Llena(N.Nombre("txtLocalidadConfirma"), "3200").Clic(N.Nombre("cmdAceptaConfirmacionFin"))
-                Muestra(N, "Ubicacion erronea")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtLocalidadConfirma", "3200", "cmdAceptaConfirmacionFin", "Ubicacion erronea")
                 Muestra(N, "Ubicación: RACK-V2")
                 Assert.Equal("3 3200 3201", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
             End Sub)
@@ -266,23 +263,15 @@ Public Class RadioUbicacionTests
             " Values ('V2CJ9', 1, 'V2P1', 1, 3201, 'A', 1, 3200, 'V2CONT2', 'V2OTRO', 'PZA');",
             Sub(DB, N)
                 Menu(N, "4", "AndenPatio", "5")
-                N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3201").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
-                Muestra(N, "La ubicación no contiene inventario en la bodega")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDUbicacionOrigen", "3201", "cmdAceptaUbicacionOrigen", "La ubicación no contiene inventario en la bodega")
                 N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3200").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
                 N.Llena(N.Nombre("txtIDProducto"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
                 N.Clic(N.Nombre("olDestinos"), "c0:Seleccionar")
-                N.Llena(N.Nombre("txtCantidad"), "cuatro").Clic(N.Nombre("cmdAceptaCantidad"))
-                Muestra(N, "La cantidad debe ser numerica")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtCantidad", "cuatro", "cmdAceptaCantidad", "La cantidad debe ser numerica")
                 N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
-                N.Llena(N.Nombre("txtIDUbicacionDestino"), "3200").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
-                Muestra(N, "Debe ser diferente a la ubicacion origen a la destino")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDUbicacionDestino", "3200", "cmdAceptaUbicacionDestino", "Debe ser diferente a la ubicacion origen a la destino")
                 N.Llena(N.Nombre("txtIDUbicacionDestino"), "3201").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
-                N.Llena(N.Nombre("txtIDContenedor"), "V2CONT2").Clic(N.Nombre("cmdAceptaContenedor"))
-                Muestra(N, "El contenedor esta en uso para el IDDestino V2OTRO")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDContenedor", "V2CONT2", "cmdAceptaContenedor", "El contenedor esta en uso para el IDDestino V2OTRO")
                 Muestra(N, "Contenedor:")
                 Assert.Equal("10 3200", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V2CJ1'"))
             End Sub)
@@ -326,16 +315,78 @@ Public Class RadioUbicacionTests
                 Menu(N, "1", "TareaAuto", "3")
                 N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
                 N.Llena(N.Nombre("txtProductoID"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
-                N.Llena(N.Nombre("txtCantidad"), "3").Clic(N.Nombre("cmdAceptaCantidad"))
-                Muestra(N, "La cantidad seleccionada es mayor a la cantidad disponible pendiente de arrastrar")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
-                N.Llena(N.Nombre("txtCantidad"), "0").Clic(N.Nombre("cmdAceptaCantidad"))
-                Muestra(N, "El valor debe ser mayor a cero")
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtCantidad", "3", "cmdAceptaCantidad", "La cantidad seleccionada es mayor a la cantidad disponible pendiente de arrastrar")
+                Rechazado(N, "txtCantidad", "0", "cmdAceptaCantidad", "El valor debe ser mayor a cero")
                 N.Llena(N.Nombre("txtCantidad"), "2").Clic(N.Nombre("cmdAceptaCantidad"))
                 Muestra(N, "La ubicacion no se encuentra libre")
                 Ubicado(DB, "V2CJ1", 3201)
                 EsperaEnAnden(DB, "V2CJ2")
+            End Sub)
+    End Sub
+
+    ' Forklift 3200 (equipment type 3200), free.
+    Private Const Montacargas As String = " Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (3200, 'Montacargas V2');" &
+        " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (3200, 3200, 1, 'Montacargas V2', 1);"
+    Private Const LimpiaMontacargas As String = " Delete From TipoEquipo Where IDTipoEquipo = 3200; Delete From Equipo Where IDEquipo = 3200;" &
+        " Delete From NoAccesoTipoEquipo Where IDTipoEquipo = 3200;"
+
+    ' RF-11 ra_ArrastreDirigido (no RF menu offers it: opened at its address): at dock 3200 with
+    ' forklift 3200, the pallet waiting there is offered; scanning it assigns the free rack of its
+    ' storage range, and confirming that rack places the pallet there; with no pallet left to move
+    ' the page says so and asks for the equipment again.
+    <Fact>
+    Public Sub ArrastreDirigidoDesdeElAndenConEquipo()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & Montacargas,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreDirigido.aspx")
+                N.Llena(N.Nombre("txtAndenID"), "3200").Clic(N.Nombre("cmdAceptaAnden"))
+                N.Llena(N.Nombre("txtEquipoID"), "3200").Clic(N.Nombre("cmdAceptaEquipo"))
+                Muestra(N, "Pallet a arrastrar: V2CJ1")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "Ubicación: RACK-V2")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "No existe arrastre de pallet por el momento")
+                Ubicado(DB, "V2CJ1", 3201)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains(N.Nombre("txtEquipoID"), N.Html)
+            End Sub)
+    End Sub
+
+    ' RF-11 ra_ArrastreDirigido: an unknown dock or equipment is refused; a rack other than the one
+    ' assigned is refused, the pallet still waiting at the dock for its rack; and when the
+    ' forklift's equipment type may not reach the rack assigned, the operator is told so and the
+    ' pallet is handed back, waiting at the dock for another equipment to take it there: the page
+    ' offers this forklift nothing more and asks for the equipment again.
+    <Fact>
+    Public Sub ArrastreDirigidoRechazaAndenEquipoUbicacionYZonaRestringida()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & Montacargas,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreDirigido.aspx")
+                Rechazado(N, "txtAndenID", "3299", "cmdAceptaAnden", "No existe ningún andén con la información indicada")
+                N.Llena(N.Nombre("txtAndenID"), "3200").Clic(N.Nombre("cmdAceptaAnden"))
+                Rechazado(N, "txtEquipoID", "3299", "cmdAceptaEquipo", "No existe ningún equipo con la información indicada")
+                N.Llena(N.Nombre("txtEquipoID"), "3200").Clic(N.Nombre("cmdAceptaEquipo"))
+                Muestra(N, "Pallet a arrastrar: V2CJ1")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "Ubicación: RACK-V2")
+                Rechazado(N, "txtIDUbicacion", "3200", "cmdAceptaUbicacion", "La ubicación no coincide con la asignada al pallet")
+                Muestra(N, "Ubicación: RACK-V2")
+                Assert.Equal("3 3200 3201", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual, ' ', IDUbicacionFinal) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
+            End Sub)
+        ConRecepcion(PorUbicar & Montacargas & " Insert Into NoAccesoTipoEquipo (IDTipoEquipo, IDBodega, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF) Values (3200, 1, 3200, 1, 1, 'P1', 1, 1, 3, 1, 1);",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreDirigido.aspx")
+                N.Llena(N.Nombre("txtAndenID"), "3200").Clic(N.Nombre("cmdAceptaAnden"))
+                N.Llena(N.Nombre("txtEquipoID"), "3200").Clic(N.Nombre("cmdAceptaEquipo"))
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "El tipo de equipo firmado no puede acceder a las coordenadas Sector: 1 Pasillo: P1 Lado: 1 X,Y: 2,1")
+                Assert.Equal("3 3200 3201 4 -", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDUbicacionActual, ' ', IDUbicacionFinal, ' ', IDEstadoTarea, ' ', IsNull(IDUsuario, '-')) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "Existen pallets en proceso de arrastre. Pero la ubicacion de los mismos no accede el equipo con el cual esta firmado")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains(N.Nombre("txtEquipoID"), N.Html)
             End Sub)
     End Sub
 End Class

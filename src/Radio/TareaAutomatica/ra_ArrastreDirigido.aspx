@@ -20,43 +20,55 @@
 <mobile:Form id="frmSeleccionAnden" runat="server">
   <mobile:Panel id="PanelSeleccionAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblTituloAnden" runat="server" Text="Arrastre dirigido" />
+      <mobile:Label id="lblAnden" runat="server" Text="Andén:" />
       <mobile:TextBox id="txtAndenID" runat="server" />
       <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionEquipo" runat="server">
   <mobile:Panel id="PanelSeleccionEquipo" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblEquipo" runat="server" Text="Equipo:" />
       <mobile:TextBox id="txtEquipoID" runat="server" />
       <mobile:Command id="cmdAceptaEquipo" runat="server" OnClick="cmdAceptaEquipo_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionConjunto" runat="server">
   <mobile:Panel id="PanelSeleccionConjunto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblTituloIDConjunto" runat="server" Text="Pallet a arrastrar:" />
       <mobile:Label id="lblIDConjunto" runat="server" />
+      <mobile:Label id="lblConjunto" runat="server" Text="Pallet:" />
       <mobile:TextBox id="txtIDConjunto" runat="server" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmConfirmaUbicacion" runat="server">
   <mobile:Panel id="PanelConfirmaUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtIDUbicacion" runat="server" />
+      <mobile:Label id="lblTituloArea" runat="server" Text="Área:" />
       <mobile:Label id="lblArea" runat="server" />
+      <mobile:Label id="lblTituloSector" runat="server" Text="Sector:" />
       <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label id="lblTituloPasillo" runat="server" Text="Pasillo:" />
       <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label id="lblTituloLado" runat="server" Text="Lado:" />
       <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label id="lblTituloXY" runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label id="lblTituloNombreUbicacion" runat="server" Text="Ubicación:" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Label id="lblUbicacion" runat="server" Text="Confirme la ubicación:" />
+      <mobile:TextBox id="txtIDUbicacion" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
