@@ -389,4 +389,62 @@ Public Class RadioUbicacionTests
                 Assert.Contains(N.Nombre("txtEquipoID"), N.Html)
             End Sub)
     End Sub
+
+    ' RF-11 ra_ArrastreContenedor: from the dock/yard menu (4, 8), the received pallet V2CJ1 (no location
+    ' yet) goes into the empty container V2CONT1; with no location holding the product, the rack typed
+    ' takes it: the pallet is placed there, the page says the container's pallets are placed and
+    ' returns to the menu.
+    <Fact>
+    Public Sub ArrastreContenedorUbicaLosPalletsDelContenedor()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Rack & " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V2CONT1', 1, 1, 1, 'Contenedor V2');",
+            Sub(DB, N)
+                Menu(N, "4", "AndenPatio", "8")
+                Assert.Equal("Radio/TareaAutomatica/ra_ArrastreContenedor.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDContendor"), "V2CONT1").Clic(N.Nombre("cmdAceptaContendedor"))
+                Muestra(N, "Pallets del contenedor")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                N.Clic(N.Nombre("cmdUbicarPallets"))
+                Muestra(N, "Pallet a ubicar: V2CJ1 Producto: V2P1 Descripción: Caja V2 Cantidad: 10")
+                N.Llena(N.Nombre("txtIDConjuntoUbica"), "V2CJ1").Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdUbicaProducto"))
+                Muestra(N, "No hay ubicación sugerida para el pallet.")
+                N.Llena(N.Nombre("txtIDUbicacionManual"), "3201").Clic(N.Nombre("cmdAceptaUbicacionManual"))
+                Muestra(N, "Los pallets del contenedor quedaron ubicados.")
+                Ubicado(DB, "V2CJ1", 3201)
+                N.Clic(N.Nombre("cmdAceptaFin"))
+                Assert.Contains("9.- Salir del Sistema", N.Texto)
+            End Sub)
+    End Sub
+
+    ' RF-11 ra_ArrastreContenedor: an unknown container and one already holding a pallet are refused;
+    ' putting away an empty container is refused; a pallet already in a location is not taken; on the
+    ' pallet form another pallet or another quantity than shown is refused; and a location that is
+    ' not general storage (the dock) is refused, the pallet still without a location.
+    <Fact>
+    Public Sub ArrastreContenedorRechazaContenedorPalletCantidadYUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Rack & OtroPorUbicar & " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V2CONT1', 1, 1, 1, 'Contenedor V2'), ('V2CONT2', 1, 1, 1, 'Contenedor V2 lleno');" &
+            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDContenedor, IDUnidadMedida)" &
+            " Values ('V2CJ9', 1, 'V2P1', 1, 3201, 'A', 1, 1, 'V2CONT2', 'PZA');",
+            Sub(DB, N)
+                Menu(N, "4", "AndenPatio", "8")
+                Rechazado(N, "txtIDContendor", "V2NOEXISTE", "cmdAceptaContendedor", "El Contenedor no existe.")
+                Rechazado(N, "txtIDContendor", "V2CONT2", "cmdAceptaContendedor", "El Contenedor no está vacío.")
+                N.Llena(N.Nombre("txtIDContendor"), "V2CONT1").Clic(N.Nombre("cmdAceptaContendedor"))
+                N.Clic(N.Nombre("cmdUbicarPallets"))
+                Muestra(N, "No ha seleccionado Pallets.")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechazado(N, "txtIDConjunto", "V2CJ2", "cmdAceptaConjunto", "El Pallet no existe.")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                N.Clic(N.Nombre("cmdUbicarPallets"))
+                N.Llena(N.Nombre("txtCantidad"), "10")
+                Rechazado(N, "txtIDConjuntoUbica", "V2CJ2", "cmdUbicaProducto", "El Pallet no es el correcto.")
+                N.Llena(N.Nombre("txtIDConjuntoUbica"), "V2CJ1")
+                Rechazado(N, "txtCantidad", "9", "cmdUbicaProducto", "Cantidad confirmada incorrecta.")
+                N.Llena(N.Nombre("txtIDConjuntoUbica"), "V2CJ1").Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdUbicaProducto"))
+                Rechazado(N, "txtIDUbicacionManual", "3200", "cmdAceptaUbicacionManual", "La Ubicacion no existe o no es para Alamacen General.")
+                Muestra(N, "No hay ubicación sugerida para el pallet.")
+                Assert.Equal("", DB.ObtienePrimerDato("Select IsNull(Convert(varchar(20), IDUbicacion), '') From Conjunto Where IDConjunto = 'V2CJ1'"))
+            End Sub)
+    End Sub
 End Class
