@@ -24,6 +24,10 @@ Public Class RadioUbicacionTests
     Private Const Rack As String = " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
         " Values (1, 3201, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 1, 2, 1, 2, 'RACK-V2');"
 
+    ' Rack 3202, free, also in the product's storage range.
+    Private Const OtroRack As String = " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (1, 3202, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 1, 3, 1, 2, 'RACK-V2-B');"
+
     ' The received pallet V2CJ1 (10 pieces) at dock 3200 waiting for a location (task 2), and the rack.
     Private Const PorUbicar As String = " Update Conjunto Set IDUbicacion = 3200, IDRecepcionTransporte = 'V2RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'V2CJ1';" &
         " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('V2CJ1', 2, 1, 3200, 4, 0);" &
@@ -55,6 +59,23 @@ Public Class RadioUbicacionTests
         N.Llena(N.Nombre(Campo), Valor).Clic(N.Nombre(Boton))
         Muestra(N, Mensaje)
         N.Clic(N.Nombre("cmdErrorAceptar"))
+    End Sub
+
+    ' From the automatic tasks menu (1, Opcion), V2CJ1 is added to the run (its form, titled Titulo,
+    ' asks for the next pallet) and V2CJ2 scanned with Aceptar (its command Boton): V2CJ2 comes first.
+    Private Shared Sub DosPallets(ByVal N As Navegador, ByVal Opcion As String, ByVal Titulo As String, ByVal Boton As String)
+        Menu(N, "1", "TareaAuto", Opcion)
+        N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAgregarPallet"))
+        Muestra(N, Titulo)
+        N.Llena(N.Nombre("txtIDConjunto"), "V2CJ2").Clic(N.Nombre(Boton))
+        Muestra(N, "Pallet: V2CJ2")
+    End Sub
+
+    ' Pallets ubicados lists the pallet placed (IDConjunto); choosing it goes back to the location form.
+    Private Shared Sub PalletUbicado(ByVal N As Navegador, ByVal IDConjunto As String)
+        N.Clic(N.Nombre("cmdVista"))
+        Muestra(N, IDConjunto)
+        N.Clic(N.Nombre("olConjuntos"), "s0").Clic(N.Nombre("olConjuntos"), "c0:Seleccionar")
     End Sub
 
     ' The pallet is at the location with no task left, and the history has its move there by V2RF.
@@ -109,6 +130,28 @@ Public Class RadioUbicacionTests
                 EsperaEnAnden(DB, "V2CJ1")
                 N.Clic(N.Nombre("cmdErrorAceptar"))
                 Muestra(N, "V2CJ1")
+            End Sub)
+    End Sub
+
+    ' RF-12 ra_ArrastreManualPS: two pallets scanned in a row (Agregar pallet, then Aceptar) are put
+    ' away one after the other, the last scanned first, each to the rack typed for it; between them
+    ' the placed one is listed under Pallets ubicados; after the second the page asks for a pallet.
+    <Fact>
+    Public Sub ArrastreManualDeVariosPallets()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & OtroPorUbicar & OtroRack,
+            Sub(DB, N)
+                DosPallets(N, "2", "Pallet o contenedor", "cmdAceptaConjunto")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "Capacidad disponible de la ubicación")
+                N.Clic(N.Nombre("cmdAceptarCapacidadUbicacion"))
+                Muestra(N, "Pallet: V2CJ1")
+                PalletUbicado(N, "V2CJ2")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3202").Clic(N.Nombre("cmdAceptaUbicacion"))
+                N.Clic(N.Nombre("cmdAceptarCapacidadUbicacion"))
+                Muestra(N, "Pallet o contenedor")
+                Ubicado(DB, "V2CJ2", 3201)
+                Ubicado(DB, "V2CJ1", 3202)
             End Sub)
     End Sub
 
@@ -193,6 +236,31 @@ Public Class RadioUbicacionTests
                 N.Llena(N.Nombre("txtLocalidadConfirma"), "3201").Clic(N.Nombre("cmdAceptaConfirmacionFin"))
                 Muestra(N, "Arrastre automático de pallet")
                 Ubicado(DB, "V2CJ1", 3201)
+            End Sub)
+    End Sub
+
+    ' RF-11 ra_Arrastre: two pallets scanned in a row (Agregar pallet, then Aceptar) each get a free
+    ' rack of the range (3201, 3202), the last scanned shown first; after confirming it the other is
+    ' shown, and the placed one is listed under Pallets ubicados; confirming the second ends the run.
+    <Fact>
+    Public Sub ArrastreAutomaticoDeVariosPallets()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & OtroPorUbicar & OtroRack,
+            Sub(DB, N)
+                DosPallets(N, "1", "Arrastre automático de pallet", "cmdAceptaInicio")
+                Dim Primero As String = DB.ObtienePrimerDato("Select IDUbicacionFinal From ConjuntoTarea Where IDConjunto = 'V2CJ2'")
+                Dim Segundo As String = DB.ObtienePrimerDato("Select IDUbicacionFinal From ConjuntoTarea Where IDConjunto = 'V2CJ1'")
+                Assert.Equal("3201 3202", String.Join(" ", New String() {Primero, Segundo}.OrderBy(Function(U) U)))
+                N.Clic(N.Nombre("cmdAceptaUbicacionIni"))
+                N.Llena(N.Nombre("txtLocalidadConfirma"), Primero).Clic(N.Nombre("cmdAceptaConfirmacionFin"))
+                Muestra(N, "Pallet: V2CJ1")
+                PalletUbicado(N, "V2CJ2")
+                Muestra(N, "Pallet: V2CJ1")
+                N.Clic(N.Nombre("cmdAceptaUbicacionIni"))
+                N.Llena(N.Nombre("txtLocalidadConfirma"), Segundo).Clic(N.Nombre("cmdAceptaConfirmacionFin"))
+                Muestra(N, "Arrastre automático de pallet")
+                Ubicado(DB, "V2CJ2", CInt(Primero))
+                Ubicado(DB, "V2CJ1", CInt(Segundo))
             End Sub)
     End Sub
 
