@@ -303,21 +303,47 @@ Public Class RadioUbicacionTests
         If EnOtroDominio() Then Return
         ConRecepcion(PorDestino,
             Sub(DB, N)
-                Menu(N, "4", "AndenPatio", "5")
-                Assert.Equal("Radio/Contenedor/ra_AsociaContenedorXDestino.aspx", N.Pagina)
-                N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3200").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
-                N.Llena(N.Nombre("txtIDProducto"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
-                Muestra(N, "Destino V2")
-                N.Clic(N.Nombre("olDestinos"), "s0").Clic(N.Nombre("olDestinos"), "c0:Seleccionar")
-                Assert.Equal("10", N.Valor("txtCantidad"))
-                N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
-                N.Llena(N.Nombre("txtIDUbicacionDestino"), "3201").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
-                N.Llena(N.Nombre("txtIDContenedor"), "V2CONT1").Clic(N.Nombre("cmdAceptaContenedor"))
-                Muestra(N, "Producto:")
-                Assert.Contains(N.Nombre("txtIDProducto"), N.Html)
+                Contenerizar(N, "4")
                 Assert.Equal("6 3200", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V2CJ1'"))
                 Assert.Equal("4 3201 V2DEST", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDDestino) From Conjunto Where IDContenedor = 'V2CONT1'"))
             End Sub)
+    End Sub
+
+    ' RF-10 ra_AsociaContenedorXDestino: asking for more than the dock holds for the destination (12
+    ' of 10) takes the whole pallet, unsplit; a complete build may not go into a container of this
+    ' type (its setting), so the container is refused, the pallet having already moved to the rack
+    ' on its own.
+    <Fact>
+    Public Sub ContenerizaPorDestinoMasQueElPalletNoAsociaUnPalletCompleto()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorDestino,
+            Sub(DB, N)
+                Contenerizar(N, "12", "El pallet V2CJ1 con el armado que se ingreso es un pallet completo por lo cual no se puede asociar a un contenedor")
+                Assert.Equal("10 3201 V2CJ1", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDUbicacion, ' ', IDContenedor) From Conjunto Where IDConjunto = 'V2CJ1'"))
+                Assert.Equal("1 0", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Conjunto Where IDProducto = 'V2P1'), ' ', (Select Count(*) From Conjunto Where IDContenedor = 'V2CONT1'))"))
+            End Sub)
+    End Sub
+
+    ' From the dock/yard menu (4, 5), Cantidad of the 10 pieces the dock 3200 holds of V2P1 for
+    ' destination V2DEST go to rack 3201 in container V2CONT1; the page asks for the next product (or
+    ' shows the error Mensaje).
+    Private Shared Sub Contenerizar(ByVal N As Navegador, ByVal Cantidad As String, Optional ByVal Mensaje As String = Nothing)
+        Menu(N, "4", "AndenPatio", "5")
+        Assert.Equal("Radio/Contenedor/ra_AsociaContenedorXDestino.aspx", N.Pagina)
+        N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3200").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+        N.Llena(N.Nombre("txtIDProducto"), "V2P1").Clic(N.Nombre("cmdAceptaProducto"))
+        Muestra(N, "Destino V2")
+        N.Clic(N.Nombre("olDestinos"), "s0").Clic(N.Nombre("olDestinos"), "c0:Seleccionar")
+        Assert.Equal("10", N.Valor("txtCantidad"))
+        N.Llena(N.Nombre("txtCantidad"), Cantidad).Clic(N.Nombre("cmdAceptaCantidad"))
+        N.Llena(N.Nombre("txtIDUbicacionDestino"), "3201").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
+        N.Llena(N.Nombre("txtIDContenedor"), "V2CONT1").Clic(N.Nombre("cmdAceptaContenedor"))
+        If Mensaje IsNot Nothing Then
+            Muestra(N, Mensaje)
+            Return
+        End If
+        Muestra(N, "Producto:")
+        Assert.Contains(N.Nombre("txtIDProducto"), N.Html)
     End Sub
 
     ' RF-10 ra_AsociaContenedorXDestino: a location without stock for a destination, a quantity that is
