@@ -212,8 +212,8 @@ Public Class RadioUbicacionTests
                 Muestra(N, "Capacidad disponible de la ubicación: 1")
                 Ubicado(DB, "V2CJ1", 3201)
                 Assert.Equal("2", DB.ObtienePrimerDato("Select IDUsoUbicacion From Ubicacion Where IDBodega = 1 And IDUbicacion = 3201"))
-                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ2").Clic(N.Nombre("cmdAceptaConjunto"))
-                Muestra(N, "La ubicacion no se encuentra libre")
+                Rechazado(N, "txtIDConjunto", "V2CJ2", "cmdAceptaConjunto", "La ubicacion no se encuentra libre")
+                Muestra(N, "Capacidad disponible de la ubicación: 1")
                 EsperaEnAnden(DB, "V2CJ2")
             End Sub)
     End Sub
