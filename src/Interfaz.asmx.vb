@@ -429,9 +429,9 @@ Public Class Interfaz
                         misDatos = Today
 
                         If vPrefijo.Length = 1 Then
-                            vNumero = Format(vSecuencia, "000000")
+                            vNumero = vSecuencia.PadLeft(6, "0"c)
                         Else
-                            vNumero = Format(vSecuencia, "00000")
+                            vNumero = vSecuencia.PadLeft(5, "0"c)
                         End If
 
                         vFecha = FormatoYYYYMMDD(misDatos)

@@ -16,18 +16,6 @@ Public Class DocumentosExternosTests
         " Delete From TipoContenedor Where IDTipoContenedor = 9207; Delete From Etiqueta Where IDEtiqueta = 9207;" &
         " Delete From NivelImpresionEtiqueta Where IDNivelImpresion = 9207"
 
-    ' Posts a SOAP request to one of the site's services, as the host system does, and returns the
-    ' response envelope.
-    Private Shared Function LlamaServicio(ByVal Servicio As String, ByVal Metodo As String, ByVal Cuerpo As String) As String
-        Dim Sobre As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-            "<" & Metodo & " xmlns=""http://tempuri.org/"">" & Cuerpo & "</" & Metodo & "></soap:Body></soap:Envelope>"
-        Dim Salida As New StringWriter
-        Dim Peticion As New ServicioPrueba.PeticionSoap(Servicio, Salida, Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """http://tempuri.org/" & Metodo & """")
-        HttpRuntime.ProcessRequest(Peticion)
-        Peticion.Fin.WaitOne(60000)
-        Return Salida.ToString()
-    End Function
-
     Private Shared Sub AgregaTipoIngreso(ByVal DB As DBNew_Class)
         DB.EjecutaQuery("Insert Into TipoIngreso (IDTipoIngreso, Nombre) Values (9207, 'Ingreso B7');" &
             " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (9207, 'Tarima B7');" &
@@ -134,7 +122,7 @@ Public Class DocumentosExternosTests
             " Delete From BitacoraWebService Where Mensaje Like 'B7WS01%'"
         DB.EjecutaQuery(Limpia)
         Try
-            Dim Respuesta As String = LlamaServicio("WebServices/Interfaz.asmx", "AgregaDocumentoIngresoImportacion",
+            Dim Respuesta As String = ServicioPrueba.Llama("WebServices/Interfaz.asmx", "AgregaDocumentoIngresoImportacion",
                 "<miListaDocumentoIngreso><DocumentoIngresoImport_Class><IDDocumentoIngreso>B7WS01</IDDocumentoIngreso><IDBodega>1</IDBodega>" &
                 "<IDCompania>1</IDCompania><IDTipoIngreso>1</IDTipoIngreso><IDEstadoIngreso>1</IDEstadoIngreso><IDProcedencia>1</IDProcedencia><IDOrigen>B7ORI</IDOrigen><IDCondicionIngreso>1</IDCondicionIngreso><DocumentoReferencia>OC-9201</DocumentoReferencia>" &
                 "<DetalleIngresoImportacion><DetalleIngresoImport_Class><IDDocumentoIngreso>B7WS01</IDDocumentoIngreso><IDDetalleIngreso>1</IDDetalleIngreso>" &
@@ -163,7 +151,7 @@ Public Class DocumentosExternosTests
         Interfaz.EjecutaQuery(Limpia)
         Try
             Interfaz.EjecutaQuery("Insert Into VALORREFERENCIA (VALORINTERFAZ, VALORWMS, IDCompania, CAMPO) Values ('B7EMP', '1', 1, 'IDCompania')")
-            Dim Respuesta As String = LlamaServicio("WebServices/Interfaz.asmx", "AgregaOrigenImportacion",
+            Dim Respuesta As String = ServicioPrueba.Llama("WebServices/Interfaz.asmx", "AgregaOrigenImportacion",
                 "<miListaOrigen><OrigenImportacion_ClassWS><IDCompania>B7EMP</IDCompania><IDOrigen>B7PRV02</IDOrigen><IDTipoOrigen>1</IDTipoOrigen>" &
                 "<Nombre>Proveedor Norte</Nombre><RazonSocial>Proveedor Norte SA</RazonSocial><RFC>PNO920101AB1</RFC><IDTipoAfectacion>A</IDTipoAfectacion>" &
                 "</OrigenImportacion_ClassWS></miListaOrigen>")

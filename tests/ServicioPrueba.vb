@@ -31,6 +31,18 @@ Public Class ServicioPrueba
         Hilo.Start()
     End Sub
 
+    ' Posts a SOAP request to one of the site's services, as the host system does, and returns the
+    ' response envelope.
+    Public Shared Function Llama(ByVal Servicio As String, ByVal Metodo As String, ByVal Cuerpo As String) As String
+        Dim Sobre As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+            "<" & Metodo & " xmlns=""http://tempuri.org/"">" & Cuerpo & "</" & Metodo & "></soap:Body></soap:Envelope>"
+        Dim Salida As New StringWriter
+        Dim Peticion As New ServicioPrueba.PeticionSoap(Servicio, Salida, Text.Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """http://tempuri.org/" & Metodo & """")
+        HttpRuntime.ProcessRequest(Peticion)
+        Peticion.Fin.WaitOne(60000)
+        Return Salida.ToString()
+    End Function
+
     Private Shared Sub Atiende(ByVal Escucha As HttpListener)
         Do
             Dim Ctx As HttpListenerContext = Escucha.GetContext()
