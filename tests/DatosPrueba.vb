@@ -118,6 +118,16 @@ Friend Module DatosPrueba
             " Delete From ImpresionEtiquetas Where Referencia Like '" & Tag & "%'; Delete From Etiqueta Where IDEtiqueta Between " & Numero & " And " & (Numero + 99) & "; Delete From DetalleEtiqueta Where IDEtiqueta Between " & Numero & " And " & (Numero + 99) & ""
     End Function
 
+    ' The document of RecepcionEnAnden received and its pallet <Tag>CJ1 at the dock (location Numero)
+    ' waiting for verification (task 1, state 4), the document in the truck reception <Tag>RT1.
+    Public Function PalletPorVerificar(ByVal Tag As String, ByVal Numero As Integer) As String
+        Return "Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = '" & Tag & "DI1';" &
+            " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = '" & Tag & "DI1';" &
+            " Update Conjunto Set IDUbicacion = " & Numero & ", IDRecepcionTransporte = '" & Tag & "RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = '" & Tag & "CJ1';" &
+            " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('" & Tag & "CJ1', 1, 1, " & Numero & ", 4, 0);" &
+            " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('" & Tag & "RT1', '" & Tag & "DI1')"
+    End Function
+
     ' A user of the test's own, IDUsuario, a copy of Modelo (ADMIN, or OPERADOR for the hand-held) with its
     ' password, role, warehouse/company and warehouse permissions: signing in as it leaves Modelo's session
     ' (one open session a user) to the other tests.

@@ -267,11 +267,7 @@ Public Class EntradasExternosTests
             DB.EjecutaQuery(Criterio & " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (9350, 'Carga C8', 3, '.txt');" &
                 " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre) Values (9350, 'Reabasto C8');" &
                 " Update ConfiguracionBodega Set IDEtiquetaCargaCamion = 9350, IDPrioridadReabasto = 9350 Where IDBodega = 1;" &
-                " Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
-                " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'C7DI1';" &
-                " Update Conjunto Set IDUbicacion = 9300, IDRecepcionTransporte = 'C7RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'C7CJ1';" &
-                " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('C7CJ1', 1, 1, 9300, 4, 0);" &
-                " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('C7RT1', 'C7DI1')")
+                " " & DatosPrueba.PalletPorVerificar("C7", 9300))
             Dim N As Navegador = Navegador.Firmado("C7ADMIN")
             N.Abre("/LORSANIX/Entradas/ent_VerificacionProducto.aspx?Preverificacion=NO")
             N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "C7DI1").Clic(N.Nombre("cmdAplicaFiltro"))

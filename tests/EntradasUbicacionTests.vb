@@ -101,11 +101,7 @@ Public Class EntradasUbicacionTests
     End Sub
 
     ' The document received and its pallet S6CJ1 at dock 6300 waiting for verification (task 1).
-    Private Const PorVerificar As String = "Update DocumentoIngreso Set IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'S6DI1';" &
-        " Update DetalleIngreso Set CantidadAduana = 10, IDEstadoIngreso = 3 Where IDDocumentoIngreso = 'S6DI1';" &
-        " Update Conjunto Set IDUbicacion = 6300, IDRecepcionTransporte = 'S6RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'S6CJ1';" &
-        " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('S6CJ1', 1, 1, 6300, 4, 0);" &
-        " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('S6RT1', 'S6DI1')"
+    Private Shared ReadOnly PorVerificar As String = DatosPrueba.PalletPorVerificar("S6", 6300)
 
     ' ENT-13 ent_VerificacionProducto: from the menu (pre-verification, with no choice saved), the
     ' document's pallet waiting for verification is listed; cancelling it removes the pallet and its task.

@@ -31,16 +31,26 @@ Public Class ServicioPrueba
         Hilo.Start()
     End Sub
 
+    ' The service's description (WSDL) as a caller reads it: GET <Servicio>?WSDL.
+    Public Shared Function Descripcion(ByVal Servicio As String) As String
+        Return Responde(Function(Salida) New ServicioPrueba.PeticionSoap(Servicio, Salida, New Byte() {}, "", "", "WSDL", "GET"))
+    End Function
+
+    ' Hands the request Peticion makes (writing to its writer) to the site and returns what the site wrote.
+    Private Shared Function Responde(ByVal Peticion As Func(Of TextWriter, PeticionSoap)) As String
+        Dim Salida As New StringWriter
+        Dim P As PeticionSoap = Peticion(Salida)
+        HttpRuntime.ProcessRequest(P)
+        P.Fin.WaitOne(60000)
+        Return Salida.ToString()
+    End Function
+
     ' Posts a SOAP request to one of the site's services, as the host system does, and returns the
     ' response envelope.
     Public Shared Function Llama(ByVal Servicio As String, ByVal Metodo As String, ByVal Cuerpo As String) As String
         Dim Sobre As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
             "<" & Metodo & " xmlns=""http://tempuri.org/"">" & Cuerpo & "</" & Metodo & "></soap:Body></soap:Envelope>"
-        Dim Salida As New StringWriter
-        Dim Peticion As New ServicioPrueba.PeticionSoap(Servicio, Salida, Text.Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """http://tempuri.org/" & Metodo & """")
-        HttpRuntime.ProcessRequest(Peticion)
-        Peticion.Fin.WaitOne(60000)
-        Return Salida.ToString()
+        Return Responde(Function(Salida) New ServicioPrueba.PeticionSoap(Servicio, Salida, Text.Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """http://tempuri.org/" & Metodo & """"))
     End Function
 
     Private Shared Sub Atiende(ByVal Escucha As HttpListener)
@@ -77,8 +87,9 @@ Public Class ServicioPrueba
         Public Estado As Integer = 200
         Public Tipo As String = "text/xml; charset=utf-8"
 
-        Public Sub New(ByVal Pagina As String, ByVal Salida As TextWriter, ByVal Cuerpo As Byte(), ByVal Tipo As String, ByVal Accion As String)
-            MyBase.New(Pagina, "", Salida, "POST", Cuerpo, Tipo)
+        Public Sub New(ByVal Pagina As String, ByVal Salida As TextWriter, ByVal Cuerpo As Byte(), ByVal Tipo As String, ByVal Accion As String,
+                       Optional ByVal Consulta As String = "", Optional ByVal Verbo As String = "POST")
+            MyBase.New(Pagina, Consulta, Salida, Verbo, Cuerpo, Tipo)
             Me.Accion = Accion
         End Sub
 

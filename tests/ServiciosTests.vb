@@ -172,4 +172,40 @@ Public Class ServiciosTests
         If EnOtroDominio() Then Return
         RepetidoOInexistente("AgregaDestinoImportacion", AddressOf Destino, TablaDestino, "Delete From Destino Where IDDestino = 'W1DES02'", "W1DES02")
     End Sub
+    ' Calls IngresoWMS.asmx VerificacionAutomaticaPorConjunto for the pallet as user W1ADMIN.
+    Private Shared Function Verifica(ByVal IDConjunto As String) As String
+        Return ServicioPrueba.Llama("WebServices/IngresoWMS.asmx", "VerificacionAutomaticaPorConjunto", "<_IDConjunto>" & IDConjunto & "</_IDConjunto><_IDUsuario>W1ADMIN</_IDUsuario>")
+    End Function
+
+    ' WS-07 IngresoWMS.asmx: the site serves the service's description, and VerificacionAutomaticaPorConjunto
+    ' verifies the received pallet W1CJ1 waiting at its dock: its verification task gives way to put-away.
+    <Fact>
+    Public Sub IngresoWMSVerificaElPalletRecibido()
+        If EnOtroDominio() Then Return
+        Assert.Contains("<wsdl:operation name=""VerificacionAutomaticaPorConjunto"">", ServicioPrueba.Descripcion("WebServices/IngresoWMS.asmx"))
+        Dim DB As DBNew_Class = RecepcionPrueba.CreaRecepcion("W1", "21")
+        Try
+            DB.EjecutaQuery(RecepcionPrueba.Criterio("W1") & DatosPrueba.PalletPorVerificar("W1", 2100))
+            Assert.Contains("<Err>false</Err>", Verifica("W1CJ1"))
+            Assert.Equal("2 4", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDEstadoTarea) From ConjuntoTarea Where IDConjunto = 'W1CJ1'"))
+        Finally
+            DB.EjecutaQuery(RecepcionPrueba.LimpiaRecepcion("W1", "21"))
+        End Try
+    End Sub
+
+    ' WS-07: a pallet the program does not hold, and one whose product lacks its picking criteria, are
+    ' answered with the error and the pallet stays waiting for verification.
+    <Fact>
+    Public Sub IngresoWMSNoVerificaSinPalletOCriterio()
+        If EnOtroDominio() Then Return
+        Dim DB As DBNew_Class = RecepcionPrueba.CreaRecepcion("W1", "21")
+        Try
+            DB.EjecutaQuery(DatosPrueba.PalletPorVerificar("W1", 2100))
+            Assert.Contains("<Err>true</Err><ErrorStr>Falta información en la entidad Conjunto para el IDConjunto W1CJ9</ErrorStr>", Verifica("W1CJ9"))
+            Assert.Contains("<ErrorStr>Falta información en la entidad CriterioSurtido para el IDCompania,IDProducto 1,W1P1</ErrorStr>", Verifica("W1CJ1"))
+            Assert.Equal("1 4", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDEstadoTarea) From ConjuntoTarea Where IDConjunto = 'W1CJ1'"))
+        Finally
+            DB.EjecutaQuery(RecepcionPrueba.LimpiaRecepcion("W1", "21"))
+        End Try
+    End Sub
 End Class
