@@ -2,16 +2,10 @@
 <%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
 <mobile:StyleSheet id="StyleSheet1" runat="server" />
 <mobile:Form id="frmError" runat="server">
-  <mobile:Label id="Label2" runat="server" />
-  <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
-  <mobile:Command id="cmdAceptaConfirmacionFin" runat="server" OnClick="cmdAceptaConfirmacionFin_Click" Text="Aceptar" />
-  <mobile:Command id="cmdCancelaConfirmacionFin" runat="server" OnClick="cmdCancelaConfirmacionFin_Click" Text="Cancelar" />
-  <mobile:Label id="Label5" runat="server" />
-  <mobile:Label id="lblErrorMsg" runat="server" />
-  <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
   <mobile:Panel id="PanelError" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecific1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblErrorMsg" runat="server" />
+      <mobile:Command id="cmdErrorAceptar" runat="server" OnClick="cmdErrorAceptar_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -27,12 +21,16 @@
 <mobile:Form id="frmUbicacionConfirmacion" runat="server">
   <mobile:Panel id="PanelUbicacionConfirmacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="Label2" runat="server" Text="Ubicación destino:" />
       <mobile:Label id="lblSector" runat="server" />
       <mobile:Label id="lblPasillo" runat="server" />
       <mobile:Label id="lblLado" runat="server" />
       <mobile:Label id="lblXY" runat="server" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Label id="Label5" runat="server" Text="Confirme la ubicación:" />
       <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
+      <mobile:Command id="cmdAceptaConfirmacionFin" runat="server" OnClick="cmdAceptaConfirmacionFin_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConfirmacionFin" runat="server" OnClick="cmdCancelaConfirmacionFin_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -5,6 +5,8 @@
   <mobile:Panel id="PanelSeleccionaPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtConjuntoID" runat="server" />
+      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
       <mobile:Command id="cmdAgregarConjunto" runat="server" OnClick="cmdAgregarConjunto_Click" Text="AgregarConjunto" />
       <mobile:Command id="cmdCancelarTipoSalida" runat="server" OnClick="cmdCancelarTipoSalida_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -23,6 +25,9 @@
 <mobile:Form id="frmOtra" runat="server">
   <mobile:Panel id="PanelfrmOtra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblOtra" runat="server" Text="¿Desea realizar otro traspaso?" />
+      <mobile:Link id="lnkOtra" runat="server" NavigateUrl="#frmRewind" Text="Sí" />
+      <mobile:Link id="lnkSalida" runat="server" NavigateUrl="#frmSalida" Text="No" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -57,9 +62,7 @@
       <mobile:Label id="lblLoteFabricante" runat="server" />
       <mobile:Label id="lblObservacion" runat="server" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
-      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>

@@ -1,0 +1,253 @@
+Imports Xunit
+
+' RF transfers and adjustments (RF-28 to RF-31), reached from the hand-held's menus by option number:
+' pallet transfers, piece transfers, the dynamic picking aisle and the stock adjustments.
+Public Class RadioTraspasosTests
+    Inherits PruebaEnSitio
+
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+    Private Const Usuario As String = "V6RF"
+    Private Const B As Integer = 3600
+    ' The settings of warehouse 1 that warehouse 3600 copies.
+    Private Const Configuracion As String = "IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion"
+
+    ' The pallet fixture of warehouse 3600 (pallet V6T1, 6 pieces at location 3600) with a second
+    ' pallet V6T2 of 4 pieces beside it, both outside containers as the program writes them (IDContenedor
+    ' ''), a free location 3601 in the same aisle, the storage rules that let the product in, and the
+    ' RF user V6RF (a copy of OPERADOR) working in warehouse 3600.
+    Private Shared Function Limpia(ByVal Mas As String) As String
+        Return Mas & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & ";" &
+            " Delete From ConfiguracionUbicacion Where IDBodega = " & B & "; Delete From RangoDefinicionAlmacenaje Where IDBodega = " & B & "; Delete From CriterioAlmacenaje Where IDBodega = " & B & ";" &
+            " Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & ";" & BorraTarima(B, "V6", Nothing)
+    End Function
+
+    Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
+        Dim DB As New LORSANIX.DBNew_Class
+        DB.EjecutaQuery(Limpia(Quita))
+        Try
+            DB.EjecutaQuery(Tarima(B, "V6", Nothing) &
+                " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                " Values (" & B & ", " & (B + 1) & ", " & B & ", 1, 1, 'P1', 1, 1, " & B & ", " & B & ", 1, 1, 1, 2, 1, 10, 'V6-P1-02');" &
+                " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+                " Values (" & B & ", 1, 1, 1, 1, 'A', 1, 1, 1), (" & B & ", 1, 1, 1, 2, 'A', 1, 1, 1);" &
+                " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+                " Values (" & B & ", 1, " & B & ", 'A', " & B & ", 1, 1, 'P1', 1, 1, 2, 1, 1, 1);" &
+                " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+                " Values (" & B & ", 1, 1, 1, 'V6P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+                " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, " & Configuracion & ")" &
+                " Select " & B & ", 1, " & Configuracion & " From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+                " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, FechaCaducidad, Posicion)" &
+                " Values ('V6T2', 1, 'V6P1', " & B & ", " & B & ", 'A', 1, 'PZA', 4, 2, 5, 'V6DI1', 1, 'V6L1', '2030-01-01', 2);" &
+                " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', 'V6C', 0);" &
+                " Update Conjunto Set IDContenedor = '' Where IDBodega = " & B & "; Update InventarioBodega Set Inventario = 10 Where IDBodega = " & B & ";" & Mas)
+            DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
+            DB.EjecutaQuery("Update UsuarioBodegaCompania Set IDBodega = " & B & " Where IDUsuario = '" & Usuario & "';" &
+                " Update PermisoBodega Set IDBodega = " & B & " Where IDUsuario = '" & Usuario & "'")
+            Prueba(DB, FirmaRF())
+        Finally
+            DatosPrueba.BorraUsuario(Usuario)
+            DB.EjecutaQuery(Limpia(Quita))
+        End Try
+    End Sub
+
+    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
+    Private Shared Function FirmaRF() As Navegador
+        Call New LORSANIX.Usuario_Class().LogOut(Usuario)
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), Usuario).Llena(N.Nombre("txtPassword"), "Lorsanix2024")
+        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
+    ' From the main menu, option Principal and then option Opcion of its submenu (its text box and
+    ' command named by Menu: txtOpcionMenu<Menu>, cmdAceptaOpcion<Menu>).
+    Private Shared Function Opcion(ByVal N As Navegador, ByVal Principal As String, ByVal Menu As String, ByVal Opcion_ As String) As Navegador
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Principal).Clic(N.Nombre("cmdAceptaOpcionMain"))
+        Return N.Llena(N.Nombre("txtOpcionMenu" & Menu), Opcion_).Clic(N.Nombre("cmdAceptaOpcion" & Menu))
+    End Function
+
+    ' Fills the field Campo and clicks the command Boton of the form shown.
+    Private Shared Function Captura(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Boton As String) As Navegador
+        Return N.Llena(N.Nombre(Campo), Valor).Clic(N.Nombre(Boton))
+    End Function
+
+    ' The page ran without a server error and shows Texto (the whole page in the failure).
+    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Assert.True(N.ErrorServidor = "" AndAlso N.Texto.Contains(Texto), N.Pagina & ": " & N.Html & N.ErrorServidor)
+    End Sub
+
+    ' Pallet Pallet is at location Ubicacion, with the one internal-transfer movement (type 11) of
+    ' the RF user there in its history, and no task left on it.
+    Private Shared Sub Trasladado(ByVal DB As LORSANIX.DBNew_Class, ByVal Pallet As String, ByVal Ubicacion As String)
+        Assert.Equal(Ubicacion, DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = '" & Pallet & "'"))
+        Assert.Equal(Ubicacion & "|11|" & Usuario & "|1", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '|', IDTipoTransaccion, '|', IDUsuario, '|', Count(*)) From TransConjunto Where IDConjunto = '" & Pallet & "'"))
+        Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
+    End Sub
+
+    ' RF-28 ra_Traspasos: Traspaso 1 (Traspaso Interno); the pallet scanned, then the free location:
+    ' the pallet moves there with its movement history; asked for another transfer, No goes back
+    ' to the Traspaso menu.
+    <Fact>
+    Public Sub TraspasoInternoMueveElPallet()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+                              Opcion(N, "6", "Traspaso", "1")
+                              Assert.Equal("Radio/Traspasos/ra_Traspasos.aspx", N.Pagina)
+                              Captura(N, "txtConjuntoID", "V6T1", "cmdAceptaConjunto")
+                              Muestra(N, "V6T1")
+                              Captura(N, "txtUbicacionID", "3601", "cmdAceptaUbicacion")
+                              Muestra(N, "¿Desea realizar otro traspaso?")
+                              Trasladado(DB, "V6T1", "3601")
+                              N.Clic(N.Nombre("lnkSalida"), "1")
+                              Muestra(N, "1.- Traspaso Interno")
+                          End Sub)
+    End Sub
+
+    ' The automatic transfer task of pallet V6T1 from location 3600 to 3601, pending (state 4).
+    Private Const Tarea As String = " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito)" &
+        " Values ('V6T1', 6, 3600, 3600, 3601, 4, 0);"
+
+    ' RF-28 ra_TraspasoAutomatico: Traspaso 4 (Traspaso Automatico); with no filter, the pending task
+    ' shows its start location, then its pallet, then its target: the pallet moves there, the task
+    ' is done, and with no task left the user goes back to the menu.
+    <Fact>
+    Public Sub TraspasoAutomaticoLlevaElPalletASuDestino()
+        If EnOtroDominio() Then Return
+        ConTarima(Tarea, "", Sub(DB, N)
+                                 Opcion(N, "6", "Traspaso", "4")
+                                 Assert.Equal("Radio/Traspasos/ra_TraspasoAutomatico.aspx", N.Pagina)
+                                 N.Clic(N.Nombre("cmdAceptaUbicacionSector"))
+                                 Muestra(N, "V6-P1-01")
+                                 Captura(N, "txtLocalidadInicial", "3600", "cmdAceptaUbicacionInicio")
+                                 Muestra(N, "V6T1")
+                                 Captura(N, "txtIDConjunto", "V6T1", "cmdAceptaInicio")
+                                 Muestra(N, "V6-P1-02")
+                                 Captura(N, "txtLocalidadConfirma", "3601", "cmdAceptaConfirmacionFin")
+                                 Muestra(N, "No hay tareas por procesar.")
+                                 Trasladado(DB, "V6T1", "3601")
+                                 N.Clic(N.Nombre("cmdErrorAceptar"))
+                                 N.Clic(N.Nombre("cmdErrorAceptar"))
+                                 Muestra(N, "4.- Traspaso Automatico")
+                             End Sub)
+    End Sub
+
+    ' RF-28 ra_TraspasoAutomaticoProducto: Traspaso 8 (Traspaso Aut. X Producto); the pending task
+    ' of 2 pieces of the product from 3600 to 3601: the operator confirms the location and product,
+    ' the page splits the 2 pieces off a pallet there, and confirming the target moves them; the
+    ' task is done and the page is back at its filter, whose Cancelar leaves to the menu.
+    <Fact>
+    Public Sub TraspasoAutomaticoProductoDivideYMueveLasPiezas()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito) Values (3600, 'V6P1', 3600, 1, 3601, 2);", "",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "8")
+                      N.Clic(N.Nombre("cmdAceptarUbicacionSector"))
+                      Muestra(N, "V6-P1-01")
+                      N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3600")
+                      Captura(N, "txtIDProducto", "V6P1", "cmdAceptarUbicacionOrigen")
+                      Muestra(N, "V6-P1-02")
+                      Muestra(N, "Producto V6")
+                      Captura(N, "txtIDUbicacionDestino", "3601", "cmdAceptarUbicacionDestino")
+                      Muestra(N, "Traspaso realizado con exito")
+                      Assert.Equal("V6T1:2:1/8", DB.ObtienePrimerDato("Select ConjuntoOrigen + ':' + Cast(Cantidad As varchar(10)) + ':' + Cast(Count(*) As varchar(10)) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3601 Group By ConjuntoOrigen, Cantidad") & "/" & DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ProductoTarea Where IDBodega = 3600"))
+                      N.Clic(N.Nombre("cmdAceptarMensaje"))
+                      N.Clic(N.Nombre("cmdCancelarUbicacionSector"))
+                      Muestra(N, "8.- Traspaso Aut. X Producto")
+                  End Sub)
+    End Sub
+
+    ' RF-28 ra_Traspasos: a destination that can't take the pallet says why and asks again (the
+    ' pallet's own occupied location, a blocked location, a location that is not a number); Cancelar
+    ' then releases the pallet where it was.
+    <Fact>
+    Public Sub TraspasoInternoRechazaUbicacionesQueNoReciben()
+        If EnOtroDominio() Then Return
+        ConTarima(" Update Ubicacion Set IDBloqueo = 2 Where IDBodega = 3600 And IDUbicacion = 3601;", "",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "1")
+                      Captura(N, "txtConjuntoID", "V6T1", "cmdAceptaConjunto")
+                      For Each Caso As String() In {New String() {"3600", "La ubicacion destino se encuentra ocupada"},
+                                                    New String() {"3601", "La ubicacion destino se encuentra bloqueada"},
+                                                    New String() {"V6", "Datos invalidos, favor de verificar"}}
+                          Captura(N, "txtUbicacionID", Caso(0), "cmdAceptaUbicacion")
+                          Muestra(N, Caso(1))
+                          N.Clic(N.Nombre("cmdErrorAceptar"))
+                          Muestra(N, "V6T1")
+                      Next
+                      N.Clic(N.Nombre("cmdCancelaUbicacion"))
+                      Muestra(N, "¿Desea realizar otro traspaso?")
+                      Assert.Equal("3600", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V6T1'"))
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDConjunto = 'V6T1'"))
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From TransConjunto Where IDConjunto = 'V6T1'"))
+                  End Sub)
+    End Sub
+
+    ' RF-28 ra_Traspasos: a pallet another user is moving, a pallet that does not exist, and a
+    ' pallet of another location than the one already taken are refused; Sí on "otro traspaso"
+    ' starts again with an empty list.
+    <Fact>
+    Public Sub TraspasoInternoRechazaPalletsQueNoPuedeTomar()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito, IDUsuario) Values ('V6T2', 6, 3600, 3600, 5, 0, 'V6OTRO');" &
+                  " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, FechaCaducidad, IDContenedor)" &
+                  " Values ('V6T3', 1, 'V6P1', 3600, 3601, 'A', 1, 'PZA', 4, 2, 5, 'V6DI1', 1, 'V6L1', '2030-01-01', '');", "",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "1")
+                      For Each Caso As String() In {New String() {"V6T2", "El conjunto V6T2 lo esta procesando el usuario V6OTRO"},
+                                                    New String() {"V6X9", "Falta información en la entidad Conjunto para el IDConjunto V6X9"}}
+                          Captura(N, "txtConjuntoID", Caso(0), "cmdAceptaConjunto")
+                          Muestra(N, Caso(1))
+                          N.Clic(N.Nombre("cmdErrorAceptar"))
+                          Muestra(N, "¿Desea realizar otro traspaso?")
+                          N.Clic(N.Nombre("lnkOtra"), "1")
+                      Next
+                      Captura(N, "txtConjuntoID", "V6T1", "cmdAgregarConjunto")
+                      Captura(N, "txtConjuntoID", "V6T3", "cmdAceptaConjunto")
+                      Muestra(N, "El pallet ingresado tiene una ubicación distinta a la del pallet anterior")
+                      Assert.Equal("V6T1,", New LORSANIX.VariablesRF_Class().ObtieneValor(Usuario, "Pallet"))
+                      Assert.Equal("V6OTRO", DB.ObtienePrimerDato("Select IDUsuario From ConjuntoTarea Where IDConjunto = 'V6T2'"))
+                  End Sub)
+    End Sub
+
+    ' RF-28 ra_TraspasoAutomatico: each scan must be the one the task names: another start location,
+    ' another pallet and another target are refused and the same step is asked again, until the
+    ' right ones move the pallet.
+    <Fact>
+    Public Sub TraspasoAutomaticoExigeLaUbicacionYElPalletDeLaTarea()
+        If EnOtroDominio() Then Return
+        ConTarima(Tarea, "", Sub(DB, N)
+                                 Opcion(N, "6", "Traspaso", "4")
+                                 N.Clic(N.Nombre("cmdAceptaUbicacionSector"))
+                                 For Each Paso As String() In {New String() {"txtLocalidadInicial", "3601", "cmdAceptaUbicacionInicio", "Ubicacion erronea", "3600"},
+                                                               New String() {"txtIDConjunto", "V6T2", "cmdAceptaInicio", "El Pallet no corresponde al indicado.", "V6T1"},
+                                                               New String() {"txtLocalidadConfirma", "3600", "cmdAceptaConfirmacionFin", "La ubicacion no corresponde a la indicada.", "3601"}}
+                                     Captura(N, Paso(0), Paso(1), Paso(2))
+                                     Muestra(N, Paso(3))
+                                     Assert.Equal("3600", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V6T1'"))
+                                     N.Clic(N.Nombre("cmdErrorAceptar"))
+                                     Captura(N, Paso(0), Paso(4), Paso(2))
+                                 Next
+                                 Muestra(N, "No hay tareas por procesar.")
+                                 Trasladado(DB, "V6T1", "3601")
+                                 Assert.Equal("3600", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V6T2'"))
+                             End Sub)
+    End Sub
+
+    ' RF-28 ra_TraspasoAutomaticoProducto: another product scanned at the task's location is refused
+    ' and no pallet is split.
+    <Fact>
+    Public Sub TraspasoAutomaticoProductoRechazaOtroProducto()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito) Values (3600, 'V6P1', 3600, 1, 3601, 2);", "",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "8")
+                      N.Clic(N.Nombre("cmdAceptarUbicacionSector"))
+                      N.Llena(N.Nombre("txtIDUbicacionOrigen"), "3600")
+                      Captura(N, "txtIDProducto", "V6P9", "cmdAceptarUbicacionOrigen")
+                      Muestra(N, "El producto no corresponde")
+                      Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDBodega = 3600"))
+                      Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
+                  End Sub)
+    End Sub
+End Class
