@@ -46,6 +46,19 @@ Public Class Navegador
         Return N
     End Function
 
+    ' A hand-held browser whose RF user, signed out and with no task pending, signed in at ra_Index2
+    ' (user id typed in lower case, as the hand-held sends it); it stands on the answer to that sign-in.
+    Public Shared Function FirmadoRF(ByVal Usuario As String, Optional ByVal Password As String = "Lorsanix2024") As Navegador
+        Call New LORSANIX.Usuario_Class().LogOut(Usuario)
+        Dim Variables As New LORSANIX.VariablesRF_Class
+        Variables.IDUsuario = Usuario
+        Variables.Elimina(LORSANIX.VariablesRF_Class.TipoEliminacion.PorUsuario)
+        Dim N As New Navegador("")
+        N.Abre("/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx")
+        N.Llena(N.Nombre("txtIDUsuario"), Usuario.ToLower()).Llena(N.Nombre("txtPassword"), Password)
+        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
     Public Sub PonSesion(ByVal Llave As String, ByVal Valor As Object)
         Sitio.PonSesion(IDCliente, Llave, Valor)
     End Sub

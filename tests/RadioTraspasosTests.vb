@@ -5,7 +5,6 @@ Imports Xunit
 Public Class RadioTraspasosTests
     Inherits PruebaEnSitio
 
-    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
     Private Const Usuario As String = "V6RF"
     Private Const B As Integer = 3600
     ' The settings of warehouse 1 that warehouse 3600 copies.
@@ -43,21 +42,12 @@ Public Class RadioTraspasosTests
             DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
             DB.EjecutaQuery("Update UsuarioBodegaCompania Set IDBodega = " & B & " Where IDUsuario = '" & Usuario & "';" &
                 " Update PermisoBodega Set IDBodega = " & B & " Where IDUsuario = '" & Usuario & "'")
-            Prueba(DB, FirmaRF())
+            Prueba(DB, Navegador.FirmadoRF(Usuario))
         Finally
             DatosPrueba.BorraUsuario(Usuario)
             DB.EjecutaQuery(Limpia(Quita))
         End Try
     End Sub
-
-    ' The RF user, signed out and with no task pending, signs in at ra_Index2.
-    Private Shared Function FirmaRF() As Navegador
-        Call New LORSANIX.Usuario_Class().LogOut(Usuario)
-        Dim N As New Navegador("")
-        N.Abre(Entrada)
-        N.Llena(N.Nombre("txtIDUsuario"), Usuario).Llena(N.Nombre("txtPassword"), "Lorsanix2024")
-        Return N.Clic(N.Nombre("cmdAceptaDatos"))
-    End Function
 
     ' From the main menu, option Principal and then option Opcion of its submenu (its text box and
     ' command named by Menu: txtOpcionMenu<Menu>, cmdAceptaOpcion<Menu>).
@@ -249,5 +239,82 @@ Public Class RadioTraspasosTests
                       Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDBodega = 3600"))
                       Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
                   End Sub)
+    End Sub
+
+    ' Location 3600 open for piece transfers (state 1: it takes more stock), and 3601 a multiple
+    ' location (type 2) that takes up to its capacity of pallets of the product (the warehouse counts
+    ' capacity by pallet).
+    Private Const Abierta As String = " Update Ubicacion Set IDEstadoUbicacion = 1 Where IDBodega = 3600 And IDUbicacion = 3600;" &
+        " Update ConfiguracionBodegaCompania Set CapacidadUbicacion = 'CONJUNTO' Where IDBodega = 3600;" &
+        " Update Ubicacion Set IDTipoUbicacion = 2 Where IDBodega = 3600 And IDUbicacion = 3601;" &
+        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+        " Values (3600, 1, 1, 2, 'V6P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
+
+    ' RF-29 ra_TraspasosPieza: Traspaso 2 (Traspaso de Piezas); location, product (picked from the
+    ' location's list), 7 of its 10 pieces, and the destination: the smaller pallet (4) goes whole,
+    ' 3 pieces are split off the other into a new pallet that goes too, and the message's Aceptar
+    ' asks for the next product at the same location.
+    <Fact>
+    Public Sub TraspasoDePiezasDivideYMueveLaCantidad()
+        If EnOtroDominio() Then Return
+        ConTarima(Abierta, "", Sub(DB, N)
+                                   Opcion(N, "6", "Traspaso", "2")
+                                   Captura(N, "txtIDUbicacion", "3600", "cmdAceptarUbicacion")
+                                   N.Clic(N.Nombre("cmdVistaProducto"))
+                                   Muestra(N, "V6P1 | Producto V6 Cantidad 10")
+                                   N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "dlProductos\$\w+\$cmdProducto").Value)
+                                   Assert.Equal("Radio/Traspasos/ra_TraspasosPieza.aspx?IDUbicacion=3600&IDProducto=V6P1", N.Pagina)
+                                   N.Llena(N.Nombre("txtObservacion"), "Abanico")
+                                   Captura(N, "txtCantidad", "7", "cmdAceptarCantidad")
+                                   Captura(N, "txtIDUbicacionDestino", "3601", "cmdAcptarUbicacionDestino")
+                                   Muestra(N, "Traspaso efectuado con exito")
+                                   Assert.Equal("3601", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V6T2'"))
+                                   Assert.Equal("3", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V6T1'"))
+                                   Assert.Equal("V6T1:3601:3:Abanico", DB.ObtienePrimerDato("Select ConjuntoOrigen + ':' + Cast(IDUbicacion As varchar(10)) + ':' + Cast(Cantidad As varchar(10)) + ':' + Observacion From Conjunto Where ConjuntoOrigen = 'V6T1'"))
+                                   Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From TransConjunto Where IDBodega = 3600 And IDUbicacion = 3601 And IDTipoTransaccion = 11"))
+                                   N.Abre(N.Destino("cmdAceptarMensaje"))
+                                   Assert.Equal("Radio/Traspasos/ra_TraspasosPieza.aspx?IDUbicacion=3600", N.Pagina)
+                                   Muestra(N, "Producto:")
+                               End Sub)
+    End Sub
+
+    ' RF-29 ra_TraspasosPieza: what the location does not hold is refused with its message (a location
+    ' with no stock, a product that does not exist, more pieces than the location has), the
+    ' hand-held's back key returning to the step; Cancelar leaves to the menu with nothing moved.
+    <Fact>
+    Public Sub TraspasoDePiezasRechazaLoQueLaUbicacionNoTiene()
+        If EnOtroDominio() Then Return
+        Const Pagina As String = "/LORSANIX/Radio/Traspasos/ra_TraspasosPieza.aspx"
+        ConTarima(Abierta, "", Sub(DB, N)
+                                   Opcion(N, "6", "Traspaso", "2")
+                                   For Each Paso As String() In {New String() {"", "txtIDUbicacion", "3601", "cmdAceptarUbicacion", "La ubicacion no tiene inventario."},
+                                                                 New String() {"?IDUbicacion=3600", "txtProducto", "V6X9", "cmdAceptarProducto", "El producto no existe en la bodega 3600"},
+                                                                 New String() {"?IDUbicacion=3600&IDProducto=V6P1", "txtCantidad", "11", "cmdAceptarCantidad", "La cantidad es mayor a la que contiene la ubicacion"}}
+                                       N.Abre(Pagina & Paso(0))
+                                       Captura(N, Paso(1), Paso(2), Paso(3))
+                                       Muestra(N, Paso(4))
+                                   Next
+                                   N.Abre(Pagina)
+                                   N.Abre(N.Destino("cmdCancelarUbicacion"))
+                                   Muestra(N, "6.- Traspaso")
+                                   Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
+                                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From TransConjunto Where IDBodega = 3600"))
+                               End Sub)
+    End Sub
+
+    ' RF-29 ra_TraspasosPiezaCalidad: Traspaso 3 (Traspaso de Piezas Calidad); a quality state that
+    ' does not exist is refused before any piece moves.
+    <Fact>
+    Public Sub TraspasoDePiezasCalidadRechazaUnEstadoInexistente()
+        If EnOtroDominio() Then Return
+        ConTarima(Abierta, "", Sub(DB, N)
+                                   Opcion(N, "6", "Traspaso", "3")
+                                   Captura(N, "txtIDUbicacion", "3600", "cmdAceptarUbicacion")
+                                   Captura(N, "txtProducto", "V6P1", "cmdAceptarProducto")
+                                   Captura(N, "txtCantidad", "2", "cmdAceptarCantidad")
+                                   Captura(N, "txtIDEstadoCalidad", "ZZ", "cmdAceptaCalidad")
+                                   Muestra(N, "El estado de calidad ZZ no existe.")
+                                   Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDBodega = 3600 And IDEstadoCalidad = 'A' And IDUbicacion = 3600"))
+                               End Sub)
     End Sub
 End Class

@@ -4,9 +4,9 @@
 <body>
 <form id="frmSolicitaUbicacion" runat="server">
   <asp:Panel id="PanelSolicitaUbicacion" runat="server">
-    <asp:Label id="Label7" runat="server" />
+    <asp:Label id="Label7" runat="server" Text="Traspaso de piezas" />
     <asp:Label id="Label8" runat="server" />
-    <asp:Label id="Label9" runat="server" />
+    <asp:Label id="Label9" runat="server" Text="Ubicación:" />
     <asp:TextBox id="txtIDUbicacion" runat="server" />
     <asp:Button id="cmdAceptarUbicacion" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarUbicacion" runat="server" Text="Cancelar" />
@@ -14,30 +14,30 @@
 </form>
 <form id="frmSolicitaProducto" runat="server">
   <asp:Panel id="PanelSolicitaProducto" runat="server">
-    <asp:Label id="Label1" runat="server" />
+    <asp:Label id="Label1" runat="server" Text="Traspaso de piezas" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Producto:" />
     <asp:TextBox id="txtProducto" runat="server" />
     <asp:Button id="cmdAceptarProducto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarProducto" runat="server" Text="Cancelar" />
-    <asp:Button id="cmdVistaProducto" runat="server" Text="VistaProducto" />
+    <asp:Button id="cmdVistaProducto" runat="server" Text="Ver productos" />
   </asp:Panel>
 </form>
 <form id="frmVistaProducto" runat="server">
   <asp:Panel id="pnlVistaProducto" runat="server">
-    <asp:Label id="Label13" runat="server" />
+    <asp:Label id="Label13" runat="server" Text="Productos en la ubicación" />
     <asp:Label id="Label14" runat="server" />
-    <asp:DataList id="dlProductos" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlProductos" runat="server"><ItemTemplate><asp:LinkButton id="cmdProducto" runat="server" CommandArgument='<%# Eval("IDProducto") %>' Text='<%# Eval("Producto") %>' /></ItemTemplate></asp:DataList>
     <asp:Button id="cmdCancelarVistaProd" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
 <form id="frmSolicitaCantidad" runat="server">
   <asp:Panel id="PanelSolicitaCantidad" runat="server">
-    <asp:Label id="Label4" runat="server" />
+    <asp:Label id="Label4" runat="server" Text="Traspaso de piezas" />
     <asp:Label id="Label5" runat="server" />
-    <asp:Label id="Label6" runat="server" />
+    <asp:Label id="Label6" runat="server" Text="Cantidad:" />
     <asp:TextBox id="txtCantidad" runat="server" />
-    <asp:Label id="Label15" runat="server" />
+    <asp:Label id="Label15" runat="server" Text="Observación:" />
     <asp:TextBox id="txtObservacion" runat="server" />
     <asp:Button id="cmdAceptarCantidad" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarCantidad" runat="server" Text="Cancelar" />
@@ -45,30 +45,30 @@
 </form>
 <form id="frmSolicitaUbicacionDestino" runat="server">
   <asp:Panel id="PanelSolicitaUbicacionDestino" runat="server">
-    <asp:Label id="Label10" runat="server" />
-    <asp:Label id="lblSector" runat="server" />
+    <asp:Label id="Label10" runat="server" Text="Ubicación destino sugerida" />
+    <asp:Label id="lblSector" runat="server" Text="Sector:" />
     <asp:Label id="LblSectorUbicacionDestino" runat="server" />
-    <asp:Label id="lblPasillo" runat="server" />
+    <asp:Label id="lblPasillo" runat="server" Text="Pasillo:" />
     <asp:Label id="LblpasilloUbicacionDestino" runat="server" />
-    <asp:Label id="lblLado" runat="server" />
+    <asp:Label id="lblLado" runat="server" Text="Lado:" />
     <asp:Label id="LblLadoUbicacionDestino" runat="server" />
-    <asp:Label id="lblPosX" runat="server" />
+    <asp:Label id="lblPosX" runat="server" Text="X:" />
     <asp:Label id="LblPosXUbicacionDestino" runat="server" />
-    <asp:Label id="lblPosY" runat="server" />
+    <asp:Label id="lblPosY" runat="server" Text="Y:" />
     <asp:Label id="LblPosYUbicacionDestino" runat="server" />
-    <asp:Label id="lblNombreUbicacion" runat="server" />
+    <asp:Label id="lblNombreUbicacion" runat="server" Text="Ubicación:" />
     <asp:Label id="lblNombreUbicacionDestino" runat="server" />
     <asp:Label id="Label11" runat="server" />
-    <asp:Label id="Label12" runat="server" />
+    <asp:Label id="Label12" runat="server" Text="Ubicación destino:" />
     <asp:TextBox id="txtIDUbicacionDestino" runat="server" />
-    <asp:Button id="cmdAcptarUbicacionDestino" runat="server" Text="AcptarUbicacionDestino" />
+    <asp:Button id="cmdAcptarUbicacionDestino" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarUbicacionDestino" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
 <form id="frmMuestraMensaje" runat="server">
   <asp:Panel id="PanelMuestraMensaje" runat="server">
-    <asp:Label id="Label19" runat="server" />
-    <asp:Label id="Label21" runat="server" />
+    <asp:Label id="Label19" runat="server" Text="Traspaso de piezas" />
+    <asp:Label id="Label21" runat="server" Text="Mensaje:" />
     <asp:Label id="lblMensaje" runat="server" />
     <asp:Button id="cmdAceptarMensaje" runat="server" Text="Aceptar" />
   </asp:Panel>
