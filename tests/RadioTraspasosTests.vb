@@ -15,7 +15,7 @@ Public Class RadioTraspasosTests
     ' ''), a free location 3601 in the same aisle, the storage rules that let the product in, and the
     ' RF user V6RF (a copy of OPERADOR) working in warehouse 3600.
     Private Shared Function Limpia(ByVal Mas As String) As String
-        Return Mas & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & ";" &
+        Return Mas & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & "; Delete From PasilloSurtido Where IDBodega = " & B & ";" &
             " Delete From ConfiguracionUbicacion Where IDBodega = " & B & "; Delete From RangoDefinicionAlmacenaje Where IDBodega = " & B & "; Delete From CriterioAlmacenaje Where IDBodega = " & B & ";" &
             " Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & ";" & BorraTarima(B, "V6", Nothing)
     End Function
@@ -315,6 +315,68 @@ Public Class RadioTraspasosTests
                                    Captura(N, "txtIDEstadoCalidad", "ZZ", "cmdAceptaCalidad")
                                    Muestra(N, "El estado de calidad ZZ no existe.")
                                    Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDBodega = 3600 And IDEstadoCalidad = 'A' And IDUbicacion = 3600"))
+                               End Sub)
+    End Sub
+
+    ' Location 3600 open for piece transfers (Abierta), and a free fixed-picking location 3602 (use 2)
+    ' whose storage rule takes the product.
+    Private Const Surtido As String = Abierta &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (3600, 3602, 3600, 1, 1, 'P1', 1, 1, 3600, 3600, 2, 1, 1, 3, 1, 10, 'V6-P1-03');" &
+        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+        " Values (3600, 1, 2, 1, 'V6P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
+
+    ' RF-30 ra_PasilloSurtidoDinamico: Traspaso 5 (Pasillo Surtido Dinamico); location, product, 7
+    ' pieces and a picking location: the page offers its picking settings, and Aceptar makes the
+    ' location the product's picking slot with the settings typed and moves the 7 pieces there (the
+    ' pallet of 4 whole, 3 split off the other); the message's Aceptar asks for the next location,
+    ' whose Cancelar leaves to the main menu.
+    <Fact>
+    Public Sub PasilloSurtidoDinamicoAsignaLaUbicacionYTraspasa()
+        If EnOtroDominio() Then Return
+        ConTarima(Surtido, "", Sub(DB, N)
+                                   Opcion(N, "6", "Traspaso", "5")
+                                   Captura(N, "txtIDUbicacion", "3600", "cmdAceptarUbicacion")
+                                   Captura(N, "txtProducto", "V6P1", "cmdAceptarProducto")
+                                   Captura(N, "txtCantidad", "7", "cmdAceptarCantidad")
+                                   Captura(N, "txtIDUbicacionDestino", "3602", "cmdAcptarUbicacionDestino")
+                                   Muestra(N, "Prioridad:")
+                                   N.Llena(N.Nombre("TxtMinimoOrdenar"), "2").Llena(N.Nombre("TxtReordenar"), "8")
+                                   Captura(N, "TxtPrioridad", "1", "BtnAceptaConfirma")
+                                   Muestra(N, "Traspaso realizado con exito!!")
+                                   Assert.Equal("V6P1:2:2:8:1:SI", DB.ObtienePrimerDato("Select IDProducto + ':' + Cast(IDTipoReposicion As varchar(5)) + ':' + Cast(Minimo As varchar(5)) + ':' + Cast(Reordenar As varchar(5)) + ':' + Cast(Prioridad As varchar(5)) + ':' + DisponibleSurtido From PasilloSurtido Where IDBodega = 3600 And IDUbicacion = 3602"))
+                                   Assert.Equal("7", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3602"))
+                                   Assert.Equal("3", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
+                                   N.Clic(N.Nombre("cmdAceptarMensaje"))
+                                   Muestra(N, "Ubicación:")
+                                   N.Clic(N.Nombre("cmdCancelarUbicacion"))
+                                   Muestra(N, "9.- Salir del Sistema")
+                               End Sub)
+    End Sub
+
+    ' RF-30 ra_PasilloSurtidoDinamico: each step refuses what it can't take and asks again (a
+    ' location that is not free, a product that does not exist, more pieces than the location has, a
+    ' priority that is not a number); nothing is assigned or moved.
+    <Fact>
+    Public Sub PasilloSurtidoDinamicoRechazaCadaDatoInvalido()
+        If EnOtroDominio() Then Return
+        ConTarima(Surtido, "", Sub(DB, N)
+                                   Opcion(N, "6", "Traspaso", "5")
+                                   For Each Paso As String() In {New String() {"txtIDUbicacion", "3699", "cmdAceptarUbicacion", "La ubicacion se encuentra bloqueada..", "3600"},
+                                                                 New String() {"txtProducto", "V6X9", "cmdAceptarProducto", "El producto no existe en la bodega..", "V6P1"},
+                                                                 New String() {"txtCantidad", "11", "cmdAceptarCantidad", "La cantidad es mayor a la que contiene la ubicacion..", "7"},
+                                                                 New String() {"txtIDUbicacionDestino", "3602", "cmdAcptarUbicacionDestino", "Prioridad:", Nothing},
+                                                                 New String() {"TxtPrioridad", "x", "BtnAceptaConfirma", "La prioridad debe ser un dato numerico", Nothing}}
+                                       Captura(N, Paso(0), Paso(1), Paso(2))
+                                       Muestra(N, Paso(3))
+                                       If Paso(4) Is Nothing Then Continue For
+                                       N.Clic(N.Nombre("cmdAceptarMensaje"))
+                                       Captura(N, Paso(0), Paso(4), Paso(2))
+                                   Next
+                                   N.Clic(N.Nombre("cmdAceptarMensaje"))
+                                   Muestra(N, "Prioridad:")
+                                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 3600"))
+                                   Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
                                End Sub)
     End Sub
 End Class
