@@ -11,11 +11,11 @@ Public Class RadioTraspasosTests
     Private Const Configuracion As String = "IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion"
 
     ' The pallet fixture of warehouse 3600 (pallet V6T1, 6 pieces at location 3600) with a second
-    ' pallet V6T2 of 4 pieces beside it, both outside containers as the program writes them (IDContenedor
-    ' ''), a free location 3601 in the same aisle, the storage rules that let the product in, and the
+    ' pallet V6T2 of 4 pieces beside it, each its own container as receiving writes them (IDContenedor
+    ' = IDConjunto), a free location 3601 in the same aisle, the storage rules that let the product in, and the
     ' RF user V6RF (a copy of OPERADOR) working in warehouse 3600.
     Private Shared Function Limpia(ByVal Mas As String) As String
-        Return Mas & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & "; Delete From PasilloSurtido Where IDBodega = " & B & ";" &
+        Return Mas & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & "; Delete From PasilloSurtido Where IDBodega = " & B & "; Delete From MotivoAjuste Where IDMotivoAjuste = 3631;" &
             " Delete From ConfiguracionUbicacion Where IDBodega = " & B & "; Delete From RangoDefinicionAlmacenaje Where IDBodega = " & B & "; Delete From CriterioAlmacenaje Where IDBodega = " & B & ";" &
             " Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & ";" & BorraTarima(B, "V6", Nothing)
     End Function
@@ -38,7 +38,7 @@ Public Class RadioTraspasosTests
                 " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, FechaCaducidad, Posicion)" &
                 " Values ('V6T2', 1, 'V6P1', " & B & ", " & B & ", 'A', 1, 'PZA', 4, 2, 5, 'V6DI1', 1, 'V6L1', '2030-01-01', 2);" &
                 " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', 'V6C', 0);" &
-                " Update Conjunto Set IDContenedor = '' Where IDBodega = " & B & "; Update InventarioBodega Set Inventario = 10 Where IDBodega = " & B & ";" & Mas)
+                " Update Conjunto Set IDContenedor = IDConjunto Where IDBodega = " & B & "; Update InventarioBodega Set Inventario = 10 Where IDBodega = " & B & ";" & Mas)
             DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
             DB.EjecutaQuery("Update UsuarioBodegaCompania Set IDBodega = " & B & " Where IDUsuario = '" & Usuario & "';" &
                 " Update PermisoBodega Set IDBodega = " & B & " Where IDUsuario = '" & Usuario & "'")
@@ -60,6 +60,18 @@ Public Class RadioTraspasosTests
     Private Shared Function Captura(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Boton As String) As Navegador
         Return N.Llena(N.Nombre(Campo), Valor).Clic(N.Nombre(Boton))
     End Function
+
+    ' Each value of Casos (value, message, value, message, ...) typed in Campo and sent with Boton is
+    ' refused with its message; the message's Aceptar returns to the step, which shows Vuelta.
+    Private Shared Sub Rechaza(ByVal N As Navegador, ByVal Campo As String, ByVal Boton As String, ByVal Aceptar As String, ByVal Vuelta As String,
+                               ByVal ParamArray Casos As String())
+        For i As Integer = 0 To Casos.Length - 1 Step 2
+            Captura(N, Campo, Casos(i), Boton)
+            Muestra(N, Casos(i + 1))
+            N.Clic(N.Nombre(Aceptar))
+            Muestra(N, Vuelta)
+        Next
+    End Sub
 
     ' The page ran without a server error and shows Texto (the whole page in the failure).
     Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
@@ -157,14 +169,9 @@ Public Class RadioTraspasosTests
                   Sub(DB, N)
                       Opcion(N, "6", "Traspaso", "1")
                       Captura(N, "txtConjuntoID", "V6T1", "cmdAceptaConjunto")
-                      For Each Caso As String() In {New String() {"3600", "La ubicacion destino se encuentra ocupada"},
-                                                    New String() {"3601", "La ubicacion destino se encuentra bloqueada"},
-                                                    New String() {"V6", "Datos invalidos, favor de verificar"}}
-                          Captura(N, "txtUbicacionID", Caso(0), "cmdAceptaUbicacion")
-                          Muestra(N, Caso(1))
-                          N.Clic(N.Nombre("cmdErrorAceptar"))
-                          Muestra(N, "V6T1")
-                      Next
+                      Rechaza(N, "txtUbicacionID", "cmdAceptaUbicacion", "cmdErrorAceptar", "V6T1",
+                              "3600", "La ubicacion destino se encuentra ocupada", "3601", "La ubicacion destino se encuentra bloqueada",
+                              "V6", "Datos invalidos, favor de verificar")
                       N.Clic(N.Nombre("cmdCancelaUbicacion"))
                       Muestra(N, "¿Desea realizar otro traspaso?")
                       Assert.Equal("3600", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V6T1'"))
@@ -181,7 +188,7 @@ Public Class RadioTraspasosTests
         If EnOtroDominio() Then Return
         ConTarima(" Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito, IDUsuario) Values ('V6T2', 6, 3600, 3600, 5, 0, 'V6OTRO');" &
                   " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, FechaCaducidad, IDContenedor)" &
-                  " Values ('V6T3', 1, 'V6P1', 3600, 3601, 'A', 1, 'PZA', 4, 2, 5, 'V6DI1', 1, 'V6L1', '2030-01-01', '');", "",
+                  " Values ('V6T3', 1, 'V6P1', 3600, 3601, 'A', 1, 'PZA', 4, 2, 5, 'V6DI1', 1, 'V6L1', '2030-01-01', 'V6T3');", "",
                   Sub(DB, N)
                       Opcion(N, "6", "Traspaso", "1")
                       For Each Caso As String() In {New String() {"V6T2", "El conjunto V6T2 lo esta procesando el usuario V6OTRO"},
@@ -378,5 +385,123 @@ Public Class RadioTraspasosTests
                                    Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 3600"))
                                    Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600 And IDUbicacion = 3600"))
                                End Sub)
+    End Sub
+
+    ' The adjustment reason of the tests, of reason class 1.
+    Private Const Motivo As String = " Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (3631, 1, 'Conteo V6');"
+
+    ' The href of the page's list link whose address ends in Final.
+    Private Shared Function Liga(ByVal N As Navegador, ByVal Final As String) As String
+        Return System.Web.HttpUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*" & System.Text.RegularExpressions.Regex.Escape(Final) & ")""").Groups(1).Value)
+    End Function
+
+    ' RF-31 ra_AjusteDePallet: Traspaso 6 (Ajuste de pallet); the pallet, Ajuste a Mas, 4 pieces with
+    ' an observation, the reason, and the confirmation: the pallet has 10 pieces, the internal
+    ' movement document carries the observation and the interface exports it with the reason;
+    ' the message's Aceptar asks for the next pallet.
+    <Fact>
+    Public Sub AjusteDePalletAMasDesdeElMenu()
+        If EnOtroDominio() Then Return
+        ConTarima(Motivo, "", Sub(DB, N)
+                                  Opcion(N, "6", "Traspaso", "6")
+                                  Captura(N, "txtPallet", "V6T1", "cmdAceptarPallet")
+                                  Muestra(N, "Ajuste a Mas")
+                                  N.Abre(Liga(N, "IDTipoAjuste=2"))
+                                  Muestra(N, "Producto V6")
+                                  N.Llena(N.Nombre("txtObservacion"), "Recuento V6")
+                                  Captura(N, "txtCantidad", "4", "cmdAceptarCantidad")
+                                  N.Abre(Liga(N, "IDMotivoAjuste=3631"))
+                                  Muestra(N, "¿Desea ajustar el pallet V6T1 a mas 4 dando como cantidad resultante 10 ?")
+                                  N.Clic(N.Nombre("cmdAceptarConfirma"))
+                                  Muestra(N, "Ajuste completado con exito con el documento interno: V6M1")
+                                  Ajustado(DB, "10", "4")
+                                  N.Clic(N.Nombre("cmdAceptarMensaje"))
+                                  Muestra(N, "Pallet:")
+                              End Sub)
+    End Sub
+
+    ' Pallet V6T1 holds Cantidad pieces after the adjustment by Ajuste pieces with reason 3631: its
+    ' internal movement document V6M1 carries the observation typed, and the interface exported it.
+    Private Shared Sub Ajustado(ByVal DB As LORSANIX.DBNew_Class, ByVal Cantidad As String, ByVal Ajuste As String)
+        Assert.Equal(Cantidad, DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V6T1'"))
+        Assert.Equal("Recuento V6", DB.ObtienePrimerDato("Select Observacion From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'V6M1'"))
+        Assert.Equal(Ajuste & ":3631", DB.ObtienePrimerDato("Select Cast(Cantidad As varchar(10)) + ':' + Cast(IDMotivoAjuste As varchar(10)) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'V6M1'"))
+    End Sub
+
+    ' Chooses the row of the ObjectList Lista that shows Texto and runs its Seleccionar command.
+    Private Shared Function Elige(ByVal N As Navegador, ByVal Lista As String, ByVal Texto As String) As Navegador
+        Dim Fila As String = System.Text.RegularExpressions.Regex.Match(N.Html, "value=""s(\d+)"">" & Texto & "<").Groups(1).Value
+        Assert.True(Fila <> "", Lista & " no muestra " & Texto & ": " & N.Texto)
+        N.Clic(N.Nombre(Lista), "s" & Fila)
+        Return N.Clic(N.Nombre(Lista), "c" & Fila & ":Seleccionar")
+    End Function
+
+    ' RF-31 ra_AjusteUbicacion: Movimientos Internos 2 (Ajuste a Ubicacion); the location, the reason
+    ' class Ajuste (which adds), the reason, the product with 3 pieces and an observation: the
+    ' location's first pallet gets the 3 pieces, the internal movement is exported to the interface
+    ' with the reason, and the message's Aceptar asks for the next location.
+    <Fact>
+    Public Sub AjusteUbicacionAgregaPiezasAlPallet()
+        If EnOtroDominio() Then Return
+        ConTarima(Motivo, "", Sub(DB, N)
+                                  Opcion(N, "2", "MovInterno", "2")
+                                  Assert.Equal("Radio/MovimientoInterno/ra_AjusteUbicacion.aspx", N.Pagina)
+                                  Captura(N, "txtIDUbicacion", "3600", "cmdAceptaUbicacion")
+                                  Elige(N, "olClaseMotivoAjuste", "Ajuste")
+                                  Elige(N, "olMotivoAjuste", "Conteo V6")
+                                  N.Llena(N.Nombre("txtCantidad"), "3").Llena(N.Nombre("txtObservacion"), "Recuento V6")
+                                  Captura(N, "txtIDProducto", "V6P1", "cmdAceptaProducto")
+                                  Muestra(N, "Ajuste completado con exito con el documento interno: V6M1")
+                                  Ajustado(DB, "9", "3")
+                                  N.Clic(N.Nombre("cmdErrorAceptar"))
+                                  Muestra(N, "Ubicación:")
+                              End Sub)
+    End Sub
+
+    ' RF-31 ra_AjusteDePallet: a pallet with a movement pending is not available; taking off as many
+    ' pieces as the pallet has, or a quantity that is not a number, is refused and the quantity is
+    ' asked again; nothing is adjusted.
+    <Fact>
+    Public Sub AjusteDePalletRechazaPalletOcupadoYCantidadInvalida()
+        If EnOtroDominio() Then Return
+        ConTarima(Motivo & " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito) Values ('V6T2', 6, 3600, 3600, 3601, 4, 0);", "",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "6")
+                      Captura(N, "txtPallet", "V6T2", "cmdAceptarPallet")
+                      Muestra(N, "Pallet no disponible")
+                      N.Clic(N.Nombre("cmdAceptarMensaje"))
+                      Captura(N, "txtPallet", "V6T1", "cmdAceptarPallet")
+                      N.Abre(Liga(N, "IDTipoAjuste=3"))
+                      Rechaza(N, "txtCantidad", "cmdAceptarCantidad", "cmdAceptarMensaje", "Cantidad a ajustar:",
+                              "6", "La cantidad a ajustar no puede ser igual o mayor a la cantidad disponible", "x", "Cantidad no valida")
+                      Assert.Equal("6", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V6T1'"))
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoMovimientoInterno Where IDBodega = 3600"))
+                  End Sub)
+    End Sub
+
+    ' RF-31 ra_AjusteUbicacion: a location with no stock, a location that is not a number, and a
+    ' product the location does not hold are refused with nothing adjusted; Cancelar on the product
+    ' goes back to the reasons.
+    <Fact>
+    Public Sub AjusteUbicacionRechazaUbicacionSinInventarioYOtroProducto()
+        If EnOtroDominio() Then Return
+        ConTarima(Motivo & " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+                  " Values (1, 'V6P2', 3600, 3600, 'V6U', 3600, 3600, 2, 'Otro V6', 1, 1, 'NO', 'NO');", " Delete From Producto Where IDProducto = 'V6P2';",
+                  Sub(DB, N)
+                      Opcion(N, "2", "MovInterno", "2")
+                      Rechaza(N, "txtIDUbicacion", "cmdAceptaUbicacion", "cmdErrorAceptar", "Ubicación:",
+                              "3601", "La ubicación no contiene inventario", "V6", "La ubicacion debe ser numerica")
+                      Captura(N, "txtIDUbicacion", "3600", "cmdAceptaUbicacion")
+                      Elige(N, "olClaseMotivoAjuste", "Ajuste")
+                      Elige(N, "olMotivoAjuste", "Conteo V6")
+                      N.Llena(N.Nombre("txtCantidad"), "3")
+                      Captura(N, "txtIDProducto", "V6P2", "cmdAceptaProducto")
+                      Muestra(N, "No existe inventario para el producto en la ubicacion seleccionada")
+                      Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDBodega = 3600"))
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoMovimientoInterno Where IDBodega = 3600"))
+                      N.Clic(N.Nombre("cmdErrorAceptar"))
+                      N.Clic(N.Nombre("cmdCancelaProducto"))
+                      Muestra(N, "Motivo de ajuste:")
+                  End Sub)
     End Sub
 End Class
