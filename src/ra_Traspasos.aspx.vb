@@ -33,7 +33,7 @@ Public Class ra_Traspasos
     Protected WithEvents PanelSeleccionaUbicacion As System.Web.UI.MobileControls.Panel
     Protected WithEvents PanelfrmOtra As System.Web.UI.MobileControls.Panel
     Protected WithEvents frmOtra As System.Web.UI.MobileControls.Form
-    Protected WithEvents frmDetallePallets As System.Web.UI.MobileControls.Panel
+    Protected WithEvents frmDetallePallets As System.Web.UI.MobileControls.Form
     Protected WithEvents PanelDetallePallets As System.Web.UI.MobileControls.Panel
     Protected WithEvents StyleSheet1 As System.Web.UI.MobileControls.StyleSheet
     Protected WithEvents Devicespecific4 As System.Web.UI.MobileControls.DeviceSpecific

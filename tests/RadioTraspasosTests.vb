@@ -105,6 +105,30 @@ Public Class RadioTraspasosTests
                           End Sub)
     End Sub
 
+    ' RF-28 ra_Traspasos: two pallets of the location taken together (Agregar, then Aceptar) go one
+    ' after the other to the multiple location 3601, the last scanned first; between them Vista lists
+    ' the pallets already moved and its row returns to the location step.
+    <Fact>
+    Public Sub TraspasoInternoDeVariosPallets()
+        If EnOtroDominio() Then Return
+        ConTarima(Abierta, "", Sub(DB, N)
+                                   Opcion(N, "6", "Traspaso", "1")
+                                   Captura(N, "txtConjuntoID", "V6T1", "cmdAgregarConjunto")
+                                   Captura(N, "txtConjuntoID", "V6T2", "cmdAceptaConjunto")
+                                   Muestra(N, "Pallet: V6T2")
+                                   Captura(N, "txtUbicacionID", "3601", "cmdAceptaUbicacion")
+                                   Muestra(N, "Pallet: V6T1")
+                                   N.Clic(N.Nombre("cmdVista"))
+                                   Muestra(N, "Pallets traspasados:")
+                                   Elige(N, "olConjuntos", "V6T2")
+                                   Muestra(N, "Pallet: V6T1")
+                                   Captura(N, "txtUbicacionID", "3601", "cmdAceptaUbicacion")
+                                   Muestra(N, "¿Desea realizar otro traspaso?")
+                                   Trasladado(DB, "V6T1", "3601")
+                                   Trasladado(DB, "V6T2", "3601")
+                               End Sub)
+    End Sub
+
     ' The automatic transfer task of pallet V6T1 from location 3600 to 3601, pending (state 4).
     Private Const Tarea As String = " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito)" &
         " Values ('V6T1', 6, 3600, 3600, 3601, 4, 0);"

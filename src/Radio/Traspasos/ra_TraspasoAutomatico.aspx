@@ -12,8 +12,10 @@
 <mobile:Form id="frmSeleccionPallet" runat="server">
   <mobile:Panel id="PanelSeleccionPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Label id="lblTituloPallet" runat="server" Text="Pallet:" />
       <mobile:Label id="lblPallet" runat="server" />
+      <mobile:Label id="lblConfirmaPallet" runat="server" Text="Confirme el pallet:" />
+      <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Command id="cmdAceptaInicio" runat="server" OnClick="cmdAceptaInicio_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -37,7 +39,9 @@
 <mobile:Form id="frmSeleccionFiltroUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionFiltroUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblFiltroSector" runat="server" Text="Sector:" />
       <mobile:TextBox id="txtIDSector" runat="server" />
+      <mobile:Label id="lblFiltroUbicacion" runat="server" Text="Ubicación destino:" />
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
       <mobile:Command id="cmdAceptaUbicacionSector" runat="server" OnClick="cmdAceptaUbicacionSector_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacionSector" runat="server" OnClick="cmdCancelaUbicacionSector_Click" Text="Cancelar" />
@@ -53,19 +57,22 @@
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmConfirmacionUbicacionInicio" runat="server">
-  <mobile:Command id="cmdAceptaUbicacionInicio" runat="server" OnClick="cmdAceptaUbicacionInicio_Click" Text="Aceptar" />
-  <mobile:Command id="cmdCancelaUbicacionInicio" runat="server" OnClick="cmdCancelaUbicacionInicio_Click" Text="Cancelar" />
   <mobile:Panel id="PanelConfirmacionUbicacionInicio" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtLocalidadInicial" runat="server" />
+      <mobile:Label id="lblUbicacionInicial" runat="server" Text="Ubicación origen:" />
       <mobile:Label id="lblSector1" runat="server" />
       <mobile:Label id="lblPasillo1" runat="server" />
       <mobile:Label id="lblLado1" runat="server" />
       <mobile:Label id="lblXY1" runat="server" />
       <mobile:Label id="lblNombreUbicacion1" runat="server" />
+      <mobile:Label id="lblTituloPosicion" runat="server" Text="Posición:" />
       <mobile:Label id="lblPosicion" runat="server" />
+      <mobile:Label id="lblConfirmaInicial" runat="server" Text="Confirme la ubicación:" />
+      <mobile:TextBox id="txtLocalidadInicial" runat="server" />
       <mobile:Command id="cmdAceptaUbicacionIni" runat="server" OnClick="cmdAceptaUbicacionIni_Click" Text="Aceptar" />
-      <mobile:Command id="cmdMenuInicio" runat="server" OnClick="cmdMenuInicio_Click" Text="MenuInicio" />
+      <mobile:Command id="cmdMenuInicio" runat="server" OnClick="cmdMenuInicio_Click" Text="Menú inicio" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
+  <mobile:Command id="cmdAceptaUbicacionInicio" runat="server" OnClick="cmdAceptaUbicacionInicio_Click" Text="Aceptar" />
+  <mobile:Command id="cmdCancelaUbicacionInicio" runat="server" OnClick="cmdCancelaUbicacionInicio_Click" Text="Cancelar" />
 </mobile:Form>

@@ -4,21 +4,20 @@
 <mobile:Form id="frmSeleccionaPallet" runat="server">
   <mobile:Panel id="PanelSeleccionaPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblConjunto" runat="server" Text="Pallet:" />
       <mobile:TextBox id="txtConjuntoID" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdAgregarConjunto" runat="server" OnClick="cmdAgregarConjunto_Click" Text="Agregar" />
       <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAgregarConjunto" runat="server" OnClick="cmdAgregarConjunto_Click" Text="AgregarConjunto" />
-      <mobile:Command id="cmdCancelarTipoSalida" runat="server" OnClick="cmdCancelarTipoSalida_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
-  <mobile:Panel id="frmDetallePallets" runat="server">
-    <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
-    </ContentTemplate></Choice></mobile:DeviceSpecific>
-  </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmDetallePallets" runat="server">
   <mobile:Panel id="PanelDetallePallets" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblDetallePallets" runat="server" Text="Pallets traspasados:" />
       <mobile:ObjectList id="olConjuntos" runat="server" OnItemCommand="olConjuntos_command" OnShowItemCommands="addCommand" />
-      <mobile:Command id="cmdVista" runat="server" OnClick="cmdVista_Click" Text="Vista" />
+      <mobile:Command id="cmdCancelarTipoSalida" runat="server" OnClick="cmdCancelarTipoSalida_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -54,16 +53,19 @@
 <mobile:Form id="frmSeleccionaUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionaUbicacion" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblPallet" runat="server" Text="Pallet:" />
       <mobile:Label id="lblPalletVal" runat="server" />
+      <mobile:Label id="lblLoteProveedor" runat="server" Text="Lote proveedor:" />
       <mobile:TextBox id="txtLoteProveedor" runat="server" />
+      <mobile:Label id="lblLoteFabricante" runat="server" Text="Lote fabricante:" />
       <mobile:TextBox id="txtLoteFabricante" runat="server" />
+      <mobile:Label id="lblObservacion" runat="server" Text="Observación:" />
       <mobile:TextBox id="txtObservacion" runat="server" />
-      <mobile:Label id="lblLoteProveedor" runat="server" />
-      <mobile:Label id="lblLoteFabricante" runat="server" />
-      <mobile:Label id="lblObservacion" runat="server" />
+      <mobile:Label id="lblUbicacion" runat="server" Text="Ubicación destino:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdVista" runat="server" OnClick="cmdVista_Click" Text="Vista" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
