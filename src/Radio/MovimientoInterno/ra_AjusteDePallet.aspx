@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_AjusteDePallet" %>
 <html>
-<head id="Head1" runat="server"><title></title></head>
+<head id="Head1" runat="server"><title>Ajuste de pallet</title></head>
 <body>
 <form id="frmSolicitaPallet" runat="server">
   <asp:Panel id="PnlSolicitaPallet" runat="server">

@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_AjusteUbicacion" %>
 <%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
 <mobile:StyleSheet id="StyleSheet1" runat="server" />
-<mobile:Form id="frmSelUbicacion" runat="server">
+<mobile:Form id="frmSelUbicacion" runat="server" Title="Ajuste a ubicación">
   <mobile:Panel id="panelSelUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblUbicacion" runat="server" Text="Ubicación:" />
@@ -11,7 +11,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSelClaseMotivoAjuste" runat="server">
+<mobile:Form id="frmSelClaseMotivoAjuste" runat="server" Title="Ajuste a ubicación">
   <mobile:Panel id="PanelSelClaseMotivoAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblClaseMotivoAjuste" runat="server" Text="Clase de motivo de ajuste:" />
@@ -24,7 +24,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSelMotivoAjuste" runat="server">
+<mobile:Form id="frmSelMotivoAjuste" runat="server" Title="Ajuste a ubicación">
   <mobile:Panel id="PanelMotivoAjuste" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblMotivoAjuste" runat="server" Text="Motivo de ajuste:" />
@@ -36,7 +36,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSelProducto" runat="server">
+<mobile:Form id="frmSelProducto" runat="server" Title="Ajuste a ubicación">
   <mobile:Panel id="panelSelProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblProducto" runat="server" Text="Producto:" />
@@ -50,7 +50,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmError" runat="server">
+<mobile:Form id="frmError" runat="server" Title="Ajuste a ubicación">
   <mobile:Panel id="PanelError" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblErrorMsg" runat="server" />
@@ -58,7 +58,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmNoAcceso" runat="server">
+<mobile:Form id="frmNoAcceso" runat="server" Title="Ajuste a ubicación">
   <mobile:Panel id="PanelNoAcceso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblMsgAcceso" runat="server" />

@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_TraspasoAutomatico" %>
 <%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
 <mobile:StyleSheet id="StyleSheet1" runat="server" />
-<mobile:Form id="frmError" runat="server">
+<mobile:Form id="frmError" runat="server" Title="Traspaso automático">
   <mobile:Panel id="PanelError" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecific1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblErrorMsg" runat="server" />
@@ -9,7 +9,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSeleccionPallet" runat="server">
+<mobile:Form id="frmSeleccionPallet" runat="server" Title="Traspaso automático">
   <mobile:Panel id="PanelSeleccionPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblTituloPallet" runat="server" Text="Pallet:" />
@@ -20,7 +20,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmUbicacionConfirmacion" runat="server">
+<mobile:Form id="frmUbicacionConfirmacion" runat="server" Title="Traspaso automático">
   <mobile:Panel id="PanelUbicacionConfirmacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="Label2" runat="server" Text="Ubicación destino:" />
@@ -36,7 +36,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSeleccionFiltroUbicacion" runat="server">
+<mobile:Form id="frmSeleccionFiltroUbicacion" runat="server" Title="Traspaso automático">
   <mobile:Panel id="PanelSeleccionFiltroUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblFiltroSector" runat="server" Text="Sector:" />
@@ -48,7 +48,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmNoAcceso" runat="server">
+<mobile:Form id="frmNoAcceso" runat="server" Title="Traspaso automático">
   <mobile:Panel id="PanelNoAcceso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblMsgAcceso" runat="server" />
@@ -56,7 +56,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmConfirmacionUbicacionInicio" runat="server">
+<mobile:Form id="frmConfirmacionUbicacionInicio" runat="server" Title="Traspaso automático">
   <mobile:Panel id="PanelConfirmacionUbicacionInicio" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblUbicacionInicial" runat="server" Text="Ubicación origen:" />

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_traspasoAutomaticoProducto" %>
 <html>
-<head runat="server"><title></title></head>
+<head runat="server"><title>Traspaso automático por producto</title></head>
 <body>
 <form id="frmSolicitaUbicacion" runat="server" visible="false">
   <asp:Panel id="PanelSolicitaUbicacion" runat="server">

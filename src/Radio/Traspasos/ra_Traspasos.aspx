@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_Traspasos" %>
 <%@ Register TagPrefix="mobile" Namespace="System.Web.UI.MobileControls" Assembly="MobileControls" %>
 <mobile:StyleSheet id="StyleSheet1" runat="server" />
-<mobile:Form id="frmSeleccionaPallet" runat="server">
+<mobile:Form id="frmSeleccionaPallet" runat="server" Title="Traspaso interno">
   <mobile:Panel id="PanelSeleccionaPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConjunto" runat="server" Text="Pallet:" />
@@ -12,7 +12,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmDetallePallets" runat="server">
+<mobile:Form id="frmDetallePallets" runat="server" Title="Traspaso interno">
   <mobile:Panel id="PanelDetallePallets" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblDetallePallets" runat="server" Text="Pallets traspasados:" />
@@ -21,7 +21,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmOtra" runat="server">
+<mobile:Form id="frmOtra" runat="server" Title="Traspaso interno">
   <mobile:Panel id="PanelfrmOtra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblOtra" runat="server" Text="¿Desea realizar otro traspaso?" />
@@ -30,7 +30,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmError" runat="server">
+<mobile:Form id="frmError" runat="server" Title="Traspaso interno">
   <mobile:Panel id="PanelError" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblErrorMsg" runat="server" />
@@ -38,11 +38,11 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSalida" runat="server">
+<mobile:Form id="frmSalida" runat="server" Title="Traspaso interno">
 </mobile:Form>
-<mobile:Form id="frmRewind" runat="server">
+<mobile:Form id="frmRewind" runat="server" Title="Traspaso interno">
 </mobile:Form>
-<mobile:Form id="frmNoAcceso" runat="server">
+<mobile:Form id="frmNoAcceso" runat="server" Title="Traspaso interno">
   <mobile:Panel id="PanelNoAcceso" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblMsgAcceso" runat="server" />
@@ -50,7 +50,7 @@
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
-<mobile:Form id="frmSeleccionaUbicacion" runat="server">
+<mobile:Form id="frmSeleccionaUbicacion" runat="server" Title="Traspaso interno">
   <mobile:Panel id="PanelSeleccionaUbicacion" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblPallet" runat="server" Text="Pallet:" />

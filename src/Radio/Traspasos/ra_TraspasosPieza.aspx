@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.ra_TraspasosPieza" %>
 <html>
-<head id="Head1" runat="server"><title></title></head>
+<head id="Head1" runat="server"><title>Traspaso de piezas</title></head>
 <body>
 <form id="frmSolicitaUbicacion" runat="server">
   <asp:Panel id="PanelSolicitaUbicacion" runat="server">
