@@ -438,17 +438,37 @@ Public Class RadioTraspasosTests
                                   Muestra(N, "¿Desea ajustar el pallet V6T1 a mas 4 dando como cantidad resultante 10 ?")
                                   N.Clic(N.Nombre("cmdAceptarConfirma"))
                                   Muestra(N, "Ajuste completado con exito con el documento interno: V6M1")
-                                  Ajustado(DB, "10", "4")
+                                  Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V6T1'"))
+                                  Ajustado(DB, "Recuento V6", "4")
                                   N.Clic(N.Nombre("cmdAceptarMensaje"))
                                   Muestra(N, "Pallet:")
                               End Sub)
     End Sub
 
-    ' Pallet V6T1 holds Cantidad pieces after the adjustment by Ajuste pieces with reason 3631: its
-    ' internal movement document V6M1 carries the observation typed, and the interface exported it.
-    Private Shared Sub Ajustado(ByVal DB As LORSANIX.DBNew_Class, ByVal Cantidad As String, ByVal Ajuste As String)
-        Assert.Equal(Cantidad, DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V6T1'"))
-        Assert.Equal("Recuento V6", DB.ObtienePrimerDato("Select Observacion From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'V6M1'"))
+    ' RF-31 ra_AjusteDePallet: Ajuste a Cero goes from the type straight to the reasons; the
+    ' confirmation asks for its observation; the pallet's 4 pieces are taken off and it goes to the
+    ' history, and the movement document with the observation goes to the interface.
+    <Fact>
+    Public Sub AjusteDePalletACeroPideLaObservacionAlConfirmar()
+        If EnOtroDominio() Then Return
+        ConTarima(Motivo, "", Sub(DB, N)
+                                  Opcion(N, "6", "Traspaso", "6")
+                                  Captura(N, "txtPallet", "V6T2", "cmdAceptarPallet")
+                                  N.Abre(Liga(N, "IDTipoAjuste=1"))
+                                  N.Abre(Liga(N, "IDMotivoAjuste=3631"))
+                                  Muestra(N, "¿Desea ajustar el pallet V6T2 a cero?")
+                                  Captura(N, "txtObservacionAjusteACero", "Merma V6", "cmdAceptarConfirma")
+                                  Muestra(N, "Ajuste completado con exito con el documento interno: V6M1")
+                                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDConjunto = 'V6T2'"))
+                                  Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From HistTransConjunto Where IDConjunto = 'V6T2'"))
+                                  Ajustado(DB, "Merma V6", "4")
+                              End Sub)
+    End Sub
+
+    ' The adjustment by Ajuste pieces with reason 3631 wrote internal movement document V6M1 with the
+    ' observation Observacion, and the interface exported it.
+    Private Shared Sub Ajustado(ByVal DB As LORSANIX.DBNew_Class, ByVal Observacion As String, ByVal Ajuste As String)
+        Assert.Equal(Observacion, DB.ObtienePrimerDato("Select Observacion From DocumentoMovimientoInterno Where IDDocumentoMovimientoInterno = 'V6M1'"))
         Assert.Equal(Ajuste & ":3631", DB.ObtienePrimerDato("Select Cast(Cantidad As varchar(10)) + ':' + Cast(IDMotivoAjuste As varchar(10)) From MovimientoInternoExportacion Where IDDocumentoMovimientoInterno = 'V6M1'"))
     End Sub
 
@@ -476,7 +496,8 @@ Public Class RadioTraspasosTests
                                   N.Llena(N.Nombre("txtCantidad"), "3").Llena(N.Nombre("txtObservacion"), "Recuento V6")
                                   Captura(N, "txtIDProducto", "V6P1", "cmdAceptaProducto")
                                   Muestra(N, "Ajuste completado con exito con el documento interno: V6M1")
-                                  Ajustado(DB, "9", "3")
+                                  Assert.Equal("9", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V6T1'"))
+                                  Ajustado(DB, "Recuento V6", "3")
                                   N.Clic(N.Nombre("cmdErrorAceptar"))
                                   Muestra(N, "Ubicación:")
                               End Sub)
