@@ -10,17 +10,20 @@ Public Class RadioTraspasosTests
     ' The settings of warehouse 1 that warehouse 3600 copies.
     Private Const Configuracion As String = "IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion"
 
-    ' The pallet fixture of warehouse 3600 (pallet V6T1, 6 pieces at location 3600) with a second
-    ' pallet V6T2 of 4 pieces beside it, each its own container as receiving writes them (IDContenedor
-    ' = IDConjunto), a free location 3601 in the same aisle, the storage rules that let the product in, and the
-    ' RF user V6RF (a copy of OPERADOR) working in warehouse 3600.
-    Private Shared Function Limpia(ByVal Mas As String) As String
-        Return Mas & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & "; Delete From PasilloSurtido Where IDBodega = " & B & "; Delete From MotivoAjuste Where IDMotivoAjuste = 3631;" &
+    ' Removes the rows of ConTarimaRF, those that Quita deletes, and the tasks, picking slots and
+    ' settings the runs leave in warehouse 3600.
+    Private Shared Function Limpia(ByVal Quita As String) As String
+        Return Quita & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & "; Delete From PasilloSurtido Where IDBodega = " & B & "; Delete From MotivoAjuste Where IDMotivoAjuste = 3631;" &
             " Delete From ConfiguracionUbicacion Where IDBodega = " & B & "; Delete From RangoDefinicionAlmacenaje Where IDBodega = " & B & "; Delete From CriterioAlmacenaje Where IDBodega = " & B & ";" &
             " Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & ";" & BorraTarima(B, "V6", Nothing)
     End Function
 
-    Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
+    ' Runs Prueba signed in at the hand-held as the RF user V6RF (a copy of OPERADOR) working in
+    ' warehouse 3600, on the pallet fixture of that warehouse (pallet V6T1, 6 pieces at location 3600)
+    ' with a second pallet V6T2 of 4 pieces beside it, each its own container as receiving writes
+    ' them (IDContenedor = IDConjunto), a free location 3601 in the same aisle, the storage rules
+    ' that let the product in, warehouse 1's settings and a pallet sequence, and the rows of Mas.
+    Private Shared Sub ConTarimaRF(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
         Dim DB As New LORSANIX.DBNew_Class
         DB.EjecutaQuery(Limpia(Quita))
         Try
@@ -92,7 +95,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoInternoMueveElPallet()
         If EnOtroDominio() Then Return
-        ConTarima("", "", Sub(DB, N)
+        ConTarimaRF("", "", Sub(DB, N)
                               Opcion(N, "6", "Traspaso", "1")
                               Assert.Equal("Radio/Traspasos/ra_Traspasos.aspx", N.Pagina)
                               Captura(N, "txtConjuntoID", "V6T1", "cmdAceptaConjunto")
@@ -111,7 +114,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoInternoDeVariosPallets()
         If EnOtroDominio() Then Return
-        ConTarima(Abierta, "", Sub(DB, N)
+        ConTarimaRF(Abierta, "", Sub(DB, N)
                                    Opcion(N, "6", "Traspaso", "1")
                                    Captura(N, "txtConjuntoID", "V6T1", "cmdAgregarConjunto")
                                    Captura(N, "txtConjuntoID", "V6T2", "cmdAceptaConjunto")
@@ -139,7 +142,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoAutomaticoLlevaElPalletASuDestino()
         If EnOtroDominio() Then Return
-        ConTarima(Tarea, "", Sub(DB, N)
+        ConTarimaRF(Tarea, "", Sub(DB, N)
                                  Opcion(N, "6", "Traspaso", "4")
                                  Assert.Equal("Radio/Traspasos/ra_TraspasoAutomatico.aspx", N.Pagina)
                                  N.Clic(N.Nombre("cmdAceptaUbicacionSector"))
@@ -164,7 +167,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoAutomaticoProductoDivideYMueveLasPiezas()
         If EnOtroDominio() Then Return
-        ConTarima(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito) Values (3600, 'V6P1', 3600, 1, 3601, 2);", "",
+        ConTarimaRF(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito) Values (3600, 'V6P1', 3600, 1, 3601, 2);", "",
                   Sub(DB, N)
                       Opcion(N, "6", "Traspaso", "8")
                       N.Clic(N.Nombre("cmdAceptarUbicacionSector"))
@@ -189,7 +192,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoInternoRechazaUbicacionesQueNoReciben()
         If EnOtroDominio() Then Return
-        ConTarima(" Update Ubicacion Set IDBloqueo = 2 Where IDBodega = 3600 And IDUbicacion = 3601;", "",
+        ConTarimaRF(" Update Ubicacion Set IDBloqueo = 2 Where IDBodega = 3600 And IDUbicacion = 3601;", "",
                   Sub(DB, N)
                       Opcion(N, "6", "Traspaso", "1")
                       Captura(N, "txtConjuntoID", "V6T1", "cmdAceptaConjunto")
@@ -210,7 +213,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoInternoRechazaPalletsQueNoPuedeTomar()
         If EnOtroDominio() Then Return
-        ConTarima(" Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito, IDUsuario) Values ('V6T2', 6, 3600, 3600, 5, 0, 'V6OTRO');" &
+        ConTarimaRF(" Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito, IDUsuario) Values ('V6T2', 6, 3600, 3600, 5, 0, 'V6OTRO');" &
                   " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, FechaCaducidad, IDContenedor)" &
                   " Values ('V6T3', 1, 'V6P1', 3600, 3601, 'A', 1, 'PZA', 4, 2, 5, 'V6DI1', 1, 'V6L1', '2030-01-01', 'V6T3');", "",
                   Sub(DB, N)
@@ -237,7 +240,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoAutomaticoExigeLaUbicacionYElPalletDeLaTarea()
         If EnOtroDominio() Then Return
-        ConTarima(Tarea, "", Sub(DB, N)
+        ConTarimaRF(Tarea, "", Sub(DB, N)
                                  Opcion(N, "6", "Traspaso", "4")
                                  N.Clic(N.Nombre("cmdAceptaUbicacionSector"))
                                  For Each Paso As String() In {New String() {"txtLocalidadInicial", "3601", "cmdAceptaUbicacionInicio", "Ubicacion erronea", "3600"},
@@ -260,7 +263,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoAutomaticoProductoRechazaOtroProducto()
         If EnOtroDominio() Then Return
-        ConTarima(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito) Values (3600, 'V6P1', 3600, 1, 3601, 2);", "",
+        ConTarimaRF(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito) Values (3600, 'V6P1', 3600, 1, 3601, 2);", "",
                   Sub(DB, N)
                       Opcion(N, "6", "Traspaso", "8")
                       N.Clic(N.Nombre("cmdAceptarUbicacionSector"))
@@ -288,7 +291,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoDePiezasDivideYMueveLaCantidad()
         If EnOtroDominio() Then Return
-        ConTarima(Abierta, "", Sub(DB, N)
+        ConTarimaRF(Abierta, "", Sub(DB, N)
                                    Opcion(N, "6", "Traspaso", "2")
                                    Captura(N, "txtIDUbicacion", "3600", "cmdAceptarUbicacion")
                                    N.Clic(N.Nombre("cmdVistaProducto"))
@@ -316,7 +319,7 @@ Public Class RadioTraspasosTests
     Public Sub TraspasoDePiezasRechazaLoQueLaUbicacionNoTiene()
         If EnOtroDominio() Then Return
         Const Pagina As String = "/LORSANIX/Radio/Traspasos/ra_TraspasosPieza.aspx"
-        ConTarima(Abierta, "", Sub(DB, N)
+        ConTarimaRF(Abierta, "", Sub(DB, N)
                                    Opcion(N, "6", "Traspaso", "2")
                                    For Each Paso As String() In {New String() {"", "txtIDUbicacion", "3601", "cmdAceptarUbicacion", "La ubicacion no tiene inventario."},
                                                                  New String() {"?IDUbicacion=3600", "txtProducto", "V6X9", "cmdAceptarProducto", "El producto no existe en la bodega 3600"},
@@ -338,7 +341,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub TraspasoDePiezasCalidadRechazaUnEstadoInexistente()
         If EnOtroDominio() Then Return
-        ConTarima(Abierta, "", Sub(DB, N)
+        ConTarimaRF(Abierta, "", Sub(DB, N)
                                    Opcion(N, "6", "Traspaso", "3")
                                    Captura(N, "txtIDUbicacion", "3600", "cmdAceptarUbicacion")
                                    Captura(N, "txtProducto", "V6P1", "cmdAceptarProducto")
@@ -365,7 +368,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub PasilloSurtidoDinamicoAsignaLaUbicacionYTraspasa()
         If EnOtroDominio() Then Return
-        ConTarima(Surtido, "", Sub(DB, N)
+        ConTarimaRF(Surtido, "", Sub(DB, N)
                                    Opcion(N, "6", "Traspaso", "5")
                                    Captura(N, "txtIDUbicacion", "3600", "cmdAceptarUbicacion")
                                    Captura(N, "txtProducto", "V6P1", "cmdAceptarProducto")
@@ -391,7 +394,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub PasilloSurtidoDinamicoRechazaCadaDatoInvalido()
         If EnOtroDominio() Then Return
-        ConTarima(Surtido, "", Sub(DB, N)
+        ConTarimaRF(Surtido, "", Sub(DB, N)
                                    Opcion(N, "6", "Traspaso", "5")
                                    For Each Paso As String() In {New String() {"txtIDUbicacion", "3699", "cmdAceptarUbicacion", "La ubicacion se encuentra bloqueada..", "3600"},
                                                                  New String() {"txtProducto", "V6X9", "cmdAceptarProducto", "El producto no existe en la bodega..", "V6P1"},
@@ -426,7 +429,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub AjusteDePalletAMasDesdeElMenu()
         If EnOtroDominio() Then Return
-        ConTarima(Motivo, "", Sub(DB, N)
+        ConTarimaRF(Motivo, "", Sub(DB, N)
                                   Opcion(N, "6", "Traspaso", "6")
                                   Captura(N, "txtPallet", "V6T1", "cmdAceptarPallet")
                                   Muestra(N, "Ajuste a Mas")
@@ -451,7 +454,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub AjusteDePalletACeroPideLaObservacionAlConfirmar()
         If EnOtroDominio() Then Return
-        ConTarima(Motivo, "", Sub(DB, N)
+        ConTarimaRF(Motivo, "", Sub(DB, N)
                                   Opcion(N, "6", "Traspaso", "6")
                                   Captura(N, "txtPallet", "V6T2", "cmdAceptarPallet")
                                   N.Abre(Liga(N, "IDTipoAjuste=1"))
@@ -487,7 +490,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub AjusteUbicacionAgregaPiezasAlPallet()
         If EnOtroDominio() Then Return
-        ConTarima(Motivo, "", Sub(DB, N)
+        ConTarimaRF(Motivo, "", Sub(DB, N)
                                   Opcion(N, "2", "MovInterno", "2")
                                   Assert.Equal("Radio/MovimientoInterno/ra_AjusteUbicacion.aspx", N.Pagina)
                                   Captura(N, "txtIDUbicacion", "3600", "cmdAceptaUbicacion")
@@ -509,7 +512,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub AjusteDePalletRechazaPalletOcupadoYCantidadInvalida()
         If EnOtroDominio() Then Return
-        ConTarima(Motivo & " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito) Values ('V6T2', 6, 3600, 3600, 3601, 4, 0);", "",
+        ConTarimaRF(Motivo & " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito) Values ('V6T2', 6, 3600, 3600, 3601, 4, 0);", "",
                   Sub(DB, N)
                       Opcion(N, "6", "Traspaso", "6")
                       Captura(N, "txtPallet", "V6T2", "cmdAceptarPallet")
@@ -530,7 +533,7 @@ Public Class RadioTraspasosTests
     <Fact>
     Public Sub AjusteUbicacionRechazaUbicacionSinInventarioYOtroProducto()
         If EnOtroDominio() Then Return
-        ConTarima(Motivo & " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+        ConTarimaRF(Motivo & " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
                   " Values (1, 'V6P2', 3600, 3600, 'V6U', 3600, 3600, 2, 'Otro V6', 1, 1, 'NO', 'NO');", " Delete From Producto Where IDProducto = 'V6P2';",
                   Sub(DB, N)
                       Opcion(N, "2", "MovInterno", "2")
