@@ -10,10 +10,11 @@ Public Class RadioTraspasosTests
     ' The settings of warehouse 1 that warehouse 3600 copies.
     Private Const Configuracion As String = "IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion"
 
-    ' Removes the rows of ConTarimaRF, those that Quita deletes, and the tasks, picking slots and
-    ' settings the runs leave in warehouse 3600.
+    ' Removes the rows of ConTarimaRF, those that Quita deletes, and the tasks, picking slots,
+    ' settings and interface log entries the runs leave for warehouse 3600.
     Private Shared Function Limpia(ByVal Quita As String) As String
         Return Quita & " Delete From ConjuntoTarea Where IDBodega = " & B & " Or IDConjunto Like 'V6%'; Delete From ProductoTarea Where IDBodega = " & B & "; Delete From PasilloSurtido Where IDBodega = " & B & "; Delete From MotivoAjuste Where IDMotivoAjuste = 3631;" &
+            " Delete From BitacoraInterfaz Where Mensaje Like '%V6M%';" &
             " Delete From ConfiguracionUbicacion Where IDBodega = " & B & "; Delete From RangoDefinicionAlmacenaje Where IDBodega = " & B & "; Delete From CriterioAlmacenaje Where IDBodega = " & B & ";" &
             " Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & ";" & BorraTarima(B, "V6", Nothing)
     End Function
