@@ -119,12 +119,12 @@ Friend Module DatosPrueba
     End Function
 
     ' A user of the test's own, IDUsuario, a copy of Modelo (ADMIN, or OPERADOR for the hand-held) with its
-    ' password, role, warehouse/company and warehouse permissions: signing in as it leaves Modelo's session
-    ' (one open session a user) to the other tests.
+    ' password, role, warehouse/company and warehouse permissions, not signed in (whether Modelo is or not):
+    ' signing in as it leaves Modelo's session (one open session a user) to the other tests.
     Public Sub CreaUsuario(ByVal IDUsuario As String, Optional ByVal Modelo As String = "ADMIN")
         BorraUsuario(IDUsuario)
         Call New LORSANIX.DBNew_Class().EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-            " Select '" & IDUsuario & "', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = '" & Modelo & "';" &
+            " Select '" & IDUsuario & "', 1, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = '" & Modelo & "';" &
             " Insert Into UsuarioRol (IDUsuario, IDRol) Select '" & IDUsuario & "', IDRol From UsuarioRol Where IDUsuario = '" & Modelo & "';" &
             " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Select '" & IDUsuario & "', IDBodega, IDCompania, EsSupervisor From UsuarioBodegaCompania Where IDUsuario = '" & Modelo & "';" &
             " Insert Into PermisoBodega (IDUsuario, IDBodega) Select '" & IDUsuario & "', IDBodega From PermisoBodega Where IDUsuario = '" & Modelo & "'")

@@ -17,7 +17,9 @@ Public Class RadioIngresoTests
         Dim N As New Navegador("")
         N.Abre(Entrada)
         N.Llena(N.Nombre("txtIDUsuario"), Usuario.ToLower()).Llena(N.Nombre("txtPassword"), "Lorsanix2024")
-        Return N.Clic(N.Nombre("cmdAceptaDatos"))
+        N.Clic(N.Nombre("cmdAceptaDatos"))
+        If N.Usuario = "" Then Throw New Exception(N.Texto)
+        Return N
     End Function
 
     ' From ra_Index: the main menu's option Principal, then option Opcion of its submenu (whose text
@@ -111,6 +113,133 @@ Public Class RadioIngresoTests
                 N.Llena(N.Nombre("txtAndenID"), Numero.ToString()).Llena(N.Nombre("txtPlacas"), "V1PL1").Clic(N.Nombre("cmdAceptaAndenLibera"))
                 Assert.Contains("No se puede liberar el anden " & Numero & ", la recepcion V1RT1 con placas V1PL1 se encuentra en estado", N.Texto)
                 Assert.Equal(Numero.ToString(), DB.ObtienePrimerDato("Select IDAnden From RecepcionTransporte Where IDRecepcionTransporte = 'V1RT1'"))
+            End Sub)
+    End Sub
+
+    ' Container V1CT1 of type 3100 (the warehouse's container configuration for the type: origins,
+    ' destinations and quality not mixed, full pallets allowed) and the pallet's product, whose picking
+    ' criteria let its container type change; the reception's pallet V1CJ1 at the dock's location.
+    Private Const Contenedor As String = " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (3100, 'Caja V1');" &
+        " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V1CT1', 1, 1, 3100, 'Contenedor V1');" &
+        " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 3100, 3100, 'NO', 'NO', 'NO', 'SI');" &
+        " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio," &
+        " AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
+        " Values (1, 'V1P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+        " Update Conjunto Set IDUbicacion = 3100 Where IDConjunto = 'V1CJ1';"
+    Private Const QuitaContenedor As String = " Delete From Contenedor Where IDContenedor Like 'V1%'; Delete From ConfiguracionContenedor Where IDTipoContenedor = 3100;" &
+        " Delete From TipoContenedor Where IDTipoContenedor = 3100;"
+
+    ' RF-09 ra_AsociaContenedor, ra_DesAsociaContenedor (Recibo, 4 and 5): the pallet is put in the
+    ' container, the container's detail lists it, and back at the menu it is taken out again (a pallet
+    ' on its own is its own container).
+    <Fact>
+    Public Sub ContenedorAsociaYDesasociaElPallet()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Contenedor, QuitaContenedor,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "4")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Contenedor/ra_AsociaContenedor.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptaContenedor"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("V1CT1", N.Texto)
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
+                Assert.Equal("V1CT1", DB.ObtienePrimerDato("Select IDContenedor From Conjunto Where IDConjunto = 'V1CJ1'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From TransConjunto Where IDConjunto = 'V1CJ1' And IDUsuario = 'V1RF' And IDTipoTransaccion = 18 And IDContenedor = 'V1CT1'"))
+                N.Clic(N.Nombre("cmdVerDetalle"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("V1CJ1", N.Texto)
+                N.Clic(N.Nombre("cmdContinuar"))
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+                N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "5").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
+                Assert.Equal("Radio/Contenedor/ra_DesAsociaContenedor.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("V1CJ1", DB.ObtienePrimerDato("Select IDContenedor From Conjunto Where IDConjunto = 'V1CJ1'"))
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+            End Sub)
+    End Sub
+
+    ' RF-09 ra_CambiaTipoContenedor, ra_AsociaContenedorUbicacion (Recibo, 6 and 7): the pallet's
+    ' container type is changed, then the pallets at the dock's location go into the container.
+    <Fact>
+    Public Sub ContenedorCambiaTipoYAsociaLaUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Contenedor, QuitaContenedor,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "6")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Contenedor/ra_CambiaTipoContenedor.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ1").Clic(N.Nombre("cmdAceptarConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Caja V1", N.Texto)
+                N.Llena(N.Nombre("DDLIDTipoContenedor"), "3100").Clic(N.Nombre("cmdAceptarTipoContenedor"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Contenedor/ra_CambiaTipoContenedor.aspx", N.Pagina)
+                Assert.Equal("3100", DB.ObtienePrimerDato("Select IDTipoContenedor From Conjunto Where IDConjunto = 'V1CJ1'"))
+                N.Abre(N.Destino("cmdCancelarConjunto"))
+                DesdeMenuRF(N, "3", "RecepcionVer", "7")
+                Assert.Equal("Radio/Contenedor/ra_AsociaContenedorUbicacion.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDUbicacion"), Numero.ToString()).Clic(N.Nombre("cmdAceptarUbicacion"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptarContenedor"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Contenedor asociado con exito", N.Texto)
+                Assert.Equal("V1CT1", DB.ObtienePrimerDato("Select IDContenedor From Conjunto Where IDConjunto = 'V1CJ1'"))
+            End Sub)
+    End Sub
+
+    ' RF-09: a container that does not exist is refused; into the container goes neither the pallet it
+    ' already holds nor a pallet of another quality (the type's configuration does not mix them); each
+    ' error shows its message and Aceptar goes back to the form it came from.
+    <Fact>
+    Public Sub ContenedorRechazaContenedorInexistenteYPalletsQueNoCaben()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Contenedor & " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+                     " Values ('V1CJ2', 1, 'V1P1', 1, 3100, 'Q', 5, 1, 'V1DI1', 1, 1, 10, 'PZA', 'V1L1');", QuitaContenedor,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "4")
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT9").Clic(N.Nombre("cmdAceptaContenedor"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("V1CT9", N.Texto)
+                Assert.DoesNotContain(N.Nombre("txtIDConjunto"), N.Html)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptaContenedor"))
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                For Each Caso As String() In {New String() {"V1CJ1", "El pallet V1CJ1 ya esta asociado al contenedor V1CT1"},
+                                              New String() {"V1CJ2", "El pallet que se quiere asociar tiene el estado calidad Q que es diferente al estado calidad de un pallet del contenedor que es A"}}
+                    N.Llena(N.Nombre("txtIDConjunto"), Caso(0)).Clic(N.Nombre("cmdAceptaConjunto"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.True(N.Texto.Contains(Caso(1)), N.Texto)
+                    N.Clic(N.Nombre("cmdErrorAceptar"))
+                    Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
+                Next
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDContenedor = 'V1CT1'"))
+            End Sub)
+    End Sub
+
+    ' RF-09: the container type of a pallet whose picking criteria apply container types is not
+    ' changed, and a location with no pallets has nothing to put in a container.
+    <Fact>
+    Public Sub ContenedorNoCambiaTipoConCriterioNiAsociaUbicacionVacia()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Contenedor & " Update CriterioSurtido Set AplicaTipoContenedor = 'SI' Where IDCompania = 1 And IDProducto = 'V1P1';", QuitaContenedor,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "6")
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ1").Clic(N.Nombre("cmdAceptarConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Falta configuracion en CriterioSurtido, AplicaTipoContenedor=NO", N.Texto)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoContenedor From Conjunto Where IDConjunto = 'V1CJ1'"))
+                N.Abre("/LORSANIX/Radio/ra_index.aspx")
+                DesdeMenuRF(N, "3", "RecepcionVer", "7")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3199").Clic(N.Nombre("cmdAceptarUbicacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("No hay conjuntos en la ubicacion.", N.Texto)
+                Assert.DoesNotContain(N.Nombre("txtIDContenedor"), N.Html)
             End Sub)
     End Sub
 End Class

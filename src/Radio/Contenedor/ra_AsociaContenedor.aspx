@@ -30,7 +30,10 @@
 <mobile:Form id="frmSeleccionContenedor" runat="server">
   <mobile:Panel id="PanelSeleccionContenedor" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Contenedor" />
       <mobile:TextBox id="txtIDContenedor" runat="server" />
+      <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaContenedor" runat="server" OnClick="cmdCancelaContenedor_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -39,14 +42,14 @@
 <mobile:Form id="frmSeleccionConjunto" runat="server">
   <mobile:Panel id="PanelSeleccionConjunto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Label runat="server" Text="Contenedor" />
       <mobile:Label id="lblIDContenedor" runat="server" />
-      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
+      <mobile:Label runat="server" Text="Pallet" />
+      <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAgrupaConjunto" runat="server" OnClick="cmdAgrupaConjunto_Click" Text="AgrupaConjunto" />
-      <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
+      <mobile:Command id="cmdVerDetalle" runat="server" OnClick="cmdVerDetalle_Click" Text="Ver detalle" />
+      <mobile:Command id="cmdAgrupaConjunto" runat="server" OnClick="cmdAgrupaConjunto_Click" Text="Agrupar" />
       <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaContenedor" runat="server" OnClick="cmdCancelaContenedor_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -54,7 +57,7 @@
   <mobile:Panel id="PanelVerDetalle" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olConjuntos" runat="server" />
-      <mobile:Command id="cmdVerDetalle" runat="server" OnClick="cmdVerDetalle_Click" Text="VerDetalle" />
+      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
