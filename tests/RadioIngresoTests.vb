@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' RF receiving jobs on the hand-held (RF-05 to RF-09): the RF user V1RF signs in at ra_Index2 and reaches
@@ -28,6 +29,24 @@ Public Class RadioIngresoTests
         N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Principal).Clic(N.Nombre("cmdAceptaOpcionMain"))
         Return N.Llena(N.Nombre("txtOpcionMenu" & Submenu), Opcion).Clic(N.Nombre("cmdAceptaOpcion" & Submenu))
     End Function
+
+    ' Chooses, in the RF object list Lista, the row shown as Texto and raises its command Comando.
+    Private Shared Function Elige(ByVal N As Navegador, ByVal Lista As String, ByVal Texto As String, ByVal Comando As String) As Navegador
+        Dim Fila As String = Regex.Match(N.Html, "name=""" & Regex.Escape(N.Nombre(Lista)) & """ value=""s(\d+)"">" & Regex.Escape(Texto) & "<").Groups(1).Value
+        If Fila = "" Then Throw New Exception("La lista " & Lista & " no tiene la fila " & Texto)
+        N.Clic(N.Nombre(Lista), "s" & Fila)
+        Return N.Clic(N.Nombre(Lista), "c" & Fila & ":" & Comando)
+    End Function
+
+    ' Fills Campo with Valor and clicks Boton: the error form shows Mensaje, and its Aceptar brings back
+    ' the form with Campo.
+    Private Shared Sub Rechaza(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Boton As String, ByVal Mensaje As String)
+        N.Llena(N.Nombre(Campo), Valor).Clic(N.Nombre(Boton))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.True(N.Texto.Contains(Mensaje), N.Texto)
+        N.Clic(N.Nombre("cmdErrorAceptar"))
+        Assert.Contains(N.Nombre(Campo), N.Html)
+    End Sub
 
     ' Runs Prueba signed in as the RF user on the reception's rows (and those of Mas), removing them
     ' (and those Quita deletes) before and after.
@@ -203,21 +222,11 @@ Public Class RadioIngresoTests
                      " Values ('V1CJ2', 1, 'V1P1', 1, 3100, 'Q', 5, 1, 'V1DI1', 1, 1, 10, 'PZA', 'V1L1');", QuitaContenedor,
             Sub(DB, N)
                 DesdeMenuRF(N, "3", "RecepcionVer", "4")
-                N.Llena(N.Nombre("txtIDContenedor"), "V1CT9").Clic(N.Nombre("cmdAceptaContenedor"))
-                Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("V1CT9", N.Texto)
-                Assert.DoesNotContain(N.Nombre("txtIDConjunto"), N.Html)
-                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Rechaza(N, "txtIDContenedor", "V1CT9", "cmdAceptaContenedor", "V1CT9")
                 N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptaContenedor"))
                 N.Llena(N.Nombre("txtIDConjunto"), "V1CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
-                For Each Caso As String() In {New String() {"V1CJ1", "El pallet V1CJ1 ya esta asociado al contenedor V1CT1"},
-                                              New String() {"V1CJ2", "El pallet que se quiere asociar tiene el estado calidad Q que es diferente al estado calidad de un pallet del contenedor que es A"}}
-                    N.Llena(N.Nombre("txtIDConjunto"), Caso(0)).Clic(N.Nombre("cmdAceptaConjunto"))
-                    Assert.Equal("", N.ErrorServidor)
-                    Assert.True(N.Texto.Contains(Caso(1)), N.Texto)
-                    N.Clic(N.Nombre("cmdErrorAceptar"))
-                    Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
-                Next
+                Rechaza(N, "txtIDConjunto", "V1CJ1", "cmdAceptaConjunto", "El pallet V1CJ1 ya esta asociado al contenedor V1CT1")
+                Rechaza(N, "txtIDConjunto", "V1CJ2", "cmdAceptaConjunto", "El pallet que se quiere asociar tiene el estado calidad Q que es diferente al estado calidad de un pallet del contenedor que es A")
                 Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDContenedor = 'V1CT1'"))
             End Sub)
     End Sub
@@ -240,6 +249,68 @@ Public Class RadioIngresoTests
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains("No hay conjuntos en la ubicacion.", N.Texto)
                 Assert.DoesNotContain(N.Nombre("txtIDContenedor"), N.Html)
+            End Sub)
+    End Sub
+
+    ' Pallet V1CJ9, 8 pieces of the product with supplier lot LP9, shipped (history) with the output
+    ' document V1DS5 to the reception's supplier.
+    Private Const Devolucion As String = " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDDestino) Values ('V1DS5', 1, 1, 'V1PROV');" &
+        " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDCompania, IDProducto, IDBodega, Cantidad, LoteProveedor, LoteFabricante)" &
+        " Values (Now(), 'V1RF', 5, 'V1CJ9', 'V1DS5', 1, 'V1P1', 1, 8, 'LP9', 'LF9');"
+    Private Const QuitaDevolucion As String = " Delete From DocumentoSalida Where IDDocumentoSalida = 'V1DS5';"
+
+    ' RF-05 ra_DocumentoIngreso (Recibo, 1): an inbound document of the reception's type is captured on
+    ' the hand-held: its number and reference, its origin, then a pallet the origin got back, with the
+    ' quantity; accepting the line writes the document and its line, and closing goes back to the menu.
+    <Fact>
+    Public Sub DocumentoIngresoCapturaDocumentoYPartida()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Devolucion, QuitaDevolucion,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "1")
+                Assert.Equal("Radio/Ingreso/ra_DocumentoIngreso.aspx", N.Pagina)
+                Elige(N, "olTipoIngreso", "Ingreso V1", "Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDDocumentoIngreso"), "V1DI5").Llena(N.Nombre("txtDocumentoReferencia"), "REF-V1").Clic(N.Nombre("cmdAceptaDocumentoIngreso"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("V1DI5", N.Texto)
+                N.Llena(N.Nombre("txtIDOrigen"), "V1PROV").Clic(N.Nombre("cmdAceptaOrigen"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ9").Clic(N.Nombre("cmdAceptaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("8", N.Valor("txtCantidadRequerida"))
+                N.Llena(N.Nombre("txtCantidadRequerida"), "6").Clic(N.Nombre("cmdAceptaCantidad"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Caja V1", N.Texto)
+                N.Clic(N.Nombre("cmdAceptaPartida"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
+                Assert.Equal("3100|V1PROV|REF-V1|1", DB.ObtienePrimerDato("Select Concat(IDTipoIngreso, '|', IDOrigen, '|', DocumentoReferencia, '|', IDEstadoIngreso) From DocumentoIngreso Where IDDocumentoIngreso = 'V1DI5'"))
+                Assert.Equal("1|V1P1|6|LP9|V1CJ9", DB.ObtienePrimerDato("Select Concat(IDDetalleIngreso, '|', IDProducto, '|', CantidadPedida, '|', LoteProveedor, '|', Nota2) From DetalleIngreso Where IDDocumentoIngreso = 'V1DI5'"))
+                N.Clic(N.Nombre("cmdCerrarDocumentoIngreso"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+            End Sub)
+    End Sub
+
+    ' RF-05: the document's number must be new and its origin known; the pallet must be one the origin
+    ' got back and not already in stock, and its quantity no more than was shipped; each error shows
+    ' its message and Aceptar goes back to the form that asked for it.
+    <Fact>
+    Public Sub DocumentoIngresoRechazaDocumentoOrigenPalletYCantidad()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Devolucion, QuitaDevolucion,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "1")
+                Elige(N, "olTipoIngreso", "Ingreso V1", "Seleccionar")
+                Rechaza(N, "txtIDDocumentoIngreso", "V1DI1", "cmdAceptaDocumentoIngreso", "El documento: V1DI1 ya se encuentra dado de alta en el sistema.")
+                N.Llena(N.Nombre("txtIDDocumentoIngreso"), "V1DI5").Clic(N.Nombre("cmdAceptaDocumentoIngreso"))
+                Rechaza(N, "txtIDOrigen", "V1PRX", "cmdAceptaOrigen", "V1PRX")
+                N.Llena(N.Nombre("txtIDOrigen"), "V1PROV").Clic(N.Nombre("cmdAceptaOrigen"))
+                Rechaza(N, "txtIDConjunto", "V1CJ1", "cmdAceptaConjunto", "El Pallet V1CJ1 ya se encuetra en dentro del inventario de una bodega.")
+                Rechaza(N, "txtIDConjunto", "V1CJ8", "cmdAceptaConjunto", "El Pallet V1CJ8 no esta disponible para ser ingresado con la configuración actual.")
+                N.Llena(N.Nombre("txtIDConjunto"), "V1CJ9").Clic(N.Nombre("cmdAceptaConjunto"))
+                Rechaza(N, "txtCantidadRequerida", "9", "cmdAceptaCantidad", "La cantidad ingresada debe ser menor o igual a la Cantidad Máxima.")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngreso Where IDDocumentoIngreso = 'V1DI5'"))
             End Sub)
     End Sub
 End Class

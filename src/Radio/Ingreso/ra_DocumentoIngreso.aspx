@@ -24,22 +24,19 @@
 <mobile:Form id="frmSolDocumentoIngreso" runat="server">
   <mobile:Panel id="PanelSolDocumentoIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Documento de ingreso" />
       <mobile:TextBox id="txtIDDocumentoIngreso" runat="server" />
+      <mobile:Label runat="server" Text="Documento de referencia" />
       <mobile:TextBox id="txtDocumentoReferencia" runat="server" />
       <mobile:Command id="cmdAceptaDocumentoIngreso" runat="server" OnClick="cmdAceptaDocumentoIngreso_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaDocumentoIngreso" runat="server" OnClick="cmdCancelaDocumentoIngreso_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaOrigen" runat="server" OnClick="cmdCancelaOrigen_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaCantidad" runat="server" OnClick="cmdCancelaCantidad_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaPartida" runat="server" OnClick="cmdAceptaPartida_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaPartida" runat="server" OnClick="cmdCancelaPartida_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCanelaConjunto" runat="server" OnClick="cmdCanelaConjunto_Click" Text="CanelaConjunto" />
-      <mobile:Command id="cmdCerrarDocumentoIngreso" runat="server" OnClick="cmdCerrarDocumentoIngreso_Click" Text="CerrarDocumentoIngreso" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSolCantidad" runat="server">
   <mobile:Panel id="PanelSolCantidad" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Cantidad" />
       <mobile:TextBox id="txtCantidadRequerida" runat="server" />
       <mobile:Label id="lblNumeroPartidasCantidad" runat="server" />
       <mobile:Label id="lblIDDocumentoIngresoCantidad" runat="server" />
@@ -49,6 +46,7 @@
       <mobile:Label id="lblLoteProveedor" runat="server" />
       <mobile:Label id="lbltxtCantidadRequerida" runat="server" />
       <mobile:Command id="cmdAceptaCantidad" runat="server" OnClick="cmdAceptaCantidad_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCantidad" runat="server" OnClick="cmdCancelaCantidad_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -63,6 +61,8 @@
       <mobile:Label id="lblCantidadIngresada" runat="server" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
+      <mobile:Command id="cmdAceptaPartida" runat="server" OnClick="cmdAceptaPartida_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaPartida" runat="server" OnClick="cmdCancelaPartida_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -85,9 +85,11 @@
 <mobile:Form id="frmSolOrigen" runat="server">
   <mobile:Panel id="PanelSolOrigen" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Origen" />
       <mobile:TextBox id="txtIDOrigen" runat="server" />
       <mobile:Label id="lblIDDocumentoIngresoOrigen" runat="server" />
       <mobile:Command id="cmdAceptaOrigen" runat="server" OnClick="cmdAceptaOrigen_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaOrigen" runat="server" OnClick="cmdCancelaOrigen_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="Panel1" runat="server">
@@ -98,10 +100,13 @@
 <mobile:Form id="frmSolConjunto" runat="server">
   <mobile:Panel id="PanelSolConjunto" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Pallet" />
       <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Label id="lblIDDocumentoIngresoConjunto" runat="server" />
       <mobile:Label id="lblNumeroPartidasConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCanelaConjunto" runat="server" OnClick="cmdCanelaConjunto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCerrarDocumentoIngreso" runat="server" OnClick="cmdCerrarDocumentoIngreso_Click" Text="Cerrar documento" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
