@@ -30,10 +30,11 @@ Public Class RadioIngresoTests
         Return N.Llena(N.Nombre("txtOpcionMenu" & Submenu), Opcion).Clic(N.Nombre("cmdAceptaOpcion" & Submenu))
     End Function
 
-    ' Chooses, in the RF object list Lista, the row shown as Texto and raises its command Comando.
+    ' Chooses, in the RF object list Lista, the row shown as Texto (its blanks as many as the row has) and
+    ' raises its command Comando.
     Private Shared Function Elige(ByVal N As Navegador, ByVal Lista As String, ByVal Texto As String, ByVal Comando As String) As Navegador
-        Dim Fila As String = Regex.Match(N.Html, "name=""" & Regex.Escape(N.Nombre(Lista)) & """ value=""s(\d+)"">" & Regex.Escape(Texto) & "<").Groups(1).Value
-        If Fila = "" Then Throw New Exception("La lista " & Lista & " no tiene la fila " & Texto)
+        Dim Fila As String = Regex.Match(N.Html, "name=""" & Regex.Escape(N.Nombre(Lista)) & """ value=""s(\d+)"">\s*" & Regex.Escape(Texto).Replace("\ ", "\s+") & "\s*<").Groups(1).Value
+        If Fila = "" Then Throw New Exception("La lista " & Lista & " no tiene la fila " & Texto & ": " & N.Texto)
         N.Clic(N.Nombre(Lista), "s" & Fila)
         Return N.Clic(N.Nombre(Lista), "c" & Fila & ":" & Comando)
     End Function
@@ -311,6 +312,53 @@ Public Class RadioIngresoTests
                 N.Llena(N.Nombre("txtIDConjunto"), "V1CJ9").Clic(N.Nombre("cmdAceptaConjunto"))
                 Rechaza(N, "txtCantidadRequerida", "9", "cmdAceptaCantidad", "La cantidad ingresada debe ser menor o igual a la Cantidad Máxima.")
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngreso Where IDDocumentoIngreso = 'V1DI5'"))
+            End Sub)
+    End Sub
+
+    ' A second document V1DI6 of the reception's supplier, line 1 of 10 pieces of the product to be
+    ' received at the reception's dock (truck unloading, its transport type a trailer), and the product's
+    ' build (10 boxes of 1) for that supplier.
+    Private Const PorRecibir As String = Camion &
+        " Update RecepcionTransporte Set IDEstadoRecepcion = 3, IDEstadoOperacion = 2 Where IDRecepcionTransporte = 'V1RT1';" &
+        " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('V1RT1', 'V1DI6');" &
+        " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso) Values ('V1DI6', 1, 1, 3100, 1, 2, 'V1PROV', 3);" &
+        " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida, IDEstadoIngreso) Values ('V1DI6', 1, 'V1P1', 1, 10, 0, 1);" &
+        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja) Values (3100, 1, 'V1P1', 10, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (3100, 'V1PROV');"
+    Private Const QuitaPorRecibir As String = QuitaCamion & " Delete From Armado Where IDArmado = 3100; Delete From ArmadoOrigen Where IDArmado = 3100;"
+
+    ' RF-06 ra_IngresoDoctoIngreso (Anden y patio, 3): at the dock, the document's line is received in
+    ' two pallets, the first by choosing the line, the second by the product's code; with the line
+    ' complete the page lists the dock's documents still pending (none), and Cancelar twice goes back
+    ' to the menu.
+    <Fact>
+    Public Sub IngresoDoctoIngresoRecibeLaPartidaPorLineaYPorCodigo()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir, QuitaPorRecibir,
+            Sub(DB, N)
+                DesdeMenuRF(N, "4", "AndenPatio", "3")
+                Assert.Equal("Radio/Ingreso/ra_IngresoDoctoIngreso.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDAnden"), Numero.ToString()).Clic(N.Nombre("cmdAceptaAnden"))
+                Assert.Equal("", N.ErrorServidor)
+                Elige(N, "olDocumentoIngreso", "V1DI6", "Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                Elige(N, "olDetalleIngreso", "V1P1 Caja V1", "Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtCantidad"), "6").Llena(N.Nombre("txtIDEstadoCalidad"), "A").Clic(N.Nombre("cmdAceptaDatos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("6", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDDocumentoIngreso = 'V1DI6'"))
+                N.Clic(N.Nombre("cmdRecepcionPorCodigo"))
+                N.Llena(N.Nombre("txtIDProducto"), "V1P1").Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaRecepcionPorCodigo"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDEstadoCalidad"), "A").Clic(N.Nombre("cmdAceptaDatos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Equal("2|10", DB.ObtienePrimerDato("Select Concat(Count(*), '|', Sum(Cantidad)) From Conjunto Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Contains(N.Nombre("cmdCancelaDocumentoIngreso"), N.Html)
+                Assert.DoesNotContain("V1DI6", N.Texto)
+                N.Clic(N.Nombre("cmdCancelaDocumentoIngreso"))
+                N.Clic(N.Nombre("cmdCancelaAnden"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=AndenPatio", N.Pagina)
             End Sub)
     End Sub
 End Class
