@@ -361,4 +361,31 @@ Public Class RadioIngresoTests
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=AndenPatio", N.Pagina)
             End Sub)
     End Sub
+
+    ' RF-06 ra_IngresoXProducto (Anden y patio, 4): at the dock the product is scanned and its pending
+    ' line received as one pallet; the page asks for the next product, and Cancelar twice goes back to
+    ' the menu.
+    <Fact>
+    Public Sub IngresoXProductoRecibeElProductoDelAnden()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir, QuitaPorRecibir,
+            Sub(DB, N)
+                DesdeMenuRF(N, "4", "AndenPatio", "4")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Ingreso/ra_IngresoXProducto.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDAnden"), Numero.ToString()).Clic(N.Nombre("cmdAceptaAnden"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDProducto"), "V1P1").Clic(N.Nombre("cmdAceptaProducto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("V1DI6"), N.Texto)
+                N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptaDatos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True("10" = DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"), N.Texto)
+                Assert.Equal("1|10", DB.ObtienePrimerDato("Select Concat(Count(*), '|', Sum(Cantidad)) From Conjunto Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Contains(N.Nombre("cmdAceptaProducto"), N.Html)
+                N.Clic(N.Nombre("cmdCancelaProducto"))
+                N.Clic(N.Nombre("cmdCancelaAnden"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=AndenPatio", N.Pagina)
+            End Sub)
+    End Sub
 End Class
