@@ -731,7 +731,7 @@ Public Class ra_IngresoXCodigo
         ' VerificacionAutomatica other than SI or NO, or SI with UbicacionAutomatica other than SI
         ' or NO, creates nothing. _TipoMensaje 1 to 4 records which path ran.
         If _VerificacionAutomatica = "NO" Then '/ SI SE CREA UN INGRESO PERO NO UNO VERIFICADO
-            _Ingreso.CreaIngresoDetalle(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, 0, _IDDestino, _CajaXConjunto, _UnidadXCaja, 0, 0, Nothing)
+            _Ingreso.CreaIngresoDetalle(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, Nothing, Nothing, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _CajaXConjunto, _UnidadXCaja, Nothing)
             _TipoMensaje = 1
         End If
         If _VerificacionAutomatica = "SI" And _UbicacionAutomatica = "NO" Then 'PERO CON VERIFICACION AUTOMATICA
@@ -770,7 +770,7 @@ Public Class ra_IngresoXCodigo
         ByVal _Ingreso As Ingreso_Class, _
         ByRef _TipoMensaje As Integer, _
         Optional ByRef _IDDestino As String = Nothing)
-        _Ingreso.CreaIngresoDetalleConVerifica(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, 0, _IDDestino, _CajaXConjunto, _UnidadXCaja, 0, 0)
+        _Ingreso.CreaIngresoDetalleConVerifica(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, Nothing, Nothing, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _CajaXConjunto, _UnidadXCaja)
         _TipoMensaje = 2
     End Sub
 
@@ -798,7 +798,7 @@ Public Class ra_IngresoXCodigo
         ByVal _Ingreso As Ingreso_Class, _
         ByRef _TipoMensaje As Integer, _
         Optional ByRef _IDDestino As String = Nothing)
-        _Ingreso.CreaIngresoDetalleConVerificaUbica(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, 0, _IDDestino, _CajaXConjunto, _UnidadXCaja, 0, 0)
+        _Ingreso.CreaIngresoDetalleConVerificaUbica(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, Nothing, Nothing, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _CajaXConjunto, _UnidadXCaja)
         _TipoMensaje = 3
     End Sub
 
@@ -826,7 +826,7 @@ Public Class ra_IngresoXCodigo
         ByVal _Ingreso As Ingreso_Class, _
         ByRef _TipoMensaje As Integer, _
         Optional ByRef _IDDestino As String = Nothing)
-        _Ingreso.CreaIngresoDetalleConVerificaUbicaConfirma(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, 0, _IDDestino, _CajaXConjunto, _UnidadXCaja, 0, 0, Nothing)
+        _Ingreso.CreaIngresoDetalleConVerificaUbicaConfirma(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, Nothing, Nothing, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _CajaXConjunto, _UnidadXCaja, Nothing)
         _TipoMensaje = 4
     End Sub
 

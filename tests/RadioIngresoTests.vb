@@ -388,4 +388,33 @@ Public Class RadioIngresoTests
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=AndenPatio", N.Pagina)
             End Sub)
     End Sub
+
+    ' RF-06 ra_IngresoXCodigo (Anden y patio, 6): at the dock each scan of the product's code counts one
+    ' piece; Recibir receives the pieces counted against the document's pending line and starts over at
+    ' the dock, whose Cancelar goes back to the menu (receipt type
+    ' printing no labels: this page prints them within its open transaction, where the label's own
+    ' query does not see the new pallets).
+    <Fact>
+    Public Sub IngresoXCodigoRecibeLasPiezasLeidas()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & " Update ConfiguracionIngreso Set IDNivelImpresion = 1 Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100;", QuitaPorRecibir,
+            Sub(DB, N)
+                DesdeMenuRF(N, "4", "AndenPatio", "6")
+                Assert.Equal("Radio/Ingreso/ra_IngresoXCodigo.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDAnden"), Numero.ToString()).Clic(N.Nombre("cmdAceptaAnden"))
+                Assert.Equal("", N.ErrorServidor)
+                For Lectura As Integer = 1 To 3
+                    N.Llena(N.Nombre("txtIDProducto"), "V1P1").Clic(N.Nombre("cmdAceptaProducto"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(N.Nombre("cmdRecibirProducto"), N.Html)
+                Next
+                N.Clic(N.Nombre("cmdRecibirProducto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True("3" = DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"), N.Texto)
+                Assert.Equal("3", DB.ObtienePrimerDato("Select Sum(Cantidad) From Conjunto Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Contains(N.Nombre("cmdAceptaAnden"), N.Html)
+                N.Clic(N.Nombre("cmdCancelaAnden"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=AndenPatio", N.Pagina)
+            End Sub)
+    End Sub
 End Class

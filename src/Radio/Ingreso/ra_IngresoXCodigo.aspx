@@ -4,6 +4,7 @@
 <mobile:Form id="frmSolAnden" runat="server">
   <mobile:Panel id="PanelSolAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Andén" />
       <mobile:TextBox id="txtIDAnden" runat="server" />
       <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
@@ -13,9 +14,10 @@
 <mobile:Form id="frmSolProducto" runat="server">
   <mobile:Panel id="PanelSolProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdRecibirProducto" runat="server" OnClick="cmdRecibirProducto_Click" Text="RecibirProducto" />
+      <mobile:Command id="cmdRecibirProducto" runat="server" OnClick="cmdRecibirProducto_Click" Text="Recibir" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
