@@ -814,6 +814,8 @@ Public Class ra_IngresoDoctoIngreso
                 _Cantidad.Visible = False
                 _lblCantidad.Visible = False
                 _ActivafrmSolDatos()
+            Else
+                Me.ActiveForm = frmError
             End If
         Else
             Me.ActiveForm = frmError

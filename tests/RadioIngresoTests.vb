@@ -417,4 +417,32 @@ Public Class RadioIngresoTests
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=AndenPatio", N.Pagina)
             End Sub)
     End Sub
+
+    ' RF-06: a dock with no documents has nothing to receive; a line takes no more than was ordered,
+    ' and receiving by code takes only a product of the document; each error shows its message and
+    ' nothing is received.
+    <Fact>
+    Public Sub IngresoDoctoIngresoRechazaAndenCantidadYProductoAjenos()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
+                     " Select 1, 'V1P2', 'Otra V1', IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta From Producto Where IDCompania = 1 And IDProducto = 'V1P1';", QuitaPorRecibir,
+            Sub(DB, N)
+                DesdeMenuRF(N, "4", "AndenPatio", "3")
+                Rechaza(N, "txtIDAnden", "3101", "cmdAceptaAnden", "No hay documento(s) asociado(s) al anden seleccionado")
+                N.Llena(N.Nombre("txtIDAnden"), Numero.ToString()).Clic(N.Nombre("cmdAceptaAnden"))
+                Elige(N, "olDocumentoIngreso", "V1DI6", "Seleccionar")
+                Elige(N, "olDetalleIngreso", "V1P1 Caja V1", "Seleccionar")
+                N.Llena(N.Nombre("txtCantidad"), "11").Llena(N.Nombre("txtIDEstadoCalidad"), "A").Clic(N.Nombre("cmdAceptaDatos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("La cantidad no puede ser mayor a la cantidad pedida..", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Clic(N.Nombre("cmdCancelaDatos"))
+                N.Clic(N.Nombre("cmdRecepcionPorCodigo"))
+                N.Llena(N.Nombre("txtIDProducto"), "V1P2").Llena(N.Nombre("txtCantidad"), "1").Clic(N.Nombre("cmdAceptaRecepcionPorCodigo"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("El producto no corresponde al Documento de ingreso", N.Texto)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDDocumentoIngreso = 'V1DI6'"))
+            End Sub)
+    End Sub
 End Class
