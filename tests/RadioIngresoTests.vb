@@ -142,10 +142,12 @@ Public Class RadioIngresoTests
     Private Const Contenedor As String = " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (3100, 'Caja V1');" &
         " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V1CT1', 1, 1, 3100, 'Contenedor V1');" &
         " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 3100, 3100, 'NO', 'NO', 'NO', 'SI');" &
-        " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio," &
-        " AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
-        " Values (1, 'V1P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+        Criterio &
         " Update Conjunto Set IDUbicacion = 3100 Where IDConjunto = 'V1CJ1';"
+    ' The product's picking criteria (container type not applied).
+    Private Const Criterio As String = " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio," &
+        " AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
+        " Values (1, 'V1P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
     Private Const QuitaContenedor As String = " Delete From Contenedor Where IDContenedor Like 'V1%'; Delete From ConfiguracionContenedor Where IDTipoContenedor = 3100;" &
         " Delete From TipoContenedor Where IDTipoContenedor = 3100;"
 
@@ -316,9 +318,9 @@ Public Class RadioIngresoTests
     End Sub
 
     ' A second document V1DI6 of the reception's supplier, line 1 of 10 pieces of the product to be
-    ' received at the reception's dock (truck unloading, its transport type a trailer), and the product's
-    ' build (10 boxes of 1) for that supplier.
-    Private Const PorRecibir As String = Camion &
+    ' received at the reception's dock (truck unloading, its transport type a trailer), the product's
+    ' build (10 boxes of 1) for that supplier and its picking criteria.
+    Private Const PorRecibir As String = Camion & Criterio &
         " Update RecepcionTransporte Set IDEstadoRecepcion = 3, IDEstadoOperacion = 2 Where IDRecepcionTransporte = 'V1RT1';" &
         " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('V1RT1', 'V1DI6');" &
         " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso) Values ('V1DI6', 1, 1, 3100, 1, 2, 'V1PROV', 3);" &
@@ -443,6 +445,40 @@ Public Class RadioIngresoTests
                 Assert.Contains("El producto no corresponde al Documento de ingreso", N.Texto)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDDocumentoIngreso = 'V1DI6'"))
+            End Sub)
+    End Sub
+
+    ' The pallet of 10 pieces of document V1DI6's line received at the dock (Ingreso_Class, receipt
+    ' type printing no labels), waiting for its verification; its id.
+    Private Shared Function Recibido(ByVal DB As LORSANIX.DBNew_Class) As String
+        DB.EjecutaQuery("Update ConfiguracionIngreso Set IDNivelImpresion = 1 Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100")
+        Dim Ingreso As New LORSANIX.Ingreso_Class
+        Ingreso.CreaIngresoDetalle("V1DI6", 1, 1, Usuario, 1, "A", -1, Numero, Nothing, Nothing, Nothing, 0, Nothing, Nothing, Nothing, Nothing, Nothing, 10, 1, 1, Nothing, Nothing, 1, 10)
+        Assert.False(Ingreso.Err, Ingreso.ErrorStr)
+        Return DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'V1DI6'")
+    End Function
+
+    ' RF-07 ra_ChkAduanaB (Recibo, 3): the received pallet is verified with its quantity; it leaves the
+    ' verification for its put-away and the page asks for the next pallet.
+    <Fact>
+    Public Sub VerificacionVerificaElPalletRecibido()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir, QuitaPorRecibir,
+            Sub(DB, N)
+                Dim Pallet As String = Recibido(DB)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
+                DesdeMenuRF(N, "3", "RecepcionVer", "3")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Aduana/ra_ChkAduanaB.aspx?TipoProceso=Verificacion", N.Pagina)
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Html.Contains(N.Nombre("txtCantidad")), N.Texto)
+                N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptaVerificacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
+                Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
             End Sub)
     End Sub
 End Class
