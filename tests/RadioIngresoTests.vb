@@ -53,7 +53,8 @@ Public Class RadioIngresoTests
     ' (and those Quita deletes) before and after.
     Private Shared Sub ConRecepcion(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
         Dim DB As New LORSANIX.DBNew_Class
-        Dim Limpia As String = Quita & DatosPrueba.LimpiaRecepcionEnAnden(Tag, Numero) &
+        Dim Limpia As String = Quita & " Delete From ConjuntoAduana Where IDConjunto In (Select IDConjunto From Conjunto Where IDDocumentoIngreso Like '" & Tag & "%');" &
+            DatosPrueba.LimpiaRecepcionEnAnden(Tag, Numero) &
             "; Delete From TransRecepcionTransporte Where IDRecepcionTransporte Like '" & Tag & "%'"
         DB.EjecutaQuery(Limpia)
         Try
@@ -479,6 +480,64 @@ Public Class RadioIngresoTests
                 Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
                 N.Clic(N.Nombre("cmdCancelaConjunto"))
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+            End Sub)
+    End Sub
+
+    ' RF-07 ra_ChkAduanaB (Recibo, 2 and 3), with pre-verification: the pallet's quantity is
+    ' pre-verified, then its verification shows the pre-verified data and takes the security key the
+    ' form shows; the pallet leaves the verification.
+    <Fact>
+    Public Sub VerificacionConfirmaLaPreverificacionConLaClave()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir, QuitaPorRecibir,
+            Sub(DB, N)
+                Dim Pallet As String = Recibido(DB)
+                DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaPreVerificacion = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100")
+                DesdeMenuRF(N, "3", "RecepcionVer", "2")
+                Assert.Equal("Radio/Aduana/ra_ChkAduanaB.aspx?TipoProceso=PreVerificacion", N.Pagina)
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptaVerificacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Html.Contains(N.Nombre("txtIDConjunto")), N.Texto)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From ConjuntoAduana Where IDConjunto = '" & Pallet & "'"))
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "3").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Dim Clave As String = New LORSANIX.VariablesRF_Class().ObtieneValor(Usuario, "IDSeguridad")
+                Assert.True(N.Texto.Contains(Clave), N.Texto)
+                N.Llena(N.Nombre("txtIDSeguridadCPV"), Clave).Clic(N.Nombre("cmdAceptaCPV"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True("2" = DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"), N.Texto)
+                Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
+            End Sub)
+    End Sub
+
+    ' RF-07: only a pallet waiting for verification is verified, with no more than its quantity; with
+    ' pre-verification, a pallet must be pre-verified first and its key typed as shown.
+    <Fact>
+    Public Sub VerificacionRechazaPalletCantidadYClave()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir, QuitaPorRecibir,
+            Sub(DB, N)
+                Dim Pallet As String = Recibido(DB)
+                DesdeMenuRF(N, "3", "RecepcionVer", "3")
+                Rechaza(N, "txtIDConjunto", "V1CJ1", "cmdAceptaConjunto", "El pallet no esta pendiente de este proceso")
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                Rechaza(N, "txtCantidad", "11", "cmdAceptaVerificacion", "La cantidad no debe ser mayor a la del conjunto.")
+                N.Clic(N.Nombre("cmdCancelaVerificacion"))
+                DB.EjecutaQuery("Update ConfiguracionIngreso Set AplicaPreVerificacion = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100")
+                Rechaza(N, "txtIDConjunto", Pallet, "cmdAceptaConjunto", "El pallet no ha sido preverificado.")
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "2").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptaVerificacion"))
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                N.Llena(N.Nombre("txtOpcionMenuRecepcionVer"), "3").Clic(N.Nombre("cmdAceptaOpcionRecepcionVer"))
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                Rechaza(N, "txtIDSeguridadCPV", "x", "cmdAceptaCPV", "La clave digitada no corresponde a la indicada. Intente nuevamente")
+                Assert.NotEqual("2", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
             End Sub)
     End Sub
 End Class
