@@ -137,14 +137,13 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' Container V1CT1 of type 3100 (the warehouse's container configuration for the type: origins,
+    ' Container V1CT1 of type 3100 (Caja: the warehouse's container configuration for the type: origins,
     ' destinations and quality not mixed, full pallets allowed) and the pallet's product, whose picking
     ' criteria let its container type change; the reception's pallet V1CJ1 at the dock's location.
-    Private Const Contenedor As String = " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (3100, 'Caja V1');" &
+    Private Const Contenedor As String = Caja & Criterio & " Update Conjunto Set IDUbicacion = 3100 Where IDConjunto = 'V1CJ1';"
+    Private Const Caja As String = " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (3100, 'Caja V1');" &
         " Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V1CT1', 1, 1, 3100, 'Contenedor V1');" &
-        " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 3100, 3100, 'NO', 'NO', 'NO', 'SI');" &
-        Criterio &
-        " Update Conjunto Set IDUbicacion = 3100 Where IDConjunto = 'V1CJ1';"
+        " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (1, 1, 3100, 3100, 'NO', 'NO', 'NO', 'SI');"
     ' The product's picking criteria (container type not applied).
     Private Const Criterio As String = " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, AplicaArmado, ArmadoObligatorio," &
         " AplicaCaducidad, CaducidadObligatoria, GeneraMovPiezas, VerificaProductoSurtido, VerificaProductoCarga, Pesar, SurtidoConCajas, SeparaLoteSurtido, SolicitaLoteSurtido, SeparaDoctoSurtido)" &
@@ -538,6 +537,35 @@ Public Class RadioIngresoTests
                 N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
                 Rechaza(N, "txtIDSeguridadCPV", "x", "cmdAceptaCPV", "La clave digitada no corresponde a la indicada. Intente nuevamente")
                 Assert.NotEqual("2", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
+            End Sub)
+    End Sub
+
+    ' RF-07 ra_ChkAduanaBConContenedor (Recibo, 8): the container is given first, then the received
+    ' pallet is verified into it (the receipt type verifies the quantity); the container's detail lists
+    ' the pallet.
+    <Fact>
+    Public Sub VerificacionConContenedorVerificaElPalletEnElContenedor()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & Caja & " Update ConfiguracionIngreso Set VerificaCantidad = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100;", QuitaPorRecibir & QuitaContenedor,
+            Sub(DB, N)
+                Dim Pallet As String = Recibido(DB)
+                DesdeMenuRF(N, "3", "RecepcionVer", "8")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Aduana/ra_ChkAduanaBConContenedor.aspx?TipoProceso=Verificacion", N.Pagina)
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptaContenedor"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Html.Contains(N.Nombre("txtCantidad")), N.Texto)
+                N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptaVerificacion"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True("2" = DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"), N.Texto)
+                Assert.Equal("V1CT1", DB.ObtienePrimerDato("Select IDContenedor From Conjunto Where IDConjunto = '" & Pallet & "'"))
+                N.Clic(N.Nombre("cmdVerDetalle"))
+                Assert.Contains(Pallet, N.Texto)
+                N.Clic(N.Nombre("cmdContinuar"))
+                N.Clic(N.Nombre("cmdCancelaConjunto"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
             End Sub)
     End Sub
 End Class

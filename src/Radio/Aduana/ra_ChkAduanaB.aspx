@@ -6,9 +6,9 @@
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Label id="lblTituloSolicitaConjunto" runat="server" />
-    <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
-    <mobile:Command id="cmdCancelaPallet" runat="server" OnClick="cmdCancelaPallet_Click" Text="Cancelar" />
-    <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaPallet" runat="server" OnClick="cmdCancelaPallet_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -34,8 +34,8 @@
       <mobile:Label id="lblFechaFabricacion" runat="server" />
       <mobile:Label id="lblMsgConfirmaVerificacion" runat="server" />
       <mobile:Label id="lblTitulo" runat="server" />
-    <mobile:Command id="cmdAceptaVerificacion" runat="server" OnClick="cmdAceptaVerificacion_Click" Text="Aceptar" />
-    <mobile:Command id="cmdCancelaVerificacion" runat="server" OnClick="cmdCancelaVerificacion_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaVerificacion" runat="server" OnClick="cmdAceptaVerificacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaVerificacion" runat="server" OnClick="cmdCancelaVerificacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -65,8 +65,8 @@
       <mobile:Label id="lblMsgCancelaPallet" runat="server" />
       <mobile:Label id="lblIDSeguridad" runat="server" />
       <mobile:TextBox id="txtIDSeguridad" runat="server" />
-    <mobile:Command id="cmdAceptaCancelaPallet" runat="server" OnClick="cmdAceptaCancelaPallet_Click" Text="Aceptar" />
-    <mobile:Command id="cmdCancelaCancelaPallet" runat="server" OnClick="cmdCancelaCancelaPallet_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaCancelaPallet" runat="server" OnClick="cmdAceptaCancelaPallet_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCancelaPallet" runat="server" OnClick="cmdCancelaCancelaPallet_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -76,8 +76,8 @@
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Label id="lblTituloVerificaProducto" runat="server" />
       <mobile:Label id="lblIDConjuntoVerificaProducto" runat="server" />
-    <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
-    <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -87,7 +87,7 @@
       <mobile:ObjectList id="olEstadosCalidad" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olEstadosCalidad_command" />
       <mobile:Label id="lblMsgConfirmaEstadoCalidad" runat="server" />
       <mobile:Label id="lblTituloSeleccionaEstadoCalidad" runat="server" />
-    <mobile:Command id="cmdCancelarEstadoCalidad" runat="server" OnClick="cmdCancelarEstadoCalidad_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelarEstadoCalidad" runat="server" OnClick="cmdCancelarEstadoCalidad_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -130,8 +130,8 @@
       <mobile:TextBox id="txtIDSeguridadCPV" runat="server" />
       <mobile:Label id="lblCantidadCPVUM" runat="server" />
       <mobile:Label id="lblCantidadCPVUM1" runat="server" />
-    <mobile:Command id="cmdAceptaCPV" runat="server" OnClick="cmdAceptaCPV_Click" Text="Aceptar" />
-    <mobile:Command id="cmdCancelaCPV" runat="server" OnClick="cmdCancelaCPV_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaCPV" runat="server" OnClick="cmdAceptaCPV_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCPV" runat="server" OnClick="cmdCancelaCPV_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>

@@ -7,15 +7,9 @@
       <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Label id="lblTituloSolicitaConjunto" runat="server" />
       <mobile:Command id="cmdCancelaPallet" runat="server" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaCPV" runat="server" OnClick="cmdAceptaCPV_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaCPV" runat="server" OnClick="cmdCancelaCPV_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaVerificacion" runat="server" OnClick="cmdCancelaVerificacion_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelarEstadoCalidad" runat="server" OnClick="cmdCancelarEstadoCalidad_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaCancelaPallet" runat="server" OnClick="cmdAceptaCancelaPallet_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaCancelaPallet" runat="server" OnClick="cmdCancelaCancelaPallet_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaContenedor" runat="server" OnClick="cmdCancelaContenedor_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdVerDetalle" runat="server" OnClick="cmdVerDetalle_Click" Text="Ver detalle" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -23,6 +17,8 @@
   <mobile:Panel id="PanelSolicitaContenedor" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDContenedor" runat="server" />
+      <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaContenedor" runat="server" OnClick="cmdCancelaContenedor_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -50,7 +46,7 @@
       <mobile:Label id="lblMsgConfirmaVerificacion" runat="server" />
       <mobile:Label id="lblTitulo" runat="server" />
       <mobile:Command id="cmdAceptaVerificacion" runat="server" OnClick="cmdAceptaVerificacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaVerificacion" runat="server" OnClick="cmdCancelaVerificacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -76,6 +72,8 @@
   <mobile:Panel id="PanelCancelaPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDSeguridad" runat="server" />
+      <mobile:Command id="cmdAceptaCancelaPallet" runat="server" OnClick="cmdAceptaCancelaPallet_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCancelaPallet" runat="server" OnClick="cmdCancelaCancelaPallet_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -85,6 +83,8 @@
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Label id="lblIDConjuntoVerificaProducto" runat="server" />
       <mobile:Label id="lblTituloVerificaProducto" runat="server" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -94,6 +94,7 @@
       <mobile:ObjectList id="olEstadosCalidad" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olEstadosCalidad_command" />
       <mobile:Label id="lblMsgConfirmaEstadoCalidad" runat="server" />
       <mobile:Label id="lblTituloSeleccionaEstadoCalidad" runat="server" />
+      <mobile:Command id="cmdCancelarEstadoCalidad" runat="server" OnClick="cmdCancelarEstadoCalidad_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -136,9 +137,8 @@
       <mobile:TextBox id="txtIDSeguridadCPV" runat="server" />
       <mobile:Label id="lblCantidadCPVUM" runat="server" />
       <mobile:Label id="lblCantidadCPVUM1" runat="server" />
-      <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
-      <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaCPV" runat="server" OnClick="cmdAceptaCPV_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaCPV" runat="server" OnClick="cmdCancelaCPV_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -149,7 +149,7 @@
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olConjuntos" runat="server" />
       <mobile:Label id="lblRegistros" runat="server" />
-      <mobile:Command id="cmdVerDetalle" runat="server" OnClick="cmdVerDetalle_Click" Text="VerDetalle" />
+      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
