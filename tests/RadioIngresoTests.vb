@@ -568,4 +568,33 @@ Public Class RadioIngresoTests
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
             End Sub)
     End Sub
+
+    ' RF-07 ra_ChkAduana (the older receiving-and-verification page, linked from no menu): at the dock
+    ' the document is received whole, then its pallet is verified with its quantity; the page asks for
+    ' the next pallet, and its Menú goes back to the receiving menu.
+    <Fact>
+    Public Sub ChkAduanaRecibeElDocumentoYVerificaSuPallet()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & " Update ConfiguracionIngreso Set IDNivelImpresion = 1 Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100;", QuitaPorRecibir,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/Aduana/ra_ChkAduana.aspx")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtNumAnden"), Numero.ToString()).Clic(N.Nombre("cmdAndenAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("Ingreso de producto terminado con exito, prosiga con la verificacion"), N.Texto)
+                Dim Pallet As String = DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'V1DI6'")
+                Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtPalletID"), Pallet).Clic(N.Nombre("cmdAceptaPallet"))
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdConfirmaAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True("2" = DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"), N.Texto)
+                Assert.Contains(N.Nombre("txtPalletID"), N.Html)
+                N.Clic(N.Nombre("cmdRecibeAduana"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+            End Sub)
+    End Sub
 End Class

@@ -12,11 +12,12 @@
 <mobile:Form id="frmSeleccionaPallet" runat="server">
   <mobile:Panel id="PanelSeleccionaPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Pallet" />
       <mobile:TextBox id="txtPalletID" runat="server" />
-      <mobile:Command id="cmdRecibeAduana" runat="server" OnClick="cmdRecibeAduana_Click" Text="RecibeAduana" />
-      <mobile:Command id="cmdAduanaMenu" runat="server" OnClick="cmdAduanaMenu_Click" Text="AduanaMenu" />
+      <mobile:Command id="cmdAceptaPallet" runat="server" OnClick="cmdAceptaPallet_Click" Text="Aceptar" />
+      <mobile:Command id="cmdRecepcion" runat="server" OnClick="cmdRecepcion_Click" Text="Andén" />
+      <mobile:Command id="cmdRecibeAduana" runat="server" OnClick="cmdRecibeAduana_Click" Text="Menú" />
       <mobile:Command id="cmdConfirmaAduana" runat="server" OnClick="cmdConfirmaAduana_Click" Text="ConfirmaAduana" />
-      <mobile:Command id="cmdAduanaAcepta" runat="server" OnClick="cmdAduanaAcepta_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -26,6 +27,8 @@
       <mobile:ObjectList id="olDoctosIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDoctosIngreso_command" AutoGenerateFields="False">
         <Field DataField="Documento" />
       </mobile:ObjectList>
+      <mobile:Command id="cmdAduanaAcepta" runat="server" OnClick="cmdAduanaAcepta_Click" Text="Andén" />
+      <mobile:Command id="cmdAduanaMenu" runat="server" OnClick="cmdAduanaMenu_Click" Text="Menú" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -52,10 +55,8 @@
       <mobile:Label id="lblUnidadesPorCaja" runat="server" />
       <mobile:Label id="lblCajasPorConjunto" runat="server" />
       <mobile:Label id="lblFechaCaducidad" runat="server" />
-      <mobile:Command id="cmdAceptaPallet" runat="server" OnClick="cmdAceptaPallet_Click" Text="Aceptar" />
-      <mobile:Command id="cmdRecepcion" runat="server" OnClick="cmdRecepcion_Click" Text="Recepcion" />
       <mobile:Command id="cmdConfirmaAceptar" runat="server" OnClick="cmdConfirmaAceptar_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAceptar" runat="server" OnClick="cmdCancelaAceptar_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAceptar" runat="server" OnClick="cmdCancelaAceptar_Click" Text="Rechazar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -71,6 +72,7 @@
 <mobile:Form id="frmSeleccionAnden" runat="server">
   <mobile:Panel id="PanelSeleccionAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Andén" />
       <mobile:TextBox id="txtNumAnden" runat="server" />
       <mobile:Command id="cmdAndenAceptar" runat="server" OnClick="cmdAndenAceptar_Click" Text="Aceptar" />
       <mobile:Command id="cmdAndenCancelar" runat="server" OnClick="cmdAndenCancelar_Click" Text="Cancelar" />
