@@ -597,4 +597,34 @@ Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
             End Sub)
     End Sub
+
+    ' RF-06 ra_ingreso (the older receiving page, linked from no menu): the document's line is received
+    ' straight into a yard storage location, as a new container; with nothing left to receive the page
+    ' asks for a document again, and Cancelar goes back to the menu.
+    <Fact>
+    Public Sub IngresoRecibeLaPartidaEnUnaUbicacion()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & " Update ConfiguracionIngreso Set IDNivelImpresion = 1 Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100;" &
+                     " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+                     " Values (1, 3102, 3100, 1, 1, 'P1', 1, 1, 3100, 3100, 5, 2, 1, 2, 1, 100, 'PATIO-V1');", QuitaPorRecibir,
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/Ingreso/ra_ingreso.aspx")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDDocumentoIngreso"), "V1DI6").Clic(N.Nombre("cmdAceptaDocumentoIngreso"))
+                Assert.Equal("", N.ErrorServidor)
+                Elige(N, "olDetalleIngreso", "V1P1 Caja V1", "Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDUbicacion"), "3102").Llena(N.Nombre("txtIDContenedor"), "V1CT5").Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptaDatos"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("Ingreso realizado con exito"), N.Texto)
+                Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
+                Assert.Equal("1|10|3102", DB.ObtienePrimerDato("Select Concat(Count(*), '|', Sum(Cantidad), '|', Max(IDUbicacion)) From Conjunto Where IDDocumentoIngreso = 'V1DI6' And IDContenedor = 'V1CT5'"))
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains("No existen productos por recibirse para el documento", N.Texto)
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Assert.Contains(N.Nombre("txtIDDocumentoIngreso"), N.Html)
+                N.Clic(N.Nombre("cmdCancelaDocumentoIngreso"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+            End Sub)
+    End Sub
 End Class

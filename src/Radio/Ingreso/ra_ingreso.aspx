@@ -4,6 +4,7 @@
 <mobile:Form id="frmSolDocumentoIngreso" runat="server">
   <mobile:Panel id="PanelSolDocumentoIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Documento de ingreso" />
       <mobile:TextBox id="txtIDDocumentoIngreso" runat="server" />
       <mobile:Command id="cmdAceptaDocumentoIngreso" runat="server" OnClick="cmdAceptaDocumentoIngreso_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaDocumentoIngreso" runat="server" OnClick="cmdCancelaDocumentoIngreso_Click" Text="Cancelar" />
@@ -28,7 +29,7 @@
   <mobile:Panel id="PanelDetalleIngreso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDetalleIngreso" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDetalleIngreso_command" />
-      <mobile:Command id="cmdCancelaDatos" runat="server" OnClick="cmdCancelaDatos_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaDetalleIngreso" runat="server" OnClick="cmdCancelaDetalleIngreso_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -37,13 +38,16 @@
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtLoteProveedor" runat="server" />
       <mobile:TextBox id="txtLoteFabricante" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación" />
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
+      <mobile:Label runat="server" Text="Contenedor" />
       <mobile:TextBox id="txtIDContenedor" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad" />
       <mobile:TextBox id="txtCantidad" runat="server" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
       <mobile:Command id="cmdAceptaDatos" runat="server" OnClick="cmdAceptaDatos_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaDetalleIngreso" runat="server" OnClick="cmdCancelaDetalleIngreso_Click" Text="Cancelar" />
+      <mobile:Command id="cmdCancelaDatos" runat="server" OnClick="cmdCancelaDatos_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
