@@ -326,6 +326,9 @@ Public Class RadioIngresoTests
         " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso) Values ('V1DI6', 1, 1, 3100, 1, 2, 'V1PROV', 3);" &
         " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida, IDEstadoIngreso) Values ('V1DI6', 1, 'V1P1', 1, 10, 0, 1);" &
         " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja) Values (3100, 1, 'V1P1', 10, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (3100, 'V1PROV');"
+    ' A second product V1P2 of the catalogue, on no document.
+    Private Const OtroProducto As String = " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
+        " Select 1, 'V1P2', 'Otra V1', IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta From Producto Where IDCompania = 1 And IDProducto = 'V1P1';"
     Private Const QuitaPorRecibir As String = QuitaCamion & " Delete From Armado Where IDArmado = 3100; Delete From ArmadoOrigen Where IDArmado = 3100;"
 
     ' RF-06 ra_IngresoDoctoIngreso (Anden y patio, 3): at the dock, the document's line is received in
@@ -426,8 +429,7 @@ Public Class RadioIngresoTests
     <Fact>
     Public Sub IngresoDoctoIngresoRechazaAndenCantidadYProductoAjenos()
         If EnOtroDominio() Then Return
-        ConRecepcion(PorRecibir & " Insert Into Producto (IDCompania, IDProducto, Nombre, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta)" &
-                     " Select 1, 'V1P2', 'Otra V1', IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta From Producto Where IDCompania = 1 And IDProducto = 'V1P1';", QuitaPorRecibir,
+        ConRecepcion(PorRecibir & OtroProducto, QuitaPorRecibir,
             Sub(DB, N)
                 DesdeMenuRF(N, "4", "AndenPatio", "3")
                 Rechaza(N, "txtIDAnden", "3101", "cmdAceptaAnden", "No hay documento(s) asociado(s) al anden seleccionado")
@@ -625,6 +627,24 @@ Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
                 Assert.Contains(N.Nombre("txtIDDocumentoIngreso"), N.Html)
                 N.Clic(N.Nombre("cmdCancelaDocumentoIngreso"))
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
+            End Sub)
+    End Sub
+
+    ' RF-06: receiving by scanned code takes only a known product, and no more pieces than the line
+    ' still lacks.
+    <Fact>
+    Public Sub IngresoXCodigoRechazaProductoAjenoYPiezasDeMas()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & " Update DetalleIngreso Set CantidadPedida = 2 Where IDDocumentoIngreso = 'V1DI6';", QuitaPorRecibir,
+            Sub(DB, N)
+                DesdeMenuRF(N, "4", "AndenPatio", "6")
+                N.Llena(N.Nombre("txtIDAnden"), Numero.ToString()).Clic(N.Nombre("cmdAceptaAnden"))
+                Rechaza(N, "txtIDProducto", "V1P9", "cmdAceptaProducto", "El producto es incorrecto o no existe")
+                For Lectura As Integer = 1 To 2
+                    N.Llena(N.Nombre("txtIDProducto"), "V1P1").Clic(N.Nombre("cmdAceptaProducto"))
+                Next
+                Rechaza(N, "txtIDProducto", "V1P1", "cmdAceptaProducto", "La cantidad es mayor a la requerida del producto: V1P1")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
             End Sub)
     End Sub
 End Class
