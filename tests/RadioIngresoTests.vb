@@ -647,4 +647,27 @@ Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
                 Assert.Equal("0", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'V1DI6'"))
             End Sub)
     End Sub
+
+    ' RF-09 ra_AsociaContenedor, Agrupar: the container's pallets of the same product, lot, expiry,
+    ' location and quality become one pallet, the largest, holding their pieces.
+    <Fact>
+    Public Sub ContenedorAgrupaSusPalletsIguales()
+        If EnOtroDominio() Then Return
+        Dim Pallets As String = ""
+        For Each Pallet As String() In {New String() {"V1CJ2", "6"}, New String() {"V1CJ3", "4"}}
+            Pallets &= " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno, LoteProveedor, FechaCaducidad)" &
+                " Values ('" & Pallet(0) & "', 1, 'V1P1', 1, 3100, 'A', " & Pallet(1) & ", 3100, 'V1CT1', 'V1DI1', 1, " & Pallet(1) & ", 1, 'PZA', 'V1L1', 'LP1', '2030-01-01');" &
+                " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania, IDProducto, IDContenedor, Cantidad) Values ('" & Pallet(0) & "', Now(), 'V1RF', 18, 1, 1, 'V1P1', 'V1CT1', " & Pallet(1) & ");"
+        Next
+        ConRecepcion(Caja & Criterio & Pallets, QuitaContenedor,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "4")
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptaContenedor"))
+                N.Clic(N.Nombre("cmdAgrupaConjunto"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Html.Contains(N.Nombre("txtIDConjunto")), N.Texto)
+                Assert.Equal("V1CJ2|10", DB.ObtienePrimerDato("Select Concat(Min(IDConjunto), '|', Sum(Cantidad)) From Conjunto Where IDContenedor = 'V1CT1'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDContenedor = 'V1CT1'"))
+            End Sub)
+    End Sub
 End Class
