@@ -263,8 +263,9 @@ Public Class RadioIngresoTests
     Private Const QuitaDevolucion As String = " Delete From DocumentoSalida Where IDDocumentoSalida = 'V1DS5';"
 
     ' RF-05 ra_DocumentoIngreso (Recibo, 1): an inbound document of the reception's type is captured on
-    ' the hand-held: its number and reference, its origin, then a pallet the origin got back, with the
-    ' quantity; accepting the line writes the document and its line, and closing goes back to the menu.
+    ' the hand-held: its reference (no number typed: the warehouse's document sequence gives it), its
+    ' origin, then a pallet the origin got back, with the quantity; accepting the line writes the
+    ' document and its line, and closing goes back to the menu.
     <Fact>
     Public Sub DocumentoIngresoCapturaDocumentoYPartida()
         If EnOtroDominio() Then Return
@@ -274,9 +275,11 @@ Public Class RadioIngresoTests
                 Assert.Equal("Radio/Ingreso/ra_DocumentoIngreso.aspx", N.Pagina)
                 Elige(N, "olTipoIngreso", "Ingreso V1", "Seleccionar")
                 Assert.Equal("", N.ErrorServidor)
-                N.Llena(N.Nombre("txtIDDocumentoIngreso"), "V1DI5").Llena(N.Nombre("txtDocumentoReferencia"), "REF-V1").Clic(N.Nombre("cmdAceptaDocumentoIngreso"))
+                N.Llena(N.Nombre("txtDocumentoReferencia"), "REF-V1").Clic(N.Nombre("cmdAceptaDocumentoIngreso"))
                 Assert.Equal("", N.ErrorServidor)
-                Assert.Contains("V1DI5", N.Texto)
+                Dim Documento As String = New LORSANIX.VariablesRF_Class().ObtieneValor(Usuario, "IDDocumentoIngreso")
+                Assert.Matches("^I\d+$", Documento)
+                Assert.Contains(Documento, N.Texto)
                 N.Llena(N.Nombre("txtIDOrigen"), "V1PROV").Clic(N.Nombre("cmdAceptaOrigen"))
                 Assert.Equal("", N.ErrorServidor)
                 N.Llena(N.Nombre("txtIDConjunto"), "V1CJ9").Clic(N.Nombre("cmdAceptaConjunto"))
@@ -288,8 +291,8 @@ Public Class RadioIngresoTests
                 N.Clic(N.Nombre("cmdAceptaPartida"))
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
-                Assert.Equal("3100|V1PROV|REF-V1|1", DB.ObtienePrimerDato("Select Concat(IDTipoIngreso, '|', IDOrigen, '|', DocumentoReferencia, '|', IDEstadoIngreso) From DocumentoIngreso Where IDDocumentoIngreso = 'V1DI5'"))
-                Assert.Equal("1|V1P1|6|LP9|V1CJ9", DB.ObtienePrimerDato("Select Concat(IDDetalleIngreso, '|', IDProducto, '|', CantidadPedida, '|', LoteProveedor, '|', Nota2) From DetalleIngreso Where IDDocumentoIngreso = 'V1DI5'"))
+                Assert.Equal("3100|V1PROV|REF-V1|1", DB.ObtienePrimerDato("Select Concat(IDTipoIngreso, '|', IDOrigen, '|', DocumentoReferencia, '|', IDEstadoIngreso) From DocumentoIngreso Where IDDocumentoIngreso = '" & Documento & "'"))
+                Assert.Equal("1|V1P1|6|LP9|V1CJ9", DB.ObtienePrimerDato("Select Concat(IDDetalleIngreso, '|', IDProducto, '|', CantidadPedida, '|', LoteProveedor, '|', Nota2) From DetalleIngreso Where IDDocumentoIngreso = '" & Documento & "'"))
                 N.Clic(N.Nombre("cmdCerrarDocumentoIngreso"))
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Recepcion", N.Pagina)
             End Sub)
