@@ -45,12 +45,12 @@ Public Class ServicioPrueba
         Return Salida.ToString()
     End Function
 
-    ' Posts a SOAP request to one of the site's services, as the host system does, and returns the
-    ' response envelope.
-    Public Shared Function Llama(ByVal Servicio As String, ByVal Metodo As String, ByVal Cuerpo As String) As String
+    ' Posts a SOAP request to one of the site's services (its namespace Espacio), as the host system
+    ' does, and returns the response envelope.
+    Public Shared Function Llama(ByVal Servicio As String, ByVal Metodo As String, ByVal Cuerpo As String, Optional ByVal Espacio As String = "http://tempuri.org/") As String
         Dim Sobre As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-            "<" & Metodo & " xmlns=""http://tempuri.org/"">" & Cuerpo & "</" & Metodo & "></soap:Body></soap:Envelope>"
-        Return Responde(Function(Salida) New ServicioPrueba.PeticionSoap(Servicio, Salida, Text.Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """http://tempuri.org/" & Metodo & """"))
+            "<" & Metodo & " xmlns=""" & Espacio & """>" & Cuerpo & "</" & Metodo & "></soap:Body></soap:Envelope>"
+        Return Responde(Function(Salida) New ServicioPrueba.PeticionSoap(Servicio, Salida, Text.Encoding.UTF8.GetBytes(Sobre), "text/xml; charset=utf-8", """" & Espacio & Metodo & """"))
     End Function
 
     Private Shared Sub Atiende(ByVal Escucha As HttpListener)
