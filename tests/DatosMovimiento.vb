@@ -67,15 +67,16 @@ Public Module DatosMovimiento
     End Function
 
     ' Runs Prueba on the pallet fixture (Tarima) of warehouse B and prefix P, with the rows of Mas,
-    ' signed in as U: the fixture's rows and those that Quita deletes are removed before and after.
+    ' signed in as U (or by Firma, e.g. a hand-held sign-in): the fixture's rows and those that Quita
+    ' deletes are removed before and after.
     Public Sub ConTarima(ByVal B As Integer, ByVal P As String, ByVal U As String, ByVal Mas As String, ByVal Quita As String,
-                         ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador))
+                         ByVal Prueba As Action(Of LORSANIX.DBNew_Class, Navegador), Optional ByVal Firma As Func(Of Navegador) = Nothing)
         Dim DB As New LORSANIX.DBNew_Class
         Dim Limpia As String = Quita & BorraTarima(B, P, U)
         DB.EjecutaQuery(Limpia)
         Try
             DB.EjecutaQuery(Tarima(B, P, U) & Mas)
-            Prueba(DB, Navegador.Firmado(U))
+            Prueba(DB, If(Firma Is Nothing, Navegador.Firmado(U), Firma()))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try

@@ -1,0 +1,139 @@
+Imports Xunit
+
+' RF quality, pallet and inventory jobs (RF-32 to RF-37), reached as the hand-held reaches them: the RF
+' user V7RF (a copy of OPERADOR) signs in at ra_Index2 and picks the job by option numbers from
+' ra_Index's menus. The pallet is the fixture's (DatosMovimiento: warehouse 3700, pallet V7T1 of 6
+' pieces of product V7P1 at location 3700).
+Public Class RadioInventarioTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "V7RF"
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+
+    ' V7RF made afresh (signed out: OPERADOR's state may say signed in) and signed in at ra_Index2 (with Bodega, its one warehouse is moved there).
+    Private Shared Function FirmaRF(Optional ByVal Bodega As Integer = 0) As Navegador
+        DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
+        Call New Usuario_Class().LogOut(Usuario)
+        If Bodega <> 0 Then
+            Call New DBNew_Class().EjecutaQuery("Update UsuarioBodegaCompania Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "';" &
+                " Update PermisoBodega Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "'")
+        End If
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), LCase(Usuario)).Llena(N.Nombre("txtPassword"), "Lorsanix2024")
+        N.Clic(N.Nombre("cmdAceptaDatos"))
+        Assert.True(N.Pagina = "Radio/ra_Index.aspx", N.Texto)
+        Return N
+    End Function
+
+    ' The pallet fixture with the rows of Mas (Quita removes them), V7RF signed in (its warehouse moved
+    ' to 3700 when EnBodega), and V7RF removed however it ends.
+    Private Shared Sub Corre(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador), Optional ByVal EnBodega As Boolean = False)
+        Try
+            DatosMovimiento.ConTarima(3700, "V7", Nothing, Mas, Quita, Prueba, Function() FirmaRF(If(EnBodega, 3700, 0)))
+        Finally
+            DatosPrueba.BorraUsuario(Usuario)
+        End Try
+    End Sub
+
+    ' From ra_Index's main menu, option Principal, then option Numero of its submenu Menu (the name of
+    ' its text box and button: txtOpcionMenu<Menu>, cmdAceptaOpcion<Menu>).
+    Private Shared Function Opcion(ByVal N As Navegador, ByVal Principal As String, ByVal Menu As String, ByVal Numero As String) As Navegador
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Principal).Clic(N.Nombre("cmdAceptaOpcionMain"))
+        N.Llena(N.Nombre("txtOpcionMenu" & Menu), Numero).Clic(N.Nombre("cmdAceptaOpcion" & Menu))
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
+
+    Private Shared Function Variable(ByVal Nombre As String) As String
+        Return New VariablesRF_Class().ObtieneValor(Usuario, Nombre)
+    End Function
+
+    ' RF-33: pallet control (movements menu 2, option 4): pallet V7T1 takes a new expiry date, and
+    ' accepting the message asks for the next pallet.
+    <Fact>
+    Public Sub ControlPalletCambiaLaFechaDeCaducidad()
+        If EnOtroDominio() Then Return
+        Corre("", "", Sub(DB, N)
+                          Opcion(N, "2", "MovInterno", "4")
+                          Assert.Equal("Radio/MovimientoInterno/ra_ControlPallet.aspx", N.Pagina)
+                          N.Llena("txtConjunto", "V7T1").Clic("cmdAceptarConjunto")
+                          Assert.Equal("", N.ErrorServidor)
+                          N.Llena("txtFechaCaducidad", "15/03/2031").Clic("btnAceptaDatosConjunto")
+                          Assert.Contains("Modificación de pallet realizada con éxito", N.Texto)
+                          Assert.Equal("2031-03-15", DB.ObtienePrimerDato("Select Date_Format(FechaCaducidad, '%Y-%m-%d') From Conjunto Where IDConjunto = 'V7T1'"))
+                          N.Clic("cmdAceptarMensaje")
+                          Assert.Equal("", N.ErrorServidor)
+                          Assert.Contains("txtConjunto", N.Html)
+                          Assert.Equal("frmSolicitaConjunto", Variable("FormaActual"))
+                      End Sub)
+    End Sub
+
+    ' RF-33: an unknown pallet and a date that is no date are shown as errors, and accepting them goes
+    ' back to the form that asked; the pallet keeps its date; Cancelar leaves for the RF menu.
+    <Fact>
+    Public Sub ControlPalletRechazaPalletDesconocidoYFechaInvalida()
+        If EnOtroDominio() Then Return
+        Corre("", "", Sub(DB, N)
+                          Opcion(N, "2", "MovInterno", "4")
+                          N.Llena("txtConjunto", "V7X9").Clic("cmdAceptarConjunto")
+                          Assert.Contains("Falta información en la entidad Conjunto para el IDConjunto V7X9", N.Texto)
+                          N.Clic("cmdAceptarMensaje")
+                          Assert.Contains("txtConjunto", N.Html)
+                          N.Llena("txtConjunto", "V7T1").Clic("cmdAceptarConjunto")
+                          N.Llena("txtFechaCaducidad", "31/02/2031").Clic("btnAceptaDatosConjunto")
+                          Assert.Contains("Debe ingresar una fecha valida", N.Texto)
+                          N.Clic("cmdAceptarMensaje")
+                          Assert.Contains("txtFechaCaducidad", N.Html)
+                          Assert.Equal("2030-01-01", DB.ObtienePrimerDato("Select Date_Format(FechaCaducidad, '%Y-%m-%d') From Conjunto Where IDConjunto = 'V7T1'"))
+                          N.Clic("btnCancelaDatosConjunto").Clic("cmdCancelarConjunto")
+                          Assert.Equal("", N.ErrorServidor)
+                          Assert.Equal("Radio/ra_Index.aspx", N.Pagina)
+                          Assert.Equal(Nothing, Variable("URL"))
+                      End Sub)
+    End Sub
+
+    ' RF-37: pallet check (inventory menu 8, option 7): product V7P1, then pallet V7T1 is recorded as
+    ' read for it, and the page asks for the next product.
+    <Fact>
+    Public Sub InventarioConjuntoRegistraElPalletLeido()
+        If EnOtroDominio() Then Return
+        Corre("", LimpiaLeidos, Sub(DB, N)
+                                    Opcion(N, "8", "Inventario", "7")
+                                    Assert.Equal("Radio/Inventarios/ra_InventarioConjunto.aspx", N.Pagina)
+                                    N.Llena("txtProducto", "V7P1").Clic("cmdAceptarProducto")
+                                    Assert.Equal("", N.ErrorServidor)
+                                    Assert.Equal("Radio/Inventarios/ra_InventarioConjunto.aspx?IDProducto=V7P1", N.Pagina)
+                                    N.Llena("txtIDConjunto", "V7T1").Clic("cmdAceptarConjunto")
+                                    Assert.Equal("", N.ErrorServidor)
+                                    Assert.Equal("Radio/Inventarios/ra_InventarioConjunto.aspx", N.Pagina)
+                                    Assert.Contains("txtProducto", N.Html)
+                                    Assert.Equal("V7P1", DB.ObtienePrimerDato("Select IDProducto From UbicacionConjuntoInventario Where IDConjunto = 'V7T1'"))
+                                End Sub)
+    End Sub
+
+    Private Const LimpiaLeidos As String = "Delete From UbicacionConjuntoInventario Where IDConjunto Like 'V7%';"
+
+    ' RF-37: a product not given or unknown, a pallet not given, and a pallet read before are shown as
+    ' messages, and the pallet is recorded once.
+    <Fact>
+    Public Sub InventarioConjuntoRechazaProductoDesconocidoYPalletRepetido()
+        If EnOtroDominio() Then Return
+        Corre("Insert Into UbicacionConjuntoInventario (IDProducto, IDConjunto) Values ('V7P1', 'V7T1');", LimpiaLeidos,
+              Sub(DB, N)
+                  Opcion(N, "8", "Inventario", "7")
+                  N.Llena("txtProducto", "").Clic("cmdAceptarProducto")
+                  Assert.Contains("No se ha especificado el Producto", N.Texto)
+                  N.Abre("/LORSANIX/Radio/Inventarios/ra_InventarioConjunto.aspx")
+                  N.Llena("txtProducto", "V7X9").Clic("cmdAceptarProducto")
+                  Assert.Contains("El Producto no existe", N.Texto)
+                  N.Abre("/LORSANIX/Radio/Inventarios/ra_InventarioConjunto.aspx?IDProducto=V7P1")
+                  N.Llena("txtIDConjunto", "").Clic("cmdAceptarConjunto")
+                  Assert.Contains("No se ha especificado el Pallet.", N.Texto)
+                  N.Abre("/LORSANIX/Radio/Inventarios/ra_InventarioConjunto.aspx?IDProducto=V7P1")
+                  N.Llena("txtIDConjunto", "V7T1").Clic("cmdAceptarConjunto")
+                  Assert.Contains("El Conjunto ya fue leido anteriormente.", N.Texto)
+                  Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UbicacionConjuntoInventario Where IDConjunto = 'V7T1'"))
+              End Sub)
+    End Sub
+End Class
