@@ -136,4 +136,72 @@ Public Class RadioInventarioTests
                   Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UbicacionConjuntoInventario Where IDConjunto = 'V7T1'"))
               End Sub)
     End Sub
+
+    ' RF-32: quality control (transfers menu 6, option 7): 2 of pallet V7T1's 6 pieces go to quarantine
+    ' with reason 3732 on a pallet of their own (V7C1); the message names the internal movement
+    ' document, and accepting it asks for the next pallet.
+    <Fact>
+    Public Sub ControlCalidadPasaPiezasACuarentena()
+        If EnOtroDominio() Then Return
+        Corre(MotivoCalidad, LimpiaMotivo, Sub(DB, N)
+                                               Opcion(N, "6", "Traspaso", "7")
+                                               Assert.Equal("Radio/MovimientoInterno/ra_ControlCalidad.aspx", N.Pagina)
+                                               N.Llena("txtConjunto", "V7T1").Clic("cmdAceptarConjunto")
+                                               Assert.Contains("V7P1 Producto V7", N.Texto)
+                                               N.Llena("txtCantidad", "2").Clic("cmdAceptarCantidad")
+                                               Elige(N, "dlEstadoCalidad", "cmdEstadoCalidad", "Q ")
+                                               Elige(N, "dlMotivoCalidad", "cmdMotivoCalidad", "Muestreo V7")
+                                               Assert.Contains("la cantidad de 2 del pallet V7T1", N.Texto)
+                                               N.Clic("cmdAceptarConfirma")
+                                               Assert.Equal("V7P1 2 Q 3700", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad, ' ', IDEstadoCalidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V7C1'"))
+                                               Assert.Equal("4 A", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'V7T1'"))
+                                               N.Clic("cmdAceptarMensaje")
+                                               Assert.Equal("", N.ErrorServidor)
+                                               Assert.Contains("txtConjunto", N.Html)
+                                               Assert.Equal("frmSolicitaConjunto", Variable("FormaActual"))
+                                           End Sub)
+    End Sub
+
+    ' RF-32: an unknown pallet, and a quantity above the pallet's, of 0 or no number, are shown as errors;
+    ' accepting one goes back to the form that asked. Cancelar on the quality states goes back to the
+    ' quantity, and on the pallet form to the RF menu. The pallet is left as it was.
+    <Fact>
+    Public Sub ControlCalidadRechazaPalletDesconocidoYCantidadFueraDelPallet()
+        If EnOtroDominio() Then Return
+        Corre(MotivoCalidad, LimpiaMotivo, Sub(DB, N)
+                                               Opcion(N, "6", "Traspaso", "7")
+                                               N.Llena("txtConjunto", "V7X9").Clic("cmdAceptarConjunto")
+                                               Assert.Contains("Falta información en la entidad Conjunto para el IDConjunto V7X9", N.Texto)
+                                               N.Clic("cmdAceptarMensaje")
+                                               Assert.Contains("txtConjunto", N.Html)
+                                               N.Llena("txtConjunto", "V7T1").Clic("cmdAceptarConjunto")
+                                               For Each Caso As String() In {New String() {"7", "Cantidad no puede ser mayor a la cantidad que contiene el pallet"},
+                                                                             New String() {"0", "Cantidad no puede ser menor 0"}, New String() {"dos", "Cantidad no valida"}}
+                                                   N.Llena("txtCantidad", Caso(0)).Clic("cmdAceptarCantidad")
+                                                   Assert.Contains(Caso(1), N.Texto)
+                                                   N.Clic("cmdAceptarMensaje")
+                                                   Assert.Contains("V7P1 Producto V7", N.Texto)
+                                               Next
+                                               N.Llena("txtCantidad", "2").Clic("cmdAceptarCantidad")
+                                               Assert.Contains("Muestreo V7", Elige(N, "dlEstadoCalidad", "cmdEstadoCalidad", "Q ").Texto)
+                                               N.Clic("cmdCancelarMotivoCalidad").Clic("cmdCancelarEstadoCalidad")
+                                               Assert.Contains("V7P1 Producto V7", N.Texto)
+                                               N.Clic("cmdCancelarCantidad").Clic("cmdCancelarConjunto")
+                                               Assert.Equal("", N.ErrorServidor)
+                                               Assert.Equal("Radio/ra_Index.aspx", N.Pagina)
+                                               Assert.Equal("6 A", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'V7T1'"))
+                                           End Sub)
+    End Sub
+
+    ' Reason 3732 and the pallet sequence (prefix V7C) for the pallet the change splits off.
+    Private Const MotivoCalidad As String = "Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (3732, 'Muestreo V7');" &
+        " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3700, 1, 3700, 0, '2024-01-01', 'V7C', 0);"
+    Private Const LimpiaMotivo As String = "Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 3732; Delete From SecuenciaConjunto Where IDBodega = 3700;"
+
+    ' Raises the command Comando of the DataList Lista's item whose text starts with Texto.
+    Private Shared Function Elige(ByVal N As Navegador, ByVal Lista As String, ByVal Comando As String, ByVal Texto As String) As Navegador
+        N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, Lista & "\$\w+\$" & Comando & "(?=[^>]*>" & Texto & ")").Value)
+        Assert.Equal("", N.ErrorServidor)
+        Return N
+    End Function
 End Class
