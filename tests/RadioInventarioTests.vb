@@ -45,6 +45,14 @@ Public Class RadioInventarioTests
         Return N
     End Function
 
+    ' Accepting the page's message (ra_ControlPallet, ra_ControlCalidad) asks for the next pallet.
+    Private Shared Sub PideOtroPallet(ByVal N As Navegador)
+        N.Clic("cmdAceptarMensaje")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("txtConjunto", N.Html)
+        Assert.Equal("frmSolicitaConjunto", Variable("FormaActual"))
+    End Sub
+
     Private Shared Function Variable(ByVal Nombre As String) As String
         Return New VariablesRF_Class().ObtieneValor(Usuario, Nombre)
     End Function
@@ -62,10 +70,7 @@ Public Class RadioInventarioTests
                           N.Llena("txtFechaCaducidad", "15/03/2031").Clic("btnAceptaDatosConjunto")
                           Assert.Contains("Modificación de pallet realizada con éxito", N.Texto)
                           Assert.Equal("2031-03-15", DB.ObtienePrimerDato("Select Date_Format(FechaCaducidad, '%Y-%m-%d') From Conjunto Where IDConjunto = 'V7T1'"))
-                          N.Clic("cmdAceptarMensaje")
-                          Assert.Equal("", N.ErrorServidor)
-                          Assert.Contains("txtConjunto", N.Html)
-                          Assert.Equal("frmSolicitaConjunto", Variable("FormaActual"))
+                          PideOtroPallet(N)
                       End Sub)
     End Sub
 
@@ -153,12 +158,11 @@ Public Class RadioInventarioTests
                                                Elige(N, "dlMotivoCalidad", "cmdMotivoCalidad", "Muestreo V7")
                                                Assert.Contains("la cantidad de 2 del pallet V7T1", N.Texto)
                                                N.Clic("cmdAceptarConfirma")
+                                               Assert.Equal("", N.ErrorServidor)
+                                               Assert.Contains("Control de calidad completado con exito con el (los) documento(s): V7M1", N.Texto)
                                                Assert.Equal("V7P1 2 Q 3700", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad, ' ', IDEstadoCalidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'V7C1'"))
                                                Assert.Equal("4 A", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'V7T1'"))
-                                               N.Clic("cmdAceptarMensaje")
-                                               Assert.Equal("", N.ErrorServidor)
-                                               Assert.Contains("txtConjunto", N.Html)
-                                               Assert.Equal("frmSolicitaConjunto", Variable("FormaActual"))
+                                               PideOtroPallet(N)
                                            End Sub)
     End Sub
 
