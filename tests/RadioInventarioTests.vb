@@ -208,4 +208,72 @@ Public Class RadioInventarioTests
         Assert.Equal("", N.ErrorServidor)
         Return N
     End Function
+
+    ' Product V7P1 converts into V7P2 (two of them for each) in warehouse 3700.
+    Private Const Conversion As String = "Insert Into ProductoConversion (IDCompania, IDBodega, IDProductoOrigen, IDProductoDestino, FactorConversion, Cantidad, Prioridad) Values (1, 3700, 'V7P1', 'V7P2', '*', 2, 1);"
+    Private Const LimpiaConversion As String = "Delete From ProductoConversion Where IDProductoOrigen Like 'V7%';"
+
+    ' RF-34: product conversion (movements menu 2, option 5): a supervisor of role 1 gives the go-ahead,
+    ' product V7P1 lists its conversion into V7P2, and choosing it keeps the destination product for
+    ' the conversion.
+    <Fact>
+    Public Sub ConversionProductoEligeElProductoDestino()
+        If EnOtroDominio() Then Return
+        Corre(Conversion, LimpiaConversion, Sub(DB, N)
+                                                Opcion(N, "2", "MovInterno", "5")
+                                                Assert.Equal("Radio/MovimientoInterno/ra_ConversionProducto.aspx", N.Pagina)
+                                                Assert.Equal("frmSelPermiso", Variable("FormaActual"))
+                                                N.Llena(N.Nombre("txtUsuario"), LCase(Usuario)).Llena(N.Nombre("txtContrasena"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaPermiso"))
+                                                Assert.Equal("", N.ErrorServidor)
+                                                Assert.Equal("frmSelProducto", Variable("FormaActual"))
+                                                N.Llena(N.Nombre("txtIDProducto"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
+                                                Assert.Equal("", N.ErrorServidor)
+                                                Assert.Contains("3700", N.Texto)
+                                                N.Clic(N.Nombre("olTipoConversion"), "s0")
+                                                Assert.Contains("V7P2", N.Texto)
+                                                N.Clic(N.Nombre("olTipoConversion"), "c0:Seleccionar")
+                                                Assert.Equal("", N.ErrorServidor)
+                                                Assert.Equal("V7P2", Variable("IDProductoDestino"))
+                                                Assert.Equal("frmSelTipoConversion", Variable("FormaActual"))
+                                            End Sub)
+    End Sub
+
+    ' RF-34: the go-ahead is refused for a wrong password and for a supervisor of another role (V7SUP,
+    ' role 3799); an unknown product and a product with no conversion are refused; each error,
+    ' accepted, goes back to the form that asked. Cancelar on the product goes back to the go-ahead,
+    ' and there to the movements menu, with the user's RF variables cleared.
+    <Fact>
+    Public Sub ConversionProductoRechazaSupervisorYProductoSinConversion()
+        If EnOtroDominio() Then Return
+        Try
+            DatosPrueba.CreaUsuario("V7SUP")
+            Corre("Insert Into Rol (IDRol, Nombre) Values (3799, 'Rol V7'); Update UsuarioRol Set IDRol = 3799 Where IDUsuario = 'V7SUP';", "Delete From Rol Where IDRol = 3799;",
+                  Sub(DB, N)
+                      Opcion(N, "2", "MovInterno", "5")
+                      For Each Caso As String() In {New String() {Usuario, "Otra2024", "Ocurrió un problema con su password, consulte a su administrador."},
+                                                    New String() {"V7SUP", "Lorsanix2024", "No Cuenta con permiso para Conversion de Producto. Consulte a su supervisor"}}
+                          N.Llena(N.Nombre("txtUsuario"), Caso(0)).Llena(N.Nombre("txtContrasena"), Caso(1)).Clic(N.Nombre("cmdAceptaPermiso"))
+                          Assert.Contains(Caso(2), N.Texto)
+                          N.Clic(N.Nombre("cmdErrorAceptar"))
+                          Assert.Contains(N.Nombre("txtContrasena"), N.Html)
+                      Next
+                      N.Llena(N.Nombre("txtUsuario"), Usuario).Llena(N.Nombre("txtContrasena"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaPermiso"))
+                      For Each Caso As String() In {New String() {"V7X9", "El producto no existe"}, New String() {"V7P1", "No existen opciones de conversion producto"}}
+                          N.Llena(N.Nombre("txtIDProducto"), Caso(0)).Clic(N.Nombre("cmdAceptaProducto"))
+                          Assert.Contains(Caso(1), N.Texto)
+                          N.Clic(N.Nombre("cmdErrorAceptar"))
+                          Assert.Contains(N.Nombre("txtIDProducto"), N.Html)
+                      Next
+                      N.Clic(N.Nombre("cmdCancelaProducto"))
+                      Assert.Contains(N.Nombre("txtContrasena"), N.Html)
+                      N.Clic(N.Nombre("cmdCancelaPermiso"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Equal("Radio/ra_Index.aspx?SubMenu=MovInterno", N.Pagina)
+                      Assert.Contains("5.- Conversion de Producto", N.Texto)
+                      Assert.Equal(Nothing, Variable("URL"))
+                  End Sub)
+        Finally
+            DatosPrueba.BorraUsuario("V7SUP")
+        End Try
+    End Sub
 End Class
