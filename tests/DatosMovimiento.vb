@@ -96,4 +96,57 @@ Public Module DatosMovimiento
             " Delete From DoctoMovtoInternoExportacion Where IDBodega = " & B & "; Delete From TransConjunto Where IDBodega = " & B & ";" &
             " Delete From HistTransConjunto Where IDBodega = " & B & ";" & BorraBodega(B, P, U)
     End Function
+
+    ' The pallet fixture's count set-up: location B counted and adjusted before (state 12), product
+    ' P & "P1" with a numeric unit id B (the inventory classes read it as a number) and a build B of 2
+    ' boxes of 5 for supplier P & "O" (for the pallets a close creates), and its cyclic-count set-up (by
+    ' unit, one count).
+    Public Function Inventario(ByVal B As Integer, ByVal P As String) As String
+        Return " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('" & B & "', 'PZA', 'PZA', 1, 1);" &
+            " Update Producto Set IDUnidadProducto = '" & B & "' Where IDCompania = 1 And IDProducto = '" & P & "P1';" &
+            " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (" & B & ", 1, '" & P & "P1', 2, 5, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (" & B & ", '" & P & "O');" &
+            " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (" & B & ", " & B & ", 12);" &
+            " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
+            " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, '" & P & "P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+    End Function
+
+    ' The initial inventory's set-up: one count for warehouse B, user U allowed in nave B, pallet labels
+    ' numbered yearly with prefix P (15 characters, as the RF page asks), and the initial-count set-up
+    ' of P & "P1" (quality A, container 1, lots "LF"/"LP" & P's last character, 2 boxes of 5, expiry
+    ' 2031-01-01).
+    Public Function InventarioInicial(ByVal B As Integer, ByVal P As String, ByVal U As String) As String
+        Return SecuenciasInventario(B, P, 1, P) & "; " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", B) &
+            " Insert Into ConfiguracionBodegaCompania Select " & B & ", 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, 'SI', CancelarDoctoEnCierreEmbarque," &
+            " GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto," &
+            " LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+            " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+            " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('" & U & "', " & B & ", " & B & ");" &
+            " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, IDEstadoCalidad, SolicitaTipoContenedor, IDTipoContenedor, SolicitaLoteFabricante, LoteFabricante," &
+            " SolicitaLoteProveedor, LoteProveedor, SolicitaArmado, UnidadXCaja, CajaXConjunto, SolicitaFechaCaducidad, IDCriterioFechaCaducidad, FechaCaducidad, SolicitaFechaReanalisis, IDCriterioFechaReanalisis, FechaReanalisis," &
+            " InventarioPorPieza, SegundoConteo) Values (1, '" & P & "P1', 1, 'NO', 'A', 'NO', 1, 'NO', 'LF" & Right(P, 1) & "', 'NO', 'LP" & Right(P, 1) & "', 'NO', 5, 2, 'NO', 2, '2031-01-01', 'NO', 2, '2031-01-01', 'NO', 'NO')"
+    End Function
+
+    ' Warehouse B's inbound document (P & "D"), lot (P & "N") and pallet sequences, the pallets numbered
+    ' in period PeriodoConjunto with prefix PrefijoConjunto: for the pallets and documents a close creates.
+    Public Function SecuenciasInventario(ByVal B As Integer, ByVal P As String, ByVal PeriodoConjunto As Integer, ByVal PrefijoConjunto As String) As String
+        Return " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', '" & P & "D', 0);" &
+            " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & PeriodoConjunto & ", 0, '2024-01-01', '" & PrefijoConjunto & "', 0);" &
+            " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', '" & P & "N', 0)"
+    End Function
+
+    ' Removes the rows of Inventario, InventarioInicial and SecuenciasInventario, the counts of
+    ' warehouse B and what their closes made (documents P & "D" + n, product P & "P2" of a test).
+    Public Function BorraInventario(ByVal B As Integer, ByVal P As String) As String
+        Return "Delete From UbicacionInventario Where IDBodega = " & B & "; Delete From UbicacionProductoInventario Where IDBodega = " & B & ";" &
+            " Delete From UbicacionProductoInventarioSis Where IDBodega = " & B & "; Delete From HistUbicacionProductoInv Where IDBodega = " & B & ";" &
+            " Delete From HistUbicacionProductoInvSis Where IDBodega = " & B & "; Delete From InventarioInicial Where IDBodega = " & B & "; Delete From ConjuntoInventario Where IDBodega = " & B & ";" &
+            " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = '" & P & "P1'; Delete From ConfiguracionIngreso Where IDBodega = " & B & ";" &
+            " Delete From DocumentoIngreso Where IDBodega = " & B & "; Delete From Lote Where IDBodega = " & B & "; Delete From DetalleIngreso Where IDDocumentoIngreso Like '" & P & "D%';" &
+            " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like '" & P & "D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like '" & P & "D%';" &
+            " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like '" & P & "D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like '" & P & "D%';" &
+            " Delete From CuentaInventario Where IDBodega = " & B & "; Delete From PermisoNave Where IDBodega = " & B & "; Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & ";" &
+            " Delete From UnidadProducto Where IDUnidadProducto = '" & B & "'; Delete From Producto Where IDCompania = 1 And IDProducto = '" & P & "P2'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = '" & P & "P2';" &
+            " Delete From Armado Where IDArmado In (" & B & ", " & (B + 1) & "); Delete From ArmadoOrigen Where IDArmado In (" & B & ", " & (B + 1) & ");" &
+            " Delete From SecuenciaDocumentoIngreso Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & "; Delete From SecuenciaLote Where IDBodega = " & B & ";"
+    End Function
 End Module

@@ -9,49 +9,14 @@ Public Class InventariosTests
 
     Private Const Usuario As String = "S9USR"
 
-    Private Shared ReadOnly Limpia As String =
-        "Delete From UbicacionInventario Where IDBodega = 6600; Delete From UbicacionProductoInventario Where IDBodega = 6600;" &
-        " Delete From UbicacionProductoInventarioSis Where IDBodega = 6600; Delete From HistUbicacionProductoInv Where IDBodega = 6600;" &
-        " Delete From HistUbicacionProductoInvSis Where IDBodega = 6600; Delete From InventarioInicial Where IDBodega = 6600; Delete From ConjuntoInventario Where IDBodega = 6600;" &
-        " Delete From ConfiguracionInventario Where IDCompania = 1 And IDProducto = 'S9P1'; Delete From ConfiguracionIngreso Where IDBodega = 6600;" &
-        " Delete From DocumentoIngreso Where IDBodega = 6600; Delete From Lote Where IDBodega = 6600; Delete From DetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
-        " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'S9D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'S9D%';" &
-        " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like 'S9D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like 'S9D%';" &
-        " Delete From CuentaInventario Where IDBodega = 6600; Delete From PermisoNave Where IDBodega = 6600; Delete From ConfiguracionBodegaCompania Where IDBodega = 6600;" &
-        " Delete From UnidadProducto Where IDUnidadProducto = '6600'; Delete From Producto Where IDCompania = 1 And IDProducto = 'S9P2'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'S9P2'; Delete From Armado Where IDArmado In (6600, 6601); Delete From ArmadoOrigen Where IDArmado In (6600, 6601); Delete From SecuenciaDocumentoIngreso Where IDBodega = 6600; Delete From SecuenciaConjunto Where IDBodega = 6600; Delete From SecuenciaLote Where IDBodega = 6600;" &
-        DatosMovimiento.BorraTarima(6600, "S9", Usuario)
+    Private Shared ReadOnly Limpia As String = DatosMovimiento.BorraInventario(6600, "S9") & DatosMovimiento.BorraTarima(6600, "S9", Usuario)
 
-    ' The pallet fixture with location 6600 counted and adjusted before (state 12), product S9P1 with a
-    ' numeric unit id (the inventory classes read it as a number) and a build of 2 boxes of 5 for
-    ' supplier S9O (for the pallets a close creates), and its count set-up (by unit, one count).
-    Private Shared ReadOnly Datos As String = DatosMovimiento.Tarima(6600, "S9", Usuario) &
-        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('6600', 'PZA', 'PZA', 1, 1);" &
-        " Update Producto Set IDUnidadProducto = '6600' Where IDCompania = 1 And IDProducto = 'S9P1';" &
-        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (6600, 1, 'S9P1', 2, 5, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (6600, 'S9O');" &
-        " Insert Into UbicacionInventario (IDBodega, IDUbicacion, IDEstadoInventario) Values (6600, 6600, 12);" &
-        " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, SolicitaTipoContenedor, SolicitaLoteFabricante, SolicitaLoteProveedor," &
-        " SolicitaArmado, SolicitaFechaCaducidad, SolicitaFechaReanalisis, InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 2, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
+    ' The pallet fixture with location 6600 counted and adjusted before (DatosMovimiento.Inventario).
+    Private Shared ReadOnly Datos As String = DatosMovimiento.Tarima(6600, "S9", Usuario) & DatosMovimiento.Inventario(6600, "S9")
 
-    ' The initial inventory's set-up: one count for warehouse 6600, user S9USR allowed in nave 6600, pallet
-    ' labels numbered yearly with prefix S9 (15 characters, as the RF page asks), and the initial-count
-    ' set-up of S9P1 (quality A, container 1, lots LF9/LP9, 2 boxes of 5, expiry 2031-01-01).
-    Private Shared ReadOnly DatosInicial As String = Secuencias(1, "S9") & "; " & DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) &
-        " Insert Into ConfiguracionBodegaCompania Select 6600, 1, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, 'SI', CancelarDoctoEnCierreEmbarque," &
-        " GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto," &
-        " LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
-        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
-        " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('" & Usuario & "', 6600, 6600);" &
-        " Insert Into ConfiguracionInventario (IDCompania, IDProducto, IDTipoInventario, SolicitaEstadoCalidad, IDEstadoCalidad, SolicitaTipoContenedor, IDTipoContenedor, SolicitaLoteFabricante, LoteFabricante," &
-        " SolicitaLoteProveedor, LoteProveedor, SolicitaArmado, UnidadXCaja, CajaXConjunto, SolicitaFechaCaducidad, IDCriterioFechaCaducidad, FechaCaducidad, SolicitaFechaReanalisis, IDCriterioFechaReanalisis, FechaReanalisis," &
-        " InventarioPorPieza, SegundoConteo) Values (1, 'S9P1', 1, 'NO', 'A', 'NO', 1, 'NO', 'LF9', 'NO', 'LP9', 'NO', 5, 2, 'NO', 2, '2031-01-01', 'NO', 2, '2031-01-01', 'NO', 'NO')"
-
-    ' The warehouse's inbound document (S9D), lot (S9N) and pallet sequences, the pallets numbered in
-    ' period PeriodoConjunto with prefix PrefijoConjunto: for the pallets and documents a close creates.
-    Private Shared Function Secuencias(ByVal PeriodoConjunto As Integer, ByVal PrefijoConjunto As String) As String
-        Return " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9D', 0);" &
-            " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, " & PeriodoConjunto & ", 0, '2024-01-01', '" & PrefijoConjunto & "', 0);" &
-            " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (6600, 1, 6600, 0, '2024-01-01', 'S9N', 0)"
-    End Function
+    ' The initial inventory's set-up (DatosMovimiento.InventarioInicial): pallet labels with prefix S9,
+    ' lots LF9/LP9.
+    Private Shared ReadOnly DatosInicial As String = DatosMovimiento.InventarioInicial(6600, "S9", Usuario)
 
     Private Shared Sub Corre(ByVal Prueba As Action(Of DBNew_Class))
         Dim DB As New DBNew_Class
@@ -278,7 +243,7 @@ Public Class InventariosTests
     Public Sub CierreInventarioCiclicoCreaLaTarimaFaltante()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" & Secuencias(6600, "S9C"))
+                  DB.EjecutaQuery("Update Conjunto Set IDUbicacion = 6601 Where IDConjunto = 'S9T1';" & DatosMovimiento.SecuenciasInventario(6600, "S9", 6600, "S9C"))
                   Dim N As Navegador = Ajuste(DB, 2, "2 0 -2 4 Creación pallet")
                   N.Clic(N.Nombre("cmdAceptar"))
                   Ajustada(DB, N)
@@ -339,7 +304,7 @@ Public Class InventariosTests
     Public Sub CierreInventarioCiclicoCreaTarimasDespuesDeAjustarAMenos()
         If EnOtroDominio() Then Return
         Corre(Sub(DB)
-                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) & Secuencias(6600, "S9C") & ";" &
+                  DB.EjecutaQuery(DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 6600) & DatosMovimiento.SecuenciasInventario(6600, "S9", 6600, "S9C") & ";" &
                       " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
                       " Values (1, 'S9P2', 6600, 6600, '6600', 6600, 6600, 2, 'Producto S9 2', 1, 1, 'NO', 'NO');" &
                       " Insert Into CriterioSurtido (IDCompania, IDProducto, AplicaTipoContenedor, TipoContenedorObligatorio, AplicaEstadoCalidad, EstadoCalidadObligatorio, AplicaLote, LoteObligatorio, IDTipoLote, AplicaArmado, ArmadoObligatorio, AplicaCaducidad, CaducidadObligatoria, DiasCaducidad, " &

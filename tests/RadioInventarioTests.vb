@@ -276,4 +276,45 @@ Public Class RadioInventarioTests
             DatosPrueba.BorraUsuario("V7SUP")
         End Try
     End Sub
+
+    ' The initial inventory of warehouse 3700 set up (DatosMovimiento.InventarioInicial: one count, V7RF
+    ' allowed in nave 3700, pallet labels with prefix V7) and started as the office page starts it.
+    Private Shared ReadOnly InventarioInicial As String = DatosMovimiento.Inventario(3700, "V7") & DatosMovimiento.InventarioInicial(3700, "V7", Usuario)
+
+    Private Shared Sub IniciaInventarioInicial()
+        Dim Inventario As New Inventario_Class
+        Inventario.IniciaInventarioInicial(3700)
+        Assert.False(Inventario.Err, Inventario.ErrorStr)
+    End Sub
+
+    ' RF-35: initial count (inventory menu 8, option 1): first count (the only one the warehouse
+    ' counts), location 3700 holds product, a new label from the pallet sequence, 6 pieces of V7P1 (the
+    ' rest from its initial-count set-up): the pallet is counted and the location, one pallet a place,
+    ' ends inventoried; the page asks for the next location.
+    <Fact>
+    Public Sub InventarioCuentaLaTarimaDeLaUbicacion()
+        If EnOtroDominio() Then Return
+        Corre(InventarioInicial, DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioInicial()
+                  Opcion(N, "8", "Inventario", "1")
+                  Assert.Equal("Radio/Inventarios/ra_Inventario.aspx", N.Pagina)
+                  Assert.DoesNotContain(N.Nombre("cmdSegundoConteo"), N.Html)
+                  N.Clic(N.Nombre("cmdPrimerConteo"))
+                  Assert.Contains("Primer Conteo", N.Texto)
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+                  Assert.Contains("3700 S 1 P P1 L 1 PX 1 PY 1", N.Texto)
+                  N.Clic(N.Nombre("cmdHayProductoSI"))
+                  N.Llena(N.Nombre("txtEtiquetaID"), "").Clic(N.Nombre("cmdAceptaEtiqueta"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Dim Etiqueta As String = Variable("EtiquetaConjunto")
+                  Assert.Equal(15, Etiqueta.Length)
+                  N.Llena(N.Nombre("txtProductoID"), "V7P1").Llena(N.Nombre("txtCantidad"), "6").Clic(N.Nombre("cmdAceptaProducto"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                  Assert.Equal("10 V7RF", DB.ObtienePrimerDato("Select Concat(IDEstadoInventario, ' ', IDUsuario1) From ConjuntoInventario Where IDConjunto = '" & Etiqueta & "'"))
+                  Assert.Equal("1 V7P1 3700 6 A LF7 LP7", DB.ObtienePrimerDato("Select Concat(NumeroConteo, ' ', IDProducto, ' ', IDUbicacion, ' ', Cantidad + 0, ' ', IDEstadoCalidad, ' ', LoteFabricante, ' ', LoteProveedor) From CuentaInventario Where IDConjunto = '" & Etiqueta & "'"))
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+              End Sub, True)
+    End Sub
 End Class
