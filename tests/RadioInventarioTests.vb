@@ -317,4 +317,83 @@ Public Class RadioInventarioTests
                   Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
               End Sub, True)
     End Sub
+
+    ' The initial count's form N shows Error; accepting it goes back to the form holding Campo.
+    Private Shared Sub ErrorYRegresa(ByVal N As Navegador, ByVal Errores As String, ByVal Campo As String)
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(Errores, N.Texto)
+        N.Clic(N.Nombre("cmdErrorAceptar"))
+        Assert.Contains(N.Nombre(Campo), N.Html)
+    End Sub
+
+    ' RF-35: a location not given, not a number or unknown, a label that is not 15
+    ' characters, an unknown product and a quantity of 0 or no number are each refused with their
+    ' message, and accepting it goes back to the form that asked; Cancelar on the product gives the
+    ' label back, and on the label frees the location: nothing is counted.
+    <Fact>
+    Public Sub InventarioRechazaUbicacionEtiquetaYProductoInvalidos()
+        If EnOtroDominio() Then Return
+        Corre(InventarioInicial, DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioInicial()
+                  Opcion(N, "8", "Inventario", "1").Clic(N.Nombre("cmdPrimerConteo"))
+                  For Each Caso As String() In {New String() {"", "No indico la ubicación a inventariar"}, New String() {"V7", "La ubicación debe ser un valor númerico"},
+                                                New String() {"3799", "Falta información en la entidad Ubicacion"}}
+                      N.Llena(N.Nombre("txtUbicacionID"), Caso(0)).Clic(N.Nombre("cmdAceptaUbicacion"))
+                      ErrorYRegresa(N, Caso(1), "txtUbicacionID")
+                  Next
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdHayProductoSI"))
+                  N.Llena(N.Nombre("txtEtiquetaID"), "V7CORTA").Clic(N.Nombre("cmdAceptaEtiqueta"))
+                  ErrorYRegresa(N, "La longitud de la etiqueta excede el tamaño o es demasiado pequeña", "txtEtiquetaID")
+                  N.Llena(N.Nombre("txtEtiquetaID"), "").Clic(N.Nombre("cmdAceptaEtiqueta"))
+                  For Each Caso As String() In {New String() {"V7X9", "6", "El producto indicado no esta definido en el sistema"},
+                                                New String() {"V7P1", "0", "La cantidad no puede ser cero"}, New String() {"V7P1", "seis", "La cantidad debe ser un valor numerico"}}
+                      N.Llena(N.Nombre("txtProductoID"), Caso(0)).Llena(N.Nombre("txtCantidad"), Caso(1)).Clic(N.Nombre("cmdAceptaProducto"))
+                      ErrorYRegresa(N, Caso(2), "txtProductoID")
+                  Next
+                  N.Clic(N.Nombre("cmdCancelaProducto"))
+                  Assert.Contains(N.Nombre("txtEtiquetaID"), N.Html)
+                  N.Clic(N.Nombre("cmdCancelaEtiqueta"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CuentaInventario Where IDBodega = 3700"))
+                  Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+              End Sub, True)
+    End Sub
+
+    ' RF-35: with the warehouse counting more than once, all four counts are offered; a location ready
+    ' for its first count is refused to the second (accepted: back to the location; Cancelar: back to
+    ' the counts). Closing the location (Cerrar Ubicación, confirmed
+    ' after a first Cancelar) with no pallet counted closes it empty (inventoried, no pallet); Cancelar then goes back to the
+    ' counts, and from there to the inventory menu with the user's RF variables cleared.
+    <Fact>
+    Public Sub InventarioEligeConteoYCierraLaUbicacionVacia()
+        If EnOtroDominio() Then Return
+        Corre(InventarioInicial & "; Update ConfiguracionBodegaCompania Set InventarioInicialAUnConteo = 'NO' Where IDBodega = 3700", DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioInicial()
+                  Opcion(N, "8", "Inventario", "1")
+                  Assert.Contains(N.Nombre("cmdCuartoConteo"), N.Html)
+                  N.Clic(N.Nombre("cmdSegundoConteo"))
+                  Assert.Contains("Segundo Conteo", N.Texto)
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+                  ErrorYRegresa(N, "La ubicación no puede ser contada. La ubicacion indicada se encuentra lista para primer conteo", "txtUbicacionID")
+                  N.Clic(N.Nombre("cmdCancelaUbicacion")).Clic(N.Nombre("cmdPrimerConteo"))
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+                  N.Clic(N.Nombre("cmdHayProductoSI")).Clic(N.Nombre("cmdCerrarUbicacion"))
+                  Assert.Contains("¿Desea dar por concluido el conteo de la ubicación?", N.Texto)
+                  N.Clic(N.Nombre("cmdCancela_CCU"))
+                  Assert.Contains(N.Nombre("txtEtiquetaID"), N.Html)
+                  N.Clic(N.Nombre("cmdCerrarUbicacion")).Clic(N.Nombre("cmdAcepta_CCU"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CuentaInventario Where IDBodega = 3700"))
+                  N.Clic(N.Nombre("cmdCancelaUbicacion")).Clic(N.Nombre("cmdCancelaInv"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
+                  Assert.Contains("1.- Inventario Inicial", N.Texto)
+                  Assert.Equal(Nothing, Variable("URL"))
+              End Sub, True)
+    End Sub
 End Class
