@@ -396,4 +396,59 @@ Public Class RadioInventarioTests
                   Assert.Equal(Nothing, Variable("URL"))
               End Sub, True)
     End Sub
+
+    ' Location 3700's cyclic count started as the office page starts it (two calls in one transaction).
+    Private Shared Sub IniciaInventarioCiclico()
+        Dim Inventario As New Inventario_Class
+        Dim Transaccion As Object = Nothing
+        Inventario.IniciaInventarioCiclico(3700, 3700, "SI", "NO", Transaccion)
+        Assert.False(Inventario.Err, Inventario.ErrorStr)
+        Inventario.IniciaInventarioCiclico(3700, 3700, "NO", "SI", Transaccion)
+        Assert.False(Inventario.Err, Inventario.ErrorStr)
+    End Sub
+
+    ' RF-36: cyclic count (inventory menu 8, option 2) of location 3700, started from the office: the
+    ' location holds product, 4 pieces of V7P1 are counted, and the location is closed (Cuenta).
+    <Fact>
+    Public Sub InventarioCiclicoCuentaYCierraLaUbicacion()
+        If EnOtroDominio() Then Return
+        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioCiclico()
+                  Opcion(N, "8", "Inventario", "2")
+                  Assert.Equal("Radio/Inventarios/ra_InventarioCiclico.aspx", N.Pagina)
+                  Cuenta(DB, N)
+              End Sub, True)
+    End Sub
+
+    ' RF-36: the original version of the cyclic count page (opened by its address: nothing links it)
+    ' counts and closes the location the same way.
+    <Fact>
+    Public Sub InventarioCiclicoOriginalCuentaYCierraLaUbicacion()
+        If EnOtroDominio() Then Return
+        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioCiclico()
+                  N.Abre("/LORSANIX/Radio/Inventarios/ra_InventarioCiclico_Original.aspx")
+                  Cuenta(DB, N)
+              End Sub, True)
+    End Sub
+
+    ' On the cyclic count page N: location 3700 holds product, 4 pieces of V7P1 are counted and the
+    ' location is closed: its count of V7P1 is ready for the adjustment, and the page asks for the
+    ' next location.
+    Private Shared Sub Cuenta(ByVal DB As DBNew_Class, ByVal N As Navegador)
+        N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+        Assert.Equal("", N.ErrorServidor)
+        N.Clic(N.Nombre("cmdExisteProductoSI"))
+        N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
+        Assert.Contains("Producto V7", N.Texto)
+        N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
+        Assert.True(N.Html.Contains(N.Nombre("txtProductoID")), N.Texto)
+        N.Clic(N.Nombre("cmdCierraUbicacion")).Clic(N.Nombre("cmdAcepta_CCU"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+        Assert.Equal("V7P1 4 10", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad + 0, ' ', IDEstadoInventario) From UbicacionProductoInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+        Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+    End Sub
 End Class

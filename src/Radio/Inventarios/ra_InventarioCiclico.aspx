@@ -4,15 +4,25 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblTituloSU" runat="server" Text="Inventario Cíclico" />
+      <mobile:Label id="lblUbicacionSU" runat="server" Text="Ubicación" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Label id="lblUbicaDesc_SP" runat="server" />
+      <mobile:Label id="lblProductoSP" runat="server" Text="Producto" />
+      <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="Buscar Producto" />
+      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="Productos Contados" />
+      <mobile:Command id="cmdCierraUbicacion" runat="server" OnClick="cmdCierraUbicacion_Click" Text="Cerrar Ubicación" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -22,6 +32,8 @@
       <mobile:Label id="lblUbicacionDes_CCU" runat="server" />
       <mobile:Label id="lblMensaje_CCU" runat="server" />
       <mobile:Label id="lblMensaje2_CCU" runat="server" />
+      <mobile:Command id="cmdAcepta_CCU" runat="server" OnClick="cmdAcepta_CCU_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancela_CCU" runat="server" OnClick="cmdCancela_CCU_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -37,53 +49,34 @@
   <mobile:Panel id="PanelExisteProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblUbicaDes_EP" runat="server" />
+      <mobile:Label id="lblExisteProducto" runat="server" Text="¿Existe producto en la ubicación?" />
+      <mobile:Command id="cmdExisteProductoSI" runat="server" OnClick="cmdExisteProductoSI_Click" Text="Sí" />
+      <mobile:Command id="cmdExisteProductoNo" runat="server" OnClick="cmdExisteProductoNo_Click" Text="No" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmCantidadProducto" runat="server">
   <mobile:Panel id="PanelCantidadProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
-      <mobile:TextBox id="txtLoteProv" runat="server" />
-      <mobile:TextBox id="txtLoteFab" runat="server" />
-      <mobile:TextBox id="txtCantidad" runat="server" />
-      <mobile:TextBox id="txtCajaXConjunto" runat="server" />
-      <mobile:TextBox id="txtUnidadCaja" runat="server" />
       <mobile:Label id="lblUbicaDesc_CP" runat="server" />
       <mobile:Label id="lblProductoID_CP" runat="server" />
       <mobile:Label id="lblProductoDesc_CP" runat="server" />
-      <mobile:Label id="lblUnidadConteo" runat="server" />
       <mobile:Label id="lblCantidadContada" runat="server" />
+      <mobile:Label id="lblUnidadConteo" runat="server" />
+      <mobile:TextBox id="txtCantidad" runat="server" />
       <mobile:Label id="lblFechaCaducidad" runat="server" />
-      <mobile:Label id="lblUnidadCaja" runat="server" />
-      <mobile:Label id="lblLoteFab" runat="server" />
+      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
       <mobile:Label id="lblLoteProv" runat="server" />
+      <mobile:TextBox id="txtLoteProv" runat="server" />
+      <mobile:Label id="lblLoteFab" runat="server" />
+      <mobile:TextBox id="txtLoteFab" runat="server" />
+      <mobile:Label id="lblUnidadCaja" runat="server" />
+      <mobile:TextBox id="txtUnidadCaja" runat="server" />
       <mobile:Label id="lblCajaXConjunto" runat="server" />
-      <mobile:Command id="cmdBusquedaArmado" runat="server" Text="BusquedaArmado" />
-      <mobile:Command id="cmdAceptaEliminaInventarioCiclico" runat="server" OnClick="cmdAceptaEliminaInventarioCiclico_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEliminaInventarioCiclico" runat="server" OnClick="cmdCancelaEliminaInventarioCiclico_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAcepta_CCU" runat="server" OnClick="cmdAcepta_CCU_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancela_CCU" runat="server" OnClick="cmdCancela_CCU_Click" Text="Cancelar" />
+      <mobile:TextBox id="txtCajaXConjunto" runat="server" />
+      <mobile:Command id="cmdBusquedaArmado" runat="server" OnClick="cmdBusquedArmado_Click" Text="Buscar Armado" />
       <mobile:Command id="cmdAceptaCantidad" runat="server" OnClick="cmdAceptaCantidad_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelarCantidad" runat="server" OnClick="cmdCancelarCantidad_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaConsultaProducto" runat="server" OnClick="cmdAceptaConsultaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
-      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
-      <mobile:Command id="cmdCierraUbicacion" runat="server" OnClick="cmdCierraUbicacion_Click" Text="CierraUbicacion" />
-      <mobile:Command id="cmdConfirmaSiHayProducto" runat="server" OnClick="cmdConfirmaSiHayProducto_Click" Text="ConfirmaSiHayProducto" />
-      <mobile:Command id="cmdConfirmaNoHayProducto" runat="server" OnClick="cmdConfirmaNoHayProducto_Click" Text="ConfirmaNoHayProducto" />
-      <mobile:Command id="cmdExisteProductoSI" runat="server" OnClick="cmdExisteProductoSI_Click" Text="ExisteProductoSI" />
-      <mobile:Command id="cmdExisteProductoNo" runat="server" OnClick="cmdExisteProductoNo_Click" Text="ExisteProductoNo" />
-      <mobile:Command id="cmdCancelaCia" runat="server" OnClick="cmdCancelaCia_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
-      <mobile:Command id="cmdBusquedArmado" runat="server" OnClick="cmdBusquedArmado_Click" Text="BusquedArmado" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -96,6 +89,8 @@
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblUbicacion_CA" runat="server" />
       <mobile:Label id="lblNota" runat="server" />
+      <mobile:Command id="cmdConfirmaSiHayProducto" runat="server" OnClick="cmdConfirmaSiHayProducto_Click" Text="Sí hay producto" />
+      <mobile:Command id="cmdConfirmaNoHayProducto" runat="server" OnClick="cmdConfirmaNoHayProducto_Click" Text="No hay producto" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -103,13 +98,17 @@
   <mobile:Panel id="PanelSelecionCia" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olCias" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olCias_command" />
+      <mobile:Command id="cmdCancelaCia" runat="server" OnClick="cmdCancelaCia_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="frmBuscaProducto" runat="server">
   <mobile:Panel id="PanelBuscaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblNombreProducto" runat="server" Text="Nombre" />
       <mobile:TextBox id="txtNombreProducto" runat="server" />
+      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -117,6 +116,7 @@
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
+      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -124,6 +124,7 @@
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific12" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommandProductos" OnItemCommand="olProductos_command" />
+      <mobile:Command id="cmdAceptaConsultaProducto" runat="server" OnClick="cmdAceptaConsultaProducto_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -140,6 +141,8 @@
       <mobile:Label id="lblFecCad" runat="server" />
       <mobile:Label id="lblLotProv" runat="server" />
       <mobile:Label id="lblLotFab" runat="server" />
+      <mobile:Command id="cmdAceptaEliminaInventarioCiclico" runat="server" OnClick="cmdAceptaEliminaInventarioCiclico_Click" Text="Eliminar" />
+      <mobile:Command id="cmdCancelaEliminaInventarioCiclico" runat="server" OnClick="cmdCancelaEliminaInventarioCiclico_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -156,6 +159,7 @@
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="listaArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="listArmados_command" />
       <mobile:SelectionList id="Seleccion" runat="server" />
+      <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
