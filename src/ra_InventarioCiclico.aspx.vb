@@ -1096,7 +1096,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
 
         Variables.IDUsuario = Me.User.Identity.Name
         Variables.Elimina(VariablesRF_Class.TipoEliminacion.PorUsuario)
-        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?Sub=Inventario")
+        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?SubMenu=Inventario")
     End Sub
     Private Sub _ActivafrmEliminaInventarioCiclico()
         Dim lblUbicaDescE As Label = PanelEliminaInventarioCiclico.Content.FindControl("lblUbicaDescE")

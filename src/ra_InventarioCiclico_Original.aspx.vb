@@ -1114,7 +1114,7 @@ Public Class ra_InventarioCiclico_Original
     Private Sub _MenuPrincipal()
         Dim Var = New VariablesRF_Class With {.IDUsuario = Me.User.Identity.Name}
         Var.Elimina(VariablesRF_Class.TipoEliminacion.PorUsuario)
-        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?Sub=Inventario")
+        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?SubMenu=Inventario")
     End Sub
 
 #Region " Métodos para activar las formas del Workflow"

@@ -135,7 +135,7 @@ Public Module DatosMovimiento
     End Function
 
     ' Removes the rows of Inventario, InventarioInicial and SecuenciasInventario, the counts of
-    ' warehouse B and what their closes made (documents P & "D" + n, product P & "P2" of a test).
+    ' warehouse B with their counters, and what their closes made (documents P & "D" + n, product P & "P2" of a test).
     Public Function BorraInventario(ByVal B As Integer, ByVal P As String) As String
         Return "Delete From UbicacionInventario Where IDBodega = " & B & "; Delete From UbicacionProductoInventario Where IDBodega = " & B & ";" &
             " Delete From UbicacionProductoInventarioSis Where IDBodega = " & B & "; Delete From HistUbicacionProductoInv Where IDBodega = " & B & ";" &
@@ -144,7 +144,7 @@ Public Module DatosMovimiento
             " Delete From DocumentoIngreso Where IDBodega = " & B & "; Delete From Lote Where IDBodega = " & B & "; Delete From DetalleIngreso Where IDDocumentoIngreso Like '" & P & "D%';" &
             " Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like '" & P & "D%'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like '" & P & "D%';" &
             " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso Like '" & P & "D%'; Delete From DetalleIngresoExportacion Where IDDocumentoIngreso Like '" & P & "D%';" &
-            " Delete From CuentaInventario Where IDBodega = " & B & "; Delete From PermisoNave Where IDBodega = " & B & "; Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & ";" &
+            " Delete From CuentaInventario Where IDBodega = " & B & "; Delete From UsuarioInventario Where IDBodega = " & B & "; Delete From PermisoNave Where IDBodega = " & B & "; Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & ";" &
             " Delete From UnidadProducto Where IDUnidadProducto = '" & B & "'; Delete From Producto Where IDCompania = 1 And IDProducto = '" & P & "P2'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = '" & P & "P2';" &
             " Delete From Armado Where IDArmado In (" & B & ", " & (B + 1) & "); Delete From ArmadoOrigen Where IDArmado In (" & B & ", " & (B + 1) & ");" &
             " Delete From SecuenciaDocumentoIngreso Where IDBodega = " & B & "; Delete From SecuenciaConjunto Where IDBodega = " & B & "; Delete From SecuenciaLote Where IDBodega = " & B & ";"

@@ -451,4 +451,37 @@ Public Class RadioInventarioTests
         Assert.Equal("V7P1 4 10", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', Cantidad + 0, ' ', IDEstadoInventario) From UbicacionProductoInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
         Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
     End Sub
+
+    ' RF-36: a location not given, not a number or not started for a count (adjusted before), and a
+    ' location holding a product with no cyclic-count set-up are refused; on a started location, an unknown product and a
+    ' quantity of 0, with a comma or no number are refused; each error, accepted, goes back to the form
+    ' that asked, and nothing is counted.
+    <Fact>
+    Public Sub InventarioCiclicoRechazaUbicacionProductoYCantidadInvalidos()
+        If EnOtroDominio() Then Return
+        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  Opcion(N, "8", "Inventario", "2")
+                  For Each Caso As String() In {New String() {"", "No ha indicado la ubicación a inventariar"}, New String() {"V7", "La ubicación tiene que ser un valor numérico"},
+                                                New String() {"3700", "La ubicación ya fue inventariada y ajustada. Para volverse a inventariar"}}
+                      N.Llena(N.Nombre("txtUbicacionID"), Caso(0)).Clic(N.Nombre("cmdAceptaUbicacion"))
+                      ErrorYRegresa(N, Caso(1), "txtUbicacionID")
+                  Next
+                  IniciaInventarioCiclico()
+                  DB.EjecutaQuery("Update ConfiguracionInventario Set IDTipoInventario = 9 Where IDProducto = 'V7P1'")
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+                  ErrorYRegresa(N, "El producto V7P1 Producto V7 no cuenta con la configuracion para inventario ciclico.", "txtUbicacionID")
+                  DB.EjecutaQuery("Update ConfiguracionInventario Set IDTipoInventario = 2 Where IDProducto = 'V7P1'")
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdExisteProductoSI"))
+                  N.Llena(N.Nombre("txtProductoID"), "V7X9").Clic(N.Nombre("cmdAceptaProducto"))
+                  ErrorYRegresa(N, "El producto indicado no esta definido en el sistema", "txtProductoID")
+                  N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
+                  For Each Caso As String() In {New String() {"0", "La cantidad del producto debe ser mayor a cero"}, New String() {"1,5", "Solo se permite numeros y punto"},
+                                                New String() {"cuatro", "La cantidad debe ser un valor numerico"}}
+                      N.Llena(N.Nombre("txtCantidad"), Caso(0)).Clic(N.Nombre("cmdAceptaCantidad"))
+                      ErrorYRegresa(N, Caso(1), "txtCantidad")
+                  Next
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionProductoInventario Where IDBodega = 3700"))
+              End Sub, True)
+    End Sub
 End Class
