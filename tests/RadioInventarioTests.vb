@@ -484,4 +484,44 @@ Public Class RadioInventarioTests
                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionProductoInventario Where IDBodega = 3700"))
               End Sub, True)
     End Sub
+
+    ' RF-36: a location said to hold no product asks to confirm (Sí hay producto goes back); a counted
+    ' product listed under Productos Contados and deleted there is no longer counted; Cancelar on the
+    ' product leaves the count (the location waits for a counter) for the inventory menu; taken again
+    ' and confirmed empty (No hay producto), the location is closed with nothing counted.
+    <Fact>
+    Public Sub InventarioCiclicoEliminaElConteoYCierraLaUbicacionVacia()
+        If EnOtroDominio() Then Return
+        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioCiclico()
+                  Opcion(N, "8", "Inventario", "2")
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+                  N.Clic(N.Nombre("cmdExisteProductoNo")).Clic(N.Nombre("cmdConfirmaSiHayProducto")).Clic(N.Nombre("cmdExisteProductoSI"))
+                  N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
+                  N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
+                  N.Clic(N.Nombre("cmdVistaProducto"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("V7P1", N.Texto)
+                  N.Clic(N.Nombre("olProductos"), "s0")
+                  N.Clic(N.Nombre("olProductos"), "c0:Eliminar")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Producto V7", N.Texto)
+                  N.Clic(N.Nombre("cmdAceptaEliminaInventarioCiclico"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(N.Nombre("txtProductoID"), N.Html)
+                  Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionProductoInventario Where IDBodega = 3700"))
+                  N.Clic(N.Nombre("cmdCancelaProducto"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
+                  Assert.Contains("2.- Inventario Ciclico", N.Texto)
+                  Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+                  N.Llena(N.Nombre("txtOpcionMenuInventario"), "2").Clic(N.Nombre("cmdAceptaOpcionInventario"))
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
+                  N.Clic(N.Nombre("cmdExisteProductoNo")).Clic(N.Nombre("cmdConfirmaNoHayProducto"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                  Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+              End Sub, True)
+    End Sub
 End Class
