@@ -4,9 +4,9 @@
 <body>
 <form id="frmSolicitaProducto" runat="server">
   <asp:Panel id="PanelSolicitaProducto" runat="server">
-    <asp:Label id="Label1" runat="server" />
+    <asp:Label id="Label1" runat="server" Text="Inventario Pallet" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Producto" />
     <asp:TextBox id="txtProducto" runat="server" />
     <asp:Button id="cmdAceptarProducto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarProducto" runat="server" Text="Cancelar" />
@@ -14,9 +14,9 @@
 </form>
 <form id="frmSolicitaConjunto" runat="server">
   <asp:Panel id="PanelSolicitaConjunto" runat="server">
-    <asp:Label id="Label4" runat="server" />
+    <asp:Label id="Label4" runat="server" Text="Inventario Pallet" />
     <asp:Label id="Label5" runat="server" />
-    <asp:Label id="Label6" runat="server" />
+    <asp:Label id="Label6" runat="server" Text="Pallet" />
     <asp:TextBox id="txtIDConjunto" runat="server" />
     <asp:Button id="cmdAceptarConjunto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarConjunto" runat="server" Text="Cancelar" />
@@ -24,7 +24,7 @@
 </form>
 <form id="frmMuestraMensaje" runat="server">
   <asp:Panel id="PanelMuestraMensaje" runat="server">
-    <asp:Label id="Label19" runat="server" />
+    <asp:Label id="Label19" runat="server" Text="Inventario Pallet" />
     <asp:Label id="Label21" runat="server" />
     <asp:Label id="lblMensaje" runat="server" />
     <asp:Button id="cmdAceptarMensaje" runat="server" Text="Aceptar" />

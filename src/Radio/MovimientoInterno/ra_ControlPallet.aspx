@@ -4,9 +4,9 @@
 <body>
 <form id="frmSolicitaConjunto" runat="server">
   <asp:Panel id="PanelSolicitaConjunto" runat="server">
-    <asp:Label id="Label1" runat="server" />
+    <asp:Label id="Label1" runat="server" Text="Control de Pallet" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Pallet" />
     <asp:TextBox id="txtConjunto" runat="server" />
     <asp:Button id="cmdAceptarConjunto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarConjunto" runat="server" Text="Cancelar" />
@@ -14,9 +14,9 @@
 </form>
 <form id="frmSolicitaFecha" runat="server">
   <asp:Panel id="pnlSolicitaFecha" runat="server">
-    <asp:Label id="Label4" runat="server" />
+    <asp:Label id="Label4" runat="server" Text="Control de Pallet" />
     <asp:Label id="Label5" runat="server" />
-    <asp:Label id="Label6" runat="server" />
+    <asp:Label id="Label6" runat="server" Text="Fecha de caducidad" />
     <asp:TextBox id="txtFechaCaducidad" runat="server" />
     <asp:Button id="btnAceptaDatosConjunto" runat="server" Text="Aceptar" />
     <asp:Button id="btnCancelaDatosConjunto" runat="server" Text="Cancelar" />
@@ -24,7 +24,7 @@
 </form>
 <form id="frmMuestraMensaje" runat="server">
   <asp:Panel id="PanelMuestraMensaje" runat="server">
-    <asp:Label id="Label19" runat="server" />
+    <asp:Label id="Label19" runat="server" Text="Control de Pallet" />
     <asp:Label id="Label21" runat="server" />
     <asp:Label id="lblMensaje" runat="server" />
     <asp:Button id="cmdAceptarMensaje" runat="server" Text="Aceptar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSelProducto" runat="server">
   <mobile:Panel id="panelSelProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblProducto" runat="server" Text="Producto" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -13,6 +14,7 @@
 <mobile:Form id="frmSelTipoConversion" runat="server">
   <mobile:Panel id="PanelTipoConversion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblTipoConversion" runat="server" Text="Conversión de Producto" />
       <mobile:ObjectList id="olTipoConversion" runat="server" OnItemCommand="olTipoConversion_command" OnShowItemCommands="addCommandTipoConversion" AutoGenerateFields="False">
         <Field DataField="IDBodega" />
         <Field DataField="IDProductoDestino" />
@@ -29,8 +31,10 @@
 <mobile:Form id="frmSelPermiso" runat="server">
   <mobile:Panel id="panelSelPermiso" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblUsuario" runat="server" Text="Supervisor" />
       <mobile:TextBox id="txtUsuario" runat="server" />
-      <mobile:TextBox id="txtContrasena" runat="server" />
+      <mobile:Label id="lblContrasena" runat="server" Text="Password" />
+      <mobile:TextBox id="txtContrasena" runat="server" Password="True" />
       <mobile:Command id="cmdAceptaPermiso" runat="server" OnClick="cmdAceptaPermiso_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaPermiso" runat="server" OnClick="cmdCancelaPermiso_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
