@@ -10,14 +10,16 @@ Public Class RadioInventarioTests
     Private Const Usuario As String = "V7RF"
     Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
 
-    ' V7RF made afresh (signed out: OPERADOR's state may say signed in) and signed in at ra_Index2 (with Bodega, its one warehouse is moved there).
-    Private Shared Function FirmaRF(Optional ByVal Bodega As Integer = 0) As Navegador
+    ' V7RF made afresh (signed out: OPERADOR's state may say signed in) and signed in at ra_Index2 (with
+    ' Bodega, its one warehouse is moved there; with Rol, it is given that role).
+    Private Shared Function FirmaRF(Optional ByVal Bodega As Integer = 0, Optional ByVal Rol As Integer = 0) As Navegador
         DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
         Call New Usuario_Class().LogOut(Usuario)
         If Bodega <> 0 Then
             Call New DBNew_Class().EjecutaQuery("Update UsuarioBodegaCompania Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "';" &
                 " Update PermisoBodega Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "'")
         End If
+        If Rol <> 0 Then Call New DBNew_Class().EjecutaQuery("Update UsuarioRol Set IDRol = " & Rol & " Where IDUsuario = '" & Usuario & "'")
         Dim N As New Navegador("")
         N.Abre(Entrada)
         N.Llena(N.Nombre("txtIDUsuario"), LCase(Usuario)).Llena(N.Nombre("txtPassword"), "Lorsanix2024")
@@ -26,11 +28,11 @@ Public Class RadioInventarioTests
         Return N
     End Function
 
-    ' The pallet fixture with the rows of Mas (Quita removes them), V7RF signed in (its warehouse moved
-    ' to 3700 when EnBodega), and V7RF removed however it ends.
-    Private Shared Sub Corre(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador), Optional ByVal EnBodega As Boolean = False)
+    ' The pallet fixture with the rows of Mas (Quita removes them), V7RF signed in (FirmaRF with Bodega
+    ' and Rol), and V7RF removed however it ends.
+    Private Shared Sub Corre(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador), Optional ByVal Bodega As Integer = 0, Optional ByVal Rol As Integer = 0)
         Try
-            DatosMovimiento.ConTarima(3700, "V7", Nothing, Mas, Quita, Prueba, Function() FirmaRF(If(EnBodega, 3700, 0)))
+            DatosMovimiento.ConTarima(3700, "V7", Nothing, Mas, Quita, Prueba, Function() FirmaRF(Bodega, Rol))
         Finally
             DatosPrueba.BorraUsuario(Usuario)
         End Try
@@ -120,7 +122,7 @@ Public Class RadioInventarioTests
     Private Const LimpiaLeidos As String = "Delete From UbicacionConjuntoInventario Where IDConjunto Like 'V7%';"
 
     ' RF-37: a product not given or unknown, a pallet not given, and a pallet read before are shown as
-    ' messages, and the pallet is recorded once.
+    ' messages, and the pallet is recorded once; Cancelar goes back to the RF menu.
     <Fact>
     Public Sub InventarioConjuntoRechazaProductoDesconocidoYPalletRepetido()
         If EnOtroDominio() Then Return
@@ -139,6 +141,9 @@ Public Class RadioInventarioTests
                   N.Llena("txtIDConjunto", "V7T1").Clic("cmdAceptarConjunto")
                   Assert.Contains("El Conjunto ya fue leido anteriormente.", N.Texto)
                   Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From UbicacionConjuntoInventario Where IDConjunto = 'V7T1'"))
+                  N.Abre("/LORSANIX/Radio/Inventarios/ra_InventarioConjunto.aspx?IDProducto=V7P1").Abre(N.Destino("cmdCancelarConjunto"))
+                  Assert.Equal("Radio/ra_index.aspx", N.Pagina)
+                  Assert.Contains("9.- Salir del Sistema", N.Texto)
               End Sub)
     End Sub
 
@@ -277,6 +282,22 @@ Public Class RadioInventarioTests
         End Try
     End Sub
 
+    ' RF-34: a user whose role may not run the conversion (role 3799) is stopped on entering it, and
+    ' Aceptar goes back to the movements menu.
+    <Fact>
+    Public Sub ConversionProductoSinPermisoNoEntra()
+        If EnOtroDominio() Then Return
+        Corre("Insert Into Rol (IDRol, Nombre) Values (3799, 'Rol V7');", "Delete From Rol Where IDRol = 3799;",
+              Sub(DB, N)
+                  Opcion(N, "2", "MovInterno", "5")
+                  Assert.Contains("No se tiene permiso para accesar a este modulo.", N.Texto)
+                  Assert.Equal("NO", Variable("PermisoModulo"))
+                  N.Clic(N.Nombre("cmdAceptaNoAcceso"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("Radio/ra_Index.aspx?SubMenu=MovInterno", N.Pagina)
+              End Sub, 0, 3799)
+    End Sub
+
     ' The initial inventory of warehouse 3700 set up (DatosMovimiento.InventarioInicial: one count, V7RF
     ' allowed in nave 3700, pallet labels with prefix V7) and started as the office page starts it.
     Private Shared ReadOnly InventarioInicial As String = DatosMovimiento.Inventario(3700, "V7") & DatosMovimiento.InventarioInicial(3700, "V7", Usuario)
@@ -315,7 +336,7 @@ Public Class RadioInventarioTests
                   Assert.Equal("10 V7RF", DB.ObtienePrimerDato("Select Concat(IDEstadoInventario, ' ', IDUsuario1) From ConjuntoInventario Where IDConjunto = '" & Etiqueta & "'"))
                   Assert.Equal("1 V7P1 3700 6 A LF7 LP7", DB.ObtienePrimerDato("Select Concat(NumeroConteo, ' ', IDProducto, ' ', IDUbicacion, ' ', Cantidad + 0, ' ', IDEstadoCalidad, ' ', LoteFabricante, ' ', LoteProveedor) From CuentaInventario Where IDConjunto = '" & Etiqueta & "'"))
                   Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 
     ' The initial count's form N shows Error; accepting it goes back to the form holding Campo.
@@ -358,7 +379,7 @@ Public Class RadioInventarioTests
                   Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CuentaInventario Where IDBodega = 3700"))
                   Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 
     ' RF-35: with the warehouse counting more than once, all four counts are offered; a location ready
@@ -394,7 +415,7 @@ Public Class RadioInventarioTests
                   Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
                   Assert.Contains("1.- Inventario Inicial", N.Texto)
                   Assert.Equal(Nothing, Variable("URL"))
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 
     ' Location 3700's cyclic count started as the office page starts it (two calls in one transaction).
@@ -418,7 +439,7 @@ Public Class RadioInventarioTests
                   Opcion(N, "8", "Inventario", "2")
                   Assert.Equal("Radio/Inventarios/ra_InventarioCiclico.aspx", N.Pagina)
                   Cuenta(DB, N)
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 
     ' RF-36: the original version of the cyclic count page (opened by its address: nothing links it)
@@ -431,7 +452,7 @@ Public Class RadioInventarioTests
                   IniciaInventarioCiclico()
                   N.Abre("/LORSANIX/Radio/Inventarios/ra_InventarioCiclico_Original.aspx")
                   Cuenta(DB, N)
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 
     ' On the cyclic count page N: location 3700 holds product, 4 pieces of V7P1 are counted and the
@@ -482,7 +503,7 @@ Public Class RadioInventarioTests
                       ErrorYRegresa(N, Caso(1), "txtCantidad")
                   Next
                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionProductoInventario Where IDBodega = 3700"))
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 
     ' RF-36: a location said to hold no product asks to confirm (Sí hay producto goes back); a counted
@@ -522,6 +543,6 @@ Public Class RadioInventarioTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
                   Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
-              End Sub, True)
+              End Sub, 3700)
     End Sub
 End Class
