@@ -545,4 +545,31 @@ Public Class RadioInventarioTests
                   Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
               End Sub, 3700)
     End Sub
+
+    ' RF-36: with the product's count asking for its build, boxes that match no build of the product are
+    ' refused; Buscar Armado lists its builds, and the one chosen (2 boxes of 5) fills the boxes: the
+    ' count is registered with that build.
+    <Fact>
+    Public Sub InventarioCiclicoCuentaConElArmadoElegido()
+        If EnOtroDominio() Then Return
+        Corre(DatosMovimiento.Inventario(3700, "V7") & " Update ConfiguracionInventario Set SolicitaArmado = 'SI' Where IDProducto = 'V7P1' And IDTipoInventario = 2;",
+              DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioCiclico()
+                  Opcion(N, "8", "Inventario", "2")
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdExisteProductoSI"))
+                  N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
+                  N.Llena(N.Nombre("txtCantidad"), "4").Llena(N.Nombre("txtUnidadCaja"), "3").Llena(N.Nombre("txtCajaXConjunto"), "2").Clic(N.Nombre("cmdAceptaCantidad"))
+                  ErrorYRegresa(N, "No existe el armado en el sistema con las cantidades especificadas de Unidad X Caja y Cajas X Cojunto", "txtCantidad")
+                  N.Clic(N.Nombre("cmdBusquedaArmado"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Armado", N.Texto)
+                  N.Clic(N.Nombre("listaArmados"), "s0")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("5 2", N.Valor("txtUnidadCaja") & " " & N.Valor("txtCajaXConjunto"))
+                  N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("4 2 5", DB.ObtienePrimerDato("Select Concat(Cantidad + 0, ' ', CajaXConjunto, ' ', UnidadXCaja) From UbicacionProductoInventario Where IDBodega = 3700 And IDProducto = 'V7P1'"))
+              End Sub, 3700)
+    End Sub
 End Class

@@ -155,13 +155,14 @@
   </mobile:Panel>
 </mobile:Form>
 <mobile:Form id="fmsSeleccionArmado" runat="server">
+</mobile:Form>
+<mobile:Form id="frmSeleccionArmado" runat="server">
   <mobile:Panel id="PanelSeleccionArmado" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label id="lblArmado" runat="server" Text="Armado" />
       <mobile:ObjectList id="listaArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="listArmados_command" />
       <mobile:SelectionList id="Seleccion" runat="server" />
       <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
-</mobile:Form>
-<mobile:Form id="frmSeleccionArmado" runat="server">
 </mobile:Form>
