@@ -572,4 +572,32 @@ Public Class RadioInventarioTests
                   Assert.Equal("4 2 5", DB.ObtienePrimerDato("Select Concat(Cantidad + 0, ' ', CajaXConjunto, ' ', UnidadXCaja) From UbicacionProductoInventario Where IDBodega = 3700 And IDProducto = 'V7P1'"))
               End Sub, 3700)
     End Sub
+
+    ' RF-36: Buscar Producto by a name no product has is refused and asks again; by the product's name
+    ' it lists it, and the one chosen is counted; Cancelar on the close confirmation goes back to the
+    ' product.
+    <Fact>
+    Public Sub InventarioCiclicoBuscaElProductoPorNombre()
+        If EnOtroDominio() Then Return
+        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioCiclico()
+                  Opcion(N, "8", "Inventario", "2")
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdExisteProductoSI"))
+                  N.Clic(N.Nombre("cmdBuscaProducto"))
+                  N.Llena(N.Nombre("txtNombreProducto"), "Sin Nombre V7").Clic(N.Nombre("cmdAceptaBuscaProducto"))
+                  ErrorYRegresa(N, "No existen productos con el nombre indicado", "txtNombreProducto")
+                  N.Llena(N.Nombre("txtNombreProducto"), "Producto V7").Clic(N.Nombre("cmdAceptaBuscaProducto"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("V7P1 Producto V7", N.Texto)
+                  N.Clic(N.Nombre("olProductosVista"), "s0")
+                  N.Clic(N.Nombre("olProductosVista"), "c0:Seleccionar")
+                  Assert.Equal("", N.ErrorServidor)
+                  N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
+                  Assert.Equal("4", DB.ObtienePrimerDato("Select Cantidad + 0 From UbicacionProductoInventario Where IDBodega = 3700 And IDProducto = 'V7P1'"))
+                  N.Clic(N.Nombre("cmdCierraUbicacion")).Clic(N.Nombre("cmdCancela_CCU"))
+                  Assert.Contains(N.Nombre("txtProductoID"), N.Html)
+                  Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
+              End Sub, 3700)
+    End Sub
 End Class
