@@ -428,18 +428,27 @@ Public Class RadioInventarioTests
         Assert.False(Inventario.Err, Inventario.ErrorStr)
     End Sub
 
+    ' Location 3700's cyclic count set up with the rows of Mas, started (IniciaInventarioCiclico), and
+    ' reached as V7RF (in warehouse 3700) from the inventory menu (8, option 2) before Prueba.
+    Private Shared Sub ConteoCiclico(ByVal Mas As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        Corre(DatosMovimiento.Inventario(3700, "V7") & Mas, DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  IniciaInventarioCiclico()
+                  Opcion(N, "8", "Inventario", "2")
+                  Prueba(DB, N)
+              End Sub, 3700)
+    End Sub
+
     ' RF-36: cyclic count (inventory menu 8, option 2) of location 3700, started from the office: the
     ' location holds product, 4 pieces of V7P1 are counted, and the location is closed (Cuenta).
     <Fact>
     Public Sub InventarioCiclicoCuentaYCierraLaUbicacion()
         If EnOtroDominio() Then Return
-        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+        ConteoCiclico("",
               Sub(DB, N)
-                  IniciaInventarioCiclico()
-                  Opcion(N, "8", "Inventario", "2")
                   Assert.Equal("Radio/Inventarios/ra_InventarioCiclico.aspx", N.Pagina)
                   Cuenta(DB, N)
-              End Sub, 3700)
+              End Sub)
     End Sub
 
     ' RF-36: the original version of the cyclic count page (opened by its address: nothing links it)
@@ -513,10 +522,8 @@ Public Class RadioInventarioTests
     <Fact>
     Public Sub InventarioCiclicoEliminaElConteoYCierraLaUbicacionVacia()
         If EnOtroDominio() Then Return
-        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+        ConteoCiclico("",
               Sub(DB, N)
-                  IniciaInventarioCiclico()
-                  Opcion(N, "8", "Inventario", "2")
                   N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion"))
                   N.Clic(N.Nombre("cmdExisteProductoNo")).Clic(N.Nombre("cmdConfirmaSiHayProducto")).Clic(N.Nombre("cmdExisteProductoSI"))
                   N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
@@ -543,7 +550,7 @@ Public Class RadioInventarioTests
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
                   Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
-              End Sub, 3700)
+              End Sub)
     End Sub
 
     ' RF-36: with the product's count asking for its build, boxes that match no build of the product are
@@ -552,11 +559,8 @@ Public Class RadioInventarioTests
     <Fact>
     Public Sub InventarioCiclicoCuentaConElArmadoElegido()
         If EnOtroDominio() Then Return
-        Corre(DatosMovimiento.Inventario(3700, "V7") & " Update ConfiguracionInventario Set SolicitaArmado = 'SI' Where IDProducto = 'V7P1' And IDTipoInventario = 2;",
-              DatosMovimiento.BorraInventario(3700, "V7"),
+        ConteoCiclico(" Update ConfiguracionInventario Set SolicitaArmado = 'SI' Where IDProducto = 'V7P1' And IDTipoInventario = 2;",
               Sub(DB, N)
-                  IniciaInventarioCiclico()
-                  Opcion(N, "8", "Inventario", "2")
                   N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdExisteProductoSI"))
                   N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
                   N.Llena(N.Nombre("txtCantidad"), "4").Llena(N.Nombre("txtUnidadCaja"), "3").Llena(N.Nombre("txtCajaXConjunto"), "2").Clic(N.Nombre("cmdAceptaCantidad"))
@@ -570,7 +574,7 @@ Public Class RadioInventarioTests
                   N.Llena(N.Nombre("txtCantidad"), "4").Clic(N.Nombre("cmdAceptaCantidad"))
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Equal("4 2 5", DB.ObtienePrimerDato("Select Concat(Cantidad + 0, ' ', CajaXConjunto, ' ', UnidadXCaja) From UbicacionProductoInventario Where IDBodega = 3700 And IDProducto = 'V7P1'"))
-              End Sub, 3700)
+              End Sub)
     End Sub
 
     ' RF-36: Buscar Producto by a name no product has is refused and asks again; by the product's name
@@ -579,10 +583,8 @@ Public Class RadioInventarioTests
     <Fact>
     Public Sub InventarioCiclicoBuscaElProductoPorNombre()
         If EnOtroDominio() Then Return
-        Corre(DatosMovimiento.Inventario(3700, "V7"), DatosMovimiento.BorraInventario(3700, "V7"),
+        ConteoCiclico("",
               Sub(DB, N)
-                  IniciaInventarioCiclico()
-                  Opcion(N, "8", "Inventario", "2")
                   N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdExisteProductoSI"))
                   N.Clic(N.Nombre("cmdBuscaProducto"))
                   N.Llena(N.Nombre("txtNombreProducto"), "Sin Nombre V7").Clic(N.Nombre("cmdAceptaBuscaProducto"))
@@ -598,6 +600,6 @@ Public Class RadioInventarioTests
                   N.Clic(N.Nombre("cmdCierraUbicacion")).Clic(N.Nombre("cmdCancela_CCU"))
                   Assert.Contains(N.Nombre("txtProductoID"), N.Html)
                   Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
-              End Sub, 3700)
+              End Sub)
     End Sub
 End Class
