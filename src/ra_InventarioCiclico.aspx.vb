@@ -1988,7 +1988,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
 
         'CODIGO DE USUARIO: colocar el código de usuario para inicializar la página
 
-        Dim cmdSelCia As New ObjectListCommand("Seleccionar", "Seleccionar")
+        cmdSelCia = New ObjectListCommand("Seleccionar", "Seleccionar")
         Dim Variables As New VariablesRF_Class
         Dim cmdSelProductos As New ObjectListCommand("Seleccionar", "Seleccionar")
 

@@ -2152,7 +2152,7 @@ Public Class ra_InventarioCiclico_Original
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
 
-        Dim cmdSelBodegas As New ObjectListCommand("Seleccionar", "Seleccionar")
+        cmdSelCia = New ObjectListCommand("Seleccionar", "Seleccionar")
         Dim VariablesRF As New VariablesRF_Class
 
         Dim cmdSelArmadoRegistrado As New ObjectListCommand("Seleccionar", "Seleccionar")

@@ -11,15 +11,15 @@ Public Class RadioInventarioTests
     Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
 
     ' V7RF made afresh (signed out: OPERADOR's state may say signed in) and signed in at ra_Index2 (with
-    ' Bodega, its one warehouse is moved there; with Rol, it is given that role).
-    Private Shared Function FirmaRF(Optional ByVal Bodega As Integer = 0, Optional ByVal Rol As Integer = 0) As Navegador
+    ' Bodega, its one warehouse is moved there; Cambio, SQL run on its rows before it signs in).
+    Private Shared Function FirmaRF(Optional ByVal Bodega As Integer = 0, Optional ByVal Cambio As String = "") As Navegador
         DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
         Call New Usuario_Class().LogOut(Usuario)
         If Bodega <> 0 Then
-            Call New DBNew_Class().EjecutaQuery("Update UsuarioBodegaCompania Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "';" &
-                " Update PermisoBodega Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "'")
+            Cambio = "Update UsuarioBodegaCompania Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "';" &
+                " Update PermisoBodega Set IDBodega = " & Bodega & " Where IDUsuario = '" & Usuario & "';" & Cambio
         End If
-        If Rol <> 0 Then Call New DBNew_Class().EjecutaQuery("Update UsuarioRol Set IDRol = " & Rol & " Where IDUsuario = '" & Usuario & "'")
+        If Cambio <> "" Then Call New DBNew_Class().EjecutaQuery(Cambio)
         Dim N As New Navegador("")
         N.Abre(Entrada)
         N.Llena(N.Nombre("txtIDUsuario"), LCase(Usuario)).Llena(N.Nombre("txtPassword"), "Lorsanix2024")
@@ -29,10 +29,10 @@ Public Class RadioInventarioTests
     End Function
 
     ' The pallet fixture with the rows of Mas (Quita removes them), V7RF signed in (FirmaRF with Bodega
-    ' and Rol), and V7RF removed however it ends.
-    Private Shared Sub Corre(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador), Optional ByVal Bodega As Integer = 0, Optional ByVal Rol As Integer = 0)
+    ' and Cambio), and V7RF removed however it ends.
+    Private Shared Sub Corre(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of DBNew_Class, Navegador), Optional ByVal Bodega As Integer = 0, Optional ByVal Cambio As String = "")
         Try
-            DatosMovimiento.ConTarima(3700, "V7", Nothing, Mas, Quita, Prueba, Function() FirmaRF(Bodega, Rol))
+            DatosMovimiento.ConTarima(3700, "V7", Nothing, Mas, Quita, Prueba, Function() FirmaRF(Bodega, Cambio))
         Finally
             DatosPrueba.BorraUsuario(Usuario)
         End Try
@@ -295,7 +295,7 @@ Public Class RadioInventarioTests
                   N.Clic(N.Nombre("cmdAceptaNoAcceso"))
                   Assert.Equal("", N.ErrorServidor)
                   Assert.Equal("Radio/ra_Index.aspx?SubMenu=MovInterno", N.Pagina)
-              End Sub, 0, 3799)
+              End Sub, 0, "Update UsuarioRol Set IDRol = 3799 Where IDUsuario = '" & Usuario & "'")
     End Sub
 
     ' The initial inventory of warehouse 3700 set up (DatosMovimiento.InventarioInicial: one count, V7RF
@@ -428,15 +428,16 @@ Public Class RadioInventarioTests
         Assert.False(Inventario.Err, Inventario.ErrorStr)
     End Sub
 
-    ' Location 3700's cyclic count set up with the rows of Mas, started (IniciaInventarioCiclico), and
-    ' reached as V7RF (in warehouse 3700) from the inventory menu (8, option 2) before Prueba.
-    Private Shared Sub ConteoCiclico(ByVal Mas As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
-        Corre(DatosMovimiento.Inventario(3700, "V7") & Mas, DatosMovimiento.BorraInventario(3700, "V7"),
+    ' Location 3700's cyclic count set up with the rows of Mas (Quita removes them), started (IniciaInventarioCiclico), and
+    ' reached as V7RF (in warehouse 3700, its rows changed by Cambio) from the inventory menu (8,
+    ' option 2) before Prueba.
+    Private Shared Sub ConteoCiclico(ByVal Mas As String, ByVal Prueba As Action(Of DBNew_Class, Navegador), Optional ByVal Cambio As String = "", Optional ByVal Quita As String = "")
+        Corre(DatosMovimiento.Inventario(3700, "V7") & Mas, Quita & DatosMovimiento.BorraInventario(3700, "V7"),
               Sub(DB, N)
                   IniciaInventarioCiclico()
                   Opcion(N, "8", "Inventario", "2")
                   Prueba(DB, N)
-              End Sub, 3700)
+              End Sub, 3700, Cambio)
     End Sub
 
     ' RF-36: cyclic count (inventory menu 8, option 2) of location 3700, started from the office: the
@@ -601,5 +602,28 @@ Public Class RadioInventarioTests
                   Assert.Contains(N.Nombre("txtProductoID"), N.Html)
                   Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
               End Sub)
+    End Sub
+
+    ' RF-36: a user who counts for two companies in the warehouse chooses the company first (the
+    ' list's Seleccionar), on the original version of the page (its choice undone to try it) as on
+    ' the current one, then counts the location.
+    <Fact>
+    Public Sub InventarioCiclicoEligeLaCompania()
+        If EnOtroDominio() Then Return
+        ConteoCiclico(" Insert Into Compania (IDCompania, Nombre) Values (3799, 'Compania V7'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (3700, 3799);",
+                      Sub(DB, N)
+                          For Each Pagina As String In {"ra_InventarioCiclico_Original.aspx", "ra_InventarioCiclico.aspx"}
+                              Call New VariablesRF_Class().Escribe(Usuario, "FormaActual", "frmSeleccionCia")
+                              N.Abre("/LORSANIX/Radio/Inventarios/" & Pagina)
+                              Assert.Contains("Compania V7", N.Texto)
+                              N.Clic(N.Nombre("olCias"), "s0")
+                              Assert.Equal("", N.ErrorServidor)
+                              N.Clic(N.Nombre("olCias"), "c0:Seleccionar")
+                              Assert.Equal("", N.ErrorServidor)
+                              Assert.Equal("1", Variable("IDCompania"))
+                              Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                          Next
+                          Cuenta(DB, N)
+                      End Sub, "Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & Usuario & "', 3700, 3799, 'NO')", "Delete From Compania Where IDCompania = 3799;")
     End Sub
 End Class
