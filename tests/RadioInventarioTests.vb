@@ -418,6 +418,34 @@ Public Class RadioInventarioTests
               End Sub, 3700)
     End Sub
 
+    ' A second company (3799) in warehouse 3700, for which V7RF also counts (CompaniaDelUsuario, a
+    ' FirmaRF change).
+    Private Const SegundaCompania As String = " Insert Into Compania (IDCompania, Nombre) Values (3799, 'Compania V7'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (3700, 3799);"
+    Private Const CompaniaDelUsuario As String = "Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('V7RF', 3700, 3799, 'NO')"
+    Private Const QuitaSegundaCompania As String = "Delete From Compania Where IDCompania = 3799;"
+
+    ' RF-35: a user who counts for two companies in the warehouse is asked for the company: Cancelar
+    ' leaves for the inventory menu; taken again, the company chosen (the list's Seleccionar) leads to
+    ' the counts.
+    <Fact>
+    Public Sub InventarioEligeLaCompania()
+        If EnOtroDominio() Then Return
+        Corre(InventarioInicial & ";" & SegundaCompania,
+              QuitaSegundaCompania & DatosMovimiento.BorraInventario(3700, "V7"),
+              Sub(DB, N)
+                  Opcion(N, "8", "Inventario", "1")
+                  Assert.Contains("Compania V7", N.Texto)
+                  N.Clic(N.Nombre("cmdCancelaInv2"))
+                  Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
+                  N.Llena(N.Nombre("txtOpcionMenuInventario"), "1").Clic(N.Nombre("cmdAceptaOpcionInventario"))
+                  N.Clic(N.Nombre("olCias"), "s0").Clic(N.Nombre("olCias"), "c0:Seleccionar")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("1 Compania 1", N.Texto)
+                  Assert.Contains(N.Nombre("cmdPrimerConteo"), N.Html)
+                  Assert.Equal("1", Variable("IDCompania"))
+              End Sub, 3700, CompaniaDelUsuario)
+    End Sub
+
     ' Location 3700's cyclic count started as the office page starts it (two calls in one transaction).
     Private Shared Sub IniciaInventarioCiclico()
         Dim Inventario As New Inventario_Class
@@ -610,7 +638,7 @@ Public Class RadioInventarioTests
     <Fact>
     Public Sub InventarioCiclicoEligeLaCompania()
         If EnOtroDominio() Then Return
-        ConteoCiclico(" Insert Into Compania (IDCompania, Nombre) Values (3799, 'Compania V7'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (3700, 3799);",
+        ConteoCiclico(SegundaCompania,
                       Sub(DB, N)
                           For Each Pagina As String In {"ra_InventarioCiclico_Original.aspx", "ra_InventarioCiclico.aspx"}
                               Call New VariablesRF_Class().Escribe(Usuario, "FormaActual", "frmSeleccionCia")
@@ -624,6 +652,6 @@ Public Class RadioInventarioTests
                               Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
                           Next
                           Cuenta(DB, N)
-                      End Sub, "Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & Usuario & "', 3700, 3799, 'NO')", "Delete From Compania Where IDCompania = 3799;")
+                      End Sub, CompaniaDelUsuario, QuitaSegundaCompania)
     End Sub
 End Class
