@@ -339,7 +339,8 @@ Public Class RadioInventarioTests
               End Sub, 3700)
     End Sub
 
-    ' The initial count's form N shows Error; accepting it goes back to the form holding Campo.
+    ' The count page N (ra_Inventario, ra_InventarioCiclico) shows Errores on its error form; accepting
+    ' it goes back to the form holding Campo.
     Private Shared Sub ErrorYRegresa(ByVal N As Navegador, ByVal Errores As String, ByVal Campo As String)
         Assert.Equal("", N.ErrorServidor)
         Assert.Contains(Errores, N.Texto)
