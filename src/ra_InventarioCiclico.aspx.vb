@@ -1096,7 +1096,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
 
         Variables.IDUsuario = Me.User.Identity.Name
         Variables.Elimina(VariablesRF_Class.TipoEliminacion.PorUsuario)
-        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?Sub=Inventario")
+        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?SubMenu=Inventario")
     End Sub
     Private Sub _ActivafrmEliminaInventarioCiclico()
         Dim lblUbicaDescE As Label = PanelEliminaInventarioCiclico.Content.FindControl("lblUbicaDescE")
@@ -1988,7 +1988,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
 
         'CODIGO DE USUARIO: colocar el código de usuario para inicializar la página
 
-        Dim cmdSelCia As New ObjectListCommand("Seleccionar", "Seleccionar")
+        cmdSelCia = New ObjectListCommand("Seleccionar", "Seleccionar")
         Dim Variables As New VariablesRF_Class
         Dim cmdSelProductos As New ObjectListCommand("Seleccionar", "Seleccionar")
 

@@ -1114,7 +1114,7 @@ Public Class ra_InventarioCiclico_Original
     Private Sub _MenuPrincipal()
         Dim Var = New VariablesRF_Class With {.IDUsuario = Me.User.Identity.Name}
         Var.Elimina(VariablesRF_Class.TipoEliminacion.PorUsuario)
-        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?Sub=Inventario")
+        RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?SubMenu=Inventario")
     End Sub
 
 #Region " Métodos para activar las formas del Workflow"
@@ -2152,7 +2152,7 @@ Public Class ra_InventarioCiclico_Original
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
 
-        Dim cmdSelBodegas As New ObjectListCommand("Seleccionar", "Seleccionar")
+        cmdSelCia = New ObjectListCommand("Seleccionar", "Seleccionar")
         Dim VariablesRF As New VariablesRF_Class
 
         Dim cmdSelArmadoRegistrado As New ObjectListCommand("Seleccionar", "Seleccionar")
