@@ -513,8 +513,8 @@ Public Class Contenedor_Class : Inherits EntidadGenerica_Class
         cn = TipoDB("strConnSQL")
 
         cadSelect = "SELECT Distinct C.IDContenedor, C.IDBodega, B.Nombre NombreBodega, C.IDCompania, Cia.Nombre NombreCompania,"
-        cadSelect = cadSelect & "  C.IDTipoContenedor, TC.Nombre NombreTipoContenedor, C.Nombre"
-        cadSelect = cadSelect & "  Tolerancia, Peso, Largo, Ancho, Alto, Volumen, cto.IDUbicacion"
+        cadSelect = cadSelect & "  C.IDTipoContenedor, TC.Nombre NombreTipoContenedor, C.Nombre,"
+        cadSelect = cadSelect & "  Tolerancia, C.Peso, Largo, Ancho, Alto, Volumen, cto.IDUbicacion"
         cadSelect = cadSelect & " FROM Contenedor C  "
         cadSelect = cadSelect & "   INNER JOIN Bodega B (NOLOCK) ON  C.IDBodega = B.IDBodega"
         cadSelect = cadSelect & "   INNER JOIN Compania Cia (NOLOCK) ON  C.IDCompania = Cia.IDCompania"
@@ -546,8 +546,8 @@ Public Class Contenedor_Class : Inherits EntidadGenerica_Class
         cn = TipoDB("strConnSQL")
 
         cadSelect = "SELECT Distinct C.IDContenedor, C.IDBodega, B.Nombre NombreBodega, C.IDCompania, Cia.Nombre NombreCompania,"
-        cadSelect = cadSelect & "  C.IDTipoContenedor, TC.Nombre NombreTipoContenedor, C.Nombre"
-        cadSelect = cadSelect & "  Tolerancia, Peso, Largo, Ancho, Alto, Volumen, cto.IDUbicacion"
+        cadSelect = cadSelect & "  C.IDTipoContenedor, TC.Nombre NombreTipoContenedor, C.Nombre,"
+        cadSelect = cadSelect & "  Tolerancia, C.Peso, Largo, Ancho, Alto, Volumen, cto.IDUbicacion"
         cadSelect = cadSelect & " FROM Contenedor C  "
         cadSelect = cadSelect & "   INNER JOIN Bodega B (NOLOCK) ON  C.IDBodega = B.IDBodega"
         cadSelect = cadSelect & "   INNER JOIN Compania Cia (NOLOCK) ON  C.IDCompania = Cia.IDCompania"

@@ -179,6 +179,14 @@ Public Class Navegador
         Return Clic(Nombre("cmdAceptar"))
     End Function
 
+    ' Fills the field Campo of the hand-held form shown with Valor and clicks its command Comando, with
+    ' no server error.
+    Public Function Teclea(ByVal Campo As String, ByVal Valor As String, ByVal Comando As String) As Navegador
+        Llena(Nombre(Campo), Valor).Clic(Nombre(Comando))
+        Xunit.Assert.Equal("", ErrorServidor)
+        Return Me
+    End Function
+
     Public Function Llena(ByVal Nombre As String, ByVal Valor As String) As Navegador
         Campos(Nombre) = Valor
         Return Me

@@ -17,6 +17,7 @@
       <mobile:Label id="lblInventarioTotal" runat="server" />
       <mobile:Label id="lblInventarioAsignado" runat="server" />
       <mobile:Label id="lblInventarioDisponible" runat="server" />
+      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -32,7 +33,6 @@
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtProductoID" runat="server" />
-      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

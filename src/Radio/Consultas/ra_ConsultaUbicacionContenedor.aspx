@@ -5,8 +5,6 @@
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtUbicacionID" runat="server" />
-      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptarConjunto" runat="server" OnClick="cmdAceptarConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -17,17 +15,19 @@
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olContenedores" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olContenedores_command" />
       <mobile:Label id="lblContenedores" runat="server" />
+      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
+</mobile:Form>
+<mobile:Form id="frmConsultaConjunto" runat="server">
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olConjuntos" runat="server" />
       <mobile:Label id="lblConjuntos" runat="server" />
       <mobile:ObjectList id="olContenedor" runat="server" />
+      <mobile:Command id="cmdAceptarConjunto" runat="server" OnClick="cmdAceptarConjunto_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
-</mobile:Form>
-<mobile:Form id="frmConsultaConjunto" runat="server">
 </mobile:Form>
 <mobile:Form id="frmError" runat="server">
   <mobile:Panel id="PanelError" runat="server">

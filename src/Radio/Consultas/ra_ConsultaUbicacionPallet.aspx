@@ -15,6 +15,7 @@
       <mobile:ObjectList id="olConjuntos" runat="server" />
       <mobile:Label id="lblnRegistros" runat="server" />
       <mobile:Label id="lblnCantidadPza" runat="server" />
+      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -30,7 +31,6 @@
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtUbicacionID" runat="server" />
-      <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

@@ -1,0 +1,169 @@
+Imports Xunit
+
+' RF product utilities and inquiries (RF-38 to RF-42): the RF user V8RF signs in at ra_Index2, reaches the
+' job by option numbers of its submenu and runs it form by form on the pallet fixture of warehouse 3800
+' (DatosMovimiento.Tarima, prefix V8: pallet V8T1 of 6 of V8P1 at location 3800).
+Public Class RadioProductoTests
+    Inherits PruebaEnSitio
+
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+    Private Const Usuario As String = "V8RF"
+
+    ' Runs Prueba on the pallet fixture (and the rows of Mas) with the RF user V8RF (a copy of OPERADOR)
+    ' working in warehouse 3800, all removed again (Quita, then the fixture) however it ends.
+    Private Shared Sub ConTarima(ByVal Mas As String, ByVal Quita As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+        DatosPrueba.Corre(Usuario, Quita & DatosMovimiento.BorraTarima(3800, "V8", Nothing),
+            DatosMovimiento.Tarima(3800, "V8", Nothing) & " Update UsuarioBodegaCompania Set IDBodega = 3800 Where IDUsuario = 'V8RF';" &
+            " Update PermisoBodega Set IDBodega = 3800 Where IDUsuario = 'V8RF';" & Mas, Prueba, "OPERADOR")
+    End Sub
+
+    ' The RF user, signed out, signs in at ra_Index2 and follows the option numbers given, each into the
+    ' menu form named (e.g. "8", "Inventario", "3": main option 8, then option 3 of frmMenuInventario).
+    Private Shared Function DesdeMenu(ByVal Opcion As String, ByVal Menu As String, ByVal Subopcion As String) As Navegador
+        Call New LORSANIX.Usuario_Class().LogOut(Usuario)
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        N.Llena(N.Nombre("txtIDUsuario"), Usuario).Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
+        Assert.Equal(Usuario, N.Usuario)
+        N.Teclea("txtOpcionMenuPrincipal", Opcion, "cmdAceptaOpcionMain")
+        Return N.Teclea("txtOpcionMenu" & Menu, Subopcion, "cmdAceptaOpcion" & Menu)
+    End Function
+
+    ' An inquiry of the Consultas menu (main menu 2, Movimientos Internos 1, then option Opcion).
+    Private Shared Function Consulta(ByVal Opcion As String) As Navegador
+        Return DesdeMenu("2", "MovInterno", "1").Teclea("txtOpcionMenuConsulta", Opcion, "cmdAceptaOpcionConsulta")
+    End Function
+
+    ' The page shows Texto (the whole page text in the failure).
+    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
+    End Sub
+
+    ' RF-42: consulta de existencias (Consultas 1, ra_ConsultaProducto): the product's stock in the
+    ' warehouse; Aceptar asks for another product.
+    <Fact>
+    Public Sub ConsultaProductoMuestraSuInventario()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = Consulta("1")
+                              Assert.Equal("Radio/Consultas/ra_ConsultaProducto.aspx", N.Pagina)
+                              N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                              Muestra(N, "Producto V8")
+                              Muestra(N, "6")
+                              N.Clic(N.Nombre("cmdAceptar"))
+                              Sale(N, "cmdCancelaProducto")
+                          End Sub)
+    End Sub
+    ' RF-42: pallets de una ubicación (Consultas 3, ra_ConsultaUbicacionPallet): the location's pallets
+    ' with their count and pieces; Aceptar asks for another location.
+    <Fact>
+    Public Sub ConsultaUbicacionPalletMuestraSusPallets()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = Consulta("3")
+                              Assert.Equal("Radio/Consultas/ra_ConsultaUbicacionPallet.aspx", N.Pagina)
+                              N.Teclea("txtUbicacionID", "3800", "cmdAceptaUbicacion")
+                              Muestra(N, "V8T1")
+                              Muestra(N, "Registros: 1")
+                              Muestra(N, "Cant Total: 6")
+                              N.Clic(N.Nombre("cmdAceptar"))
+                              Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                          End Sub)
+    End Sub
+
+    ' RF-42: datos del pallet (Consultas 4, ra_ConsultaPallet): product, quantity, document and location
+    ' of the pallet; Aceptar asks for another pallet.
+    <Fact>
+    Public Sub ConsultaPalletMuestraSusDatos()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = Consulta("4")
+                              Assert.Equal("Radio/Consultas/ra_ConsultaPallet.aspx", N.Pagina)
+                              N.Teclea("txtIDConjunto", "V8T1", "cmdAceptaConjunto")
+                              Muestra(N, "Producto V8")
+                              Muestra(N, "V8DI1")
+                              Muestra(N, "V8-P1-01")
+                              N.Clic(N.Nombre("cmdAceptar"))
+                              Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
+                          End Sub)
+    End Sub
+    ' RF-42: ubicaciones del producto (Consultas 5, ra_ConsultaProductoUbicacion): the locations that hold
+    ' the product; Aceptar asks for another product.
+    <Fact>
+    Public Sub ConsultaProductoUbicacionMuestraSusUbicaciones()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = Consulta("5")
+                              Assert.Equal("Radio/Consultas/ra_ConsultaProductoUbicacion.aspx", N.Pagina)
+                              N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                              Muestra(N, "3800")
+                              N.Clic(N.Nombre("cmdAceptaUbicacion"))
+                              Assert.Contains(N.Nombre("txtProductoID"), N.Html)
+                          End Sub)
+    End Sub
+
+    ' RF-42: contenedores de una ubicación (Consultas 6, ra_ConsultaUbicacionContenedor): the location's
+    ' containers; choosing one shows its pallets, Aceptar goes back to the containers, then to the location.
+    <Fact>
+    Public Sub ConsultaUbicacionContenedorMuestraSusPallets()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V8K1', 3800, 1, 1, 'Contenedor V8');" &
+                  " Update Conjunto Set IDContenedor = 'V8K1' Where IDConjunto = 'V8T1';", " Delete From Contenedor Where IDContenedor = 'V8K1';",
+                  Sub(DB)
+                      Dim N As Navegador = Consulta("6")
+                      Assert.Equal("Radio/Consultas/ra_ConsultaUbicacionContenedor.aspx", N.Pagina)
+                      N.Teclea("txtUbicacionID", "3800", "cmdAceptaUbicacion")
+                      Muestra(N, "V8K1")
+                      Muestra(N, "Contenedores : 1")
+                      N.Clic(N.Nombre("olContenedores"), "c0:Seleccionar")
+                      Assert.Equal("", N.ErrorServidor)
+                      Muestra(N, "V8T1")
+                      Muestra(N, "Conjuntos : 1")
+                      N.Clic(N.Nombre("cmdAceptarConjunto"))
+                      Muestra(N, "V8K1")
+                      N.Clic(N.Nombre("cmdAceptar"))
+                      Assert.Contains(N.Nombre("txtUbicacionID"), N.Html)
+                  End Sub)
+    End Sub
+    ' Accepts the message shown (frmError) and checks that the form asks for field Campo again.
+    Private Shared Sub AceptaYPide(ByVal N As Navegador, ByVal Campo As String)
+        N.Clic(N.Nombre("cmdErrorAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains(N.Nombre(Campo), N.Html)
+    End Sub
+
+    ' Leaves an inquiry with its command Cancelar, back to the Consultas menu with no process pending.
+    Private Shared Sub Sale(ByVal N As Navegador, ByVal Cancelar As String)
+        N.Clic(N.Nombre(Cancelar))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Radio/ra_Index.aspx?SubMenu=Consulta", N.Pagina)
+        Assert.Contains(N.Nombre("txtOpcionMenuConsulta"), N.Html)
+    End Sub
+
+    ' RF-42: the inquiries refuse a missing or unknown product, a missing or non-numeric location,
+    ' an unknown location and an unknown pallet, each with its message, and ask for it again.
+    <Fact>
+    Public Sub ConsultasRechazanDatosFaltantesODesconocidos()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = Consulta("1")
+                              Muestra(N.Teclea("txtProductoID", "", "cmdAceptaProducto"), "Falta el producto")
+                              AceptaYPide(N, "txtProductoID")
+                              Muestra(N.Teclea("txtProductoID", "V8NO", "cmdAceptaProducto"), "El producto es incorrecto o no contiene inventario en la bodega")
+                              AceptaYPide(N, "txtProductoID")
+                              Sale(N, "cmdCancelaProducto")
+                              N = Consulta("3")
+                              Muestra(N.Teclea("txtUbicacionID", "", "cmdAceptaUbicacion"), "Falta la ubicación")
+                              AceptaYPide(N, "txtUbicacionID")
+                              Muestra(N.Teclea("txtUbicacionID", "V8", "cmdAceptaUbicacion"), "La ubicación debe ser un valor numérico")
+                              AceptaYPide(N, "txtUbicacionID")
+                              Muestra(N.Teclea("txtUbicacionID", "3899", "cmdAceptaUbicacion"), "Falta información en la entidad Ubicacion")
+                              AceptaYPide(N, "txtUbicacionID")
+                              Sale(N, "cmdCancelaUbicacion")
+                              N = Consulta("4")
+                              Muestra(N.Teclea("txtIDConjunto", "V8NO", "cmdAceptaConjunto"), "No existe ningún pallet o contenedor con la información indicada")
+                              AceptaYPide(N, "txtIDConjunto")
+                              Sale(N, "cmdCancelaConjunto")
+                          End Sub)
+    End Sub
+End Class
