@@ -166,4 +166,60 @@ Public Class RadioProductoTests
                               Sale(N, "cmdCancelaConjunto")
                           End Sub)
     End Sub
+    ' The label template 3800 (product label, type 6) set for V8P1 in warehouse 3800.
+    Private Const EtiquetaV8 As String = " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta) Values (3800, 1, 'V8P1', 3800);"
+    Private Const BorraEtiquetaV8 As String = " Delete From ConfiguracionProducto Where IDBodega = 3800;"
+
+    ' RF-41: etiquetas de producto (Inventario 6, ra_EtiquetaProducto): the product found by its name
+    ' (BuscaProducto, list, Seleccionar) and 2 labels asked for leave the labels in the spool folder; the
+    ' message's Aceptar asks for another product and Cancelar goes back to the Inventario menu.
+    <Fact>
+    Public Sub EtiquetaProductoBuscaElProductoEImprime()
+        If EnOtroDominio() Then Return
+        Dim Ruta As String = System.Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta")
+        For Each Archivo As String In System.IO.Directory.GetFiles(Ruta, "V8RF*") : System.IO.File.Delete(Archivo) : Next
+        ConTarima(DatosMovimiento.Plantilla(3800, 6, "IDProducto", "^FD", "NombreProducto", "^FN") & EtiquetaV8, BorraEtiquetaV8,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "6")
+                      Assert.Equal("Radio/Utilerias/ra_EtiquetaProducto.aspx", N.Pagina)
+                      N.Clic(N.Nombre("cmdBuscaProducto"))
+                      N.Teclea("txtNombreProducto", "Producto V8", "cmdAceptaBuscaProducto")
+                      N.Clic(N.Nombre("olProductosVista"), "c0:Seleccionar")
+                      Muestra(N, "Producto V8")
+                      N.Teclea("txtEtiquetas", "2", "cmdAceptaEtiquetas")
+                      Muestra(N, "Impresion de etiqueta terminada con exito del producto V8P1")
+                      Dim Archivos As String() = System.IO.Directory.GetFiles(Ruta, "V8RF*")
+                      Assert.Equal(1, Archivos.Length)
+                      Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(System.IO.File.ReadAllText(Archivos(0)), "\^FDV8P1\r\n\^FNProducto V8\r\n").Count)
+                      N.Clic(N.Nombre("cmdErrorAceptar"))
+                      N.Clic(N.Nombre("cmdCancelaProducto"))
+                      Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
+                      Assert.Contains(N.Nombre("txtOpcionMenuInventario"), N.Html)
+                  End Sub)
+        For Each Archivo As String In System.IO.Directory.GetFiles(Ruta, "V8RF*") : System.IO.File.Delete(Archivo) : Next
+    End Sub
+
+    ' RF-41: a product name with no match (Cancelar there goes back to the product), an unknown product and a missing, non-numeric or zero number of
+    ' labels are refused with their messages, and the form asks again.
+    <Fact>
+    Public Sub EtiquetaProductoRechazaProductoOCantidadErroneos()
+        If EnOtroDominio() Then Return
+        ConTarima(EtiquetaV8, BorraEtiquetaV8,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "6")
+                      N.Clic(N.Nombre("cmdBuscaProducto"))
+                      Muestra(N.Teclea("txtNombreProducto", "V8 Ninguno", "cmdAceptaBuscaProducto"), "No existen productos con el nombre indicado")
+                      AceptaYPide(N, "txtNombreProducto")
+                      N.Clic(N.Nombre("cmdCancelaBuscaProducto"))
+                      Muestra(N.Teclea("txtProductoID", "V8NO", "cmdAceptaProducto"), "El producto indicado no esta definido en el sistema")
+                      AceptaYPide(N, "txtProductoID")
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      Muestra(N.Teclea("txtEtiquetas", "", "cmdAceptaEtiquetas"), "Falta numero etiquetas")
+                      AceptaYPide(N, "txtEtiquetas")
+                      Muestra(N.Teclea("txtEtiquetas", "dos", "cmdAceptaEtiquetas"), "Numero de etiquetas debe ser un valor numerico")
+                      AceptaYPide(N, "txtEtiquetas")
+                      Muestra(N.Teclea("txtEtiquetas", "0", "cmdAceptaEtiquetas"), "Numero de etiquetas del producto debe ser mayor a cero")
+                      AceptaYPide(N, "txtEtiquetas")
+                  End Sub)
+    End Sub
 End Class
