@@ -222,4 +222,47 @@ Public Class RadioProductoTests
                       AceptaYPide(N, "txtEtiquetas")
                   End Sub)
     End Sub
+    ' RF-39: códigos del producto (Inventario 4, ra_CodigoProducto): the bar codes captured for the product
+    ' are saved on it, then VistaProducto shows them; Cancelar goes back to the Inventario menu.
+    <Fact>
+    Public Sub CodigoProductoGuardaSusCodigos()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = DesdeMenu("8", "Inventario", "4")
+                              Assert.Equal("Radio/Utilerias/ra_CodigoProducto.aspx", N.Pagina)
+                              N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                              Muestra(N, "Producto: V8P1")
+                              N.Llena(N.Nombre("txtEAN13"), "7501000038001").Llena(N.Nombre("txtDUN14"), "17501000038008")
+                              N.Teclea("txtUPC128", "V8UPC128", "cmdAceptaCodigoProducto")
+                              Assert.Equal("7501000038001|17501000038008|V8UPC128", DB.ObtienePrimerDato("Select Concat(EAN13, '|', DUN14, '|', UPC128) From Producto Where IDCompania = 1 And IDProducto = 'V8P1'"))
+                              N.Teclea("txtProductoID", "V8P1", "cmdVistaProducto")
+                              Muestra(N, "7501000038001")
+                              Muestra(N, "17501000038008")
+                              Muestra(N, "V8UPC128")
+                              N.Clic(N.Nombre("cmdAceptaConsultaProducto"))
+                              N.Clic(N.Nombre("cmdCancelaProducto"))
+                              Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
+                          End Sub)
+    End Sub
+
+    ' RF-39: the product found by its name; an unknown product and a non-numeric EAN13 or DUN14 are
+    ' refused and leave the product's codes as they were.
+    <Fact>
+    Public Sub CodigoProductoRechazaCodigosNoNumericos()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB)
+                              Dim N As Navegador = DesdeMenu("8", "Inventario", "4")
+                              Muestra(N.Teclea("txtProductoID", "V8NO", "cmdAceptaProducto"), "El producto indicado no esta definido en el sistema")
+                              AceptaYPide(N, "txtProductoID")
+                              N.Clic(N.Nombre("cmdBuscaProducto"))
+                              N.Teclea("txtNombreProducto", "Producto V8", "cmdAceptaBuscaProducto")
+                              N.Clic(N.Nombre("olProductosVista"), "c0:Seleccionar")
+                              Muestra(N, "Producto: V8P1")
+                              Muestra(N.Teclea("txtEAN13", "75A", "cmdAceptaCodigoProducto"), "El EAN13 debe ser un valor numerico")
+                              AceptaYPide(N, "txtEAN13")
+                              Muestra(N.Teclea("txtDUN14", "17B", "cmdAceptaCodigoProducto"), "El DUN14 debe ser un valor numerico")
+                              AceptaYPide(N, "txtDUN14")
+                              Assert.Equal("", DB.ObtienePrimerDato("Select Concat(IfNull(EAN13, ''), IfNull(DUN14, '')) From Producto Where IDCompania = 1 And IDProducto = 'V8P1'"))
+                          End Sub)
+    End Sub
 End Class
