@@ -265,4 +265,62 @@ Public Class RadioProductoTests
                               Assert.Equal("", DB.ObtienePrimerDato("Select Concat(IfNull(EAN13, ''), IfNull(DUN14, '')) From Producto Where IDCompania = 1 And IDProducto = 'V8P1'"))
                           End Sub)
     End Sub
+    ' The fixture's location 3800 made a fixed picking location (IDUsoUbicacion 2, SurtidoFijo).
+    Private Const SurtidoFijo As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 3800;"
+    Private Const BorraPasilloSurtido As String = " Delete From PasilloSurtido Where IDBodega = 3800;"
+
+    ' RF-38: pasillo de surtido (Inventario 3, ra_PasilloSurtido): the product assigned to the fixed picking
+    ' location with its minimum, reorder point and priority; VistaProducto lists it, Eliminar removes it
+    ' again; Cancelar goes back to the location, then to the Inventario menu.
+    <Fact>
+    Public Sub PasilloSurtidoAsignaYEliminaElProducto()
+        If EnOtroDominio() Then Return
+        ConTarima(SurtidoFijo, BorraPasilloSurtido,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "3")
+                      Assert.Equal("Radio/Utilerias/ra_PasilloSurtido.aspx", N.Pagina)
+                      N.Teclea("txtUbicacionID", "3800", "cmdAceptaUbicacion")
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      Muestra(N, "Producto: V8P1")
+                      N.Llena(N.Nombre("txtMinimo"), "2").Llena(N.Nombre("txtReordenar"), "4")
+                      N.Teclea("txtPrioridad", "1", "cmdAceptaPasilloSurtido")
+                      Assert.Equal("1|V8P1|2|4|1", DB.ObtienePrimerDato("Select Concat(IDCompania, '|', IDProducto, '|', Minimo, '|', Reordenar, '|', Prioridad) From PasilloSurtido Where IDBodega = 3800 And IDUbicacion = 3800"))
+                      Assert.Contains(N.Nombre("txtProductoID"), N.Html)
+                      N.Clic(N.Nombre("cmdVistaProducto"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Muestra(N, "V8P1")
+                      N.Clic(N.Nombre("olProductos"), "c0:Eliminar")
+                      Muestra(N, "Mínimo: 2")
+                      N.Clic(N.Nombre("cmdAceptaEliminaPasilloSurtido"))
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 3800"))
+                      N.Clic(N.Nombre("cmdCancelaProducto"))
+                      N.Clic(N.Nombre("cmdCancelaUbicacion"))
+                      Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
+                  End Sub)
+    End Sub
+    ' RF-38: a location not for fixed picking, a missing product and a minimum, reorder point or priority
+    ' that is not a positive number are refused with their messages, and nothing is assigned.
+    <Fact>
+    Public Sub PasilloSurtidoRechazaUbicacionYValoresErroneos()
+        If EnOtroDominio() Then Return
+        ConTarima("", BorraPasilloSurtido,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "3")
+                      Muestra(N.Teclea("txtUbicacionID", "3800", "cmdAceptaUbicacion"), "La ubicacion debe ser de pasillo de surtido")
+                      AceptaYPide(N, "txtUbicacionID")
+                      DB.EjecutaQuery(SurtidoFijo)
+                      N.Teclea("txtUbicacionID", "3800", "cmdAceptaUbicacion")
+                      Muestra(N.Teclea("txtProductoID", "", "cmdAceptaProducto"), "Falta el producto")
+                      AceptaYPide(N, "txtProductoID")
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      Muestra(N.Teclea("txtMinimo", "0", "cmdAceptaPasilloSurtido"), "El minimo del producto debe ser mayor a cero")
+                      AceptaYPide(N, "txtMinimo")
+                      N.Llena(N.Nombre("txtMinimo"), "2")
+                      Muestra(N.Teclea("txtReordenar", "x", "cmdAceptaPasilloSurtido"), "El reorden debe ser un valor numerico")
+                      AceptaYPide(N, "txtReordenar")
+                      N.Llena(N.Nombre("txtMinimo"), "2").Llena(N.Nombre("txtReordenar"), "4")
+                      Muestra(N.Teclea("txtPrioridad", "", "cmdAceptaPasilloSurtido"), "Falta la prioridad")
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 3800"))
+                  End Sub)
+    End Sub
 End Class

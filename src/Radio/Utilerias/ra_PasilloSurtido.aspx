@@ -5,6 +5,8 @@
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtUbicacionID" runat="server" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
   <mobile:Panel id="PanelSelecionCia" runat="server">
@@ -23,6 +25,10 @@
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Label id="lblUbicaDesc_SP" runat="server" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
+      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -30,6 +36,8 @@
   <mobile:Panel id="PanelBuscaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtNombreProducto" runat="server" />
+      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -37,6 +45,7 @@
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
+      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -49,20 +58,8 @@
       <mobile:Label id="lblUbicaDescPS" runat="server" />
       <mobile:Label id="lblProductoIDPS" runat="server" />
       <mobile:Label id="lblProductoDescPS" runat="server" />
-      <mobile:Command id="cmdAceptaEliminaPasilloSurtido" runat="server" OnClick="cmdAceptaEliminaPasilloSurtido_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEliminaPasilloSurtido" runat="server" OnClick="cmdCancelaEliminaPasilloSurtido_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaConsultaProducto" runat="server" OnClick="cmdCancelaConsultaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptaPasilloSurtido" runat="server" OnClick="cmdAceptaPasilloSurtido_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaPasilloSurtido" runat="server" OnClick="cmdCancelaPasilloSurtido_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
-      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
-      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -86,6 +83,7 @@
   <mobile:Panel id="PanelConsultaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommandProductos" OnItemCommand="olProductos_command" />
+      <mobile:Command id="cmdCancelaConsultaProducto" runat="server" OnClick="cmdCancelaConsultaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -101,6 +99,8 @@
       <mobile:Label id="lblReordenar" runat="server" />
       <mobile:Label id="lblPrioridad" runat="server" />
       <mobile:Label id="lblDisponibleSurtido" runat="server" />
+      <mobile:Command id="cmdAceptaEliminaPasilloSurtido" runat="server" OnClick="cmdAceptaEliminaPasilloSurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEliminaPasilloSurtido" runat="server" OnClick="cmdCancelaEliminaPasilloSurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
