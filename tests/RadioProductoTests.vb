@@ -323,4 +323,61 @@ Public Class RadioProductoTests
                       Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 3800"))
                   End Sub)
     End Sub
+    Private Const BorraArmado As String = " Delete From ArmadoOrigen Where IDArmado In (Select IDArmado From Armado Where IDProducto = 'V8P1'); Delete From Armado Where IDProducto = 'V8P1';"
+
+    ' RF-40: armado del producto (Inventario 5, ra_Armado): the pallet build captured for the product (boxes
+    ' a pallet, units a box, layers) is saved; the product again lists its builds, and Origen ties the
+    ' build to the supplier.
+    <Fact>
+    Public Sub ArmadoGuardaElArmadoYSuOrigen()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into Zona (IDZona, Nombre) Values (3800, 'Zona V8'); Update Origen Set IDTipoOrigen = 1, IDPrioridad = 1, IDZona = 3800 Where IDOrigen = 'V8O';",
+                  BorraArmado & " Delete From Zona Where IDZona = 3800;",
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "5")
+                      Assert.Equal("Radio/Utilerias/ra_Armado.aspx", N.Pagina)
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      Muestra(N, "Producto V8")
+                      Armado(N, "4", "5", "2")
+                      Assert.Equal("4|5|2", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, '|', UnidadXCaja, '|', CamaConjunto) From Armado Where IDCompania = 1 And IDProducto = 'V8P1'"))
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      Muestra(N, "V8P1")
+                      N.Clic(N.Nombre("olArmados"), "c0:Origen")
+                      Assert.Equal("", N.ErrorServidor)
+                      N.Teclea("txtOrigenID", "V8O", "cmdAceptaOrigen")
+                      Muestra(N, "Proveedor V8")
+                      N.Clic(N.Nombre("cmdAceptaArmadoOrigen"))
+                      Assert.Equal("", N.ErrorServidor)
+                      Assert.Equal("V8O", DB.ObtienePrimerDato("Select AO.IDOrigen From ArmadoOrigen AO Inner Join Armado A On A.IDArmado = AO.IDArmado Where A.IDProducto = 'V8P1'"))
+                      Assert.Contains(N.Nombre("txtProductoID"), N.Html)
+                  End Sub)
+    End Sub
+    ' Fills the pallet build form (boxes a pallet, units a box, layers) and accepts it.
+    Private Shared Function Armado(ByVal N As Navegador, ByVal Cajas As String, ByVal Unidades As String, ByVal Camas As String) As Navegador
+        N.Llena(N.Nombre("txtCajaxPallet"), Cajas).Llena(N.Nombre("txtUnidadxCaja"), Unidades)
+        Return N.Teclea("txtCamaPallet", Camas, "cmdAceptaArmado")
+    End Function
+
+    ' RF-40: an unknown product, a zero or non-numeric value and a build the product already has are
+    ' refused with their messages; only the first good build is saved.
+    <Fact>
+    Public Sub ArmadoRechazaValoresErroneosYRepetidos()
+        If EnOtroDominio() Then Return
+        ConTarima("", BorraArmado,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "5")
+                      Muestra(N.Teclea("txtProductoID", "V8NO", "cmdAceptaProducto"), "El producto indicado no esta definido en el sistema")
+                      AceptaYPide(N, "txtProductoID")
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      Muestra(Armado(N, "0", "5", "2"), "CajaxPallet del producto debe ser mayor a cero")
+                      AceptaYPide(N, "txtCajaxPallet")
+                      Muestra(Armado(N, "4", "x", "2"), "UnidadxCaja debe ser un valor numerico")
+                      AceptaYPide(N, "txtUnidadxCaja")
+                      Armado(N, "4", "5", "2")
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      N.Clic(N.Nombre("olArmados"), "c0:Agregar")
+                      Muestra(Armado(N, "4", "5", "2"), "No se puede agregar el armado porque ya existe para el producto V8P1")
+                      Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Armado Where IDProducto = 'V8P1'"))
+                  End Sub)
+    End Sub
 End Class

@@ -5,6 +5,10 @@
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
+      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
+      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -16,31 +20,8 @@
       <mobile:TextBox id="txtCamaPallet" runat="server" />
       <mobile:Label id="lblProductoIDA" runat="server" />
       <mobile:Label id="lblProductoDescA" runat="server" />
-      <mobile:TextBox id="txtUnidadXCaja" runat="server" />
-      <mobile:Command id="cmdCancelaArmadoOrigenVista" runat="server" OnClick="cmdCancelaArmadoOrigenVista_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaArmadoOrigen" runat="server" OnClick="cmdAceptaArmadoOrigen_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaArmadoOrigen" runat="server" OnClick="cmdCancelaArmadoOrigen_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaOrigenesVista" runat="server" OnClick="cmdCancelaOrigenesVista_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaBuscaOrigen" runat="server" OnClick="cmdAceptaBuscaOrigen_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaBuscaOrigen" runat="server" OnClick="cmdCancelaBuscaOrigen_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaOrigen" runat="server" OnClick="cmdAceptaOrigen_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaOrigen" runat="server" OnClick="cmdCancelaOrigen_Click" Text="Cancelar" />
-      <mobile:Command id="cmdBuscaOrigen" runat="server" OnClick="cmdBuscaOrigen_Click" Text="BuscaOrigen" />
-      <mobile:Command id="cmdVistaArmadoOrigen" runat="server" OnClick="cmdVistaArmadoOrigen_Click" Text="VistaArmadoOrigen" />
-      <mobile:Command id="cmdAceptaAvisoElimina" runat="server" OnClick="cmdAceptaAvisoElimina_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaAvisoElimina" runat="server" OnClick="cmdCancelaAvisoElimina_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaEliminaArmado" runat="server" OnClick="cmdAceptaEliminaArmado_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaEliminaArmado" runat="server" OnClick="cmdCancelaEliminaArmado_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaConsultaArmado" runat="server" OnClick="cmdCancelaConsultaArmado_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptaArmado" runat="server" OnClick="cmdAceptaArmado_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdBuscaProducto" runat="server" OnClick="cmdBuscaProducto_Click" Text="BuscaProducto" />
-      <mobile:Command id="cmdVistaProducto" runat="server" OnClick="cmdVistaProducto_Click" Text="VistaProducto" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -48,6 +29,8 @@
   <mobile:Panel id="PanelBuscaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtNombreProducto" runat="server" />
+      <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -55,6 +38,7 @@
   <mobile:Panel id="PanelSeleccionProductoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductosVista" runat="server" OnShowItemCommands="addCommandProductosVista" OnItemCommand="olProductosVista_command" />
+      <mobile:Command id="cmdCancelaProductosVista" runat="server" OnClick="cmdCancelaProductosVista_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -62,6 +46,7 @@
   <mobile:Panel id="PanelSeleccionArmadoVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="olArmados_command" />
+      <mobile:Command id="cmdCancelaConsultaArmado" runat="server" OnClick="cmdCancelaConsultaArmado_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -90,6 +75,8 @@
       <mobile:Label id="lblCajaxPallet" runat="server" />
       <mobile:Label id="lblUnidadxCaja" runat="server" />
       <mobile:Label id="lblCamaPallet" runat="server" />
+      <mobile:Command id="cmdAceptaEliminaArmado" runat="server" OnClick="cmdAceptaEliminaArmado_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEliminaArmado" runat="server" OnClick="cmdCancelaEliminaArmado_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -103,6 +90,8 @@
       <mobile:Label id="lblUnidadxCajaAE" runat="server" />
       <mobile:Label id="lblCamaPalletAE" runat="server" />
       <mobile:Label id="lblAvisoAE" runat="server" />
+      <mobile:Command id="cmdAceptaAvisoElimina" runat="server" OnClick="cmdAceptaAvisoElimina_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaAvisoElimina" runat="server" OnClick="cmdCancelaAvisoElimina_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -116,6 +105,10 @@
       <mobile:Label id="lblCajaxPalletAOO" runat="server" />
       <mobile:Label id="lblUnidadxCajaAOO" runat="server" />
       <mobile:Label id="lblCamaPalletAOO" runat="server" />
+      <mobile:Command id="cmdAceptaOrigen" runat="server" OnClick="cmdAceptaOrigen_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaOrigen" runat="server" OnClick="cmdCancelaOrigen_Click" Text="Cancelar" />
+      <mobile:Command id="cmdBuscaOrigen" runat="server" OnClick="cmdBuscaOrigen_Click" Text="BuscaOrigen" />
+      <mobile:Command id="cmdVistaArmadoOrigen" runat="server" OnClick="cmdVistaArmadoOrigen_Click" Text="VistaArmadoOrigen" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -123,6 +116,8 @@
   <mobile:Panel id="PanelBuscaOrigen" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtNombreOrigen" runat="server" />
+      <mobile:Command id="cmdAceptaBuscaOrigen" runat="server" OnClick="cmdAceptaBuscaOrigen_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaBuscaOrigen" runat="server" OnClick="cmdCancelaBuscaOrigen_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -130,6 +125,7 @@
   <mobile:Panel id="PanelSeleccionOrigenVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olOrigenesVista" runat="server" OnShowItemCommands="addCommandOrigenesVista" OnItemCommand="olOrigenesVista_command" />
+      <mobile:Command id="cmdCancelaOrigenesVista" runat="server" OnClick="cmdCancelaOrigenesVista_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -144,6 +140,8 @@
       <mobile:Label id="lblCamaPalletAO" runat="server" />
       <mobile:Label id="lblOrigenID" runat="server" />
       <mobile:Label id="lblOrigenDesc" runat="server" />
+      <mobile:Command id="cmdAceptaArmadoOrigen" runat="server" OnClick="cmdAceptaArmadoOrigen_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaArmadoOrigen" runat="server" OnClick="cmdCancelaArmadoOrigen_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -151,6 +149,7 @@
   <mobile:Panel id="PanelSeleccionArmadoOrigenVista" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olArmadoOrigenVista" runat="server" OnShowItemCommands="addCommandArmadoOrigenVista" OnItemCommand="olArmadoOrigenVista_command" />
+      <mobile:Command id="cmdCancelaArmadoOrigenVista" runat="server" OnClick="cmdCancelaArmadoOrigenVista_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
