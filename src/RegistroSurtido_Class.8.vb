@@ -118,7 +118,7 @@ Partial Public Class RegistroSurtido_Class
          Case OpcionCuenta.CuentaEnTransito
             Return _CreaCadenaCuentaEnTransito()
          Case OpcionCuenta.CuentaEnEmpaque
-            Return _CreaCadenaCuentaEnEmpaque()
+            Return _CreaCadenaCantidadEnEmpaque()
          Case OpcionCuenta.CuentaPendientesEmpaque
             Return _CreaCadenaCantidadEnEmpaque()
          Case OpcionCuenta.CuentaListaCarga

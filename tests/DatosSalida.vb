@@ -54,6 +54,14 @@ Public Module DatosSalida
             " Values ('E7C1', 1, 'E7P', 1, 9501, 'A', 1, 'PZA', 10, 5, 2, 'E7DI', 1, 'E7L', 'E7LP', 'E7LF', '2030-01-01', '2030-01-01', '2024-01-01', 1)", P, B, U)
     End Function
 
+    ' The picking row of line Linea of P & "DS" (Embarque), picked at Hora: Cantidad of P & "P" from pallet
+    ' Conjunto under master label P & "EM1", placed at dock B and pending load.
+    Public Function Surtida(ByVal P As String, ByVal B As Integer, ByVal Linea As Integer, ByVal Hora As String, ByVal Cantidad As Integer, ByVal Conjunto As String) As String
+        Return " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEquipo, IDEmbarque, IDDetalleEmbarque, IDBodega," &
+            " CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDEstadoCalidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, IDAnden, IDConjunto, AsignaExistencias, SurtidoInterno)" &
+            " Values ('" & P & "DS', " & Linea & ", 0, '2024-03-05 " & Hora & ":00', 1, '" & P & "P', 1, '" & P & "EMB', 1, 1, " & Cantidad & ", 5, '" & P & "EM1', 'A', 1, 5, 2, " & B & ", '" & Conjunto & "', 'SI', 'NO')"
+    End Function
+
     ' Removes the rows of Embarque and what the shipment processes made of them.
     Public Function BorraEmbarque(ByVal P As String, ByVal B As Integer, ByVal U As String) As String
         Return Claves("Delete From Usuario Where IDUsuario = 'E7ADMIN'; Delete From UsuarioRol Where IDUsuario = 'E7ADMIN'; Delete From PermisoBodega Where IDUsuario = 'E7ADMIN';" &

@@ -15,16 +15,8 @@ Public Class RadioCargaTests
     Private Shared ReadOnly Surtido As String = DatosSalida.Embarque("V4", 3400, Supervisor) & ";" &
         " Update DetalleEmbarque Set IDEstadoEmbarque = 6, IDEstadoSurtido = 6, IDEstadoCarga = 1, CargaCamion = 'SI' Where IDEmbarque = 'V4EMB';" &
         " Update DetalleSalida Set CantidadSurtida = 10 Where IDDocumentoSalida = 'V4DS';" &
-        Surtida(1, "10:00", 10, "V4C1")
+        DatosSalida.Surtida("V4", 3400, 1, "10:00", 10, "V4C1")
     Private Shared ReadOnly Limpia As String = DatosSalida.BorraEmbarque("V4", 3400, Supervisor)
-
-    ' The picking row of line Linea of V4DS, picked at Hora: Cantidad of V4P from pallet Conjunto under
-    ' label V4EM1, placed at dock 3400 and pending load.
-    Private Shared Function Surtida(ByVal Linea As Integer, ByVal Hora As String, ByVal Cantidad As Integer, ByVal Conjunto As String) As String
-        Return " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEquipo, IDEmbarque, IDDetalleEmbarque, IDBodega," &
-            " CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDEstadoCalidad, IDTipoContenedor, UnidadXCaja, CajaXConjunto, IDAnden, IDConjunto, AsignaExistencias, SurtidoInterno)" &
-            " Values ('V4DS', " & Linea & ", 0, '2024-03-05 " & Hora & ":00', 1, 'V4P', 1, 'V4EMB', 1, 1, " & Cantidad & ", 5, 'V4EM1', 'A', 1, 5, 2, 3400, '" & Conjunto & "', 'SI', 'NO')"
-    End Function
 
     ' Runs Prueba on the picked shipment (Surtido and Mas) with the RF user V4RF (a copy of OPERADOR),
     ' all removed again (Quita, then Limpia) however it ends.
@@ -139,7 +131,7 @@ Public Class RadioCargaTests
             " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada, CantidadSurtida)" &
             " Values ('V4DS', 2, 0, 1, 'V4P', 'A', 2, 5, 2, 'V4EMB', 1, 1, 4, 4, 4);" &
             " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso)" &
-            " Values ('V4C2', 1, 'V4P', 1, 3400, 'A', 1, 'PZA', 4, 5, 2, 'V4DI', 1);" & Surtida(2, "10:05", 4, "V4C2"),
+            " Values ('V4C2', 1, 'V4P', 1, 3400, 'A', 1, 'PZA', 4, 5, 2, 'V4DI', 1);" & DatosSalida.Surtida("V4", 3400, 2, "10:05", 4, "V4C2"),
             "Delete From Conjunto Where IDConjunto = 'V4C2'; Delete From TransConjunto Where IDConjunto = 'V4C2'; Delete From HistTransConjunto Where IDConjunto = 'V4C2';",
             Sub(DB)
                 Dim N As Navegador = CargaDesdeMenu("1")

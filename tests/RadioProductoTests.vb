@@ -380,4 +380,25 @@ Public Class RadioProductoTests
                       Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Armado Where IDProducto = 'V8P1'"))
                   End Sub)
     End Sub
+    ' RF-42: consulta de etiqueta maestra (Carga 4, ra_ConsultaEtiquetaMtra): the master label V8EM1 picked
+    ' for shipment V8EMB (DatosSalida.Embarque at dock 3850) shows its warehouse, company, dock and state;
+    ' Regresar asks for another label; an unknown label is refused; Cancelar goes back to the Carga menu.
+    <Fact>
+    Public Sub ConsultaEtiquetaMaestraMuestraSuEstado()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, DatosSalida.BorraEmbarque("V8", 3850, "V8SUP"),
+            DatosSalida.Embarque("V8", 3850, "V8SUP") & ";" & DatosSalida.Surtida("V8", 3850, 1, "10:00", 10, "V8C1"),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("5", "CargaCamion", "4")
+                Assert.Equal("Radio/Carga/ra_ConsultaEtiquetaMtra.aspx", N.Pagina)
+                N.Teclea("txtEtiquetaM", "V8EM1", "cmdAceptaEtiquetaM")
+                Muestra(N, "3850")
+                Muestra(N, "Por cargarse")
+                N.Clic(N.Nombre("cmdRegresar"))
+                Muestra(N.Teclea("txtEtiquetaM", "V8EMNO", "cmdAceptaEtiquetaM"), "V8EMNO")
+                AceptaYPide(N, "txtEtiquetaM")
+                N.Clic(N.Nombre("cmdCancelaEtiquetaM"))
+                Assert.Equal("Radio/ra_Index.aspx?SubMenu=Carga", N.Pagina)
+            End Sub, "OPERADOR")
+    End Sub
 End Class

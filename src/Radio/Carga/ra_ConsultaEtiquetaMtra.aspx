@@ -5,7 +5,6 @@
   <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
-      <mobile:Command id="cmdRegresar" runat="server" OnClick="cmdRegresar_Click" Text="Regresar" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -45,6 +44,7 @@
       <mobile:Label id="lblIDAnden" runat="server" />
       <mobile:Label id="lblNombreAnden" runat="server" />
       <mobile:Label id="lblNombreEstado" runat="server" />
+      <mobile:Command id="cmdRegresar" runat="server" OnClick="cmdRegresar_Click" Text="Regresar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
