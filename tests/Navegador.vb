@@ -97,8 +97,13 @@ Public Class Navegador
     ' Opens the area menu Menu (e.g. "men_IndexCatalogo") and follows its link whose text is Texto.
     Public Function DesdeMenu(ByVal Menu As String, ByVal Texto As String) As Navegador
         Abre("/LORSANIX/Menu/" & Menu & ".aspx")
+        Return Liga(Texto)
+    End Function
+
+    ' Follows the page's link whose text is Texto.
+    Public Function Liga(ByVal Texto As String) As Navegador
         Dim M As Match = Regex.Match(Html, "<a href=""([^""]+)"">" & Regex.Escape(Texto) & "</a>")
-        If Not M.Success Then Throw New Exception("El menú " & Menu & " no tiene la liga " & Texto)
+        If Not M.Success Then Throw New Exception("La página " & Pagina & " no tiene la liga " & Texto)
         Return Abre(HttpUtility.HtmlDecode(M.Groups(1).Value))
     End Function
 

@@ -37,6 +37,17 @@ Public Class SistemaTests
         Assert.Contains(Enlace, N.Html)
     End Sub
 
+    ' SYS: from the start page by the menus' Spanish texts: Catálogos, then Andenes.
+    <Fact>
+    Public Sub IndiceLlevaPorSusTextosAlMenuYASuPagina()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Index.aspx").Liga("Catálogos")
+        Assert.Equal("Menu/men_IndexCatalogo.aspx", N.Pagina)
+        N.Liga("Andenes")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("Catalogos/Anden.aspx", N.Pagina)
+    End Sub
+
     <Fact>
     Public Sub MenuDeTransporteLlevaAEmbarques()
         Dim N As Navegador = Navegador.Firmado()
@@ -50,10 +61,10 @@ Public Class SistemaTests
         Dim N As Navegador = Navegador.Firmado()
         N.Abre("/LORSANIX/Menu/IndexAyuda.aspx")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Modulo 6 ...", N.Texto)
+        Assert.Contains("Seguridad del sistema ...", N.Texto)
         N.Abre("/LORSANIX/Menu/men_IndexAyuda.aspx?IDSistema=1&IDModulo=6&IDSubmodulo=0&NodoRaiz=1")
         Assert.Equal("", N.ErrorServidor)
-        Assert.Contains("Submodulo 6.7", N.Texto)
+        Assert.Contains("Roles de usuario", N.Texto)
     End Sub
 
     <Fact>

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.IndexAyuda" %>
 <html>
-<head><title>IndexAyuda</title></head>
+<head><title>Menú gráfico</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexCatalogo" %>
 <html>
-<head><title>men_IndexCatalogo</title></head>
+<head><title>Catálogos</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />
@@ -52,9 +52,9 @@
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=EstadoCalidad">Estados Calidad</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=CentroCosto">Centros de Costo</a></li>
         <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx?Entidad=Filial">Filiales</a></li>
-        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Generic numeric-key catalogues chosen by ?Entidad=</a></li>
-        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx">Generic string-key catalogues chosen by ?Entidad=</a></li>
-        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">System code tables viewer chosen by ?Entidad=</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABC.aspx">Catálogos genéricos con clave numérica</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadABCStr.aspx">Catálogos genéricos con clave alfanumérica</a></li>
+        <li><a href="/LORSANIX/Catalogos/EntidadC.aspx">Tablas de códigos del sistema</a></li>
         <li><a href="/LORSANIX/Catalogos/Producto.aspx">Productos</a></li>
         <li><a href="/LORSANIX/Catalogos/CriterioAlmacenaje.aspx">Criterios de almacenaje</a></li>
         <li><a href="/LORSANIX/Catalogos/ConfiguracionProducto.aspx">Configuración de productos</a></li>

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexEquipo" %>
 <html>
-<head><title>men_IndexEquipo</title></head>
+<head><title>Equipos</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexManejoFisico" %>
 <html>
-<head><title>men_IndexManejoFisico</title></head>
+<head><title>Manejo físico</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />

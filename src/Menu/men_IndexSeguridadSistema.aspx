@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexSeguridadSistema" %>
 <html>
-<head><title>men_IndexSeguridadSistema</title></head>
+<head><title>Seguridad del sistema</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexSistema" %>
 <html>
-<head><title>men_IndexSistema</title></head>
+<head><title>Sistema</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_IndexVisualizacion" %>
 <html>
-<head><title>men_IndexVisualizacion</title></head>
+<head><title>Visualización</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:Label id="lblUsuario" runat="server" />

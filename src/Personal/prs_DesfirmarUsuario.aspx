@@ -1,11 +1,11 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.prs_DesfirmarUsuario" %>
 <html>
-<head><title>prs_DesfirmarUsuario</title></head>
+<head><title>Desconectar usuarios</title></head>
 <body>
 <form id="Form1" runat="server">
-    <asp:DropDownList id="ddlBusqueda" runat="server" />
+    Buscar por <asp:DropDownList id="ddlBusqueda" runat="server" />
     <asp:TextBox id="txtBusqueda" runat="server" />
-    <asp:CheckBox id="chkAsigAll" runat="server" />
+    <asp:CheckBox id="chkAsigAll" runat="server" Text="Todos" />
     <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True">
         <Columns>
             <asp:BoundColumn DataField="IDUsuario" HeaderText="Usuario" SortExpression="IDUsuario" />
@@ -16,10 +16,10 @@
     </asp:DataGrid>
     <asp:Label id="lblSort" runat="server" />
     <asp:Label id="lblUsuario" runat="server" />
-    <input type="submit" value="cmdAplicaFiltro" id="cmdAplicaFiltro" runat="server" />
-    <input type="submit" value="cmdRegresar2" id="cmdRegresar2" runat="server" />
-    <input type="submit" value="cmdRegresar3" id="cmdRegresar3" runat="server" />
-    <input type="submit" value="cmdDesconectar" id="cmdDesconectar" runat="server" />
+    <input type="submit" value="Aplicar filtro" id="cmdAplicaFiltro" runat="server" />
+    <input type="submit" value="Regresar" id="cmdRegresar2" runat="server" />
+    <input type="submit" value="Regresar" id="cmdRegresar3" runat="server" />
+    <input type="submit" value="Desconectar" id="cmdDesconectar" runat="server" />
 </form>
 </body>
 </html>

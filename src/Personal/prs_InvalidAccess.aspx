@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.prs_InvalidAccess" %>
 <html>
-<head><title>prs_InvalidAccess</title></head>
+<head><title>Acceso no válido</title></head>
 <body>
 <form id="Form1" runat="server">
 

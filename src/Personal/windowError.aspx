@@ -1,12 +1,12 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.windowError" %>
 <html>
-<head><title>windowError</title></head>
+<head><title>Error</title></head>
 <body>
 <form id="Form1" runat="server">
-    <input type="submit" value="cmdImprimir" id="cmdImprimir" runat="server" />
-    <asp:TextBox id="txtMsg" runat="server" />
+    <input type="submit" value="Imprimir" id="cmdImprimir" runat="server" />
+    Mensaje <asp:TextBox id="txtMsg" runat="server" />
     <asp:Label id="lblTitulo" runat="server" />
-    <input type="submit" value="cmdClose" id="cmdClose" runat="server" />
+    <input type="submit" value="Cerrar" id="cmdClose" runat="server" />
 </form>
 </body>
 </html>

@@ -1,6 +1,6 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="LORSANIX.men_trans_Embarque" %>
 <html>
-<head><title>men_trans_Embarque</title></head>
+<head><title>Embarques</title></head>
 <body>
 <form id="Form1" runat="server">
     <asp:ImageButton id="ImgRegresar" runat="server" />
