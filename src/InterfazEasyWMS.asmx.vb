@@ -1601,7 +1601,7 @@ Public Class InterfazEasyWMS
         Dim OPERATION As String = "A"
         ' Every call gets a new order code made of "SCode" and the current timestamp.
         Dim DOCUMENT As String = "SCode" & EasyWMSClass.FormateaFechaHora(Now)
-        Dim QUANTITY As Double
+        Dim QUANTITY As Double = _cantidad
         Dim STOP_NUMBER As Integer
         Dim VERIFY_STOCK As Integer = 0
         Dim FOLLOW_SEQUENCE As Integer = 0
@@ -2130,7 +2130,6 @@ Public Class InterfazEasyWMS
 
         Dim OPERATION As String = "A"
         Dim NVchDOCUMENT As String = _listaDatos(0).IDDocumentoSalida
-        Dim dblQUANTITY As Double = _listaDatos(0).cantidad
 
         Dim STOP_NUMBER As Integer
         Dim intVERIFY_STOCK As Integer = 0
@@ -2380,7 +2379,7 @@ Public Class InterfazEasyWMS
 
             VarDetail.Add(New VariablesEasy_Class)
             VarDetail(4).Nombre = "QUANTITY"
-            VarDetail(4).Valor = dblQUANTITY
+            VarDetail(4).Valor = _listaDatos(i).cantidad
             VarDetail(4).Formato = EasyWMSClass.TipoDato.Decimales
             VarDetail(4).Longitud = 12
             VarDetail(4).Decimales = 5
