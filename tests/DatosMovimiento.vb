@@ -66,6 +66,37 @@ Public Module DatosMovimiento
             " Insert Into SecuenciaMovimientoInterno (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (" & B & ", 1, " & B & ", 0, '2024-01-01', '" & P & "M', 0);"
     End Function
 
+    ' Storage in warehouse B for company C of the fixture's product (prefix P) in each quality state
+    ' given: location settings for receipt type 1, the storage range of its aisle (positions 1 to 9),
+    ' no mixing of the product, and the warehouse settings of warehouse 1.
+    Public Function Almacenaje(ByVal B As Integer, ByVal C As Integer, ByVal P As String, ByVal ParamArray Estados As String()) As String
+        Dim Texto As String = ""
+        For Each Estado As String In Estados
+            Texto &= " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+                " Values (" & B & ", " & C & ", 1, 1, 1, '" & Estado & "', 1, 1, 1), (" & B & ", " & C & ", 1, 1, 2, '" & Estado & "', 1, 1, 1);" &
+                " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+                " Values (" & B & ", " & C & ", " & B & ", '" & Estado & "', " & B & ", 1, 1, 'P1', 1, 1, 9, 1, 9, 1);"
+        Next
+        Return Texto &
+            " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+            " Values (" & B & ", " & C & ", 1, 1, '" & P & "P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+            " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo," &
+            " CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral," &
+            " CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia," &
+            " DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+            " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion)" &
+            " Select " & B & ", " & C & ", IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo," &
+            " CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral," &
+            " CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia," &
+            " DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
+            " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;"
+    End Function
+
+    ' Removes the rows of Almacenaje of warehouse B.
+    Public Function BorraAlmacenaje(ByVal B As Integer) As String
+        Return " Delete From ConfiguracionUbicacion Where IDBodega = " & B & "; Delete From ConfiguracionBodegaCompania Where IDBodega = " & B & "; Delete From CriterioAlmacenaje Where IDBodega = " & B & "; Delete From RangoDefinicionAlmacenaje Where IDBodega = " & B & ";"
+    End Function
+
     ' Runs Prueba on the pallet fixture (Tarima) of warehouse B and prefix P, with the rows of Mas,
     ' signed in as U: the fixture's rows and those that Quita deletes are removed before and after.
     Public Sub ConTarima(ByVal B As Integer, ByVal P As String, ByVal U As String, ByVal Mas As String, ByVal Quita As String,

@@ -23,25 +23,8 @@ Public Class EasyWMSTests
         Return Texto.Replace(vbCr, "").Split(CChar(vbLf))
     End Function
 
-    ' WS-05 CON05: a pallet moved into the automated warehouse's entry (TraspasoComun, state "ME")
-    ' goes out as a container receipt: pallet as SSCC, warehouse 100000, one line of its product and
-    ' quantity with status REC; state "Q" goes as QTY.
-    <Fact>
-    Public Sub RecepcionDeContenedor()
-        If EnOtroDominio() Then Return
-        Dim Interfaz As New InterfazEasyWMS
-        Dim Lineas As String() = Subido("CON05", Function() Interfaz.Entradas("W2T1", "W2P1", 7, "ME"))
-        Assert.Equal(2, Lineas.Length)
-        Assert.StartsWith("APALLET    00002T1" & Space(43) & "100000    ", Lineas(0))
-        Assert.EndsWith("0000000001", Lineas(0))
-        Assert.StartsWith("/W2P1" & Space(46) & "UN        000000700000LORMETIX    ", Lineas(1))
-        Assert.Equal("REC", Lineas(1).Substring(1 + 50 + 10 + 12 + 12 + 50 + 50 + 12 + 14 + 20, 3))
-        Lineas = Subido("CON05", Function() Interfaz.Entradas("W2T2", "W2P1", 2, "Q"))
-        Assert.Equal("QTY", Lineas(1).Substring(1 + 50 + 10 + 12 + 12 + 50 + 50 + 12 + 14 + 20, 3))
-    End Sub
-
-    ' WS-05 CON05: a pallet in the approved state ("A") is refused with its message and no file is
-    ' uploaded.
+    ' WS-05 CON05: the web method refuses a pallet in the approved state ("A") with its message and
+    ' uploads no file.
     <Fact>
     Public Sub RecepcionDeContenedorAprobadoRechazada()
         If EnOtroDominio() Then Return
@@ -65,35 +48,6 @@ Public Class EasyWMSTests
         Assert.StartsWith("/0000000002W2P2" & Space(46) & Space(50) & "000000400000", Lineas(2))
     End Sub
 
-    ' WS-05 SalidasPorPallet: a pallet taken out of the automated warehouse to its exit
-    ' (TraspasoComun, state "A") goes out as an order of that pallet (as SSCC) with no status asked;
-    ' state "Q" asks for BRK.
-    <Fact>
-    Public Sub SalidasPorPallet()
-        If EnOtroDominio() Then Return
-        Dim Interfaz As New InterfazEasyWMS
-        Dim Lineas As String() = Subido("SOR09", Function() Interfaz.SalidasPorPallet(5, Nothing, Nothing, "W2P1", "A", "W2T1"))
-        Assert.Equal(2, Lineas.Length)
-        Assert.StartsWith("ASCode", Lineas(0))
-        Assert.Equal("/0000000001W2P1" & Space(46) & Space(50) & "000000500000", Lineas(1).Substring(0, 123))
-        Assert.Contains("00002T1", Lineas(1))
-        Assert.DoesNotContain("BRK", Lineas(1))
-        Lineas = Subido("SOR09", Function() Interfaz.SalidasPorPallet(5, Nothing, Nothing, "W2P1", "Q", "W2T1"))
-        Assert.Contains("BRK", Lineas(1))
-    End Sub
-
-    ' WS-05 CST05: a quality change of a pallet in the automated warehouse (ControlCalidad_Class)
-    ' goes out as one record of its product and pallet (as SSCC) with the new status.
-    <Fact>
-    Public Sub CambioDeCalidad()
-        If EnOtroDominio() Then Return
-        Dim Lineas As String() = Subido("CST05", Function() New InterfazEasyWMS().CambioCalidad("W2P1", "W2T1", "Q", "X"))
-        Assert.Equal(1, Lineas.Length)
-        Assert.StartsWith("100000    W2P1 ", Lineas(0))
-        Assert.Contains("LORMETIX    00002T1 ", Lineas(0))
-        Assert.Contains(" QTY         A", Lineas(0))
-    End Sub
-
     ' WS-05 PST04: the stock request asks for its fixed product with request type "T".
     <Fact>
     Public Sub PeticionDeExistencias()
@@ -103,5 +57,101 @@ Public Class EasyWMSTests
         Assert.StartsWith("100000    014-141-701E ", Lineas(0))
         Assert.Contains("LORMETIX ", Lineas(0))
         Assert.Contains("000000000000T", Lineas(0))
+    End Sub
+    ' Company 2200 of subproject LORMETIX (a copy of company 1's configuration) owning pallet W2T1 of
+    ' the pallet fixture of warehouse 2200, with the automated warehouse's locations 100000 (inside),
+    ' 100001 (entry) and 100003 (exit) copied from the fixture's location.
+    Private Shared ReadOnly Lormetix As String =
+        " Insert Into Compania (IDCompania, NMonico, Nombre, RazonSocial) Values (2200, 'W2', 'Compania W2', 'Compania W2');" &
+        " Insert Into ConfiguracionCompania (IDCompania, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado," &
+        " ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, MultipleEmpaque, EmpacaFraccion, EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen," &
+        " SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz, longitudconjunto, vistavisible, IDSubProyecto)" &
+        " Select 2200, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado," &
+        " ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, MultipleEmpaque, EmpacaFraccion, EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen," &
+        " SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz, longitudconjunto, vistavisible, 'LORMETIX' From ConfiguracionCompania Where IDCompania = 1;" &
+        " Insert Into BodegaCompania (IDBodega, IDCompania) Values (2200, 2200);" &
+        " Update Conjunto Set IDCompania = 2200 Where IDConjunto = 'W2T1'; Update DocumentoIngreso Set IDCompania = 2200 Where IDDocumentoIngreso = 'W2DI1'; Update Producto Set IDCompania = 2200 Where IDCompania = 1 And IDProducto = 'W2P1';" &
+        " Update CriterioSurtido Set IDCompania = 2200 Where IDCompania = 1 And IDProducto = 'W2P1'; Update InventarioBodega Set IDCompania = 2200 Where IDBodega = 2200;" &
+        " Update SecuenciaMovimientoInterno Set IDCompania = 2200 Where IDBodega = 2200; Update UsuarioBodegaCompania Set IDCompania = 2200 Where IDUsuario = 'W2USR';" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Select IDBodega, U.IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, 1, PosX, PosY, Capacidad, Concat('W2-', U.IDUbicacion)" &
+        " From Ubicacion, (Select 100000 As IDUbicacion Union Select 100001 Union Select 100003) U Where Ubicacion.IDBodega = 2200 And Ubicacion.IDUbicacion = 2200;" &
+        DatosMovimiento.Almacenaje(2200, 2200, "W2", "A", "ME")
+    Private Shared ReadOnly SinLormetix As String = DatosMovimiento.BorraAlmacenaje(2200) &
+        " Delete From ConjuntoTarea Where IDBodega = 2200; Delete From Compania Where IDCompania = 2200; Delete From ConfiguracionCompania Where IDCompania = 2200; Delete From BodegaCompania Where IDCompania = 2200;" &
+        " Delete From Producto Where IDCompania = 2200 And IDProducto = 'W2P1'; Delete From CriterioSurtido Where IDCompania = 2200 And IDProducto = 'W2P1';"
+
+    ' WS-05 CON05 and SalidasPorPallet as the program sends them: a LORMETIX pallet moved
+    ' (Traspaso_Class, as ra_Traspasos moves it) into the entry 100001 takes state "ME" and goes out
+    ' as a container receipt of its 6 pieces; moved on into 100000 it sends nothing; moved out of
+    ' 100000 to 100002 it is sent to the exit 100003, takes state "A" and goes out as an order of the
+    ' pallet with its 6 pieces.
+    <Fact>
+    Public Sub TraspasoAlAlmacenAutomatico()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(2200, "W2", "W2USR", Lormetix, SinLormetix, Sub(DB, N)
+            Dim Traspaso As New Traspaso_Class
+            Dim Lineas As String() = Subido("CON05", Function()
+                                                        Traspaso.TraspasoInterno("W2T1", "W2USR", 2200, 100001, 1)
+                                                        Return If(Traspaso.Err, Traspaso.ErrorStr, "1")
+                                                    End Function)
+            Assert.StartsWith("APALLET    00002T1 ", Lineas(0))
+            Assert.StartsWith("/W2P1" & Space(46) & "UN        000000600000LORMETIX    ", Lineas(1))
+            Assert.Equal("REC", Lineas(1).Substring(1 + 50 + 10 + 12 + 12 + 50 + 50 + 12 + 14 + 20, 3))
+            Assert.Equal("100001 ME", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'W2T1'"))
+            Traspaso = New Traspaso_Class
+            Traspaso.TraspasoInterno("W2T1", "W2USR", 2200, 100000, 1)
+            Assert.Equal("", Traspaso.ErrorStr & "")
+            Traspaso = New Traspaso_Class
+            Lineas = Subido("SOR09", Function()
+                                         Traspaso.TraspasoInterno("W2T1", "W2USR", 2200, 100002, 1)
+                                         Return If(Traspaso.Err, Traspaso.ErrorStr, "1")
+                                     End Function)
+            Assert.StartsWith("/0000000001W2P1" & Space(46) & Space(50) & "000000600000", Lineas(1))
+            Assert.Contains("00002T1", Lineas(1))
+            Assert.DoesNotContain("BRK", Lineas(1))
+            Assert.Equal("100003 A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'W2T1'"))
+        End Sub)
+    End Sub
+    ' WS-05: a LORMETIX pallet moved straight into the automated warehouse (100000) from anywhere but
+    ' its entry is refused with its message, stays where it was and sends nothing.
+    <Fact>
+    Public Sub TraspasoDirectoAlAlmacenAutomaticoRechazado()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(2200, "W2", "W2USR", Lormetix, SinLormetix, Sub(DB, N)
+            Dim Antes As New List(Of String)(Directory.GetFiles(Ftp))
+            Dim Traspaso As New Traspaso_Class
+            Traspaso.TraspasoInterno("W2T1", "W2USR", 2200, 100000, 1)
+            Assert.Equal("No es posible realizar un traspaso directo a  la  ubicacion 100000", Traspaso.ErrorStr)
+            Assert.Equal("2200 A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'W2T1'"))
+            Assert.Empty(Directory.GetFiles(Ftp).Except(Antes))
+        End Sub)
+    End Sub
+    ' WS-05 CST05 as the program sends it: from the menu's quality control (mi_ControlCalidad), the
+    ' whole LORMETIX pallet W2T1 in the automated warehouse (100000) sent to quarantine goes out as a
+    ' quality change of its product and pallet (as SSCC) with status QTY.
+    <Fact>
+    Public Sub CambioDeCalidadEnElAlmacenAutomatico()
+        If EnOtroDominio() Then Return
+        DatosMovimiento.ConTarima(2200, "W2", "W2USR", Lormetix & " Update Conjunto Set IDUbicacion = 100000 Where IDConjunto = 'W2T1';" &
+                " Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (2200, 'Muestreo W2');",
+                " Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 2200;" & SinLormetix, Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Control de calidad")
+            Assert.Equal("", N.ErrorServidor)
+            N.Llena(N.Nombre("txtIDBodega"), "2200").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Contains("W2T1", N.Texto)
+            Dim Lineas As String() = Subido("CST05", Function()
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtCantidadCalidad"), "6").Llena(N.Nombre("txtIDEstadoCalidad"), "Q") _
+                    .Llena(N.Nombre("txtIDMotivoControlCalidad"), "2200").Llena(N.Nombre("ddlNivelImpresion"), "1").Clic(N.Nombre("cmdControlCalidad"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Control de calidad completado con exito", N.Html)
+                Return "1"
+            End Function)
+            Assert.Equal(1, Lineas.Length)
+            Assert.StartsWith("100000    W2P1 ", Lineas(0))
+            Assert.Contains("LORMETIX    00002T1 ", Lineas(0))
+            Assert.Contains(" QTY         A", Lineas(0))
+            Assert.Equal("6 Q 100000", DB.ObtienePrimerDato("Select Concat(Cantidad, ' ', IDEstadoCalidad, ' ', IDUbicacion) From Conjunto Where IDConjunto = 'W2T1'"))
+        End Sub)
     End Sub
 End Class

@@ -233,28 +233,11 @@ Public Class MovimientosTests
             End Sub)
     End Sub
     ' Free location 6401 next to the pallet's (same aisle, position 2), in the storage range of the
-    ' product's storage definition for approved pallets of receipt type 1, with no mixing of the product; the warehouse's settings are those of warehouse 1.
-    Private Const Destino As String =
+    ' product's storage definition for approved pallets (DatosMovimiento.Almacenaje).
+    Private Shared ReadOnly Destino As String =
         " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
-        " Values (6400, 6401, 6400, 1, 1, 'P1', 1, 1, 6400, 6400, 1, 1, 1, 2, 1, 10, 'S7-P1-02');" &
-        " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
-        " Values (6400, 1, 1, 1, 1, 'A', 1, 1, 1), (6400, 1, 1, 1, 2, 'A', 1, 1, 1);" &
-        " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
-        " Values (6400, 1, 6400, 'A', 6400, 1, 1, 'P1', 1, 1, 9, 1, 9, 1);" &
-        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
-        " Values (6400, 1, 1, 1, 'S7P1', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
-        " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo," &
-        " CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral," &
-        " CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia," &
-        " DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
-        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion)" &
-        " Select 6400, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo," &
-        " CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral," &
-        " CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia," &
-        " DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual," &
-        " CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;"
-    Private Const BorraDestino As String =
-        " Delete From ConfiguracionUbicacion Where IDBodega = 6400; Delete From ConfiguracionBodegaCompania Where IDBodega = 6400; Delete From CriterioAlmacenaje Where IDBodega = 6400; Delete From RangoDefinicionAlmacenaje Where IDBodega = 6400;" &
+        " Values (6400, 6401, 6400, 1, 1, 'P1', 1, 1, 6400, 6400, 1, 1, 1, 2, 1, 10, 'S7-P1-02');" & DatosMovimiento.Almacenaje(6400, 1, "S7", "A")
+    Private Shared ReadOnly BorraDestino As String = DatosMovimiento.BorraAlmacenaje(6400) &
         " Delete From ConjuntoTarea Where IDBodega = 6400; Delete From ProductoTarea Where IDBodega = 6400;"
 
     ' MOV-03 mi_Traspasos: ticked pallet S7T1 moves to location 6401; the move is logged and the page
