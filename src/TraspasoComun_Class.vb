@@ -2240,7 +2240,7 @@ Public Class TraspasoComun_Class
             ' code on the pallet and sends an entry notification. A move out of another fixed
             ' location stamps a different code, and one specific route also sends an outbound
             ' notification.
-            If (sProyecto = "LORMETIX") Then
+            If (sProyecto = "LORMETIX") AndAlso Not _Err Then
 
                 If Me.IDUbicacion = 100001 Then
                     _Conjunto.IDEstadoCalidad = "ME"

@@ -114,15 +114,19 @@ Public Class EasyWMSTests
         End Sub)
     End Sub
     ' WS-05: a LORMETIX pallet moved straight into the automated warehouse (100000) from anywhere but
-    ' its entry is refused with its message, stays where it was and sends nothing.
+    ' its entry is refused with its message; moved into an occupied entry (100001) it is refused
+    ' too. Either way it stays where it was and no receipt is sent.
     <Fact>
-    Public Sub TraspasoDirectoAlAlmacenAutomaticoRechazado()
+    Public Sub TraspasoAlAlmacenAutomaticoRechazado()
         If EnOtroDominio() Then Return
-        DatosMovimiento.ConTarima(2200, "W2", "W2USR", Lormetix, SinLormetix, Sub(DB, N)
+        DatosMovimiento.ConTarima(2200, "W2", "W2USR", Lormetix & " Update Ubicacion Set IDEstadoUbicacion = 2 Where IDBodega = 2200 And IDUbicacion = 100001;", SinLormetix, Sub(DB, N)
             Dim Antes As New List(Of String)(Directory.GetFiles(Ftp))
             Dim Traspaso As New Traspaso_Class
             Traspaso.TraspasoInterno("W2T1", "W2USR", 2200, 100000, 1)
             Assert.Equal("No es posible realizar un traspaso directo a  la  ubicacion 100000", Traspaso.ErrorStr)
+            Traspaso = New Traspaso_Class
+            Traspaso.TraspasoInterno("W2T1", "W2USR", 2200, 100001, 1)
+            Assert.Equal("La ubicacion destino se encuentra ocupada", Traspaso.ErrorStr)
             Assert.Equal("2200 A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'W2T1'"))
             Assert.Empty(Directory.GetFiles(Ftp).Except(Antes))
         End Sub)
