@@ -5,8 +5,10 @@ Imports Xunit
 
 ' WS-05: the EasyWMS outgoing messages besides the product master (container receipt CON05, outbound
 ' orders SOR09 by product and by pallet, quality change CST05, stock request PST04), each built by
-' InterfazEasyWMS with the values its caller in the program passes and uploaded as a fixed-width file
-' to the FTP stand-in's folder. Products and pallets 'W2...'; each test removes the file it uploaded.
+' InterfazEasyWMS and uploaded as a fixed-width file to the FTP stand-in's folder: CON05 and the pallet
+' order sent by Traspaso_Class on a LORMETIX pallet's moves, CST05 by mi_ControlCalidad, the order by
+' product with the list Rep_InventarioSugerido builds, PST04 (no caller) as the web method. Company,
+' warehouse and pallet 2200/'W2...', user W2USR; each test removes the file it uploaded.
 Public Class EasyWMSTests
     Inherits PruebaEnSitio
 
@@ -58,6 +60,7 @@ Public Class EasyWMSTests
         Assert.Contains("LORMETIX ", Lineas(0))
         Assert.Contains("000000000000T", Lineas(0))
     End Sub
+
     ' Company 2200 of subproject LORMETIX (a copy of company 1's configuration) owning pallet W2T1 of
     ' the pallet fixture of warehouse 2200, with the automated warehouse's locations 100000 (inside),
     ' 100001 (entry) and 100003 (exit) copied from the fixture's location.
