@@ -70,7 +70,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 15, 'Recepción de documentos en andén', NULL, NULL, NULL, 1, 'Submodulo 2.15');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 16, 'Verificación de producto', NULL, NULL, NULL, 1, 'Submodulo 2.16');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 17, 'Asignación de ubicación', NULL, NULL, NULL, 1, 'Submodulo 2.17');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 18, 'Submodulo 2.18', NULL, NULL, NULL, 1, 'Submodulo 2.18');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 18, 'Confirmación de ubicación', NULL, NULL, NULL, 1, 'Submodulo 2.18');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 19, 'Acuse de recibo', NULL, NULL, NULL, 1, 'Submodulo 2.19');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 20, 'Documento de salida de pallet/contenedor', NULL, NULL, NULL, 1, 'Submodulo 2.20');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 21, 'Asignación de existencias', NULL, NULL, NULL, 1, 'Submodulo 2.21');
@@ -96,7 +96,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 54, 'Surtido de embarques por lista de surtido', NULL, NULL, NULL, 1, 'Submodulo 2.54');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 55, 'Surtido de embarques por documento', NULL, NULL, NULL, 1, 'Submodulo 2.55');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 56, 'Surtido de producto seleccionado', NULL, NULL, NULL, 1, 'Submodulo 2.56');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 57, 'Submodulo 2.57', NULL, NULL, NULL, 1, 'Submodulo 2.57');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 57, 'Documento de entrada por devolución', NULL, NULL, NULL, 1, 'Submodulo 2.57');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 58, 'Etiquetas de salida', NULL, NULL, NULL, 1, 'Submodulo 2.58');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 61, 'Registro de faltantes de carga de camión', NULL, NULL, NULL, 1, 'Submodulo 2.61');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 64, 'Ajustes por producto', NULL, NULL, NULL, 1, 'Submodulo 2.64');
@@ -111,7 +111,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 35, 'Sugerencia de compra', NULL, NULL, NULL, 1, 'Submodulo 4.35');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 36, 'Documentos de salida embarcados', NULL, NULL, NULL, 1, 'Submodulo 4.36');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 38, 'Lista de surtido', NULL, NULL, NULL, 1, 'Submodulo 4.38');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 39, 'Submodulo 4.39', NULL, NULL, NULL, 1, 'Submodulo 4.39');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 39, 'Surtido pendiente por andén y por estación', NULL, NULL, NULL, 1, 'Submodulo 4.39');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 40, 'Monitoreo de ubicaciones', NULL, NULL, NULL, 1, 'Submodulo 4.40');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 41, 'Monitoreo de andenes', NULL, NULL, NULL, 1, 'Submodulo 4.41');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 42, 'Monitoreo de inventario por producto', NULL, NULL, NULL, 1, 'Submodulo 4.42');
@@ -170,7 +170,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 102, 'Tipos de andén', NULL, NULL, NULL, 1, 'Submodulo 5.102');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 103, 'Andenes', NULL, NULL, NULL, 1, 'Submodulo 5.103');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 104, 'Andenes por bodega compañía', NULL, NULL, NULL, 1, 'Submodulo 5.104');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 105, 'Submodulo 5.105', NULL, NULL, NULL, 1, 'Submodulo 5.105');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 105, 'Áreas de cajón', NULL, NULL, NULL, 1, 'Submodulo 5.105');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 106, 'Pasillos de cajón', NULL, NULL, NULL, 1, 'Submodulo 5.106');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 108, 'Cajones', NULL, NULL, NULL, 1, 'Submodulo 5.108');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 109, 'Cajones por bodega y compañía', NULL, NULL, NULL, 1, 'Submodulo 5.109');
@@ -188,7 +188,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 124, 'Fechas no laborables', NULL, NULL, NULL, 1, 'Submodulo 5.124');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 127, 'Prioridades', NULL, NULL, NULL, 1, 'Submodulo 5.127');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 161, 'Tipos de empaque', NULL, NULL, NULL, 1, 'Submodulo 5.161');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 173, 'Submodulo 5.173', NULL, NULL, NULL, 1, 'Submodulo 5.173');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 173, 'Tipos de transacción', NULL, NULL, NULL, 1, 'Submodulo 5.173');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 178, 'Módulos', NULL, NULL, NULL, 1, 'Submodulo 5.178');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 180, 'Submódulos', NULL, NULL, NULL, 1, 'Submodulo 5.180');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 181, 'Costos de ruta', NULL, NULL, NULL, 1, 'Submodulo 5.181');
@@ -210,7 +210,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 211, 'Rangos de ubicación por tipo de contenedor', NULL, NULL, NULL, 1, 'Submodulo 5.211');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 212, 'Configuración de contenedor por uso de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.212');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 213, 'Contenedores', NULL, NULL, NULL, 1, 'Submodulo 5.213');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 215, 'Submodulo 5.215', NULL, NULL, NULL, 1, 'Submodulo 5.215');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 215, 'Etiquetas de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.215');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 216, 'Configuración de etiquetas de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.216');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 217, 'Configuración de productos', NULL, NULL, NULL, 1, 'Submodulo 5.217');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 218, 'Etiquetas de producto', NULL, NULL, NULL, 1, 'Submodulo 5.218');
@@ -230,7 +230,7 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 6, 10, 'Usuario Bodega Compañía', NULL, NULL, NULL, 1, 'Submodulo 6.10');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 6, 11, 'Permisos por nave', NULL, NULL, NULL, 1, 'Submodulo 6.11');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 10, 'Traspasos automáticos', NULL, NULL, NULL, 1, 'Submodulo 8.10');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 13, 'Submodulo 8.13', NULL, NULL, NULL, 1, 'Submodulo 8.13');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 13, 'Recepción de mercancías', NULL, NULL, NULL, 1, 'Submodulo 8.13');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 14, 'Ingreso', NULL, NULL, NULL, 1, 'Submodulo 8.14');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 15, 'Verificación de contenedor', NULL, NULL, NULL, 1, 'Submodulo 8.15');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 16, 'Asociar contenedor', NULL, NULL, NULL, 1, 'Submodulo 8.16');
@@ -239,8 +239,8 @@ INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPa
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 19, 'Inventario cíclico', NULL, NULL, NULL, 1, 'Submodulo 8.19');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 20, 'Traspasos', NULL, NULL, NULL, 1, 'Submodulo 8.20');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 22, 'Resurtido manual', NULL, NULL, NULL, 1, 'Submodulo 8.22');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 24, 'Submodulo 8.24', NULL, NULL, NULL, 1, 'Submodulo 8.24');
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 25, 'Submodulo 8.25', NULL, NULL, NULL, 1, 'Submodulo 8.25');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 24, 'Confirmación de andén', NULL, NULL, NULL, 1, 'Submodulo 8.24');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 25, 'Liberación de andén y resurtido automático', NULL, NULL, NULL, 1, 'Submodulo 8.25');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 26, 'Salida de pallet por destino', NULL, NULL, NULL, 1, 'Submodulo 8.26');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 27, 'Carga de producto', NULL, NULL, NULL, 1, 'Submodulo 8.27');
 INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 30, 'Consulta de pallet', NULL, NULL, NULL, 1, 'Submodulo 8.30');
@@ -3823,7 +3823,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 1, 14, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 1, 14, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 1, 14, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 30, 'Submodulo 2.30', NULL, NULL, NULL, 1, 'Submodulo 2.30');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 30, 'Reimpresión de etiquetas de pallet', NULL, NULL, NULL, 1, 'Submodulo 2.30');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 2, 30, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 2, 30, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 2, 30, 1);
@@ -3861,7 +3861,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 2, 43, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 2, 43, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 2, 43, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 49, 'Submodulo 2.49', NULL, NULL, NULL, 1, 'Submodulo 2.49');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 49, 'Traspaso de contenedor', NULL, NULL, NULL, 1, 'Submodulo 2.49');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 2, 49, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 2, 49, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 2, 49, 1);
@@ -3880,7 +3880,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 2, 49, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 2, 49, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 2, 49, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 62, 'Submodulo 2.62', NULL, NULL, NULL, 1, 'Submodulo 2.62');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 2, 62, 'Etiquetas maestras por embarque', NULL, NULL, NULL, 1, 'Submodulo 2.62');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 2, 62, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 2, 62, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 2, 62, 1);
@@ -3899,7 +3899,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 2, 62, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 2, 62, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 2, 62, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 18, 'Submodulo 4.18', NULL, NULL, NULL, 1, 'Submodulo 4.18');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 18, 'Reporte de embarques', NULL, NULL, NULL, 1, 'Submodulo 4.18');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 4, 18, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 4, 18, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 4, 18, 1);
@@ -3918,7 +3918,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 4, 18, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 4, 18, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 4, 18, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 54, 'Submodulo 4.54', NULL, NULL, NULL, 1, 'Submodulo 4.54');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 54, 'Conjuntos surtidos en almacén', NULL, NULL, NULL, 1, 'Submodulo 4.54');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 4, 54, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 4, 54, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 4, 54, 1);
@@ -3937,7 +3937,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 4, 54, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 4, 54, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 4, 54, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 64, 'Submodulo 4.64', NULL, NULL, NULL, 1, 'Submodulo 4.64');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 4, 64, 'Analizador de consultas', NULL, NULL, NULL, 1, 'Submodulo 4.64');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 4, 64, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 4, 64, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 4, 64, 1);
@@ -3975,7 +3975,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 7, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 7, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 7, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 42, 'Submodulo 5.42', NULL, NULL, NULL, 1, 'Submodulo 5.42');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 42, 'Tipos de origen', NULL, NULL, NULL, 1, 'Submodulo 5.42');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 42, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 42, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 42, 1);
@@ -3994,7 +3994,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 42, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 42, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 42, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 44, 'Submodulo 5.44', NULL, NULL, NULL, 1, 'Submodulo 5.44');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 44, 'Tipos de destino', NULL, NULL, NULL, 1, 'Submodulo 5.44');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 44, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 44, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 44, 1);
@@ -4013,7 +4013,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 44, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 44, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 44, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 46, 'Submodulo 5.46', NULL, NULL, NULL, 1, 'Submodulo 5.46');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 46, 'Servidores', NULL, NULL, NULL, 1, 'Submodulo 5.46');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 46, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 46, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 46, 1);
@@ -4032,7 +4032,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 46, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 46, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 46, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 47, 'Submodulo 5.47', NULL, NULL, NULL, 1, 'Submodulo 5.47');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 47, 'Directorios de archivo', NULL, NULL, NULL, 1, 'Submodulo 5.47');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 47, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 47, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 47, 1);
@@ -4051,7 +4051,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 47, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 47, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 47, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 49, 'Submodulo 5.49', NULL, NULL, NULL, 1, 'Submodulo 5.49');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 49, 'Tipos de ruta y de reporte', NULL, NULL, NULL, 1, 'Submodulo 5.49');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 49, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 49, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 49, 1);
@@ -4070,7 +4070,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 49, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 49, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 49, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 58, 'Submodulo 5.58', NULL, NULL, NULL, 1, 'Submodulo 5.58');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 58, 'Configuración de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.58');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 58, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 58, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 58, 1);
@@ -4089,7 +4089,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 58, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 58, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 58, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 60, 'Submodulo 5.60', NULL, NULL, NULL, 1, 'Submodulo 5.60');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 60, 'Secuencias de cita de transporte', NULL, NULL, NULL, 1, 'Submodulo 5.60');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 60, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 60, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 60, 1);
@@ -4108,7 +4108,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 60, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 60, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 60, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 61, 'Submodulo 5.61', NULL, NULL, NULL, 1, 'Submodulo 5.61');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 61, 'Secuencias de recepción de transporte', NULL, NULL, NULL, 1, 'Submodulo 5.61');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 61, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 61, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 61, 1);
@@ -4127,7 +4127,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 61, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 61, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 61, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 62, 'Submodulo 5.62', NULL, NULL, NULL, 1, 'Submodulo 5.62');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 62, 'Secuencias de documentos de ingreso', NULL, NULL, NULL, 1, 'Submodulo 5.62');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 62, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 62, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 62, 1);
@@ -4146,7 +4146,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 62, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 62, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 62, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 63, 'Submodulo 5.63', NULL, NULL, NULL, 1, 'Submodulo 5.63');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 63, 'Secuencias de lote', NULL, NULL, NULL, 1, 'Submodulo 5.63');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 63, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 63, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 63, 1);
@@ -4165,7 +4165,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 63, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 63, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 63, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 64, 'Submodulo 5.64', NULL, NULL, NULL, 1, 'Submodulo 5.64');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 64, 'Secuencias de conjunto', NULL, NULL, NULL, 1, 'Submodulo 5.64');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 64, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 64, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 64, 1);
@@ -4184,7 +4184,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 64, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 64, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 64, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 65, 'Submodulo 5.65', NULL, NULL, NULL, 1, 'Submodulo 5.65');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 65, 'Secuencias de tarea', NULL, NULL, NULL, 1, 'Submodulo 5.65');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 65, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 65, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 65, 1);
@@ -4203,7 +4203,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 65, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 65, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 65, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 66, 'Submodulo 5.66', NULL, NULL, NULL, 1, 'Submodulo 5.66');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 66, 'Secuencias de documentos de salida', NULL, NULL, NULL, 1, 'Submodulo 5.66');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 66, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 66, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 66, 1);
@@ -4222,7 +4222,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 66, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 66, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 66, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 67, 'Submodulo 5.67', NULL, NULL, NULL, 1, 'Submodulo 5.67');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 67, 'Secuencias de embarque', NULL, NULL, NULL, 1, 'Submodulo 5.67');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 67, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 67, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 67, 1);
@@ -4241,7 +4241,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 67, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 67, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 67, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 68, 'Submodulo 5.68', NULL, NULL, NULL, 1, 'Submodulo 5.68');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 68, 'Secuencias de empaque', NULL, NULL, NULL, 1, 'Submodulo 5.68');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 68, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 68, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 68, 1);
@@ -4260,7 +4260,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 68, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 68, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 68, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 69, 'Submodulo 5.69', NULL, NULL, NULL, 1, 'Submodulo 5.69');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 69, 'Secuencias de etiqueta maestra y de bitácoras', NULL, NULL, NULL, 1, 'Submodulo 5.69');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 69, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 69, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 69, 1);
@@ -4279,7 +4279,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 69, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 69, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 69, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 71, 'Submodulo 5.71', NULL, NULL, NULL, 1, 'Submodulo 5.71');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 71, 'Divisiones de producto', NULL, NULL, NULL, 1, 'Submodulo 5.71');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 71, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 71, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 71, 1);
@@ -4298,7 +4298,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 71, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 71, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 71, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 72, 'Submodulo 5.72', NULL, NULL, NULL, 1, 'Submodulo 5.72');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 72, 'Grupo de productos', NULL, NULL, NULL, 1, 'Submodulo 5.72');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 72, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 72, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 72, 1);
@@ -4317,7 +4317,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 72, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 72, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 72, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 73, 'Submodulo 5.73', NULL, NULL, NULL, 1, 'Submodulo 5.73');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 73, 'Familia de productos', NULL, NULL, NULL, 1, 'Submodulo 5.73');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 73, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 73, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 73, 1);
@@ -4336,7 +4336,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 73, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 73, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 73, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 74, 'Submodulo 5.74', NULL, NULL, NULL, 1, 'Submodulo 5.74');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 74, 'Línea de venta', NULL, NULL, NULL, 1, 'Submodulo 5.74');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 74, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 74, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 74, 1);
@@ -4355,7 +4355,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 74, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 74, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 74, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 78, 'Submodulo 5.78', NULL, NULL, NULL, 1, 'Submodulo 5.78');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 78, 'Caducidades', NULL, NULL, NULL, 1, 'Submodulo 5.78');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 78, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 78, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 78, 1);
@@ -4374,7 +4374,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 78, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 78, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 78, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 86, 'Submodulo 5.86', NULL, NULL, NULL, 1, 'Submodulo 5.86');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 86, 'Bloqueos', NULL, NULL, NULL, 1, 'Submodulo 5.86');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 86, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 86, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 86, 1);
@@ -4393,7 +4393,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 86, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 86, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 86, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 87, 'Submodulo 5.87', NULL, NULL, NULL, 1, 'Submodulo 5.87');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 87, 'Grupo de ubicaciones', NULL, NULL, NULL, 1, 'Submodulo 5.87');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 87, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 87, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 87, 1);
@@ -4412,7 +4412,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 87, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 87, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 87, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 100, 'Submodulo 5.100', NULL, NULL, NULL, 1, 'Submodulo 5.100');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 100, 'Tipo de contenedores', NULL, NULL, NULL, 1, 'Submodulo 5.100');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 100, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 100, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 100, 1);
@@ -4431,7 +4431,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 100, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 100, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 100, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 101, 'Submodulo 5.101', NULL, NULL, NULL, 1, 'Submodulo 5.101');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 101, 'Estados de calidad, centros de costo y filiales', NULL, NULL, NULL, 1, 'Submodulo 5.101');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 101, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 101, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 101, 1);
@@ -4450,7 +4450,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 101, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 101, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 101, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 107, 'Submodulo 5.107', NULL, NULL, NULL, 1, 'Submodulo 5.107');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 107, 'Tipos de transporte por cajón', NULL, NULL, NULL, 1, 'Submodulo 5.107');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 107, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 107, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 107, 1);
@@ -4469,7 +4469,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 107, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 107, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 107, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 122, 'Submodulo 5.122', NULL, NULL, NULL, 1, 'Submodulo 5.122');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 122, 'Tipos de transporte', NULL, NULL, NULL, 1, 'Submodulo 5.122');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 122, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 122, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 122, 1);
@@ -4488,7 +4488,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 122, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 122, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 122, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 123, 'Submodulo 5.123', NULL, NULL, NULL, 1, 'Submodulo 5.123');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 123, 'Tipos de ingreso', NULL, NULL, NULL, 1, 'Submodulo 5.123');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 123, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 123, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 123, 1);
@@ -4507,7 +4507,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 123, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 123, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 123, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 125, 'Submodulo 5.125', NULL, NULL, NULL, 1, 'Submodulo 5.125');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 125, 'Motivo de cancelación', NULL, NULL, NULL, 1, 'Submodulo 5.125');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 125, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 125, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 125, 1);
@@ -4526,7 +4526,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 125, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 125, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 125, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 126, 'Submodulo 5.126', NULL, NULL, NULL, 1, 'Submodulo 5.126');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 126, 'Unidades de tiempo', NULL, NULL, NULL, 1, 'Submodulo 5.126');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 126, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 126, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 126, 1);
@@ -4545,7 +4545,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 126, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 126, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 126, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 128, 'Submodulo 5.128', NULL, NULL, NULL, 1, 'Submodulo 5.128');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 128, 'Tipos de rango de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.128');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 128, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 128, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 128, 1);
@@ -4564,7 +4564,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 128, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 128, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 128, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 129, 'Submodulo 5.129', NULL, NULL, NULL, 1, 'Submodulo 5.129');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 129, 'Nivel de impresión de etiqueta', NULL, NULL, NULL, 1, 'Submodulo 5.129');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 129, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 129, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 129, 1);
@@ -4583,7 +4583,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 129, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 129, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 129, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 130, 'Submodulo 5.130', NULL, NULL, NULL, 1, 'Submodulo 5.130');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 130, 'Clases de periodos de secuencia', NULL, NULL, NULL, 1, 'Submodulo 5.130');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 130, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 130, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 130, 1);
@@ -4602,7 +4602,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 130, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 130, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 130, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 131, 'Submodulo 5.131', NULL, NULL, NULL, 1, 'Submodulo 5.131');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 131, 'Clase de tipos de productos', NULL, NULL, NULL, 1, 'Submodulo 5.131');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 131, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 131, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 131, 1);
@@ -4621,7 +4621,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 131, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 131, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 131, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 132, 'Submodulo 5.132', NULL, NULL, NULL, 1, 'Submodulo 5.132');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 132, 'Unidades de cubicación', NULL, NULL, NULL, 1, 'Submodulo 5.132');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 132, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 132, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 132, 1);
@@ -4640,7 +4640,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 132, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 132, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 132, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 133, 'Submodulo 5.133', NULL, NULL, NULL, 1, 'Submodulo 5.133');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 133, 'Estados de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.133');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 133, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 133, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 133, 1);
@@ -4659,7 +4659,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 133, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 133, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 133, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 134, 'Submodulo 5.134', NULL, NULL, NULL, 1, 'Submodulo 5.134');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 134, 'Uso de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.134');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 134, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 134, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 134, 1);
@@ -4678,7 +4678,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 134, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 134, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 134, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 135, 'Submodulo 5.135', NULL, NULL, NULL, 1, 'Submodulo 5.135');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 135, 'Tipos de ubicación', NULL, NULL, NULL, 1, 'Submodulo 5.135');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 135, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 135, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 135, 1);
@@ -4697,7 +4697,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 135, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 135, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 135, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 136, 'Submodulo 5.136', NULL, NULL, NULL, 1, 'Submodulo 5.136');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 136, 'Tipos de reposición', NULL, NULL, NULL, 1, 'Submodulo 5.136');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 136, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 136, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 136, 1);
@@ -4716,7 +4716,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 136, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 136, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 136, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 137, 'Submodulo 5.137', NULL, NULL, NULL, 1, 'Submodulo 5.137');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 137, 'Estados de armado', NULL, NULL, NULL, 1, 'Submodulo 5.137');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 137, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 137, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 137, 1);
@@ -4735,7 +4735,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 137, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 137, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 137, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 138, 'Submodulo 5.138', NULL, NULL, NULL, 1, 'Submodulo 5.138');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 138, 'Tipos de tarea', NULL, NULL, NULL, 1, 'Submodulo 5.138');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 138, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 138, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 138, 1);
@@ -4754,7 +4754,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 138, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 138, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 138, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 139, 'Submodulo 5.139', NULL, NULL, NULL, 1, 'Submodulo 5.139');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 139, 'Estados de tarea', NULL, NULL, NULL, 1, 'Submodulo 5.139');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 139, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 139, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 139, 1);
@@ -4773,7 +4773,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 139, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 139, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 139, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 140, 'Submodulo 5.140', NULL, NULL, NULL, 1, 'Submodulo 5.140');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 140, 'Clase de tipos de andén', NULL, NULL, NULL, 1, 'Submodulo 5.140');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 140, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 140, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 140, 1);
@@ -4792,7 +4792,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 140, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 140, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 140, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 141, 'Submodulo 5.141', NULL, NULL, NULL, 1, 'Submodulo 5.141');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 141, 'Estados de andén', NULL, NULL, NULL, 1, 'Submodulo 5.141');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 141, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 141, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 141, 1);
@@ -4811,7 +4811,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 141, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 141, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 141, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 142, 'Submodulo 5.142', NULL, NULL, NULL, 1, 'Submodulo 5.142');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 142, 'Uso de andén', NULL, NULL, NULL, 1, 'Submodulo 5.142');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 142, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 142, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 142, 1);
@@ -4830,7 +4830,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 142, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 142, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 142, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 143, 'Submodulo 5.143', NULL, NULL, NULL, 1, 'Submodulo 5.143');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 143, 'Estados de cajones', NULL, NULL, NULL, 1, 'Submodulo 5.143');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 143, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 143, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 143, 1);
@@ -4849,7 +4849,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 143, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 143, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 143, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 144, 'Submodulo 5.144', NULL, NULL, NULL, 1, 'Submodulo 5.144');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 144, 'Tipos de capacidad de equipo', NULL, NULL, NULL, 1, 'Submodulo 5.144');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 144, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 144, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 144, 1);
@@ -4868,7 +4868,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 144, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 144, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 144, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 145, 'Submodulo 5.145', NULL, NULL, NULL, 1, 'Submodulo 5.145');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 145, 'Estados de equipos', NULL, NULL, NULL, 1, 'Submodulo 5.145');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 145, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 145, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 145, 1);
@@ -4887,7 +4887,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 145, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 145, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 145, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 146, 'Submodulo 5.146', NULL, NULL, NULL, 1, 'Submodulo 5.146');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 146, 'Clase de tipos de transporte', NULL, NULL, NULL, 1, 'Submodulo 5.146');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 146, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 146, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 146, 1);
@@ -4906,7 +4906,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 146, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 146, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 146, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 147, 'Submodulo 5.147', NULL, NULL, NULL, 1, 'Submodulo 5.147');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 147, 'Clases de unidades de transporte', NULL, NULL, NULL, 1, 'Submodulo 5.147');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 147, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 147, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 147, 1);
@@ -4925,7 +4925,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 147, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 147, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 147, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 148, 'Submodulo 5.148', NULL, NULL, NULL, 1, 'Submodulo 5.148');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 148, 'Estados de unidad de transporte', NULL, NULL, NULL, 1, 'Submodulo 5.148');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 148, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 148, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 148, 1);
@@ -4944,7 +4944,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 148, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 148, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 148, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 149, 'Submodulo 5.149', NULL, NULL, NULL, 1, 'Submodulo 5.149');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 149, 'Estados de citas', NULL, NULL, NULL, 1, 'Submodulo 5.149');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 149, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 149, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 149, 1);
@@ -4963,7 +4963,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 149, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 149, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 149, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 150, 'Submodulo 5.150', NULL, NULL, NULL, 1, 'Submodulo 5.150');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 150, 'Tipos de recepción', NULL, NULL, NULL, 1, 'Submodulo 5.150');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 150, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 150, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 150, 1);
@@ -4982,7 +4982,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 150, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 150, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 150, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 151, 'Submodulo 5.151', NULL, NULL, NULL, 1, 'Submodulo 5.151');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 151, 'Estados de recepción', NULL, NULL, NULL, 1, 'Submodulo 5.151');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 151, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 151, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 151, 1);
@@ -5001,7 +5001,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 151, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 151, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 151, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 152, 'Submodulo 5.152', NULL, NULL, NULL, 1, 'Submodulo 5.152');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 152, 'Estados de operación', NULL, NULL, NULL, 1, 'Submodulo 5.152');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 152, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 152, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 152, 1);
@@ -5020,7 +5020,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 152, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 152, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 152, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 153, 'Submodulo 5.153', NULL, NULL, NULL, 1, 'Submodulo 5.153');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 153, 'Estados de ingresos', NULL, NULL, NULL, 1, 'Submodulo 5.153');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 153, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 153, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 153, 1);
@@ -5039,7 +5039,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 153, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 153, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 153, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 154, 'Submodulo 5.154', NULL, NULL, NULL, 1, 'Submodulo 5.154');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 154, 'Procedencia', NULL, NULL, NULL, 1, 'Submodulo 5.154');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 154, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 154, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 154, 1);
@@ -5058,7 +5058,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 154, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 154, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 154, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 155, 'Submodulo 5.155', NULL, NULL, NULL, 1, 'Submodulo 5.155');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 155, 'Condiciones de ingreso', NULL, NULL, NULL, 1, 'Submodulo 5.155');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 155, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 155, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 155, 1);
@@ -5077,7 +5077,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 155, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 155, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 155, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 156, 'Submodulo 5.156', NULL, NULL, NULL, 1, 'Submodulo 5.156');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 156, 'Tipos de embarque', NULL, NULL, NULL, 1, 'Submodulo 5.156');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 156, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 156, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 156, 1);
@@ -5096,7 +5096,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 156, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 156, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 156, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 157, 'Submodulo 5.157', NULL, NULL, NULL, 1, 'Submodulo 5.157');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 157, 'Estados de embarque', NULL, NULL, NULL, 1, 'Submodulo 5.157');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 157, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 157, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 157, 1);
@@ -5115,7 +5115,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 157, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 157, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 157, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 158, 'Submodulo 5.158', NULL, NULL, NULL, 1, 'Submodulo 5.158');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 158, 'Tipos de agrupación', NULL, NULL, NULL, 1, 'Submodulo 5.158');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 158, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 158, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 158, 1);
@@ -5134,7 +5134,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 158, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 158, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 158, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 159, 'Submodulo 5.159', NULL, NULL, NULL, 1, 'Submodulo 5.159');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 159, 'Tipos de cubicación', NULL, NULL, NULL, 1, 'Submodulo 5.159');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 159, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 159, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 159, 1);
@@ -5153,7 +5153,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 159, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 159, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 159, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 160, 'Submodulo 5.160', NULL, NULL, NULL, 1, 'Submodulo 5.160');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 160, 'Tipos de secuencia de carga', NULL, NULL, NULL, 1, 'Submodulo 5.160');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 160, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 160, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 160, 1);
@@ -5172,7 +5172,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 160, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 160, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 160, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 162, 'Submodulo 5.162', NULL, NULL, NULL, 1, 'Submodulo 5.162');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 162, 'Estados de empaque', NULL, NULL, NULL, 1, 'Submodulo 5.162');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 162, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 162, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 162, 1);
@@ -5191,7 +5191,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 162, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 162, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 162, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 163, 'Submodulo 5.163', NULL, NULL, NULL, 1, 'Submodulo 5.163');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 163, 'Tipos de surtido', NULL, NULL, NULL, 1, 'Submodulo 5.163');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 163, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 163, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 163, 1);
@@ -5210,7 +5210,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 163, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 163, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 163, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 164, 'Submodulo 5.164', NULL, NULL, NULL, 1, 'Submodulo 5.164');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 164, 'Tipos de movimiento', NULL, NULL, NULL, 1, 'Submodulo 5.164');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 164, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 164, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 164, 1);
@@ -5229,7 +5229,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 164, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 164, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 164, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 166, 'Submodulo 5.166', NULL, NULL, NULL, 1, 'Submodulo 5.166');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 166, 'Estados de registro de surtido', NULL, NULL, NULL, 1, 'Submodulo 5.166');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 166, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 166, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 166, 1);
@@ -5248,7 +5248,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 166, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 166, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 166, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 167, 'Submodulo 5.167', NULL, NULL, NULL, 1, 'Submodulo 5.167');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 167, 'Tipos de backorder', NULL, NULL, NULL, 1, 'Submodulo 5.167');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 167, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 167, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 167, 1);
@@ -5267,7 +5267,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 167, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 167, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 167, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 168, 'Submodulo 5.168', NULL, NULL, NULL, 1, 'Submodulo 5.168');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 168, 'Estados de asignación', NULL, NULL, NULL, 1, 'Submodulo 5.168');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 168, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 168, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 168, 1);
@@ -5286,7 +5286,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 168, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 168, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 168, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 169, 'Submodulo 5.169', NULL, NULL, NULL, 1, 'Submodulo 5.169');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 169, 'Estados de presurtido', NULL, NULL, NULL, 1, 'Submodulo 5.169');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 169, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 169, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 169, 1);
@@ -5305,7 +5305,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 169, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 169, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 169, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 170, 'Submodulo 5.170', NULL, NULL, NULL, 1, 'Submodulo 5.170');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 170, 'Estados de surtido', NULL, NULL, NULL, 1, 'Submodulo 5.170');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 170, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 170, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 170, 1);
@@ -5324,7 +5324,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 170, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 170, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 170, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 171, 'Submodulo 5.171', NULL, NULL, NULL, 1, 'Submodulo 5.171');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 171, 'Estados de carga', NULL, NULL, NULL, 1, 'Submodulo 5.171');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 171, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 171, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 171, 1);
@@ -5343,7 +5343,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 171, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 171, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 171, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 172, 'Submodulo 5.172', NULL, NULL, NULL, 1, 'Submodulo 5.172');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 172, 'Clase de tipos de transacción', NULL, NULL, NULL, 1, 'Submodulo 5.172');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 172, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 172, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 172, 1);
@@ -5362,7 +5362,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 172, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 172, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 172, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 174, 'Submodulo 5.174', NULL, NULL, NULL, 1, 'Submodulo 5.174');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 174, 'Estados de seguridad', NULL, NULL, NULL, 1, 'Submodulo 5.174');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 174, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 174, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 174, 1);
@@ -5381,7 +5381,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 174, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 174, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 174, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 175, 'Submodulo 5.175', NULL, NULL, NULL, 1, 'Submodulo 5.175');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 175, 'Tipos de usuarios', NULL, NULL, NULL, 1, 'Submodulo 5.175');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 175, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 175, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 175, 1);
@@ -5400,7 +5400,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 175, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 175, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 175, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 176, 'Submodulo 5.176', NULL, NULL, NULL, 1, 'Submodulo 5.176');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 176, 'Estados de usuario', NULL, NULL, NULL, 1, 'Submodulo 5.176');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 176, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 176, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 176, 1);
@@ -5419,7 +5419,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 176, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 176, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 176, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 177, 'Submodulo 5.177', NULL, NULL, NULL, 1, 'Submodulo 5.177');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 177, 'Sistemas', NULL, NULL, NULL, 1, 'Submodulo 5.177');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 177, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 177, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 177, 1);
@@ -5438,7 +5438,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 177, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 177, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 177, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 179, 'Submodulo 5.179', NULL, NULL, NULL, 1, 'Submodulo 5.179');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 179, 'Procesos', NULL, NULL, NULL, 1, 'Submodulo 5.179');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 179, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 179, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 179, 1);
@@ -5457,7 +5457,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 179, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 179, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 179, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 182, 'Submodulo 5.182', NULL, NULL, NULL, 1, 'Submodulo 5.182');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 182, 'Secuencias de presurtido', NULL, NULL, NULL, 1, 'Submodulo 5.182');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 182, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 182, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 182, 1);
@@ -5476,7 +5476,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 182, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 182, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 182, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 184, 'Submodulo 5.184', NULL, NULL, NULL, 1, 'Submodulo 5.184');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 184, 'Procesos del submódulo', NULL, NULL, NULL, 1, 'Submodulo 5.184');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 184, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 184, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 184, 1);
@@ -5495,7 +5495,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 184, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 184, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 184, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 185, 'Submodulo 5.185', NULL, NULL, NULL, 1, 'Submodulo 5.185');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 185, 'Tipos de inventario', NULL, NULL, NULL, 1, 'Submodulo 5.185');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 185, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 185, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 185, 1);
@@ -5514,7 +5514,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 185, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 185, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 185, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 186, 'Submodulo 5.186', NULL, NULL, NULL, 1, 'Submodulo 5.186');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 186, 'Estados de inventario', NULL, NULL, NULL, 1, 'Submodulo 5.186');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 186, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 186, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 186, 1);
@@ -5533,7 +5533,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 186, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 186, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 186, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 187, 'Submodulo 5.187', NULL, NULL, NULL, 1, 'Submodulo 5.187');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 187, 'Criterio de fecha para inventario', NULL, NULL, NULL, 1, 'Submodulo 5.187');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 187, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 187, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 187, 1);
@@ -5552,7 +5552,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 187, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 187, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 187, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 188, 'Submodulo 5.188', NULL, NULL, NULL, 1, 'Submodulo 5.188');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 188, 'Submódulos', NULL, NULL, NULL, 1, 'Submodulo 5.188');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 188, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 188, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 188, 1);
@@ -5571,7 +5571,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 188, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 188, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 188, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 199, 'Submodulo 5.199', NULL, NULL, NULL, 1, 'Submodulo 5.199');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 199, 'Motivo de control de calidad', NULL, NULL, NULL, 1, 'Submodulo 5.199');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 199, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 199, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 199, 1);
@@ -5590,7 +5590,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 199, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 199, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 199, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 200, 'Submodulo 5.200', NULL, NULL, NULL, 1, 'Submodulo 5.200');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 200, 'Secuencias de movimiento interno', NULL, NULL, NULL, 1, 'Submodulo 5.200');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 200, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 200, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 200, 1);
@@ -5609,7 +5609,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 200, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 200, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 200, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 206, 'Submodulo 5.206', NULL, NULL, NULL, 1, 'Submodulo 5.206');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 206, 'Tipos de etiquetas', NULL, NULL, NULL, 1, 'Submodulo 5.206');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 206, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 206, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 206, 1);
@@ -5628,7 +5628,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 206, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 206, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 206, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 221, 'Submodulo 5.221', NULL, NULL, NULL, 1, 'Submodulo 5.221');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 221, 'Clases de definición de almacenaje', NULL, NULL, NULL, 1, 'Submodulo 5.221');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 221, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 221, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 221, 1);
@@ -5647,7 +5647,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 221, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 221, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 221, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 222, 'Submodulo 5.222', NULL, NULL, NULL, 1, 'Submodulo 5.222');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 222, 'Secuencias de contenedor', NULL, NULL, NULL, 1, 'Submodulo 5.222');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 222, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 222, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 222, 1);
@@ -5666,7 +5666,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 222, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 222, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 222, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 223, 'Submodulo 5.223', NULL, NULL, NULL, 1, 'Submodulo 5.223');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 223, 'Tipos de secuencias', NULL, NULL, NULL, 1, 'Submodulo 5.223');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 223, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 223, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 223, 1);
@@ -5685,7 +5685,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 223, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 223, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 223, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 225, 'Submodulo 5.225', NULL, NULL, NULL, 1, 'Submodulo 5.225');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 225, 'Tipos de secuencias por bodega', NULL, NULL, NULL, 1, 'Submodulo 5.225');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 225, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 225, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 225, 1);
@@ -5704,7 +5704,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 225, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 225, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 225, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 233, 'Submodulo 5.233', NULL, NULL, NULL, 1, 'Submodulo 5.233');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 233, 'Clases de motivos de ajustes', NULL, NULL, NULL, 1, 'Submodulo 5.233');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 233, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 233, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 233, 1);
@@ -5723,7 +5723,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 233, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 233, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 233, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 234, 'Submodulo 5.234', NULL, NULL, NULL, 1, 'Submodulo 5.234');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 234, 'Secuencias de documentos de ingreso alternativo', NULL, NULL, NULL, 1, 'Submodulo 5.234');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 234, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 234, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 234, 1);
@@ -5742,7 +5742,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 234, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 234, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 234, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 235, 'Submodulo 5.235', NULL, NULL, NULL, 1, 'Submodulo 5.235');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 5, 235, 'Secuencias de documentos de salida alternativo', NULL, NULL, NULL, 1, 'Submodulo 5.235');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 5, 235, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 5, 235, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 5, 235, 1);
@@ -5761,7 +5761,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 5, 235, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 5, 235, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 5, 235, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 6, 7, 'Submodulo 6.7', NULL, NULL, NULL, 1, 'Submodulo 6.7');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 6, 7, 'Roles y desconexión de usuarios', NULL, NULL, NULL, 1, 'Submodulo 6.7');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 6, 7, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 6, 7, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 6, 7, 1);
@@ -5780,7 +5780,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 6, 7, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 6, 7, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 6, 7, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 6, 12, 'Submodulo 6.12', NULL, NULL, NULL, 1, 'Submodulo 6.12');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 6, 12, 'Permisos a rol', NULL, NULL, NULL, 1, 'Submodulo 6.12');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 6, 12, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 6, 12, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 6, 12, 1);
@@ -5818,7 +5818,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 6, 179, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 6, 179, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 6, 179, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 21, 'Submodulo 8.21', NULL, NULL, NULL, 1, 'Submodulo 8.21');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 21, 'Surtido de embarque por andén', NULL, NULL, NULL, 1, 'Submodulo 8.21');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 8, 21, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 8, 21, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 8, 21, 1);
@@ -5837,7 +5837,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 8, 21, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 8, 21, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 8, 21, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 23, 'Submodulo 8.23', NULL, NULL, NULL, 1, 'Submodulo 8.23');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 23, 'Surtido de documento', NULL, NULL, NULL, 1, 'Submodulo 8.23');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 8, 23, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 8, 23, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 8, 23, 1);
@@ -5856,7 +5856,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 8, 23, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 8, 23, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 8, 23, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 28, 'Submodulo 8.28', NULL, NULL, NULL, 1, 'Submodulo 8.28');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 28, 'Resurtido automático simple', NULL, NULL, NULL, 1, 'Submodulo 8.28');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 8, 28, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 8, 28, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 8, 28, 1);
@@ -5875,7 +5875,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 8, 28, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 8, 28, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 8, 28, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 38, 'Submodulo 8.38', NULL, NULL, NULL, 1, 'Submodulo 8.38');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 38, 'Surtido multiandén', NULL, NULL, NULL, 1, 'Submodulo 8.38');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 8, 38, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 8, 38, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 8, 38, 1);
@@ -5894,7 +5894,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 8, 38, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 8, 38, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 8, 38, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 41, 'Submodulo 8.41', NULL, NULL, NULL, 1, 'Submodulo 8.41');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 41, 'Armado', NULL, NULL, NULL, 1, 'Submodulo 8.41');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 8, 41, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 8, 41, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 8, 41, 1);
@@ -5913,7 +5913,7 @@ INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, I
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (8, 1, 8, 41, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (9, 1, 8, 41, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (9, 1, 8, 41, 1);
-INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 42, 'Submodulo 8.42', NULL, NULL, NULL, 1, 'Submodulo 8.42');
+INSERT INTO dbo.SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) VALUES (1, 8, 42, 'Etiqueta de producto', NULL, NULL, NULL, 1, 'Submodulo 8.42');
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (1, 1, 8, 42, 1);
 INSERT INTO dbo.Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) VALUES (1, 1, 8, 42, 1);
 INSERT INTO dbo.ProcesoSubModulo (IDProceso, IDSistema, IDModulo, IDSubModulo, IDEstadoSeguridad) VALUES (2, 1, 8, 42, 1);
