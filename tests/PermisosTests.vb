@@ -281,12 +281,12 @@ Public Class PermisosTests
         Dim N As Navegador = PreparaEstructura(DB)
         Try
             DesdeElMenu(N, "Módulos", "Modulo.aspx")
-            N.Busca("Nombre", "Modulo 5")
+            N.Busca("Nombre", "Catálogos")
             Assert.Contains("Registros: 1", N.Texto)
             N.Llena(N.Nombre("txtBusqueda"), "").Clic(N.Nombre("cmdAplicaFiltro"))
             N.LigaDelGrid("Nombre")
             N.LigaDelGrid("Nombre")
-            Assert.True(Posicion(N, "Modulo 8") < Posicion(N, "Modulo 1"))
+            Assert.True(Posicion(N, "Radiofrecuencia") < Posicion(N, "Embarques"))
 
             N.Sigue("SubModulo.aspx")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
