@@ -119,12 +119,12 @@ Friend Module DatosPrueba
     End Function
 
     ' A user of the test's own, IDUsuario, a copy of Modelo (ADMIN, or OPERADOR for the hand-held) with its
-    ' password, role, warehouse/company and warehouse permissions: signing in as it leaves Modelo's session
-    ' (one open session a user) to the other tests.
+    ' password, role, warehouse/company and warehouse permissions, not signed in (whatever Modelo's state):
+    ' signing in as it leaves Modelo's session (one open session a user) to the other tests.
     Public Sub CreaUsuario(ByVal IDUsuario As String, Optional ByVal Modelo As String = "ADMIN")
         BorraUsuario(IDUsuario)
         Call New LORSANIX.DBNew_Class().EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
-            " Select '" & IDUsuario & "', IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = '" & Modelo & "';" &
+            " Select '" & IDUsuario & "', 1, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno From Usuario Where IDUsuario = '" & Modelo & "';" &
             " Insert Into UsuarioRol (IDUsuario, IDRol) Select '" & IDUsuario & "', IDRol From UsuarioRol Where IDUsuario = '" & Modelo & "';" &
             " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Select '" & IDUsuario & "', IDBodega, IDCompania, EsSupervisor From UsuarioBodegaCompania Where IDUsuario = '" & Modelo & "';" &
             " Insert Into PermisoBodega (IDUsuario, IDBodega) Select '" & IDUsuario & "', IDBodega From PermisoBodega Where IDUsuario = '" & Modelo & "'")
@@ -206,4 +206,14 @@ Friend Module DatosPrueba
         Next
         Return Antes
     End Function
+
+    ' The page ran without a server error (the error's whole text in the failure).
+    Public Sub SinError(ByVal N As Navegador)
+        Xunit.Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' The page shows Texto (the whole page text in the failure).
+    Public Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Xunit.Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
+    End Sub
 End Module

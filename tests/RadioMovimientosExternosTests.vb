@@ -89,16 +89,6 @@ Public Class RadioMovimientosExternosTests
             " Values (1, 1, 'H7P1', 1, 'A', 'H7L1', 10, 1, 0, 10)")
     End Sub
 
-    ' The page ran without a server error (the error's whole text in the failure).
-    Private Shared Sub SinError(ByVal N As Navegador)
-        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-    End Sub
-
-    ' The page shows Texto (the whole page text in the failure).
-    Private Shared Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
-        Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
-    End Sub
-
     Private Shared Function Etiqueta(ByVal Archivo As String) As String
         Return ConfigurationSettings.AppSettings("strRutaEtiqueta") & Archivo
     End Function

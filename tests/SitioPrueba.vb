@@ -115,6 +115,9 @@ Public Class SitioPrueba
                                                          20, False, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
         SessionStateUtility.AddHttpSessionStateToContext(Contexto, Contenedor)
         HttpContext.Current = Contexto
+        ' Response.End (and Redirect) ends the page's code with a thread abort, as the site's pipeline
+        ' lets it do for the request it runs.
+        GetType(HttpContext).GetMethod("BeginTimeoutPossible", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Contexto, Nothing)
         ' The culture of the site's globalization section, as the site's pipeline sets it per request.
         Dim Cultura As System.Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
         Dim Globalizacion = CType(Configuration.WebConfigurationManager.GetSection("system.web/globalization"), Configuration.GlobalizationSection)

@@ -19,7 +19,7 @@
     <asp:Label id="Label4" runat="server" />
     <asp:Label id="Label5" runat="server" />
     <asp:Label id="Label6" runat="server" />
-    <asp:DataList id="dlIDDocumentoSalida" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlIDDocumentoSalida" runat="server"><ItemTemplate><asp:HyperLink id="lnkIDDocumentoSalida" runat="server" NavigateUrl='<%# "ra_EmpaqueSurtido.aspx?EtiquetaMaestra=" + Server.UrlEncode(txtEtiquetaMaestra.Text) + "&IDDocumentoSalida=" + Server.UrlEncode(Eval("IDDocumentoSalida").ToString()) %>' Text='<%# Eval("Descripcion") %>' /></ItemTemplate></asp:DataList>
     <asp:TextBox id="txtIDDocumentoSalida" runat="server" />
     <asp:Button id="cmdCancelarDoctoSalida" runat="server" Text="Cancelar" />
   </asp:Panel>
@@ -64,7 +64,7 @@
     <asp:Button id="cmdAceptarMensaje" runat="server" Text="Aceptar" />
   </asp:Panel>
 </form>
-<form id="frmConfirmaCantidadMenor" runat="server">
+<form id="frmConfirmaCantidadMenor" runat="server" visible="false">
   <asp:Panel id="PanelConfirmaCantidadMenor" runat="server">
     <asp:Label id="Label16" runat="server" />
     <asp:Label id="Label17" runat="server" />
@@ -73,14 +73,14 @@
     <asp:Button id="cmdCancelarCantidadMenor" runat="server" Text="Cancelar" />
   </asp:Panel>
 </form>
-<form id="frmVistaEtiMaestra" runat="server">
+<form id="frmVistaEtiMaestra" runat="server" visible="false">
   <asp:Panel id="PanelVistaEtiMaestra" runat="server">
     <asp:Label id="Label20" runat="server" />
     <asp:Label id="Label22" runat="server" />
     <asp:Label id="Label23" runat="server" />
-    <asp:DataList id="dlDetEtiMaestra" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="dlDetEtiMaestra" runat="server"><ItemTemplate><%# Eval("Descripcion") %> <%# Eval("Cantidad") %></ItemTemplate></asp:DataList>
     <asp:Label id="Label18" runat="server" />
-    <asp:DataList id="DlDetEmpacado" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="DlDetEmpacado" runat="server"><ItemTemplate><%# Eval("EtiquetaEmpaque") %> <%# Eval("Descripcion") %> <%# Eval("Cantidad") %></ItemTemplate></asp:DataList>
     <asp:Button id="cmdAceptarVistaEtiMaestra" runat="server" Text="Aceptar" />
   </asp:Panel>
 </form>

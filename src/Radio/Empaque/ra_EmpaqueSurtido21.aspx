@@ -8,6 +8,7 @@
       <mobile:Command id="cmdAceptaEtiquetaMaestra" runat="server" OnClick="cmdAceptaEtiquetaMaestra_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaMaestra" runat="server" OnClick="cmdCancelaEtiquetaMaestra_Click" Text="Cancelar" />
       <mobile:Command id="cmdVista" runat="server" OnClick="cmdVista_Click" Text="Vista" />
+      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -15,7 +16,6 @@
   <mobile:Panel id="PanelSelDoctoSalida" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olDoctoSalida" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olDoctoSalida_command" />
-      <mobile:Command id="cmdContinuar" runat="server" OnClick="cmdContinuar_Click" Text="Continuar" />
       <mobile:Command id="cmdCancelarDoctoSalida" runat="server" OnClick="cmdCancelarDoctoSalida_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -41,7 +41,6 @@
       <mobile:TextBox id="txtProducto" runat="server" />
       <mobile:Command id="cmdAceptaDatos" runat="server" OnClick="cmdAceptaDatos_Click" Text="Aceptar" />
       <mobile:Command id="cmdCerrarEtiquetaEmpaque" runat="server" OnClick="cmdCerrarEtiquetaEmpaque_Click" Text="CerrarEtiquetaEmpaque" />
-      <mobile:Command id="cmdAceptarConfirmaCantidadMenor" runat="server" OnClick="cmdAceptarConfirmaCantidadMenor_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -65,6 +64,7 @@
   <mobile:Panel id="PanelConfirmaCantidadMenor" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConfirmaProductoCantidad" runat="server" />
+      <mobile:Command id="cmdAceptarConfirmaCantidadMenor" runat="server" OnClick="cmdAceptarConfirmaCantidadMenor_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaConfirmaCantidadMenor" runat="server" OnClick="cmdCancelaConfirmaCantidadMenor_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>

@@ -1,0 +1,156 @@
+Imports Xunit
+
+' RF jobs of packing, replenishment and extraction to production (RF-23 to RF-27): the RF user V5RF
+' signs in at ra_Index2, reaches the page by the menus' option numbers and walks its forms on rows of
+' its own (ids V5..., numbers 3500-3599).
+Public Class RadioEmpaqueTests
+    Inherits PruebaEnSitio
+
+    Private Const Usuario As String = "V5RF"
+    Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
+
+    ' The RF user, new and with no task pending, signs in at ra_Index2.
+    Private Shared Function FirmaRF() As Navegador
+        DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
+        Dim N As New Navegador("")
+        N.Abre(Entrada)
+        Return N.Llena(N.Nombre("txtIDUsuario"), Usuario.ToLower()).Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
+    End Function
+
+    ' Signed in, the RF user picks option Principal of the main menu, then option Opcion of that
+    ' submenu (its field txtOpcionMenu<Submenu>, its command cmdAceptaOpcion<Comando>).
+    Private Shared Function DesdeMenu(ByVal Principal As String, ByVal Submenu As String, ByVal Comando As String, ByVal Opcion As String) As Navegador
+        Dim N As Navegador = FirmaRF()
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Principal).Clic(N.Nombre("cmdAceptaOpcionMain"))
+        N.Llena(N.Nombre("txtOpcionMenu" & Submenu), Opcion).Clic(N.Nombre("cmdAceptaOpcion" & Comando))
+        SinError(N)
+        Return N
+    End Function
+
+    ' Raises the postback of the first link of the page whose control name ends in Id (a template's
+    ' LinkButton or a list's item).
+    Private Shared Function Liga(ByVal N As Navegador, ByVal Id As String) As Navegador
+        Return N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "__doPostBack\(&#39;([^&]*" & Id & ")&#39;|__doPostBack\('([^']*" & Id & ")'").Groups.Cast(Of System.Text.RegularExpressions.Group).Skip(1).First(Function(G) G.Success).Value)
+    End Function
+
+    ' Master label V5EE3501 picked (state 2) with 6 of V5P3501 for document V5DS3501 of output type 3501
+    ' (its picking configuration asks no product confirmation), and the empty packing label V5EP3501.
+    Private Shared ReadOnly Empaque As String = DatosSalida.CajaEmpacada("V5", 3501, 2, "NULL") & ";" &
+        " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (3501, 'Salida V5'); Update DocumentoSalida Set IDTipoSalida = 3501 Where IDDocumentoSalida = 'V5DS3501';" &
+        DatosPrueba.ConfiguracionSurtido(3501, 3501) & ";" &
+        " Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque, CantidadEmpaque) Values ('V5EP3501', 1, 'V5EMB3501', 0)"
+    Private Shared ReadOnly LimpiaEmpaque As String = DatosSalida.BorraCajaEmpacada("V5", 3501) & ";" &
+        " Delete From TipoSalida Where IDTipoSalida = 3501; Delete From ConfiguracionSurtido Where IDTipoSalida = 3501;" &
+        " Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'V5EP3501'; Delete From DetalleTareaSurtido Where IDEmbarque = 'V5EMB3501'; Delete From TransConjunto Where IDConjunto = 'V5C3501'; Delete From CargaEmbarque Where EtiquetaMaestra Like 'V5%'"
+
+    ' RF-23 ra_EmpaqueSurtido: from Carga/Empaque, the master label's document is chosen, the packing
+    ' label scanned and one piece of the product packed (a part: the page asks to confirm); closing the
+    ' packing label leaves that piece in it, packed (state 7, user freed) and queued for loading, and the
+    ' rest in the master label.
+    <Fact>
+    Public Sub EmpaqueSurtidoEmpacaUnaPiezaYCierraLaEtiqueta()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaque, Empaque,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "5")
+                Assert.Equal("Radio/Empaque/ra_EmpaqueSurtido.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3501").Clic(N.Nombre("cmdAceptarEtiqMaestra"))
+                Muestra(N, "V5DS3501")
+                N.Sigue("IDDocumentoSalida=V5DS3501")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EP3501").Clic(N.Nombre("cmdAceptarEtiqEmpaque"))
+                SinError(N)
+                N.Llena(N.Nombre("txtCantidadProducto"), "V5P3501").Clic(N.Nombre("cmdAceptarCantProducto"))
+                Muestra(N, "Está empacando una parcialidad para el producto: Libro V5")
+                N.Clic(N.Nombre("cmdAceptarCantidadMenor"))
+                SinError(N)
+                Muestra(N, "V5EP3501")
+                N.Clic(N.Nombre("cmdCerrarEtiqueta"))
+                SinError(N)
+                Assert.Equal("1|7|V5EE3501|", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', IDEstadoRegistroSurtido, '|', EtiquetaEmpaque, '|', IfNull(IDUsuario, '')) From RegistroSurtido Where EtiquetaMaestra = 'V5EP3501'"))
+                Assert.Equal("V5D3501|1", DB.ObtienePrimerDato("Select Concat(IDDestino, '|', IDEstadoCarga) From CargaEmbarque Where EtiquetaMaestra = 'V5EP3501'"))
+                Assert.Equal("5|2", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', IDEstadoRegistroSurtido) From RegistroSurtido Where EtiquetaMaestra = 'V5EE3501'"))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V5C3501' And IDTipoTransaccion = 66 And IDContenedor = 'V5EP3501'"))
+                Muestra(N, "V5DS3501")
+            End Sub)
+    End Sub
+    ' RF-23 ra_EmpaqueSurtido: what the page refuses: a master label with nothing picked to pack, a
+    ' packing label the warehouse lacks, several pieces at once when the company packs one by one, and
+    ' closing a packing label with nothing in it.
+    <Fact>
+    Public Sub EmpaqueSurtidoRechazaEtiquetasYCantidadesInvalidas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaque, Empaque,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "5")
+                N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3599").Clic(N.Nombre("cmdAceptarEtiqMaestra"))
+                Muestra(N, "No tiene productos para empacar la etiqueta maestra.")
+                N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido.aspx?EtiquetaMaestra=V5EE3501&IDDocumentoSalida=V5DS3501")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EP3599").Clic(N.Nombre("cmdAceptarEtiqEmpaque"))
+                Muestra(N, "La etiqueta de empaque V5EP3599 no existe para la bodega 1")
+                N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido.aspx?EtiquetaMaestra=V5EE3501&IDDocumentoSalida=V5DS3501&EtiquetaEmpaque=V5EP3501")
+                N.Llena(N.Nombre("txtCantidadProducto"), "2*V5P3501").Clic(N.Nombre("cmdAceptarCantProducto"))
+                Muestra(N, "La compania no tiene permiso para Multiple Empaque")
+                N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido.aspx?EtiquetaMaestra=V5EE3501&IDDocumentoSalida=V5DS3501&EtiquetaEmpaque=V5EP3501")
+                N.Clic(N.Nombre("cmdCerrarEtiqueta"))
+                Muestra(N, "La etiqueta de empaque esta vacia")
+                Assert.Equal("6|2", DB.ObtienePrimerDato("Select Concat(Sum(CantidadSurtida), '|', Max(IDEstadoRegistroSurtido)) From RegistroSurtido Where IDEmbarque = 'V5EMB3501'"))
+            End Sub)
+    End Sub
+
+    ' RF-23 ra_EmpaqueSurtido2 (the page's second version, not on the menu): the master label's
+    ' document chosen from its list, the packing label scanned and the master label's one piece packed
+    ' without asking (all of it); closing leaves it packed and, the shipment's picking task finished, the
+    ' shipment ready to close (state 6); back at the master label the page finds nothing left to pack.
+    <Fact>
+    Public Sub EmpaqueSurtido2EmpacaLaEtiquetaMaestraCompleta()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaque, Empaque & "; Update RegistroSurtido Set CantidadSurtida = 1 Where EtiquetaMaestra = 'V5EE3501';" &
+            " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDEstadoTarea, IDProducto, IDEmbarque, IDDetalleEmbarque, IDDocumentoSalida, CantidadRequerida, CantidadSurtida) Values (3501, 1, 1, 7, 'V5P3501', 'V5EMB3501', 1, 'V5DS3501', 1, 1);" &
+            " Update DetalleEmbarque Set IDTipoAgrupacion = 1 Where IDEmbarque = 'V5EMB3501'",
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido2.aspx")
+                SinError(N)
+                N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3501").Clic(N.Nombre("cmdAceptarEtiqMaestra"))
+                Muestra(N, "V5DS3501")
+                Liga(N, "cmdIDDocumentoSalida")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EP3501").Clic(N.Nombre("cmdAceptarEtiqEmpaque"))
+                SinError(N)
+                N.Llena(N.Nombre("txtCantidadProducto"), "V5P3501").Clic(N.Nombre("cmdAceptarCantProducto"))
+                SinError(N)
+                Assert.Equal("V5EP3501|1|3|V5EE3501", DB.ObtienePrimerDato("Select Concat(EtiquetaMaestra, '|', CantidadSurtida, '|', IDEstadoRegistroSurtido, '|', EtiquetaEmpaque) From RegistroSurtido Where IDEmbarque = 'V5EMB3501'"))
+                Muestra(N, "V5EP3501")
+                N.Clic(N.Nombre("cmdCerrarEtiqueta"))
+                SinError(N)
+                Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'V5EP3501'"))
+                Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'V5EMB3501'"))
+                Muestra(N, "No tiene productos para empacar la etiqueta maestra.")
+            End Sub)
+    End Sub
+
+    ' RF-23 ra_EmpaqueSurtido21 (the hand-held version of the second page): the master label scanned,
+    ' Continuar lists its documents, one is selected and the packing label scanned: the data form shows
+    ' the master labels chosen and asks for the product, the user's packing label recorded for it.
+    <Fact>
+    Public Sub EmpaqueSurtido21LlevaDeLaEtiquetaMaestraALosDatosDelEmpaque()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaque, Empaque,
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido21.aspx")
+                SinError(N)
+                N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3501").Clic(N.Nombre("cmdAceptaEtiquetaMaestra"))
+                SinError(N)
+                N.Clic(N.Nombre("cmdContinuar"))
+                Assert.Contains(">V5DS3501</button>", N.Html)
+                N.Clic(N.Nombre("olDoctoSalida"), "s0")
+                N.Clic(N.Nombre("olDoctoSalida"), "c0:Seleccionar")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EP3501").Clic(N.Nombre("cmdAceptaEtiquetaEmpaque"))
+                SinError(N)
+                Muestra(N, "'V5EE3501'")
+                Assert.Contains("txtProducto", N.Html)
+                Assert.Equal("V5DS3501|V5EP3501|frmSelDatos", DB.ObtienePrimerDato("Select Concat(Max(Case NombreVariable When 'IDDocumentoSalida' Then Valor End), '|', Max(Case NombreVariable When 'EtiquetaEmpaque' Then Valor End), '|'," &
+                    " Max(Case NombreVariable When 'FormaActual' Then Valor End)) From VariablesRF Where IDUsuario = 'V5RF'"))
+            End Sub)
+    End Sub
+End Class
