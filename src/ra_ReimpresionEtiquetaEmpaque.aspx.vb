@@ -37,7 +37,7 @@ Public Class ra_ReimpresionEtiquetaEmpaque
         ' Finds every packing label under the entered master label, then returns one row per
         ' output document, packing label and master label. Single quotes in the input are doubled
         ' so the text stays inside the SQL literal, e.g. AB'1 becomes 'AB''1'.
-        sSql = "  SELECT RS.ETIQUETAMAESTRA,RS.IDDOCUMENTOSALIDA,D.IDDESTINO,D.NOMBRE NOMBREDESTINO,COUNT(*)NOPRODUCTOS,RS.ETIQUETAEMPAQUE," & vbCrLf & _
+        sSql = "  SELECT RS.IDBODEGA,RS.IDCOMPANIA,C.NOMBRE NOMBRECOMPANIA,RS.ETIQUETAMAESTRA,RS.IDDOCUMENTOSALIDA,D.IDDESTINO,D.NOMBRE NOMBREDESTINO,COUNT(*)NOPRODUCTOS,RS.ETIQUETAEMPAQUE," & vbCrLf & _
                         "     DS.IDTIPOSALIDA,DE.IDANDEN,D.CALLENUMERO,D.COLONIAPOBLACION,D.DELEGACIONMUNICIPIO,D.ESTADOFEDERATIVO,D.CODIGOPOSTAL," & vbCrLf & _
                         "     ISNULL(SUM(RS.CANTIDADSURTIDA*ISNULL(P.PESO,1)),0)PESOTEORICO,ISNULL(EE.PESO,0)PESOBASCULA,TS.NOMBRE NOMBRETIPOSALIDA," & vbCrLf & _
                         "     D.TELEFONO1 TELEFONO,D.RFC,MAX(TC.FECHAHORA)FECHAHORA,BS.Nombre NOMBREBASCULA,DE.IDEMBARQUE,MAX(DetS.Observacion)OBSERVACION," & vbCrLf & _
@@ -49,6 +49,7 @@ Public Class ra_ReimpresionEtiquetaEmpaque
                         "     INNER JOIN DETALLESALIDA DetS(NOLOCK)ON DetS.IDDocumentoSalida=RS.IDDocumentoSalida AND DetS.IDDetalleSalida=RS.IDDetalleSalida AND DetS.IDSubDetalleSalida=RS.IDSubDetalleSalida" & vbCrLf & _
                       " 	INNER JOIN DESTINO D(NOLOCK)ON D.IDDESTINO=DS.IDDESTINO" & vbCrLf & _
                       "     INNER JOIN PRODUCTO P(NOLOCK)ON P.IDPRODUCTO=RS.IDPRODUCTO AND P.IDCOMPANIA=RS.IDCOMPANIA" & vbCrLf & _
+                      "     INNER JOIN COMPANIA C(NOLOCK)ON C.IDCOMPANIA=RS.IDCOMPANIA" & vbCrLf & _
                       "     INNER JOIN TIPOSALIDA TS(NOLOCK) ON TS.IDTIPOSALIDA=DS.IDTIPOSALIDA" & vbCrLf & _
                       "    	INNER JOIN ETIQUETAEMPAQUE EE(NOLOCK) ON EE.ETIQUETAEMPAQUE=RS.ETIQUETAMAESTRA" & vbCrLf & _
                      "     LEFT JOIN BASCULA BS(NOLOCK) ON BS.IDBASCULA=EE.IDBASCULA AND BS.IDBODEGA=RS.IDBODEGA" & vbCrLf & _
@@ -56,7 +57,7 @@ Public Class ra_ReimpresionEtiquetaEmpaque
                       "     AND TC.IDCONJUNTO=RS.IDCONJUNTO  AND  TC.IDTipoTransaccion=66 " & vbCrLf & _
                       " WHERE RS.ETIQUETAEMPAQUE IN (SELECT RS.ETIQUETAEMPAQUE FROM REGISTROSURTIDO RS(NOLOCK) " & vbCrLf & _
                       " 	WHERE ETIQUETAMAESTRA='" & Replace(txtEtiquetaEmpaque.Text, "'", "''") & "') " & vbCrLf & _
-                      " GROUP BY RS.ETIQUETAMAESTRA,RS.IDDOCUMENTOSALIDA,D.IDDESTINO,D.NOMBRE,RS.ETIQUETAEMPAQUE," & vbCrLf & _
+                      " GROUP BY RS.IDBODEGA,RS.IDCOMPANIA,C.NOMBRE,RS.ETIQUETAMAESTRA,RS.IDDOCUMENTOSALIDA,D.IDDESTINO,D.NOMBRE,RS.ETIQUETAEMPAQUE," & vbCrLf & _
                         "     DS.IDTIPOSALIDA,DE.IDANDEN,D.CALLENUMERO,D.COLONIAPOBLACION,D.DELEGACIONMUNICIPIO,D.ESTADOFEDERATIVO,D.CODIGOPOSTAL," & vbCrLf & _
                         "     ISNULL(EE.PESO,0), TS.NOMBRE,D.TELEFONO1,D.RFC,BS.Nombre,DE.IDEMBARQUE" & vbCrLf & _
                       " ORDER BY RS.IDDOCUMENTOSALIDA ASC, RS.ETIQUETAEMPAQUE ASC, RS.ETIQUETAMAESTRA ASC" & vbCrLf

@@ -33,6 +33,15 @@ Public Class RadioEmpaqueTests
         Return N.Evento(System.Text.RegularExpressions.Regex.Match(N.Html, "__doPostBack\(&#39;([^&]*" & Id & ")&#39;|__doPostBack\('([^']*" & Id & ")'").Groups.Cast(Of System.Text.RegularExpressions.Group).Skip(1).First(Function(G) G.Success).Value)
     End Function
 
+    ' The packing list a closed packing label of the RF user leaves in the label spool folder (its
+    ' text, the file removed; Nothing removes a list left by an earlier run).
+    Private Shared Function ListaDeEmpaque() As String
+        Dim Archivo As String = System.Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & Usuario & "Empaque01.txt"
+        Dim Texto As String = If(System.IO.File.Exists(Archivo), System.IO.File.ReadAllText(Archivo), Nothing)
+        System.IO.File.Delete(Archivo)
+        Return Texto
+    End Function
+
     ' Master label V5EE3501 picked (state 2) with 6 of V5P3501 for document V5DS3501 of output type 3501
     ' (its picking configuration asks no product confirmation), and the empty packing label V5EP3501.
     Private Shared ReadOnly Empaque As String = DatosSalida.CajaEmpacada("V5", 3501, 2, "NULL") & ";" &
@@ -45,13 +54,14 @@ Public Class RadioEmpaqueTests
 
     ' RF-23 ra_EmpaqueSurtido: from Carga/Empaque, the master label's document is chosen, the packing
     ' label scanned and one piece of the product packed (a part: the page asks to confirm); closing the
-    ' packing label leaves that piece in it, packed (state 7, user freed) and queued for loading, and the
-    ' rest in the master label.
+    ' packing label leaves that piece in it, packed (state 7, user freed) and queued for loading, the rest
+    ' in the master label, and its packing list in the label spool folder.
     <Fact>
     Public Sub EmpaqueSurtidoEmpacaUnaPiezaYCierraLaEtiqueta()
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, LimpiaEmpaque, Empaque,
             Sub(DB)
+                ListaDeEmpaque()
                 Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "5")
                 Assert.Equal("Radio/Empaque/ra_EmpaqueSurtido.aspx", N.Pagina)
                 N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3501").Clic(N.Nombre("cmdAceptarEtiqMaestra"))
@@ -70,6 +80,9 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("V5D3501|1", DB.ObtienePrimerDato("Select Concat(IDDestino, '|', IDEstadoCarga) From CargaEmbarque Where EtiquetaMaestra = 'V5EP3501'"))
                 Assert.Equal("5|2", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', IDEstadoRegistroSurtido) From RegistroSurtido Where EtiquetaMaestra = 'V5EE3501'"))
                 Assert.Equal("1", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V5C3501' And IDTipoTransaccion = 66 And IDContenedor = 'V5EP3501'"))
+                Dim Lista As String = ListaDeEmpaque()
+                Assert.Contains("Destino:   Tienda V5" & vbCrLf & "Empaque:   V5EP3501" & vbCrLf & "Usuario:   V5RF", Lista)
+                Assert.Contains("Documento de Salida: V5DS3501", Lista)
                 Muestra(N, "V5DS3501")
             End Sub)
     End Sub
@@ -151,6 +164,81 @@ Public Class RadioEmpaqueTests
                 Assert.Contains("txtProducto", N.Html)
                 Assert.Equal("V5DS3501|V5EP3501|frmSelDatos", DB.ObtienePrimerDato("Select Concat(Max(Case NombreVariable When 'IDDocumentoSalida' Then Valor End), '|', Max(Case NombreVariable When 'EtiquetaEmpaque' Then Valor End), '|'," &
                     " Max(Case NombreVariable When 'FormaActual' Then Valor End)) From VariablesRF Where IDUsuario = 'V5RF'"))
+            End Sub)
+    End Sub
+    ' Packing label V5EE3502 closed (state 7) with 6 of V5P3502 for line 1 of document V5DS3502, shipment
+    ' V5EMB3502, weighed 2.5 on the scale.
+    Private Shared ReadOnly Empacada As String = DatosSalida.CajaEmpacada("V5", 3502, 7, "2.5") & ";" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, CantidadRequerida, CantidadSurtida, Observacion)" &
+        " Values ('V5DS3502', 1, 0, 1, 'V5P3502', 'V5EMB3502', 1, 6, 6, 'Fragil V5')"
+    Private Shared ReadOnly LimpiaEmpacada As String = DatosSalida.BorraCajaEmpacada("V5", 3502) & "; Delete From DetalleSalida Where IDDocumentoSalida = 'V5DS3502'"
+
+    ' RF-24 ra_ReimpresionEtiquetaEmpaque: from Carga/Empaque, the closed packing label, weighed on
+    ' scale 3502, is reprinted: its label, from the warehouse's reprint template (3502 for the test),
+    ' with its document, destination and weight, goes to the label spool folder.
+    <Fact>
+    Public Sub ReimpresionEtiquetaEmpaqueDejaLaEtiquetaEnLaCola()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = System.Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & "V5RFEmpaqueV5EE3502.txt"
+        Dim Plantilla As String = New DBNew_Class().ObtienePrimerDato("Select IfNull(IDEtiquetaEmpaqueReimpresion, 'Null') From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1")
+        System.IO.File.Delete(Archivo)
+        Try
+            DatosPrueba.Corre(Usuario, LimpiaEmpacada & "; Delete From Bascula Where IDBascula = 3502; Delete From Etiqueta Where IDEtiqueta = 3502; Delete From DetalleEtiqueta Where IDEtiqueta = 3502",
+                Empacada & "; Insert Into Bascula (IDBodega, IDBascula, Nombre) Values (1, 3502, 'Bascula V5'); Update EtiquetaEmpaque Set IDBascula = 3502 Where EtiquetaEmpaque = 'V5EE3502';" &
+                " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (3502, 'Empaque V5', 3, '.txt');" &
+                " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (3502, 1, 'EtiquetaMaestra', 'SI', '^FD'), (3502, 2, 'IDDocumentoSalida', 'SI', '^FO')," &
+                " (3502, 3, 'NombreDestino', 'SI', '^FN'), (3502, 4, 'PesoBascula', 'SI', '^FP');" &
+                " Update ConfiguracionBodegaCompania Set IDEtiquetaEmpaqueReimpresion = 3502 Where IDBodega = 1 And IDCompania = 1",
+                Sub(DB)
+                    Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "6")
+                    Assert.Equal("Radio/Empaque/ra_ReimpresionEtiquetaEmpaque.aspx", N.Pagina)
+                    N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3502").Clic(N.Nombre("cmdAceptarEtiqEmpaque"))
+                    SinError(N)
+                    Assert.Equal("^FDV5EE3502" & vbCrLf & "^FOV5DS3502" & vbCrLf & "^FNTienda V5" & vbCrLf & "^FP2.5" & vbCrLf & vbCrLf, System.IO.File.ReadAllText(Archivo))
+                    Assert.Contains("txtEtiquetaEmpaque", N.Html)
+                End Sub)
+        Finally
+            Call New DBNew_Class().EjecutaQuery("Update ConfiguracionBodegaCompania Set IDEtiquetaEmpaqueReimpresion = " & Plantilla & " Where IDBodega = 1 And IDCompania = 1")
+            System.IO.File.Delete(Archivo)
+        End Try
+    End Sub
+
+    ' RF-24 ra_ReimpresionEtiquetaEmpaque: a label with no packed goods is not reprinted.
+    <Fact>
+    Public Sub ReimpresionEtiquetaEmpaqueSinEmpaqueNoSeReimprime()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "6")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3599").Clic(N.Nombre("cmdAceptarEtiqEmpaque"))
+                Muestra(N, "La Etiqueta de empaque no se puede reimprimir.")
+            End Sub)
+    End Sub
+
+    ' RF-24 ra_ConsultaEtiquetaEmpaque: from Movimientos Internos, Consultas: a shipment without
+    ' packing labels is not found; of a shipment's labels, one of another shipment is refused and one
+    ' scanned twice is refused the second time.
+    <Fact>
+    Public Sub ConsultaEtiquetaEmpaqueRechazaEmbarqueYEtiquetasAjenasORepetidas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpacada & ";" & LimpiaEmpaque, Empacada & ";" & Empaque,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("2", "MovInterno", "MovInterno", "1")
+                N.Llena(N.Nombre("txtOpcionMenuConsulta"), "7").Clic(N.Nombre("cmdAceptaOpcionConsulta"))
+                Assert.Equal("Radio/Carga/ra_ConsultaEtiquetaEmpaque.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtIDEmbarque"), "V5EMB3599").Clic(N.Nombre("cmdAceptaEmbarque"))
+                Muestra(N, "No se encuentra el embarque")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                N.Llena(N.Nombre("txtIDEmbarque"), "V5EMB3502").Clic(N.Nombre("cmdAceptaEmbarque"))
+                Muestra(N, "V5EE3502")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3501").Clic(N.Nombre("cmdAceptarEtiquetaEmpaque"))
+                Muestra(N, "La etiqueta de empaque no corresponde al Embarque")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3502").Clic(N.Nombre("cmdAceptarEtiquetaEmpaque"))
+                SinError(N)
+                Assert.Equal("V5EE3502", DB.ObtienePrimerDato("Select Valor From VariablesRF Where IDUsuario = 'V5RF' And NombreVariable = 'Empaque1'"))
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3502").Clic(N.Nombre("cmdAceptarEtiquetaEmpaque"))
+                Muestra(N, "La etiqueta ya ha sido registrada para este embarque")
             End Sub)
     End Sub
 End Class

@@ -18,7 +18,7 @@
     <asp:Label id="Label2" runat="server" />
     <asp:Label id="Label7" runat="server" />
     <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
-    <asp:DataList id="DLEtiquetaEmpaque" runat="server"><ItemTemplate></ItemTemplate></asp:DataList>
+    <asp:DataList id="DLEtiquetaEmpaque" runat="server"><ItemTemplate><%# Eval("EtiquetaEmpaque") %></ItemTemplate></asp:DataList>
     <asp:Button id="cmdAceptarEtiquetaEmpaque" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarEtiquetaEmpaque" runat="server" Text="Cancelar" />
     <asp:Button id="cmdCerrarEtiquetaEmpaque" runat="server" Text="CerrarEtiquetaEmpaque" />
