@@ -138,11 +138,11 @@ Friend Module DatosPrueba
         Next
     End Sub
 
-    ' Clears a test's rows (Limpia) and its user IDUsuario, then writes the user (CreaUsuario) and the
-    ' rows (Datos).
-    Public Sub Prepara(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String)
+    ' Clears a test's rows (Limpia) and its user IDUsuario, then writes the user (CreaUsuario, a copy of
+    ' Modelo) and the rows (Datos).
+    Public Sub Prepara(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String, Optional ByVal Modelo As String = "ADMIN")
         Quita(IDUsuario, Limpia)
-        CreaUsuario(IDUsuario)
+        CreaUsuario(IDUsuario, Modelo)
         If Datos <> "" Then Call New LORSANIX.DBNew_Class().EjecutaQuery(Datos)
     End Sub
 
@@ -152,11 +152,12 @@ Friend Module DatosPrueba
         If Limpia <> "" Then Call New LORSANIX.DBNew_Class().EjecutaQuery(Limpia)
     End Sub
 
-    ' Runs Prueba as a test of its own: its user IDUsuario and its rows (Datos) written after Limpia
-    ' (Prepara), both removed again (Quita) however it ends.
-    Public Sub Corre(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class))
+    ' Runs Prueba as a test of its own: its user IDUsuario (a copy of Modelo) and its rows (Datos)
+    ' written after Limpia (Prepara), both removed again (Quita) however it ends.
+    Public Sub Corre(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class),
+                     Optional ByVal Modelo As String = "ADMIN")
         Try
-            Prepara(IDUsuario, Limpia, Datos)
+            Prepara(IDUsuario, Limpia, Datos, Modelo)
             Prueba(New LORSANIX.DBNew_Class)
         Finally
             Quita(IDUsuario, Limpia)

@@ -7,11 +7,11 @@ Public Class RadioEmpaqueTests
     Inherits PruebaEnSitio
 
     Private Const Usuario As String = "V5RF"
+    Private Const Modelo As String = "OPERADOR"
     Private Const Entrada As String = "/LORSANIX/Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx"
 
-    ' The RF user, new and with no task pending, signs in at ra_Index2.
+    ' The RF user (made by Corre, a copy of OPERADOR), new and with no task pending, signs in at ra_Index2.
     Private Shared Function FirmaRF() As Navegador
-        DatosPrueba.CreaUsuario(Usuario, "OPERADOR")
         Dim N As New Navegador("")
         N.Abre(Entrada)
         Return N.Llena(N.Nombre("txtIDUsuario"), Usuario.ToLower()).Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
@@ -84,7 +84,7 @@ Public Class RadioEmpaqueTests
                 Assert.Contains("Destino:   Tienda V5" & vbCrLf & "Empaque:   V5EP3501" & vbCrLf & "Usuario:   V5RF", Lista)
                 Assert.Contains("Documento de Salida: V5DS3501", Lista)
                 Muestra(N, "V5DS3501")
-            End Sub)
+            End Sub, Modelo)
     End Sub
     ' RF-23 ra_EmpaqueSurtido: what the page refuses: a master label with nothing picked to pack, a
     ' packing label the warehouse lacks, several pieces at once when the company packs one by one, and
@@ -107,7 +107,7 @@ Public Class RadioEmpaqueTests
                 N.Clic(N.Nombre("cmdCerrarEtiqueta"))
                 Muestra(N, "La etiqueta de empaque esta vacia")
                 Assert.Equal("6|2", DB.ObtienePrimerDato("Select Concat(Sum(CantidadSurtida), '|', Max(IDEstadoRegistroSurtido)) From RegistroSurtido Where IDEmbarque = 'V5EMB3501'"))
-            End Sub)
+            End Sub, Modelo)
     End Sub
 
     ' RF-23 ra_EmpaqueSurtido2 (the page's second version, not on the menu): the master label's
@@ -138,7 +138,7 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("7", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'V5EP3501'"))
                 Assert.Equal("6", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'V5EMB3501'"))
                 Muestra(N, "No tiene productos para empacar la etiqueta maestra.")
-            End Sub)
+            End Sub, Modelo)
     End Sub
 
     ' RF-23 ra_EmpaqueSurtido21 (the hand-held version of the second page): the master label scanned,
@@ -164,7 +164,7 @@ Public Class RadioEmpaqueTests
                 Assert.Contains("txtProducto", N.Html)
                 Assert.Equal("V5DS3501|V5EP3501|frmSelDatos", DB.ObtienePrimerDato("Select Concat(Max(Case NombreVariable When 'IDDocumentoSalida' Then Valor End), '|', Max(Case NombreVariable When 'EtiquetaEmpaque' Then Valor End), '|'," &
                     " Max(Case NombreVariable When 'FormaActual' Then Valor End)) From VariablesRF Where IDUsuario = 'V5RF'"))
-            End Sub)
+            End Sub, Modelo)
     End Sub
     ' Packing label V5EE3502 closed (state 7) with 6 of V5P3502 for line 1 of document V5DS3502, shipment
     ' V5EMB3502, weighed 2.5 on the scale.
@@ -196,7 +196,7 @@ Public Class RadioEmpaqueTests
                     SinError(N)
                     Assert.Equal("^FDV5EE3502" & vbCrLf & "^FOV5DS3502" & vbCrLf & "^FNTienda V5" & vbCrLf & "^FP2.5" & vbCrLf & vbCrLf, System.IO.File.ReadAllText(Archivo))
                     Assert.Contains("txtEtiquetaEmpaque", N.Html)
-                End Sub)
+                End Sub, Modelo)
         Finally
             Call New DBNew_Class().EjecutaQuery("Update ConfiguracionBodegaCompania Set IDEtiquetaEmpaqueReimpresion = " & Plantilla & " Where IDBodega = 1 And IDCompania = 1")
             System.IO.File.Delete(Archivo)
@@ -212,7 +212,7 @@ Public Class RadioEmpaqueTests
                 Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "6")
                 N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3599").Clic(N.Nombre("cmdAceptarEtiqEmpaque"))
                 Muestra(N, "La Etiqueta de empaque no se puede reimprimir.")
-            End Sub)
+            End Sub, Modelo)
     End Sub
 
     ' RF-24 ra_ConsultaEtiquetaEmpaque: from Movimientos Internos, Consultas: a shipment without
@@ -239,6 +239,74 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("V5EE3502", DB.ObtienePrimerDato("Select Valor From VariablesRF Where IDUsuario = 'V5RF' And NombreVariable = 'Empaque1'"))
                 N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3502").Clic(N.Nombre("cmdAceptarEtiquetaEmpaque"))
                 Muestra(N, "La etiqueta ya ha sido registrada para este embarque")
-            End Sub)
+            End Sub, Modelo)
+    End Sub
+    ' Warehouse 3510 of the pallet fixture (pallet V5T1: 6 of V5P1 at storage location 3510) with the
+    ' picking-aisle location 3511 beside it for V5P1 (refilled by boxes, minimum 1, reorder 1), its
+    ' storage criteria, its task and pallet numbering (V5R + n, V5C + n), its unit 3510 (the page reads units as numbers), and the RF user working in that warehouse with
+    ' permission on its nave.
+    Private Shared ReadOnly Resurtido As String = DatosMovimiento.Tarima(3510, "V5", Nothing) &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (3510, 3511, 3510, 1, 1, 'P1', 1, 1, 3510, 3510, 2, 1, 1, 2, 1, 10, 'V5-PS-01');" &
+        " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (3510, 3511, 1, 'V5P1', 2, 1, 1, 1, 'SI');" &
+        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+        " Values (3510, 1, 2, 1, 'V5P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI'), (3510, 1, 1, 1, 'V5P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+        " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('V5RF', 3510, 3510);" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('3510', 'PZA', 'PZA', 1, 1);" &
+        " Update Producto Set IDUnidadProducto = '3510' Where IDCompania = 1 And IDProducto = 'V5P1';" &
+        " Insert Into SecuenciaTarea (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3510, 1, 3510, 0, '2024-01-01', 'V5R', 0);" &
+        " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3510, 1, 3510, 0, '2024-01-01', 'V5C', 0);" &
+        " Update UsuarioBodegaCompania Set IDBodega = 3510 Where IDUsuario = 'V5RF'; Update PermisoBodega Set IDBodega = 3510 Where IDUsuario = 'V5RF'"
+    Private Shared ReadOnly LimpiaResurtido As String = " Delete From PasilloSurtido Where IDBodega = 3510; Delete From CriterioAlmacenaje Where IDBodega = 3510; Delete From PermisoNave Where IDBodega = 3510;" &
+        " Delete From DetalleTareaResurtido Where IDBodega = 3510; Delete From Tarea Where IDBodega = 3510; Delete From SecuenciaTarea Where IDBodega = 3510; Delete From SecuenciaConjunto Where IDBodega = 3510; Delete From UnidadProducto Where IDUnidadProducto = '3510'; Delete From ConjuntoTarea Where IDBodega = 3510;" & DatosMovimiento.BorraTarima(3510, "V5", Nothing)
+
+    ' RF-25 ra_ResurtidoManual: from Resurtido, the picking-aisle location is given: its product needs
+    ' refilling, so a replenishment task takes a box of the storage pallet; the user confirms the origin
+    ' location, takes the box from the pallet, confirms the destination and the replenishment: a new
+    ' pallet with the box stands in the picking aisle, the storage pallet keeps the rest, the task is
+    ' done and the page asks for the next location.
+    <Fact>
+    Public Sub ResurtidoManualLlevaUnaCajaAlPasilloDeSurtido()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "1")
+                Assert.Equal("Radio/Traspasos/ra_ResurtidoManual.aspx", N.Pagina)
+                N.Llena(N.Nombre("txtUbicacionID"), "3511").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "V5-P1-01")
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3510").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+                Muestra(N, "1 PZA de 5 unidades")
+                N.Llena(N.Nombre("txtCantidadConf"), "1").Llena(N.Nombre("txtPalletConf"), "V5T1").Clic(N.Nombre("cmdAceptaResurtido"))
+                Muestra(N, "V5-PS-01")
+                N.Llena(N.Nombre("txtLocalidadConfirma"), "3511").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
+                Muestra(N, "( 5 unidades por caja)")
+                N.Clic(N.Nombre("cmdConfirmaResurtido"))
+                SinError(N)
+                Assert.Equal("3511/5", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '/', Cantidad) From Conjunto Where IDConjunto = 'V5C1'"))
+                Assert.Equal("3510/1", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '/', Cantidad) From Conjunto Where IDConjunto = 'V5T1'"))
+                Assert.Equal("", DB.ObtienePrimerDato("Select Group_Concat(IDEstadoTarea) From Tarea Where IDBodega = 3510 And IDEstadoTarea < 8"))
+                Assert.Contains("txtUbicacionID", N.Html)
+            End Sub, Modelo)
+    End Sub
+
+    ' RF-25 ra_ResurtidoManual: the location is asked again when none is given, when it is not a number
+    ' and when the picking aisle holds more than its minimum (a pallet of 2 boxes).
+    <Fact>
+    Public Sub ResurtidoManualRechazaUbicacionesSinResurtido()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido & "; Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja, LoteInterno)" &
+            " Values ('V5T2', 1, 'V5P1', 3510, 3511, 'A', 1, 'PZA', 10, 2, 5, 'V5L1')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "1")
+                N.Llena(N.Nombre("txtUbicacionID"), "").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "No ha indicado la ubicación a resurtir")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtUbicacionID"), "PS").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "La ubicación debe ser un valor númerico")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtUbicacionID"), "3511").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "El producto no requiere resurtido en este momento")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaResurtido Where IDBodega = 3510"))
+            End Sub, Modelo)
     End Sub
 End Class

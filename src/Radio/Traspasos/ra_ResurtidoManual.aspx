@@ -13,6 +13,7 @@
   <mobile:Panel id="PanelSeleccionaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:ObjectList id="olProductos" runat="server" OnShowItemCommands="addCommand" OnItemCommand="olProductos_command" />
+      <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -20,7 +21,8 @@
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtUbicacionID" runat="server" />
-      <mobile:Command id="cmdConfirmaResurtido" runat="server" OnClick="cmdConfirmaResurtido_Click" Text="ConfirmaResurtido" />
+      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -37,10 +39,6 @@
       <mobile:Label id="lblXY" runat="server" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
-      <mobile:Command id="cmdAceptaResurtido" runat="server" OnClick="cmdAceptaResurtido_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaResurtido" runat="server" OnClick="cmdCancelaResurtido_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -78,6 +76,8 @@
       <mobile:Label id="lblCantidadConf" runat="server" />
       <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
       <mobile:Command id="cmdCancelaSurtido" runat="server" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaResurtido" runat="server" OnClick="cmdAceptaResurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaResurtido" runat="server" OnClick="cmdCancelaResurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -102,6 +102,7 @@
       <mobile:Label id="lblUnidadesPS" runat="server" />
       <mobile:Label id="lblUnidadesDescPS" runat="server" />
       <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
+      <mobile:Command id="cmdConfirmaResurtido" runat="server" OnClick="cmdConfirmaResurtido_Click" Text="ConfirmaResurtido" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
