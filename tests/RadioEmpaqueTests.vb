@@ -243,7 +243,7 @@ Public Class RadioEmpaqueTests
     End Sub
     ' Warehouse 3510 of the pallet fixture (pallet V5T1: 6 of V5P1 at storage location 3510) with the
     ' picking-aisle location 3511 beside it for V5P1 (refilled by boxes, minimum 1, reorder 1), its
-    ' storage criteria, its task and pallet numbering (V5R + n, V5C + n), its unit 3510 (the page reads units as numbers), and the RF user working in that warehouse with
+    ' storage criteria, its configuration (replenishment priority 3510, no stations or containers), its task and pallet numbering (V5R + n, V5C + n), its unit 3510 (the page reads units as numbers), and the RF user working in that warehouse with
     ' permission on its nave.
     Private Shared ReadOnly Resurtido As String = DatosMovimiento.Tarima(3510, "V5", Nothing) &
         " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
@@ -252,13 +252,44 @@ Public Class RadioEmpaqueTests
         " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
         " Values (3510, 1, 2, 1, 'V5P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI'), (3510, 1, 1, 1, 'V5P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
         " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('V5RF', 3510, 3510);" &
+        " Insert Into ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtirPorEstacion, ProcesadorEnArrastre, ProcesadorAsignaUbicacion," &
+        " ReabastecerPorEstacion, UtilizarContenedorReabasto, ModoUbicarReabasto, SurtidoConsConEtiqMtra, ValidaVolumenEnEtiqMtra, ValidaPesoEnEtiqMtra, ConfirmaEnAndenConUbicacion)" &
+        " Values (3510, 1, 3510, 1, 1, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');" &
+        " Insert Into PrioridadReabasto (IDPrioridadReabasto, Nombre, CadenaPrioridad) Values (3510, 'Prioridad V5', 'Prioridad');" &
         " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('3510', 'PZA', 'PZA', 1, 1);" &
         " Update Producto Set IDUnidadProducto = '3510' Where IDCompania = 1 And IDProducto = 'V5P1';" &
         " Insert Into SecuenciaTarea (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3510, 1, 3510, 0, '2024-01-01', 'V5R', 0);" &
         " Insert Into SecuenciaConjunto (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3510, 1, 3510, 0, '2024-01-01', 'V5C', 0);" &
         " Update UsuarioBodegaCompania Set IDBodega = 3510 Where IDUsuario = 'V5RF'; Update PermisoBodega Set IDBodega = 3510 Where IDUsuario = 'V5RF'"
-    Private Shared ReadOnly LimpiaResurtido As String = " Delete From PasilloSurtido Where IDBodega = 3510; Delete From CriterioAlmacenaje Where IDBodega = 3510; Delete From PermisoNave Where IDBodega = 3510;" &
+    Private Shared ReadOnly LimpiaResurtido As String = " Delete From PasilloSurtido Where IDBodega = 3510; Delete From CriterioAlmacenaje Where IDBodega = 3510; Delete From PermisoNave Where IDBodega = 3510; Delete From ConfiguracionBodega Where IDBodega = 3510; Delete From PrioridadReabasto Where IDPrioridadReabasto = 3510;" &
         " Delete From DetalleTareaResurtido Where IDBodega = 3510; Delete From Tarea Where IDBodega = 3510; Delete From SecuenciaTarea Where IDBodega = 3510; Delete From SecuenciaConjunto Where IDBodega = 3510; Delete From UnidadProducto Where IDUnidadProducto = '3510'; Delete From ConjuntoTarea Where IDBodega = 3510;" & DatosMovimiento.BorraTarima(3510, "V5", Nothing)
+
+    ' The replenishment task's first forms, from the origin location the page shows (3510): the user
+    ' confirms it and takes a box of pallet V5T1.
+    Private Shared Sub TomaLaCaja(ByVal N As Navegador)
+        Muestra(N, "V5-P1-01")
+        N.Llena(N.Nombre("txtLocalidadConfirma"), "3510").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+        Muestra(N, "1 PZA de 5 unidades")
+        N.Llena(N.Nombre("txtCantidadConf"), "1").Llena(N.Nombre("txtPalletConf"), "V5T1").Clic(N.Nombre("cmdAceptaResurtido"))
+    End Sub
+
+    ' The task's last forms: the user confirms the picking aisle 3511 the page shows, then the
+    ' replenishment (its box of 5).
+    Private Shared Sub DejaLaCaja(ByVal N As Navegador)
+        Muestra(N, "V5-PS-01")
+        N.Llena(N.Nombre("txtLocalidadConfirma"), "3511").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
+        Muestra(N, "( 5 unidades por caja)")
+        N.Clic(N.Nombre("cmdConfirmaResurtido"))
+        SinError(N)
+    End Sub
+
+    ' After DejaLaCaja: the new pallet V5C1 with the box stands in the aisle, V5T1 keeps the rest
+    ' and no task is left open.
+    Private Shared Sub CajaEnElPasillo(ByVal DB As DBNew_Class)
+        Assert.Equal("3511/5", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '/', Cantidad) From Conjunto Where IDConjunto = 'V5C1'"))
+        Assert.Equal("3510/1", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '/', Cantidad) From Conjunto Where IDConjunto = 'V5T1'"))
+        Assert.Equal("", DB.ObtienePrimerDato("Select Group_Concat(IDEstadoTarea) From Tarea Where IDBodega = 3510 And IDEstadoTarea < 8"))
+    End Sub
 
     ' RF-25 ra_ResurtidoManual: from Resurtido, the picking-aisle location is given: its product needs
     ' refilling, so a replenishment task takes a box of the storage pallet; the user confirms the origin
@@ -273,18 +304,9 @@ Public Class RadioEmpaqueTests
                 Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "1")
                 Assert.Equal("Radio/Traspasos/ra_ResurtidoManual.aspx", N.Pagina)
                 N.Llena(N.Nombre("txtUbicacionID"), "3511").Clic(N.Nombre("cmdAceptaUbicacion"))
-                Muestra(N, "V5-P1-01")
-                N.Llena(N.Nombre("txtLocalidadConfirma"), "3510").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
-                Muestra(N, "1 PZA de 5 unidades")
-                N.Llena(N.Nombre("txtCantidadConf"), "1").Llena(N.Nombre("txtPalletConf"), "V5T1").Clic(N.Nombre("cmdAceptaResurtido"))
-                Muestra(N, "V5-PS-01")
-                N.Llena(N.Nombre("txtLocalidadConfirma"), "3511").Clic(N.Nombre("cmdAceptaUbicacionDestino"))
-                Muestra(N, "( 5 unidades por caja)")
-                N.Clic(N.Nombre("cmdConfirmaResurtido"))
-                SinError(N)
-                Assert.Equal("3511/5", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '/', Cantidad) From Conjunto Where IDConjunto = 'V5C1'"))
-                Assert.Equal("3510/1", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '/', Cantidad) From Conjunto Where IDConjunto = 'V5T1'"))
-                Assert.Equal("", DB.ObtienePrimerDato("Select Group_Concat(IDEstadoTarea) From Tarea Where IDBodega = 3510 And IDEstadoTarea < 8"))
+                TomaLaCaja(N)
+                DejaLaCaja(N)
+                CajaEnElPasillo(DB)
                 Assert.Contains("txtUbicacionID", N.Html)
             End Sub, Modelo)
     End Sub
@@ -307,6 +329,27 @@ Public Class RadioEmpaqueTests
                 N.Llena(N.Nombre("txtUbicacionID"), "3511").Clic(N.Nombre("cmdAceptaUbicacion"))
                 Muestra(N, "El producto no requiere resurtido en este momento")
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaResurtido Where IDBodega = 3510"))
+            End Sub, Modelo)
+    End Sub
+    ' RF-25 ra_ResurtidoAutomatico (Resurtido automático): the picking aisle's replenishment task, queued by
+    ' the program, is handed to the user, who takes the box from the storage pallet; no other task being
+    ' queued, the page has the user place what was taken in the aisle, and has nothing left to place.
+    <Fact>
+    Public Sub ResurtidoAutomaticoAtiendeLaTareaEncolada()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido,
+            Sub(DB)
+                Dim Tarea As String = Nothing
+                Assert.True(New Resurtido_Class().SolicitaResurtido(Nothing, 3510, 3511, 1, "V5P1", Tarea))
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "2")
+                Assert.Equal("Radio/Traspasos/ra_ResurtidoAutomatico.aspx?TipoProceso=Reabastecer", N.Pagina)
+                TomaLaCaja(N)
+                Muestra(N, "No existen tareas de resurtido por el momento")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                Muestra(N, "Ubicar")
+                DejaLaCaja(N)
+                CajaEnElPasillo(DB)
+                Muestra(N, "Ya no hay producto por distribuir")
             End Sub, Modelo)
     End Sub
 End Class

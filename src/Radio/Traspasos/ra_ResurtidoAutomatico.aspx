@@ -28,8 +28,6 @@
       <mobile:Label id="lblLado" runat="server" />
       <mobile:Label id="lblXY" runat="server" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
-      <mobile:Command id="cmdConfirmaResurtido" runat="server" OnClick="cmdConfirmaResurtido_Click" Text="ConfirmaResurtido" />
-      <mobile:Command id="cmdAceptaResurtido" runat="server" OnClick="cmdAceptaResurtido_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -68,6 +66,8 @@
       <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
       <mobile:Command id="cmdCancelaSurtido" runat="server" Text="Cancelar" />
       <mobile:Command id="cmdOtraTarea" runat="server" OnClick="cmdOtraTarea_Click" Text="OtraTarea" />
+      <mobile:Command id="cmdAceptaResurtido" runat="server" OnClick="cmdAceptaResurtido_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaResurtido" runat="server" OnClick="cmdCancelaResurtido_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -91,6 +91,8 @@
       <mobile:Label id="lblCantidadCajasDescPS" runat="server" />
       <mobile:Label id="lblUnidadesPS" runat="server" />
       <mobile:Label id="lblUnidadesDescPS" runat="server" />
+      <mobile:Command id="cmdConfirmaResurtido" runat="server" OnClick="cmdConfirmaResurtido_Click" Text="ConfirmaResurtido" />
+      <mobile:Command id="cmdTerminaResurtido" runat="server" OnClick="cmdTerminaResurtido_Click" Text="TerminaResurtido" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -112,8 +114,8 @@
   <mobile:Panel id="PanelSeleccionEstacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEstacion" runat="server" />
-      <mobile:Command id="cmdAceptaUbicacionCont" runat="server" OnClick="cmdAceptaUbicacionCont_Click" Text="Aceptar" />
-      <mobile:Command id="cmdCancelaUbicacionCont" runat="server" OnClick="cmdCancelaUbicacionCont_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaEstacion" runat="server" OnClick="cmdAceptaEstacion_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEstacion" runat="server" OnClick="cmdCancelaEstacion_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -121,6 +123,8 @@
   <mobile:Panel id="PanelSeleccionEstacionOrigen" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEstacionOrigen" runat="server" />
+      <mobile:Command id="cmdAceptaEstacionOrigen" runat="server" OnClick="cmdAceptaEstacionOrigen_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaEstacionOrigen" runat="server" OnClick="cmdCancelaEstacionOrigen_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -139,11 +143,7 @@
       <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
       <mobile:Command id="cmdAceptaContenedorUbicar" runat="server" OnClick="cmdAceptaContenedorUbicar_Click" Text="Aceptar" />
       <mobile:Label id="lblTituloSolicitaContenedor" runat="server" />
-      <mobile:Command id="cmdAceptaEstacion" runat="server" OnClick="cmdAceptaEstacion_Click" Text="Aceptar" />
-      <mobile:Command id="cmdAceptaEstacionOrigen" runat="server" OnClick="cmdAceptaEstacionOrigen_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaContenedor" runat="server" OnClick="cmdCancelaContenedor_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaEstacion" runat="server" OnClick="cmdCancelaEstacion_Click" Text="Cancelar" />
-      <mobile:Command id="cmdCancelaEstacionOrigen" runat="server" OnClick="cmdCancelaEstacionOrigen_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
@@ -151,8 +151,8 @@
   <mobile:Panel id="PanelSolicitaUbicacionContenedor" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP3" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtIDUbicacionCont" runat="server" />
-      <mobile:Command id="cmdTerminaResurtido" runat="server" OnClick="cmdTerminaResurtido_Click" Text="TerminaResurtido" />
-      <mobile:Command id="cmdCancelaResurtido" runat="server" OnClick="cmdCancelaResurtido_Click" Text="Cancelar" />
+      <mobile:Command id="cmdAceptaUbicacionCont" runat="server" OnClick="cmdAceptaUbicacionCont_Click" Text="Aceptar" />
+      <mobile:Command id="cmdCancelaUbicacionCont" runat="server" OnClick="cmdCancelaUbicacionCont_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
 </mobile:Form>
