@@ -352,4 +352,39 @@ Public Class RadioEmpaqueTests
                 Muestra(N, "Ya no hay producto por distribuir")
             End Sub, Modelo)
     End Sub
+    ' RF-25 ra_ResurtidoAutomatico (Resurtido automático simple): the queued task's box, once taken, is
+    ' placed in the picking aisle at once, and the page looks for the next task (there is none).
+    <Fact>
+    Public Sub ResurtidoAutomaticoSimpleUbicaLaCajaAlTomarla()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido,
+            Sub(DB)
+                Dim Tarea As String = Nothing
+                Assert.True(New Resurtido_Class().SolicitaResurtido(Nothing, 3510, 3511, 1, "V5P1", Tarea))
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "3")
+                Assert.Equal("Radio/Traspasos/ra_ResurtidoAutomatico.aspx?TipoProceso=ReabastecerSimple", N.Pagina)
+                TomaLaCaja(N)
+                DejaLaCaja(N)
+                CajaEnElPasillo(DB)
+                Muestra(N, "No existen tareas de resurtido por el momento")
+            End Sub, Modelo)
+    End Sub
+    ' RF-25 ra_ResurtidoAutomatico (Ubicar resurtido): placing asks for the container the replenished
+    ' goods travel in; a container that does not exist, and one with no pallets in it, are refused.
+    <Fact>
+    Public Sub UbicarResurtidoRechazaContenedoresSinReabasto()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido & "; Delete From Contenedor Where IDContenedor = 'V5K1'",
+            Resurtido & "; Insert Into Contenedor (IDContenedor, IDBodega, IDCompania, IDTipoContenedor, Nombre) Values ('V5K1', 3510, 1, 1, 'Jaula V5')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "4")
+                Assert.Equal("Radio/Traspasos/ra_ResurtidoAutomatico.aspx?TipoProceso=UbicarReabasto", N.Pagina)
+                Muestra(N, "Ubicar")
+                N.Llena(N.Nombre("txtIDContenedor"), "V5K9").Clic(N.Nombre("cmdAceptaContenedorUbicar"))
+                Muestra(N, "No existe el contenedor indicado")
+                N.Clic(N.Nombre("cmdErrorAceptar"))
+                N.Llena(N.Nombre("txtIDContenedor"), "V5K1").Clic(N.Nombre("cmdAceptaContenedorUbicar"))
+                Muestra(N, "No hay pallets asociados al contenedor indicado para ubicar en pasillo de surtido")
+            End Sub, Modelo)
+    End Sub
 End Class
