@@ -291,6 +291,16 @@ Public Class RadioEmpaqueTests
         Assert.Equal("", DB.ObtienePrimerDato("Select Group_Concat(IDEstadoTarea) From Tarea Where IDBodega = 3510 And IDEstadoTarea < 8"))
     End Sub
 
+    ' The picking aisle's replenishment task queued by the program (Resurtido_Class, no user), then the
+    ' automatic replenishment's option Opcion of the Resurtido menu (its TipoProceso).
+    Private Shared Function TareaEncolada(ByVal Opcion As String, ByVal TipoProceso As String) As Navegador
+        Dim Tarea As String = Nothing
+        Assert.True(New Resurtido_Class().SolicitaResurtido(Nothing, 3510, 3511, 1, "V5P1", Tarea))
+        Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", Opcion)
+        Assert.Equal("Radio/Traspasos/ra_ResurtidoAutomatico.aspx?TipoProceso=" & TipoProceso, N.Pagina)
+        Return N
+    End Function
+
     ' RF-25 ra_ResurtidoManual: from Resurtido, the picking-aisle location is given: its product needs
     ' refilling, so a replenishment task takes a box of the storage pallet; the user confirms the origin
     ' location, takes the box from the pallet, confirms the destination and the replenishment: a new
@@ -339,10 +349,7 @@ Public Class RadioEmpaqueTests
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido,
             Sub(DB)
-                Dim Tarea As String = Nothing
-                Assert.True(New Resurtido_Class().SolicitaResurtido(Nothing, 3510, 3511, 1, "V5P1", Tarea))
-                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "2")
-                Assert.Equal("Radio/Traspasos/ra_ResurtidoAutomatico.aspx?TipoProceso=Reabastecer", N.Pagina)
+                Dim N As Navegador = TareaEncolada("2", "Reabastecer")
                 TomaLaCaja(N)
                 Muestra(N, "No existen tareas de resurtido por el momento")
                 N.Clic(N.Nombre("cmdErrorAceptar"))
@@ -359,10 +366,7 @@ Public Class RadioEmpaqueTests
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido,
             Sub(DB)
-                Dim Tarea As String = Nothing
-                Assert.True(New Resurtido_Class().SolicitaResurtido(Nothing, 3510, 3511, 1, "V5P1", Tarea))
-                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "3")
-                Assert.Equal("Radio/Traspasos/ra_ResurtidoAutomatico.aspx?TipoProceso=ReabastecerSimple", N.Pagina)
+                Dim N As Navegador = TareaEncolada("3", "ReabastecerSimple")
                 TomaLaCaja(N)
                 DejaLaCaja(N)
                 CajaEnElPasillo(DB)
