@@ -494,7 +494,7 @@ Partial Public Class ra_ResurtidoSustituto
                         IDConjunto = r.Item("IDConjunto").ToString
                         IDProducto = r.Item("IDProducto").ToString
                         Cantidad = r.Item("Cantidad").ToString
-                        CantidadTransito = r.Item("CantidadTransito")
+                        CantidadTransito = If(r.IsNull("CantidadTransito"), 0, r.Item("CantidadTransito"))
 
                         ' The variables ending in "F" carry this pallet to
                         ' cmdAceptaUbicacionFinal_Click and cmdAConfirmaPalletF_Click on later
@@ -2355,7 +2355,7 @@ Partial Public Class ra_ResurtidoSustituto
                         ActiveForm = frmError
                     Else
                         VariablesRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmEstacion")
-                        _ActivafrmSeleccionUbicacion()
+                        _ActivafrmEstacion()
                     End If
                 End If
             Else

@@ -86,6 +86,7 @@ Public Class RadioEmpaqueTests
                 Muestra(N, "V5DS3501")
             End Sub, Modelo)
     End Sub
+
     ' RF-23 ra_EmpaqueSurtido: what the page refuses: a master label with nothing picked to pack, a
     ' packing label the warehouse lacks, several pieces at once when the company packs one by one, and
     ' closing a packing label with nothing in it.
@@ -391,4 +392,80 @@ Public Class RadioEmpaqueTests
                 Muestra(N, "No hay pallets asociados al contenedor indicado para ubicar en pasillo de surtido")
             End Sub, Modelo)
     End Sub
+    ' The replenishment rows with the picking aisle 3511 holding product V5P2 instead (build of 20), of
+    ' which V5P1 is a substitute (2 of V5P2 a piece), in station 3510 with the storage location.
+    Private Shared ReadOnly Sustituto As String = Resurtido &
+        "; Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+        " Values (1, 'V5P2', 3510, 3510, '3510', 3510, 3510, 2, 'Sustituido V5', 1, 1, 'NO', 'NO');" &
+        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (3510, 1, 'V5P2', 20, 1, 1);" &
+        " Update PasilloSurtido Set IDProducto = 'V5P2' Where IDBodega = 3510 And IDUbicacion = 3511;" &
+        " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
+        " Values (3510, 1, 2, 1, 'V5P2', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');" &
+        " Insert Into ProductoConversion (IDCompania, IDBodega, IDProductoOrigen, IDProductoDestino, FactorConversion, Cantidad) Values (1, 3510, 'V5P1', 'V5P2', '*', 2);" &
+        " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (3510, 3510, 'Estacion V5'); Insert Into EstacionUbicacion (IDBodega, IDEstacion, IDUbicacion) Values (3510, 3510, 3510), (3510, 3510, 3511)"
+    Private Shared ReadOnly LimpiaSustituto As String = LimpiaResurtido & "; Delete From Producto Where IDCompania = 1 And IDProducto = 'V5P2'; Delete From ProductoConversion Where IDBodega = 3510; Delete From Armado Where IDArmado = 3510;" &
+        " Delete From Estacion Where IDBodega = 3510; Delete From EstacionUbicacion Where IDBodega = 3510"
+
+    ' RF-26 ra_ResurtidoSustituto: from Resurtido, the station and its picking-aisle location are given:
+    ' V5P2 needs refilling and is listed; Siguiente leads to the substitute's pallet V5T1 at its storage
+    ' location, and taking all of it puts the pallet on the user's way to the aisle, whose confirmation
+    ' the page asks for (the rest of the process: RadioMovimientosExternosTests).
+    <Fact>
+    Public Sub ResurtidoSustitutoTomaElPalletDelSustituto()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaSustituto, Sustituto,
+            Sub(DB)
+                Dim N As Navegador = HastaElPalletSustituto()
+                N.Llena(N.Nombre("txtCantidadConf"), "6").Llena(N.Nombre("txtPalletConf"), "V5T1").Clic(N.Nombre("cmdAceptaResurtido"))
+                SinError(N)
+                Muestra(N, "V5-PS-01")
+                Assert.Contains("txtLocalidadConfirma2", N.Html)
+                Assert.Equal("3510|3511|4|V5RF", DB.ObtienePrimerDato("Select Concat(IDUbicacionActual, '|', IDUbicacionFinal, '|', IDEstadoTarea, '|', IDUsuario) From ConjuntoTarea Where IDConjunto = 'V5T1' And IDTipoTarea = 6"))
+            End Sub, Modelo)
+    End Sub
+
+    ' RF-26 ra_ResurtidoSustituto: a station that does not exist, a location outside the station, a pallet
+    ' other than the one shown and more pieces than it holds are refused.
+    <Fact>
+    Public Sub ResurtidoSustitutoRechazaEstacionUbicacionYPalletAjenos()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaSustituto, Sustituto,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "7")
+                N.Llena(N.Nombre("txtIDEstacion"), "3599").Clic(N.Nombre("cmdAceptaEstacion"))
+                Muestra(N, "La Estación no existe.")
+                N = HastaElPalletSustituto(False)
+                N.Llena(N.Nombre("txtUbicacionID"), "3599").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Muestra(N, "La Ubicación no pertenece a la Estación.")
+                N = HastaElPalletSustituto()
+                N.Llena(N.Nombre("txtCantidadConf"), "6").Llena(N.Nombre("txtPalletConf"), "V5T2").Clic(N.Nombre("cmdAceptaResurtido"))
+                Muestra(N, "El pallet seleccionado no coincide.")
+                N = HastaElPalletSustituto()
+                N.Llena(N.Nombre("txtCantidadConf"), "7").Llena(N.Nombre("txtPalletConf"), "V5T1").Clic(N.Nombre("cmdAceptaResurtido"))
+                Muestra(N, "El cantidad no puede ser mayor a 6")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDConjunto = 'V5T1'"))
+            End Sub, Modelo)
+    End Sub
+
+    ' The substitute replenishment from the menu, its variables cleared first: station 3510, then (unless
+    ' told) its aisle location 3511 and Siguiente, up to the substitute's pallet at the storage location.
+    Private Shared Function HastaElPalletSustituto(Optional ByVal HastaElPallet As Boolean = True) As Navegador
+        Dim Variables As New VariablesRF_Class
+        Variables.IDUsuario = Usuario
+        Variables.Elimina(VariablesRF_Class.TipoEliminacion.PorUsuario)
+        Call New Usuario_Class().LogOut(Usuario)
+        Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "7")
+        Assert.Equal("Radio/Traspasos/ra_ResurtidoSustituto.aspx", N.Pagina)
+        N.Llena(N.Nombre("txtIDEstacion"), "3510").Clic(N.Nombre("cmdAceptaEstacion"))
+        SinError(N)
+        If Not HastaElPallet Then Return N
+        N.Llena(N.Nombre("txtUbicacionID"), "3511").Clic(N.Nombre("cmdAceptaUbicacion"))
+        SinError(N)
+        Assert.Equal("0,3511,V5P2|", Variables.ObtieneValor(Usuario, "ArregloProductoSustituto"))
+        N.Clic(N.Nombre("cmdSiguiente"))
+        Muestra(N, "V5-P1-01")
+        N.Llena(N.Nombre("txtLocalidadConfirma"), "3510").Clic(N.Nombre("cmdAceptaUbicacionOrigen"))
+        Muestra(N, "V5T1")
+        Return N
+    End Function
 End Class
