@@ -468,4 +468,84 @@ Public Class RadioEmpaqueTests
         Muestra(N, "V5T1")
         Return N
     End Function
+    ' The replenishment warehouse with pallet V5T1 (a box of 5 of V5P1) its own container, of supplier
+    ' lot V5LP, and the production container type 3527 for lots of one product (1 a box, 10 boxes a
+    ' container), taken from production location 3512 to 3512, labelled with template 3527; the
+    ' warehouse's placing configuration and storage range for the pallets split off, and its company
+    ' configuration, as warehouse 1's.
+    Private Shared ReadOnly Extraccion As String = Resurtido &
+        "; Update Conjunto Set IDContenedor = 'V5T1', LoteProveedor = 'V5LP', Cantidad = 5 Where IDConjunto = 'V5T1';" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (3510, 3512, 3510, 1, 1, 'P1', 1, 1, 3510, 3510, 1, 1, 1, 3, 1, 10, 'V5-PR-01');" &
+        " Insert Into TipoContenedor (IDTipoContenedor, Nombre, UnidadPorCaja, CajaXContenedor, IDUbicacionInicial, IDUbicacionFinal, IDMotivoAjuste, IDClaseMotivoAjuste, IDTipoIngreso, IDOrigen, IDProducto, IDEstadoCalidad)" &
+        " Values (3527, 'Caja V5', 1, 10, 3512, 3512, 1, 1, 1, 'V5O', 'V5P1', 'A');" &
+        " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad)" &
+        " Values (3510, 1, 1, 1, 1, 'A', 1, 1, 1), (3510, 1, 1, 1, 2, 'A', 1, 1, 1);" &
+        " Insert Into RangoDefinicionAlmacenaje (IDBodega, IDCompania, IDDefinicionAlmacenaje, IDEstadoCalidad, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+        " Values (3510, 1, 3510, 'A', 3510, 1, 1, 'P1', 1, 1, 3, 1, 1, 1);" &
+        " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (3527, 1, 'V5P1', 10, 1, 1); Insert Into ArmadoOrigen (IDArmado, IDOrigen) Values (3527, 'V5O');" &
+        " Insert Into SecuenciaDocumentoIngreso (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3510, 1, 3510, 0, '2024-01-01', 'V5I', 0);" &
+        " Insert Into SecuenciaLote (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (3510, 1, 3510, 0, '2024-01-01', 'V5L', 0);" &
+        " Insert Into ConfiguracionBodegaCompania (IDBodega, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion)" &
+        " Select 3510, IDCompania, IDSurtidoSeleccion, IDEtiquetaEmpaque, ProductoConversionTipoIngreso, IDEtiquetaEmpaqueReimpresion, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+        " Insert Into ConfiguracionContenedor (IDBodega, IDCompania, IDTipoContenedor, IDEtiqueta, MezclarOrigen, MezclarDestino, MezclarEstadoCalidad, AsociaArmadoCompleto) Values (3510, 1, 3527, 3527, 'SI', 'SI', 'SI', 'SI');" &
+        DatosMovimiento.Plantilla(3527, 7, "IDContenedor", "^FD", "NombreTipoContenedor", "^FT")
+    Private Shared ReadOnly LimpiaExtraccion As String = LimpiaResurtido & "; Delete From ConfiguracionUbicacion Where IDBodega = 3510; Delete From ConfiguracionBodegaCompania Where IDBodega = 3510; Delete From SecuenciaDocumentoIngreso Where IDBodega = 3510; Delete From SecuenciaLote Where IDBodega = 3510; Delete From Lote Where IDProducto = 'V5P1'; Delete From Armado Where IDArmado = 3527; Delete From ArmadoOrigen Where IDArmado = 3527;" &
+        " Delete From DocumentoIngreso Where IDBodega = 3510; Delete From DetalleIngreso Where IDProducto = 'V5P1'; Delete From RangoDefinicionAlmacenaje Where IDBodega = 3510; Delete From TipoContenedor Where IDTipoContenedor = 3527; Delete From ConfiguracionContenedor Where IDTipoContenedor = 3527;" &
+        " Delete From Contenedor Where IDTipoContenedor = 3527; Delete From Etiqueta Where IDEtiqueta = 3527; Delete From DetalleEtiqueta Where IDEtiqueta = 3527"
+
+    ' Asks the extraction for a box of supplier lot Lote, approved.
+    Private Shared Sub PideLote(ByVal N As Navegador, ByVal Lote As String)
+        N.Llena(N.Nombre("txtLote"), Lote).Llena(N.Nombre("txtCajasXModelo"), "1").Llena(N.Nombre("txtEstadoCalidad"), "A").Clic(N.Nombre("cmdAceptarLote"))
+    End Sub
+
+    ' RF-27 ra_ExtraccionProduccion: from Resurtido, the supplier lot, boxes and quality are given: its
+    ' pallet is shown at its location; the user confirms the location and the pallet, which goes to the
+    ' production location, then distributes: the pallet is adjusted to zero and its pieces received
+    ' there as a pallet of the production container type, and the page asks for the next lot.
+    <Fact>
+    Public Sub ExtraccionProduccionLlevaElLoteAProduccion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaExtraccion, Extraccion,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "5")
+                Assert.Equal("Radio/Traspasos/ra_ExtraccionProduccion.aspx", N.Pagina)
+                PideLote(N, "V5LP")
+                Muestra(N, "3510 Sector V5 Pasillo V5")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3510").Clic(N.Nombre("cmdAceptarUbicacion"))
+                Muestra(N, "1 cajas de 5 piezas c/u = 5 piezas")
+                N.Llena(N.Nombre("TxtPallet"), "V5T1").Clic(N.Nombre("cmdAceptarPallet"))
+                Muestra(N, "No hay mas Poductos por recolectar")
+                Assert.Equal("3512", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V5T1'"))
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                N.Clic(N.Nombre("cmdDistribuir"))
+                SinError(N)
+                Muestra(N, "Impresión completada con exito")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                Assert.Contains("txtLote", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDConjunto = 'V5T1'"))
+                Assert.Equal("3512|5|3527|V5LP|A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '|', Cantidad, '|', IDTipoContenedor, '|', LoteProveedor, '|', IDEstadoCalidad) From Conjunto Where IDBodega = 3510 And IDProducto = 'V5P1'"))
+            End Sub, Modelo)
+    End Sub
+    ' RF-27 ra_ExtraccionProduccion: a supplier lot without pallets, a location other than the pallet's and
+    ' a pallet other than the one shown are refused.
+    <Fact>
+    Public Sub ExtraccionProduccionRechazaLoteUbicacionYPalletAjenos()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaExtraccion, Extraccion,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "5")
+                PideLote(N, "V5LP9")
+                Muestra(N, "El Lote proveedor no cuenta con productos disponibles")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                PideLote(N, "V5LP")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3511").Clic(N.Nombre("cmdAceptarUbicacion"))
+                Muestra(N, "La ubicacion no corresponde, favor de dirigirse a la ubicacion 3510")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                N.Llena(N.Nombre("txtIDUbicacion"), "3510").Clic(N.Nombre("cmdAceptarUbicacion"))
+                N.Llena(N.Nombre("TxtPallet"), "V5T2").Clic(N.Nombre("cmdAceptarPallet"))
+                Muestra(N, "El Pallet no corresponde, favor de digitar el pallet V5T1")
+                Assert.Equal("3510", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'V5T1'"))
+            End Sub, Modelo)
+    End Sub
 End Class
