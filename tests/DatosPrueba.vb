@@ -129,8 +129,8 @@ Friend Module DatosPrueba
     End Function
 
     ' A user of the test's own, IDUsuario, a copy of Modelo (ADMIN, or OPERADOR for the hand-held) with its
-    ' password, role, warehouse/company and warehouse permissions, signed out (state 1) whatever Modelo's
-    ' state: signing in as it leaves Modelo's session (one open session a user) to the other tests.
+    ' password, role, warehouse/company and warehouse permissions, not signed in (whatever Modelo's state):
+    ' signing in as it leaves Modelo's session (one open session a user) to the other tests.
     Public Sub CreaUsuario(ByVal IDUsuario As String, Optional ByVal Modelo As String = "ADMIN")
         BorraUsuario(IDUsuario)
         Call New LORSANIX.DBNew_Class().EjecutaQuery("Insert Into Usuario (IDUsuario, IDEstadoUsuario, IDTipoUsuario, Password, FechaCaducidad, Nombre, ApellidoPaterno)" &
@@ -162,8 +162,8 @@ Friend Module DatosPrueba
         If Limpia <> "" Then Call New LORSANIX.DBNew_Class().EjecutaQuery(Limpia)
     End Sub
 
-    ' Runs Prueba as a test of its own: its user IDUsuario and its rows (Datos) written after Limpia
-    ' (Prepara), both removed again (Quita) however it ends.
+    ' Runs Prueba as a test of its own: its user IDUsuario (a copy of Modelo) and its rows (Datos)
+    ' written after Limpia (Prepara), both removed again (Quita) however it ends.
     Public Sub Corre(ByVal IDUsuario As String, ByVal Limpia As String, ByVal Datos As String, ByVal Prueba As Action(Of LORSANIX.DBNew_Class),
                      Optional ByVal Modelo As String = "ADMIN")
         Try
@@ -217,4 +217,14 @@ Friend Module DatosPrueba
         Next
         Return Antes
     End Function
+
+    ' The page ran without a server error (the error's whole text in the failure).
+    Public Sub SinError(ByVal N As Navegador)
+        Xunit.Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+    End Sub
+
+    ' The page shows Texto (the whole page text in the failure).
+    Public Sub Muestra(ByVal N As Navegador, ByVal Texto As String)
+        Xunit.Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
+    End Sub
 End Module
