@@ -89,11 +89,17 @@ Public Class SistemaTests
 
     <Fact>
     Public Sub PaginaSinPermisoLlevaAAccesoInvalido()
-        Dim N As New Navegador("NADIE")
-        N.PonSesion("Cia", 1L)
-        N.PonSesion("Rol", 999L)
-        N.Abre("/LORSANIX/Personal/prs_DesfirmarUsuario.aspx")
-        Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
+        If EnOtroDominio() Then Return
+        ' A signed-in user (its session open) whose role has no permission for the page.
+        DatosPrueba.CreaUsuario("Z9SIN")
+        Try
+            Dim N As Navegador = Navegador.Firmado("Z9SIN")
+            N.PonSesion("Rol", 999L)
+            N.Abre("/LORSANIX/Personal/prs_DesfirmarUsuario.aspx")
+            Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
+        Finally
+            DatosPrueba.BorraUsuario("Z9SIN")
+        End Try
     End Sub
 
     <Fact>
