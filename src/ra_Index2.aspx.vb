@@ -176,9 +176,9 @@ Inherits System.Web.UI.MobileControls.MobilePage
 
         URLi = varRF.ObtieneValor(Me.User.Identity.Name, "URL") 'obtiene ultima funcion ejecutada
 
-        ' Accepting the error returns to the login form when the last function is this page, and
-        ' otherwise to that function.
-        If URLi = "/LORSANIX/Radio/ra_Index2.aspx" Then
+        ' Accepting the error returns to the login form when the last function is this page or none
+        ' is stored (a visitor not yet signed in), and otherwise to that function.
+        If URLi = "/LORSANIX/Radio/ra_Index2.aspx" OrElse URLi = "" Then
             ActiveForm = frmSolDatos
         Else
             RedirectToMobilePage(URLi)

@@ -24,6 +24,13 @@ Public Class RadioTests
         Assert.Equal("", N.Usuario)
         Assert.Equal("Radio/ra_Index2.aspx?ReturnUrl=%2fLORSANIX%2fRadio%2fra_Index.aspx", N.Pagina)
         Assert.Contains("El password es incorrecto", N.Texto)
+        ' Aceptar on the message brings the sign-in form back, and the right password then signs in.
+        N.Clic(N.Nombre("cmdErrorAceptar"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Matches("name=""[^""]*txtPassword""", N.Html)
+        N.Llena(N.Nombre("txtIDUsuario"), "operador").Llena(N.Nombre("txtPassword"), "Lorsanix2024").Clic(N.Nombre("cmdAceptaDatos"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("9.- Salir del Sistema", N.Texto)
     End Sub
 
     <Fact>
