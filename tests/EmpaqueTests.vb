@@ -287,6 +287,93 @@ Public Class EmpaqueTests
                 Assert.DoesNotContain(">T8EE4112</option>", N.Html)
             End Sub)
     End Sub
+    ' EMP-01: warehouse 1400 of company 1400 (packing of several units a scan allowed) with its packing-label
+    ' set-up (template 1400, ConfiguracionBodegaCompania.IDEtiquetaEmpaque, sequence SecuenciaEmpaque
+    ' prefix Z4); user Z4USR works there. Master label Z4EM of shipment Z4EMB holds the picked lines of
+    ' Z4DS (destination Z4D): 4 of Z4P1 (pallet Z4C1) and 3 of Z4P2 (pallet Z4C2).
+    Private Const EmpaqueZ4 As String =
+        " Update UsuarioBodegaCompania Set IDBodega = 1400, IDCompania = 1400 Where IDUsuario = 'Z4USR';" &
+        " Insert Into Compania (IDCompania, NMonico, Nombre, RazonSocial) Values (1400, 'Z4', 'Compania Z4', 'Compania Z4');" &
+        " Insert Into ConfiguracionCompania (IDCompania, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado," &
+        " ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, MultipleEmpaque, EmpacaFraccion, EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen," &
+        " SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz, longitudconjunto, vistavisible, IDSubProyecto)" &
+        " Select 1400, IDTipoCubicacionEmbarque, IDTipoCubicacionEmpaque, AsignaExistencias, AsignaSustitutos, EmpacaConjunto, EmpacaCaja, EmpacaPieza, ValidaArmado," &
+        " ValidaCapacidadUbicacion, ConsolidadoSurtido, IDEtiquetaProducto, 'SI', EmpacaFraccion, EdicionTraspaso, VinculadoTMS, TipoRotacion, EmpaqueMultipleDoctoSalida, SolicitaEstacionOrigen," &
+        " SolicitaTipoEmpaque, RellenaPS, ActualizaCamposProductoInterfaz, longitudconjunto, vistavisible, IDSubProyecto From ConfiguracionCompania Where IDCompania = 1;" &
+        " Insert Into Bodega (IDBodega, NMonico, Nombre, RazonSocial) Values (1400, 'BODZ4', 'Bodega Z4', 'Bodega Z4'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (1400, 1400);" &
+        " Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1400, 1400, 'Z4ZEBRA');" &
+        " Insert Into ConfiguracionBodegaCompania Select 1400, 1400, IDSurtidoSeleccion, 1400, ProductoConversionTipoIngreso, 1400, InventarioInicialAUnConteo, CancelarDoctoEnCierreEmbarque, GeneraDoctoAlternativoSal, DiasVigenciaDocumento, AplicaModuloCitas, AplicaModuloPatios, SurteCjPzaDeAlmacenGral, CancelaDocumentosVencidos, Empaque, CambiaUbicacionTarea, CambiaUbicacionTareaProducto, LoteAsignaExistencia, EstadoCalidadAsignaExistencia, DevolucionMultipleDestino, CapacidadUbicacion, SolicitaPesoVolumen, PickingDinamico, CargaParcial, RelacionDetalleConjunto, UbicacionVirtual, CapturaDocumentoIngreso, IDTipoImpresion, ReabastoAutomatico1a1, PickingDinamicoSector, CapacidadPorPiezaUbicacion From ConfiguracionBodegaCompania Where IDBodega = 1 And IDCompania = 1;" &
+        " Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (1400, 'Empaque Z4', 3, '.txt');" &
+        " Insert Into DetalleEtiqueta (IDEtiqueta, IDDetalleEtiqueta, Campo, SaltoLinea, Valor) Values (1400, 1, 'EtiquetaMaestra', 'SI', '^FE');" &
+        " Insert Into SecuenciaEmpaque (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial) Values (1400, 1400, 1, 0, '2024-01-01', 'Z4', 0);" &
+        " Insert Into TipoSalida (IDTipoSalida, Nombre) Values (1400, 'Salida Z4'); Insert Into ConfiguracionSurtido (IDBodega, IDCompania, IDTipoSalida, ConfirmaProductoEmpaque) Values (1400, 1400, 1400, 'NO');" &
+        " Insert Into Zona (IDZona, Nombre, Nmonico) Values (1400, 'Zona Z4', 'Z4'); Insert Into Destino (IDDestino, IDCompania, IDZona, Nombre) Values ('Z4D', 1400, 1400, 'Tienda Z4');" &
+        " Insert Into Embarque (IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque) Values ('Z4EMB', 1400, 1400, 1);" &
+        " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega, IDAnden, CargaCamion) Values ('Z4EMB', 1, 5, 1, 1400, 1, 'NO');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDDestino) Values ('Z4DS', 1400, 1400, 1400, 'Z4D');" &
+        " Insert Into TipoProducto (IDTipoProducto, IDClaseTipoProducto, Nombre) Values (1400, 1, 'Tipo Z4'); Insert Into LineaVenta (IDLineaVenta, Nombre) Values (1400, 'Linea Z4');" &
+        " Insert Into UnidadProducto (IDUnidadProducto, IDUnidadMedidaIngreso, IDUnidadMedidaSalida, FactorIngresoAlmacen, FactorSalidaAlmacen) Values ('1400', 'PZA', 'PZA', 1, 1);" &
+        " Insert Into DefinicionAlmacenaje (IDDefinicionAlmacenaje, IDClaseDefinicionAlmacenaje, Nombre) Values (1400, 1, 'Almacenaje Z4'); Insert Into Caducidad (IDCaducidad, DiasReanalisis, DiasCaducidad) Values (1400, 30, 60);" &
+        " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, EAN13, SeEmpaca, Etiqueta, ProductoActivo)" &
+        " Values (1400, 'Z4P1', 1400, 1400, '1400', 1400, 1400, 1, 'Libro Z4 uno', '7500000001401', 'SI', 'NO', 'ACTIVO'), (1400, 'Z4P2', 1400, 1400, '1400', 1400, 1400, 1, 'Libro Z4 dos', '7500000001402', 'SI', 'NO', 'ACTIVO');" &
+        " Insert Into Conjunto (IDConjunto, IDBodega, IDCompania, IDProducto, Cantidad, UnidadXCaja, IDTipoContenedor) Values ('Z4C1', 1400, 1400, 'Z4P1', 4, 4, 1), ('Z4C2', 1400, 1400, 'Z4P2', 3, 3, 1);" &
+        " Insert Into RegistroSurtido (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, FechaHoraSurtido, IDCompania, IDProducto, IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, CantidadSurtida, IDEstadoRegistroSurtido, EtiquetaMaestra, IDConjunto)" &
+        " Values ('Z4DS', 1, 0, '2024-03-05 10:00:00', 1400, 'Z4P1', 'Z4EMB', 1, 1400, 1, 4, 2, 'Z4EM', 'Z4C1'), ('Z4DS', 2, 0, '2024-03-05 10:00:00', 1400, 'Z4P2', 'Z4EMB', 1, 1400, 1, 3, 2, 'Z4EM', 'Z4C2')"
+    Private Const LimpiaEmpaqueZ4 As String =
+        "Delete From Compania Where IDCompania = 1400; Delete From ConfiguracionCompania Where IDCompania = 1400; Delete From Bodega Where IDBodega = 1400; Delete From BodegaCompania Where IDBodega = 1400; Delete From Impresora Where IDBodega = 1400;" &
+        " Delete From ConfiguracionBodegaCompania Where IDBodega = 1400; Delete From Etiqueta Where IDEtiqueta = 1400; Delete From DetalleEtiqueta Where IDEtiqueta = 1400; Delete From SecuenciaEmpaque Where IDBodega = 1400;" &
+        " Delete From TipoSalida Where IDTipoSalida = 1400; Delete From ConfiguracionSurtido Where IDBodega = 1400; Delete From Zona Where IDZona = 1400; Delete From Destino Where IDDestino = 'Z4D';" &
+        " Delete From Embarque Where IDEmbarque = 'Z4EMB'; Delete From DetalleEmbarque Where IDEmbarque = 'Z4EMB'; Delete From DocumentoSalida Where IDDocumentoSalida = 'Z4DS';" &
+        " Delete From TipoProducto Where IDTipoProducto = 1400; Delete From LineaVenta Where IDLineaVenta = 1400; Delete From UnidadProducto Where IDUnidadProducto = '1400';" &
+        " Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 1400; Delete From Caducidad Where IDCaducidad = 1400; Delete From Producto Where IDCompania = 1400;" &
+        " Delete From Conjunto Where IDConjunto Like 'Z4%'; Delete From TransConjunto Where IDConjunto Like 'Z4%'; Delete From RegistroSurtido Where IDEmbarque = 'Z4EMB';" &
+        " Delete From EtiquetaEmpaque Where IDBodega = 1400 Or IDEmbarque = 'Z4EMB'; Delete From HistEtiquetaEmpaque Where IDEmbarque = 'Z4EMB'"
+
+    ' The picking rows of Z4EMB by line: state|master label|packing label|quantity, separated by ";".
+    Private Shared Function SurtidoZ4(ByVal DB As DBNew_Class) As String
+        Dim Filas As New List(Of String)
+        For Each R As DataRow In DB.ObtienConsulta("Select Concat(IDEstadoRegistroSurtido, '|', EtiquetaMaestra, '|', EtiquetaEmpaque, '|', CantidadSurtida) From RegistroSurtido Where IDEmbarque = 'Z4EMB' Order By IDDetalleSalida").Tables(0).Rows
+            Filas.Add(CStr(R(0)))
+        Next
+        Return String.Join(";", Filas)
+    End Function
+
+    ' EMP-01: from the menu, user Z4USR scans master label Z4EM, packs 4 of Z4P1 and 3 of Z4P2 (quantity*product)
+    ' into a new box, whose label the warehouse's sequence makes, and closes it: both picking rows carry the
+    ' box label (the master label kept as their packing label) and are closed (state 7), and the box is
+    ' numbered 1 of its destination and logged closed.
+    <Fact>
+    Public Sub EmpaqueXContenedorEmpacaEnCajaNuevaYLaCierra()
+        If EnOtroDominio() Then Return
+        Dim Etiqueta As String = Configuration.ConfigurationSettings.AppSettings("strRutaEtiqueta") & "Z4ZEBRAEmpaque00.txt"
+        File.Delete(Etiqueta)
+        Try
+            DatosPrueba.Corre("Z4USR", LimpiaEmpaqueZ4, EmpaqueZ4,
+                Sub(DB)
+                    Dim N As Navegador = Navegador.Firmado("Z4USR")
+                    N.DesdeMenu("men_IndexManejoFisico", "Empaque por contenedor")
+                    N.Llena(N.Nombre("txtIDBodega"), "1400").Llena(N.Nombre("txtEtiquetaMaestraEscaneo"), "Z4EM").Clic(N.Nombre("cmdEtiqMaestraEscaneo"))
+                    Assert.Equal("Z4EMB", N.Valor("txtIDEmbarque"))
+                    N.Llena(N.Nombre("txtIDTipoContenedor"), "1").Llena(N.Nombre("txtIDProducto"), "4*Z4P1").Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Dim Caja As String = DB.ObtienePrimerDato("Select EtiquetaEmpaque From EtiquetaEmpaque Where IDBodega = 1400")
+                    Assert.StartsWith("Z4", Caja)
+                    Assert.Equal(Caja, N.Valor("txtEtiquetaEmpaque"))
+                    N.Llena(N.Nombre("txtIDProducto"), "3*Z4P2").Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Equal("3|" & Caja & "|Z4EM|4;3|" & Caja & "|Z4EM|3", SurtidoZ4(DB))
+                    N.Llena(N.Nombre("ddlIDImpresora"), "Z4ZEBRA").Clic(N.Nombre("cmdEmpaque"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("Empaque realizado correctamente.", N.Html)
+                    Assert.Equal("7|" & Caja & "|Z4EM|4;7|" & Caja & "|Z4EM|3", SurtidoZ4(DB))
+                    Assert.Equal("Z4EMB|1|1", DB.ObtienePrimerDato("Select Concat(IDEmbarque, '|', CantidadEmpaque, '|', IDTipoEmpaque) From EtiquetaEmpaque Where EtiquetaEmpaque = '" & Caja & "'"))
+                    Assert.Equal("1", DB.ObtienePrimerDato("Select caja From HistEtiquetaEmpaque Where EtiquetaEmpaque = '" & Caja & "' And caja > 0"))
+                    Assert.Contains("^FD>:EV>" & Caja & ">69^FS", File.ReadAllText(Etiqueta))
+                End Sub)
+        Finally
+            File.Delete(Etiqueta)
+        End Try
+    End Sub
     ' EMP-05 emp_ImpresionEmpaque: from the menu, a box label no picking row carries lists nothing and
     ' the page says so.
     <Fact>
