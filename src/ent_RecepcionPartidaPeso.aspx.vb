@@ -266,6 +266,7 @@ Public Class ent_RecepcionPartidaPeso
                     "&IDDetalleIngreso=" & CLng(txtIDDetalleIngreso.Text) & _
                     "&IDConjunto=" & Trim(ddlIDConjunto.SelectedValue) & _
                     "&Cantidad=" & _Cantidad & _
+                    "&Preverificacion=NO" & _
                     "&Regreso=SI" & _
                     "&Ingreso=" & txtIngreso.Text.Trim)
                 End If
