@@ -291,7 +291,7 @@ Public Class RadioSurtidoTests
                 N.Llena(N.Nombre("txtCantidadConf"), "10").Clic(N.Nombre("cmdAceptaCantidad"))
                 N.Clic(N.Nombre("cmdCancelaProducto"))
                 N.Clic(N.Nombre("cmdUbicarEnAnden"))
-                Dim Etiqueta As String = System.Text.RegularExpressions.Regex.Match(N.Texto, "etiqueta 3300 Anden V3 3300 (\w+)").Groups(1).Value
+                Dim Etiqueta As String = System.Text.RegularExpressions.Regex.Match(N.Texto, "etiqueta Andén: 3300 Anden V3 Ubicación: 3300 Etiqueta: (\w+)").Groups(1).Value
                 Assert.NotEqual("", Etiqueta)
                 N.Llena(N.Nombre("txtEtiquetaSecuencia"), Etiqueta).Clic(N.Nombre("cmdAceptaEtiquetaSec"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)

@@ -14,6 +14,7 @@
   <mobile:Panel id="PanelNumeroConteo" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblTituloConteo" runat="server" Text="Inventario Inicial" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblCiaID" runat="server" />
       <mobile:Command id="cmdPrimerConteo" runat="server" OnClick="cmdPrimerConteo_Click" Text="Primer Conteo" />
       <mobile:Command id="cmdSegundoConteo" runat="server" OnClick="cmdSegundoConteo_Click" Text="Segundo Conteo" />
@@ -27,6 +28,7 @@
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConteo" runat="server" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblCiaDesc_SU" runat="server" />
       <mobile:Label id="lblUbicacionSU" runat="server" Text="Ubicación" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
@@ -39,7 +41,9 @@
   <mobile:Panel id="PanelConfirmacionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConteoConfPro" runat="server" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblCiaDesc_CP" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDes_CP" runat="server" />
       <mobile:Label id="lblHayProducto" runat="server" Text="¿Hay producto en la ubicación?" />
       <mobile:Command id="cmdHayProductoSI" runat="server" OnClick="cmdHayProductoSI_Click" Text="Sí" />
@@ -51,7 +55,9 @@
   <mobile:Panel id="PanelSeleccionEtiqueta" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConteoEtq" runat="server" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblCiaDesc_SE" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDesc_SE" runat="server" />
       <mobile:Label id="lblEtiquetaSE" runat="server" Text="Etiqueta" />
       <mobile:TextBox id="txtEtiquetaID" runat="server" />
@@ -65,8 +71,11 @@
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConteoProd" runat="server" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblCiaDesc_SP" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDesc_SP" runat="server" />
+      <mobile:Label runat="server" Text="Etiqueta:" />
       <mobile:Label id="lblEtiqueta_SP" runat="server" />
       <mobile:Label id="lblProductoSP" runat="server" Text="Producto" />
       <mobile:TextBox id="txtProductoID" runat="server" />
@@ -95,21 +104,21 @@
       <mobile:Label id="lblEtiqueta_DG" runat="server" />
       <mobile:Label id="lblProductoID_DG" runat="server" />
       <mobile:Label id="lblProductoDesc_DG" runat="server" />
-      <mobile:Label id="lblEdoCalidadID" runat="server" />
+      <mobile:Label id="lblEdoCalidadID" runat="server" Text="Estado de calidad:" />
       <mobile:TextBox id="txtEdoCalID" runat="server" />
-      <mobile:Label id="lblTipoContenedorID" runat="server" />
+      <mobile:Label id="lblTipoContenedorID" runat="server" Text="Tipo de contenedor:" />
       <mobile:TextBox id="txtTipoContenedorID" runat="server" />
-      <mobile:Label id="lblLoteF" runat="server" />
+      <mobile:Label id="lblLoteF" runat="server" Text="Lote fabricante:" />
       <mobile:TextBox id="txtLoteF" runat="server" />
-      <mobile:Label id="lblLoteP" runat="server" />
+      <mobile:Label id="lblLoteP" runat="server" Text="Lote proveedor:" />
       <mobile:TextBox id="txtLoteP" runat="server" />
-      <mobile:Label id="lblUnidadCaja" runat="server" />
+      <mobile:Label id="lblUnidadCaja" runat="server" Text="Unidades por caja:" />
       <mobile:TextBox id="txtUnidadCaja" runat="server" />
-      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" Text="Cajas por pallet:" />
       <mobile:TextBox id="txtCajaXConjunto" runat="server" />
-      <mobile:Label id="lblFechaCaducidad" runat="server" />
+      <mobile:Label id="lblFechaCaducidad" runat="server" Text="Fecha de caducidad:" />
       <mobile:TextBox id="txtFechaCaducidad" runat="server" />
-      <mobile:Label id="lblFechaRA" runat="server" />
+      <mobile:Label id="lblFechaRA" runat="server" Text="Fecha de reanálisis:" />
       <mobile:TextBox id="txtFechaRA" runat="server" />
       <mobile:Command id="cmdAceptaDatosG" runat="server" OnClick="cmdAceptaDatosG_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelarDatosG" runat="server" OnClick="cmdCancelarDatosG_Click" Text="Cancelar" />
@@ -141,7 +150,9 @@
   <mobile:Panel id="PanelConfirmaCerrarUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblConteo_CCU" runat="server" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblCompaniaDes_CCU" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicacionDes_CCU" runat="server" />
       <mobile:Label id="lblMensaje_CCU" runat="server" />
       <mobile:Label id="lblMensaje2_CCU" runat="server" />

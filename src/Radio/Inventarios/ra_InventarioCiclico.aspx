@@ -15,6 +15,7 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDesc_SP" runat="server" />
       <mobile:Label id="lblProductoSP" runat="server" Text="Producto" />
       <mobile:TextBox id="txtProductoID" runat="server" />
@@ -29,6 +30,7 @@
 <mobile:Form id="frmConfirmaCerrarUbicacion" runat="server">
   <mobile:Panel id="PanelConfirmaCerrarUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicacionDes_CCU" runat="server" />
       <mobile:Label id="lblMensaje_CCU" runat="server" />
       <mobile:Label id="lblMensaje2_CCU" runat="server" />
@@ -48,6 +50,7 @@
 <mobile:Form id="frmExisteProducto" runat="server">
   <mobile:Panel id="PanelExisteProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDes_EP" runat="server" />
       <mobile:Label id="lblExisteProducto" runat="server" Text="¿Existe producto en la ubicación?" />
       <mobile:Command id="cmdExisteProductoSI" runat="server" OnClick="cmdExisteProductoSI_Click" Text="Sí" />
@@ -58,21 +61,25 @@
 <mobile:Form id="frmCantidadProducto" runat="server">
   <mobile:Panel id="PanelCantidadProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDesc_CP" runat="server" />
       <mobile:Label id="lblProductoID_CP" runat="server" />
       <mobile:Label id="lblProductoDesc_CP" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad contada:" />
       <mobile:Label id="lblCantidadContada" runat="server" />
+      <mobile:Label runat="server" Text="Unidad de conteo:" />
       <mobile:Label id="lblUnidadConteo" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
-      <mobile:Label id="lblFechaCaducidad" runat="server" />
+      <mobile:Label id="lblFechaCaducidad" runat="server" Text="Fecha de caducidad:" />
       <mobile:TextBox id="txtFechaCaducidad" runat="server" />
-      <mobile:Label id="lblLoteProv" runat="server" />
+      <mobile:Label id="lblLoteProv" runat="server" Text="Lote proveedor:" />
       <mobile:TextBox id="txtLoteProv" runat="server" />
-      <mobile:Label id="lblLoteFab" runat="server" />
+      <mobile:Label id="lblLoteFab" runat="server" Text="Lote fabricante:" />
       <mobile:TextBox id="txtLoteFab" runat="server" />
-      <mobile:Label id="lblUnidadCaja" runat="server" />
+      <mobile:Label id="lblUnidadCaja" runat="server" Text="Unidades por caja:" />
       <mobile:TextBox id="txtUnidadCaja" runat="server" />
-      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" Text="Cajas por pallet:" />
       <mobile:TextBox id="txtCajaXConjunto" runat="server" />
       <mobile:Command id="cmdBusquedaArmado" runat="server" OnClick="cmdBusquedArmado_Click" Text="Buscar Armado" />
       <mobile:Command id="cmdAceptaCantidad" runat="server" OnClick="cmdAceptaCantidad_Click" Text="Aceptar" />
@@ -87,6 +94,7 @@
   </mobile:Panel>
   <mobile:Panel id="PanelConfirmaAccion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicacion_CA" runat="server" />
       <mobile:Label id="lblNota" runat="server" />
       <mobile:Command id="cmdConfirmaSiHayProducto" runat="server" OnClick="cmdConfirmaSiHayProducto_Click" Text="Sí hay producto" />
@@ -131,6 +139,7 @@
 <mobile:Form id="frmEliminaInventarioCiclico" runat="server">
   <mobile:Panel id="PanelEliminaInventarioCiclico" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDescE" runat="server" />
       <mobile:Label id="lblProductoIDE" runat="server" />
       <mobile:Label id="lblProductoDescE" runat="server" />
@@ -161,6 +170,7 @@
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblArmado" runat="server" Text="Armado" />
       <mobile:ObjectList id="listaArmados" runat="server" OnShowItemCommands="addCommandArmados" OnItemCommand="listArmados_command" />
+      <mobile:Label runat="server" Text="Armado:" />
       <mobile:SelectionList id="Seleccion" runat="server" />
       <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

@@ -55,6 +55,7 @@
       <mobile:Label id="lblLado" runat="server" />
       <mobile:Label id="lblTituloXY" runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label runat="server" Text="Nombre de la ubicación:" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
       <mobile:Command id="cmdAceptaConfirmaUbicacion" runat="server" OnClick="cmdAceptaConfirmaUbicacion_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

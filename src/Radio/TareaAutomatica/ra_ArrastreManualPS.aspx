@@ -66,6 +66,7 @@
       <mobile:Label id="lblLadoPS" runat="server" />
       <mobile:Label id="lblTituloXYPS" runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXYPS" runat="server" />
+      <mobile:Label runat="server" Text="Nombre de la ubicación:" />
       <mobile:Label id="lblNombreUbicacionPS" runat="server" />
       <mobile:Label id="lblTituloUbicacionPS" runat="server" Text="Confirme la ubicación:" />
       <mobile:TextBox id="txtIDUbicacionPS" runat="server" />
@@ -90,6 +91,7 @@
       <mobile:Label id="lblLado" runat="server" />
       <mobile:Label id="lblTituloXY" runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label runat="server" Text="Nombre de la ubicación:" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
       <mobile:Command id="cmdAceptaConfirmaUbicacion" runat="server" OnClick="cmdAceptaConfirmaUbicacion_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

@@ -40,32 +40,33 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
-      <mobile:Label id="lblProducto" runat="server" />
+      <mobile:Label id="lblProducto" runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
       <mobile:Label id="lblLote" runat="server" />
       <mobile:Label id="lblLoteDesc" runat="server" />
-      <mobile:Label id="lblCalidad" runat="server" />
+      <mobile:Label id="lblCalidad" runat="server" Text="Estado de calidad:" />
       <mobile:Label id="lblCalidadDesc" runat="server" />
-      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" Text="Cajas por pallet:" />
       <mobile:Label id="lblCajaXConjuntoDesc" runat="server" />
-      <mobile:Label id="lblUnidadXCaja" runat="server" />
+      <mobile:Label id="lblUnidadXCaja" runat="server" Text="Unidades por caja:" />
       <mobile:Label id="lblUnidadXCajaDesc" runat="server" />
-      <mobile:Label id="lblContenedor" runat="server" />
+      <mobile:Label id="lblContenedor" runat="server" Text="Tipo de contenedor:" />
       <mobile:Label id="lblContenedorDesc" runat="server" />
-      <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label id="lblCantidad" runat="server" Text="Cantidad:" />
       <mobile:Label id="lblCantidadDesc" runat="server" />
-      <mobile:Label id="lblCantidadCajas" runat="server" />
+      <mobile:Label id="lblCantidadCajas" runat="server" Text="Cajas:" />
       <mobile:Label id="lblCantidadCajasDesc" runat="server" />
-      <mobile:Label id="lblUnidades" runat="server" />
+      <mobile:Label id="lblUnidades" runat="server" Text="Unidades:" />
       <mobile:Label id="lblUnidadesDesc" runat="server" />
-      <mobile:Label id="lblCantidadConf" runat="server" />
+      <mobile:Label id="lblCantidadConf" runat="server" Text="Confirme la cantidad:" />
       <mobile:TextBox id="txtCantidadConf" runat="server" />
       <mobile:Command id="cmdAceptaCantidad" runat="server" OnClick="cmdAceptaCantidad_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCantidad" runat="server" OnClick="cmdCancelaCantidad_Click" Text="Cancelar" />
-      <mobile:Label id="lblDestino" runat="server" />
+      <mobile:Label id="lblDestino" runat="server" Text="Destino:" />
       <mobile:Label id="lblDestinoID" runat="server" />
       <mobile:Label id="lblDestinoDesc" runat="server" />
+      <mobile:Label runat="server" Text="Documento de salida:" />
       <mobile:Label id="lblIDDocumentoSalida" runat="server" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -96,6 +97,7 @@
   <mobile:Panel id="PanelUbicacionEtiqueta" runat="server">
     <mobile:DeviceSpecific id="Devicespecific12" runat="server"><Choice><ContentTemplate>
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación de staging:" />
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
       <mobile:Label id="lblEtiqueta" runat="server" />
       <mobile:Label id="lblConjuncion" runat="server" />
@@ -107,6 +109,7 @@
 <mobile:Form id="frmSolicitaProducto" runat="server">
   <mobile:Panel id="PanelSolicitaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific14" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -145,9 +148,13 @@
   <mobile:Panel id="PanelConfirmacionAnden" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP4" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblmsgConfAnden" runat="server" />
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:Label id="lblAnden" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicacionAnden" runat="server" />
+      <mobile:Label runat="server" Text="Etiqueta:" />
       <mobile:Label id="lblEtiquetaSecuencia" runat="server" />
+      <mobile:Label runat="server" Text="Confirme la etiqueta:" />
       <mobile:TextBox id="txtEtiquetaSecuencia" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaSec" runat="server" OnClick="cmdAceptaEtiquetaSec_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaSec" runat="server" OnClick="cmdCancelaEtiquetaSec_Click" Text="Cancelar" />
