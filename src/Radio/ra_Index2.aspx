@@ -4,7 +4,9 @@
 <mobile:Form id="frmSolDatos" runat="server">
   <mobile:Panel id="PanelSolDatos" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Usuario:" />
       <mobile:TextBox id="txtIDUsuario" runat="server" />
+      <mobile:Label runat="server" Text="Password:" />
       <mobile:TextBox id="txtPassword" runat="server" Password="True" />
       <mobile:Command id="cmdAceptaDatos" runat="server" OnClick="cmdAceptaDatos_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

@@ -6,6 +6,7 @@
     <mobile:DeviceSpecific id="DeviceSpecific1" runat="server"><Choice><ContentTemplate>
       <mobile:List id="lstMenuPrincipal" runat="server" OnItemCommand="lstMenuPrincipal_Click" />
       <mobile:Label id="lblNombreMenu" runat="server" />
+      <mobile:Label runat="server" Text="Opción:" />
       <mobile:TextBox id="txtOpcionMenuPrincipal" runat="server" />
       <mobile:Command id="cmdAceptaOpcionMain" runat="server" OnClick="cmdAceptaOpcionMain_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaOpcionMain" runat="server" OnClick="cmdCancelaOpcionMain_Click" Text="Cancelar" />

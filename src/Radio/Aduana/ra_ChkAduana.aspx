@@ -35,25 +35,35 @@
 <mobile:Form id="frmVerificacion" runat="server">
   <mobile:Panel id="PanelVerificacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:TextBox id="txtConjuntoID" runat="server" />
-      <mobile:TextBox id="txtCantidad" runat="server" />
-      <mobile:TextBox id="txtIDProducto" runat="server" />
-      <mobile:TextBox id="txtEstadoCalidad" runat="server" />
-      <mobile:TextBox id="txtLoteFabricante" runat="server" />
-      <mobile:TextBox id="txtLoteProveedor" runat="server" />
-      <mobile:TextBox id="txtLoteInterno" runat="server" />
-      <mobile:TextBox id="txtUnidadesPorCaja" runat="server" />
-      <mobile:TextBox id="txtCajasPorConjunto" runat="server" />
-      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
       <mobile:Label id="lblConjuntoID" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
+      <mobile:TextBox id="txtCantidad" runat="server" />
       <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Producto:" />
+      <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Label id="lblIDProducto" runat="server" />
+      <mobile:Label runat="server" Text="Estado de calidad:" />
+      <mobile:TextBox id="txtEstadoCalidad" runat="server" />
       <mobile:Label id="lblEstadoCalidad" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
+      <mobile:TextBox id="txtLoteFabricante" runat="server" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
+      <mobile:Label runat="server" Text="Lote proveedor:" />
+      <mobile:TextBox id="txtLoteProveedor" runat="server" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
+      <mobile:Label runat="server" Text="Lote interno:" />
+      <mobile:TextBox id="txtLoteInterno" runat="server" />
       <mobile:Label id="lblLoteInterno" runat="server" />
+      <mobile:Label runat="server" Text="Unidades por caja:" />
+      <mobile:TextBox id="txtUnidadesPorCaja" runat="server" />
       <mobile:Label id="lblUnidadesPorCaja" runat="server" />
+      <mobile:Label runat="server" Text="Cajas por pallet:" />
+      <mobile:TextBox id="txtCajasPorConjunto" runat="server" />
       <mobile:Label id="lblCajasPorConjunto" runat="server" />
+      <mobile:Label runat="server" Text="Fecha de caducidad:" />
+      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
       <mobile:Label id="lblFechaCaducidad" runat="server" />
       <mobile:Command id="cmdConfirmaAceptar" runat="server" OnClick="cmdConfirmaAceptar_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAceptar" runat="server" OnClick="cmdCancelaAceptar_Click" Text="Rechazar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSolicitaConjunto" runat="server">
   <mobile:Panel id="PanelSolicitaConjunto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Label id="lblTituloSolicitaConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
@@ -15,21 +16,30 @@
 <mobile:Form id="frmVerificacion" runat="server">
   <mobile:Panel id="PanelVerificacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
-      <mobile:TextBox id="txtCantidad" runat="server" />
-      <mobile:TextBox id="txtLoteFabricante" runat="server" />
-      <mobile:TextBox id="txtLoteProveedor" runat="server" />
-      <mobile:TextBox id="txtLoteInterno" runat="server" />
-      <mobile:TextBox id="txtUnidadesPorCaja" runat="server" />
-      <mobile:TextBox id="txtCajasPorConjunto" runat="server" />
-      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:Label id="lblConjuntoID" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
+      <mobile:TextBox id="txtCantidad" runat="server" />
       <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
+      <mobile:TextBox id="txtLoteFabricante" runat="server" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
+      <mobile:Label runat="server" Text="Lote proveedor:" />
+      <mobile:TextBox id="txtLoteProveedor" runat="server" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
+      <mobile:Label runat="server" Text="Lote interno:" />
+      <mobile:TextBox id="txtLoteInterno" runat="server" />
       <mobile:Label id="lblLoteInterno" runat="server" />
+      <mobile:Label runat="server" Text="Unidades por caja:" />
+      <mobile:TextBox id="txtUnidadesPorCaja" runat="server" />
       <mobile:Label id="lblUnidadesPorCaja" runat="server" />
+      <mobile:Label runat="server" Text="Cajas por pallet:" />
+      <mobile:TextBox id="txtCajasPorConjunto" runat="server" />
       <mobile:Label id="lblCajasPorConjunto" runat="server" />
+      <mobile:Label runat="server" Text="Fecha de caducidad:" />
+      <mobile:TextBox id="txtFechaCaducidad" runat="server" />
       <mobile:Label id="lblFechaCaducidad" runat="server" />
+      <mobile:Label runat="server" Text="Fecha de fabricación:" />
       <mobile:TextBox id="txtFechaFabricacion" runat="server" />
       <mobile:Label id="lblFechaFabricacion" runat="server" />
       <mobile:Label id="lblMsgConfirmaVerificacion" runat="server" />
@@ -61,9 +71,11 @@
   <mobile:Panel id="PanelCancelaPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblTituloCancelaPallet" runat="server" />
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:Label id="lblIDConjuntoCancelaPallet" runat="server" />
       <mobile:Label id="lblMsgCancelaPallet" runat="server" />
       <mobile:Label id="lblIDSeguridad" runat="server" />
+      <mobile:Label runat="server" Text="Clave de seguridad:" />
       <mobile:TextBox id="txtIDSeguridad" runat="server" />
       <mobile:Command id="cmdAceptaCancelaPallet" runat="server" OnClick="cmdAceptaCancelaPallet_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCancelaPallet" runat="server" OnClick="cmdCancelaCancelaPallet_Click" Text="Cancelar" />
@@ -73,8 +85,10 @@
 <mobile:Form id="frmVerificaProducto" runat="server">
   <mobile:Panel id="PanelValidacionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Label id="lblTituloVerificaProducto" runat="server" />
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:Label id="lblIDConjuntoVerificaProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -116,18 +130,29 @@
   <mobile:Panel id="PanelConfirmaPreverificacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblTituloCPV" runat="server" />
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:Label id="lblConjuntoIDCPV" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:Label id="lblCantidadCPV" runat="server" />
+      <mobile:Label runat="server" Text="Estado de calidad:" />
       <mobile:Label id="lblIDEstadoCalidadCPV" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
       <mobile:Label id="lblLoteFabricanteCPV" runat="server" />
+      <mobile:Label runat="server" Text="Lote proveedor:" />
       <mobile:Label id="lblLoteProveedorCPV" runat="server" />
+      <mobile:Label runat="server" Text="Lote interno:" />
       <mobile:Label id="lblLoteInternoCPV" runat="server" />
+      <mobile:Label runat="server" Text="Unidades por caja:" />
       <mobile:Label id="lblUnidadesXCajaCPV" runat="server" />
+      <mobile:Label runat="server" Text="Cajas por pallet:" />
       <mobile:Label id="lblCajasXConjuntoCPV" runat="server" />
+      <mobile:Label runat="server" Text="Fecha de caducidad:" />
       <mobile:Label id="lblFechaCaducidadCPV" runat="server" />
       <mobile:Label id="lblMsgCPV" runat="server" />
       <mobile:Label id="lblIDSeguridadCPV" runat="server" />
+      <mobile:Label runat="server" Text="Clave de seguridad:" />
       <mobile:TextBox id="txtIDSeguridadCPV" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad en unidad de medida de ingreso:" />
       <mobile:Label id="lblCantidadCPVUM" runat="server" />
       <mobile:Label id="lblCantidadCPVUM1" runat="server" />
       <mobile:Command id="cmdAceptaCPV" runat="server" OnClick="cmdAceptaCPV_Click" Text="Aceptar" />

@@ -13,7 +13,9 @@
 <mobile:Form id="frmSolicitaAndenPlacas" runat="server">
   <mobile:Panel id="PanelSolicitaAndenPlacas" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:TextBox id="txtAndenID" runat="server" />
+      <mobile:Label runat="server" Text="Placas:" />
       <mobile:TextBox id="txtPlacas" runat="server" />
       <mobile:Command id="cmdAceptaAndenConfirma" runat="server" OnClick="cmdAceptaAndenConfirma_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAndenConfirma" runat="server" OnClick="cmdCancelaAndenConfirma_Click" Text="Cancelar" />

@@ -13,6 +13,7 @@
   </mobile:Panel>
   <mobile:Panel id="PanelSolProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -38,12 +39,19 @@
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
       <mobile:Label runat="server" Text="Cantidad" />
       <mobile:TextBox id="txtCantidadRequerida" runat="server" />
+      <mobile:Label runat="server" Text="Número de partidas:" />
       <mobile:Label id="lblNumeroPartidasCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Documento de ingreso:" />
       <mobile:Label id="lblIDDocumentoIngresoCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Origen:" />
       <mobile:Label id="lblIDOrigenCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblIDProductoCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
+      <mobile:Label runat="server" Text="Lote proveedor:" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad requerida:" />
       <mobile:Label id="lbltxtCantidadRequerida" runat="server" />
       <mobile:Command id="cmdAceptaCantidad" runat="server" OnClick="cmdAceptaCantidad_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCantidad" runat="server" OnClick="cmdCancelaCantidad_Click" Text="Cancelar" />
@@ -53,13 +61,19 @@
 <mobile:Form id="frmResumenPartida" runat="server">
   <mobile:Panel id="PanelResumenPartida" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Documento de ingreso:" />
       <mobile:Label id="lblIDDocumentoIngreso" runat="server" />
+      <mobile:Label runat="server" Text="Origen:" />
       <mobile:Label id="lblIDOrigen" runat="server" />
       <mobile:Label id="lblNombreOrigen" runat="server" />
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblIDProducto" runat="server" />
       <mobile:Label id="lblNombreProducto" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad ingresada:" />
       <mobile:Label id="lblCantidadIngresada" runat="server" />
+      <mobile:Label runat="server" Text="Lote proveedor:" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
       <mobile:Command id="cmdAceptaPartida" runat="server" OnClick="cmdAceptaPartida_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaPartida" runat="server" OnClick="cmdCancelaPartida_Click" Text="Cancelar" />
@@ -87,6 +101,7 @@
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
       <mobile:Label runat="server" Text="Origen" />
       <mobile:TextBox id="txtIDOrigen" runat="server" />
+      <mobile:Label runat="server" Text="Documento de ingreso:" />
       <mobile:Label id="lblIDDocumentoIngresoOrigen" runat="server" />
       <mobile:Command id="cmdAceptaOrigen" runat="server" OnClick="cmdAceptaOrigen_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaOrigen" runat="server" OnClick="cmdCancelaOrigen_Click" Text="Cancelar" />
@@ -102,7 +117,9 @@
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:Label runat="server" Text="Pallet" />
       <mobile:TextBox id="txtIDConjunto" runat="server" />
+      <mobile:Label runat="server" Text="Documento de ingreso:" />
       <mobile:Label id="lblIDDocumentoIngresoConjunto" runat="server" />
+      <mobile:Label runat="server" Text="Número de partidas:" />
       <mobile:Label id="lblNumeroPartidasConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCanelaConjunto" runat="server" OnClick="cmdCanelaConjunto_Click" Text="Cancelar" />

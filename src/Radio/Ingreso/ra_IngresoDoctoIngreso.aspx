@@ -4,6 +4,7 @@
 <mobile:Form id="frmSolAnden" runat="server">
   <mobile:Panel id="PanelSolAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:TextBox id="txtIDAnden" runat="server" />
       <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
@@ -42,8 +43,11 @@
 <mobile:Form id="frmRecepcionXCodigo" runat="server">
   <mobile:Panel id="pnlRecepcionXCodigo" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Código:" />
       <mobile:TextBox id="txtCodigo" runat="server" />
       <mobile:Command id="cmdAceptaRecepcionPorCodigo" runat="server" OnClick="cmdAceptaRecepcionPorCodigo_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaRecepcionPorCodigo" runat="server" OnClick="cmdCancelaRecepcionPorCodigo_Click" Text="Cancelar" />
@@ -53,6 +57,7 @@
 <mobile:Form id="frmSeleccionArmado" runat="server">
   <mobile:Panel id="PanelSeleccionArmado" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoArmado" runat="server" />
       <mobile:ObjectList id="olArmados" runat="server" OnItemCommand="olArmados_command" OnShowItemCommands="addCommandArmados" />
       <mobile:Command id="cmdCancelaArmado" runat="server" OnClick="cmdCancelaArmado_Click" Text="Cancelar" />
@@ -62,22 +67,32 @@
 <mobile:Form id="frmSolDatos" runat="server">
   <mobile:Panel id="PanelSolDatos" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Estado de calidad:" />
       <mobile:TextBox id="txtIDEstadoCalidad" runat="server" />
+      <mobile:Label runat="server" Text="Lote proveedor:" />
       <mobile:TextBox id="txtLoteProveedor" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
       <mobile:TextBox id="txtLoteFabricante" runat="server" />
+      <mobile:Label runat="server" Text="Fecha de caducidad:" />
       <mobile:TextBox id="txtFechaCaducidad" runat="server" />
+      <mobile:Label runat="server" Text="Armado:" />
       <mobile:Label id="lblArmadoID" runat="server" />
       <mobile:Label id="lblEstadoCalidad" runat="server" />
       <mobile:Label id="lblLoteProveedor" runat="server" />
       <mobile:Label id="lblLoteFabricante" runat="server" />
       <mobile:Label id="lblFechaCaducidad" runat="server" />
+      <mobile:Label runat="server" Text="Observación:" />
       <mobile:TextBox id="txtObservacion" runat="server" />
+      <mobile:Label runat="server" Text="Nota 1:" />
       <mobile:TextBox id="txtNota1" runat="server" />
+      <mobile:Label runat="server" Text="Nota 2:" />
       <mobile:TextBox id="txtNota2" runat="server" />
       <mobile:Label id="lblObservacion" runat="server" />
       <mobile:Label id="lblNota1" runat="server" />
       <mobile:Label id="lblNota2" runat="server" />
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoDatos" runat="server" />
       <mobile:Label id="lblCantidad" runat="server" />
       <mobile:Command id="cmdAceptaDatos" runat="server" OnClick="cmdAceptaDatos_Click" Text="Aceptar" />

@@ -36,7 +36,9 @@
 <mobile:Form id="frmSolDatos" runat="server">
   <mobile:Panel id="PanelSolDatos" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Lote proveedor:" />
       <mobile:TextBox id="txtLoteProveedor" runat="server" />
+      <mobile:Label runat="server" Text="Lote fabricante:" />
       <mobile:TextBox id="txtLoteFabricante" runat="server" />
       <mobile:Label runat="server" Text="Ubicación" />
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
