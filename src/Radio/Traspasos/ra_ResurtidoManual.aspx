@@ -20,6 +20,7 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
@@ -29,14 +30,20 @@
 <mobile:Form id="frmSolicitaUbicacion" runat="server">
   <mobile:Panel id="PanelSolicitaUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Confirme la ubicación:" />
       <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
       <mobile:Command id="cmdAceptaUbicacionOrigen" runat="server" OnClick="cmdAceptaUbicacionOrigen_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacionOrigen" runat="server" OnClick="cmdCancelaUbicacionOrigen_Click" Text="Cancelar" />
       <mobile:Command id="cmdAceptaUbicacionDestino" runat="server" OnClick="cmdAceptaUbicacionDestino_Click" Text="Aceptar" />
+      <mobile:Label runat="server" Text="Sector:" />
       <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label runat="server" Text="Pasillo:" />
       <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label runat="server" Text="Lado:" />
       <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -45,33 +52,34 @@
 <mobile:Form id="frmSolicitaResurtido" runat="server">
   <mobile:Panel id="PanelSolicitaResurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific444" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Cantidad a resurtir:" />
       <mobile:TextBox id="txtCantidadConf" runat="server" />
-      <mobile:Label id="lblPalletConf" runat="server" />
+      <mobile:Label id="lblPalletConf" runat="server" Text="Confirme el pallet:" />
       <mobile:TextBox id="txtPalletConf" runat="server" />
-      <mobile:Label id="lblProducto" runat="server" />
+      <mobile:Label id="lblProducto" runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
       <mobile:Label id="lblLote" runat="server" />
       <mobile:Label id="lblLoteDesc" runat="server" />
-      <mobile:Label id="lblCalidad" runat="server" />
+      <mobile:Label id="lblCalidad" runat="server" Text="Estado de calidad:" />
       <mobile:Label id="lblCalidadDesc" runat="server" />
-      <mobile:Label id="lblCajaXConjunto" runat="server" />
+      <mobile:Label id="lblCajaXConjunto" runat="server" Text="Cajas por pallet:" />
       <mobile:Label id="lblCajaXConjuntoDesc" runat="server" />
-      <mobile:Label id="lblUnidadXCaja" runat="server" />
+      <mobile:Label id="lblUnidadXCaja" runat="server" Text="Unidades por caja:" />
       <mobile:Label id="lblUnidadXCajaDesc" runat="server" />
-      <mobile:Label id="lblContenedor" runat="server" />
+      <mobile:Label id="lblContenedor" runat="server" Text="Contenedor:" />
       <mobile:Label id="lblContenedorDesc" runat="server" />
       <mobile:Label id="lblCantidadRequerida" runat="server" />
       <mobile:Label id="lblCantidadRequeridaDesc" runat="server" />
       <mobile:Label id="lblCantidadSurtida" runat="server" />
       <mobile:Label id="lblCantidadSurtidaDesc" runat="server" />
-      <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label id="lblCantidad" runat="server" Text="Cantidad:" />
       <mobile:Label id="lblCantidadDesc" runat="server" />
-      <mobile:Label id="lblCantidadCajas" runat="server" />
+      <mobile:Label id="lblCantidadCajas" runat="server" Text="Cantidad de cajas:" />
       <mobile:Label id="lblCantidadCajasDesc" runat="server" />
-      <mobile:Label id="lblUnidades" runat="server" />
+      <mobile:Label id="lblUnidades" runat="server" Text="Unidades:" />
       <mobile:Label id="lblUnidadesDesc" runat="server" />
-      <mobile:Label id="lblConjunto" runat="server" />
+      <mobile:Label id="lblConjunto" runat="server" Text="Pallet:" />
       <mobile:Label id="lblConjuntoDesc" runat="server" />
       <mobile:Label id="lblCantidadConf" runat="server" />
       <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
@@ -84,22 +92,22 @@
 <mobile:Form id="frmConfirmaResurtido" runat="server">
   <mobile:Panel id="PanelConfirmaResurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
-      <mobile:Label id="lblProductoPS" runat="server" />
+      <mobile:Label id="lblProductoPS" runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoIDPS" runat="server" />
       <mobile:Label id="lblProductoDescPS" runat="server" />
       <mobile:Label id="lblLotePS" runat="server" />
       <mobile:Label id="lblLoteDescPS" runat="server" />
-      <mobile:Label id="lblCalidadPS" runat="server" />
+      <mobile:Label id="lblCalidadPS" runat="server" Text="Estado de calidad:" />
       <mobile:Label id="lblCalidadDescPS" runat="server" />
-      <mobile:Label id="lblCajaXConjuntoPS" runat="server" />
+      <mobile:Label id="lblCajaXConjuntoPS" runat="server" Text="Cajas por pallet:" />
       <mobile:Label id="lblCajaXConjuntoDescPS" runat="server" />
-      <mobile:Label id="lblUnidadXCajaPS" runat="server" />
+      <mobile:Label id="lblUnidadXCajaPS" runat="server" Text="Unidades por caja:" />
       <mobile:Label id="lblUnidadXCajaDescPS" runat="server" />
-      <mobile:Label id="lblCantidadPS" runat="server" />
+      <mobile:Label id="lblCantidadPS" runat="server" Text="Cantidad:" />
       <mobile:Label id="lblCantidadDescPS" runat="server" />
-      <mobile:Label id="lblCantidadCajasPS" runat="server" />
+      <mobile:Label id="lblCantidadCajasPS" runat="server" Text="Cantidad de cajas:" />
       <mobile:Label id="lblCantidadCajasDescPS" runat="server" />
-      <mobile:Label id="lblUnidadesPS" runat="server" />
+      <mobile:Label id="lblUnidadesPS" runat="server" Text="Unidades:" />
       <mobile:Label id="lblUnidadesDescPS" runat="server" />
       <mobile:Command id="cmdAceptaSurtido" runat="server" Text="Aceptar" />
       <mobile:Command id="cmdConfirmaResurtido" runat="server" OnClick="cmdConfirmaResurtido_Click" Text="ConfirmaResurtido" />

@@ -24,10 +24,15 @@
   <mobile:Panel id="PanelUbicacionConfirmacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="Label2" runat="server" Text="Ubicación destino:" />
+      <mobile:Label runat="server" Text="Sector:" />
       <mobile:Label id="lblSector" runat="server" />
+      <mobile:Label runat="server" Text="Pasillo:" />
       <mobile:Label id="lblPasillo" runat="server" />
+      <mobile:Label runat="server" Text="Lado:" />
       <mobile:Label id="lblLado" runat="server" />
+      <mobile:Label runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
       <mobile:Label id="Label5" runat="server" Text="Confirme la ubicación:" />
       <mobile:TextBox id="txtLocalidadConfirma" runat="server" />
@@ -60,10 +65,15 @@
   <mobile:Panel id="PanelConfirmacionUbicacionInicio" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblUbicacionInicial" runat="server" Text="Ubicación origen:" />
+      <mobile:Label runat="server" Text="Sector:" />
       <mobile:Label id="lblSector1" runat="server" />
+      <mobile:Label runat="server" Text="Pasillo:" />
       <mobile:Label id="lblPasillo1" runat="server" />
+      <mobile:Label runat="server" Text="Lado:" />
       <mobile:Label id="lblLado1" runat="server" />
+      <mobile:Label runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY1" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblNombreUbicacion1" runat="server" />
       <mobile:Label id="lblTituloPosicion" runat="server" Text="Posición:" />
       <mobile:Label id="lblPosicion" runat="server" />

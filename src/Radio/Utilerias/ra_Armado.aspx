@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -15,8 +16,11 @@
 <mobile:Form id="frmArmado" runat="server">
   <mobile:Panel id="PanelArmado" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Cajas por pallet:" />
       <mobile:TextBox id="txtCajaxPallet" runat="server" />
+      <mobile:Label runat="server" Text="Unidades por caja:" />
       <mobile:TextBox id="txtUnidadxCaja" runat="server" />
+      <mobile:Label runat="server" Text="Camas por pallet:" />
       <mobile:TextBox id="txtCamaPallet" runat="server" />
       <mobile:Label id="lblProductoIDA" runat="server" />
       <mobile:Label id="lblProductoDescA" runat="server" />
@@ -28,6 +32,7 @@
 <mobile:Form id="frmBuscaProducto" runat="server">
   <mobile:Panel id="PanelBuscaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Nombre del producto:" />
       <mobile:TextBox id="txtNombreProducto" runat="server" />
       <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
@@ -98,6 +103,7 @@
 <mobile:Form id="frmSeleccionOrigen" runat="server">
   <mobile:Panel id="PanelSeleccionOrigen" runat="server">
     <mobile:DeviceSpecific id="Devicespecific15" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Origen:" />
       <mobile:TextBox id="txtOrigenID" runat="server" />
       <mobile:Label id="lblIDArmadoAOO" runat="server" />
       <mobile:Label id="lblProductoIDAOO" runat="server" />
@@ -115,6 +121,7 @@
 <mobile:Form id="frmBuscaOrigen" runat="server">
   <mobile:Panel id="PanelBuscaOrigen" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Nombre del origen:" />
       <mobile:TextBox id="txtNombreOrigen" runat="server" />
       <mobile:Command id="cmdAceptaBuscaOrigen" runat="server" OnClick="cmdAceptaBuscaOrigen_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaBuscaOrigen" runat="server" OnClick="cmdCancelaBuscaOrigen_Click" Text="Cancelar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -15,6 +16,7 @@
 <mobile:Form id="frmBuscaProducto" runat="server">
   <mobile:Panel id="PanelBuscaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Nombre del producto:" />
       <mobile:TextBox id="txtNombreProducto" runat="server" />
       <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
@@ -34,8 +36,11 @@
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
       <mobile:Label id="lblProductoIDCPP" runat="server" />
       <mobile:Label id="lblProductoDescCPP" runat="server" />
+      <mobile:Label runat="server" Text="EAN13:" />
       <mobile:Label id="lblEANDescCPP" runat="server" />
+      <mobile:Label runat="server" Text="DUN14:" />
       <mobile:Label id="lblDUN14DescCPP" runat="server" />
+      <mobile:Label runat="server" Text="UPC128:" />
       <mobile:Label id="lblUPC128DescCPP" runat="server" />
       <mobile:Command id="cmdAceptaConsultaProducto" runat="server" OnClick="cmdAceptaConsultaProducto_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -60,8 +65,11 @@
 <mobile:Form id="frmCodigoProducto" runat="server">
   <mobile:Panel id="PanelCodigoProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="UPC128:" />
       <mobile:TextBox id="txtUPC128" runat="server" />
+      <mobile:Label runat="server" Text="DUN14:" />
       <mobile:TextBox id="txtDUN14" runat="server" />
+      <mobile:Label runat="server" Text="EAN13:" />
       <mobile:TextBox id="txtEAN13" runat="server" />
       <mobile:Label id="lblUbicaDescCP" runat="server" />
       <mobile:Label id="lblProductoIDCP" runat="server" />

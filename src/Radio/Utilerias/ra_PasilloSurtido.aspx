@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
@@ -23,7 +24,9 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProductoID" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDesc_SP" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -35,6 +38,7 @@
 <mobile:Form id="frmBuscaProducto" runat="server">
   <mobile:Panel id="PanelBuscaProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Nombre del producto:" />
       <mobile:TextBox id="txtNombreProducto" runat="server" />
       <mobile:Command id="cmdAceptaBuscaProducto" runat="server" OnClick="cmdAceptaBuscaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaBuscaProducto" runat="server" OnClick="cmdCancelaBuscaProducto_Click" Text="Cancelar" />
@@ -52,9 +56,13 @@
 <mobile:Form id="frmPasilloSurtido" runat="server">
   <mobile:Panel id="PanelPasilloSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific13" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Mínimo:" />
       <mobile:TextBox id="txtMinimo" runat="server" />
+      <mobile:Label runat="server" Text="Reordenar:" />
       <mobile:TextBox id="txtReordenar" runat="server" />
+      <mobile:Label runat="server" Text="Prioridad:" />
       <mobile:TextBox id="txtPrioridad" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDescPS" runat="server" />
       <mobile:Label id="lblProductoIDPS" runat="server" />
       <mobile:Label id="lblProductoDescPS" runat="server" />
@@ -90,6 +98,7 @@
 <mobile:Form id="frmEliminaPasilloSurtido" runat="server">
   <mobile:Panel id="PanelEliminaPasilloSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific10" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicaDescE" runat="server" />
       <mobile:Label id="lblProductoIDE" runat="server" />
       <mobile:Label id="lblProductoDescE" runat="server" />
