@@ -511,7 +511,7 @@ Public Class RadioEmpaqueTests
                 Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "5")
                 Assert.Equal("Radio/Traspasos/ra_ExtraccionProduccion.aspx", N.Pagina)
                 PideLote(N, "V5LP")
-                Muestra(N, "3510 Sector V5 Pasillo V5")
+                Muestra(N, "3510 Sector: Sector V5 Pasillo: Pasillo V5")
                 N.Llena(N.Nombre("txtIDUbicacion"), "3510").Clic(N.Nombre("cmdAceptarUbicacion"))
                 Muestra(N, "1 cajas de 5 piezas c/u = 5 piezas")
                 N.Llena(N.Nombre("TxtPallet"), "V5T1").Clic(N.Nombre("cmdAceptarPallet"))

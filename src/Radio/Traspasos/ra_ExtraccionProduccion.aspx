@@ -6,11 +6,11 @@
   <asp:Panel id="PanelSolicitaLote" runat="server">
     <asp:Label id="Label7" runat="server" />
     <asp:Label id="Label8" runat="server" />
-    <asp:Label id="Label9" runat="server" />
+    <asp:Label id="Label9" runat="server" Text="Lote proveedor:" />
     <asp:TextBox id="txtLote" runat="server" />
-    <asp:Label id="Label23" runat="server" />
+    <asp:Label id="Label23" runat="server" Text="Cantidad de cajas:" />
     <asp:TextBox id="txtCajasXModelo" runat="server" />
-    <asp:Label id="Label25" runat="server" />
+    <asp:Label id="Label25" runat="server" Text="Estado de calidad:" />
     <asp:TextBox id="txtEstadoCalidad" runat="server" />
     <asp:Button id="cmdAceptarLote" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarLote" runat="server" Text="Cancelar" />
@@ -20,17 +20,17 @@
   <asp:Panel id="PnlSolicitaUbicacion" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label4" runat="server" />
+    <asp:Label id="Label4" runat="server" Text="Ubicación:" />
     <asp:Label id="lblUbicacion" runat="server" />
-    <asp:Label id="Label17" runat="server" />
+    <asp:Label id="Label17" runat="server" Text="Sector:" />
     <asp:Label id="lblSector" runat="server" />
-    <asp:Label id="Label18" runat="server" />
+    <asp:Label id="Label18" runat="server" Text="Pasillo:" />
     <asp:Label id="LblPasillo" runat="server" />
-    <asp:Label id="Label20" runat="server" />
+    <asp:Label id="Label20" runat="server" Text="X:" />
     <asp:Label id="lblPosX" runat="server" />
-    <asp:Label id="Label22" runat="server" />
+    <asp:Label id="Label22" runat="server" Text="Y:" />
     <asp:Label id="lblPosY" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Confirme la ubicación:" />
     <asp:TextBox id="txtIDUbicacion" runat="server" />
     <asp:Button id="cmdAceptarUbicacion" runat="server" Text="Aceptar" />
   </asp:Panel>
@@ -39,14 +39,14 @@
   <asp:Panel id="pnlSolicitaPallet" runat="server">
     <asp:Label id="Label5" runat="server" />
     <asp:Label id="Label6" runat="server" />
-    <asp:Label id="Label10" runat="server" />
+    <asp:Label id="Label10" runat="server" Text="Pallet:" />
     <asp:Label id="lblPallet" runat="server" />
-    <asp:Label id="Label24" runat="server" />
+    <asp:Label id="Label24" runat="server" Text="Producto:" />
     <asp:Label id="lblProducto" runat="server" />
-    <asp:Label id="Label11" runat="server" />
+    <asp:Label id="Label11" runat="server" Text="Cantidad:" />
     <asp:Label id="lblMuestraCantidad" runat="server" />
     <asp:Label id="lblCantidad" runat="server" />
-    <asp:Label id="Label12" runat="server" />
+    <asp:Label id="Label12" runat="server" Text="Confirme el pallet:" />
     <asp:TextBox id="TxtPallet" runat="server" />
     <asp:Button id="cmdAceptarPallet" runat="server" Text="Aceptar" />
   </asp:Panel>

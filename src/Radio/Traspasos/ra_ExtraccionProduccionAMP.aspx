@@ -15,7 +15,7 @@
   <asp:Panel id="PanelSolicitaProducto" runat="server">
     <asp:Label id="Label7" runat="server" />
     <asp:Label id="Label8" runat="server" />
-    <asp:Label id="Label9" runat="server" />
+    <asp:Label id="Label9" runat="server" Text="Producto:" />
     <asp:TextBox id="txtProducto" runat="server" />
     <asp:Button id="cmdAceptarProducto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarProducto" runat="server" Text="Cancelar" />
@@ -25,7 +25,7 @@
   <asp:Panel id="pnlSolicitaCantidad" runat="server">
     <asp:Label id="Label17" runat="server" />
     <asp:Label id="Label18" runat="server" />
-    <asp:Label id="Label20" runat="server" />
+    <asp:Label id="Label20" runat="server" Text="Cantidad:" />
     <asp:TextBox id="txtCantidad" runat="server" />
     <asp:Button id="cmdAceptarCantidad" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarCantidad" runat="server" Text="Cancelar" />
@@ -35,17 +35,17 @@
   <asp:Panel id="PnlSolicitaUbicacion" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label4" runat="server" />
+    <asp:Label id="Label4" runat="server" Text="Ubicación:" />
     <asp:Label id="lblUbicacion" runat="server" />
-    <asp:Label id="Label24" runat="server" />
+    <asp:Label id="Label24" runat="server" Text="Sector:" />
     <asp:Label id="lblSector" runat="server" />
-    <asp:Label id="Label25" runat="server" />
+    <asp:Label id="Label25" runat="server" Text="Pasillo:" />
     <asp:Label id="LblPasillo" runat="server" />
-    <asp:Label id="Label26" runat="server" />
+    <asp:Label id="Label26" runat="server" Text="X:" />
     <asp:Label id="lblPosX" runat="server" />
-    <asp:Label id="Label27" runat="server" />
+    <asp:Label id="Label27" runat="server" Text="Y:" />
     <asp:Label id="lblPosY" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Confirme la ubicación:" />
     <asp:TextBox id="txtIDUbicacion" runat="server" />
     <asp:Button id="cmdAceptarUbicacion" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarUbicacion" runat="server" Text="Cancelar" />
@@ -55,13 +55,13 @@
   <asp:Panel id="pnlSolicitaPallet" runat="server">
     <asp:Label id="Label5" runat="server" />
     <asp:Label id="Label6" runat="server" />
-    <asp:Label id="Label10" runat="server" />
+    <asp:Label id="Label10" runat="server" Text="Pallet:" />
     <asp:Label id="lblPallet" runat="server" />
-    <asp:Label id="Label28" runat="server" />
+    <asp:Label id="Label28" runat="server" Text="Producto:" />
     <asp:Label id="lblProducto" runat="server" />
-    <asp:Label id="Label11" runat="server" />
+    <asp:Label id="Label11" runat="server" Text="Cantidad:" />
     <asp:Label id="lblCantidad" runat="server" />
-    <asp:Label id="Label12" runat="server" />
+    <asp:Label id="Label12" runat="server" Text="Confirme el pallet:" />
     <asp:TextBox id="TxtPallet" runat="server" />
     <asp:Button id="cmdAceptarPallet" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarPallet" runat="server" Text="Cancelar" />
