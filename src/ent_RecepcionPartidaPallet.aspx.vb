@@ -114,9 +114,9 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _IDUbicacion, _
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                                _Observacion, _Cantidad, _
+                                                                _Observacion, "", "", _Cantidad, _
                                                                 _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                                                CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                                                CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
         ElseIf Pesar = "NO" Then
             _Ingreso.CreaIngresoDetalleConVerificaUbicaConfirma(_IDDocumentoIngreso, _IDDetalleIngreso, _
@@ -125,9 +125,9 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _IDUbicacion, _
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                                _Observacion, _Cantidad, _
+                                                                _Observacion, "", "", _Cantidad, _
                                                                 _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                                                CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                                                CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
         Else
             _Ingreso.CreaIngresoDetalle(_IDDocumentoIngreso, _IDDetalleIngreso, _
@@ -136,9 +136,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
     End Sub
@@ -168,9 +168,9 @@ Public Class ent_RecepcionPartidaPallet
                                                         _IDUbicacion, _
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                        _Observacion, _Cantidad, _
+                                                        _Observacion, "", "", _Cantidad, _
                                                         _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                                        CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                        CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
         ElseIf Pesar = "NO" Then
             _Ingreso.CreaIngresoDetalleConVerificaUbica(_IDDocumentoIngreso, _IDDetalleIngreso, _
@@ -179,9 +179,9 @@ Public Class ent_RecepcionPartidaPallet
                                                         _IDUbicacion, _
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                        _Observacion, _Cantidad, _
+                                                        _Observacion, "", "", _Cantidad, _
                                                         _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                                        CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                        CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
         Else
             _Ingreso.CreaIngresoDetalle(_IDDocumentoIngreso, _IDDetalleIngreso, _
@@ -190,9 +190,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
     End Sub
@@ -221,9 +221,9 @@ Public Class ent_RecepcionPartidaPallet
                                                    _IDUbicacion, _
                                                    _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                    _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                   _Observacion, _Cantidad, _
+                                                   _Observacion, "", "", _Cantidad, _
                                                    _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                                   CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                   CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
         ElseIf Pesar = "NO" Then
             _Ingreso.CreaIngresoDetalleConVerifica(_IDDocumentoIngreso, _IDDetalleIngreso, _
@@ -232,9 +232,9 @@ Public Class ent_RecepcionPartidaPallet
                                                   _IDUbicacion, _
                                                   _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                   _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                  _Observacion, _Cantidad, _
+                                                  _Observacion, "", "", _Cantidad, _
                                                   _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                                  CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                  CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
         Else
             _Ingreso.CreaIngresoDetalle(_IDDocumentoIngreso, _IDDetalleIngreso, _
@@ -243,9 +243,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
     End Sub
@@ -278,9 +278,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
         If VerificacionAutomatica = "SI" And UbicacionAutomatica = "NO" Then
@@ -688,9 +688,9 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _IDUbicacion, _
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                                _Observacion, _Cantidad, _
+                                                                _Observacion, "", "", _Cantidad, _
                                                                 _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                                                CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                                                CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
             IDTipoTransaccion = TipoTransaccion.ConfirmaUbicacion
         ElseIf _Pesar = "NO" Then
@@ -700,9 +700,9 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _IDUbicacion, _
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                                _Observacion, _Cantidad, _
+                                                                _Observacion, "", "", _Cantidad, _
                                                                 _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                                                CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                                                CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
             IDTipoTransaccion = TipoTransaccion.ConfirmaUbicacion
         Else
@@ -712,9 +712,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             IDTipoTransaccion = TipoTransaccion.CreaConjunto
         End If
@@ -739,9 +739,9 @@ Public Class ent_RecepcionPartidaPallet
                                                         _IDUbicacion, _
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                        _Observacion, _Cantidad, _
+                                                        _Observacion, "", "", _Cantidad, _
                                                         _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                                        CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                        CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
             ' 3 is TipoTransaccion.AsignaUbicacion.
             IDTipoTransaccion = 3
@@ -752,9 +752,9 @@ Public Class ent_RecepcionPartidaPallet
                                                         _IDUbicacion, _
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                        _Observacion, _Cantidad, _
+                                                        _Observacion, "", "", _Cantidad, _
                                                         _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                                        CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                        CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
             IDTipoTransaccion = 3
         Else
@@ -764,9 +764,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             ' 1 is TipoTransaccion.CreaConjunto.
             IDTipoTransaccion = 1
@@ -793,9 +793,9 @@ Public Class ent_RecepcionPartidaPallet
                                                    _IDUbicacion, _
                                                    _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                    _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                   _Observacion, _Cantidad, _
+                                                   _Observacion, "", "", _Cantidad, _
                                                    _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                                   CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                   CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
             ' 2 is TipoTransaccion.VerificaConjunto.
             IDTipoTransaccion = 2
@@ -806,9 +806,9 @@ Public Class ent_RecepcionPartidaPallet
                                                   _IDUbicacion, _
                                                   _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                   _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                                  _Observacion, _Cantidad, _
+                                                  _Observacion, "", "", _Cantidad, _
                                                   _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                                  CajasPorConjunto, UnidadesPorCaja, 0, 0)
+                                                  CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
             IDTipoTransaccion = 2
         Else
@@ -818,9 +818,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             IDTipoTransaccion = 1
         End If
@@ -851,9 +851,9 @@ Public Class ent_RecepcionPartidaPallet
                                         _IDUbicacion, _
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
-                                        _Observacion, _Cantidad, _
+                                        _Observacion, "", "", _Cantidad, _
                                         _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
-                                        CajasPorConjunto, UnidadesPorCaja, 0, 0, Nothing)
+                                        CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             IDTipoTransaccion = 1
         End If
