@@ -423,7 +423,7 @@ Public Class RadioCargaTests
                 N.Clic(N.Nombre("cmdCancelaEtiqueta"))
                 N.Llena(N.Nombre("txtOpcionMenuCargaCamion"), "8").Clic(N.Nombre("cmdAceptaOpcionCargaCamion"))
                 N.Teclea("txtIDDestino", "V4D20", "cmdAceptaDestino")
-                Assert.Contains("V4EM20A V4 1 2, 5", N.Texto)
+                Assert.Contains("Etiqueta maestra: V4EM20A Pasillo: V4 Lado: 1 Posición X, Y: 2, 5", N.Texto)
             End Sub, "OPERADOR")
     End Sub
 

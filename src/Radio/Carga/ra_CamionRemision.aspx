@@ -28,6 +28,7 @@
 <mobile:Form id="frmSeleccionAnden" runat="server">
   <mobile:Panel id="PanelSeleccionAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:TextBox id="txtAndenID" runat="server" />
       <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
@@ -37,6 +38,7 @@
 <mobile:Form id="frmSolEtiquetaMaestra" runat="server">
   <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />

@@ -12,8 +12,9 @@
 <mobile:Form id="frmSolicitaAnden" runat="server">
   <mobile:Panel id="PanelSolicitaAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
-      <mobile:Label id="lblPlacasID" runat="server" />
+      <mobile:Label id="lblPlacasID" runat="server" Text="Placas:" />
       <mobile:TextBox id="txtPlacasID" runat="server" />
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:TextBox id="txtAndenID" runat="server" />
       <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
@@ -23,6 +24,7 @@
 <mobile:Form id="frmSolEtiquetaMaestra" runat="server">
   <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
@@ -44,10 +46,12 @@
 <mobile:Form id="frmSolCantidadProducto" runat="server">
   <mobile:Panel id="PanelSolCantidadProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
-      <mobile:Label id="lblCantTot" runat="server" />
+      <mobile:Label id="lblCantTot" runat="server" Text="Cantidad total:" />
       <mobile:Label id="lblCantTotDesc" runat="server" />
       <mobile:Command id="cmdAceptaCantidadProducto" runat="server" OnClick="cmdAceptaCantidadProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCantidadProducto" runat="server" OnClick="cmdCancelaCantidadProducto_Click" Text="Cancelar" />
@@ -60,6 +64,7 @@
 <mobile:Form id="frmConfirmaCantidad" runat="server">
   <mobile:Panel id="PanelConfirmaCantidad" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Confirme la cantidad:" />
       <mobile:TextBox id="txtConfirmaCantidad" runat="server" />
       <mobile:Command id="cmdAceptaConfirmaCantidad" runat="server" OnClick="cmdAceptaConfirmaCantidad_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaConfirmaCantidad" runat="server" OnClick="cmdCancelaConfirmaCantidad_Click" Text="Cancelar" />
@@ -82,7 +87,9 @@
 <mobile:Form id="frmPswSupervisor" runat="server">
   <mobile:Panel id="PanelPswSupervisor" runat="server">
     <mobile:DeviceSpecific id="Devicespecific9" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Supervisor:" />
       <mobile:TextBox id="txtIDUsuarioSup" runat="server" />
+      <mobile:Label runat="server" Text="Password:" />
       <mobile:TextBox id="txtPasswordSup" runat="server" Password="True" />
       <mobile:Command id="cmdAceptarPsw" runat="server" OnClick="cmdAceptarPsw_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -95,8 +102,10 @@
   </mobile:Panel>
   <mobile:Panel id="PanelValidaProducto" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblValProdCod" runat="server" />
       <mobile:Label id="lblValProdDesc" runat="server" />
+      <mobile:Label runat="server" Text="Confirme el producto:" />
       <mobile:TextBox id="txtValProducto" runat="server" />
       <mobile:Command id="cmdAceptaValProducto" runat="server" OnClick="cmdAceptaValProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaValProducto" runat="server" OnClick="cmdCancelaValProducto_Click" Text="Cancelar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSelDestino" runat="server">
   <mobile:Panel id="PanelSelDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Destino:" />
       <mobile:TextBox id="txtIDDestino" runat="server" />
       <mobile:Command id="cmdAceptaDestino" runat="server" OnClick="cmdAceptaDestino_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaDestino" runat="server" OnClick="cmdCancelaDestino_Click" Text="Cancelar" />
@@ -13,11 +14,17 @@
 <mobile:Form id="frmSelEtiquetaMaestra" runat="server">
   <mobile:Panel id="panelSelEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Destino:" />
       <mobile:Label id="lblNombreDestino" runat="server" />
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:Label id="lblEtiquetaMaestra" runat="server" />
+      <mobile:Label runat="server" Text="Pasillo:" />
       <mobile:Label id="lblIDPasillo" runat="server" />
+      <mobile:Label runat="server" Text="Lado:" />
       <mobile:Label id="lblIDLado" runat="server" />
+      <mobile:Label runat="server" Text="Posición X, Y:" />
       <mobile:Label id="lblXY" runat="server" />
+      <mobile:Label runat="server" Text="Confirme la etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaMaestra" runat="server" />
       <mobile:Command id="cmdAceptaEtiqueta" runat="server" OnClick="cmdAceptaEtiqueta_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiqueta" runat="server" OnClick="cmdCancelaEtiqueta_Click" Text="Cancelar" />

@@ -4,8 +4,9 @@
 <mobile:Form id="frmSolicitaAnden" runat="server">
   <mobile:Panel id="PanelSolicitaAnden" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
-      <mobile:Label id="lblPlacasID" runat="server" />
+      <mobile:Label id="lblPlacasID" runat="server" Text="Placas:" />
       <mobile:TextBox id="txtPlacasID" runat="server" />
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:TextBox id="txtAndenID" runat="server" />
       <mobile:Command id="cmdAceptaAnden" runat="server" OnClick="cmdAceptaAnden_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaAnden" runat="server" OnClick="cmdCancelaAnden_Click" Text="Cancelar" />
@@ -15,6 +16,7 @@
 <mobile:Form id="frmSolEtiquetaMaestra" runat="server">
   <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
@@ -28,12 +30,14 @@
 <mobile:Form id="frmSolCantidadProducto" runat="server">
   <mobile:Panel id="PanelSolCantidadProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
       <mobile:Label id="lblCantTot" runat="server" />
       <mobile:Label id="lblCantTotDesc" runat="server" />
       <mobile:Command id="cmdAceptaCantidadProducto" runat="server" OnClick="cmdAceptaCantidadProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaCantidadProducto" runat="server" OnClick="cmdCancelaCantidadProducto_Click" Text="Cancelar" />
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
   </mobile:Panel>
@@ -89,6 +93,7 @@
 <mobile:Form id="frmSolicitaProducto" runat="server">
   <mobile:Panel id="PanelSolicitaProducto" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtIDProducto" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCantidadProducto" runat="server" OnClick="cmdCantidadProducto_Click" Text="Cantidad" />

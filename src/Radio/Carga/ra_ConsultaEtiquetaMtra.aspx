@@ -4,6 +4,7 @@
 <mobile:Form id="frmSolEtiquetaMaestra" runat="server">
   <mobile:Panel id="PanelSolEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific7" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
@@ -37,12 +38,16 @@
 <mobile:Form id="frmConsultaEtiqueta" runat="server">
   <mobile:Panel id="PanelConsultaEtiqueta" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Bodega:" />
       <mobile:Label id="lblIDBodega" runat="server" />
       <mobile:Label id="lblNombreBodega" runat="server" />
+      <mobile:Label runat="server" Text="Compañía:" />
       <mobile:Label id="lblIDCompania" runat="server" />
       <mobile:Label id="lblNombreCompania" runat="server" />
+      <mobile:Label runat="server" Text="Andén:" />
       <mobile:Label id="lblIDAnden" runat="server" />
       <mobile:Label id="lblNombreAnden" runat="server" />
+      <mobile:Label runat="server" Text="Estado:" />
       <mobile:Label id="lblNombreEstado" runat="server" />
       <mobile:Command id="cmdRegresar" runat="server" OnClick="cmdRegresar_Click" Text="Regresar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

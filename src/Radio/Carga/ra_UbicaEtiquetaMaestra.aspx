@@ -4,6 +4,7 @@
 <mobile:Form id="frmSelEtiquetaMaestra" runat="server">
   <mobile:Panel id="panelSelEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaMaestra" runat="server" />
       <mobile:Command id="cmdAceptaEtiqueta" runat="server" OnClick="cmdAceptaEtiqueta_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiqueta" runat="server" OnClick="cmdCancelaEtiqueta_Click" Text="Cancelar" />
@@ -13,7 +14,9 @@
 <mobile:Form id="frmSelUbicacion" runat="server">
   <mobile:Panel id="panelSelUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Destino:" />
       <mobile:Label id="lblNombreDestino" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtIDUbicacion" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionConjunto" runat="server">
   <mobile:Panel id="PanelSeleccionConjunto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Pallet o contenedor:" />
       <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />
@@ -21,19 +22,32 @@
 <mobile:Form id="frmDatosPallet" runat="server">
   <mobile:Panel id="PanelDatosPallet" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:Label id="lblCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Estado de calidad:" />
       <mobile:Label id="lblEstadoCalidadID" runat="server" />
+      <mobile:Label runat="server" Text="Documento de ingreso:" />
       <mobile:Label id="lblDoctoIngresoID" runat="server" />
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:Label id="lblUbicacionID" runat="server" />
+      <mobile:Label runat="server" Text="Área:" />
       <mobile:Label id="lblAreaID" runat="server" />
+      <mobile:Label runat="server" Text="Sector:" />
       <mobile:Label id="lblSectorID" runat="server" />
+      <mobile:Label runat="server" Text="Pasillo:" />
       <mobile:Label id="lblPasilloID" runat="server" />
+      <mobile:Label runat="server" Text="Lado:" />
       <mobile:Label id="lblLadoID" runat="server" />
+      <mobile:Label runat="server" Text="X:" />
       <mobile:Label id="lblPosX" runat="server" />
+      <mobile:Label runat="server" Text="Y:" />
       <mobile:Label id="lblPosY" runat="server" />
+      <mobile:Label runat="server" Text="Nombre de la ubicación:" />
       <mobile:Label id="lblNombreUbicacion" runat="server" />
+      <mobile:Label runat="server" Text="Impresora origen:" />
       <mobile:Label id="lblImpresoraOrigen" runat="server" />
       <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>

@@ -12,10 +12,14 @@
 <mobile:Form id="frmConsultaInventarioBodega" runat="server">
   <mobile:Panel id="PanelConsultaInventarioBodega" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
+      <mobile:Label runat="server" Text="Inventario total:" />
       <mobile:Label id="lblInventarioTotal" runat="server" />
+      <mobile:Label runat="server" Text="Inventario asignado:" />
       <mobile:Label id="lblInventarioAsignado" runat="server" />
+      <mobile:Label runat="server" Text="Inventario disponible:" />
       <mobile:Label id="lblInventarioDisponible" runat="server" />
       <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
     </ContentTemplate></Choice></mobile:DeviceSpecific>
@@ -32,6 +36,7 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific4" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionProducto" runat="server">
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Command id="cmdAceptaProducto" runat="server" OnClick="cmdAceptaProducto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaProducto" runat="server" OnClick="cmdCancelaProducto_Click" Text="Cancelar" />
@@ -45,6 +46,7 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="DeviceSpecificP2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Command id="cmdAceptar" runat="server" OnClick="cmdAceptar_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />

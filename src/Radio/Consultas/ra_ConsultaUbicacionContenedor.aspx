@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />

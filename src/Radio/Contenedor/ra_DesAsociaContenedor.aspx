@@ -10,6 +10,7 @@
 <mobile:Form id="frmSeleccionConjunto" runat="server">
   <mobile:Panel id="PanelSeleccionConjunto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:TextBox id="txtIDConjunto" runat="server" />
       <mobile:Command id="cmdAceptaConjunto" runat="server" OnClick="cmdAceptaConjunto_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaConjunto" runat="server" OnClick="cmdCancelaConjunto_Click" Text="Cancelar" />

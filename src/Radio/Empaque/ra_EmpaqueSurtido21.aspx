@@ -4,6 +4,7 @@
 <mobile:Form id="frmSelEtiquetaMaestra" runat="server">
   <mobile:Panel id="PanelSelEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaMaestra" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaMaestra" runat="server" OnClick="cmdAceptaEtiquetaMaestra_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaMaestra" runat="server" OnClick="cmdCancelaEtiquetaMaestra_Click" Text="Cancelar" />
@@ -23,6 +24,7 @@
 <mobile:Form id="frmSelEtiquetaEmpaque" runat="server">
   <mobile:Panel id="PanelSelEtiquetaEmpaque" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta de empaque:" />
       <mobile:TextBox id="txtEtiquetaEmpaque" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaEmpaque" runat="server" OnClick="cmdAceptaEtiquetaEmpaque_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaEmpaque" runat="server" OnClick="cmdCancelaEtiquetaEmpaque_Click" Text="Cancelar" />
@@ -32,12 +34,19 @@
 <mobile:Form id="frmSelDatos" runat="server">
   <mobile:Panel id="PanelSelDatos" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:Label id="lblEtiquetaMaestra" runat="server" />
+      <mobile:Label runat="server" Text="Etiqueta de empaque:" />
       <mobile:Label id="lblEtiquetaEmpaque" runat="server" />
+      <mobile:Label runat="server" Text="Peso:" />
       <mobile:Label id="lblPeso" runat="server" />
+      <mobile:Label runat="server" Text="Piezas:" />
       <mobile:Label id="lblPiezas" runat="server" />
+      <mobile:Label runat="server" Text="Carga de camión:" />
       <mobile:TextBox id="txtCargaCamion" runat="server" />
+      <mobile:Label runat="server" Text="Estado de registro de surtido:" />
       <mobile:TextBox id="txtIDEstadoRegistroSurtido" runat="server" />
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProducto" runat="server" />
       <mobile:Command id="cmdAceptaDatos" runat="server" OnClick="cmdAceptaDatos_Click" Text="Aceptar" />
       <mobile:Command id="cmdCerrarEtiquetaEmpaque" runat="server" OnClick="cmdCerrarEtiquetaEmpaque_Click" Text="CerrarEtiquetaEmpaque" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSelContenedor" runat="server">
   <mobile:Panel id="PanelSelContenedor" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Contenedor:" />
       <mobile:TextBox id="txtIDContenedor" runat="server" />
       <mobile:Command id="cmdAceptaContenedor" runat="server" OnClick="cmdAceptaContenedor_Click" Text="Aceptar" />
       <mobile:Command id="cmdCerrarDocumento" runat="server" OnClick="cmdCerrarDocumento_Click" Text="Cerrar Documento" />

@@ -26,6 +26,7 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific3" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Command id="cmdAceptaUbicacion" runat="server" OnClick="cmdAceptaUbicacion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaUbicacion" runat="server" OnClick="cmdCancelaUbicacion_Click" Text="Cancelar" />
@@ -36,10 +37,14 @@
 <mobile:Form id="frmRegistraSurtido" runat="server">
   <mobile:Panel id="PanelRegistraSurtido" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
+      <mobile:Label runat="server" Text="Pallet:" />
       <mobile:Label id="lblPallet" runat="server" />
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblProductoDesc" runat="server" />
+      <mobile:Label runat="server" Text="Cantidad del pallet:" />
       <mobile:Label id="lblCantidad" runat="server" />
       <mobile:Command id="cmdAceptaSurtido" runat="server" OnClick="cmdAceptaSurtido_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaSurtido" runat="server" OnClick="cmdCancelaSurtido_Click" Text="Cancelar" />

@@ -4,6 +4,7 @@
 <mobile:Form id="frmSeleccionEquipo" runat="server">
   <mobile:Panel id="PanelSeleccionEquipo" runat="server">
     <mobile:DeviceSpecific id="Devicespecific6" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Equipo:" />
       <mobile:TextBox id="txtEquipoID" runat="server" />
       <mobile:Command id="cmdAceptaEquipo" runat="server" OnClick="cmdAceptaEquipo_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEquipo" runat="server" OnClick="cmdCancelaEquipo_Click" Text="Cancelar" />
@@ -13,6 +14,7 @@
 <mobile:Form id="frmSeleccionDestino" runat="server">
   <mobile:Panel id="PanelSeleccionDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific1" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Destino:" />
       <mobile:TextBox id="txtDestinoID" runat="server" />
       <mobile:Command id="cmdBuscaDestino" runat="server" OnClick="cmdBuscaDestino_Click" Text="BuscaDestino" />
       <mobile:Command id="cmdSalir" runat="server" OnClick="cmdSalir_Click" Text="Salir" />
@@ -24,6 +26,7 @@
 <mobile:Form id="frmBuscaDestino" runat="server">
   <mobile:Panel id="PanelBuscaDestino" runat="server">
     <mobile:DeviceSpecific id="Devicespecific5" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Nombre del destino:" />
       <mobile:TextBox id="txtNombreDestino" runat="server" />
       <mobile:Command id="cmdAceptaBuscaDestino" runat="server" OnClick="cmdAceptaBuscaDestino_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaBuscaDestino" runat="server" OnClick="cmdCancelaBuscaDestino_Click" Text="Cancelar" />
@@ -41,6 +44,7 @@
 <mobile:Form id="frmSeleccionUbicacion" runat="server">
   <mobile:Panel id="PanelSeleccionUbicacion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific8" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Ubicación:" />
       <mobile:TextBox id="txtUbicacionID" runat="server" />
       <mobile:Label id="lblDestinoID" runat="server" />
       <mobile:Label id="lblNombreDestino" runat="server" />
@@ -68,6 +72,7 @@
   </mobile:Panel>
   <mobile:Panel id="PanelSeleccionProducto" runat="server">
     <mobile:DeviceSpecific id="Devicespecific2" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Producto:" />
       <mobile:TextBox id="txtProductoID" runat="server" />
       <mobile:Label id="lblUbicacionID" runat="server" />
       <mobile:Label id="lblUbicacionDesc" runat="server" />
@@ -100,10 +105,11 @@
 <mobile:Form id="frmSurtidoSeleccion" runat="server">
   <mobile:Panel id="PanelSurtidoSeleccion" runat="server">
     <mobile:DeviceSpecific id="Devicespecific11" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Cantidad:" />
       <mobile:TextBox id="txtCantidad" runat="server" />
       <mobile:Label id="lblProductoID" runat="server" />
       <mobile:Label id="lblNombreProducto" runat="server" />
-      <mobile:Label id="lblUnidadMedida" runat="server" />
+      <mobile:Label id="lblUnidadMedida" runat="server" Text="Unidad de medida:" />
       <mobile:Label id="lblUnidadMedidaDesc" runat="server" />
       <mobile:Command id="cmdAceptaSurtidoSeleccion" runat="server" OnClick="cmdAceptaSurtidoSeleccion_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaSurtidoSeleccion" runat="server" OnClick="cmdCancelaSurtidoSeleccion_Click" Text="Cancelar" />
@@ -137,6 +143,7 @@
 <mobile:Form id="frmEtiquetaMaestra" runat="server">
   <mobile:Panel id="PanelEtiquetaMaestra" runat="server">
     <mobile:DeviceSpecific id="Devicespecific15" runat="server"><Choice><ContentTemplate>
+      <mobile:Label runat="server" Text="Etiqueta maestra:" />
       <mobile:TextBox id="txtEtiquetaM" runat="server" />
       <mobile:Command id="cmdAceptaEtiquetaM" runat="server" OnClick="cmdAceptaEtiquetaM_Click" Text="Aceptar" />
       <mobile:Command id="cmdCancelaEtiquetaM" runat="server" OnClick="cmdCancelaEtiquetaM_Click" Text="Cancelar" />
