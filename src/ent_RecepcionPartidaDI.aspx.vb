@@ -298,15 +298,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             ' Set even if the call failed. The caller checks _Ingreso.Err before using
             ' _TipoMensaje.
             _TipoMensaje = TipoTransaccion.ConfirmaUbicacion
@@ -332,15 +331,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             _TipoMensaje = TipoTransaccion.ConfirmaUbicacion
             Me.IDTipoTransaccion = TipoTransaccion.ConfirmaUbicacion
             Return
@@ -365,15 +363,14 @@ Partial Public Class ent_RecepcionPartidaDI
             _FechaFactura, _
             _FechaCaducidad, _
             _Observacion, _
+            "", "", _
             _Cantidad, _
             _IDRol, _
             _IDNivelImpresionEtiqueta, _
-            0, _
+            Nothing, _
             _IDDestino, _
             _CajaXConjunto, _
-            _UnidadXCaja, _
-            0, _
-            0)
+            _UnidadXCaja)
         _TipoMensaje = TipoTransaccion.CreaConjunto
         Me.IDTipoTransaccion = TipoTransaccion.CreaConjunto
     End Sub
@@ -424,15 +421,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             _TipoMensaje = TipoTransaccion.AsignaUbicacion
             Me.IDTipoTransaccion = TipoTransaccion.AsignaUbicacion
             Return
@@ -456,15 +452,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             _TipoMensaje = TipoTransaccion.AsignaUbicacion
             Me.IDTipoTransaccion = TipoTransaccion.AsignaUbicacion
             Return
@@ -487,15 +482,14 @@ Partial Public Class ent_RecepcionPartidaDI
             _FechaFactura, _
             _FechaCaducidad, _
             _Observacion, _
+            "", "", _
             _Cantidad, _
             _IDRol, _
             _IDNivelImpresionEtiqueta, _
-            0, _
+            Nothing, _
             _IDDestino, _
             _CajaXConjunto, _
-            _UnidadXCaja, _
-            0, _
-            0)
+            _UnidadXCaja)
         _TipoMensaje = TipoTransaccion.CreaConjunto
         Me.IDTipoTransaccion = TipoTransaccion.CreaConjunto
     End Sub
@@ -547,15 +541,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             _TipoMensaje = TipoTransaccion.VerificaConjunto
             Me.IDTipoTransaccion = TipoTransaccion.VerificaConjunto
             Return
@@ -578,15 +571,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             _TipoMensaje = TipoTransaccion.VerificaConjunto
             Me.IDTipoTransaccion = TipoTransaccion.VerificaConjunto
             Return
@@ -609,15 +601,14 @@ Partial Public Class ent_RecepcionPartidaDI
             _FechaFactura, _
             _FechaCaducidad, _
             _Observacion, _
+            "", "", _
             _Cantidad, _
             _IDRol, _
             _IDNivelImpresionEtiqueta, _
-            0, _
+            Nothing, _
             _IDDestino, _
             _CajaXConjunto, _
-            _UnidadXCaja, _
-            0, _
-            0)
+            _UnidadXCaja)
         _TipoMensaje = TipoTransaccion.CreaConjunto
         Me.IDTipoTransaccion = TipoTransaccion.CreaConjunto
     End Sub
@@ -674,15 +665,14 @@ Partial Public Class ent_RecepcionPartidaDI
                 _FechaFactura, _
                 _FechaCaducidad, _
                 _Observacion, _
+                "", "", _
                 _Cantidad, _
                 _IDRol, _
                 _IDNivelImpresionEtiqueta, _
-                0, _
+                Nothing, _
                 _IDDestino, _
                 _CajaXConjunto, _
-                _UnidadXCaja, _
-                0, _
-                0)
+                _UnidadXCaja)
             _TipoMensaje = TipoTransaccion.CreaConjunto
             Me.IDTipoTransaccion = TipoTransaccion.CreaConjunto
         End If
