@@ -106,7 +106,7 @@ Public Class ent_RecepcionPartidaPallet
         If PesarProducto = "NO" Then
             ' Either weighing setting equal to "NO" takes the full create, verify, locate and
             ' confirm path. Only when neither is "NO" does the receipt fall back to a plain
-            ' create, reported as message 1. The destination argument is 0 because this path has
+            ' create, reported as message 1. The destination argument is Nothing because this path has
             ' no destination.
             _Ingreso.CreaIngresoDetalleConVerificaUbicaConfirma(_IDDocumentoIngreso, _IDDetalleIngreso, _
                                                                 _IDBodega, _IDUsuario, _
@@ -115,7 +115,7 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                                 _Observacion, "", "", _Cantidad, _
-                                                                _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                                                _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                                                 CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
         ElseIf Pesar = "NO" Then
@@ -126,7 +126,7 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                                 _Observacion, "", "", _Cantidad, _
-                                                                _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                                                _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                                                 CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
         Else
@@ -137,7 +137,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
@@ -169,7 +169,7 @@ Public Class ent_RecepcionPartidaPallet
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                         _Observacion, "", "", _Cantidad, _
-                                                        _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                                         CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
         ElseIf Pesar = "NO" Then
@@ -180,7 +180,7 @@ Public Class ent_RecepcionPartidaPallet
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                         _Observacion, "", "", _Cantidad, _
-                                                        _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                                         CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
         Else
@@ -191,7 +191,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
@@ -222,7 +222,7 @@ Public Class ent_RecepcionPartidaPallet
                                                    _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                    _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                    _Observacion, "", "", _Cantidad, _
-                                                   _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                                   _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                                    CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
         ElseIf Pesar = "NO" Then
@@ -233,7 +233,7 @@ Public Class ent_RecepcionPartidaPallet
                                                   _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                   _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                   _Observacion, "", "", _Cantidad, _
-                                                  _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                                  _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                                   CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
         Else
@@ -244,7 +244,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
@@ -279,7 +279,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, 0, _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
         End If
@@ -689,7 +689,7 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                                 _Observacion, "", "", _Cantidad, _
-                                                                _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                                                _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                                                 CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
             IDTipoTransaccion = TipoTransaccion.ConfirmaUbicacion
@@ -701,7 +701,7 @@ Public Class ent_RecepcionPartidaPallet
                                                                 _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                                 _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                                 _Observacion, "", "", _Cantidad, _
-                                                                _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                                                _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                                                 CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 4
             IDTipoTransaccion = TipoTransaccion.ConfirmaUbicacion
@@ -713,7 +713,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             IDTipoTransaccion = TipoTransaccion.CreaConjunto
@@ -740,7 +740,7 @@ Public Class ent_RecepcionPartidaPallet
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                         _Observacion, "", "", _Cantidad, _
-                                                        _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                                         CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
             ' 3 is TipoTransaccion.AsignaUbicacion.
@@ -753,7 +753,7 @@ Public Class ent_RecepcionPartidaPallet
                                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                         _Observacion, "", "", _Cantidad, _
-                                                        _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                                         CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 3
             IDTipoTransaccion = 3
@@ -765,7 +765,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             ' 1 is TipoTransaccion.CreaConjunto.
@@ -794,7 +794,7 @@ Public Class ent_RecepcionPartidaPallet
                                                    _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                    _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                    _Observacion, "", "", _Cantidad, _
-                                                   _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                                   _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                                    CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
             ' 2 is TipoTransaccion.VerificaConjunto.
@@ -807,7 +807,7 @@ Public Class ent_RecepcionPartidaPallet
                                                   _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                                   _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                                   _Observacion, "", "", _Cantidad, _
-                                                  _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                                  _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                                   CajasPorConjunto, UnidadesPorCaja)
             _TipoMensaje = 2
             IDTipoTransaccion = 2
@@ -819,7 +819,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             IDTipoTransaccion = 1
@@ -852,7 +852,7 @@ Public Class ent_RecepcionPartidaPallet
                                         _LoteFabricante, _LoteProveedor, _FacturaOriginal, _
                                         _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _
                                         _Observacion, "", "", _Cantidad, _
-                                        _IDRol, _IDNivelImpresionEtiqueta, 0, CInt(_IDDestino), _
+                                        _IDRol, _IDNivelImpresionEtiqueta, Nothing, _IDDestino, _
                                         CajasPorConjunto, UnidadesPorCaja, Nothing)
             _TipoMensaje = 1
             IDTipoTransaccion = 1

@@ -48,8 +48,9 @@ Public Class EntradasPalletsTests
     End Function
 
     ' ENT-01 by weight: a pallet of 30 (pallet base 15, tare 1 a box, 5 boxes: 10 net, 2 a box) is
-    ' shared out by destination: a pallet of 6 for 1100 and one of 4 for 1101 at the dock, the line
-    ' and its distribution received, nothing left pending, and both pallets' labels queued.
+    ' shared out by destination: a pallet of 6 for 1100 and one of 4 for 1101 at the dock, each its
+    ' own container, the line and its distribution received, nothing left pending, and both pallets'
+    ' labels queued.
     <Fact>
     Public Sub RecepcionPorPesoHaceUnPalletPorDestino()
         If EnOtroDominio() Then Return
@@ -59,12 +60,13 @@ Public Class EntradasPalletsTests
             SinError(N)
             Assert.Contains("Ingreso de producto terminado con exito", N.Html)
             Assert.Equal("0", N.Valor("txtTotalCantidad"))
-            Dim Pallet As String = "Select Concat(C.IDConjunto, ' ', C.Cantidad, ' ', C.CajaXConjunto, ' ', C.UnidadXCaja, ' ', T.IDUbicacionActual) From Conjunto C" &
+            Dim Pallet As String = "Select Concat(C.IDConjunto, ' ', C.Cantidad, ' ', C.CajaXConjunto, ' ', C.UnidadXCaja, ' ', T.IDUbicacionActual, ' ', C.IDContenedor) From Conjunto C" &
                 " Inner Join ConjuntoTarea T On T.IDConjunto = C.IDConjunto Where C.IDDocumentoIngreso = 'Z1DI1' And C.IDDestino = "
             Dim Norte As String() = DB.ObtienePrimerDato(Pallet & "'1100'").Split(" "c)
             Dim Sur As String() = DB.ObtienePrimerDato(Pallet & "'1101'").Split(" "c)
             Assert.Equal("6 5 2 1100", String.Join(" ", Norte, 1, 4))
             Assert.Equal("4 5 2 1100", String.Join(" ", Sur, 1, 4))
+            Assert.Equal(Norte(0) & " " & Sur(0), Norte(5) & " " & Sur(5))
             Assert.Equal("10 3", DB.ObtienePrimerDato("Select Concat(CantidadRecibida, ' ', IDEstadoIngreso) From DetalleIngreso Where IDDocumentoIngreso = 'Z1DI1' And IDDetalleIngreso = 1"))
             Assert.Equal("10", DB.ObtienePrimerDato("Select Sum(CantidadRecibida) From DistribucionIngreso Where IDDocumentoIngreso = 'Z1DI1' And CantidadRecibida = CantidadPedida"))
             Assert.Equal("^XA" & vbCrLf & "^FD" & Norte(0) & vbCrLf & "^FDZ1P1" & vbCrLf & "^XA" & vbCrLf & "^FD" & Sur(0) & vbCrLf & "^FDZ1P1" & vbCrLf & vbCrLf,
