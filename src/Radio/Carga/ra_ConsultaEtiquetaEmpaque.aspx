@@ -6,7 +6,7 @@
   <asp:Panel id="pnlSolicitaEmbarque" runat="server">
     <asp:Label id="Label4" runat="server" />
     <asp:Label id="Label5" runat="server" />
-    <asp:Label id="Label6" runat="server" />
+    <asp:Label id="Label6" runat="server" Text="Embarque:" />
     <asp:TextBox id="txtIDEmbarque" runat="server" />
     <asp:Button id="cmdAceptaEmbarque" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarEmbarque" runat="server" Text="Cancelar" />
@@ -16,7 +16,7 @@
   <asp:Panel id="pnlSolicitaEtiquetaEmpaque" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label7" runat="server" />
+    <asp:Label id="Label7" runat="server" Text="Etiqueta de empaque:" />
     <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
     <asp:DataList id="DLEtiquetaEmpaque" runat="server"><ItemTemplate><%# Eval("EtiquetaEmpaque") %></ItemTemplate></asp:DataList>
     <asp:Button id="cmdAceptarEtiquetaEmpaque" runat="server" Text="Aceptar" />

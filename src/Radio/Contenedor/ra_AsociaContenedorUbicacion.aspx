@@ -6,7 +6,7 @@
   <asp:Panel id="PanelSolicitaUbicacion" runat="server">
     <asp:Label id="Label7" runat="server" />
     <asp:Label id="Label8" runat="server" />
-    <asp:Label id="Label9" runat="server" />
+    <asp:Label id="Label9" runat="server" Text="Ubicación:" />
     <asp:TextBox id="txtIDUbicacion" runat="server" />
     <asp:Button id="cmdAceptarUbicacion" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarUbicacion" runat="server" Text="Cancelar" />
@@ -16,7 +16,7 @@
   <asp:Panel id="PanelSolicitaContenedor" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Contenedor:" />
     <asp:TextBox id="txtIDContenedor" runat="server" />
     <asp:Button id="cmdAceptarContenedor" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarContenedor" runat="server" Text="Cancelar" />

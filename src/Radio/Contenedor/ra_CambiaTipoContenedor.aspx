@@ -6,7 +6,7 @@
   <asp:Panel id="PanelSolicitaConjunto" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Pallet:" />
     <asp:TextBox id="txtIDConjunto" runat="server" />
     <asp:Button id="cmdAceptarConjunto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarConjunto" runat="server" Text="Cancelar" />
@@ -16,7 +16,7 @@
   <asp:Panel id="PanelSolicitaTipoContenedor" runat="server">
     <asp:Label id="Label4" runat="server" />
     <asp:Label id="Label5" runat="server" />
-    <asp:Label id="Label6" runat="server" />
+    <asp:Label id="Label6" runat="server" Text="Tipo de contenedor:" />
     <asp:DropDownList id="DDLIDTipoContenedor" runat="server" />
     <asp:Button id="cmdAceptarTipoContenedor" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarTipoContenedor" runat="server" Text="Cancelar" />

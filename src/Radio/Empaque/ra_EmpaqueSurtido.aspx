@@ -6,7 +6,7 @@
   <asp:Panel id="PanelSolicitaEtiquetaMaestra" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Etiqueta maestra:" />
     <asp:TextBox id="txtEtiquetaMaestra" runat="server" />
     <asp:Button id="cmdAceptarEtiqMaestra" runat="server" Text="Aceptar" />
     <asp:Button id="cmdAgregaEtiqMaestra" runat="server" Text="AgregaEtiqMaestra" />
@@ -20,6 +20,7 @@
     <asp:Label id="Label5" runat="server" />
     <asp:Label id="Label6" runat="server" />
     <asp:DataList id="dlIDDocumentoSalida" runat="server"><ItemTemplate><asp:HyperLink id="lnkIDDocumentoSalida" runat="server" NavigateUrl='<%# "ra_EmpaqueSurtido.aspx?EtiquetaMaestra=" + Server.UrlEncode(txtEtiquetaMaestra.Text) + "&IDDocumentoSalida=" + Server.UrlEncode(Eval("IDDocumentoSalida").ToString()) %>' Text='<%# Eval("Descripcion") %>' /></ItemTemplate></asp:DataList>
+    <asp:Label runat="server" Text="Documento de salida:" />
     <asp:TextBox id="txtIDDocumentoSalida" runat="server" />
     <asp:Button id="cmdCancelarDoctoSalida" runat="server" Text="Cancelar" />
   </asp:Panel>
@@ -28,7 +29,7 @@
   <asp:Panel id="PanelSolicitaEtiquetaEmpaque" runat="server">
     <asp:Label id="Label7" runat="server" />
     <asp:Label id="Label8" runat="server" />
-    <asp:Label id="Label9" runat="server" />
+    <asp:Label id="Label9" runat="server" Text="Etiqueta de empaque:" />
     <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
     <asp:Button id="cmdAceptarEtiqEmpaque" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarEtiqEmpaque" runat="server" Text="Cancelar" />
@@ -38,17 +39,19 @@
   <asp:Panel id="PanelSolicitaCantidadProducto" runat="server">
     <asp:Label id="Label10" runat="server" />
     <asp:Label id="Label11" runat="server" />
-    <asp:Label id="Label24" runat="server" />
+    <asp:Label id="Label24" runat="server" Text="Etiqueta maestra:" />
     <asp:Label id="lblEtiquetaMaestra" runat="server" />
-    <asp:Label id="Label13" runat="server" />
+    <asp:Label id="Label13" runat="server" Text="Etiqueta de empaque:" />
     <asp:Label id="lblEtiquetaEmpaque" runat="server" />
-    <asp:Label id="Label14" runat="server" />
+    <asp:Label id="Label14" runat="server" Text="Peso:" />
     <asp:Label id="lblPeso" runat="server" />
-    <asp:Label id="Label15" runat="server" />
+    <asp:Label id="Label15" runat="server" Text="Piezas:" />
     <asp:Label id="lblPiezas" runat="server" />
-    <asp:Label id="Label12" runat="server" />
+    <asp:Label id="Label12" runat="server" Text="Producto:" />
     <asp:TextBox id="txtCantidadProducto" runat="server" />
+    <asp:Label runat="server" Text="Carga de camión:" />
     <asp:TextBox id="txtCargaCamion" runat="server" />
+    <asp:Label runat="server" Text="Estado de registro de surtido:" />
     <asp:TextBox id="txtIDEstadoRegistroSurtido" runat="server" />
     <asp:Button id="cmdAceptarCantProducto" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarCantProducto" runat="server" Text="Cancelar" />

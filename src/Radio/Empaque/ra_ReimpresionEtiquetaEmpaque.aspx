@@ -6,7 +6,7 @@
   <asp:Panel id="PanelSolicitaEtiquetaMaestra" runat="server">
     <asp:Label id="Label1" runat="server" />
     <asp:Label id="Label2" runat="server" />
-    <asp:Label id="Label3" runat="server" />
+    <asp:Label id="Label3" runat="server" Text="Etiqueta de empaque:" />
     <asp:TextBox id="txtEtiquetaEmpaque" runat="server" />
     <asp:Button id="cmdAceptarEtiqEmpaque" runat="server" Text="Aceptar" />
     <asp:Button id="cmdCancelarEtiqEmpaque" runat="server" Text="Cancelar" />
