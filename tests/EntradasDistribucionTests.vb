@@ -10,7 +10,6 @@ Public Class EntradasDistribucionTests
     Inherits PruebaEnSitio
 
     Private Const Usuario As String = "Z2USR"
-    Private Const Menu As String = "men_IndexManejoFisico"
     Private Shared ReadOnly Limpia As String = DatosPrueba.LimpiaRecepcionEnAnden("Z2", 1200) &
         "; Delete From DistribucionIngreso Where IDDocumentoIngreso Like 'Z2%'; Delete From Destino Where IDDestino Like 'Z2%'"
     Private Shared ReadOnly PorRecibir As String = DatosPrueba.RecepcionEnAnden("Z2", 1200) &
@@ -31,18 +30,7 @@ Public Class EntradasDistribucionTests
     ' The dock-receiving list of dock 1200 from the menu, the document's lines, and line 1 received
     ' as 7 units (the distribution asks 10): the page hands it on to the distribution page.
     Private Shared Function DistribucionDesdeElAnden() As Navegador
-        Dim Anden As New AndenPatio_Class(AndenPatioComun_Class.TipoConstructor.DocumentoIngreso)
-        Anden.AsociaDoctoAAnden("Z2DI1", 1, Usuario, 1200, "Z2RT1")
-        Assert.False(Anden.Err, Anden.ErrorStr)
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.DesdeMenu(Menu, "Recepción de documentos en andén")
-        SinError(N)
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "1200").Clic(N.Nombre("cmdAplicaFiltro"))
-        SinError(N)
-        N.Sigue("ent_RecepcionDocto.aspx?IDDocumentoIngreso=Z2DI1")
-        SinError(N)
-        N.Sigue("ent_RecepcionPartida.aspx?IDDocto=Z2DI1&amp;IDDetalleIngreso=1")
-        SinError(N)
+        Dim N As Navegador = RecepcionPrueba.PartidaDesdeElAnden(Usuario, "Z2", 1200)
         N.Llena(N.Nombre("txtCantidad"), "7").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
         N.Llena(N.Nombre("ddlIDImpresora"), "Z2ZEBRA").Clic(N.Nombre("cmdAceptar"))
         SinError(N)

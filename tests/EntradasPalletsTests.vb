@@ -28,18 +28,7 @@ Public Class EntradasPalletsTests
     ' lines, the line's receiving page where its 10 units are accepted, which hands the line on by
     ' weight; the page shows each destination's pending units. The pallet's weights are filled in.
     Private Shared Function PalletDesdeElAnden(ByVal PesoPallet As String) As Navegador
-        Dim Anden As New AndenPatio_Class(AndenPatioComun_Class.TipoConstructor.DocumentoIngreso)
-        Anden.AsociaDoctoAAnden("Z1DI1", 1, Usuario, 1100, "Z1RT1")
-        Assert.False(Anden.Err, Anden.ErrorStr)
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.DesdeMenu("men_IndexManejoFisico", "Recepción de documentos en andén")
-        SinError(N)
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "1100").Clic(N.Nombre("cmdAplicaFiltro"))
-        SinError(N)
-        N.Sigue("ent_RecepcionDocto.aspx?IDDocumentoIngreso=Z1DI1")
-        SinError(N)
-        N.Sigue("ent_RecepcionPartida.aspx?IDDocto=Z1DI1&amp;IDDetalleIngreso=1")
-        SinError(N)
+        Dim N As Navegador = RecepcionPrueba.PartidaDesdeElAnden(Usuario, "Z1", 1100)
         N.Llena(N.Nombre("txtCantidad"), "10").Clic(N.Nombre("cmdAceptar"))
         SinError(N)
         Assert.Equal("Entradas/ent_RecepcionPartidaPallet.aspx", N.Pagina)

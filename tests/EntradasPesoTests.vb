@@ -10,7 +10,6 @@ Public Class EntradasPesoTests
     Inherits PruebaEnSitio
 
     Private Const Usuario As String = "Z3USR"
-    Private Const Menu As String = "men_IndexManejoFisico"
     Private Shared ReadOnly Limpia As String = DatosPrueba.LimpiaRecepcionEnAnden("Z3", 1300)
     Private Shared ReadOnly PorPesar As String = DatosPrueba.RecepcionEnAnden("Z3", 1300) &
         "; Update DetalleIngreso Set CantidadRecibida = 0 Where IDDocumentoIngreso = 'Z3DI1'; Delete From Conjunto Where IDConjunto = 'Z3CJ1';" &
@@ -24,28 +23,11 @@ Public Class EntradasPesoTests
         Assert.True(N.ErrorServidor = "", N.Pagina & ": " & N.ErrorServidor)
     End Sub
 
-    ' Associates Z3DI1 with the truck reception Z3RT1 at dock 1300, as the dock pages do.
-    Private Shared Sub AsociaAlAnden()
-        Dim Anden As New AndenPatio_Class(AndenPatioComun_Class.TipoConstructor.DocumentoIngreso)
-        Dim Recepcion As String = "Z3RT1"
-        Anden.AsociaDoctoAAnden("Z3DI1", 1, Usuario, 1300, Recepcion)
-        Assert.False(Anden.Err, Anden.ErrorStr)
-    End Sub
-
     ' Line 1 of Z3DI1 received at the dock-receiving page (reached from the menu through the dock's
     ' documents and the document's lines, the link carrying the product's Pesar): its 10 units make a
     ' pallet, and the page goes on to weigh it. Returns the weighing page; Pallet is the pallet made.
     Private Shared Function PesoDesdeElAnden(ByVal DB As DBNew_Class, ByRef Pallet As String) As Navegador
-        AsociaAlAnden()
-        Dim N As Navegador = Navegador.Firmado(Usuario)
-        N.DesdeMenu(Menu, "Recepción de documentos en andén")
-        SinError(N)
-        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "1300").Clic(N.Nombre("cmdAplicaFiltro"))
-        SinError(N)
-        N.Sigue("ent_RecepcionDocto.aspx?IDDocumentoIngreso=Z3DI1")
-        SinError(N)
-        N.Sigue("ent_RecepcionPartida.aspx?IDDocto=Z3DI1&amp;IDDetalleIngreso=1&amp;Pesar=SI")
-        SinError(N)
+        Dim N As Navegador = RecepcionPrueba.PartidaDesdeElAnden(Usuario, "Z3", 1300, "SI")
         N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "10")
         N.Llena(N.Nombre("ddlIDImpresora"), "Z3ZEBRA").Clic(N.Nombre("cmdAceptar"))
         SinError(N)

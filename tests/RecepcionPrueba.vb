@@ -59,6 +59,22 @@ Friend Module RecepcionPrueba
         Return DB
     End Function
 
+    ' The dock-receiving page of line 1 of <Tag>DI1 (DatosPrueba.RecepcionEnAnden(Tag, Anden)) as Usuario
+    ' reaches it: the document associated with the dock, the physical-handling menu, the dock's documents,
+    ' the document's lines and the line's link (with Pesar where the product is weighed).
+    Public Function PartidaDesdeElAnden(ByVal Usuario As String, ByVal Tag As String, ByVal Anden As Integer, Optional ByVal Pesar As String = "") As Navegador
+        Dim AndenPatio As New LORSANIX.AndenPatio_Class(LORSANIX.AndenPatioComun_Class.TipoConstructor.DocumentoIngreso)
+        AndenPatio.AsociaDoctoAAnden(Tag & "DI1", 1, Usuario, Anden, Tag & "RT1")
+        Xunit.Assert.False(AndenPatio.Err, AndenPatio.ErrorStr)
+        Dim N As Navegador = Navegador.Firmado(Usuario)
+        N.DesdeMenu("men_IndexManejoFisico", "Recepción de documentos en andén")
+        N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), CStr(Anden)).Clic(N.Nombre("cmdAplicaFiltro"))
+        N.Sigue("ent_RecepcionDocto.aspx?IDDocumentoIngreso=" & Tag & "DI1")
+        N.Sigue("ent_RecepcionPartida.aspx?IDDocto=" & Tag & "DI1&amp;IDDetalleIngreso=1" & If(Pesar = "", "", "&amp;Pesar=" & Pesar))
+        Xunit.Assert.True(N.ErrorServidor = "", N.Pagina & ": " & N.ErrorServidor)
+        Return N
+    End Function
+
     ' The text of the label file Nombre in the spool folder (removed after reading), "" when none.
     Public Function EtiquetaEnCola(ByVal Nombre As String) As String
         Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaEtiqueta") & Nombre
