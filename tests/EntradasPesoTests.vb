@@ -47,6 +47,15 @@ Public Class EntradasPesoTests
         Assert.Contains("Total registros: 2 Total peso: 20", N.Texto)
     End Sub
 
+    ' The pallet weighed (Pesa) and Verificar clicked on the weighing page.
+    Private Shared Function Verificacion(ByVal DB As DBNew_Class, ByRef Pallet As String) As Navegador
+        Dim N As Navegador = PesoDesdeElAnden(DB, Pallet)
+        Pesa(N)
+        N.Clic(N.Nombre("cmdVerificar"))
+        SinError(N)
+        Return N
+    End Function
+
     ' The end state of a weighed line: the pallet verified with its weight as its quantity (and the
     ' supplier's lot Lote), waiting for its location; the line received (10 units, 20 through customs);
     ' the pallet's label queued for printer Z3ZEBRA.
@@ -106,10 +115,7 @@ Public Class EntradasPesoTests
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, Limpia, PorVerificar, Sub(DB)
             Dim Pallet As String = Nothing
-            Dim N As Navegador = PesoDesdeElAnden(DB, Pallet)
-            Pesa(N)
-            N.Clic(N.Nombre("cmdVerificar"))
-            SinError(N)
+            Dim N As Navegador = Verificacion(DB, Pallet)
             Assert.StartsWith("Entradas/ent_VerificaProducto.aspx?IDDocto=Z3DI1&IDDetalleIngreso=1&IDConjunto=" & Pallet & "&Cantidad=20", N.Pagina)
             Assert.Equal("20", N.Valor("txtCantidad"))
             N.Llena(N.Nombre("txtLoteProveedor"), "Z3LP").Clic(N.Nombre("cmdAceptar"))
@@ -127,10 +133,7 @@ Public Class EntradasPesoTests
         If EnOtroDominio() Then Return
         DatosPrueba.Corre(Usuario, Limpia, PorVerificar, Sub(DB)
             Dim Pallet As String = Nothing
-            Dim N As Navegador = PesoDesdeElAnden(DB, Pallet)
-            Pesa(N)
-            N.Clic(N.Nombre("cmdVerificar"))
-            SinError(N)
+            Dim N As Navegador = Verificacion(DB, Pallet)
             N.Clic(N.Nombre("cmdAceptar"))
             SinError(N)
             Assert.Contains("Falta el lote proveedor", N.Html)
