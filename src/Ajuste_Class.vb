@@ -229,7 +229,7 @@ Public Class Ajuste_Class
         Fila.IDCompania = _Conjunto.IDCompania
         Fila.IDProducto = _Conjunto.IDProducto
         dProductos = Fila.CuentaPorCondicion(Fila_Class.OpcionCuenta.CuentaPorLlave)
-        If Not _Err Then
+        If Not Fila.Err Then
             If dProductos > 0 Then
                 Fila.SeleccionaProceso()
                 If Not Fila.Err Then
@@ -1299,13 +1299,13 @@ Public Class Ajuste_Class
                         _ErrorStr = "No hay ajuste porque el pallet " & _Conjunto.IDConjunto & " esta en movimiento en conjunto tarea"
                     End If
                 Else
-                    _Err = _Conjunto.Err
-                    _ErrorStr = _Conjunto.ErrorStr
+                    _Err = ConjuntoTarea.Err
+                    _ErrorStr = ConjuntoTarea.ErrorStr
                 End If
             End If
         Else
-            _Err = _Conjunto.Err
-            _ErrorStr = _Conjunto.ErrorStr
+            _Err = ConjuntoTarea.Err
+            _ErrorStr = ConjuntoTarea.ErrorStr
         End If
         ConjuntoTarea = Nothing
     End Sub
@@ -1835,7 +1835,7 @@ Public Class Ajuste_Class
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
         ' When the caller does not start the transaction, it must supply one.
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -1909,7 +1909,7 @@ Public Class Ajuste_Class
         Me.InicioTransaccion = "NO"
         Me.FinTransaccion = "NO"
 
-        If InicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If InicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -1979,7 +1979,7 @@ Public Class Ajuste_Class
         Me.InicioTransaccion = "NO"
         Me.FinTransaccion = "NO"
 
-        If InicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If InicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
