@@ -1062,7 +1062,10 @@ Public Class AndenPatioComun_Class
     Protected Sub _ControlaDesasignaDocto()
 
         If _DocumentoIngreso.IDEstadoIngreso = EstadoIngreso.PorRecibir Then
-            _DesasignaDocto()
+            _DatosRecepcion()
+            If _Err = False Then
+                _DesasignaDocto()
+            End If
         Else
             _ValidaVerificacion()
             If _Err = False Then
