@@ -102,8 +102,8 @@ Public Class Anden_ABC
                 Valido = ValidaAndenEntrada()
             Case UsoAnden.Salida
                 Valido = ValidaAndenSalida()
-            ' For EntradaSalida, ValidaAndenEntrada also runs the shipping check, but only when
-            ' the current txtIDUsoAnden is also EntradaSalida.
+            ' For EntradaSalida, ValidaAndenEntrada also runs the shipping check, since the stored
+            ' use in txtIDUsoAndenAnt is EntradaSalida.
             Case UsoAnden.EntradaSalida
                 Valido = ValidaAndenEntrada()
         End Select
@@ -165,7 +165,7 @@ Public Class Anden_ABC
             txtIDAnden.Text = CStr(w + 1)
         End If
         _Anden = Nothing
-        Return CInt(txtIDAnden.Text)
+        Return CInt(Val(txtIDAnden.Text))
     End Function
 
     ''' <summary>
@@ -212,8 +212,8 @@ Public Class Anden_ABC
     End Function
 
     ''' <summary>
-    ''' Fails if any transport reception uses this dock. When the new use is EntradaSalida, the
-    ''' shipping check must pass too.
+    ''' Fails if any transport reception uses this dock. When the new or stored use is EntradaSalida,
+    ''' the shipping check must pass too.
     ''' </summary>
     Private Function ValidaAndenEntrada() As Boolean
         Dim _RecepcionTransporte As New RecepcionTransporte_Class
@@ -225,7 +225,7 @@ Public Class Anden_ABC
         i = _RecepcionTransporte.CuentaPorCondicion(RecepcionTransporte_Class.OpcionCuenta.CuentaPorAnden)
         If Not _RecepcionTransporte.Err Then
             If i = 0 Then
-                If CInt(txtIDUsoAnden.Text) = UsoAnden.EntradaSalida Then
+                If CInt(txtIDUsoAnden.Text) = UsoAnden.EntradaSalida Or CInt(txtIDUsoAndenAnt.Text) = UsoAnden.EntradaSalida Then
                     Return ValidaAndenSalida()
                 Else
                     Return ValidaEstadoAnden()
@@ -267,7 +267,7 @@ Public Class Anden_ABC
         'INVOCA EL PROCEDIMIENTO ASIGNAPROPIEDADES, PASANDO COMO PARAMETROS LA VARIABLE PRIVADA DE LA CLASE
         'PARA AGREGAR O MODIFICAR EL REGISTRO, SEGUN SEA EL CASO
         AsignaPropiedades(_Anden)
-        ' Add mode. Valido is always True here, and an empty dock ID is filled from Maximo.
+        ' Add mode. An empty dock ID is filled from Maximo, and Valido is False if Maximo fails.
         If Page.Request.QueryString().Get("IDBodega") = "0" And Page.Request.QueryString().Get("IDAnden") = "0" Then
             Valido = True
             _Anden.IDBodega = CLng(txtIDBodega.Text)
@@ -275,8 +275,9 @@ Public Class Anden_ABC
                 _Anden.IDAnden = CInt(txtIDAnden.Text)
             Else
                 _Anden.IDAnden = CInt(Maximo())
+                Valido = txtIDAnden.Text <> Nothing
             End If
-            _Anden.Agrega()
+            If Valido Then _Anden.Agrega()
 
         Else 'modificar()
 
