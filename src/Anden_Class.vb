@@ -332,8 +332,8 @@ Public Class Anden_Class
         cadInsert = cadInsert & IDUsoAnden.ToString() & "," & IDBloqueo.ToString() & ",'" & Replace(Nombre, "'", "''") & "',"
         ' A weight or volume of 0 is written as NULL, never as 0. Reading the row back turns NULL
         ' into 0, so 0 and "no limit" are the same value in this class.
-        cadInsert += IIf(PesoMaximo = 0, "NULL", PesoMaximo.ToString()) + ","
-        cadInsert += IIf(VolumenMaximo = 0, "NULL", VolumenMaximo.ToString()) + ",'"
+        cadInsert += IIf(PesoMaximo = 0, "NULL", PesoMaximo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        cadInsert += IIf(VolumenMaximo = 0, "NULL", VolumenMaximo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ",'"
         cadInsert = cadInsert & Replace(CargaPiso, "'", "''") + "')"
 
         If _EsTransaccion Then
@@ -427,8 +427,8 @@ Public Class Anden_Class
         CadOper = CadOper & " IDUsoAnden     = " & IDUsoAnden.ToString() + ","
         CadOper = CadOper & " IDBloqueo      = " & IDBloqueo.ToString() + ","
         CadOper = CadOper & " Nombre         = '" & Replace(Nombre, "'", "''") + "',"
-        CadOper += " PesoMaximo     = " + IIf(PesoMaximo = 0, "NULL", PesoMaximo.ToString()) + ","
-        CadOper += " VolumenMaximo  = " + IIf(VolumenMaximo = 0, "NULL", VolumenMaximo.ToString()) + ","
+        CadOper += " PesoMaximo     = " + IIf(PesoMaximo = 0, "NULL", PesoMaximo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        CadOper += " VolumenMaximo  = " + IIf(VolumenMaximo = 0, "NULL", VolumenMaximo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         CadOper = CadOper & " CargaPiso      = '" & Replace(CargaPiso, "'", "''") + "'"
         CadOper = CadOper & " WHERE IDBodega = " & IDBodega.ToString()
         CadOper = CadOper & " AND IDAnden = " & IDAnden.ToString()
@@ -1005,7 +1005,7 @@ Public Class Anden_Class
                 ' Val reads only the leading number: "12abc" searches for 12, and "abc" searches
                 ' for 0.
                 CadOper = CadOper & " AND A.IDBodega = " & Val(ValorBusca).ToString()
-            Case "NombreBodega"
+            Case "NombreBodega", "Bodega"
                 ' This is a prefix match with single quotes doubled. "Nor'te" becomes LIKE
                 ' 'Nor''te%'.
                 CadOper = CadOper & " AND B.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
