@@ -28,6 +28,7 @@ Public Class AreaCajon
     ' equals this text.
     myController.CampoOrdena = "A.IDBodega, IDAreaCajon"
     lblSort.Text = myController.CampoOrdena
+    ViewState("CampoOrdena") = Nothing
     myController.TipoOrdena = "ASC"
 
     ' In Visual Basic, an empty string equals Nothing, so a blank or whitespace-only search lists
@@ -79,6 +80,7 @@ Public Class AreaCajon
       Case "Nombre" : myController.CampoOrdena = "A.Nombre"
       Case Else : myController.CampoOrdena = _CampoOrdena
     End Select
+    ViewState("CampoOrdena") = _CampoOrdena
 
     ' Clicking the same column twice sorts it descending and clears lblSort, so a third click
     ' sorts it ascending again. lblSort holds the column last sorted ascending.
@@ -184,7 +186,14 @@ Public Class AreaCajon
   Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
     ' The new index must be set before refreshGrid, which binds with it.
     DGDatos.CurrentPageIndex = e.NewPageIndex
-    refreshGrid()
+    Dim campo As String = CType(ViewState("CampoOrdena"), String)
+    If campo = Nothing Then
+      refreshGrid()
+    Else
+      ' Preset lblSort so the toggle in refreshGrid keeps the current direction.
+      If lblSort.Text = campo Then lblSort.Text = Nothing Else lblSort.Text = campo
+      refreshGrid(campo)
+    End If
   End Sub
 
   Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
