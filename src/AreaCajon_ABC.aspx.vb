@@ -77,8 +77,13 @@ Public Class AreaCajon_ABC
 
             'Agrega
 
+            If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDAreaCajon.Text) Then
+                Common_Class.DisplayError(Me, "Capture la bodega y el área", False)
+                ObjBL = Nothing
+                Exit Sub
+            End If
+
             ObjBL.IDBodega = CLng(txtIDBodega.Text)
-            ' CLng throws if the box is empty or not numeric.
             ObjBL.IDAreaCajon = CLng(txtIDAreaCajon.Text)
 
             ObjBL.Agrega()
