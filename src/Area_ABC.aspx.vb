@@ -52,9 +52,9 @@ Public Class Area_ABC
 
 
         objArea.Nombre = BuscaEliminaCadena("'", txtNombre.Text.Trim)
-        ' Add mode is only when all three IDs are exactly "0"; any other values update the row the
+        ' Add mode is when any of the three IDs is "0"; only all nonzero values update the row the
         ' query string identifies.
-        If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0" And Page.Request.QueryString.Get("IDArea") = "0" Then
+        If Page.Request.QueryString.Get("IDBodega") = "0" Or Page.Request.QueryString.Get("IDNave") = "0" Or Page.Request.QueryString.Get("IDArea") = "0" Then
             ' In add mode the keys come from the text boxes, so empty or non-numeric text makes
             ' CLng throw.
             objArea.IDBodega = CLng(txtIDBodega.Text)
@@ -73,7 +73,7 @@ Public Class Area_ABC
         If objArea.Err Then
             Common_Class.DisplayError(Me, objArea.ErrorStr)
         Else
-            If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0" And Page.Request.QueryString.Get("IDArea") = "0" Then
+            If Page.Request.QueryString.Get("IDBodega") = "0" Or Page.Request.QueryString.Get("IDNave") = "0" Or Page.Request.QueryString.Get("IDArea") = "0" Then
 
                 Common_Class.DisplayMsg(Me, "Agrega", "Información agregada")
 
