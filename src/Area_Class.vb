@@ -171,7 +171,11 @@ Public Class Area_Class
         ' Custom ordering needs both a field and a direction. Otherwise the default key order is
         ' used.
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing And _OrdenValido() Then
-            strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            strSQL = strSQL & " ORDER BY " & CampoOrdena
+            If Not System.Text.RegularExpressions.Regex.IsMatch(CampoOrdena & "", "(\w|\])\s+(ASC|DESC)\s*$", _
+                System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                strSQL = strSQL & " " & TipoOrdena
+            End If
         Else
             strSQL = strSQL & " ORDER BY A.IDBodega, A.IDNave, IDArea"
         End If
@@ -240,7 +244,11 @@ Public Class Area_Class
         ' Unlike _Selecciona, only the validity check applies here. An empty field list fails it
         ' and gets the default order.
         If _OrdenValido() Then
-            strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            strSQL = strSQL & " ORDER BY " & CampoOrdena
+            If Not System.Text.RegularExpressions.Regex.IsMatch(CampoOrdena & "", "(\w|\])\s+(ASC|DESC)\s*$", _
+                System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                strSQL = strSQL & " " & TipoOrdena
+            End If
         Else
             strSQL = strSQL & " ORDER BY A.IDBodega, A.IDNave, IDArea"
         End If
