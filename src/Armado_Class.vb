@@ -675,11 +675,8 @@ Public Class Armado_Class
             Case TipoConsulta.PorDUN14
                 dsProceso = _Selecciona(TipoConsulta.PorDUN14)
 
-            Case TipoConsulta.PorProductoXUxCyCxC
-                dsProceso = _Selecciona(TipoConsulta.PorProductoXUxCyCxC)
-
-            Case TipoConsulta.PorProducto
-                dsProceso = _Selecciona(TipoConsulta.PorProducto)
+            Case TipoConsulta.PorProductoXUxCyCxC, TipoConsulta.PorProducto, TipoConsulta.MaxPresentacion, TipoConsulta.SinOrigen
+                dsProceso = _SeleccionaProcesoPorProducto()
         End Select
 
         If Not _Err Then
@@ -729,6 +726,37 @@ Public Class Armado_Class
             dtProceso = Nothing
         End If
     End Sub
+
+    Private Function _SeleccionaProcesoPorProducto() As DataSet
+        Dim CDB As Object = TipoDB("strConnSQL")
+        Dim strSQL As String
+
+        strSQL = "SELECT A.IDArmado, A.IDCompania, C.Nombre AS NombreCompania, A.IDProducto, P.Nombre AS NombreProducto, A.IDUnidadTiempo, U.Nombre AS NombreUnidad, "
+        strSQL &= " A.CajaXConjunto, A.UnidadXCaja, A.CamaConjunto, A.PesoContenedor, A.LargoContenedor, A.AnchoContenedor, A.AltoContenedor, A.VolumenContenedor, "
+        strSQL &= " A.TiempoCarga, A.TiempoDescarga, A.DUN14"
+
+        strSQL &= " FROM Armado AS A INNER JOIN"
+        strSQL &= " Producto AS P ON A.IDCompania = P.IDCompania AND A.IDProducto = P.IDProducto INNER JOIN"
+        strSQL &= " Compania AS C ON P.IDCompania = C.IDCompania LEFT OUTER JOIN"
+        strSQL &= " UnidadTiempo AS U ON A.IDUnidadTiempo = U.IDUnidadTiempo"
+
+        strSQL &= " WHERE A.IDCompania = " & _IDCompania.ToString
+        strSQL &= " AND A.IDProducto = '" & Replace(_IDProducto, "'", "''") & "'"
+
+        strSQL &= " ORDER BY (A.UnidadXCaja * A.CajaXConjunto) desc "
+
+        'Indica si esta dentro de una transacción anterior
+        If _EsTransaccion = True Then
+            _SeleccionaProcesoPorProducto = CDB.SeleccionaDB(strSQL, "Armado", Comando)
+        ElseIf _ConConexion Then
+            _SeleccionaProcesoPorProducto = CDB.SeleccionaDB(strSQL, "Armado", Conexion)
+        Else
+            _SeleccionaProcesoPorProducto = CDB.SeleccionaDB(strSQL, "Armado")
+        End If
+
+        _Err = CDB.Err
+        _ErrorStr = CDB.ErrorStr
+    End Function
 
     Private Function _Maximo() As Long
 
