@@ -115,6 +115,9 @@ Public Class AsignaAndenComun_Class
 		oAndenData.IDBodega = Me.IDBodega
 		oAndenData.IDCompania = Me.IDCompania
 		oAndenData.IDTipoTransporte = Me.IDTipoTransporte
+		If Not Me.IDTipoAnden = 0 Then
+			oAndenData.IDTipoAnden = Me.IDTipoAnden
+		End If
 		' Each query kind maps to the kind of the same name on Anden_Class.
 		Select Case TipoConsulta
 			Case TipoConsulta.LibresParaCarga
@@ -176,7 +179,7 @@ Public Class AsignaAndenComun_Class
 	End Sub
 
 	''' <summary>
-	''' Unloading counterpart. Unlike loading, it also passes IDTipoAnden when one is set.
+	''' Unloading counterpart. Like loading, it also passes IDTipoAnden when one is set.
 	''' </summary>
 	Protected Sub _AsignaAndenDescarga(ByVal TipoConsulta As AsignaAndenComun_Class.TipoConsulta)
 		Dim oAndenData As New Anden_Class
