@@ -407,8 +407,8 @@ Public Class AsignaExistencia_Class
 
     ''' <summary>
     ''' Assigns stock to a substitute subdetail and cuts its required quantity to what can be taken
-    ''' before assigning. When neither the full requirement nor a 1:1 factor applies, the available
-    ''' quantity is rounded down to a whole multiple of the factor that is not 1.
+    ''' before assigning. When neither the full requirement nor a 1:1 factor applies and A is 1, the
+    ''' available quantity is rounded down to a whole multiple of B.
     ''' </summary>
     Private Sub _AsignaDetalleDetalladoSustituto(ByRef DetalleSalida As LORSANIX.DetalleSalida_Class, ByVal FactorConversionA As Integer, ByVal FactorConversionB As Integer, ByRef TransaccionDB As Object)
         'Asigna la existencia del producto requerido en el detalle de inventario recolectado
@@ -430,14 +430,14 @@ Public Class AsignaExistencia_Class
                 CantidadSustituto = CantidadDisponible
             Else
                 ' Example: with B = 6 and 20 available, Fix(20 / 6) = 3 gives 18, which keeps
-                ' assigned / B a whole number of original units. With A = 4 and 10 available, the
-                ' result is 8. Less than one multiple available gives 0, and nothing is assigned.
+                ' assigned / B a whole number of original units. With A other than 1, each
+                ' substitute unit is already whole, so all that is available is used. With B, less
+                ' than one multiple available gives 0, and nothing is assigned.
                 If FactorConversionA = 1 Then
                     CantidadFactor = Fix(CantidadDisponible / FactorConversionB)
                     CantidadSustituto = FactorConversionB * CantidadFactor
                 Else
-                    CantidadFactor = Fix(CantidadDisponible / FactorConversionA)
-                    CantidadSustituto = FactorConversionA * CantidadFactor
+                    CantidadSustituto = CantidadDisponible
                 End If
             End If
 
@@ -601,9 +601,11 @@ Public Class AsignaExistencia_Class
                             ' creates no subdetail, but the loop still moves on to the next
                             ' substitute.
                             If CantidadRequerimiento > 0 Then
+                                DetalleSalidaNvo = New DetalleSalida_Class
+                                DetalleSalidaNvo.Comando = TransaccionDB.cmd
                                 _CreaDetalleSalida(DetalleSalidaNvo, DetalleSalida, CantidadRequerimiento, rwSustitutos("IDCompania"), rwSustitutos("IDProductoSustituto"))
                                 If Not Err Then
-                                    ' DetalleSalidaNvo is one object reused for every substitute.
+                                    ' DetalleSalidaNvo is a new object for every substitute.
                                     ' _CreaDetalleSalida sets its keys and a fresh subdetail
                                     ' number each time.
                                     _AsignaDetalleSustituto(DetalleSalidaNvo, rwSustitutos("FactorSustitucionA"), rwSustitutos("FactorSustitucionB"), TransaccionDB)
@@ -634,12 +636,15 @@ Public Class AsignaExistencia_Class
 
                             'Actualiza la cantidad de piezas asignadas para la cantidadRequerida original
                             'Actualiza la cantidad que se les asigno producto a todos los sustitutos
+                            _CantidadAsignadaTotal -= CantidadAsignadaDetallada
                             If rwSustitutos("FactorSustitucionA") = 1 Then
                                 CantidadAsignadaTotal += CantidadAsignadaDetallada / rwSustitutos("FactorSustitucionB")
                                 CantidadPendiente -= CantidadAsignadaDetallada / rwSustitutos("FactorSustitucionB")
+                                _CantidadAsignadaTotal += CantidadAsignadaDetallada / rwSustitutos("FactorSustitucionB")
                             Else
                                 CantidadAsignadaTotal += CantidadAsignadaDetallada * rwSustitutos("FactorSustitucionA")
                                 CantidadPendiente -= CantidadAsignadaDetallada * rwSustitutos("FactorSustitucionA")
+                                _CantidadAsignadaTotal += CantidadAsignadaDetallada * rwSustitutos("FactorSustitucionA")
                             End If
 
                             ContadorSustitutos += 1
@@ -969,8 +974,8 @@ Public Class AsignaExistencia_Class
                             DetalleSalida.SeleccionaProceso()
                             If Not DetalleSalida.Err Then
                                 ' Starts from what the line already had, so stock assigned in an
-                                ' earlier run counts toward the full check. _AfectaInvBod also
-                                ' adds substitute assignments to this total, in the substitute's
+                                ' earlier run counts toward the full check. _AsignaSustitutos
+                                ' converts substitute assignments in this total to original
                                 ' units.
                                 _CantidadAsignadaTotal = IIf(DetalleSalida.CantidadAsignada = 0, 0, DetalleSalida.CantidadAsignada)
                                 _CantidadRequeridaTotal = DetalleSalida.CantidadRequerida
@@ -1472,10 +1477,11 @@ Public Class AsignaExistencia_Class
         _Cmd &= "    delete from DetalleSalida where iddocumentosalida in (" & ListaDocumentos & ") and idsubdetallesalida>1 and cantidadsurtida is null and idembarque is null" & vbNewLine
         _Cmd &= " " & "" & vbNewLine
         ' The join is by line, not by subdetail, so every row of the line left after the delete
-        ' receives the summed quantity.
+        ' that is not picked and not on a shipment receives the summed quantity.
         _Cmd &= "    update detallesalida set cantidadrequerida=tmp.cantidad" & vbNewLine
         _Cmd &= "    from DetalleSalida ds" & vbNewLine
         _Cmd &= " " & "	    inner join #tmp tmp on ds.idcompania=tmp.idcompania and ds.iddocumentosalida=tmp.iddocumentosalida and ds.iddetallesalida=tmp.iddetallesalida" & vbNewLine
+        _Cmd &= "    where ds.cantidadsurtida is null and ds.idembarque is null" & vbNewLine
         _Cmd &= " " & "" & vbNewLine
         _Cmd &= "    DROP TABLE #tmp" & vbNewLine
         _Cmd &= " " & "	COMMIT" & vbNewLine
