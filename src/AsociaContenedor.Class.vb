@@ -110,7 +110,7 @@ Public Class AsociaContenedor_Class
         Dim ConjuntoTarea As New ConjuntoTarea_Class
         ConjuntoTarea.IDConjunto = sIDConjunto
         _CuentaConjuntoTarea = ConjuntoTarea.CuentaPorCondicion(ConjuntoTarea_Class.OpcionCuenta.CuentaPorLlave)
-        If Not Err Then
+        If ConjuntoTarea.Err = False Then
             _Err = False
             _ErrorStr = Nothing
         Else
@@ -343,6 +343,7 @@ Public Class AsociaContenedor_Class
     End Sub
     Private Sub _EliminaConjuntoTarea()
         Dim ConjuntoTarea As New ConjuntoTarea_Class
+        ConjuntoTarea.Comando = _Conjunto.Comando
         ConjuntoTarea.IDConjunto = _Conjunto.IDConjunto
         ConjuntoTarea.Elimina()
         If ConjuntoTarea.Err = False Then
@@ -668,13 +669,13 @@ Public Class AsociaContenedor_Class
                         _ErrorStr = "No hay asociacion al contenedor porque el pallet " & _Conjunto.IDConjunto & " no esta en conjunto tarea con un valor de " & TipoTarea.PorAsignarUbicacion.ToString & " o libre de movimiento"
                     End If
                 Else
-                    _Err = _Conjunto.Err
-                    _ErrorStr = _Conjunto.ErrorStr
+                    _Err = ConjuntoTarea.Err
+                    _ErrorStr = ConjuntoTarea.ErrorStr
                 End If
             End If
         Else
-            _Err = _Conjunto.Err
-            _ErrorStr = _Conjunto.ErrorStr
+            _Err = ConjuntoTarea.Err
+            _ErrorStr = ConjuntoTarea.ErrorStr
         End If
         ConjuntoTarea = Nothing
     End Sub
@@ -1023,10 +1024,10 @@ Public Class AsociaContenedor_Class
                     _Asociar()
                 End If
             End If
-            ' This is reached whenever the container validated. A failure in configuration,
-            ' pallet data or association is rolled back here; success is committed once.
-            _Procesa()
         End If
+        ' This is always reached. A failure in container validation, configuration, pallet
+        ' data or association is rolled back here; success is committed once.
+        _Procesa()
         ' _Conjunto is released after one run, and the IDConjunto property reads through it.
         ' Each instance therefore serves a single association.
         _Conjunto = Nothing
