@@ -24,7 +24,7 @@ Public Class Bascula_Class
         End Get
         Set(ByVal value As Object)
             _Comando = value
-            ' Any assignment, even Nothing, makes Agrega and Elimina run through this command
+            ' Any assignment, even Nothing, makes Agrega, Elimina and Modifica run through this command
             ' from then on. The flag is never cleared.
             _EsTransaccion = True
         End Set
@@ -69,6 +69,11 @@ Public Class Bascula_Class
         Dim strSQL As String
 
         fDB = TipoDB("strConnSQL")
+        If Nombre Is Nothing Then
+            _Err = True
+            _ErrorStr = "Falta información en la entidad Bascula para la Bascula " + IDBascula.ToString
+            Exit Sub
+        End If
         strSQL = "INSERT INTO Bascula(IDBodega, IDBascula, Nombre, Peso)"
         strSQL = strSQL & " VALUES (" & IDBodega.ToString & "," & IDBascula.ToString
         ' Single quotes are doubled so the name stays one SQL literal: a'b is sent as 'a''b'.
@@ -125,9 +130,15 @@ Public Class Bascula_Class
         End If
         strSQL = strSQL & " WHERE IDBodega = " & IDBodega.ToString
         strSQL = strSQL & " AND IDBascula = " & IDBascula.ToString
-        With fDB
-            .EjecutaDB(strSQL)
-        End With
+        If _EsTransaccion = True Then
+            With fDB
+                .EjecutaDB(strSQL, Comando)
+            End With
+        Else
+            With fDB
+                .EjecutaDB(strSQL)
+            End With
+        End If
         _Err = fDB.Err
         _ErrorStr = fDB.ErrorStr
     End Sub
