@@ -89,11 +89,11 @@ Public Class BitacoraInterfaz_Class
         ' A DateTime equal to Nothing is its default value, so an unset bound adds no filter. Both
         ' bounds are strict.
         If FechaInicial <> Nothing Then _
-            strSQL &= " AND Fecha > " & FormateaFecha(FechaInicial)
+            strSQL &= " AND Fecha > " & FormateaFechaHora(FechaInicial)
 
 
         If FechaFinal <> Nothing Then _
-            strSQL &= " AND Fecha < " & FormateaFecha(FechaFinal)
+            strSQL &= " AND Fecha < " & FormateaFechaHora(FechaFinal)
         ' Sort values are put into the SQL text only when both are set and pass _OrdenValido;
         ' otherwise entries come oldest first.
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing AndAlso _OrdenValido() Then
