@@ -619,7 +619,7 @@ Public Class Bitacora_Class
                 ' warehouse ID uses a prefix LIKE.
                 sSQL &= " AND B.IDTipoProcesoBitacora= '" & _Comillas(ValorBusca) & "'"
 
-            Case "ProcesoBitacora"
+            Case "ProcesoBitacora", "TipoProcesoBitacora"
 
                 sSQL &= " AND TPB.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
 
