@@ -27,11 +27,16 @@ Public Class Bodega
         Dim BodegaDatos As New Bodega_Class
         Dim Datos As DataSet
 
-        ' Paging, filtering and toggling paging all come here, so any column sort is lost and the
-        ' order returns to IDBodega ascending.
-        BodegaDatos.CampoOrdena = "IDBodega"
-        lblSort.Text = BodegaDatos.CampoOrdena
-        BodegaDatos.TipoOrdena = "ASC"
+        ' Paging, filtering and toggling paging all come here, so the last column sort is kept;
+        ' with none, the order is IDBodega ascending.
+        If ViewState("CampoOrdena") Is Nothing Then
+            BodegaDatos.CampoOrdena = "IDBodega"
+            lblSort.Text = BodegaDatos.CampoOrdena
+            BodegaDatos.TipoOrdena = "ASC"
+        Else
+            BodegaDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            BodegaDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Trim of blank text gives an empty string, which equals Nothing here, so whitespace-only
         ' input lists every record.
@@ -86,6 +91,8 @@ Public Class Bodega
             lblSort.Text = _CampoOrdena
             BodegaDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _CampoOrdena
+        ViewState("TipoOrdena") = BodegaDatos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             Datos = BodegaDatos.Selecciona
