@@ -94,9 +94,11 @@ Public Class BodegaCompania
         End Select
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
+            ViewState("SortDesc") = _CampoOrdena
             cConection.TipoOrdena = "DESC"
         Else
             lblSort.Text = _CampoOrdena
+            ViewState("SortDesc") = Nothing
             cConection.TipoOrdena = "ASC"
         End If
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -198,7 +200,17 @@ Public Class BodegaCompania
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        Dim sSort As String = lblSort.Text
+        If sSort = Nothing AndAlso Not ViewState("SortDesc") Is Nothing Then
+            sSort = CStr(ViewState("SortDesc"))
+            lblSort.Text = sSort
+            refreshGrid(sSort)
+        ElseIf sSort = Nothing Then
+            refreshGrid()
+        Else
+            lblSort.Text = Nothing
+            refreshGrid(sSort)
+        End If
     End Sub
 
     Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
