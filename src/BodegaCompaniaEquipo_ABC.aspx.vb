@@ -36,7 +36,7 @@ Public Class BodegaCompaniaEquipo_ABC
         [MyBase] = New BodegaCompaniaEquipo_Class
         With [MyBase]
             .IDBodega = Page.Request.QueryString.Get("IDBodega")
-            .IDCompania = Page.Request.QueryString.Get("IDCompania")
+            .IDCompania = CStr(Session("Cia"))
             .IDEquipo = Page.Request.QueryString.Get("IDEquipo")
             .Elimina()
 
@@ -63,12 +63,12 @@ Public Class BodegaCompaniaEquipo_ABC
                 .IDCompania = CStr(Session("Cia"))
                 .IDEquipo = txtIDEquipo.Text
                 .Agrega()
-            End If
-            If .Err Then
-                DisplayError(Me, .ErrorStr)
-            Else
-                DisplayMsg(Me, "Agrega", "Información agregada")
-                Inicializa()
+                If .Err Then
+                    DisplayError(Me, .ErrorStr)
+                Else
+                    DisplayMsg(Me, "Agrega", "Información agregada")
+                    Inicializa()
+                End If
             End If
         End With
     End Sub
@@ -89,7 +89,7 @@ Public Class BodegaCompaniaEquipo_ABC
         [myBase] = New BodegaCompaniaEquipo_Class
         With [myBase]
             .IDBodega = Page.Request.QueryString.Get("IDBodega")
-            .IDCompania = Page.Request.QueryString.Get("IDCompania")
+            .IDCompania = CStr(Session("Cia"))
             .IDEquipo = Page.Request.QueryString.Get("IDEquipo")
             .SeleccionaProceso()
             If .Err Then
