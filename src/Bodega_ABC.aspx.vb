@@ -108,7 +108,15 @@ Public Class Bodega_ABC
                 Exit Sub
             End If
             If iCuenta <= iAutorizados Then
-                _Bodega.IDBodega = CLng(Trim(txtIDBodega.Text))
+                Try
+                    _Bodega.IDBodega = CLng(Trim(txtIDBodega.Text))
+                Catch ex As InvalidCastException
+                    Common_Class.DisplayError(Me, "La clave de la bodega debe ser un valor numérico", False)
+                    Exit Sub
+                Catch ex As OverflowException
+                    Common_Class.DisplayError(Me, "La clave de la bodega debe ser un valor numérico", False)
+                    Exit Sub
+                End Try
 
 
                 'Llamar el método Agrega
