@@ -481,8 +481,10 @@ Public Class Bodega_Class
         'Obtiene el valor del campo que se busca
         Dim dsDatos As DataSet = dbConn.SeleccionaDB(strSQL, "Bodega")
         Dim dtDatos As DataTable
-        ' Err and ErrorStr are written only on failure; after a successful count they keep what
-        ' the previous call left.
+        ' Err and ErrorStr take the state of this call, so a successful count clears what the
+        ' previous call left.
+        _Err = dbConn.Err
+        _ErrorStr = dbConn.ErrorStr
         If Not dbConn.err Then
             dtDatos = dsDatos.Tables(0)
             If dtDatos.Rows.Count > 0 Then
