@@ -222,6 +222,7 @@ Public Class Cajon
     'Implements the source for the DataGrid sorting
     Private Sub DGDatos_SortCommand1(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
 
+        ViewState("CampoOrdena") = e.SortExpression
         refreshGrid(e.SortExpression)
 
     End Sub
@@ -241,7 +242,18 @@ Public Class Cajon
         ' The new index must be set before rebinding, because refreshGrid binds with
         ' CurrentPageIndex.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        Dim _Campo As String = CStr(ViewState("CampoOrdena"))
+        If _Campo <> Nothing AndAlso Me.lblSort.Text = Nothing Then
+            ' Last column sort was descending: set the label so the rebind keeps DESC.
+            Me.lblSort.Text = _Campo
+            refreshGrid(_Campo)
+        ElseIf _Campo <> Nothing AndAlso Me.lblSort.Text = _Campo Then
+            ' Last column sort was ascending: clear the label so the rebind keeps ASC.
+            Me.lblSort.Text = Nothing
+            refreshGrid(_Campo)
+        Else
+            refreshGrid()
+        End If
 
     End Sub
     Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
