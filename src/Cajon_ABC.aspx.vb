@@ -82,9 +82,9 @@ Public Class Cajon_ABC
         txtIDPasilloCajon.Text = Nothing
         txtNombrePasilloCajon.Text = Nothing
         txtIDLadoCajon.Text = Nothing
-        ' After an add the form is cleared for the next entry, and numbering starts again at 1
-        ' unless the user changes it.
-        txtIDCajon.Text = 1
+        ' After an add the form is cleared for the next entry, and the next number is computed
+        ' unless the user types one.
+        txtIDCajon.Text = Nothing
         txtIDEstadoCajon.Text = Nothing
         txtNombreEstadoCajon.Text = Nothing
         txtIDBloqueo.Text = Nothing
@@ -107,7 +107,7 @@ Public Class Cajon_ABC
     ''' <summary>
     ''' Next drawer number is the highest existing number in this warehouse, area, aisle and side
     ''' plus one, e.g. highest 7 gives 8. On error the text box keeps its old value, and that value
-    ''' is returned.
+    ''' is returned, or 0 when the box is empty.
     ''' </summary>
     Private Function Maximo() As Long
         Dim _Cajon As Cajon_Class = New Cajon_Class()
@@ -124,7 +124,7 @@ Public Class Cajon_ABC
         End If
         _Cajon = Nothing
 
-        Return txtIDCajon.Text
+        Return Val(txtIDCajon.Text)
     End Function
 
     Private Sub Actualiza()
@@ -144,11 +144,12 @@ Public Class Cajon_ABC
             _Cajon.IDLadoCajon = txtIDLadoCajon.Text
 
             ' The drawer number is computed only when the box is empty; after each successful add,
-            ' Inicializa resets it to 1.
+            ' Inicializa empties it.
             If txtIDCajon.Text <> Nothing Then
                 _Cajon.IDCajon = txtIDCajon.Text
             Else
                 _Cajon.IDCajon = Maximo()
+                If txtIDCajon.Text = Nothing Then Return
             End If
             _Cajon.Agrega()
         Else
