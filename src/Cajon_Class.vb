@@ -427,7 +427,7 @@ Public Class Cajon_Class
 
         sSql = "SELECT  C.IDBodega, B.Nombre AS NombreBodega, C.IDAreaCajon, A.Nombre AS NombreAreaCajon,"
         sSql = sSql & " C.IDPasilloCajon, P.Nombre AS NombrePasilloCajon, C.IDLadoCajon,"
-        sSql = sSql & " C.IDCajon, C.IDEstadoCajon, E.Nombre AS NombreEstadoCajon, C.IDBloqueo, B.Nombre AS NombreBloqueo"
+        sSql = sSql & " C.IDCajon, C.IDEstadoCajon, E.Nombre AS NombreEstadoCajon, C.IDBloqueo, Bl.Nombre AS NombreBloqueo"
         sSql = sSql & " FROM Bodega AS B INNER JOIN"
         sSql = sSql & " AreaCajon AS A ON B.IDBodega = A.IDBodega INNER JOIN"
         sSql = sSql & " PasilloCajon AS P ON A.IDBodega = P.IDBodega AND A.IDAreaCajon = P.IDAreaCajon INNER JOIN"
@@ -577,7 +577,7 @@ Public Class Cajon_Class
                 sSql = sSql & " AND P.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
 
             Case "IDLadoCajon"
-                sSql = sSql & " AND IDLadoCajon = " & Val(ValorBusca)
+                sSql = sSql & " AND L.IDLadoCajon = " & Val(ValorBusca)
 
             Case "IDCajon"
                 sSql = sSql & " AND IDCajon = " & Val(ValorBusca)
@@ -603,7 +603,7 @@ Public Class Cajon_Class
 
         sSql = "SELECT  C.IDBodega, B.Nombre AS NombreBodega, C.IDAreaCajon,"
         sSql = sSql & " A.Nombre AS NombreAreaCajon, C.IDPasilloCajon, P.Nombre AS NombrePasilloCajon, "
-        sSql = sSql & " C.IDLadoCajon, C.IDCajon, C.IDEstadoCajon, E.Nombre AS NombreEstadoCajon, C.IDBloqueo, B.Nombre AS NombreBloqueo"
+        sSql = sSql & " C.IDLadoCajon, C.IDCajon, C.IDEstadoCajon, E.Nombre AS NombreEstadoCajon, C.IDBloqueo, Bl.Nombre AS NombreBloqueo"
         sSql = sSql & " FROM Bodega AS B INNER JOIN"
         sSql = sSql & " AreaCajon AS A ON B.IDBodega = A.IDBodega INNER JOIN"
         sSql = sSql & " PasilloCajon AS P ON A.IDBodega = P.IDBodega AND A.IDAreaCajon = P.IDAreaCajon INNER JOIN"
@@ -777,7 +777,7 @@ Public Class Cajon_Class
         Dim tbRow As DataRow
 
         sSql = "SELECT IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon, IDCajon,"
-        sSql = sSql & " IDEstadoCajon, IDBloqueo FROM LadoCajon"
+        sSql = sSql & " IDEstadoCajon, IDBloqueo FROM Cajon"
         sSql = sSql & " WHERE IDBodega = " & IDBodega.ToString
         sSql = sSql & " AND IDAreaCajon = " & IDAreaCajon.ToString
         sSql = sSql & " AND IDPasilloCajon = '" & Replace(IDPasilloCajon, "'", "''") & "'"
