@@ -347,7 +347,7 @@ Public Class CalendarioCompra_Class
             Case "IDCompania"
                 strSQL &= _FiltroEntero("CC.IDCompania")
             Case "Compania"
-                strSQL &= " AND C.Compania LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+                strSQL &= " AND C.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDDivisionProducto"
                 strSQL &= _FiltroEntero("CC.IDDivisionProducto")
             Case "DivisionProducto"
@@ -400,7 +400,7 @@ Public Class CalendarioCompra_Class
                     & "IDBodega " & IDBodega.ToString & " " _
                     & "IDCompania " & IDCompania.ToString & " " _
                     & "IDDivisionProducto " & IDDivisionProducto.ToString & " " _
-                    & "Dia " & Dia.ToString
+                    & "Dia " & Dia
             End If
         End If
 
