@@ -173,7 +173,7 @@ Partial Public Class CambioCalidad
     Private Function _SeleccionaExistencia(ByVal EdoCal As String) As DataSet
         Dim Dts As DataSet
 
-        If (_CuentaEstadoCalidad("")) > 0 Then
+        If (_CuentaEstadoCalidad(EdoCal)) > 0 Then
             Dim sqlStr As String
             Dim db As Object
 
