@@ -130,6 +130,7 @@ Inherits ErrorGenerica_Class
                             oRegs.IDEstadoCalidad = oDT.Rows(IndiceLOG).Item("IDEstadoCalidad")
                             oRegs.EtiquetaMaestra = oDT.Rows(IndiceLOG).Item("EtiquetaMaestra")
                             oRegs.FechaHoraSurtido = oDT.Rows(IndiceLOG).Item("FechaHoraSurtido")
+                            oRegs.IDTipoContenedor = IDTipoContenedor
                             IDTipoSalida = oDT.Rows(IndiceLOG).Item("IDTipoSalida")
                             Dim IDTipoBackorder As Integer = oDT.Rows(IndiceLOG).Item("IDTipoBackorder")
 
@@ -152,9 +153,9 @@ Inherits ErrorGenerica_Class
                     Next
 
                     ' Tasks are removed for the source document read from the first row, not for
-                    ' the new document. After that the surtido records are deleted, then the
-                    ' master label itself, in that order.
-                    If EliminaTareas(oDctoSalida.IDDocumentoSalida, oTrans) Then
+                    ' the new document, and only when no step above failed. After that the surtido
+                    ' records are deleted, then the master label itself, in that order.
+                    If Not _Err AndAlso EliminaTareas(oDctoSalida.IDDocumentoSalida, oTrans) Then
                         oRegs.Elimina(RegistroSurtido_Class.TipoElimina.DeEmbarque)
                         _Err = oRegs.Err
                         _ErrorStr = oRegs.ErrorStr
@@ -182,7 +183,8 @@ Inherits ErrorGenerica_Class
         End If
 
         ' Commits only when _Err is still False at this point. Otherwise every change made in this
-        ' call is rolled back.
+        ' call is rolled back, so no document is returned.
+        If _Err Then IDDoctoSalidaNvo = Nothing
         Procesa(oTrans)
 
         If Not oDTDesEtiq Is Nothing Then oDTDesEtiq.Dispose() : oDTDesEtiq = Nothing
@@ -224,6 +226,7 @@ Inherits ErrorGenerica_Class
 
         oTrans = TipoTransaccionDB("strConnSQL")
         oConjunto.Comando = oTrans.cmd
+        oDctoSalida.Comando = oTrans.cmd
 
         oDctoSalida.IDDocumentoSalida = IDDoctoSalidaNvo
         oDS = oDctoSalida.SeleccionaCamionRemision()
@@ -286,6 +289,7 @@ Inherits ErrorGenerica_Class
                                         bActualizo = False
                                         _Err = True
                                         _ErrorStr = "(SurteConjunto.DocumentoSalida) " & oDctoSalida.ErrorStr
+                                        Exit For
                                     End If
                                 Else
                                     bActualizo = False
@@ -295,6 +299,7 @@ Inherits ErrorGenerica_Class
                                 End If
 
                             Else
+                                bActualizo = False
                                 Exit For
                             End If
 
@@ -398,9 +403,14 @@ Inherits ErrorGenerica_Class
             bSurtioTraspaso = False
         End If
 
-        ' The reported status comes from the reservation record object only.
-        _Err = oTrasConjuntoApartados.Err
-        _ErrorStr = "(ApartaTraspaso) " & oTrasConjuntoApartados.ErrorStr
+        ' The reported status comes from the transfer when it failed, else from the reservation record object.
+        If oTrsoCalidad.Err Then
+            _Err = oTrsoCalidad.Err
+            _ErrorStr = "(ApartaTraspaso) " & oTrsoCalidad.ErrorStr
+        Else
+            _Err = oTrasConjuntoApartados.Err
+            _ErrorStr = "(ApartaTraspaso) " & oTrasConjuntoApartados.ErrorStr
+        End If
 
         oTrasConjuntoApartados = Nothing
 
@@ -443,8 +453,6 @@ Inherits ErrorGenerica_Class
                 Else
                     bActualizo = False
                 End If
-
-                bActualizo = True
 
             Else
                 bActualizo = False
@@ -562,7 +570,7 @@ Inherits ErrorGenerica_Class
 
                 Next
 
-                bExito = True
+                bExito = (iWhile = oDT.Rows.Count)
 
             Else
                 bExito = True
@@ -570,8 +578,10 @@ Inherits ErrorGenerica_Class
 
         End If
 
-        _Err = oTareas.Err
-        _ErrorStr = oTareas.ErrorStr
+        If oTareas.Err Then
+            _Err = oTareas.Err
+            _ErrorStr = oTareas.ErrorStr
+        End If
 
         oDesgloDetTareaSurt = Nothing
         oDetTareaSurt = Nothing
@@ -621,8 +631,16 @@ Inherits ErrorGenerica_Class
             bExito = False
         End If
 
-        _Err = oTrasConj.Err
-        _ErrorStr = oTrasConj.ErrorStr
+        If oConj.Err Then
+            _Err = oConj.Err
+            _ErrorStr = oConj.ErrorStr
+        ElseIf oTarea.Err Then
+            _Err = oTarea.Err
+            _ErrorStr = oTarea.ErrorStr
+        Else
+            _Err = oTrasConj.Err
+            _ErrorStr = oTrasConj.ErrorStr
+        End If
 
         Return bExito
 
