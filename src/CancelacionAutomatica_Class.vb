@@ -67,6 +67,9 @@ Public Class CancelacionAutomatica_Class : Inherits ErrorGenerica_Class
                     TrnConn.RollBack()
                 End If
             End If
+        Else
+            _Err = clsRevision.Err
+            _ErrorStr = clsRevision.ErrorStr
         End If
         If LDsRev IsNot Nothing Then
             LDsRev.Dispose()
