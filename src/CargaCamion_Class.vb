@@ -197,6 +197,7 @@ Public Class CargaCamion_Class
                     Dim _i As Integer = 0
                     ' The query above ran outside the transaction; only the RegistraFaltante
                     ' writes use it.
+                    Try
                     .Comando = _TransaccionDB.Cmd
                     While (_i < _Total) And (_CantidadFaltante > 0) And Not Err
                         _Registro = _Dt.Rows(_i)
@@ -226,6 +227,10 @@ Public Class CargaCamion_Class
                         _CantidadFaltante -= _CantidadCargar
                         _i += 1
                     End While
+                    Catch ex As Exception
+                        _Err = True
+                        _ErrorStr = ex.Message
+                    End Try
                     If Not Err Then
                         _TransaccionDB.Commit()
                     Else
@@ -992,7 +997,7 @@ Public Class CargaCamion_Class
                                 End If
                             End If
                             If Not Err Then
-                                If _Cargar < _CantidadTotal Then
+                                If _Cargar < _CantidadACargar Then
                                     If _Registro.IsNull("IDConjunto") Then
                                         _AjustaConjuntos(_Registro, _IDUsuario, _IDRol, _CantidadACargar - _Cargar, _TransaccionDB)
                                     Else
@@ -1028,6 +1033,8 @@ Public Class CargaCamion_Class
                 End If
             Catch ex As Exception
                 If Not _TransaccionDB Is Nothing Then _TransaccionDB.RollBack()
+                _Err = True
+                _ErrorStr = ex.Message
             End Try
             _DetalleEmbarque = Nothing
         End With
@@ -1152,10 +1159,14 @@ Public Class CargaCamion_Class
                     _Err = .Err
                     _ErrorStr = .ErrorStr
                 End If
-                _TransaccionDB.Commit()
+                If Not Err Then
+                    _TransaccionDB.Commit()
+                Else
+                    _TransaccionDB.RollBack()
+                End If
                 _Reglon = "a14"
             Catch ex As Exception
-                _TransaccionDB.RollBack()
+                If Not _TransaccionDB Is Nothing Then _TransaccionDB.RollBack()
                 _Err = True
                 _ErrorStr = "Reglon: " & _Reglon & " Error: " & ex.Message
             End Try
