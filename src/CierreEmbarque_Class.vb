@@ -214,6 +214,7 @@ Public Class CierreEmbarque_Class
 
         If Me._Err = False Then
 
+            oDocumentoSalida.Comando = Me.TransaccionDB.cmd
             oDocumentoSalida.IDDocumentoSalida = _IDDocumentoSalida
             oDocumentoSalida.DocumentoAlternativo = _DocumentoAlternativo
             oDocumentoSalida.Modifica(DocumentoSalida_Class.TipoModificacion.DocumentoAlternativo)
@@ -812,7 +813,7 @@ Public Class CierreEmbarque_Class
             ' succeeded.
             If RevisaPorcentajeCancelacion(_DetalleSalida, _DetalleSalida.CantidadRequerida) Then
                 Call _ModificaDetalleSalida(_DetalleSalida, CInt(MotivoCancelacion.PorCantidadesPequeñas))
-            Else
+            ElseIf Not Me.Err Then
                 Call _DatosDetalleSalidaNuevo(_DetalleSalida)
 
                 If Not Me.Err Then
@@ -1070,7 +1071,8 @@ Public Class CierreEmbarque_Class
     ''' <summary>
     ''' The shipment is closed first. Then come the loading flag, the warehouse flags, the backorder
     ''' review and the project step. Alternative numbers follow only when GeneraDoctoAlternativoSal
-    ''' is exactly SI. Each step runs only if the one before it left Err False.
+    ''' is exactly SI and the project step (LANLATIX) has not already given them. Each step runs only
+    ''' if the one before it left Err False.
     ''' </summary>
     Private Sub _Cierre()
 
@@ -1104,7 +1106,8 @@ Public Class CierreEmbarque_Class
                         'Modificaciones por proyecto
                         Call _CierrePorProyecto()
 
-                        If Me.GeneraDoctoAlternativoSal = "SI" Then
+                        If Not Me.Err AndAlso Me.GeneraDoctoAlternativoSal = "SI" AndAlso _
+                           CStr(System.Configuration.ConfigurationSettings.AppSettings.GetValues("strProyecto").GetValue(0)) <> "LANLATIX" Then
                             Call _DocumentoSalidaEnEmbarque()
                         End If
 
