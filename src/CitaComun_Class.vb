@@ -452,7 +452,6 @@ Public Class CitaComun_Class
                     _Err = True
                     _ErrorStr = "Solo se puede modificar una cita en estado programada o incumplida"
                 End If
-                _ErrorStr = "Solo se puede modificar una cita en estado programada o incumplida"
             Case TipoAccion.Verifica
                 If _CitaTransporte.IDEstadoCita = EstadoCita.Programada Or _
                     _CitaTransporte.IDEstadoCita = EstadoCita.Incumplida Then
@@ -813,16 +812,24 @@ Public Class CitaComun_Class
             TransaccionDB = TipoTransaccionDB("strConnSQL")
         End If
         _CitaTransporte.Comando = TransaccionDB.cmd
+        Dim iIDAnden As Integer = IDAnden
+        Dim iIDTipoTransporte As Integer = IDTipoTransporte
+        Dim iIDUnidadTransporte As Integer = IDUnidadTransporte
         _CitaTransporte.SeleccionaProceso(CitaTransporte_Class.OpcionConsulta.SeleccionaLlave)
-        _CitaTransporte.IDAnden = IDAnden
+        _CitaTransporte.IDAnden = iIDAnden
         _CitaTransporte.IDCitaTransporte = IDCitaTransporte
-        _CitaTransporte.IDTipoTransporte = IDTipoTransporte
-        _CitaTransporte.IDUnidadTransporte = IDUnidadTransporte
+        _CitaTransporte.IDTipoTransporte = iIDTipoTransporte
+        _CitaTransporte.IDUnidadTransporte = iIDUnidadTransporte
         _CitaTransporte.AgregaAnden(_IDRecepcionTransporte)
-        ' Reloaded after AgregaAnden so the transaction row is written from the stored
-        ' appointment.
-        _CitaTransporte.SeleccionaProceso(CitaTransporte_Class.OpcionConsulta.SeleccionaLlave)
-        _AgregaTransCitaTransporte()
+        If _CitaTransporte.Err Then
+            _Err = _CitaTransporte.Err
+            _ErrorStr = _CitaTransporte.ErrorStr
+        Else
+            ' Reloaded after AgregaAnden so the transaction row is written from the stored
+            ' appointment.
+            _CitaTransporte.SeleccionaProceso(CitaTransporte_Class.OpcionConsulta.SeleccionaLlave)
+            _AgregaTransCitaTransporte()
+        End If
 
         If Not _CitaTransporte.Err Then
             _Procesa()
@@ -937,6 +944,9 @@ Public Class CitaComun_Class
                 oRecepcionTransporte.SeleccionaProceso(RecepcionTransporte_Class.OpcionConsulta.SeleccionaXCita)
                 If Not oRecepcionTransporte.Err Then
                     _ControlaRecepcionTransporte(oRecepcionTransporte.IDRecepcionTransporte)
+                Else
+                    _Err = oRecepcionTransporte.Err
+                    _ErrorStr = oRecepcionTransporte.ErrorStr
                 End If
             End If
         Else
@@ -1288,7 +1298,9 @@ Public Class CitaComun_Class
                 iEstado = EstadoCita.CumplidaATiempo
                 IDTipoTransaccion = TipoTransaccion.CumplidaATiempo
             End If
-            _AgregaTransCitaTransporte()
+            If Not _Err Then
+                _AgregaTransCitaTransporte()
+            End If
             If Not _Err Then
                 _ModificaEstadoCita(iEstado)
             End If
