@@ -461,13 +461,13 @@ Public Class CitaDoctoIngreso_Class
         lsSQL = lsSQL & "		,CT.IDCitaTransporte,CT.FechaHoraInicio"
         lsSQL = lsSQL & "		,O.IDOrigen,UPPER(O.Nombre) NombreOrigen,O.CorreoElectronico CorreoElectronicoO "
         'Agrega IDDocumentoIngreso
-        lsSQL = lsSQL & "		,UPPER(DI.IDDocumentoIngreso)IDDocumentoIngreso"
+        lsSQL = lsSQL & "		,UPPER(CDI.IDDocumentoIngreso)IDDocumentoIngreso"
         ' Variedad counts the detail lines of each document, and CantidadPza sums their
         ' CantidadPedida. Example: lines of 10, 5 and 20 pieces give Variedad 3 and CantidadPza
         ' 35.
-        lsSQL = lsSQL & "		,Count(*)Variedad"
+        lsSQL = lsSQL & "		,Count(DI.IDDocumentoIngreso)Variedad"
         lsSQL = lsSQL & "		,(Select Sum(CantidadPedida)From DetalleIngreso z(NOLOCK)"
-        lsSQL = lsSQL & "			Where z.IDDocumentoIngreso=DI.IDDocumentoIngreso)CantidadPza"
+        lsSQL = lsSQL & "			Where z.IDDocumentoIngreso=CDI.IDDocumentoIngreso)CantidadPza"
         ' NOLOCK reads without taking shared locks, so the figures may include uncommitted
         ' changes.
         lsSQL = lsSQL & "	FROM CitaTransporte CT(NOLOCK)"
@@ -487,7 +487,7 @@ Public Class CitaDoctoIngreso_Class
         lsSQL = lsSQL & "		,B.Telefono1,B.Fax,B.CorreoElectronico"
         lsSQL = lsSQL & "		,CT.IDCitaTransporte,CT.FechaHoraInicio"
         lsSQL = lsSQL & "		,O.IDOrigen,O.Nombre,O.CorreoElectronico"
-        lsSQL = lsSQL & "		,DI.IDDocumentoIngreso,C.Observacion"
+        lsSQL = lsSQL & "		,CDI.IDDocumentoIngreso,C.Observacion"
 
         ' 2. Obtiene datos
         If _EsTransaccion Then
