@@ -363,7 +363,7 @@ Public Class CitaTransporte_Class
                 & " Destino AS D ON CT.IDDestino = D.IDDestino LEFT OUTER JOIN" _
                 & " PeriodoCita AS PC ON CT.IDPeriodoCita = PC.IDPeriodoCita" _
                 & " WHERE CT.IDBodega = " & IDBodega.ToString _
-                & " AND CT.PlacaTractor = '" & PlacaTractor _
+                & " AND CT.PlacaTractor = '" & Replace(PlacaTractor, "'", "''") _
                 & "'"
         Return (sCad)
 
@@ -384,7 +384,7 @@ Public Class CitaTransporte_Class
                 & " Bodega AS B ON CT.IDBodega = B.IDBodega INNER JOIN" _
                 & " Compania AS C ON CT.IDCompania = C.IDCompania INNER JOIN" _
                 & " TipoRecepcion AS TR ON CT.IDTipoRecepcion = TR.IDTipoRecepcion INNER JOIN" _
-                & " EstadoCita AS EC ON CT.IDEstadoCita = EC.IDEstadoCita INNER JOIN" _
+                & " EstadoCita AS EC ON CT.IDEstadoCita = EC.IDEstadoCita LEFT OUTER JOIN" _
                 & " Anden AS A ON CT.IDBodega = A.IDBodega AND CT.IDAnden = A.IDAnden LEFT OUTER JOIN" _
                 & " TipoTransporte AS TT ON CT.IDTipoTransporte = TT.IDTipoTransporte LEFT OUTER JOIN" _
                 & " UnidadTransporte AS UT ON CT.IDUnidadTransporte = UT.IDUnidadTransporte LEFT OUTER JOIN" _
@@ -392,7 +392,7 @@ Public Class CitaTransporte_Class
                 & " Destino AS D ON CT.IDDestino = D.IDDestino LEFT OUTER JOIN" _
                 & " PeriodoCita AS PC ON CT.IDPeriodoCita = PC.IDPeriodoCita" _
                 & " WHERE CT.IDBodega = " & IDBodega.ToString _
-                & " AND CT.PlacaRemolque1 = '" & PlacaRemolque1 _
+                & " AND CT.PlacaRemolque1 = '" & Replace(PlacaRemolque1, "'", "''") _
                 & "'"
         Return (sCad)
 
@@ -421,7 +421,7 @@ Public Class CitaTransporte_Class
                 & " Destino AS D ON CT.IDDestino = D.IDDestino LEFT OUTER JOIN" _
                 & " PeriodoCita AS PC ON CT.IDPeriodoCita = PC.IDPeriodoCita" _
                 & " WHERE CT.IDBodega = " & IDBodega.ToString _
-                & " AND CT.PlacaRemolque2 = '" & PlacaRemolque2 _
+                & " AND CT.PlacaRemolque2 = '" & Replace(PlacaRemolque2, "'", "''") _
                 & "'"
         Return (sCad)
 
@@ -596,25 +596,25 @@ Public Class CitaTransporte_Class
 
         Select Case CampoBusca
             Case TipoBusqueda.IDCitaTransporte.ToString
-                sCad = sCad + " AND IDCitaTransporte LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND IDCitaTransporte LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.FechaCita.ToString
                 sCad = sCad + " AND FechaHoraInicio >= " + FormateaFecha(ValorBusca)
                 Dim fechFin As Date = AgregaHoraAFecha(ConvierteFecha(ValorBusca.Trim), 23, 59, 59)
                 sCad = sCad + " AND FechaHoraInicio <= " + FormateaFechaHora(fechFin)
             Case TipoBusqueda.IDTipoRecepcion.ToString
-                sCad = sCad + " AND CT.IDTipoRecepcion = " + ValorBusca
+                sCad = sCad + " AND CT.IDTipoRecepcion = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.TipoRecepcion.ToString
-                sCad = sCad + " AND TR.Nombre LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND TR.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.IDEstadoCita.ToString
-                sCad = sCad + " AND CT.IDEstadoCita = " + ValorBusca
+                sCad = sCad + " AND CT.IDEstadoCita = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.EstadoCita.ToString
-                sCad = sCad + " AND EC.Nombre LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND EC.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.IDAnden.ToString
-                sCad = sCad + " AND CT.IDAnden = " + ValorBusca
+                sCad = sCad + " AND CT.IDAnden = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.Anden.ToString
-                sCad = sCad + " AND A.Nombre LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND A.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case "PlacaTractor"
-                sCad = sCad + " AND PlacaTractor LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND PlacaTractor LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
         End Select
 
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing Then
@@ -668,27 +668,27 @@ Public Class CitaTransporte_Class
 
         Select Case CampoBusca
             Case TipoBusqueda.IDCitaTransporte.ToString
-                sCad = sCad + " AND IDCitaTransporte LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND IDCitaTransporte LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.FechaCita.ToString
                 sCad = sCad + " AND FechaHoraInicio >= " + FormateaFecha(ValorBusca)
                 Dim fechFin As Date = AgregaHoraAFecha(ConvierteFecha(ValorBusca.Trim), 23, 59, 59)
                 sCad = sCad + " AND FechaHoraInicio <= " + FormateaFecha(fechFin)
             Case TipoBusqueda.IDTipoRecepcion.ToString
-                sCad = sCad + " AND CT.IDTipoRecepcion = " + ValorBusca
+                sCad = sCad + " AND CT.IDTipoRecepcion = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.TipoRecepcion.ToString
-                sCad = sCad + " AND TR.Nombre LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND TR.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.IDEstadoCita.ToString
-                sCad = sCad + " AND CT.IDEstadoCita = " + ValorBusca
+                sCad = sCad + " AND CT.IDEstadoCita = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.EstadoCita.ToString
-                sCad = sCad + " AND EC.Nombre LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND EC.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.IDAnden.ToString
-                sCad = sCad + " AND CT.IDAnden = " + ValorBusca
+                sCad = sCad + " AND CT.IDAnden = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.Anden.ToString
-                sCad = sCad + " AND A.Nombre LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND A.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case "PlacaTractor"
-                sCad = sCad + " AND PlacaTractor LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND PlacaTractor LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case "NoEcoTractor"
-                sCad = sCad + " AND NoEcoTractor LIKE '" + ValorBusca + "%'"
+                sCad = sCad + " AND NoEcoTractor LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
         End Select
 
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing Then
@@ -980,25 +980,25 @@ Public Class CitaTransporte_Class
 
         Select Case CampoBusca
             Case TipoBusqueda.IDCitaTransporte.ToString
-                Cadena = Cadena + " AND IDCitaTransporte LIKE '" + ValorBusca + "%'"
+                Cadena = Cadena + " AND IDCitaTransporte LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.FechaCita.ToString
                 Cadena = Cadena + " AND FechaHoraInicio >= " + FormateaFecha(ValorBusca)
                 Dim fechFin As Date = AgregaHoraAFecha(ConvierteFecha(ValorBusca.Trim), 23, 59, 59)
                 Cadena = Cadena + " AND FechaHoraInicio <= " + FormateaFecha(fechFin)
             Case TipoBusqueda.IDTipoRecepcion.ToString
-                Cadena = Cadena + " AND CT.IDTipoRecepcion = " + ValorBusca
+                Cadena = Cadena + " AND CT.IDTipoRecepcion = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.TipoRecepcion.ToString
-                Cadena = Cadena + " AND TR.Nombre LIKE '" + ValorBusca + "%'"
+                Cadena = Cadena + " AND TR.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.IDEstadoCita.ToString
-                Cadena = Cadena + " AND CT.IDEstadoCita = " + ValorBusca
+                Cadena = Cadena + " AND CT.IDEstadoCita = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.EstadoCita.ToString
-                Cadena = Cadena + " AND EC.Nombre LIKE '" + ValorBusca + "%'"
+                Cadena = Cadena + " AND EC.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case TipoBusqueda.IDAnden.ToString
-                Cadena = Cadena + " AND CT.IDAnden = " + ValorBusca
+                Cadena = Cadena + " AND CT.IDAnden = '" + Replace(ValorBusca, "'", "''") + "'"
             Case TipoBusqueda.Anden.ToString
-                Cadena = Cadena + " AND A.Nombre LIKE '" + ValorBusca + "%'"
+                Cadena = Cadena + " AND A.Nombre LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
             Case "PlacaTractor"
-                Cadena = Cadena + " AND PlacaTractor LIKE '" + ValorBusca + "%'"
+                Cadena = Cadena + " AND PlacaTractor LIKE '" + Replace(ValorBusca, "'", "''") + "%'"
         End Select
 
         Cadena = Cadena & " ORDER BY " & CampoOrdena & " " & TipoOrdena
@@ -1073,6 +1073,8 @@ Public Class CitaTransporte_Class
             Case OpcionConsulta.SeleccionaXPlacaRemolque1
                 DS = _Selecciona(OpcionConsulta)
             Case OpcionConsulta.SeleccionaXPlacaRemolque2
+                DS = _Selecciona(OpcionConsulta)
+            Case Else
                 DS = _Selecciona(OpcionConsulta)
         End Select
 
@@ -1410,9 +1412,9 @@ Public Class CitaTransporte_Class
                     Case 1
                         Campo = "IDAnden"
                     Case 2
-                        Campo = "Placas"
+                        Campo = "PlacaTractor"
                     Case 3
-                        Campo = "Peso"
+                        Campo = "NoEcoTractor"
                 End Select
         End Select
 
@@ -1437,14 +1439,14 @@ Public Class CitaTransporte_Class
         Cadena = "UPDATE CitaTransporte"
         Cadena = Cadena & " SET IDAnden = " & IIf(IDAnden = 0, "NULL", IDAnden.ToString)
         Cadena = Cadena & " ,IDEstadoCita= CASE WHEN GETDATE()>FechaHoraInicio THEN 3 ELSE 2 END "
-        Cadena = Cadena & " ,IDTipoTransporte=" & IDTipoTransporte
-        Cadena = Cadena & " ,IDUnidadTransporte=" & IDUnidadTransporte
+        Cadena = Cadena & " ,IDTipoTransporte=" & IIf(IDTipoTransporte = 0, "NULL", IDTipoTransporte.ToString)
+        Cadena = Cadena & " ,IDUnidadTransporte=" & IIf(IDUnidadTransporte = 0, "NULL", IDUnidadTransporte.ToString)
         Cadena = Cadena & " ,FechaHoraEntrada=" & FormateaFecha(Date.Now)
         Cadena = Cadena & " WHERE IDCitaTransporte = '" & IDCitaTransporte & "'; "
         Cadena = Cadena & "UPDATE RecepcionTransporte"
         Cadena = Cadena & " SET IDCitaTransporte='" & IDCitaTransporte & "'"
-        Cadena = Cadena & " ,IDTipoTransporte=" & IDTipoTransporte
-        Cadena = Cadena & " ,IDUnidadTransporte=" & IDUnidadTransporte
+        Cadena = Cadena & " ,IDTipoTransporte=" & IIf(IDTipoTransporte = 0, "NULL", IDTipoTransporte.ToString)
+        Cadena = Cadena & " ,IDUnidadTransporte=" & IIf(IDUnidadTransporte = 0, "NULL", IDUnidadTransporte.ToString)
         Cadena = Cadena & " WHERE IDRecepcionTransporte='" & _IDRecepcionTransporte & "';"
 
         'Ejecuta la consulta SQL.  Si es Transacción, utiliza la conexión
@@ -1531,7 +1533,7 @@ Public Class CitaTransporte_Class
         sCad = "SELECT Count(*) AS nRegistros" _
                 & " FROM CitaTransporte" _
                 & " WHERE IDBodega = " & IDBodega.ToString _
-                & " AND PlacaTractor = '" & PlacaTractor & "'"
+                & " AND PlacaTractor = '" & Replace(PlacaTractor, "'", "''") & "'"
 
         Return (sCad)
 
@@ -1546,7 +1548,7 @@ Public Class CitaTransporte_Class
         sCad = "SELECT Count(*) AS nRegistros" _
                 & " FROM CitaTransporte" _
                 & " WHERE IDBodega = " & IDBodega.ToString _
-                & " AND PlacaRemolque1 = '" & PlacaRemolque1 & "'"
+                & " AND PlacaRemolque1 = '" & Replace(PlacaRemolque1, "'", "''") & "'"
 
         Return (sCad)
 
@@ -1561,7 +1563,7 @@ Public Class CitaTransporte_Class
         sCad = "SELECT Count(*) AS nRegistros" _
                 & " FROM CitaTransporte" _
                 & " WHERE IDBodega = " & IDBodega.ToString _
-                & " AND PlacaRemolque2 = '" & PlacaRemolque2 & "'"
+                & " AND PlacaRemolque2 = '" & Replace(PlacaRemolque2, "'", "''") & "'"
 
         Return (sCad)
 
@@ -1745,6 +1747,9 @@ Public Class CitaTransporte_Class
     'del objeto clase.
 
     Public Function Selecciona(ByVal OpcionConsulta As OpcionConsulta) As DataSet
+        If OpcionConsulta = OpcionConsulta.SeleccionaLlave Then
+            Return _SeleccionaLlave()
+        End If
         Selecciona = _Selecciona(OpcionConsulta)
     End Function
 
@@ -1852,6 +1857,7 @@ Public Class CitaTransporte_Class
                     _SeleccionaProceso(OpcionConsulta.SeleccionaXPlacaRemolque2)
                 Else
                     'No se encontro la cita por placas
+                    _Err = True
                     _ErrorStr = "Falta información en la entidad CitaTransporte para la Placa" & PlacaTractor
                 End If
             End If
