@@ -93,6 +93,11 @@ Public Class ClienteDestino_ABC
 
         oClienteDestinoClass = New ClienteDestino_Class
 
+        If Not (IsNumeric(txtIDTipoDestino.Text) AndAlso IsNumeric(txtIDPrioridad.Text) AndAlso IsNumeric(txtIDZona.Text)) Then
+            Common_Class.DisplayError(Me, "Tipo, prioridad y zona deben ser valores numéricos", False)
+            Exit Sub
+        End If
+
         AsignaPropiedades(oClienteDestinoClass)
 
         If Request.QueryString.Get("IDClienteDestino") = "0" Then
