@@ -444,6 +444,8 @@ Public Class ClienteDestino_Class
         SQL = SQL & _CreaCuentaCondicion(OpcionCuenta)
         rs = ClsDB.SeleccionaDB(SQL, "ClienteDestino")
         If Not ClsDB.err Then
+            _Err = ClsDB.Err
+            _ErrorStr = ClsDB.ErrorStr
             dts = rs.Tables(0)
             If dts.Rows.Count > 0 Then
                 ' A failed query leaves the count at 0, so a caller must check Err to tell a
