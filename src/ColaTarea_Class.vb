@@ -179,6 +179,8 @@ Public Class ColaTarea_Class
 
                         If .Err Then
                             Continua = False
+                            _Err = True
+                            _ErrorStr = .ErrorStr
                         End If
                     End With
 
@@ -795,6 +797,9 @@ Public Class ColaTarea_Class
                             _ErrorStr = .ErrorStr
                         End If
                     End With
+                Else
+                    Me._Err = .Err
+                    _ErrorStr = .ErrorStr
                 End If
             End With
         Else
@@ -1199,7 +1204,7 @@ Public Class ColaTarea_Class
             End If
         Catch e As Exception
             _Err = True
-            _ErrorStr = e.Message + " " + Tarea.IDTarea
+            _ErrorStr = If(Tarea Is Nothing, e.Message, e.Message + " " + Tarea.IDTarea)
         Finally
             oTareas = Nothing
 
@@ -1256,7 +1261,7 @@ Public Class ColaTarea_Class
             End If
         Catch e As Exception
             _Err = True
-            _ErrorStr = e.Message + " " + Tarea.IDTarea
+            _ErrorStr = If(Tarea Is Nothing, e.Message, e.Message + " " + Tarea.IDTarea)
         Finally
             oTareas = Nothing
 
@@ -1312,7 +1317,7 @@ Public Class ColaTarea_Class
             End If
         Catch e As Exception
             _Err = True
-            _ErrorStr = e.Message + " " + Tarea.IDTarea
+            _ErrorStr = If(Tarea Is Nothing, e.Message, e.Message + " " + Tarea.IDTarea)
         Finally
             oTareas = Nothing
 
@@ -1368,7 +1373,7 @@ Public Class ColaTarea_Class
             End If
         Catch e As Exception
             _Err = True
-            _ErrorStr = e.Message + " " + Tarea.IDTarea
+            _ErrorStr = If(Tarea Is Nothing, e.Message, e.Message + " " + Tarea.IDTarea)
         Finally
             oTareas = Nothing
 
