@@ -315,9 +315,12 @@ Public Class Common_Class
         IniAno = ConfiguracionSistema_Class.ValorAnioInicioCalendario(1)
         LlenaComboAnos(ObjDDL)
         ' The index is the year minus IniAno because the items are consecutive years starting at
-        ' IniAno. Years past the last item fall back to the last item.
+        ' IniAno. Years past the last item fall back to the last item, and years before IniAno
+        ' fall back to the first item.
         If _AnoSel - IniAno > ObjDDL.Items.Count - 1 Then
             ObjDDL.SelectedIndex = ObjDDL.Items.Count - 1
+        ElseIf _AnoSel - IniAno < 0 Then
+            ObjDDL.SelectedIndex = 0
         Else
             ObjDDL.SelectedIndex = _AnoSel - IniAno
         End If
@@ -682,25 +685,29 @@ Public Class Common_Class
                     ' folder path plus "a.pdf" and the same path plus "b.pdf".
                     arr = ArchivoAdjunto.Split(",")
                     For i = 0 To arr.Length() - 1
-                        ' ArchivoAdjunto is ByRef and is overwritten here with the full path of
-                        ' each file in turn, so after the loop it holds only the last file's path.
-                        ' The caller's variable changes too, and only that last file is deleted
-                        ' after sending.
-                        ArchivoAdjunto = System.Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) + arr(i).ToString()
-                        mm.Attachments.Add(New System.Net.Mail.Attachment(ArchivoAdjunto))
+                        ' The full path of each file is built in Ruta, so ArchivoAdjunto keeps
+                        ' the caller's list, and every listed file is deleted after sending.
+                        Dim Ruta As String = System.Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) + arr(i).ToString()
+                        mm.Attachments.Add(New System.Net.Mail.Attachment(Ruta))
                     Next
 
                 End If
 
 
                 SmtpMail.Credentials = New System.Net.NetworkCredential(ConfSistema.UsuarioSMTP, ConfSistema.PasswordSMTP)
-                SmtpMail.Send(mm)
-                mm.Dispose()
+                Try
+                    SmtpMail.Send(mm)
+                Finally
+                    mm.Dispose()
+                End Try
+                MandaMail = True
                 mm = Nothing
                 SmtpMail = Nothing
                 ConfSistema = Nothing
                 If ArchivoAdjunto <> "" Then
-                    System.IO.File.Delete(ArchivoAdjunto)
+                    For i = 0 To arr.Length() - 1
+                        System.IO.File.Delete(System.Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) + arr(i).ToString())
+                    Next
                 End If
             End If
 
@@ -732,8 +739,8 @@ Public Class Common_Class
                 If ArchivoAdjunto <> "" Then
                     arr = ArchivoAdjunto.Split(",")
                     For i = 0 To arr.Length() - 1
-                        ArchivoAdjunto = System.Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) + arr(i).ToString()
-                        Dim Adjunto As New System.Net.Mail.Attachment(ArchivoAdjunto)
+                        Dim Ruta As String = System.Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivoAdjunto").GetValue(0) + arr(i).ToString()
+                        Dim Adjunto As New System.Net.Mail.Attachment(Ruta)
                         msgMail.Attachments.Add(Adjunto)
                     Next
                 End If
@@ -747,10 +754,14 @@ Public Class Common_Class
                 smtp.EnableSsl = True
                 smtp.Port = ConfSistema.PuertoSMTP
 
-                smtp.Send(msgMail)
-                ' Disposing the attachments releases the attached files. Unlike MandaMail, no file
-                ' is deleted.
-                msgMail.Attachments.Dispose()
+                Try
+                    smtp.Send(msgMail)
+                Finally
+                    ' Disposing the attachments releases the attached files. Unlike MandaMail, no file
+                    ' is deleted.
+                    msgMail.Attachments.Dispose()
+                End Try
+                MandaNotificacion = True
 
             End If
 
