@@ -242,11 +242,10 @@ Public Class CompraProducto_Class
         _Minimo = _CantidadInventarioSeguro
         _Maximo = 2 * _Minimo
         _Ordenar = _Maximo - (_PorRecibir + _Disponible)
-        ' A requirement is recorded only when Ordenar is above zero and not above Minimo, which
-        ' means Disponible plus PorRecibir lies from Minimo up to just under Maximo. With Minimo
-        ' 10 and Maximo 20, stock 8 plus 4 incoming gives Ordenar 8 and is recorded, while stock 3
-        ' with nothing incoming gives 17 and is not.
-        If _Ordenar > 0 AndAlso _Ordenar <= _Minimo Then
+        ' A requirement is recorded only when Ordenar is above zero, which means Disponible plus
+        ' PorRecibir lies under Maximo. With Minimo 10 and Maximo 20, stock 8 plus 4 incoming
+        ' gives Ordenar 8, and stock 3 with nothing incoming gives 17; both are recorded.
+        If _Ordenar > 0 Then
             '
             ' Se requiere pedir, se busca si es un producto sustituto
             '
@@ -337,11 +336,11 @@ Public Class CompraProducto_Class
                     InventarioBodega.IDProducto = DataTable.Rows(iCuenta)("IDProducto")
                     _IDProducto = InventarioBodega.IDProducto
                     '
-                    _Unidades = IIf(DataTable.Rows(iCuenta)("Unidades") = Nothing, 0, DataTable.Rows(iCuenta)("Unidades"))
-                    _Disponible = IIf(DataTable.Rows(iCuenta)("Disponible") = Nothing, 0, DataTable.Rows(iCuenta)("Disponible"))
-                    _DiasInventarioSeguro = IIf(DataTable.Rows(iCuenta)("DiasInventarioSeguro") = Nothing, 0, DataTable.Rows(iCuenta)("DiasInventarioSeguro"))
-                    _PorRecibir = IIf(DataTable.Rows(iCuenta)("CantidadPorRecibir") = Nothing, 0, DataTable.Rows(iCuenta)("CantidadPorRecibir"))
-                    _DiasEntregaProveedor = IIf(DataTable.Rows(iCuenta)("DiasEntregaProveedor") = Nothing, 0, DataTable.Rows(iCuenta)("DiasEntregaProveedor"))
+                    _Unidades = IIf(IsDBNull(DataTable.Rows(iCuenta)("Unidades")), 0, DataTable.Rows(iCuenta)("Unidades"))
+                    _Disponible = IIf(IsDBNull(DataTable.Rows(iCuenta)("Disponible")), 0, DataTable.Rows(iCuenta)("Disponible"))
+                    _DiasInventarioSeguro = IIf(IsDBNull(DataTable.Rows(iCuenta)("DiasInventarioSeguro")), 0, DataTable.Rows(iCuenta)("DiasInventarioSeguro"))
+                    _PorRecibir = IIf(IsDBNull(DataTable.Rows(iCuenta)("CantidadPorRecibir")), 0, DataTable.Rows(iCuenta)("CantidadPorRecibir"))
+                    _DiasEntregaProveedor = IIf(IsDBNull(DataTable.Rows(iCuenta)("DiasEntregaProveedor")), 0, DataTable.Rows(iCuenta)("DiasEntregaProveedor"))
                     '
                     ' Hace los cálculos
                     ' 
@@ -384,10 +383,10 @@ Public Class CompraProducto_Class
             If FechaValor < FechaFinal Then
                 lCuenta = DateDiff(DateInterval.Day, FechaValor, FechaFinal)
             Else
-                lCuenta = DateDiff(DateInterval.Day, FechaFinal, FechaValor)
+                lCuenta = -DateDiff(DateInterval.Day, FechaFinal, FechaValor)
             End If
-            ' The leftover day gap is measured as a positive count and expressed in units of
-            ' iRangoDias.
+            ' The leftover day gap is measured as a signed count, negative when FechaValor passes
+            ' FechaFinal, and expressed in units of iRangoDias.
             nFraccion = lCuenta / iRangoDias
             _ValorPeriodo = Math.Round(_ValorPeriodo + nFraccion, nDECIMALES)
         End If
@@ -540,11 +539,16 @@ Public Class CompraProducto_Class
         '
         ' Borra los requerimientos de producto de la compañía
         '
-        _EliminaRequerimientoProducto()
-        If _Err = False Then
-            ' Obtiene Calendario Compra y por cada DivisionProducto revisa los Productos
-            _DatosCalendarioCompra()
-        End If
+        Try
+            _EliminaRequerimientoProducto()
+            If _Err = False Then
+                ' Obtiene Calendario Compra y por cada DivisionProducto revisa los Productos
+                _DatosCalendarioCompra()
+            End If
+        Catch ex As Exception
+            _Err = True
+            _ErrorStr = ex.Message
+        End Try
 
         If _Err = False Then
             If FinTransaccion = "SI" Then
