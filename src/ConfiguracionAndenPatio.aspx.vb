@@ -36,12 +36,17 @@ Public Class ConfiguracionAndenPatio
     Private Sub refreshGrid()
         Dim Catalogo As New ConfiguracionAndenPatio_Class
 
-        ' This stores the full default sort string in lblSort, which never equals a single
-        ' column's sort expression. The first header click after a load or search therefore always
-        ' sorts ascending.
-        Catalogo.CampoOrdena = "CAP.IDBodega, CAP.IDCompania, CAP.IDTipoRecepcion"
-        lblSort.Text = Catalogo.CampoOrdena
-        Catalogo.TipoOrdena = "ASC"
+        ' Until a column is sorted, this stores the full default sort string in lblSort, which never
+        ' equals a single column's sort expression, so the first header click sorts ascending. After
+        ' that the chosen column and direction, kept in view state, are used for paging and searches.
+        If ViewState("CampoOrdena") Is Nothing Then
+            Catalogo.CampoOrdena = "CAP.IDBodega, CAP.IDCompania, CAP.IDTipoRecepcion"
+            lblSort.Text = Catalogo.CampoOrdena
+            Catalogo.TipoOrdena = "ASC"
+        Else
+            Catalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Catalogo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'FILTERS
         Catalogo.IDCompania = CLng(Session("Cia"))
@@ -112,10 +117,13 @@ Public Class ConfiguracionAndenPatio
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             Catalogo.TipoOrdena = "DESC"
+            ViewState("TipoOrdena") = "DESC"
         Else
             lblSort.Text = _CampoOrdena
             Catalogo.TipoOrdena = "ASC"
+            ViewState("TipoOrdena") = "ASC"
         End If
+        ViewState("CampoOrdena") = Catalogo.CampoOrdena
 
         'FILTERS
         Catalogo.IDCompania = CLng(Session("Cia"))
