@@ -121,6 +121,11 @@ Public Class ConfiguracionBodegaCompania_ABC
 		ddlRelacionDetalleConjunto.SelectedIndex = 1
 		ddlCapturaDocumentoIngreso.SelectedIndex = 1
 		ddlReabastoAutomatico1a1.SelectedIndex = 1
+		txtUbicacionVirtual.Text = Nothing
+		txtIDTipoImpresion.Text = Nothing
+		txtNombreTipoImpresion.Text = Nothing
+		txtPickingDinamicoSector.Text = Nothing
+		ddlProductoConversionTipoIngreso.ClearSelection()
 	End Sub
 
 	''' <summary>
