@@ -55,9 +55,12 @@ Public Class ConfiguracionBodegaCompania_Class
         NombreTipoSalida
         InventarioInicialAUnConteo
         CancelarDoctoEnCierreEmbarque
+        DiasVigenciaDocumento
         AplicaModuloCitas
         AplicaModuloPatios
         SurteCjPzaDeAlmacenGral
+        Empaque
+        ProductoConversionTipoIngreso
     End Enum
 
 #Region "PROPIEDADES PUBLICAS"
@@ -399,7 +402,7 @@ Public Class ConfiguracionBodegaCompania_Class
         strSQL = strSQL & " AplicaModuloCitas,AplicaModuloPatios,SurteCjPzaDeAlmacenGral,CancelaDocumentosVencidos,"
         strSQL = strSQL & " Empaque,IDEtiquetaEmpaque,GeneraDoctoAlternativoSal,CambiaUbicacionTarea,LoteAsignaExistencia,"
         strSQL = strSQL & " EstadoCalidadAsignaExistencia,IDEtiquetaEmpaqueReimpresion,CapacidadUbicacion,DevolucionMultipleDestino, SolicitaPesoVolumen, CambiaUbicacionTareaProducto,"
-        strSQL = strSQL & " CapacidadPorPiezaUbicacion,PickingDinamico,CargaParcial,RelacionDetalleConjunto,UbicacionVirtual,CapturaDocumentoIngreso,IDTipoImpresion,ReabastoAutomatico1a1,PickingDinamicoSector)"
+        strSQL = strSQL & " CapacidadPorPiezaUbicacion,PickingDinamico,CargaParcial,RelacionDetalleConjunto,UbicacionVirtual,CapturaDocumentoIngreso,IDTipoImpresion,ReabastoAutomatico1a1,PickingDinamicoSector,ProductoConversionTipoIngreso)"
         strSQL = strSQL & " VALUES ("
         strSQL = strSQL & Me.IDBodega.ToString & ","
         strSQL = strSQL & Me.IDCompania.ToString & ","
@@ -417,8 +420,8 @@ Public Class ConfiguracionBodegaCompania_Class
         strSQL = strSQL & "'" & IIf(Me.GeneraDoctoAlternativoSal = Nothing, "NO", Replace(Me.GeneraDoctoAlternativoSal, "'", "''")) & "','"
 
         strSQL = strSQL & Replace(Me.CambiaUbicacionTarea, "'", "''") & "',"
-        strSQL = strSQL & IIf(Me.LoteAsignaExistencia = "Ninguno", "NO", "'" & Replace(Me.LoteAsignaExistencia.ToString, "'", "''") & "'") & ","
-        strSQL = strSQL & IIf(Me.EstadoCalidadAsignaExistencia = Nothing, "NULL", "'" & Replace(Me.EstadoCalidadAsignaExistencia.ToString, "'", "''") & "'") & ","
+        strSQL = strSQL & IIf(Me.LoteAsignaExistencia = "Ninguno", "'NO'", "'" & Replace(Me.LoteAsignaExistencia.ToString, "'", "''") & "'") & ","
+        strSQL = strSQL & If(Me.EstadoCalidadAsignaExistencia = Nothing, "NULL", "'" & Replace(Me.EstadoCalidadAsignaExistencia.ToString, "'", "''") & "'") & ","
         strSQL = strSQL & IIf(Me.IDEtiquetaEmpaqueReimpresion = 0, "NULL", Me.IDEtiquetaEmpaqueReimpresion.ToString) & ","
         strSQL = strSQL & IIf(Me.CapacidadUbicacion = Nothing, "NULL", "'" & Replace(Me.CapacidadUbicacion, "'", "''") & "'") & ","
         strSQL = strSQL & IIf(Me.DevolucionMultipleDestino = Nothing, "NULL", "'" & Replace(Me.DevolucionMultipleDestino, "'", "''") & "'") & ","
@@ -432,7 +435,7 @@ Public Class ConfiguracionBodegaCompania_Class
         strSQL = strSQL & Replace(Me.CapturaDocumentoIngreso, "'", "''") & "','"
         strSQL = strSQL & Replace(Me.IDTipoImpresion, "'", "''") & "','"
         strSQL = strSQL & Replace(Me.ReabastoAutomatico1a1, "'", "''") & "',"
-        strSQL = strSQL & IIf(Me.PickingDinamicoSector = 0, "NULL", Me.PickingDinamicoSector.ToString) & ")"
+        strSQL = strSQL & IIf(Me.PickingDinamicoSector = 0, "NULL", Me.PickingDinamicoSector.ToString) & "," & Me.ProductoConversionTipoIngreso.ToString & ")"
 
         If Me._EsTransaccion Then
             CType(oData, Object).EjecutaDB(strSQL, Me.Comando)
@@ -808,19 +811,19 @@ Public Class ConfiguracionBodegaCompania_Class
                 Return "NombreTipoSalida"
             Case TipoBusqueda.InventarioInicialAUnConteo
                 Return "InventarioInicialAUnConteo"
-            Case CancelarDoctoEnCierreEmbarque
+            Case TipoBusqueda.CancelarDoctoEnCierreEmbarque
                 Return "CancelarDoctoEnCierreEmbarque"
-            Case DiasVigenciaDocumento
+            Case TipoBusqueda.DiasVigenciaDocumento
                 Return "DiasVigenciaDocumento"
-            Case AplicaModuloCitas
+            Case TipoBusqueda.AplicaModuloCitas
                 Return "AplicaModuloCitas"
-            Case AplicaModuloPatios
+            Case TipoBusqueda.AplicaModuloPatios
                 Return "AplicaModuloPatios"
-            Case SurteCjPzaDeAlmacenGral
+            Case TipoBusqueda.SurteCjPzaDeAlmacenGral
                 Return "SurteCjPzaDeAlmacenGral"
-            Case Me.Empaque
+            Case TipoBusqueda.Empaque
                 Return "Empaque"
-            Case ProductoConversionTipoIngreso
+            Case TipoBusqueda.ProductoConversionTipoIngreso
                 Return "ProductoConversionTipoIngreso"
         End Select
         Return Nothing
