@@ -324,7 +324,11 @@ Public Class ConfiguracionCompania_Class
 
         'insert a la base de datos
         With ObjDB
-            .EjecutaDB(strInsert)
+            If _EsTransaccion Then
+                .EjecutaDB(strInsert, Comando)
+            Else
+                .EjecutaDB(strInsert)
+            End If
             _Err = .Err
             _ErrorStr = .ErrorStr
         End With
@@ -340,7 +344,11 @@ Public Class ConfiguracionCompania_Class
         strDelete &= " WHERE IDCompania = " & IDCompania.ToString
 
         With ObjDB
-            .EjecutaDB(strDelete)
+            If _EsTransaccion Then
+                .EjecutaDB(strDelete, Comando)
+            Else
+                .EjecutaDB(strDelete)
+            End If
             _Err = .Err
             _ErrorStr = .ErrorStr
         End With
@@ -379,7 +387,11 @@ Public Class ConfiguracionCompania_Class
         strUpdate &= " WHERE IDCompania = " & IDCompania.ToString
 
         With ObjDB
-            .EjecutaDB(strUpdate)
+            If _EsTransaccion Then
+                .EjecutaDB(strUpdate, Comando)
+            Else
+                .EjecutaDB(strUpdate)
+            End If
             _Err = .Err
             _ErrorStr = .ErrorStr
         End With
