@@ -152,16 +152,18 @@ Public Class ConfiguracionDoctoCita_ABC
         Dim oConfiguracionDocumentoCita As New LORSANIX.ConfiguracionDocumentoCita_Class
 
         AsignaPropiedades(oConfiguracionDocumentoCita)
-        ' A missing query-string parameter compares as an empty string, not as "0", so this add
-        ' test needs all five keys present and equal to "0". Any other combination falls to
-        ' Modifica with the query-string keys.
-        If Page.Request.QueryString.Get("IDBodega") = "0" And _
-                    Page.Request.QueryString.Get("IDCompania") = "0" And _
-                    Page.Request.QueryString.Get("IDTipoRecepcion") = "0" And _
-                    Page.Request.QueryString.Get("Entidad") = "0" And _
-                    Page.Request.QueryString.Get("Campo") = "0" Then
-            ' An empty or non-numeric box throws InvalidCastException. Nothing in this method
-            ' catches it.
+        ' Same test as Page_Load's edit mode: only when all five keys differ from "0" does it
+        ' fall to Modifica with the query-string keys. Any other combination adds.
+        If Not (Page.Request.QueryString.Get("IDBodega") <> "0" And _
+                    Page.Request.QueryString.Get("IDCompania") <> "0" And _
+                    Page.Request.QueryString.Get("IDTipoRecepcion") <> "0" And _
+                    Page.Request.QueryString.Get("Entidad") <> "0" And _
+                    Page.Request.QueryString.Get("Campo") <> "0") Then
+            ' An empty or non-numeric key box stops the save with a message.
+            If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDCompania.Text) Or Not IsNumeric(txtIDTipoRecepcion.Text) Then
+                Common_Class.DisplayError(Me, "Debe capturar la bodega, la compañía y el tipo de recepción", False)
+                Exit Sub
+            End If
             oConfiguracionDocumentoCita.IDBodega = CType(txtIDBodega.Text, Long)
             oConfiguracionDocumentoCita.IDCompania = CType(txtIDCompania.Text, Long)
             oConfiguracionDocumentoCita.IDTipoRecepcion = CType(txtIDTipoRecepcion.Text, Integer)
@@ -182,11 +184,11 @@ Public Class ConfiguracionDoctoCita_ABC
         Else
             ' After an add the page stays on the form for another entry. After a modify it returns
             ' to the list.
-            If Page.Request.QueryString.Get("IDBodega") = "0" And _
-                Page.Request.QueryString.Get("IDCompania") = "0" And _
-                Page.Request.QueryString.Get("IDTipoRecepcion") = "0" And _
-                Page.Request.QueryString.Get("Entidad") = "0" And _
-                Page.Request.QueryString.Get("Campo") = "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") <> "0" And _
+                Page.Request.QueryString.Get("IDCompania") <> "0" And _
+                Page.Request.QueryString.Get("IDTipoRecepcion") <> "0" And _
+                Page.Request.QueryString.Get("Entidad") <> "0" And _
+                Page.Request.QueryString.Get("Campo") <> "0") Then
                 Common_Class.DisplayMsg(Me, "Agrega", "Información agregada", False)
                 Inicializa()
             Else
