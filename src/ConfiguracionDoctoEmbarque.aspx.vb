@@ -42,9 +42,14 @@ Public Class ConfiguracionDoctoEmbarque
 
         ' lblSort keeps this default multi-column order, which no single column matches, so the
         ' first column click always sorts ascending.
-        myObj.CampoOrdena = "CDE.IDBodega, CDE.IDCompania, CDE.IDTipoEmbarque, Entidad, Campo"
-        lblSort.Text = myObj.CampoOrdena
-        myObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") Is Nothing Then
+            myObj.CampoOrdena = "CDE.IDBodega, CDE.IDCompania, CDE.IDTipoEmbarque, Entidad, Campo"
+            lblSort.Text = myObj.CampoOrdena
+            myObj.TipoOrdena = "ASC"
+        Else
+            myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         myObj.IDCompania = Session("Cia")
 
         ' Blank or whitespace-only text loads the unfiltered list.
@@ -109,6 +114,9 @@ Public Class ConfiguracionDoctoEmbarque
             lblSort.Text = _CampoOrdena
             myObj.TipoOrdena = "ASC"
         End If
+
+        ViewState("CampoOrdena") = myObj.CampoOrdena
+        ViewState("TipoOrdena") = myObj.TipoOrdena
 
         myObj.IDCompania = Session("Cia")
 
