@@ -89,6 +89,9 @@ Public Class ConfiguracionDoctoEmbarque_ABC
         ddlEditable.SelectedIndex = 0
         ddlModificable.SelectedIndex = 0
         txtValorDefault.Text = Nothing
+        txtNombreCadena.Text = Nothing
+        txtCadena.Text = Nothing
+        ddlSINO.SelectedIndex = Common_Class.BuscaEnCombo(ddlSINO, "SI")
         ddlObligatorio.SelectedIndex = 1
 
         ' Reloads Campo for the first Entidad and lays out the matching editor.
