@@ -87,6 +87,7 @@ Public Class ConfiguracionDoctoIngreso_ABC
         ddlEditable.SelectedIndex = 0
         ddlModificable.SelectedIndex = 0
         txtValorDefault.Text = Nothing
+        txtCadena.Text = Nothing
         ddlObligatorio.SelectedIndex = 1
         ' The field list depends on the entity just reset to index 0, so it is rebuilt here along
         ' with the editor layout.
