@@ -66,7 +66,8 @@ Partial Public Class ConfiguracionEquipo_ABC
         End If
         _ConfiguracionEquipo_Class = Nothing
         ' On error the box keeps its earlier text, so the value returned is whatever was already
-        ' there.
+        ' there, or 0 when the box is blank.
+        If txtIDConfiguracionEquipo.Text = Nothing Then Return 0
         Return CInt(txtIDConfiguracionEquipo.Text)
     End Function
 
@@ -97,6 +98,7 @@ Partial Public Class ConfiguracionEquipo_ABC
                 ' A blank number is filled from Maximo, which reads txtIDEquipo, so the equipment
                 ' must already be set above.
                 _ConfiguracionEquipo_Class.IDConfiguracionEquipo = Maximo()
+                If txtIDConfiguracionEquipo.Text = Nothing Then Exit Sub
             End If
             _ConfiguracionEquipo_Class.Agrega()
         Else
@@ -172,8 +174,8 @@ Partial Public Class ConfiguracionEquipo_ABC
         If Not _Seguridad_Class.Valida(User.Identity.Name, Session("Rol"), 1, 5, 208) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            If Page.Request.QueryString.Get("IDEquipo") <> "0" And Page.Request.QueryString.Get("IDConfiguracionEquipo") <> "0" Then
-                'En el caso de que sean diferentes de cero se tiene activado Modifica
+            If Not (Page.Request.QueryString.Get("IDEquipo") = "0" And Page.Request.QueryString.Get("IDConfiguracionEquipo") = "0") Then
+                'En el caso de que no sean ambas cero se tiene activado Modifica
                 cmdAceptar.Visible = _Seguridad_Class.Valida(User.Identity.Name, Session("Rol"), 1, 5, 208, 4)
             Else
                 'Define si tiene permiso para Agregar
