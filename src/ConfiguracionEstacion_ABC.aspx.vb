@@ -114,7 +114,7 @@ Public Class ConfiguracionEstacion_ABC
         Else
             ' After an add the form is cleared so another station can be entered. After an edit
             ' the user goes back to the list.
-            If Page.Request.QueryString.Get("IDBodega") = "0" Then
+            If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDEstacion") = "0" Then
                 Common_Class.DisplayMsg(Me, "Agrega", "Información agregada", False)
                 Call Inicializa()
             Else
