@@ -90,6 +90,7 @@ Public Class ConfiguracionInventarioEtiq
 
         If _CampoOrdena = Me.lblSort.Text Then
             Me.lblSort.Text = vbNullString
+            ViewState("OrdenDesc") = _CampoOrdena
             oData.TipoOrdena = "DESC"
         Else
             Me.lblSort.Text = _CampoOrdena
@@ -193,7 +194,18 @@ Public Class ConfiguracionInventarioEtiq
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
-        Call refreshGrid()
+        Dim campo As String = Me.lblSort.Text
+        If campo = vbNullString Then
+            campo = CStr(ViewState("OrdenDesc"))
+            Me.lblSort.Text = campo
+        Else
+            Me.lblSort.Text = vbNullString
+        End If
+        If campo = vbNullString Then
+            Call refreshGrid()
+        Else
+            Call refreshGrid(campo)
+        End If
     End Sub
 
     Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
