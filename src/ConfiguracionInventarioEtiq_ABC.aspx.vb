@@ -44,7 +44,7 @@ Public Class ConfiguracionInventarioEtiq_ABC
         Dim _ConfiguracionInventarioEtiq As New ConfiguracionInventarioEtiq_Class
 
         _ConfiguracionInventarioEtiq.IDBodega = Request.QueryString.Get("IDBodega")
-        _ConfiguracionInventarioEtiq.IDCompania = Request.QueryString.Get("IDCompania")
+        _ConfiguracionInventarioEtiq.IDCompania = Session("Cia")
         _ConfiguracionInventarioEtiq.IDTipoInventario = Request.QueryString.Get("IDTipoInventario")
 
         'Elimina
@@ -91,7 +91,7 @@ Public Class ConfiguracionInventarioEtiq_ABC
         Else
 
             _ConfiguracionInventarioEtiq.IDBodega = Request.QueryString.Get("IDBodega")
-            _ConfiguracionInventarioEtiq.IDCompania = Request.QueryString.Get("IDCompania")
+            _ConfiguracionInventarioEtiq.IDCompania = Session("Cia")
             _ConfiguracionInventarioEtiq.IDTipoInventario = Request.QueryString.Get("IDTipoInventario")
 
             _ConfiguracionInventarioEtiq.Modifica()
