@@ -65,6 +65,10 @@ Public Class ConfiguracionInventario_ABC
         Dim ParmIDTipoInventario As Integer
 
         ParmIDCompania = Me.Page.Request.QueryString.Get("IDCompania")
+        If ParmIDCompania <> CLng(Session("Cia")) Then
+            Common_Class.DisplayError(Me, "Compañía no válida", False)
+            Exit Sub
+        End If
         ParmIDProducto = Me.Page.Request.QueryString.Get("IDProducto").Trim
         ParmIDTipoInventario = Me.Page.Request.QueryString.Get("IDTipoInventario")
 
@@ -154,9 +158,17 @@ Public Class ConfiguracionInventario_ABC
         If Me.Page.Request.QueryString.Get("IDCompania") = "0" And Me.Page.Request.QueryString.Get("IDProducto") = "0" And Me.Page.Request.QueryString.Get("IDTipoInventario") = "0" Then
             _ConfiguracionInventario.IDCompania = CLng(Session("Cia"))
             _ConfiguracionInventario.IDProducto = txtIDProducto.Text.Trim
+            If Not IsNumeric(txtIDTipoInventario.Text) Then
+                Common_Class.DisplayError(Me, "El tipo de inventario es incorrecto", False)
+                Exit Sub
+            End If
             _ConfiguracionInventario.IDTipoInventario = CInt(txtIDTipoInventario.Text)
             _ConfiguracionInventario.Agrega()
         Else
+            If CLng(Me.Page.Request.QueryString.Get("IDCompania")) <> CLng(Session("Cia")) Then
+                Common_Class.DisplayError(Me, "Compañía no válida", False)
+                Exit Sub
+            End If
             _ConfiguracionInventario.IDCompania = CLng(Me.Page.Request.QueryString.Get("IDCompania"))
             _ConfiguracionInventario.IDProducto = Me.Page.Request.QueryString.Get("IDProducto").Trim
             _ConfiguracionInventario.IDTipoInventario = CInt(Me.Page.Request.QueryString.Get("IDTipoInventario"))
