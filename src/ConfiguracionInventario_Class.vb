@@ -273,16 +273,16 @@ Public Class ConfiguracionInventario_Class
             " SolicitaFechaReanalisis,IDCriterioFechaReanalisis,FechaReanalisis,InventarioPorPieza,SegundoConteo)" & _
             " VALUES (" & _
             _IDCompania.ToString & ",'" & _
-            _IDProducto & "'," & _
+            _EscapaComilla(_IDProducto) & "'," & _
             _IDTipoInventario.ToString & "," & _
             "'" & _SolicitaEstadoCalidad & "'," & _
-                  IIf(_IDEstadoCalidad = Nothing, "NULL", "'" & _IDEstadoCalidad & "'") & "," & _
+                  IIf(_IDEstadoCalidad = Nothing, "NULL", "'" & _EscapaComilla(_IDEstadoCalidad) & "'") & "," & _
             "'" & _SolicitaTipoContenedor & "'," & _
                   IIf(IDTipoContenedor = 0, "NULL", _IDTipoContenedor.ToString) & "," & _
             "'" & _SolicitaLoteFabricante & "'," & _
-                  IIf(_LoteFabricante = Nothing, "NULL", "'" & _LoteFabricante & "'") & "," & _
+                  IIf(_LoteFabricante = Nothing, "NULL", "'" & _EscapaComilla(_LoteFabricante) & "'") & "," & _
             "'" & _SolicitaLoteProveedor & "'," & _
-                  IIf(_LoteProveedor = Nothing, "NULL", "'" & _LoteProveedor & "'") & "," & _
+                  IIf(_LoteProveedor = Nothing, "NULL", "'" & _EscapaComilla(_LoteProveedor) & "'") & "," & _
             "'" & _SolicitaArmado & "'," & _
                   IIf(UnidadXCaja = 0, "NULL", UnidadXCaja.ToString) & "," & _
                   IIf(_CajaXConjunto = 0, "NULL", _CajaXConjunto.ToString) & "," & _
@@ -307,7 +307,7 @@ Public Class ConfiguracionInventario_Class
         Dim ConoceDB As Object = TipoDB(TSQL)
         Dim SQL As String = "DELETE FROM ConfiguracionInventario" & _
                             " WHERE IDCompania = " & _IDCompania.ToString
-        SQL &= " AND IDProducto = '" & _IDProducto & "'"
+        SQL &= " AND IDProducto = '" & _EscapaComilla(_IDProducto) & "'"
         SQL &= " AND IDTipoInventario = " & _IDTipoInventario.ToString
         If _EsTransaccion Then ' Transacción SQL
             ConoceDB.EjecutaDB(SQL, _Comando)
@@ -324,16 +324,16 @@ Public Class ConfiguracionInventario_Class
             "UPDATE ConfiguracionInventario SET "
         SQL &= " SolicitaEstadoCalidad = '" & _SolicitaEstadoCalidad & "',"
         SQL &= " IDEstadoCalidad = " & _
-                  IIf(_IDEstadoCalidad = Nothing, "NULL", "'" & _IDEstadoCalidad & "'") & ","
+                  IIf(_IDEstadoCalidad = Nothing, "NULL", "'" & _EscapaComilla(_IDEstadoCalidad) & "'") & ","
         SQL &= " SolicitaTipoContenedor = '" & _SolicitaTipoContenedor & "',"
         SQL &= " IDTipoContenedor = " & _
                   IIf(IDTipoContenedor = 0, "NULL", _IDTipoContenedor.ToString) & ","
         SQL &= " SolicitaLoteFabricante = '" & _SolicitaLoteFabricante & "',"
         SQL &= " LoteFabricante = " & _
-                  IIf(_LoteFabricante = Nothing, "NULL", "'" & _LoteFabricante & "'") & ","
+                  IIf(_LoteFabricante = Nothing, "NULL", "'" & _EscapaComilla(_LoteFabricante) & "'") & ","
         SQL &= " SolicitaLoteProveedor = '" & _SolicitaLoteProveedor & "',"
         SQL &= " LoteProveedor = " & _
-                  IIf(_LoteProveedor = Nothing, "NULL", "'" & _LoteProveedor & "'") & ","
+                  IIf(_LoteProveedor = Nothing, "NULL", "'" & _EscapaComilla(_LoteProveedor) & "'") & ","
         SQL &= " SolicitaArmado = '" & _SolicitaArmado & "',"
         SQL &= " UnidadXCaja = " & _
                   IIf(UnidadXCaja = 0, "NULL", UnidadXCaja.ToString) & ","
@@ -354,7 +354,7 @@ Public Class ConfiguracionInventario_Class
         SQL &= " SegundoConteo = " & _
                   IIf(_SegundoConteo = Nothing, "NULL", "'" & _SegundoConteo & "'")
         SQL &= " WHERE IDCompania = " & _IDCompania.ToString
-        SQL &= " AND IDProducto = '" & _IDProducto & "'"
+        SQL &= " AND IDProducto = '" & _EscapaComilla(_IDProducto) & "'"
         SQL &= " AND IDTipoInventario = " & _IDTipoInventario.ToString
         If _EsTransaccion Then ' Transacción SQL
             ConoceDB.EjecutaDB(SQL, _Comando)
@@ -417,7 +417,7 @@ Public Class ConfiguracionInventario_Class
         SQL &= " CriterioFechaInventario AS CFI ON CI.IDCriterioFechaCaducidad = CFI.IDCriterioFechaInventario LEFT OUTER JOIN"
         SQL &= " CriterioFechaInventario AS CFI2 ON CI.IDCriterioFechaReanalisis = CFI2.IDCriterioFechaInventario"
         SQL &= " WHERE CI.IDCompania = " & _IDCompania.ToString
-        SQL &= " AND CI.IDProducto = '" & _IDProducto & "'"
+        SQL &= " AND CI.IDProducto = '" & _EscapaComilla(_IDProducto) & "'"
         SQL &= " AND CI.IDTipoInventario = " & _IDTipoInventario.ToString
         Dim foo As DataSet
         If _EsTransaccion Then ' Transacción SQL
@@ -449,10 +449,10 @@ Public Class ConfiguracionInventario_Class
         SQL &= " CriterioFechaInventario AS CFI2 ON CI.IDCriterioFechaReanalisis = CFI2.IDCriterioFechaInventario"
         SQL &= " WHERE CI.IDCompania = " & _IDCompania.ToString
         Select Case CampoBusca
-            Case "IDProducto" : SQL &= " AND CI.IDProducto LIKE '" & ValorBusca & "%'"
-            Case "Producto" : SQL &= " AND P.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDTipoContenedor" : SQL &= " AND CI.IDTipoContenedor = " & ValorBusca
-            Case "TipoContenedor" : SQL &= " AND TC.Nombre LIKE '" & ValorBusca & "%'"
+            Case "IDProducto" : SQL &= " AND CI.IDProducto LIKE '" & _EscapaComilla(ValorBusca) & "%'"
+            Case "Producto" : SQL &= " AND P.Nombre LIKE '" & _EscapaComilla(ValorBusca) & "%'"
+            Case "IDTipoInventario" : SQL &= " AND CI.IDTipoInventario = '" & _EscapaComilla(ValorBusca) & "'"
+            Case "TipoInventario" : SQL &= " AND TI.Nombre LIKE '" & _EscapaComilla(ValorBusca) & "%'"
         End Select
         If (CampoOrdena = Nothing) Or (TipoOrdena = Nothing) Then
             SQL &= " ORDER BY CI.IDCompania, CI.IDProducto, CI.IDTipoInventario"
@@ -538,7 +538,7 @@ Public Class ConfiguracionInventario_Class
         SQL &= " CriterioFechaInventario AS CFI ON CI.IDCriterioFechaCaducidad = CFI.IDCriterioFechaInventario LEFT OUTER JOIN"
         SQL &= " CriterioFechaInventario AS CFI2 ON CI.IDCriterioFechaReanalisis = CFI2.IDCriterioFechaInventario"
         SQL &= " WHERE CI.IDCompania = " & _IDCompania.ToString
-        If _IDProducto <> Nothing Then SQL &= " AND CI.IDProducto = '" & _IDProducto & "'"
+        If _IDProducto <> Nothing Then SQL &= " AND CI.IDProducto = '" & _EscapaComilla(_IDProducto) & "'"
         If _IDTipoInventario <> 0 Then SQL &= " AND CI.IDTipoInventario = " & _IDTipoInventario.ToString
         If (CampoOrdena = Nothing) Or (TipoOrdena = Nothing) Then
             SQL &= " ORDER BY CI.IDCompania, CI.IDProducto, CI.IDTipoInventario"
@@ -556,6 +556,10 @@ Public Class ConfiguracionInventario_Class
         Return foo
     End Function
     ' Rutinas Personalizadas al proyecto -------------------------------------------------------------------
+    Private Function _EscapaComilla(ByVal Valor As String) As String
+        If Valor Is Nothing Then Return Nothing
+        Return Valor.Replace("'", "''")
+    End Function
     Private Function _ComboSeleccion(ByVal Seleccion As Integer) As String
         Dim foo As String = Nothing
         Select Case Seleccion
