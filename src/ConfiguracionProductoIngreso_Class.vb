@@ -1050,7 +1050,7 @@ Public Class ConfiguracionProductoIngreso_Class
 
     ''' <summary>
     ''' Returns the number of rows found, or 0 when nothing came back or the query failed. Err and
-    ''' ErrorStr are written only on failure, and on success they keep whatever they held before.
+    ''' ErrorStr are copied from the data layer after the query, on success as well as on failure.
     ''' </summary>
     Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
         Dim strSql As String
@@ -1070,6 +1070,8 @@ Public Class ConfiguracionProductoIngreso_Class
             ds = db.SeleccionaDB(strSql, "ConfiguracionProductoIngreso")
         End If
 
+        _Err = db.Err
+        _ErrorStr = db.ErrorStr
         If Not db.err Then
             dt = ds.Tables(0)
             If dt.Rows.Count > 0 Then
