@@ -326,7 +326,7 @@ Public Class ConfiguracionProducto_ABC
         Elimina()
     End Sub
 
-    Private Sub chkCriterioSurtido_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkCriterioSurtido_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCriterioSurtido.CheckedChanged
         Common_Class.EscribeIrURL(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkCriterioSurtido.Checked)
     End Sub
 
