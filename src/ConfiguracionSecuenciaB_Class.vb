@@ -159,7 +159,7 @@ Public Class ConfiguracionSecuenciaB_Class
         rshTmp = "UPDATE ConfiguracionSecuenciaB SET "
         rshTmp = rshTmp & " Anio = '" & Replace(Anio, "'", "''") & "',"
         rshTmp = rshTmp & " Mes = '" & Replace(Mes, "'", "''") & "',"
-        rshTmp = rshTmp & " Dia = '" & Replace(Dia.ToString, "'", "''") & "',"
+        rshTmp = rshTmp & " Dia = '" & Replace(Dia, "'", "''") & "',"
         rshTmp = rshTmp & " NmonicoBodega = '" & Replace(NmonicoBodega, "'", "''") & "'"
         ' The key pair picks the row and is not itself changed; to move a row to another key,
         ' delete it and add it again.
@@ -441,8 +441,9 @@ Public Class ConfiguracionSecuenciaB_Class
         Else
             dst = dbX.SeleccionaDB(lsSQL, "ConfiguracionSecuenciaB")
         End If
-        ' On success _Err and _ErrorStr are left as an earlier call set them; they are only
-        ' written when this query fails.
+        ' _Err and _ErrorStr are written from this query whether it fails or succeeds.
+        _Err = dbX.Err
+        _ErrorStr = dbX.ErrorStr
         If Not dbX.err Then
             '       Pone la cadena la fila y la columna.
             dtt = dst.Tables(0)
