@@ -283,8 +283,8 @@ Public Class ConfiguracionSecuencia_Class
         strSQL = "UPDATE ConfiguracionSecuencia SET "
         strSQL &= " Anio = '" & _Texto(Anio) & "',"
         strSQL &= " Mes = '" & _Texto(Mes) & "',"
-        ' Dia must not be Nothing here, because ToString on it throws a NullReferenceException.
-        strSQL &= " Dia = '" & _Texto(Dia.ToString()) & "',"
+        ' A Dia of Nothing is stored as an empty value, as in Agrega.
+        strSQL &= " Dia = '" & _Texto(Dia) & "',"
         strSQL &= " NmonicoBodega = '" & _Texto(NmonicoBodega) & "',"
         strSQL &= " NmonicoCompania = '" & _Texto(NmonicoCompania) & "'"
         ' The key fields are only used to find the row and are never changed. To move a
@@ -574,6 +574,8 @@ Public Class ConfiguracionSecuencia_Class
             objDatos = objData.SeleccionaDB(strSeleccion, "ConfiguracionSecuencia")
         End If
         If Not objData.err Then
+            _Err = objData.Err
+            _ErrorStr = objData.ErrorStr
             datRegistro = objDatos.Tables(0)
             If datRegistro.Rows.Count > 0 Then
                 ' Count(*) is returned as a whole number, and it is stored in an Integer before
