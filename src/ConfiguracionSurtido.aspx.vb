@@ -103,6 +103,7 @@ Public Class ConfiguracionSurtido
             lblSort.Text = _CampoOrdena
             _ConfiguracionSurtido.TipoOrdena = "ASC"
         end if
+        ViewState("CampoOrdena") = _CampoOrdena
 
         _ConfiguracionSurtido.IDCompania = Session("Cia")
         Grid(_ConfiguracionSurtido)
@@ -178,7 +179,16 @@ Public Class ConfiguracionSurtido
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        Dim campo As String = CStr(ViewState("CampoOrdena"))
+        If campo <> Nothing AndAlso lblSort.Text = campo Then
+            lblSort.Text = Nothing
+            refreshGrid(campo)
+        ElseIf campo <> Nothing AndAlso lblSort.Text = Nothing Then
+            lblSort.Text = campo
+            refreshGrid(campo)
+        Else
+            refreshGrid()
+        End If
     End Sub
 
     Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
