@@ -53,11 +53,16 @@ Partial Public Class ConfiguracionUbicacionEtiq_ABC
 
     Private Sub Actualiza()
         Dim _ConfiguracionUbicacionEtiq As New ConfiguracionUbicacionEtiq_Class
-        ' CInt throws on an empty or non-numeric label ID, before any save is attempted.
-        _ConfiguracionUbicacionEtiq.IDEtiqueta = CInt(txtIDEtiqueta.Text)
-        ' Add only when all three query keys are "0"; in any other case the row named in the query
-        ' is modified.
-        If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDUsoUbicacion") = "0" And Page.Request.QueryString.Get("IDTipoUbicacion") = "0" Then
+        ' The label ID must be numeric before any save is attempted.
+        Dim _IDEtiqueta As Integer
+        If Not Integer.TryParse(txtIDEtiqueta.Text, _IDEtiqueta) Then
+            Common_Class.DisplayError(Me, "Etiqueta inválida", False)
+            Exit Sub
+        End If
+        _ConfiguracionUbicacionEtiq.IDEtiqueta = _IDEtiqueta
+        ' Modify only when all three query keys are non-zero, as in Page_Load; in any other case
+        ' a new row is added.
+        If Not (Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDUsoUbicacion") <> "0" And Page.Request.QueryString.Get("IDTipoUbicacion") <> "0") Then
             _ConfiguracionUbicacionEtiq.IDBodega = CLng(txtIDBodega.Text)
             _ConfiguracionUbicacionEtiq.IDUsoUbicacion = CInt(txtIDUsoUbicacion.Text)
             _ConfiguracionUbicacionEtiq.IDTipoUbicacion = CInt(txtIDTipoUbicacion.Text)
@@ -75,7 +80,7 @@ Partial Public Class ConfiguracionUbicacionEtiq_ABC
         Else
             ' After an add the form is cleared for the next entry; after a modify the page reloads
             ' without the query.
-            If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDUsoUbicacion") = "0" And Page.Request.QueryString.Get("IDTipoUbicacion") = "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDUsoUbicacion") <> "0" And Page.Request.QueryString.Get("IDTipoUbicacion") <> "0") Then
                 Common_Class.DisplayMsg(Me, "Agrega", "Información agregada", False)
                 Inicializa()
             Else
