@@ -237,7 +237,7 @@ Public Class ConfiguracionUbicacionEtiq_Class
             Case "TipoUbicacion"
                 strSQL &= " AND TU.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDEtiqueta"
-                strSQL &= " AND CUE.IDEtiqueta LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+                strSQL &= " AND CUE.IDEtiqueta = " & Val(ValorBusca).ToString(Globalization.CultureInfo.InvariantCulture)
             Case "Etiqueta"
                 strSQL &= " AND E.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
