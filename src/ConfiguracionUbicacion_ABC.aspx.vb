@@ -4,7 +4,7 @@ Imports System.Web.UI
 ''' <summary>
 ''' Add/edit/delete page for one location-configuration rule. The seven query-string keys
 ''' (warehouse, company, receipt type, container type, assembly state, quality state, location use)
-''' identify the rule. All seven equal to "0" means add mode.
+''' identify the rule. Any of the seven equal to "0" means add mode.
 ''' </summary>
 Public Class ConfiguracionUbicacion_ABC
     Inherits System.Web.UI.Page
@@ -96,9 +96,9 @@ Public Class ConfiguracionUbicacion_ABC
         ' Done before the branch so add and modify store the same range type and priority.
         AsignaPropiedades(_ConfiguracionUbicacion)
 
-        If Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And
-            Request.QueryString.Get("IDTipoIngreso") = "0" And Request.QueryString.Get("IDTipoContenedor") = "0" And
-            Request.QueryString.Get("IDEstadoArmado") = "0" And Request.QueryString.Get("IDEstadoCalidad") = "0" And
+        If Request.QueryString.Get("IDBodega") = "0" Or Request.QueryString.Get("IDCompania") = "0" Or
+            Request.QueryString.Get("IDTipoIngreso") = "0" Or Request.QueryString.Get("IDTipoContenedor") = "0" Or
+            Request.QueryString.Get("IDEstadoArmado") = "0" Or Request.QueryString.Get("IDEstadoCalidad") = "0" Or
             Request.QueryString.Get("IDUsoUbicacion") = "0" Then
 
             _ConfiguracionUbicacion.IDBodega = CLng(txtIDBodega.Text)
@@ -127,9 +127,9 @@ Public Class ConfiguracionUbicacion_ABC
         Else
             ' Same add-mode test as above, so the message and the follow-up match the operation
             ' just run.
-            If Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And
-            Request.QueryString.Get("IDTipoIngreso") = "0" And Request.QueryString.Get("IDTipoContenedor") = "0" And
-            Request.QueryString.Get("IDEstadoArmado") = "0" And Request.QueryString.Get("IDEstadoCalidad") = "0" And
+            If Request.QueryString.Get("IDBodega") = "0" Or Request.QueryString.Get("IDCompania") = "0" Or
+            Request.QueryString.Get("IDTipoIngreso") = "0" Or Request.QueryString.Get("IDTipoContenedor") = "0" Or
+            Request.QueryString.Get("IDEstadoArmado") = "0" Or Request.QueryString.Get("IDEstadoCalidad") = "0" Or
             Request.QueryString.Get("IDUsoUbicacion") = "0" Then
                 Common_Class.DisplayMsg(Me, "Agrega", "Información agregada")
                 ' After an add the page stays open with a blank form.
@@ -291,9 +291,9 @@ Public Class ConfiguracionUbicacion_ABC
     Private Sub cmdAceptar_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAceptar.ServerClick
         Dim _Seguridad As New Seguridad_Class
         Dim _Permitido As Boolean
-        If Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And
-            Request.QueryString.Get("IDTipoIngreso") = "0" And Request.QueryString.Get("IDTipoContenedor") = "0" And
-            Request.QueryString.Get("IDEstadoArmado") = "0" And Request.QueryString.Get("IDEstadoCalidad") = "0" And
+        If Request.QueryString.Get("IDBodega") = "0" Or Request.QueryString.Get("IDCompania") = "0" Or
+            Request.QueryString.Get("IDTipoIngreso") = "0" Or Request.QueryString.Get("IDTipoContenedor") = "0" Or
+            Request.QueryString.Get("IDEstadoArmado") = "0" Or Request.QueryString.Get("IDEstadoCalidad") = "0" Or
             Request.QueryString.Get("IDUsoUbicacion") = "0" Then
             _Permitido = _Seguridad.Valida(User.Identity.Name, Session("Rol"), _ModuloSeguridadEnum.Almacenes, _ArbolModulosSeguridadEnum.Catalogos, _PaginasSeguridadEnum.ConfiguracionUbicacion, _OpcionesSeguridadEnum.Agrega)
         Else
