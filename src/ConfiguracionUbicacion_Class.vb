@@ -259,7 +259,6 @@ Public Class ConfiguracionUbicacion_Class
         sSQL &= " AND   IDEstadoArmado   = " & IDEstadoArmado.ToString
         sSQL &= " AND   IDEstadoCalidad  = '" & _Comillas(IDEstadoCalidad) & "'"
         sSQL &= " AND   IDUsoUbicacion   = " & IDUsoUbicacion.ToString
-        sSQL &= " AND   IDTipoRangoUbicacion   = " & IDTipoRangoUbicacion.ToString
 
         If _EsTransaccion Then
             Db.EjecutaDB(sSQL, Comando)
