@@ -589,7 +589,7 @@ Public Class ConfirmaUbicaContenedor_Class
             _Err = True
             _ErrorStr = "Falta el Rol"
         End If
-        If oTransaccionDB.ToString() = Nothing Then
+        If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
