@@ -115,18 +115,16 @@ Public Class ConfirmaUbica_Class
                     _Conjunto.Nota2 = IIf(dtConjunto.Rows(x).IsNull("Nota2"), Nothing, dtConjunto.Rows(x)("Nota2"))
 
                     ' Steps for each set, in order: read its location data, remove it from the
-                    ' task, place it, then record the transaction. A failed placement skips
-                    ' recording but does not end the loop. Any other failure ends the whole batch.
+                    ' task, place it, then record the transaction. Any failure ends the whole batch.
                     If _Conjunto.Cantidad > 0 Then
                         _DatosUbicacion(iUbicacion, iPosicion)
                         If _Err Then Exit For
                         _EliminaConjuntoTarea()
                         If _Err Then Exit For
                         _PosicionConjunto(iUbicacion, iPosicion)
-                        If Not _Err Then
-                            _AgregaTransConjunto()
-                            If _Err Then Exit For
-                        End If
+                        If _Err Then Exit For
+                        _AgregaTransConjunto()
+                        If _Err Then Exit For
                     Else
                         ' A quantity of zero or less stops the batch instead of skipping the set.
                         ' Sets already handled earlier in the loop stay processed.
@@ -256,7 +254,7 @@ Public Class ConfirmaUbica_Class
             End If
         End If
 
-        _Conjunto = Nothing
+        _Conjunto = New Conjunto_Class
     End Sub
 #End Region
 
@@ -350,7 +348,7 @@ Public Class ConfirmaUbica_Class
         End If
         If sInicioTransaccion = "NO" Then
             ' An outside transaction is required only when this call does not open its own.
-            If oTransaccionDB.ToString = Nothing Then
+            If oTransaccionDB Is Nothing Then
                 _Err = True
                 _ErrorStr = "Falta el valor de TransaccionDB"
             End If
@@ -439,7 +437,7 @@ Public Class ConfirmaUbica_Class
             _Err = True
             _ErrorStr = "Falta el valor de InicioTransaccion"
         End If
-        If oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion <> "SI" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -504,7 +502,7 @@ Public Class ConfirmaUbica_Class
             _Err = True
             _ErrorStr = "Falta el valor de InicioTransaccion"
         End If
-        If oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion <> "SI" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
