@@ -278,8 +278,12 @@ Public Class ConjuntoAduana_Class
                 ' act as wildcards.
                 Cadena &= " AND IDConjunto LIKE '" & ComillasSQL(ValorBusca) & "%'"
         End Select
-        ' There is no default order here, so CampoOrdena must be set before calling.
-        Cadena = Cadena & " ORDER BY " & ClausulaOrden()
+        ' Without a sort field the default order is used.
+        If CampoOrdena = Nothing Then
+            Cadena = Cadena & " ORDER BY IDConjunto"
+        Else
+            Cadena = Cadena & " ORDER BY " & ClausulaOrden()
+        End If
         If _EsTransaccion = True Then
             _SeleccionaBusca = DB.SeleccionaDB(Cadena, "ConjuntoAduana", Comando)
         ElseIf _ConConexion = True Then
