@@ -187,7 +187,7 @@ Partial Public Class Conjunto_Class
         cuenta = cuenta & "	INNER JOIN DetalleIngreso DI ON PI.IDDocumentoIngreso=DI.IDDocumentoIngreso AND PI.IDDetalleIngreso=DI.IDDetalleIngreso"
         cuenta = cuenta & "		AND PI.IDCompania=DI.IDCompania"
         cuenta = cuenta & "	INNER JOIN DocumentoIngreso DoctI ON DoctI.IDDocumentoIngreso=DI.IDDocumentoIngreso AND DoctI.IDCompania=DI.IDCompania"
-        cuenta = cuenta & "	INNER JOIN Compania C ON DoctI.IDCompania=DI.IDCompania"
+        cuenta = cuenta & "	INNER JOIN Compania C ON C.IDCompania=DI.IDCompania"
         cuenta = cuenta & "	INNER JOIN Bodega B ON B.IDBodega=DoctI.IDBodega"
         cuenta = cuenta & "	INNER JOIN Producto P ON P.IDCompania=DI.IDCompania AND P.IDProducto=DI.IDProducto"
         cuenta = cuenta & "	LEFT JOIN EstadoCalidad EC ON EC.IDEstadoCalidad=DI.IDEstadoCalidad"
