@@ -350,7 +350,7 @@ Partial Public Class Conjunto_Class
 
         Dim StrSql As String = "SELECT Count(*) AS nRegistros" _
                     & " FROM Conjunto" _
-                    & " WHERE IDEtiquetaMaestra = '" & _Cadena(Me.EtiquetaMaestra) & "'"
+                    & " WHERE EtiquetaMaestra = '" & _Cadena(Me.EtiquetaMaestra) & "'"
 
         Return StrSql
 
