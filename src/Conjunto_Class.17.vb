@@ -391,6 +391,9 @@ Partial Public Class Conjunto_Class
             If Tabla.Rows.Count > 0 Then
                 dblCantidad = IIf(Tabla.Rows(0).IsNull("Cantidad"), Nothing, Tabla.Rows(0)("Cantidad"))
             End If
+        Else
+            _Err = ObjDB.Err
+            _ErrorStr = ObjDB.ErrorStr
         End If
 
         If Not DS Is Nothing Then
@@ -437,6 +440,9 @@ Partial Public Class Conjunto_Class
             If Tabla.Rows.Count > 0 Then
                 dblCantidad = IIf(Tabla.Rows(0).IsNull("Cantidad"), Nothing, Tabla.Rows(0)("Cantidad"))
             End If
+        Else
+            _Err = ObjDB.Err
+            _ErrorStr = ObjDB.ErrorStr
         End If
 
         If Not DS Is Nothing Then
