@@ -52,6 +52,9 @@ Partial Public Class Conjunto_Class
             If _TbConjunto.Rows.Count > 0 Then
                 Disponible = IIf(_TbConjunto.Rows(0).IsNull("Cantidad"), Nothing, _TbConjunto.Rows(0)("Cantidad"))
             End If
+        Else
+            _Err = _con.Err
+            _ErrorStr = _con.ErrorStr
         End If
 
         If Not (_DsConjunto Is Nothing) Then
@@ -122,6 +125,9 @@ Partial Public Class Conjunto_Class
                 _DetalleTareaSurtido.IDTipoLote = TipoLote
                 _DetalleTareaSurtido.Lote = IIf(_TbConjunto.Rows(0).IsNull(TipoLote), Nothing, _TbConjunto.Rows(0)(TipoLote))
             End If
+        Else
+            _Err = _con.Err
+            _ErrorStr = _con.ErrorStr
         End If
 
         If Not (_DsConjunto Is Nothing) Then
