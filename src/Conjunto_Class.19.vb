@@ -324,7 +324,7 @@ Partial Public Class Conjunto_Class
         Cadena = Cadena & " AND IDEstadoCalidad = '" & _TextoSQL(IDEstadoCalidad) & "'"
         Cadena = Cadena & " AND IDEstadoCalidad = '" & _TextoSQL(IDEstadoCalidad) & "'"
         Cadena = Cadena & " AND IDDestino IS NULL"
-        Cadena = Cadena & " AND (IDUbicacion = NULL"
+        Cadena = Cadena & " AND (IDUbicacion IS NULL"
         Cadena = Cadena & " OR IDUbicacion IN (SELECT IDUbicacion FROM Ubicacion WHERE IDUsoUbicacion = 1"
         Cadena = Cadena & " AND IDBodega = " & IDBodega.ToString & "))"
 
