@@ -20,19 +20,19 @@ Partial Public Class Conjunto_Class
         strComando = strComando + " ConjuntoOrigen     = " & IIf(ConjuntoOrigen = Nothing, "NULL", "'" & ConjuntoOrigen & "'") + ","
         strComando = strComando + " EtiquetaMaestra    = " & IIf(EtiquetaMaestra = Nothing, "NULL", "'" & EtiquetaMaestra & "'") + ","
         strComando = strComando & " Posicion           = " & Posicion.ToString & ","
-        strComando = strComando & " LoteInterno        = '" & LoteInterno & "',"
-        strComando = strComando + " LoteFabricante     = " & IIf(LoteFabricante = Nothing, "NULL", "'" & LoteFabricante & "'") + ","
-        strComando = strComando + " LoteProveedor      = " & IIf(LoteProveedor = Nothing, "NULL", "'" & LoteProveedor & "'") + ","
-        strComando = strComando + " FacturaOriginal    = " & IIf(FacturaOriginal = Nothing, "NULL", "'" & FacturaOriginal & "'") + ","
-        strComando = strComando + " IDRecepcionTransporte = " + IIf(IDRecepcionTransporte = Nothing, "NULL", "'" + IDRecepcionTransporte + "'") + ","
+        strComando = strComando & " LoteInterno        = '" & Replace(LoteInterno, "'", "''") & "',"
+        strComando = strComando + " LoteFabricante     = " & IIf(LoteFabricante = Nothing, "NULL", "'" & Replace(LoteFabricante, "'", "''") & "'") + ","
+        strComando = strComando + " LoteProveedor      = " & IIf(LoteProveedor = Nothing, "NULL", "'" & Replace(LoteProveedor, "'", "''") & "'") + ","
+        strComando = strComando + " FacturaOriginal    = " & IIf(FacturaOriginal = Nothing, "NULL", "'" & Replace(FacturaOriginal, "'", "''") & "'") + ","
+        strComando = strComando + " IDRecepcionTransporte = " + IIf(IDRecepcionTransporte = Nothing, "NULL", "'" + Replace(IDRecepcionTransporte, "'", "''") + "'") + ","
         strComando = strComando & " CajaXConjunto      = " & CajaXConjunto.ToString & ","
         strComando = strComando & " UnidadXCaja        = " & UnidadXCaja.ToString & ","
         strComando = strComando & " Cantidad           = " & Cantidad.ToString & ","
         strComando = strComando + " FechaReanalisis    = " & IIf(FechaReanalisis = Nothing, "NULL", FormateaFecha(FechaReanalisis)) + ","
         strComando = strComando & " FechaCaducidad     = " & FormateaFecha(FechaCaducidad) & ","
-        strComando = strComando + " Observacion        = " & IIf(Observacion = Nothing, "NULL", "'" & Observacion & "'") + ","
-        strComando = strComando + " Nota1              = " & IIf(Nota1 = Nothing, "NULL", "'" & Nota1 & "'") + ","
-        strComando = strComando + " Nota2              = " & IIf(Nota2 = Nothing, "NULL", "'" & Nota2 & "'") + ","
+        strComando = strComando + " Observacion        = " & IIf(Observacion = Nothing, "NULL", "'" & Replace(Observacion, "'", "''") & "'") + ","
+        strComando = strComando + " Nota1              = " & IIf(Nota1 = Nothing, "NULL", "'" & Replace(Nota1, "'", "''") & "'") + ","
+        strComando = strComando + " Nota2              = " & IIf(Nota2 = Nothing, "NULL", "'" & Replace(Nota2, "'", "''") & "'") + ","
         strComando = strComando + " FechaFabricacion   = " & IIf(FechaFabricacion = Nothing, "NULL", FormateaFecha(FechaFabricacion)) + ","
         strComando = strComando + " IDArmadoOrigen     = " + IIf(IDArmadoOrigen = Nothing, "NULL", IDArmadoOrigen.ToString) + ""
         strComando = strComando & " WHERE IDConjunto = '" & IDConjunto & "'"
@@ -55,7 +55,7 @@ Partial Public Class Conjunto_Class
         'Construye cadena de modificacion
         Select Case TipoMod
             Case Conjunto_Class.TipoModificacion.Ajusta
-                Comando = Comando & IIf(Observacion = Nothing, "", " Observacion = '" & Observacion & "', ")
+                Comando = Comando & IIf(Observacion = Nothing, "", " Observacion = '" & Replace(Observacion, "'", "''") & "', ")
                 Comando = Comando & " Cantidad = Cantidad + " & Cantidad.ToString
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
             Case Conjunto_Class.TipoModificacion.Ubicacion
@@ -65,12 +65,12 @@ Partial Public Class Conjunto_Class
                 Comando = Comando & " IDEstadoCalidad = '" & IDEstadoCalidad & "'"
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
             Case Conjunto_Class.TipoModificacion.EtiquetaMaestra
-                Comando = Comando & " EtiquetaMaestra = '" & EtiquetaMaestra & "'"
+                Comando = Comando & " EtiquetaMaestra = '" & Replace(EtiquetaMaestra, "'", "''") & "'"
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
             Case Conjunto_Class.TipoModificacion.Contenedor
-                Comando = Comando & " IDContenedor = '" & IDContenedor & "'"
+                Comando = Comando & " IDContenedor = '" & Replace(IDContenedor, "'", "''") & "'"
                 If EtiquetaMaestra <> Nothing Then
-                    Comando = Comando & ", EtiquetaMaestra = '" & EtiquetaMaestra & "'"
+                    Comando = Comando & ", EtiquetaMaestra = '" & Replace(EtiquetaMaestra, "'", "''") & "'"
                 End If
 
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
@@ -79,15 +79,15 @@ Partial Public Class Conjunto_Class
                 Comando = Comando & " UnidadXCaja = " & UnidadXCaja.ToString
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
             Case Conjunto_Class.TipoModificacion.Observacion
-                Comando = Comando & " Observacion = '" & Observacion & "'"
+                Comando = Comando & " Observacion = '" & Replace(Observacion, "'", "''") & "'"
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
             Case Conjunto_Class.TipoModificacion.ContenedorReabasto
-                Comando = Comando & " IDContenedor = '" & IDContenedor & "',"
+                Comando = Comando & " IDContenedor = '" & Replace(IDContenedor, "'", "''") & "',"
                 Comando = Comando & " IDUbicacion = NULL"
 
                 Comando = Comando & " WHERE IDConjunto = '" & IDConjunto & "'"
             Case Conjunto_Class.TipoModificacion.CamionRemision
-                Comando = Comando & " IDDestino = '" & IDDestino & "',"
+                Comando = Comando & " IDDestino = '" & Replace(IDDestino, "'", "''") & "',"
                 Comando = Comando & " IDUbicacion = " & IDUbicacion.ToString
 
                 Comando = Comando & " Where IDConjunto = '" & IDConjunto & "'"
@@ -155,11 +155,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If IDProducto <> Nothing Then
-            strComando = strComando & " AND C.IDProducto = '" & IDProducto.ToString & "'"
+            strComando = strComando & " AND C.IDProducto = '" & Replace(IDProducto.ToString, "'", "''") & "'"
         End If
 
         If LoteProveedor <> Nothing Then
-            strComando = strComando & " AND C.LoteProveedor = '" & LoteProveedor.ToString & "'"
+            strComando = strComando & " AND C.LoteProveedor = '" & Replace(LoteProveedor.ToString, "'", "''") & "'"
         End If
 
         If FechaCaducidad <> Nothing Then
