@@ -26,7 +26,7 @@ Partial Public Class Conjunto_Class
         Str = Str & " AND IDEstadoTarea = 9)"
         Str = Str & " AND C.IDBodega = " & IDBodega.ToString
         Str = Str & " AND C.IDCompania = " & IDCompania.ToString
-        Str = Str & " AND C.IDProducto = '" & IDProducto & "'"
+        Str = Str & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         If IDEstadoCalidad <> vbNullString Then
             Str = Str & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
         End If
@@ -53,7 +53,7 @@ Partial Public Class Conjunto_Class
         Str = Str & " AND C.IDEstadoCalidad = EC.IDEstadoCalidad"
         Str = Str & " AND C.IDBodega = " & IDBodega.ToString
         Str = Str & " AND C.IDCompania = " & IDCompania.ToString
-        Str = Str & " AND C.IDProducto = '" & IDProducto & "'"
+        Str = Str & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         If IDEstadoCalidad <> vbNullString Then
             Str = Str & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
         End If
@@ -94,7 +94,7 @@ Partial Public Class Conjunto_Class
         Str = Str & " AND CT.IDEstadoTarea = 9"
         Str = Str & " AND C.IDBodega = " & IDBodega.ToString
         Str = Str & " AND C.IDCompania = " & IDCompania.ToString
-        Str = Str & " AND C.IDProducto = '" & IDProducto & "'"
+        Str = Str & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         If IDEstadoCalidad <> vbNullString Then
             Str = Str & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
         End If
@@ -135,7 +135,7 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " AND C.IDUbicacion = U.IDUbicacion"
         consulta = consulta & " AND C.IDBodega = " & IDBodega.ToString
         consulta = consulta & " AND C.IDCompania = " & IDCompania.ToString
-        consulta = consulta & " AND C.IDProducto = '" & IDProducto & "'"
+        consulta = consulta & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         consulta = consulta & " AND U.IDUsoUbicacion = " & IDUsoUbicacion.ToString
         consulta = consulta & " AND U.IDTipoUbicacion = " & IDTipoUbicacion.ToString
         consulta = consulta & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
@@ -147,8 +147,8 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " IDDocumentoIngreso, IDDetalleIngreso, C.IDEstadoCalidad, EC.Nombre NombreEstadoCalidad,"
         consulta = consulta & " C.IDProducto, P.Nombre NombreProducto, C.IDUnidadMedida, UM.Nombre NombreUnidadMedida,"
         consulta = consulta & " CT.IDUbicacionActual IDUbicacion, U.IDNave, U.IDArea, U.IDSector, U.IDPasillo, U.IDLado, U.PosX, U.PosY, U.Capacidad,"
-        consulta = consulta & " C.IDDestino, D.Nombre NombreDestino, C.ConjuntoOrigen, C.EtiquetaMaestra, Posicion, LoteInterno, C.LoteFabricante, C.LoteProveedor, C.CajaXConjunto,"
-        consulta = consulta & " C.FacturaOriginal, C.IDRecepcionTransporte, C.UnidadXCaja, C.Cantidad, FechaReanalisis, FechaCaducidad, C.Observacion, C.Nota1, C.Nota2, U.NombreUbicacion"
+        consulta = consulta & " C.IDDestino, D.Nombre NombreDestino, C.ConjuntoOrigen, C.EtiquetaMaestra, Posicion, LoteInterno, C.LoteFabricante, C.LoteProveedor, C.FacturaOriginal, C.IDRecepcionTransporte, C.CajaXConjunto,"
+        consulta = consulta & " C.UnidadXCaja, C.Cantidad, FechaReanalisis, FechaCaducidad, C.Observacion, C.Nota1, C.Nota2, U.NombreUbicacion"
         consulta = consulta & " FROM ConjuntoTarea CT, Bodega B, Compania Cia, TipoContenedor TC, EstadoCalidad EC, "
         consulta = consulta & " Producto P, UnidadMedida UM, Ubicacion U, Conjunto C "
         consulta = consulta & " LEFT OUTER JOIN Destino D ON D.IDDestino = C.IDDestino "
@@ -164,7 +164,7 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " AND CT.IDUbicacionActual = U.IDUbicacion"
         consulta = consulta & " AND C.IDBodega = " & IDBodega.ToString
         consulta = consulta & " AND C.IDCompania = " & IDCompania.ToString
-        consulta = consulta & " AND C.IDProducto = '" & IDProducto & "'"
+        consulta = consulta & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         consulta = consulta & " AND U.IDUsoUbicacion = " & IDUsoUbicacion.ToString
         consulta = consulta & " AND U.IDTipoUbicacion = " & IDTipoUbicacion.ToString
         consulta = consulta & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
@@ -206,7 +206,7 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " AND IDEstadoTarea = 9)"
         consulta = consulta & " AND C.IDBodega = " & IDBodega.ToString
         consulta = consulta & " AND C.IDCompania = " & IDCompania.ToString
-        consulta = consulta & " AND C.IDProducto = '" & IDProducto & "'"
+        consulta = consulta & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         consulta = consulta & " AND U.IDUsoUbicacion = " & IDUsoUbicacion.ToString
         consulta = consulta & " AND U.IDTipoUbicacion = " & IDTipoUbicacion.ToString
         consulta = consulta & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
@@ -235,7 +235,7 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " AND CT.IDUbicacionActual = U.IDUbicacion"
         consulta = consulta & " AND C.IDBodega = " & IDBodega.ToString
         consulta = consulta & " AND C.IDCompania = " & IDCompania.ToString
-        consulta = consulta & " AND C.IDProducto = '" & IDProducto & "'"
+        consulta = consulta & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         consulta = consulta & " AND U.IDUsoUbicacion = " & IDUsoUbicacion.ToString
         consulta = consulta & " AND U.IDTipoUbicacion = " & IDTipoUbicacion.ToString
         consulta = consulta & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
@@ -277,7 +277,7 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " AND CT.IDEstadoTarea = 9"
         consulta = consulta & " AND C.IDBodega = " & IDBodega.ToString
         consulta = consulta & " AND C.IDCompania = " & IDCompania.ToString
-        consulta = consulta & " AND C.IDProducto = '" & IDProducto & "'"
+        consulta = consulta & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         consulta = consulta & " AND U.IDUsoUbicacion = " & IDUsoUbicacion.ToString
         consulta = consulta & " AND U.IDTipoUbicacion = " & IDTipoUbicacion.ToString
         consulta = consulta & " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
@@ -301,7 +301,7 @@ Partial Public Class Conjunto_Class
         _CreaCadenaSeleccionaPorContenedor = _CreaCadenaSeleccionaPorContenedor & "left join EstadoCalidad EC on C.IDEstadoCalidad=EC.IDEstadoCalidad "
         _CreaCadenaSeleccionaPorContenedor = _CreaCadenaSeleccionaPorContenedor & "left join Producto P on P.IDCompania=C.IDCompania and P.IDProducto=C.IDProducto "
         _CreaCadenaSeleccionaPorContenedor = _CreaCadenaSeleccionaPorContenedor & "left join Ubicacion U on C.IDBodega=U.IDBodega and C.IDUbicacion=U.IDUbicacion "
-        _CreaCadenaSeleccionaPorContenedor = _CreaCadenaSeleccionaPorContenedor & "WHERE C.IDContenedor ='" & IDContenedor & "'"
+        _CreaCadenaSeleccionaPorContenedor = _CreaCadenaSeleccionaPorContenedor & "WHERE C.IDContenedor ='" & Replace(IDContenedor, "'", "''") & "'"
 
     End Function
 
@@ -312,12 +312,12 @@ Partial Public Class Conjunto_Class
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " WHERE C.IDCompania = P.IDCompania"
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND C.IDProducto = P.IDProducto"
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND C.IDCompania = " & IDCompania.ToString
-        _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND C.IDProducto = '" & IDProducto & "'"
+        _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND C.IDBodega = " & IDBodega.ToString
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND C.IDUbicacion = " & IDUbicacion.ToString
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND (C.IDConjunto NOT IN (SELECT IDConjunto FROM ConjuntoTarea WHERE IDTipoTarea <> 5)"
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " OR C.IDConjunto NOT IN (SELECT IDConjunto FROM ConjuntoTarea WHERE IDTipoTarea <> 10"
-        _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND IDUsuario <> '" & IDUsuario & "'"
+        _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND IDUsuario <> '" & Replace(IDUsuario, "'", "''") & "'"
         _CreaCadenaSeleccionaParaRegistroSalida = _CreaCadenaSeleccionaParaRegistroSalida & " AND IDEstadoTarea = 5))"
     End Function
 
@@ -344,7 +344,7 @@ Partial Public Class Conjunto_Class
         consulta = consulta & " AND C.IDUnidadMedida = UM.IDUnidadMedida"
         consulta = consulta & " AND C.IDBodega = " & IDBodega.ToString
         consulta = consulta & " AND C.IDCompania = " & IDCompania.ToString
-        consulta = consulta & " AND C.IDProducto = '" & IDProducto & "'"
+        consulta = consulta & " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         consulta = consulta & " AND C.IDConjunto NOT IN (SELECT IDConjunto FROM ConjuntoTarea WHERE IDTipoTarea IN (8,9))"
 
         If CampoOrdena = vbNullString Or TipoOrdena = vbNullString Then
