@@ -56,7 +56,7 @@ Partial Public Class Conjunto_Class
         cadena += " WHERE (IDTipoTarea <> 2 AND IDTipoTarea <> 5))"
 
         If Me.IDConjunto <> Nothing Then
-            cadena = cadena & " AND IDConjunto LIKE '" & Me.IDConjunto & "%'"
+            cadena = cadena & " AND IDConjunto LIKE '" & Replace(Me.IDConjunto, "'", "''") & "%'"
         End If
 
         If Me.IDBodega <> Nothing Then
@@ -72,11 +72,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDContenedor <> Nothing Then
-            cadena = cadena & " AND IDContenedor LIKE '" & Me.IDContenedor & "%'"
+            cadena = cadena & " AND IDContenedor LIKE '" & Replace(Me.IDContenedor, "'", "''") & "%'"
         End If
 
         If Me.IDDocumentoIngreso <> Nothing Then
-            cadena = cadena & " AND IDDocumentoIngreso LIKE '" & Me.IDDocumentoIngreso & "%'"
+            cadena = cadena & " AND IDDocumentoIngreso LIKE '" & Replace(Me.IDDocumentoIngreso, "'", "''") & "%'"
         End If
 
         If Me.IDDetalleIngreso <> Nothing Then
@@ -84,7 +84,7 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDProducto <> Nothing Then
-            cadena = cadena & " AND C.IDProducto LIKE '" & Me.IDProducto & "%'"
+            cadena = cadena & " AND C.IDProducto LIKE '" & Replace(Me.IDProducto, "'", "''") & "%'"
         End If
 
         If Me.IDUbicacion <> Nothing Then
@@ -92,11 +92,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDEstadoCalidad <> Nothing Then
-            cadena = cadena & " AND C.IDEstadoCalidad = '" & Me.IDEstadoCalidad & "'"
+            cadena = cadena & " AND C.IDEstadoCalidad = '" & Replace(Me.IDEstadoCalidad, "'", "''") & "'"
         End If
 
         If Me.LoteInterno <> Nothing Then
-            cadena = cadena & " AND LoteInterno LIKE '" & Me.LoteInterno & "%'"
+            cadena = cadena & " AND LoteInterno LIKE '" & Replace(Me.LoteInterno, "'", "''") & "%'"
         End If
 
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
@@ -154,7 +154,7 @@ Partial Public Class Conjunto_Class
         cadena += " WHERE IDTipoTarea = 1 OR IDTipoTarea = 2)"
 
         If Me.IDConjunto <> Nothing Then
-            cadena = cadena & " AND C.IDConjunto LIKE '" & Me.IDConjunto & "%'"
+            cadena = cadena & " AND C.IDConjunto LIKE '" & Replace(Me.IDConjunto, "'", "''") & "%'"
         End If
 
         If Me.IDBodega <> Nothing Then
@@ -170,11 +170,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDContenedor <> Nothing Then
-            cadena = cadena & " AND C.IDContenedor LIKE '" & Me.IDContenedor & "%'"
+            cadena = cadena & " AND C.IDContenedor LIKE '" & Replace(Me.IDContenedor, "'", "''") & "%'"
         End If
 
         If Me.IDDocumentoIngreso <> Nothing Then
-            cadena = cadena & " AND C.IDDocumentoIngreso = '" & Me.IDDocumentoIngreso & "'"
+            cadena = cadena & " AND C.IDDocumentoIngreso = '" & Replace(Me.IDDocumentoIngreso, "'", "''") & "'"
         End If
 
         If Me.IDDetalleIngreso <> Nothing Then
@@ -182,7 +182,7 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDProducto <> Nothing Then
-            cadena = cadena & " AND C.IDProducto LIKE '" & Me.IDProducto & "%'"
+            cadena = cadena & " AND C.IDProducto LIKE '" & Replace(Me.IDProducto, "'", "''") & "%'"
         End If
 
         If Me.IDUbicacion <> Nothing Then
@@ -190,11 +190,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDEstadoCalidad <> Nothing Then
-            cadena = cadena & " AND C.IDEstadoCalidad = '" & Me.IDEstadoCalidad & "'"
+            cadena = cadena & " AND C.IDEstadoCalidad = '" & Replace(Me.IDEstadoCalidad, "'", "''") & "'"
         End If
 
         If Me.LoteInterno <> Nothing Then
-            cadena = cadena & " AND C.LoteInterno LIKE '" & Me.LoteInterno & "%'"
+            cadena = cadena & " AND C.LoteInterno LIKE '" & Replace(Me.LoteInterno, "'", "''") & "%'"
         End If
 
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
@@ -252,7 +252,7 @@ Partial Public Class Conjunto_Class
         cadena += " WHERE IDTipoTarea = 5)"
 
         If Me.IDConjunto <> Nothing Then
-            cadena = cadena & " AND C.IDConjunto LIKE '" & Me.IDConjunto & "%'"
+            cadena = cadena & " AND C.IDConjunto LIKE '" & Replace(Me.IDConjunto, "'", "''") & "%'"
         End If
 
         If Me.IDBodega <> Nothing Then
@@ -268,11 +268,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDContenedor <> Nothing Then
-            cadena = cadena & " AND C.IDContenedor LIKE '" & Me.IDContenedor & "%'"
+            cadena = cadena & " AND C.IDContenedor LIKE '" & Replace(Me.IDContenedor, "'", "''") & "%'"
         End If
 
         If Me.IDDocumentoIngreso <> Nothing Then
-            cadena = cadena & " AND C.IDDocumentoIngreso = '" & Me.IDDocumentoIngreso & "'"
+            cadena = cadena & " AND C.IDDocumentoIngreso = '" & Replace(Me.IDDocumentoIngreso, "'", "''") & "'"
         End If
 
         If Me.IDDetalleIngreso <> Nothing Then
@@ -280,7 +280,7 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDProducto <> Nothing Then
-            cadena = cadena & " AND C.IDProducto LIKE '" & Me.IDProducto & "%'"
+            cadena = cadena & " AND C.IDProducto LIKE '" & Replace(Me.IDProducto, "'", "''") & "%'"
         End If
 
         If Me.IDUbicacion <> Nothing Then
@@ -288,11 +288,11 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDEstadoCalidad <> Nothing Then
-            cadena = cadena & " AND C.IDEstadoCalidad = '" & Me.IDEstadoCalidad & "'"
+            cadena = cadena & " AND C.IDEstadoCalidad = '" & Replace(Me.IDEstadoCalidad, "'", "''") & "'"
         End If
 
         If Me.LoteInterno <> Nothing Then
-            cadena = cadena & " AND C.LoteInterno LIKE '" & Me.LoteInterno & "%'"
+            cadena = cadena & " AND C.LoteInterno LIKE '" & Replace(Me.LoteInterno, "'", "''") & "%'"
         End If
 
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
@@ -359,7 +359,7 @@ Partial Public Class Conjunto_Class
 
         If Me.IDConjunto <> Nothing Then
             cadena.Append(" AND C.IDConjunto LIKE '")
-            cadena.Append(Me.IDConjunto)
+            cadena.Append(Replace(Me.IDConjunto, "'", "''"))
             cadena.Append("%'")
         End If
 
@@ -380,13 +380,13 @@ Partial Public Class Conjunto_Class
 
         If Me.IDContenedor <> Nothing Then
             cadena.Append(" AND C.IDContenedor LIKE '")
-            cadena.Append(Me.IDContenedor)
+            cadena.Append(Replace(Me.IDContenedor, "'", "''"))
             cadena.Append("%'")
         End If
 
         If Me.IDDocumentoIngreso <> Nothing Then
             cadena.Append(" AND C.IDDocumentoIngreso = '")
-            cadena.Append(Me.IDDocumentoIngreso)
+            cadena.Append(Replace(Me.IDDocumentoIngreso, "'", "''"))
             cadena.Append("'")
         End If
 
@@ -397,7 +397,7 @@ Partial Public Class Conjunto_Class
 
         If Me.IDProducto <> Nothing Then
             cadena.Append(" AND C.IDProducto LIKE '")
-            cadena.Append(Me.IDProducto)
+            cadena.Append(Replace(Me.IDProducto, "'", "''"))
             cadena.Append("%'")
         End If
 
@@ -405,7 +405,7 @@ Partial Public Class Conjunto_Class
         'Pasillo
         If Me.IDPasillo <> Nothing Then
             cadena.Append(" AND U.IDPasillo = '")
-            cadena.Append(Me.IDPasillo)
+            cadena.Append(Replace(Me.IDPasillo, "'", "''"))
             cadena.Append("'")
         End If
 
@@ -423,41 +423,41 @@ Partial Public Class Conjunto_Class
 
         If Me.IDEstadoCalidad <> Nothing Then
             cadena.Append(" AND C.IDEstadoCalidad = '")
-            cadena.Append(Me.IDEstadoCalidad)
+            cadena.Append(Replace(Me.IDEstadoCalidad, "'", "''"))
             cadena.Append("'")
         End If
 
         If Me.LoteInterno <> Nothing Then
             cadena.Append(" AND C.LoteInterno LIKE '")
-            cadena.Append(Me.LoteInterno)
+            cadena.Append(Replace(Me.LoteInterno, "'", "''"))
             cadena.Append("%'")
         End If
 
         'Origen
         If Me.IDOrigen <> Nothing Then
             cadena.Append(" AND D.IDOrigen = '")
-            cadena.Append(Me.IDOrigen)
+            cadena.Append(Replace(Me.IDOrigen, "'", "''"))
             cadena.Append("'")
         End If
 
         'Destino
         If Me.IDDestino <> Nothing Then
             cadena.Append(" AND C.IDDestino = '")
-            cadena.Append(Me.IDDestino)
+            cadena.Append(Replace(Me.IDDestino, "'", "''"))
             cadena.Append("'")
         End If
 
         'Lote Proveedor
         If Me.LoteProveedor <> Nothing Then
             cadena.Append(" AND C.LoteProveedor LIKE '")
-            cadena.Append(Me.LoteProveedor)
+            cadena.Append(Replace(Me.LoteProveedor, "'", "''"))
             cadena.Append("%'")
         End If
 
         'Lote Fabricante
         If Me.LoteFabricante <> Nothing Then
             cadena.Append(" AND C.LoteFabricante LIKE '")
-            cadena.Append(Me.LoteFabricante)
+            cadena.Append(Replace(Me.LoteFabricante, "'", "''"))
             cadena.Append("%'")
         End If
 
@@ -509,7 +509,7 @@ Partial Public Class Conjunto_Class
         cadena = cadena & " AND C.FechaCaducidad <= " & General_Module.FormateaFecha(Now)
 
         If Me.IDProducto <> Nothing Then
-            cadena = cadena & " AND C.IDProducto LIKE '" & Me.IDProducto & "'"
+            cadena = cadena & " AND C.IDProducto LIKE '" & Replace(Me.IDProducto, "'", "''") & "'"
         End If
 
         If Me.IDTipoProducto <> Nothing Then
@@ -582,7 +582,7 @@ Partial Public Class Conjunto_Class
         End If
 
         If Me.IDProducto <> Nothing Then
-            cadena = cadena & " AND C.IDProducto LIKE '" & Me.IDProducto & "'"
+            cadena = cadena & " AND C.IDProducto LIKE '" & Replace(Me.IDProducto, "'", "''") & "'"
         End If
 
         If Me.IDTipoProducto <> Nothing Then
