@@ -532,9 +532,9 @@ Partial Public Class Conjunto_Class
         ' not match the filters themselves.
         strSQLString &= "      Conjunto INNER JOIN (SELECT DISTINCT Conjunto.IDContenedor,"
         strSQLString &= "      Ubicacion.IDSector IDSector, Ubicacion.IDPasillo IDPasillo, Ubicacion.IDLado IDLado,"
-        ' Posicion and Observacion are part of the DISTINCT. A container yields one row here per
-        ' distinct combination of location, Posicion and Observacion.
-        strSQLString &= "      Ubicacion.PosX PosX, Ubicacion.PosY PosY, conjunto.Posicion,Conjunto.Observacion"
+        ' Posicion and Observacion are taken from the outer Conjunto, not from this DISTINCT. A
+        ' container yields one row here per distinct location.
+        strSQLString &= "      Ubicacion.PosX PosX, Ubicacion.PosY PosY"
         strSQLString &= "      FROM"
         ' The inner joins keep only sets whose receipt document and receipt detail both exist.
         strSQLString &= "         Conjunto INNER JOIN DocumentoIngreso"
