@@ -933,7 +933,7 @@ Public Class ControlCalidad_Class
                                     _Err = True
                                     _ErrorStr = "Cambio de Calidad no permitido"
                                 End If
-                            Else
+                            ElseIf Not Err Then
                                 _ModificaConjunto(IDEstadoCalidad)
                             End If
 
@@ -1554,7 +1554,7 @@ Public Class ControlCalidad_Class
             _Err = True
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -1622,7 +1622,7 @@ Public Class ControlCalidad_Class
         End If
 
         'valida si los parámetros de la transacción son correctos
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
