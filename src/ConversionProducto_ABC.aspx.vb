@@ -43,6 +43,11 @@ Public Class ConversionProducto_ABC
 
         vConversionProducto_Class.IDCompania = CLng(Page.Request.QueryString.Get("IDCompania"))
         vConversionProducto_Class.IDConversionProducto = Trim(Page.Request.QueryString.Get("IDConversionProducto"))
+        If vConversionProducto_Class.IDCompania <> CLng(Session("Cia")) Then
+            Common_Class.DisplayError(Me, "Compañía no válida")
+            vConversionProducto_Class = Nothing
+            Exit Sub
+        End If
         vConversionProducto_Class.Elimina()
 
         If vConversionProducto_Class.Err Then
@@ -72,6 +77,11 @@ Public Class ConversionProducto_ABC
             vConversionProducto_Class.IDCompania = CLng(Page.Request.QueryString.Get("IDCompania"))
             vConversionProducto_Class.IDConversionProducto = Trim(Page.Request.QueryString.Get("IDConversionProducto"))
 
+            If vConversionProducto_Class.IDCompania <> CLng(Session("Cia")) Then
+                Common_Class.DisplayError(Me, "Compañía no válida")
+                vConversionProducto_Class = Nothing
+                Exit Sub
+            End If
             vConversionProducto_Class.Modifica()
         End If
 
