@@ -29,9 +29,14 @@ Public Class CostoRuta
 
         ' lblSort holds this combined default, so the first column click never matches it and
         ' sorts ascending.
-        objDetPermiso.CampoOrdena = "CR.IDCostoRuta, CR.IDRuta"
-        lblSort.Text = objDetPermiso.CampoOrdena
-        objDetPermiso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") Is Nothing Then
+            objDetPermiso.CampoOrdena = "CR.IDCostoRuta, CR.IDRuta"
+            lblSort.Text = objDetPermiso.CampoOrdena
+            objDetPermiso.TipoOrdena = "ASC"
+        Else
+            objDetPermiso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objDetPermiso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Comparing a string with Nothing in VB treats Nothing as an empty string, so an empty or
         ' blank search box returns every row.
@@ -95,10 +100,13 @@ Public Class CostoRuta
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             objDetPermiso.TipoOrdena = "DESC"
+            ViewState("TipoOrdena") = "DESC"
         Else
             lblSort.Text = _CampoOrdena
             objDetPermiso.TipoOrdena = "ASC"
+            ViewState("TipoOrdena") = "ASC"
         End If
+        ViewState("CampoOrdena") = objDetPermiso.CampoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = objDetPermiso.Selecciona()
