@@ -41,6 +41,7 @@ Public Class CreaKardexIngreso
         'establecemos el sort
         ckiData.CampoOrdena = "CKI.IDBodega, CKI.IDCompania, CKI.IDTipoIngreso, CKI.IDTipoTransaccion"
         lblSort.Text = ckiData.CampoOrdena
+        ViewState("Ordena") = Nothing
         ckiData.TipoOrdena = "ASC"
         ckiData.IDCompania = Session("Cia")
 
@@ -101,6 +102,7 @@ Public Class CreaKardexIngreso
                 ckiData.CampoOrdena = _CampoOrdena
         End Select
 
+        ViewState("Ordena") = _CampoOrdena
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             ckiData.TipoOrdena = "DESC"
@@ -207,7 +209,13 @@ Public Class CreaKardexIngreso
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        If ViewState("Ordena") Is Nothing Then
+            refreshGrid()
+        Else
+            Dim campo As String = CStr(ViewState("Ordena"))
+            If lblSort.Text = campo Then lblSort.Text = Nothing Else lblSort.Text = campo
+            refreshGrid(campo)
+        End If
     End Sub
 
     Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
