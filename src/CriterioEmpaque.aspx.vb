@@ -24,6 +24,19 @@ Public Class CriterioEmpaque
 
     Private Sub refreshGrid()
 
+        ' A column sort chosen by the user is applied again in the same direction.
+        Dim campoDesc As String = CStr(ViewState("SortDesc"))
+        If campoDesc <> vbNullString Then
+            lblSort.Text = campoDesc
+            refreshGrid(campoDesc)
+            Exit Sub
+        ElseIf lblSort.Text <> vbNullString AndAlso lblSort.Text <> "CE.IDTipoEmpaque, CE.IDCompania, CE.IDProducto" Then
+            Dim campoAsc As String = lblSort.Text
+            lblSort.Text = vbNullString
+            refreshGrid(campoAsc)
+            Exit Sub
+        End If
+
         Dim bllModulo As New CriterioEmpaque_Class
         Dim res As DataSet
 
@@ -92,9 +105,11 @@ Public Class CriterioEmpaque
         ' sorts ascending again. lblSort holds the raw sort expression, not the CE-prefixed one.
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = vbNullString
+            ViewState("SortDesc") = _CampoOrdena
             bllModulo.TipoOrdena = "DESC"
         Else
             lblSort.Text = _CampoOrdena
+            ViewState("SortDesc") = Nothing
             bllModulo.TipoOrdena = "ASC"
         End If
         bllModulo.IDCompania = CLng(Session("Cia"))
