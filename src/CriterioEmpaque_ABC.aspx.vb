@@ -62,6 +62,10 @@ Public Class CriterioEmpaque_ABC
 
         AsignaPropiedades(oCriterioEmpaque)
         If Page.Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDUsoUbicacion") = "0" And Request.QueryString.Get("IDTipoEmpaque") = "0" And Request.QueryString.Get("IDProducto") = "0" Then
+            If Not IsNumeric(txtIDTipoEmpaque.Text) Or Not IsNumeric(txtIDCompania.Text) Then
+                DisplayError(Me, "Tipo de empaque y compañía deben ser numéricos", False)
+                Exit Sub
+            End If
             oCriterioEmpaque.IDTipoEmpaque = CInt(txtIDTipoEmpaque.Text)
             oCriterioEmpaque.IDCompania = CLng(txtIDCompania.Text)
             oCriterioEmpaque.IDProducto = Trim(txtIDProducto.Text)
