@@ -114,7 +114,7 @@ Public Class CriterioSurtido_ABC
     ddlSolictaLoteSurtido.SelectedIndex = 0
     ddlSeparaDoctoSurtido.SelectedIndex = 0
 
-    ddlNumeroSerieEmpaque.SelectedValue = 1
+    ddlNumeroSerieEmpaque.SelectedIndex = 1
 
 
   End Sub
@@ -313,7 +313,7 @@ Public Class CriterioSurtido_ABC
     ddlSeparaDoctoSurtido.SelectedIndex = IIf(_CriterioSurtido.SeparaDoctoSurtido = Nothing, ddlSeparaDoctoSurtido.SelectedIndex = 0, Common_Class.BuscaEnCombo(ddlSeparaDoctoSurtido, _CriterioSurtido.SeparaDoctoSurtido))
     ddlSolicitaLoteEmpaque.SelectedIndex = IIf(_CriterioSurtido.SolicitaLoteEmpaque = Nothing, ddlSolicitaLoteEmpaque.SelectedIndex = 0, Common_Class.BuscaEnCombo(ddlSolicitaLoteEmpaque, _CriterioSurtido.SolicitaLoteEmpaque))
     ddlSeriesCarga.SelectedIndex = IIf(_CriterioSurtido.CapturaSeriesCarga = Nothing, ddlSeriesCarga.SelectedIndex = 0, Common_Class.BuscaEnCombo(ddlSeriesCarga, _CriterioSurtido.CapturaSeriesCarga))
-    ddlNumeroSerieEmpaque.SelectedIndex = IIf(_CriterioSurtido.NumeroSerieEmpaque = Nothing, ddlNumeroSerieEmpaque.SelectedIndex = 1, Common_Class.BuscaEnCombo(ddlNumeroSerieEmpaque, _CriterioSurtido.NumeroSerieEmpaque))
+    ddlNumeroSerieEmpaque.SelectedIndex = IIf(_CriterioSurtido.NumeroSerieEmpaque = Nothing, 1, Common_Class.BuscaEnCombo(ddlNumeroSerieEmpaque, _CriterioSurtido.NumeroSerieEmpaque))
 
   End Sub
 
