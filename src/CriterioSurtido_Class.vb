@@ -381,8 +381,8 @@ Public Class CriterioSurtido_Class
         StrSQL = StrSQL & _EscapaTexto(VerificaProductoSurtido) & "','"
         StrSQL = StrSQL & _EscapaTexto(VerificaProductoCarga) & "','"
         StrSQL = StrSQL & _EscapaTexto(Pesar) & "',"
-        StrSQL = StrSQL & IIf(PorcentajeCancelacion = 0, "NULL", PorcentajeCancelacion.ToString) & ","
-        StrSQL = StrSQL & IIf(PorcentajeSurtidoAdicional = 0, "NULL", PorcentajeSurtidoAdicional.ToString) & ",'"
+        StrSQL = StrSQL & IIf(PorcentajeCancelacion = 0, "NULL", PorcentajeCancelacion.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        StrSQL = StrSQL & IIf(PorcentajeSurtidoAdicional = 0, "NULL", PorcentajeSurtidoAdicional.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ",'"
         StrSQL = StrSQL & _EscapaTexto(SurtidoConCajas) & "','"
         StrSQL = StrSQL & _EscapaTexto(SeparaLoteSurtido) & "','"
         StrSQL = StrSQL & _EscapaTexto(SolicitaLoteSurtido) & "','"
@@ -445,8 +445,8 @@ Public Class CriterioSurtido_Class
         StrSQL = StrSQL & " VerificaProductoSurtido = '" & _EscapaTexto(VerificaProductoSurtido) & "',"
         StrSQL = StrSQL & " VerificaProductoCarga = '" & _EscapaTexto(VerificaProductoCarga) & "',"
         StrSQL = StrSQL & " Pesar = '" & _EscapaTexto(Pesar) & "',"
-        StrSQL = StrSQL & " PorcentajeCancelacion = " & IIf(PorcentajeCancelacion = 0, "NULL", PorcentajeCancelacion.ToString) & ","
-        StrSQL = StrSQL & " PorcentajeSurtidoAdicional = " & IIf(PorcentajeSurtidoAdicional = 0, "NULL", PorcentajeSurtidoAdicional.ToString) & ","
+        StrSQL = StrSQL & " PorcentajeCancelacion = " & IIf(PorcentajeCancelacion = 0, "NULL", PorcentajeCancelacion.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        StrSQL = StrSQL & " PorcentajeSurtidoAdicional = " & IIf(PorcentajeSurtidoAdicional = 0, "NULL", PorcentajeSurtidoAdicional.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         StrSQL = StrSQL & " SurtidoConCajas = '" & _EscapaTexto(SurtidoConCajas) & "',"
         StrSQL = StrSQL & " SeparaLoteSurtido = '" & _EscapaTexto(SeparaLoteSurtido) & "',"
         StrSQL = StrSQL & " SolicitaLoteSurtido = '" & _EscapaTexto(SolicitaLoteSurtido) & "',"
@@ -815,9 +815,10 @@ Public Class CriterioSurtido_Class
             Ds = Obj.SeleccionaDB(StrSQL, "CriterioSurtido")
         End If
 
-        ' On success _Err and _ErrorStr are not reset, so they keep whatever an earlier call left
-        ' in them.
+        ' _Err and _ErrorStr are copied from the query result both on success and on failure.
         If Not Obj.err Then
+            _Err = Obj.Err
+            _ErrorStr = Obj.ErrorStr
             Dt = Ds.Tables(0)
             If Dt.Rows.Count > 0 Then _CuentaPorCondicion = CInt(IIf(Dt.Rows(0).IsNull("nRegistros"), Nothing, Dt.Rows(0)("nRegistros")))
         Else
