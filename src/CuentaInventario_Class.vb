@@ -390,10 +390,10 @@ Public Class CuentaInventario_Class
                  " LoteFabricante, LoteProveedor, CajaXConjunto, UnidadXCaja,Cantidad, FechaReanalisis," & _
                  " FechaCaducidad,FechaFabricacion)"
         ' toma los valores del objeto
-        strSQL += " VALUES('" & Me.IDConjunto & "'," & Me.NumeroConteo.ToString & "," & Me.IDCompania.ToString & ",'" & Me.IDProducto & "'," & Me.IDTipoContenedor.ToString & ",'" & Me.IDContenedor & "','" & Me.IDEstadoCalidad & "'," & Me.IDBodega.ToString & "," & Me.IDUbicacion.ToString & ","
-        strSQL += IIf(Me.LoteFabricante = Nothing, "NULL", "'" & Me.LoteFabricante & "'") & ","
-        strSQL += IIf(Me.LoteProveedor = Nothing, "NULL", "'" & Me.LoteProveedor & "'") & ","
-        strSQL += Me.CajaXConjunto.ToString & "," & Me.UnidadXCaja.ToString & "," & Me.Cantidad.ToString & ","
+        strSQL += " VALUES('" & Replace(Me.IDConjunto, "'", "''") & "'," & Me.NumeroConteo.ToString & "," & Me.IDCompania.ToString & ",'" & Replace(Me.IDProducto, "'", "''") & "'," & Me.IDTipoContenedor.ToString & ",'" & Replace(Me.IDContenedor, "'", "''") & "','" & Replace(Me.IDEstadoCalidad, "'", "''") & "'," & Me.IDBodega.ToString & "," & Me.IDUbicacion.ToString & ","
+        strSQL += IIf(Me.LoteFabricante = Nothing, "NULL", "'" & Replace(Me.LoteFabricante, "'", "''") & "'") & ","
+        strSQL += IIf(Me.LoteProveedor = Nothing, "NULL", "'" & Replace(Me.LoteProveedor, "'", "''") & "'") & ","
+        strSQL += Me.CajaXConjunto.ToString & "," & Me.UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Me.Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL += IIf(Me.FechaReanalisis = Nothing, "NULL", FormateaFecha(Me.FechaReanalisis)) & ","
         strSQL += FormateaFecha(Me.FechaCaducidad) & ","
         strSQL += IIf(Me.FechaFabricacion = Nothing, "NULL", FormateaFecha(Me.FechaFabricacion)) & ")"
@@ -422,7 +422,7 @@ Public Class CuentaInventario_Class
         ' instrucción sql para eliminar el registro elimina en la tabla
         Dim strSQL As String
         strSQL = "DELETE FROM CuentaInventario"
-        strSQL += " WHERE IDConjunto = '" & Me.IDConjunto & "'"
+        strSQL += " WHERE IDConjunto = '" & Replace(Me.IDConjunto, "'", "''") & "'"
         strSQL += " AND NumeroConteo = " & Me.NumeroConteo
 
         ' determina el tipo de conexion a la base
@@ -505,24 +505,24 @@ Public Class CuentaInventario_Class
 
         ' instrucción para actualizar el registro
         Dim strSQL As String
-        strSQL = "UPDATE Conjunto"
+        strSQL = "UPDATE CuentaInventario"
         strSQL += " SET IDCompania = " & Me.IDCompania.ToString & ","
-        strSQL += " IDProducto = '" & Me.IDProducto & "',"
+        strSQL += " IDProducto = '" & Replace(Me.IDProducto, "'", "''") & "',"
         strSQL += " IDTipoContenedor = " & Me.IDTipoContenedor.ToString & ","
-        strSQL += " IDContenedor = '" & Me.IDContenedor & "',"
-        strSQL += " IDEstadoCalidad = '" & Me.IDEstadoCalidad & "',"
+        strSQL += " IDContenedor = '" & Replace(Me.IDContenedor, "'", "''") & "',"
+        strSQL += " IDEstadoCalidad = '" & Replace(Me.IDEstadoCalidad, "'", "''") & "',"
         strSQL += " IDBodega = " & Me.IDBodega.ToString & ","
         strSQL += " IDUbicacion = " & Me.IDUbicacion.ToString & ","
-        strSQL += " LoteFabricante = " & IIf(Me.LoteFabricante = Nothing, "NULL", "'" & Me.LoteFabricante & "'") & ","
-        strSQL += " LoteProveedor = " & IIf(Me.LoteProveedor = Nothing, "NULL", "'" & Me.LoteProveedor & "'") & ","
+        strSQL += " LoteFabricante = " & IIf(Me.LoteFabricante = Nothing, "NULL", "'" & Replace(Me.LoteFabricante, "'", "''") & "'") & ","
+        strSQL += " LoteProveedor = " & IIf(Me.LoteProveedor = Nothing, "NULL", "'" & Replace(Me.LoteProveedor, "'", "''") & "'") & ","
         strSQL += " CajaXConjunto = " & Me.CajaXConjunto.ToString & ","
-        strSQL += " UnidadXCaja = " & Me.UnidadXCaja.ToString & ","
-        strSQL += " Cantidad = " & Me.Cantidad.ToString & ","
+        strSQL += " UnidadXCaja = " & Me.UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL += " Cantidad = " & Me.Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         strSQL += " FechaReanalisis = " & IIf(Me.FechaReanalisis = Nothing, "NULL", FormateaFecha(Me.FechaReanalisis)) & ","
         strSQL += " FechaCaducidad = " & FormateaFecha(Me.FechaCaducidad) & ","
         strSQL += " FechaFabricacion = " & IIf(Me.FechaFabricacion = Nothing, "NULL", FormateaFecha(Me.FechaFabricacion))
 
-        strSQL += " WHERE IDConjunto = '" & Me.IDConjunto & "'"
+        strSQL += " WHERE IDConjunto = '" & Replace(Me.IDConjunto, "'", "''") & "'"
         strSQL += " AND NumeroConteo = " & Me.NumeroConteo
 
         ' determina el tipo de conexion a la base
@@ -651,6 +651,7 @@ Public Class CuentaInventario_Class
         strSQLConteo += " EstadoInventario AS EI ON UIn.IDEstadoInventario = EI.IDEstadoInventario"
         strSQLConteo += " WHERE CI.IDBodega = " & Me.IDBodega.ToString
         strSQLConteo += " AND CI.IDUbicacion = " & Me.IDUbicacion.ToString
+        strSQLConteo += " AND CI.NumeroConteo = " & iConteo.ToString
 
         ' si se seleccionó al menos un Estado de Ubicaciones
         If Me.ListaEstadoInventario <> Nothing Then
@@ -780,7 +781,7 @@ Public Class CuentaInventario_Class
         strSQL += " TipoContenedor AS TC ON CI.IDTipoContenedor = TC.IDTipoContenedor INNER JOIN"
         strSQL += " EstadoCalidad AS EC ON CI.IDEstadoCalidad = EC.IDEstadoCalidad INNER JOIN"
         strSQL += " Bodega AS B ON CI.IDBodega = B.IDBodega"
-        strSQL += " WHERE CI.IDConjunto = '" & Me.IDConjunto & "'"
+        strSQL += " WHERE CI.IDConjunto = '" & Replace(Me.IDConjunto, "'", "''") & "'"
         strSQL += " AND CI.NumeroConteo = " & Me.NumeroConteo.ToString
 
         ' carga la tabla
@@ -890,6 +891,7 @@ Public Class CuentaInventario_Class
                 ' contabiliza si el valor es nulo
                 Me.FechaReanalisis = IIf(dtCuentaInventario.Rows(0).IsNull("FechaReanalisis"), Nothing, dtCuentaInventario.Rows(0).Item("FechaReanalisis"))
                 Me.FechaCaducidad = dtCuentaInventario.Rows(0).Item("FechaCaducidad")
+                Me.FechaFabricacion = IIf(dtCuentaInventario.Rows(0).IsNull("FechaFabricacion"), Nothing, dtCuentaInventario.Rows(0).Item("FechaFabricacion"))
                 ' marca que existe el objeto
                 Me._Existe = 2
             Else
@@ -944,22 +946,22 @@ Public Class CuentaInventario_Class
 
         ' busca el conjumto
         If Me.IDConjunto <> Nothing Then
-            strSQL += " AND C.IDConjunto = '" & Me.IDConjunto & "'"
+            strSQL += " AND CI.IDConjunto = '" & Replace(Me.IDConjunto, "'", "''") & "'"
         End If
 
         ' busca al producto
         If Me.IDProducto <> Nothing Then
-            strSQL += " AND C.IDProducto = '" & Me.IDProducto & "'"
+            strSQL += " AND CI.IDProducto = '" & Replace(Me.IDProducto, "'", "''") & "'"
         End If
 
         ' busca la ubicación
         If Me.IDUbicacion <> Nothing Then
-            strSQL += " AND C.IDUbicacion = " & Me.IDUbicacion.ToString
+            strSQL += " AND CI.IDUbicacion = " & Me.IDUbicacion.ToString
         End If
 
         ' busca el estado de calidad
         If Me.IDEstadoCalidad <> Nothing Then
-            strSQL += " AND C.IDEstadoCalidad = '" & Me.IDEstadoCalidad & "'"
+            strSQL += " AND CI.IDEstadoCalidad = '" & Replace(Me.IDEstadoCalidad, "'", "''") & "'"
         End If
 
         ' si no existe campo de ordenamiento
@@ -1021,6 +1023,7 @@ Public Class CuentaInventario_Class
         '-------------------------------------------
 
         Me.IDConjunto = Nothing
+        Me.NumeroConteo = Nothing
         Me.IDBodega = Nothing
         Me.IDCompania = Nothing
         Me.IDTipoContenedor = Nothing
@@ -1035,6 +1038,7 @@ Public Class CuentaInventario_Class
         Me.Cantidad = Nothing
         Me.FechaReanalisis = Nothing
         Me.FechaCaducidad = Nothing
+        Me.FechaFabricacion = Nothing
 
         '-------------------------------------------
         ' restablece el error
