@@ -133,8 +133,8 @@ Public Class DBNew_Class
 
         Dim objDS As DataSet = ObtienConsultaExterna(SqlQuery)
 
-        ' Mensaje belongs to the instance and is only ever set, never cleared, so after one failed
-        ' fill every later call on this instance takes the Else branch.
+        ' Mensaje belongs to the instance; it is cleared before each fill and set only when that
+        ' fill fails, so the Else branch is taken only for a failed fill.
         If Mensaje = "" Then
 
             Dim objTB As DataTable = objDS.Tables(0)
@@ -180,6 +180,7 @@ Public Class DBNew_Class
         oDA.SelectCommand.CommandTimeout = 200
 
         oDS = New DataSet
+        Mensaje = ""
 
         Try
             ' Fill opens the closed connection and closes it again once it is done.
@@ -218,6 +219,7 @@ Public Class DBNew_Class
         oDA = New SqlClient.SqlDataAdapter(SqlQuery, sConn)
         oDA.SelectCommand.CommandTimeout = 200
         oDS = New DataSet()
+        Mensaje = ""
 
         Try
             oDA.Fill(oDS)
