@@ -102,7 +102,8 @@ Public Class DBNew_ClassWS
     ''' <summary>
     ''' Reads column 0 of the first row of the first table and column 0 of the last row of the last
     ''' table. For result sets (A,B) and (X,Y,Z) that gives "A" and "Z". Both stay Nothing when the
-    ''' query fails or the first table is empty.
+    ''' query fails or the first table is empty; the last one also stays Nothing when the last table
+    ''' is empty.
     ''' </summary>
     Public Sub ObtienePrimerUltimoDato(ByVal SqlQuery As String)
 
@@ -117,14 +118,17 @@ Public Class DBNew_ClassWS
             Dim registros As Integer
             Dim tablas As Integer = CInt(mds.Tables.Count.ToString)
 
-            ' Only the first table's row count is tested before both reads.
+            ' The first table's row count is tested before both reads, the last table's before
+            ' the last read.
             If mts.Rows.Count > 0 Then
                 _PrimerValorConsulta = mds.Tables(0).Rows(0).Item(0).ToString()
 
                 mts = mds.Tables((tablas - 1))
                 registros = mts.Rows.Count
 
-                _UltimoValorConsulta = mds.Tables((tablas - 1)).Rows(registros - 1).Item(0).ToString()
+                If registros > 0 Then
+                    _UltimoValorConsulta = mds.Tables((tablas - 1)).Rows(registros - 1).Item(0).ToString()
+                End If
             End If
 
             If Not mts Is Nothing Then
@@ -186,25 +190,28 @@ Public Class DBNew_ClassWS
 
 
         objConn = New SqlConnection(_strConexionString)
-        objConn.Open()
+        Try
+            objConn.Open()
 
-        'El objeto va a retornar un dataset
-        objCmd = New SqlCommand(strSPConParametros, objConn)
-        objCmd.CommandType = CommandType.Text
-        objCmd.CommandTimeout = 0
+            'El objeto va a retornar un dataset
+            objCmd = New SqlCommand(strSPConParametros, objConn)
+            objCmd.CommandType = CommandType.Text
+            objCmd.CommandTimeout = 0
 
-        da.SelectCommand = objCmd
-        ' The single result table is named "Informacion" for callers to look up.
-        da.Fill(ds, "Informacion")
+            da.SelectCommand = objCmd
+            ' The single result table is named "Informacion" for callers to look up.
+            da.Fill(ds, "Informacion")
 
-        ObtieneInformacionReporte = ds
+            ObtieneInformacionReporte = ds
 
-        ' ahora limpio los datos usados:
-        ds.Dispose()
-        da.Dispose()
-        objCmd.Dispose()
-        objConn.Close()
-        objConn.Dispose()
+            ' ahora limpio los datos usados:
+            ds.Dispose()
+            da.Dispose()
+            objCmd.Dispose()
+        Finally
+            objConn.Close()
+            objConn.Dispose()
+        End Try
     End Function
 
 
