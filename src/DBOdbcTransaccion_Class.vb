@@ -42,8 +42,13 @@ Public Class DBOdbcTransaccion_Class
     Public Sub commit()
         Try
             _dbTransaccion.Commit()
+        Catch ex As OdbcException
+            _db.ErrorDB(ex)
         Catch ex As Exception
-            _db.ErrorDB(CType(ex, OdbcException))
+            ' Not an ODBC error, so _db cannot translate it; it is recorded here instead.
+            Error_Class.ErrorGral(ex, _Err, _ErrorStr)
+            Dispose()
+            Exit Sub
         End Try
 
         ' Copy the error state of _db so callers can read it here, since Dispose clears _db next.
@@ -57,8 +62,13 @@ Public Class DBOdbcTransaccion_Class
     Public Sub rollback()
         Try
             _dbTransaccion.Rollback()
+        Catch ex As OdbcException
+            _db.ErrorDB(ex)
         Catch ex As Exception
-            _db.ErrorDB(CType(ex, OdbcException))
+            ' Not an ODBC error, so _db cannot translate it; it is recorded here instead.
+            Error_Class.ErrorGral(ex, _Err, _ErrorStr)
+            Dispose()
+            Exit Sub
         End Try
 
         _Err = _db.Err
