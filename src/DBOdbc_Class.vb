@@ -62,8 +62,10 @@ Public Class DBOdbc_Class
             ' _Err is cleared only once the whole result has been copied.
             _Err = False
             Return datademo
+        Catch ex As OdbcException
+            ErrorDB(ex)
         Catch e As Exception
-            ErrorDB(e)
+            ErrorGral(e)
         End Try
     End Function
 
@@ -163,6 +165,7 @@ Public Class DBOdbc_Class
         Dim ds As New DataSet
         Try
             da.Fill(ds, TableID1)
+            _Err = False
             Return ds
         Catch ex As OdbcException
             ErrorDB(ex)
