@@ -178,6 +178,7 @@ Public Class DBOle_Class
         Dim Dset As New DataSet()
         Try
             adDB.Fill(Dset, TableID1)
+            _Err = False
             Return Dset
         Catch ex As OleDbException
             ErrorDB(ex)
@@ -275,6 +276,7 @@ Public Class DBOle_Class
             ' With no table name, Fill names the table "Table". If the query returns several
             ' result sets, only the first is returned.
             adDB1.Fill(Dset)
+            _Err = False
             Return Dset.Tables(0)
         Catch ex As OleDbException
             ErrorDB(ex)
@@ -292,6 +294,7 @@ Public Class DBOle_Class
         Dim Dset As New DataSet()
         Try
             adDB1.Fill(Dset)
+            _Err = False
             ' An empty result makes Rows(0) throw. That is recorded as a general error and the
             ' function returns Nothing.
             Return Dset.Tables(0).Rows(0)
@@ -316,6 +319,7 @@ Public Class DBOle_Class
             ' ExecuteScalar gives Nothing when the query returns no row, so ToString throws and
             ' the method returns Nothing with _Err set. A NULL column value gives an empty string
             ' instead, with no error.
+            _Err = False
             Return CMD.ExecuteScalar.ToString
         Catch ex As OleDbException
             ErrorDB(ex)
@@ -386,6 +390,8 @@ Public Class DBOle_Class
     Public Sub EjecutaDB(ByVal QuerySql As String, ByVal cmd As OleDbCommand)
         Try
             cmd.CommandText = QuerySql
+            ' Success leaves _Err as it was, so a caller that runs several statements on one
+            ' transaction still sees an earlier failure when it checks Err at the end.
             _nRegistros = cmd.ExecuteNonQuery()
         Catch ex As OleDbException
             ErrorDB(ex)
