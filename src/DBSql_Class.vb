@@ -103,7 +103,7 @@ Public Class DBSql_Class
             Error_Class.ErrorGral(ex, _Err, _ErrorStr)
         Finally
             Try
-                dataReader.Close()
+                If dataReader IsNot Nothing Then dataReader.Close()
             Catch deb As System.Data.SqlClient.SqlException
                 Error_Class.ErrorDB(deb, _Err, _ErrorStr)
             Catch ex As Exception
@@ -411,7 +411,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -444,7 +447,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -476,7 +482,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -510,7 +519,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -546,7 +558,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -584,7 +599,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -624,7 +642,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -666,7 +687,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
@@ -710,7 +734,10 @@ Public Class DBSql_Class
             Exit Sub
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
-            tr.Rollback()
+            Try
+                tr.Rollback()
+            Catch
+            End Try
             Error_Class.ErrorDB(deb, _Err, _ErrorStr)
         Catch ex As Exception
             tr.Rollback()
