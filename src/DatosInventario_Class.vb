@@ -291,8 +291,8 @@ Public Class DatosInventario_Class
 
     ''' <summary>
     ''' Assigning Nothing to a value-typed property stores its default. Numbers become 0 and dates
-    ''' become Date.MinValue; only the String fields become null. CantidadContada, NumeroEtiquetas,
-    ''' NombreBuscar and FactorConversionCantidad are not listed here and keep their values after a
+    ''' become Date.MinValue; only the String fields become null. NumeroEtiquetas, NombreBuscar
+    ''' and FactorConversionCantidad are not listed here and keep their values after a
     ''' reset.
     ''' </summary>
     Private Sub _Reinicia()
@@ -312,6 +312,7 @@ Public Class DatosInventario_Class
         NombreUbicacion = Nothing
         ' This goes through the rounding setter, which stores 0.
         Cantidad = Nothing
+        CantidadContada = Nothing
         EtiquetaConjunto = Nothing
         IDEstadoCalidad = Nothing
         IDTipoContenedor = Nothing
