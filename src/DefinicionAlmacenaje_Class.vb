@@ -310,7 +310,9 @@ Public Class DefinicionAlmacenaje_Class
         If Not _Err Then
             nRegs = Ds.Tables(0)
             ComboBox.Items.Clear()
-            ComboBox.Items.Add("Ninguno")
+            If bNinguna Then
+                ComboBox.Items.Add("Ninguno")
+            End If
             If nRegs.Rows.Count > 0 Then
                 For Each nRows In nRegs.Rows
                     ComboBox.Items.Add(nRows("Nombre"))
