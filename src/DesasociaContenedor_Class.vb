@@ -241,13 +241,13 @@ Public Class DesasociaContenedor_Class
                             " o libre de movimiento"
                     End If
                 Else
-                    _Err = _Conjunto.Err
-                    _ErrorStr = _Conjunto.ErrorStr
+                    _Err = ConjuntoTarea.Err
+                    _ErrorStr = ConjuntoTarea.ErrorStr
                 End If
             End If
         Else
-            _Err = _Conjunto.Err
-            _ErrorStr = _Conjunto.ErrorStr
+            _Err = ConjuntoTarea.Err
+            _ErrorStr = ConjuntoTarea.ErrorStr
         End If
         ConjuntoTarea = Nothing
     End Sub
@@ -327,6 +327,8 @@ Public Class DesasociaContenedor_Class
         If Not _Err Then
             _Desasociar()
             _Procesa()
+        Else
+            _Rollback()
         End If
         ' _Conjunto is created only in New and released here, so an instance serves one
         ' DesasociarConjunto call.
