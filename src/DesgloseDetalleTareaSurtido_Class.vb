@@ -137,6 +137,11 @@ Public Class DesgloseDetalleTareaSurtido_Class
         End Set
     End Property
 
+    Private Function _ComillasSQL(ByVal valor As String) As String
+        If valor Is Nothing Then Return valor
+        Return valor.Replace("'", "''")
+    End Function
+
     Private Sub _Agrega()
         Dim db As Object
 
@@ -148,8 +153,8 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL &= " IDTarea,IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,"
         strSQL &= " CantidadRequerida,CantidadSurtida)"
         strSQL &= " VALUES ('"
-        strSQL &= IDTarea & "','"
-        strSQL &= IDDocumentoSalida & "',"
+        strSQL &= _ComillasSQL(IDTarea) & "','"
+        strSQL &= _ComillasSQL(IDDocumentoSalida) & "',"
         strSQL &= IDDetalleSalida.ToString & ","
         strSQL &= IDSubDetalleSalida.ToString & ","
         strSQL &= IIf(CantidadRequerida = 0, "NULL", CantidadRequerida.ToString) + ","
@@ -177,19 +182,19 @@ Public Class DesgloseDetalleTareaSurtido_Class
                     strSQL = " DELETE desgloseDetalleTareaSurtido "
                     strSQL &= " FROM  DesgloseDetalleTareaSurtido inner Join DetalleTareaSurtido "
                     strSQL &= " ON    DesgloseDetalleTareaSurtido.IDTarea = DetalleTareaSurtido.IDTarea"
-                    strSQL &= " WHERE IDEmbarque = '" & _IDEmbarque & "'"
+                    strSQL &= " WHERE IDEmbarque = '" & _ComillasSQL(_IDEmbarque) & "'"
                     strSQL &= " AND   IDDetalleEmbarque = " & _IDDetalleEmbarque.ToString
                 Else
                     strSQL = "DELETE FROM DesgloseDetalleTareaSurtido"
                     strSQL &= " WHERE IDTarea in ( SELECT IDTarea"
                     strSQL &= " FROM DetalleTareaSurtido"
-                    strSQL &= " WHERE IDEmbarque = '" & _IDEmbarque & "'"
+                    strSQL &= " WHERE IDEmbarque = '" & _ComillasSQL(_IDEmbarque) & "'"
                     strSQL &= " AND IDDetalleEmbarque = " & _IDDetalleEmbarque.ToString & ")"
                 End If
             Case TipoElimina.CamionRemision
                 strSQL = " DELETE desgloseDetalleTareaSurtido "
-                strSQL &= " WHERE IDDocumentoSalida = '" & IDDocumentoSalida & "'"
-                strSQL &= " AND   IDTarea = '" & IDTarea & "'"
+                strSQL &= " WHERE IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
+                strSQL &= " AND   IDTarea = '" & _ComillasSQL(IDTarea) & "'"
         End Select
 
         Return strSQL
@@ -218,8 +223,8 @@ Public Class DesgloseDetalleTareaSurtido_Class
         db = TipoDB("strConnSQL")
 
         strSQL = "DELETE FROM DesgloseDetalleTareaSurtido"
-        strSQL &= " WHERE IDTarea = '" & IDTarea & "'"
-        strSQL &= "   AND IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        strSQL &= " WHERE IDTarea = '" & _ComillasSQL(IDTarea) & "'"
+        strSQL &= "   AND IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
         strSQL &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
         strSQL &= "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
 
@@ -241,8 +246,8 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL = "UPDATE DesgloseDetalleTareaSurtido SET "
         strSQL &= " CantidadRequerida = " & IIf(CantidadRequerida = 0, "NULL", CantidadRequerida.ToString) + ","
         strSQL &= " CantidadSurtida = " & IIf(CantidadSurtida = 0, "NULL", CantidadSurtida.ToString)
-        strSQL &= " WHERE IDTarea = '" & IDTarea & "'"
-        strSQL &= "   AND IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        strSQL &= " WHERE IDTarea = '" & _ComillasSQL(IDTarea) & "'"
+        strSQL &= "   AND IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
         strSQL &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
         strSQL &= "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
 
@@ -264,14 +269,14 @@ Public Class DesgloseDetalleTareaSurtido_Class
         Select Case TipoMod
             Case TipoModificacion.AgregaSurtida
                 strSQL = strSQL & " CantidadSurtida = " & FtoCampoCantidad("CantidadSurtida") & " + " & CantidadSurtida.ToString
-                strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
-                strSQL = strSQL & "   AND IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+                strSQL = strSQL & " WHERE IDTarea = '" & _ComillasSQL(IDTarea) & "'"
+                strSQL = strSQL & "   AND IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
                 strSQL = strSQL & "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
                 strSQL = strSQL & "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
             Case TipoModificacion.AgregaRequerida
                 strSQL = strSQL & " CantidadRequerida = " & FtoCampoCantidad("CantidadRequerida") & " + " & CantidadRequerida.ToString
-                strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
-                strSQL = strSQL & "   AND IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+                strSQL = strSQL & " WHERE IDTarea = '" & _ComillasSQL(IDTarea) & "'"
+                strSQL = strSQL & "   AND IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
                 strSQL = strSQL & "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
                 strSQL = strSQL & "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
         End Select
@@ -328,7 +333,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
 
         strSQL = " SELECT SUM(CantidadRequerida) as TotalDetalleSalida"
         strSQL &= " FROM DesgloseDetalleTareaSurtido"
-        strSQL &= " WHERE IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        strSQL &= " WHERE IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
         strSQL &= " AND IDDetalleSalida = " & IDDetalleSalida.ToString
         strSQL &= " AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
 
@@ -341,7 +346,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL = " SELECT IDTarea,IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,"
         strSQL &= " CantidadRequerida, " & FtoCampoCantidad("CantidadSurtida") & " AS CantidadSurtida "
         strSQL &= " FROM DesgloseDetalleTareaSurtido"
-        strSQL &= " WHERE IDTarea = '" & IDTarea & "'"
+        strSQL &= " WHERE IDTarea = '" & _ComillasSQL(IDTarea) & "'"
         strSQL &= " AND " & FtoCampoCantidad("CantidadSurtida") & " < CantidadRequerida"
 
         Return strSQL
@@ -353,7 +358,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL = " SELECT IDTarea,IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,"
         strSQL &= " CantidadRequerida, " & FtoCampoCantidad("CantidadSurtida") & " AS CantidadSurtida "
         strSQL &= " FROM DesgloseDetalleTareaSurtido"
-        strSQL &= " WHERE IDTarea = '" & IDTarea & "'"
+        strSQL &= " WHERE IDTarea = '" & _ComillasSQL(IDTarea) & "'"
 
         Return strSQL
     End Function
@@ -364,7 +369,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL = " SELECT IDTarea,IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,"
         strSQL &= " CantidadRequerida, " & FtoCampoCantidad("CantidadSurtida") & " AS CantidadSurtida "
         strSQL &= " FROM DesgloseDetalleTareaSurtido"
-        strSQL &= " WHERE IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        strSQL &= " WHERE IDDocumentoSalida = '" & _ComillasSQL(IDDocumentoSalida) & "'"
         strSQL &= " AND IDDetalleSalida = " & IDDetalleSalida.ToString
         strSQL &= " AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
@@ -384,7 +389,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL &= " FROM DesgloseDetalleTareaSurtido AS DDTS INNER JOIN"
         strSQL &= " DetalleSalida AS DS ON DDTS.IDDocumentoSalida = DS.IDDocumentoSalida AND DDTS.IDDetalleSalida = DS.IDDetalleSalida AND "
         strSQL &= " DDTS.IDSubDetalleSalida = DS.IDSubDetalleSalida"
-        strSQL &= " WHERE DS.IDEmbarque = '" & _IDEmbarque & "'"
+        strSQL &= " WHERE DS.IDEmbarque = '" & _ComillasSQL(_IDEmbarque) & "'"
         strSQL &= " AND DS.IDDetalleEmbarque = " & _IDDetalleEmbarque.ToString
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             strSQL &= " ORDER BY IDTarea"
@@ -404,7 +409,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL = "SELECT DISTINCT ConfiguracionSurtido.VerificacionUbicacion"
             strSQL &= " FROM ConfiguracionSurtido INNER JOIN ("
             strSQL &= "  DocumentoSalida INNER JOIN DesgloseDetalleTareaSurtido"
-            strSQL &= "  ON IDTarea = '" & IDTarea & "'"
+            strSQL &= "  ON IDTarea = '" & _ComillasSQL(IDTarea) & "'"
             strSQL &= "  AND DocumentoSalida.IDDocumentoSalida = DesgloseDetalleTareaSurtido.IDDocumentoSalida)"
             strSQL &= "  ON ConfiguracionSurtido.IDBodega = DocumentoSalida.IDBodega"
             strSQL &= "  AND ConfiguracionSurtido.IDCompania = DocumentoSalida.IDCompania"
@@ -426,7 +431,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL = "SELECT DISTINCT ConfiguracionSurtido.ConfirmaUbicacion"
             strSQL &= " FROM ConfiguracionSurtido INNER JOIN ("
             strSQL &= "  DocumentoSalida INNER JOIN DesgloseDetalleTareaSurtido"
-            strSQL &= "  ON IDTarea = '" & IDTarea & "'"
+            strSQL &= "  ON IDTarea = '" & _ComillasSQL(IDTarea) & "'"
             strSQL &= "  AND DocumentoSalida.IDDocumentoSalida = DesgloseDetalleTareaSurtido.IDDocumentoSalida)"
             strSQL &= "  ON ConfiguracionSurtido.IDBodega = DocumentoSalida.IDBodega"
             strSQL &= "  AND ConfiguracionSurtido.IDCompania = DocumentoSalida.IDCompania"
@@ -451,7 +456,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL &= " DDTS.IDSubDetalleSalida = DetS.IDSubDetalleSalida INNER JOIN"
             strSQL &= " DocumentoSalida AS DS ON DetS.IDDocumentoSalida = DS.IDDocumentoSalida INNER JOIN"
             strSQL &= " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida"
-            strSQL &= " WHERE DDTS.IDTarea = '" + IDTarea + "'"
+            strSQL &= " WHERE DDTS.IDTarea = '" + _ComillasSQL(IDTarea) + "'"
         ElseIf Tipo = "ORA" Then
         ElseIf Tipo = "DB2" Then
         End If
@@ -471,7 +476,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL &= " DDTS.IDSubDetalleSalida = DetS.IDSubDetalleSalida INNER JOIN"
             strSQL &= " DocumentoSalida AS DS ON DetS.IDDocumentoSalida = DS.IDDocumentoSalida INNER JOIN"
             strSQL &= " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida"
-            strSQL &= " WHERE DDTS.IDTarea = '" + IDTarea + "'"
+            strSQL &= " WHERE DDTS.IDTarea = '" + _ComillasSQL(IDTarea) + "'"
             strSQL &= " AND CS.VerificacionSurtido = 'NO'"
         ElseIf Tipo = "ORA" Then
         ElseIf Tipo = "DB2" Then
@@ -492,7 +497,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL &= " DDTS.IDSubDetalleSalida = DetS.IDSubDetalleSalida INNER JOIN"
             strSQL &= " DocumentoSalida AS DS ON DetS.IDDocumentoSalida = DS.IDDocumentoSalida INNER JOIN"
             strSQL &= " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida"
-            strSQL &= " WHERE DDTS.IDTarea = '" + IDTarea + "'"
+            strSQL &= " WHERE DDTS.IDTarea = '" + _ComillasSQL(IDTarea) + "'"
             strSQL &= " AND CS.CancelaSurtido = 'SI'"
         ElseIf Tipo = "ORA" Then
         ElseIf Tipo = "DB2" Then
@@ -513,7 +518,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL &= " DDTS.IDSubDetalleSalida = DetS.IDSubDetalleSalida INNER JOIN"
             strSQL &= " DocumentoSalida AS DS ON DetS.IDDocumentoSalida = DS.IDDocumentoSalida INNER JOIN"
             strSQL &= " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida"
-            strSQL &= " WHERE DDTS.IDTarea = '" + IDTarea + "'"
+            strSQL &= " WHERE DDTS.IDTarea = '" + _ComillasSQL(IDTarea) + "'"
             strSQL &= " AND CS.DistribucionSalida = 'SI'"
         ElseIf Tipo = "ORA" Then
         ElseIf Tipo = "DB2" Then
@@ -534,7 +539,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
             strSQL &= " DDTS.IDSubDetalleSalida = DetS.IDSubDetalleSalida INNER JOIN"
             strSQL &= " DocumentoSalida AS DS ON DetS.IDDocumentoSalida = DS.IDDocumentoSalida INNER JOIN"
             strSQL &= " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida"
-            strSQL &= " WHERE DDTS.IDTarea = '" + IDTarea + "'"
+            strSQL &= " WHERE DDTS.IDTarea = '" + _ComillasSQL(IDTarea) + "'"
             strSQL &= " AND CS.ForzarReabastoEnSurtido = 'SI'"
         ElseIf Tipo = "ORA" Then
         ElseIf Tipo = "DB2" Then
@@ -604,8 +609,8 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL = " SELECT IDTarea,IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,"
         strSQL &= " CantidadRequerida,CantidadSurtida"
         strSQL &= " FROM DesgloseDetalleTareaSurtido"
-        strSQL &= " WHERE IDTarea = '" + IDTarea + "'"
-        strSQL &= "   AND IDDocumentoSalida = '" + IDDocumentoSalida + "'"
+        strSQL &= " WHERE IDTarea = '" + _ComillasSQL(IDTarea) + "'"
+        strSQL &= "   AND IDDocumentoSalida = '" + _ComillasSQL(IDDocumentoSalida) + "'"
         strSQL &= "   AND IDDetalleSalida = " + IDDetalleSalida.ToString
         strSQL &= "   AND IDSubDetalleSalida = " + IDSubDetalleSalida.ToString
 
@@ -628,7 +633,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
 
         strSQL = " SELECT DDTS.IDTarea,DDTS.IDDocumentoSalida,DDTS.IDDetalleSalida,DDTS.IDSubDetalleSalida,"
         strSQL &= " DDTS.CantidadRequerida,DDTS.CantidadSurtida FROM DesgloseDetalleTareaSurtido AS DDTS inner join detalletareasurtido DTS "
-        strSQL &= " on DDTS.IDTarea = DTS.IDTarea WHERE DDTS.IDDocumentoSalida = '" + IDDocumentoSalida + "' AND DTS.IDEstadoTarea in(7,8,9) "
+        strSQL &= " on DDTS.IDTarea = DTS.IDTarea WHERE DDTS.IDDocumentoSalida = '" + _ComillasSQL(IDDocumentoSalida) + "' AND DTS.IDEstadoTarea in(7,8,9) "
 
         If _EsTransaccion Then
             _SeleccionaTareas = db.SeleccionaDB(strSQL, "DesgloseDetalleTareaSurtido", Comando)
@@ -896,7 +901,7 @@ Public Class DesgloseDetalleTareaSurtido_Class
         strSQL &= " FROM DesgloseDetalleTareaSurtido"
         strSQL &= " WHERE 1 = 1"
         If IDTarea <> Nothing Then
-            strSQL = strSQL & " AND IDTarea = '" & IDTarea & "'"
+            strSQL = strSQL & " AND IDTarea = '" & _ComillasSQL(IDTarea) & "'"
         End If
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             strSQL &= " ORDER BY IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
