@@ -319,7 +319,8 @@ Public Class DestinoImportacion_ClassWS
     Private Sub _Elimina()
         Dim DB As New DBNew_ClassWS
 
-        Dim Query As String = "DELETE FROM Destino"
+        Dim Query As String = "DELETE FROM Destino WHERE IDDestino = '" & TextoSQL(IDDestino) & "'"
+        If IDCompania <> Nothing Then Query &= " AND IDCompania='" & TextoSQL(IDCompania.ToString) & "'"
 
         DB.EjecutaQuery(Query)
 
