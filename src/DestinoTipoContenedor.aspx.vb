@@ -37,6 +37,7 @@ Public Class DestinoTipoContenedor
         Dim objRes As DataSet
         obj.CampoOrdena = "DT.IDDestino, DT.IDTipoContenedor"
         lblSort.Text = obj.CampoOrdena
+        ViewState("CampoOrdena") = Nothing
         obj.TipoOrdena = "ASC"
         If Trim(txtBusqueda.Text) = vbNullString Then
             objRes = obj.Selecciona()
@@ -89,6 +90,7 @@ Public Class DestinoTipoContenedor
             lblSort.Text = _CampoOrdena
             obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _CampoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             objRes = obj.Selecciona()
@@ -178,7 +180,18 @@ Public Class DestinoTipoContenedor
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        Dim campo As String = CType(ViewState("CampoOrdena"), String)
+        If campo Is Nothing Then
+            refreshGrid()
+        Else
+            'Se prepara lblSort para que refreshGrid conserve la misma direccion de orden
+            If lblSort.Text = campo Then
+                lblSort.Text = Nothing
+            Else
+                lblSort.Text = campo
+            End If
+            refreshGrid(campo)
+        End If
     End Sub
 
     Private Sub txtBusqueda_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
