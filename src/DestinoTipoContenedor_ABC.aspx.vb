@@ -64,8 +64,14 @@ Partial Public Class DestinoTipoContenedor_ABC
         Dim oDestinoTipoContenedor As New DestinoTipoContenedor_Class
 
         oDestinoTipoContenedor.IDDestino = Me.txtIDDestino.Text.Trim
-        ' CInt throws if the box is empty or not numeric, and nothing here catches it.
-        oDestinoTipoContenedor.IDTipoContenedor = CInt(Me.txtIDTipoContenedor.Text)
+        ' An empty or non-numeric box is reported to the user instead of being converted.
+        Dim iIDTipoContenedor As Integer
+        If Not Integer.TryParse(Me.txtIDTipoContenedor.Text.Trim, iIDTipoContenedor) Then
+            Common_Class.DisplayError(Me, "El tipo de contenedor debe ser numérico", False)
+            oDestinoTipoContenedor = Nothing
+            Exit Sub
+        End If
+        oDestinoTipoContenedor.IDTipoContenedor = iIDTipoContenedor
 
         oDestinoTipoContenedor.Agrega()
 
