@@ -300,9 +300,9 @@ Public Class DestinoTipoContenedor_Class
             Case "Destino"
                 strSql += " AND D.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
             Case "IDTipoContenedor"
-                ' Only numeric text is placed unquoted in the SQL. Any other text forces an empty
-                ' result through "1 = 0" instead of producing invalid SQL.
-                If IsNumeric(ValorBusca) Then
+                ' Only plain whole-number text is placed unquoted in the SQL. Any other text forces
+                ' an empty result through "1 = 0" instead of producing invalid SQL.
+                If ValorBusca IsNot Nothing AndAlso Regex.IsMatch(CStr(ValorBusca), "^\s*[-+]?[0-9]+\s*$") Then
                     strSql += " AND DT.IDTipoContenedor = " & ValorBusca
                 Else
                     strSql += " AND 1 = 0"
