@@ -126,7 +126,7 @@ Public Class Destino_ABC
         If txtNota1.Text.Trim <> Nothing Then _Destino.Nota1 = Mid(BuscaEliminaCadena("'", txtNota1.Text.Trim), 1, 100)
         If txtNota2.Text.Trim <> Nothing Then _Destino.Nota2 = Mid(BuscaEliminaCadena("'", txtNota2.Text.Trim), 1, 100)
         If txtClienteDestinoID.Text <> Nothing Then _Destino.IDClienteDestino = txtClienteDestinoID.Text.Trim
-        _Destino.DiasCaducidad = CLng(txtDiasCaducidad.Text)
+        If txtDiasCaducidad.Text.Trim <> Nothing Then _Destino.DiasCaducidad = CLng(txtDiasCaducidad.Text)
         _Destino.IDCompania = CLng(Session("Cia"))
     End Sub
     Private Sub Actualiza()
