@@ -140,6 +140,11 @@ Public Class Destino_Class
 
 #Region "Funciones Generico"
 
+    'Duplica las comillas simples de un valor alfanumérico para la instrucción SQL
+    Private Shared Function _Texto(ByVal Valor As String) As String
+        Return If(Valor Is Nothing, Nothing, Valor.Replace("'", "''"))
+    End Function
+
     'Agrega un nuevo registro
     Private Sub _Agrega()
         Dim ConfiguracionCompania As New ConfiguracionCompania_Class
@@ -149,33 +154,34 @@ Public Class Destino_Class
         Dim sql As String
 
         'Construye instrucción en sql
-        sql = "INSERT INTO Destino (IDDestino,IDTipoDestino,IDPrioridad,IDZona,"
+        sql = "INSERT INTO Destino (IDDestino,IDClienteDestino,IDTipoDestino,IDPrioridad,IDZona,"
         sql &= " Nombre, RazonSocial, RFC, CalleNumero,"
         sql &= " ColoniaPoblacion,DelegacionMunicipio,EstadoFederativo,Pais,CodigoPostal,Lada,"
         sql &= " Telefono1,Telefono2,Fax,CorreoElectronico,Contacto,Observacion,Nota1,Nota2,DiasCaducidad, IDCompania)"
         'Todos los valores alfanuméricos deben llevar dentro de '', mientras que los numéricos no deben llevarlos.
-        sql = sql & " VALUES ('" & IDDestino & "',"
+        sql = sql & " VALUES ('" & _Texto(IDDestino) & "',"
+        sql = sql & IIf(IDClienteDestino = Nothing, "NULL", "'" & _Texto(IDClienteDestino) & "'") & ","
         sql = sql & IDTipoDestino.ToString & ","
         sql = sql & IDPrioridad.ToString & ","
         sql = sql & IDZona.ToString & ","
-        sql = sql & IIf(Nombre = Nothing, "NULL", "'" & Nombre & "'") & ","
-        sql = sql & IIf(RazonSocial = Nothing, "NULL", "'" & RazonSocial & "'") & ","
-        sql = sql & IIf(RFC = Nothing, "NULL", "'" & RFC & "'") & ","
-        sql = sql & IIf(CalleNumero = Nothing, "NULL", "'" & CalleNumero & "'") & ","
-        sql = sql & IIf(ColoniaPoblacion = Nothing, "NULL", "'" & ColoniaPoblacion & "'") & ","
-        sql = sql & IIf(DelegacionMunicipio = Nothing, "NULL", "'" & DelegacionMunicipio & "'") & ","
-        sql = sql & IIf(EstadoFederativo = Nothing, "NULL", "'" & EstadoFederativo & "'") & ","
-        sql = sql & IIf(Pais = Nothing, "NULL", "'" & Pais & "'") & ","
-        sql = sql & IIf(CodigoPostal = Nothing, "NULL", "'" & CodigoPostal & "'") & ","
-        sql = sql & IIf(Lada = Nothing, "NULL", "'" & Lada & "'") & ","
-        sql = sql & IIf(Telefono1 = Nothing, "NULL", "'" & Telefono1 & "'") & ","
-        sql = sql & IIf(Telefono2 = Nothing, "NULL", "'" & Telefono2 & "'") & ","
-        sql = sql & IIf(Fax = Nothing, "NULL", "'" & Fax & "'") & ","
-        sql = sql & IIf(CorreoElectronico = Nothing, "NULL", "'" & CorreoElectronico & "'") & ","
-        sql = sql & IIf(Contacto = Nothing, "NULL", "'" & Contacto & "'") & ","
-        sql = sql & IIf(Observacion = Nothing, "NULL", "'" & Observacion & "'") & ","
-        sql = sql & IIf(Nota1 = Nothing, "NULL", "'" & Nota1 & "'") & ","
-        sql = sql & IIf(Nota2 = Nothing, "NULL", "'" & Nota2 & "'") & ","
+        sql = sql & IIf(Nombre = Nothing, "NULL", "'" & _Texto(Nombre) & "'") & ","
+        sql = sql & IIf(RazonSocial = Nothing, "NULL", "'" & _Texto(RazonSocial) & "'") & ","
+        sql = sql & IIf(RFC = Nothing, "NULL", "'" & _Texto(RFC) & "'") & ","
+        sql = sql & IIf(CalleNumero = Nothing, "NULL", "'" & _Texto(CalleNumero) & "'") & ","
+        sql = sql & IIf(ColoniaPoblacion = Nothing, "NULL", "'" & _Texto(ColoniaPoblacion) & "'") & ","
+        sql = sql & IIf(DelegacionMunicipio = Nothing, "NULL", "'" & _Texto(DelegacionMunicipio) & "'") & ","
+        sql = sql & IIf(EstadoFederativo = Nothing, "NULL", "'" & _Texto(EstadoFederativo) & "'") & ","
+        sql = sql & IIf(Pais = Nothing, "NULL", "'" & _Texto(Pais) & "'") & ","
+        sql = sql & IIf(CodigoPostal = Nothing, "NULL", "'" & _Texto(CodigoPostal) & "'") & ","
+        sql = sql & IIf(Lada = Nothing, "NULL", "'" & _Texto(Lada) & "'") & ","
+        sql = sql & IIf(Telefono1 = Nothing, "NULL", "'" & _Texto(Telefono1) & "'") & ","
+        sql = sql & IIf(Telefono2 = Nothing, "NULL", "'" & _Texto(Telefono2) & "'") & ","
+        sql = sql & IIf(Fax = Nothing, "NULL", "'" & _Texto(Fax) & "'") & ","
+        sql = sql & IIf(CorreoElectronico = Nothing, "NULL", "'" & _Texto(CorreoElectronico) & "'") & ","
+        sql = sql & IIf(Contacto = Nothing, "NULL", "'" & _Texto(Contacto) & "'") & ","
+        sql = sql & IIf(Observacion = Nothing, "NULL", "'" & _Texto(Observacion) & "'") & ","
+        sql = sql & IIf(Nota1 = Nothing, "NULL", "'" & _Texto(Nota1) & "'") & ","
+        sql = sql & IIf(Nota2 = Nothing, "NULL", "'" & _Texto(Nota2) & "'") & ","
         sql = sql & IIf(DiasCaducidad = 0, "NULL", DiasCaducidad.ToString) & ","
         sql = sql & IIf(IDCompania = 0, "NULL", IDCompania.ToString) & ")"
 
@@ -224,29 +230,29 @@ Public Class Destino_Class
         sql = sql & " IDTipoDestino       = " & IDTipoDestino.ToString & ","
         sql = sql & " IDPrioridad         = " & IDPrioridad.ToString & ","
         sql = sql & " IDZona              = " & IDZona.ToString & ","
-        sql = sql & " Nombre              = '" & Nombre & "',"
-        sql = sql & " RazonSocial         = '" & RazonSocial & "',"
-        sql = sql & " RFC                 = " & IIf(RFC = Nothing, "NULL", "'" & RFC & "'") & ","
-        sql = sql & " CalleNumero         = " & IIf(CalleNumero = Nothing, "NULL", "'" & CalleNumero & "'") & ","
-        sql = sql & " ColoniaPoblacion    = " & IIf(ColoniaPoblacion = Nothing, "NULL", "'" & ColoniaPoblacion & "'") & ","
-        sql = sql & " DelegacionMunicipio = " & IIf(DelegacionMunicipio = Nothing, "NULL", "'" & DelegacionMunicipio & "'") & ","
-        sql = sql & " EstadoFederativo    = " & IIf(EstadoFederativo = Nothing, "NULL", "'" & EstadoFederativo & "'") & ","
-        sql = sql & " Pais                = " & IIf(Pais = Nothing, "NULL", "'" & Pais & "'") & ","
-        sql = sql & " CodigoPostal        = " & IIf(CodigoPostal = Nothing, "NULL", "'" & CodigoPostal & "'") & ","
-        sql = sql & " Lada                = " & IIf(Lada = Nothing, "NULL", "'" & Lada & "'") & ","
-        sql = sql & " Telefono1           = " & IIf(Telefono1 = Nothing, "NULL", "'" & Telefono1 & "'") & ","
-        sql = sql & " Telefono2           = " & IIf(Telefono2 = Nothing, "NULL", "'" & Telefono2 & "'") & ","
-        sql = sql & " Fax                 = " & IIf(Fax = Nothing, "NULL", "'" & Fax & "'") & ","
-        sql = sql & " CorreoElectronico   = " & IIf(CorreoElectronico = Nothing, "NULL", "'" & CorreoElectronico & "'") & ","
-        sql = sql & " Contacto            = " & IIf(Contacto = Nothing, "NULL", "'" & Contacto & "'") & ","
-        sql = sql & " Observacion         = " & IIf(Observacion = Nothing, "NULL", "'" & Observacion & "'") & ","
-        sql = sql & " Nota1               = " & IIf(Nota1 = Nothing, "NULL", "'" & Nota1 & "'") & ","
-        sql = sql & " Nota2               = " & IIf(Nota2 = Nothing, "NULL", "'" & Nota2 & "'") & ","
+        sql = sql & " Nombre              = '" & _Texto(Nombre) & "',"
+        sql = sql & " RazonSocial         = '" & _Texto(RazonSocial) & "',"
+        sql = sql & " RFC                 = " & IIf(RFC = Nothing, "NULL", "'" & _Texto(RFC) & "'") & ","
+        sql = sql & " CalleNumero         = " & IIf(CalleNumero = Nothing, "NULL", "'" & _Texto(CalleNumero) & "'") & ","
+        sql = sql & " ColoniaPoblacion    = " & IIf(ColoniaPoblacion = Nothing, "NULL", "'" & _Texto(ColoniaPoblacion) & "'") & ","
+        sql = sql & " DelegacionMunicipio = " & IIf(DelegacionMunicipio = Nothing, "NULL", "'" & _Texto(DelegacionMunicipio) & "'") & ","
+        sql = sql & " EstadoFederativo    = " & IIf(EstadoFederativo = Nothing, "NULL", "'" & _Texto(EstadoFederativo) & "'") & ","
+        sql = sql & " Pais                = " & IIf(Pais = Nothing, "NULL", "'" & _Texto(Pais) & "'") & ","
+        sql = sql & " CodigoPostal        = " & IIf(CodigoPostal = Nothing, "NULL", "'" & _Texto(CodigoPostal) & "'") & ","
+        sql = sql & " Lada                = " & IIf(Lada = Nothing, "NULL", "'" & _Texto(Lada) & "'") & ","
+        sql = sql & " Telefono1           = " & IIf(Telefono1 = Nothing, "NULL", "'" & _Texto(Telefono1) & "'") & ","
+        sql = sql & " Telefono2           = " & IIf(Telefono2 = Nothing, "NULL", "'" & _Texto(Telefono2) & "'") & ","
+        sql = sql & " Fax                 = " & IIf(Fax = Nothing, "NULL", "'" & _Texto(Fax) & "'") & ","
+        sql = sql & " CorreoElectronico   = " & IIf(CorreoElectronico = Nothing, "NULL", "'" & _Texto(CorreoElectronico) & "'") & ","
+        sql = sql & " Contacto            = " & IIf(Contacto = Nothing, "NULL", "'" & _Texto(Contacto) & "'") & ","
+        sql = sql & " Observacion         = " & IIf(Observacion = Nothing, "NULL", "'" & _Texto(Observacion) & "'") & ","
+        sql = sql & " Nota1               = " & IIf(Nota1 = Nothing, "NULL", "'" & _Texto(Nota1) & "'") & ","
+        sql = sql & " Nota2               = " & IIf(Nota2 = Nothing, "NULL", "'" & _Texto(Nota2) & "'") & ","
         sql = sql & " DiasCaducidad       = " & IIf(DiasCaducidad = 0, "NULL", "'" & DiasCaducidad.ToString & "'") & ","
-        sql = sql & " IDCLienteDestino    = " & IIf(IDClienteDestino = Nothing, "NULL", "'" & IDClienteDestino & "'") & ","
+        sql = sql & " IDCLienteDestino    = " & IIf(IDClienteDestino = Nothing, "NULL", "'" & _Texto(IDClienteDestino) & "'") & ","
         sql = sql & " IDCompania          = " & IIf(IDCompania = 0, "NULL", IDCompania.ToString)
         'La cláusula Where debe ser construida con los campos que conforman la llave del registro
-        sql = sql & " WHERE IDDestino = '" & IDDestino & "'"
+        sql = sql & " WHERE IDDestino = '" & _Texto(IDDestino) & "'"
         'Ejecuta la instrucción sql directamente en la base de datos
         objCnn.EjecutaDB(sql)
 
@@ -315,7 +321,7 @@ Public Class Destino_Class
         sql = sql & " FROM Destino AS D INNER JOIN"
         sql = sql & " TipoDestino AS T ON D.IDTipoDestino = T.IDTipoDestino INNER JOIN"
         sql = sql & " Prioridad AS P ON D.IDPrioridad = P.IDPrioridad INNER JOIN"
-        sql = sql & " Zona AS Z ON D.IDZona = Z.IDZona INNER JOIN"
+        sql = sql & " Zona AS Z ON D.IDZona = Z.IDZona LEFT JOIN"
         sql = sql & " Compania AS C ON D.IDCompania = C.IDCompania"
         'La cláusula Where debe ser construida con los campos que conforman la llave del registro
         sql = sql & " WHERE IDDestino = '" & IDDestino & "'"
@@ -354,21 +360,21 @@ Public Class Destino_Class
         'La cláusula Where debe de construirse para cada propiedad del objeto Destino.
         Select Case CampoBusca
             Case "IDDestino"
-                sql = sql & " AND IDDestino LIKE '" & ValorBusca & "%'"
+                sql = sql & " AND IDDestino LIKE '" & _Texto(ValorBusca) & "%'"
             Case "Nombre"
-                sql = sql & " AND D.Nombre LIKE '" & ValorBusca & "%'"
+                sql = sql & " AND D.Nombre LIKE '" & _Texto(ValorBusca) & "%'"
             Case "IDTipoDestino"
-                sql = sql & " AND D.IDTipoDestino = " & ValorBusca
+                sql = sql & " AND D.IDTipoDestino = '" & _Texto(ValorBusca) & "'"
             Case "TipoDestino"
-                sql = sql & " AND T.Nombre LIKE '" & ValorBusca & "%'"
+                sql = sql & " AND T.Nombre LIKE '" & _Texto(ValorBusca) & "%'"
             Case "IDPrioridad"
-                sql = sql & " AND D.IDPrioridad = " & ValorBusca
+                sql = sql & " AND D.IDPrioridad = '" & _Texto(ValorBusca) & "'"
             Case "Prioridad"
-                sql = sql & " AND P.Nombre LIKE '" & ValorBusca & "%'"
+                sql = sql & " AND P.Nombre LIKE '" & _Texto(ValorBusca) & "%'"
             Case "IDZona"
-                sql = sql & " AND D.IDZona = " & ValorBusca
+                sql = sql & " AND D.IDZona = '" & _Texto(ValorBusca) & "'"
             Case "Zona"
-                sql = sql & " AND Z.Nombre LIKE '" & ValorBusca & "%'"
+                sql = sql & " AND Z.Nombre LIKE '" & _Texto(ValorBusca) & "%'"
         End Select
         If IDClienteDestino <> Nothing Then
             sql = sql & " AND D.IDCLienteDestino='" & IDClienteDestino & "'"
@@ -432,7 +438,7 @@ Public Class Destino_Class
                 IDClienteDestino = IIf(tbl.Rows(0).IsNull("IDClienteDestino"), Nothing, tbl.Rows(0)("IDClienteDestino"))
                 DiasCaducidad = IIf(tbl.Rows(0).IsNull("DiasCaducidad"), Nothing, tbl.Rows(0)("DiasCaducidad"))
                 IDCompania = IIf(tbl.Rows(0).IsNull("IDCompania"), Nothing, tbl.Rows(0)("IDCompania"))
-                _NombreCompania = tbl.Rows(0)("NombreCompania")
+                _NombreCompania = IIf(tbl.Rows(0).IsNull("NombreCompania"), Nothing, tbl.Rows(0)("NombreCompania"))
 
             Else
                 'En el caso de que el Destino no exista retornamos un error
@@ -514,7 +520,7 @@ Public Class Destino_Class
 
         'La cláusula Where debe de construirse para cada propiedad del objeto Destino.
         If ValorBusca <> Nothing Then
-            sql = sql & " WHERE Nombre LIKE '%" & ValorBusca & "%'"
+            sql = sql & " WHERE Nombre LIKE '%" & _Texto(ValorBusca) & "%'"
         End If
 
         sql = sql & " ORDER BY Nombre"
