@@ -135,6 +135,26 @@ Public Class CatalogosBodegaTests
                 Assert.Equal(IDUsoAnden.ToString() & "|1", DB.ObtienePrimerDato("Select Concat(IDUsoAnden, '|', Count(*)) From Anden Where IDBodega = 7500 And IDAnden = 5 Group By IDUsoAnden"))
             End Sub)
     End Sub
+    ' CAT-01: an entry-and-exit dock that a shipment in picking still names keeps its use when it is
+    ' changed to entry only (warehouse 1600, user W4USR).
+    <Fact>
+    Public Sub AndenEntradaSalidaEnSurtidoNoPasaAEntrada()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("W4USR", "Delete From Anden Where IDBodega = 1600; Delete From DetalleEmbarque Where IDEmbarque = 'W4EMB'; Delete From Bodega Where IDBodega = 1600;" &
+            " Delete From TipoAnden Where IDTipoAnden = 1600; Delete From ClaseTipoAnden Where IDClaseTipoAnden = 1600",
+            "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (1600, 'Bodega W4', 'Bodega W4');" &
+            " Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (1600, 'Clase W4'); Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (1600, 1600, 'Tipo W4');" &
+            " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (1600, 1601, 1600, 1, 3, 1, 'Anden W4', 'SI');" &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque) Values ('W4EMB', 1, 1600, 1601, 4)",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("W4USR")
+                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=1600&IDAnden=1601")
+                N.Llena(N.Nombre("txtIDUsoAnden"), "1").Clic(N.Nombre("cmdAceptar"))
+                Assert.Contains("usandose en surtido", N.Html)
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDUsoAnden From Anden Where IDBodega = 1600 And IDAnden = 1601"))
+            End Sub)
+    End Sub
+
     ' CAT-02: from the menu, the dock-type list searches its class, sorts by name both ways and pages
     ' by ten. Its add page (TipoAnden_ABC) is not in the sources: the add button goes nowhere.
     <Fact>
