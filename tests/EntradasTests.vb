@@ -175,6 +175,22 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
+    ' ENT-03: dissociating the last pending document from a real truck's reception (transport type
+    ' 1) leaves that reception in place (reception W4RT1 at dock 1600, user W4USR).
+    <Fact>
+    Public Sub DoctosEnAndenDesasociaSinBorrarLaRecepcionDelCamion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("W4USR", DatosPrueba.LimpiaRecepcionEnAnden("W4", 1600), DatosPrueba.RecepcionEnAnden("W4", 1600) &
+            "; Update RecepcionTransporte Set IDTipoTransporte = 1 Where IDRecepcionTransporte = 'W4RT1';" &
+            " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('W4RT1', 'W4DI1')", Sub(DB)
+            Dim Anden As New AndenPatio_Class(AndenPatioComun_Class.TipoConstructor.DocumentoIngreso)
+            Anden.DesasociaDoctoAAnden("W4DI1", 1, "W4USR", 1600, "W4RT1")
+            Assert.False(Anden.Err, Anden.ErrorStr)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RecepcionDoctoIngreso Where IDDocumentoIngreso = 'W4DI1'"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From RecepcionTransporte Where IDRecepcionTransporte = 'W4RT1'"))
+        End Sub)
+    End Sub
+
     ' ENT-03: associating or dissociating with no document ticked asks for one and changes nothing.
     <Fact>
     Public Sub DoctosEnAndenSinDocumentoMarcadoLoPide()
