@@ -447,6 +447,31 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
+    ' CAT-21: two bays added one after the other on the add page, the bay number left as the page
+    ' leaves it, take the next numbers of their side (1, then 2); the list then finds them by side.
+    ' Rows: area 1700, aisle W5P, user W5USR.
+    <Fact>
+    Public Sub CajonesSeguidosTomanElNumeroSiguiente()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("W5USR", "Delete From Cajon Where IDBodega = 1 And IDAreaCajon = 1700; Delete From LadoCajon Where IDBodega = 1 And IDAreaCajon = 1700;" &
+                " Delete From PasilloCajon Where IDBodega = 1 And IDAreaCajon = 1700; Delete From AreaCajon Where IDBodega = 1 And IDAreaCajon = 1700",
+            "Insert Into AreaCajon (IDBodega, IDAreaCajon, Nombre) Values (1, 1700, 'W5 Area');" &
+                " Insert Into PasilloCajon (IDBodega, IDAreaCajon, IDPasilloCajon, Nombre) Values (1, 1700, 'W5P', 'W5 Pasillo');" &
+                " Insert Into LadoCajon (IDBodega, IDAreaCajon, IDPasilloCajon, IDLadoCajon) Values (1, 1700, 'W5P', 1)",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("W5USR")
+                N.Abre("/LORSANIX/Catalogos/Cajon_ABC.aspx?IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0&IDLadoCajon=0&IDCajon=0")
+                For i As Integer = 1 To 2
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAreaCajon"), "1700").Llena(N.Nombre("txtIDPasilloCajon"), "W5P").Llena(N.Nombre("txtIDLadoCajon"), "1")
+                    N.Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("Información agregada", N.Html)
+                Next
+                Assert.Equal("2|1|2", DB.ObtienePrimerDato("Select Concat(Count(*), '|', Min(IDCajon), '|', Max(IDCajon)) From Cajon Where IDBodega = 1 And IDAreaCajon = 1700"))
+                Busca(N, "/LORSANIX/Catalogos/Cajon.aspx", "IDLadoCajon", "1", "W5 Area.*W5 Area")
+            End Sub)
+    End Sub
+
     ' CAT-19, CAT-21, CAT-20: a yard area, aisle or bay whose key is already used is refused; each
     ' page shows the error and the row stays alone.
     <Fact>
