@@ -227,11 +227,11 @@ Public Class Ubicacion_ABC
             Common_Class.DisplayError(Me, _Ubicacion.ErrorStr)
         Else
             ' The next ID is the warehouse's highest plus one, so 41 gives "42". On error the box
-            ' keeps its old text.
+            ' keeps its old text, and an empty box gives 0.
             txtIDUbicacion.Text = CStr(_Ultimo + 1)
         End If
         _Ubicacion = Nothing
-        Return txtIDUbicacion.Text
+        Return Val(txtIDUbicacion.Text)
     End Function
 #End Region
 
@@ -258,6 +258,7 @@ Public Class Ubicacion_ABC
                 ' Maximo also writes the new ID into txtIDUbicacion, so the user sees the key that
                 ' was used.
                 _Ubicacion.IDUbicacion = Maximo()
+                If txtIDUbicacion.Text = Nothing Then Exit Sub
             End If
 
             _Ubicacion.Agrega()
