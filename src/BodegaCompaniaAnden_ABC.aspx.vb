@@ -29,7 +29,7 @@ Public Class BodegaCompaniaAnden_ABC
 
         'Pasamos parametros a variables
         _BodegaCompaniaAnden.IDBodega = Me.Page.Request.QueryString.Get("IDBodega")
-        _BodegaCompaniaAnden.IDCompania = Me.Page.Request.QueryString.Get("IDCompania")
+        _BodegaCompaniaAnden.IDCompania = Session("Cia")
         _BodegaCompaniaAnden.IDAnden = Me.Page.Request.QueryString.Get("IDAnden")
 
         _BodegaCompaniaAnden.Elimina()
@@ -69,7 +69,7 @@ Public Class BodegaCompaniaAnden_ABC
         Else
 
             _BodegaCompaniaAnden.IDBodega = Me.Page.Request.QueryString.Get("IDBodega")
-            _BodegaCompaniaAnden.IDCompania = Me.Page.Request.QueryString.Get("IDCompania")
+            _BodegaCompaniaAnden.IDCompania = Session("Cia")
             _BodegaCompaniaAnden.IDAnden = Me.Page.Request.QueryString.Get("IDAnden")
 
             _BodegaCompaniaAnden.Modifica()
@@ -109,7 +109,7 @@ Public Class BodegaCompaniaAnden_ABC
 
         'Llenamos parámetros
         _BodegaCompaniaAnden.IDBodega = Me.Page.Request.QueryString.Get("IDBodega")
-        _BodegaCompaniaAnden.IDCompania = Me.Page.Request.QueryString.Get("IDCompania")
+        _BodegaCompaniaAnden.IDCompania = Session("Cia")
         _BodegaCompaniaAnden.IDAnden = Me.Page.Request.QueryString.Get("IDAnden")
 
         'Llamando procedimiento para obtener proceso de la bodegaCompaniaAnden con un IDAnden en especifico
