@@ -479,9 +479,9 @@ Public Class HistTransCitaTransporte_Class
                     Case TipoBusquedaMonitoreo.IDAnden
                         _ComboSeleccion = "IDAnden"
                     Case TipoBusquedaMonitoreo.PlacasTractor
-                        _ComboSeleccion = "Placas"
+                        _ComboSeleccion = "PlacaTractor"
                     Case TipoBusquedaMonitoreo.NoEcoTractor
-                        _ComboSeleccion = "Peso"
+                        _ComboSeleccion = "NoEcoTractor"
                 End Select
         End Select
     End Function
