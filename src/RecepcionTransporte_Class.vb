@@ -1480,6 +1480,7 @@ Public Class RecepcionTransporte_Class
                 If lCuenta > 0 Then
                     Me._SeleccionaProceso(RecepcionTransporte_Class.OpcionConsulta.SeleccionaXPlacaRemolque2)
                 Else
+                    Me._Err = True
                     Me._ErrorStr = "Falta información en la entidad RecepcionTransporte para la Placa" & PlacaTractor
                 End If
             End If
