@@ -163,6 +163,7 @@ Module General_ModuleWS
             Smtp.Credentials = New System.Net.NetworkCredential(modUsuarioSMTP,
                                                                 modPasswordSMTP)
             Smtp.Send(Correo)
+            MandaMail = True
 
 
             Correo.Dispose()
