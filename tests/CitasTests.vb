@@ -361,6 +361,26 @@ Public Class CitasTests
         End Try
     End Sub
 
+    ' CIT-02: the dock given to an appointment without one when its truck arrives
+    ' (Cita_Class.AgregaAndenACita) is the one stored on the appointment.
+    <Fact>
+    Public Sub AndenAsignadoALaLlegadaQuedaEnLaCita()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Quita As String = "Delete From TransCitaTransporte Where IDCitaTransporte = 'W6C1'; Delete From CitaTransporte Where IDCitaTransporte = 'W6C1'"
+        DB.EjecutaQuery(Quita)
+        Try
+            Assert.Matches("^[0-9]+$", DB.EjecutaQuery("Insert Into CitaTransporte (IDCitaTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDEstadoCita, FechaHoraInicio, FechaHoraFin)" &
+                " Values ('W6C1', 1, 1, 1, '1', '" & Fecha.ToString("yyyy-MM-dd") & " 10:00:00', '" & Fecha.ToString("yyyy-MM-dd") & " 11:00:00')"))
+            Dim Cita As New Cita_Class
+            Cita.AgregaAndenACita("W6C1", "W6USR", "1900", "W6R1")
+            Assert.False(Cita.Err, Cita.ErrorStr)
+            Assert.Equal("1900", DB.ObtienePrimerDato("Select IDAnden From CitaTransporte Where IDCitaTransporte = 'W6C1'"))
+        Finally
+            DB.EjecutaQuery(Quita)
+        End Try
+    End Sub
+
     ' The appointment monitor of the menu for warehouse 9700 (dates From..To when given).
     Private Function Monitoreo(ByVal IDBodega As String, Optional ByVal Desde As String = "", Optional ByVal Hasta As String = "") As Navegador
         Dim N As Navegador = Navegador.Firmado(Usuario)
