@@ -121,6 +121,28 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
+    ' RF-18: a label line already loaded in part (3 of its 10 picked) takes the 7 pending in full:
+    ' the line ends loaded with 10 and nothing is adjusted out of its pallet (no transaction 13).
+    <Fact>
+    Public Sub CargaDelPendienteNoAjustaLoYaCargado()
+        If EnOtroDominio() Then Return
+        Dim Datos As String = DatosSalida.Embarque("W6", 1900, "W6SUP") & ";" &
+            " Update DetalleEmbarque Set IDEstadoEmbarque = 6, IDEstadoSurtido = 6, IDEstadoCarga = 1, CargaCamion = 'SI' Where IDEmbarque = 'W6EMB';" &
+            " Update DetalleSalida Set CantidadSurtida = 10, CantidadCargada = 3 Where IDDocumentoSalida = 'W6DS';" &
+            DatosSalida.Surtida("W6", 1900, 1, "10:00", 10, "W6C1") & ";" &
+            " Update RegistroSurtido Set CantidadCargada = 3 Where IDEmbarque = 'W6EMB'"
+        DatosPrueba.Corre("W6RF", DatosSalida.BorraEmbarque("W6", 1900, "W6SUP"), Datos,
+            Sub(DB)
+                Dim Carga As New LORSANIX.CargaCamion_Class
+                Carga.ApartaEtiqueta("W6EM1", "W6RF")
+                Assert.False(Carga.Err, Carga.ErrorStr)
+                Carga.RegistraCarga("W6EM1", "W6RF", 1, 1, "W6P", 1, 7)
+                Assert.False(Carga.Err, Carga.ErrorStr)
+                Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadCargada From RegistroSurtido Where EtiquetaMaestra = 'W6EM1'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From TransConjunto Where IDConjunto = 'W6C1' And IDTipoTransaccion = 13"))
+            End Sub, "OPERADOR")
+    End Sub
+
     ' RF-18: ra_Carga with a weighed product (Pesar): the label holds 14 of V4P on two lines of V4DS (10
     ' from V4C1, 4 from V4C2); 6 and 5 weighed and closed short need the supervisor, and the 3 missing
     ' are charged to the line chosen from the list (line 2), so 10 load on line 1 and 1 on line 2.
