@@ -361,6 +361,46 @@ Public Class ConfiguracionOperacionTests
             "Select ValorDefault From ConfiguracionDocumentoSalida Where IDBodega = 8702", "Nota R7")
     End Sub
 
+    ' CFG-15: a rule's range type is edited with its priority, and both are saved.
+    <Fact>
+    Public Sub UbicacionCambiaTipoRango()
+        If EnOtroDominio() Then Return
+        ConDatosY2("Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, " & ColumnasUbicacion & ") Values (2501, 1, 1, 1, 1, 'A', 1, 1, 1)",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacion_ABC.aspx?IDBodega=2501&IDCompania=1&IDTipoIngreso=1&IDTipoContenedor=1&IDEstadoArmado=1&IDEstadoCalidad=A&IDUsoUbicacion=1")
+                LlenaYAcepta(N, {"txtIDTipoRangoUbicacion", "2", "txtPrioridad", "3"})
+                Assert.Equal("2|3", DB.ObtienePrimerDato("Select Concat(IDTipoRangoUbicacion, '|', Prioridad) From ConfiguracionUbicacion Where IDBodega = 2501"))
+            End Sub)
+    End Sub
+
+    ' CFG-16: a label setting saved with its label left empty is refused with a message, not an
+    ' error page.
+    <Fact>
+    Public Sub UbicacionEtiqSinEtiquetaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatosY2("",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq_ABC.aspx?IDBodega=0&IDUsoUbicacion=0&IDTipoUbicacion=0")
+                LlenaYAcepta(N, {"txtIDBodega", "2501", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDEtiqueta", ""})
+                Assert.Contains("Etiqueta inválida", N.Html)
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 2501"))
+            End Sub)
+    End Sub
+
+    ' Runs a test signed in as Y2USR on warehouse 2501 (tag Y2, warehouses 2500 to 2599) and the rows
+    ' Alta, all removed before and after.
+    Private Shared Sub ConDatosY2(ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
+        Dim Limpia As String = String.Join(";", Array.ConvertAll(New String() {"Bodega", "BodegaCompania", "ConfiguracionUbicacion", "ConfiguracionUbicacionEtiq"},
+            Function(Tabla) "Delete From " & Tabla & " Where IDBodega Between 2500 And 2599"))
+        DatosPrueba.Prepara("Y2USR", Limpia, "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (2501, 'Bodega Y2', 'Bodega Y2');" &
+            " Insert Into BodegaCompania (IDBodega, IDCompania) Values (2501, 1)" & If(Alta = "", "", "; " & Alta))
+        Try
+            Prueba(New DBNew_Class, Navegador.Firmado("Y2USR"))
+        Finally
+            DatosPrueba.Quita("Y2USR", Limpia)
+        End Try
+    End Sub
+
     Private Const ColumnasUbicacion As String = "IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad"
     Private Shared ReadOnly AltaUbicacion As String() = {"txtIDBodega", "8702", "txtIDTipoIngreso", "2", "txtIDTipoContenedor", "1", "txtIDEstadoArmado", "1",
         "txtIDEstadoCalidad", "q", "txtIDUsoUbicacion", "3", "txtIDTipoRangoUbicacion", "2", "txtPrioridad", "5"}
