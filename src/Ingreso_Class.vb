@@ -214,10 +214,8 @@ Public Class Ingreso_Class
             _Err = True
             _ErrorStr = "Falta el IDNivelImpresionEtiqueta"
         End If
-        ' oTransaccionDB must not be Nothing, because calling ToString on Nothing throws
-        ' NullReferenceException before this check can set _ErrorStr. The check only catches an
-        ' object whose ToString returns Nothing or "".
-        If oTransaccionDB.ToString = Nothing Then
+        ' A missing oTransaccionDB is reported as an error.
+        If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -995,7 +993,7 @@ Public Class Ingreso_Class
         ' A caller that passes "NO" is joining an existing transaction and must supply it. When
         ' sInicioTransaccion is "SI", oTransaccionDB is not checked.
         If sInicioTransaccion = "NO" Then
-            If oTransaccionDB.ToString = Nothing Then
+            If oTransaccionDB Is Nothing Then
                 _Err = True
                 _ErrorStr = "Falta el valor de TransaccionDB"
             End If
@@ -1150,7 +1148,7 @@ Public Class Ingreso_Class
         ' When joining a caller's transaction ("NO"), that transaction object must be supplied.
         ' The same rule as the document overload applies.
         If sInicioTransaccion = "NO" Then
-            If oTransaccionDB.ToString = Nothing Then
+            If oTransaccionDB Is Nothing Then
                 _Err = True
                 _ErrorStr = "Falta el valor de TransaccionDB"
             End If
