@@ -1297,7 +1297,7 @@ Public Class PreparacionEmpaque_Class
 			_ErrorStr = "Falta el IDTipoEmpaque"
 		End If
 
-		If oTransaccionDB.ToString = Nothing Then
+		If oTransaccionDB Is Nothing Then
 			_Err = True
 			_ErrorStr = "Falta el valor de TransaccionDB"
 		End If
@@ -1329,7 +1329,7 @@ Public Class PreparacionEmpaque_Class
 			_ErrorStr = "Falta el IDDetalleEmbarque"
 		End If
 
-		If oTransaccionDB.ToString = Nothing Then
+		If oTransaccionDB Is Nothing Then
 			_Err = True
 			_ErrorStr = "Falta el valor de TransaccionDB"
 		End If
