@@ -766,7 +766,7 @@ Public Class ProductoSustituto_Class
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
         If sInicioTransaccion = "NO" Then
-            If oTransaccionDB.ToString = Nothing Then
+            If oTransaccionDB Is Nothing Then
                 _Err = True
                 _ErrorStr = "Falta el valor de TransaccionDB"
             End If
