@@ -192,7 +192,7 @@ Partial Public Class Salida_Class
 
         ' When the caller continues an existing transaction ("NO"), it must pass that transaction
         ' in oTransaccionDB.
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -273,7 +273,7 @@ Partial Public Class Salida_Class
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
 
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -435,7 +435,7 @@ Partial Public Class Salida_Class
 
         ' The same rule as for documents applies: continuing a transaction ("NO") requires the
         ' caller's TransaccionDB.
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -512,7 +512,7 @@ Partial Public Class Salida_Class
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
 
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -614,7 +614,7 @@ Partial Public Class Salida_Class
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
 
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -678,7 +678,7 @@ Partial Public Class Salida_Class
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
 
-        If sInicioTransaccion = "NO" AndAlso oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion = "NO" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
