@@ -75,7 +75,7 @@ Public Class Traspaso_Class
         If lIDBodega = Nothing Then _Err = True : _ErrorStr = "Falta el IDBodega"
         If lIDUbicacion = Nothing Then _Err = True : _ErrorStr = "Falta el IDUbicacion"
         If iIDRol = Nothing Then _Err = True : _ErrorStr = "Falta el Rol"
-        If oTransaccionDB.ToString = Nothing Then _Err = True : _ErrorStr = "Falta el valor de TransaccionDB"
+        If oTransaccionDB Is Nothing Then _Err = True : _ErrorStr = "Falta el valor de TransaccionDB"
 
         If Not _Err Then
 
