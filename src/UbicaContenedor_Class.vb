@@ -1071,7 +1071,7 @@ Public Class UbicaContenedor_Class
             _Err = True
             _ErrorStr = "Falta el IDUsuario"
         End If
-        If oTransaccionDB.ToString() = Nothing Then
+        If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -1102,7 +1102,7 @@ Public Class UbicaContenedor_Class
             _Err = True
             _ErrorStr = "Falta el Rol"
         End If
-        If oTransaccionDB.ToString() = Nothing Then
+        If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
