@@ -1263,7 +1263,7 @@ Public Class UbicaManualContenedor_Class
             _Err = True
             _ErrorStr = "Falta el IDUsuario"
         End If
-        If oTransaccionDB.ToString = Nothing Then
+        If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -1303,7 +1303,7 @@ Public Class UbicaManualContenedor_Class
             _Err = True
             _ErrorStr = "Falta el IDUbicacion"
         End If
-        If oTransaccionDB.ToString = Nothing Then
+        If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
