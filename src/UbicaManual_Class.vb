@@ -1514,7 +1514,7 @@ Public Class UbicaManual_Class
       End If
       ' When InicioTransaccion is "NO", the caller must pass an existing transaction.
       If sInicioTransaccion = "NO" Then
-         If oTransaccionDB.ToString = Nothing Then
+         If oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
          End If
