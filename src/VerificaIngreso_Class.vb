@@ -407,7 +407,7 @@ Public Class VerificaIngreso_Class
             _Err = True
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
-        If oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion <> "SI" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
@@ -479,7 +479,7 @@ Public Class VerificaIngreso_Class
             _Err = True
             _ErrorStr = "Falta el valor de FinTransaccion"
         End If
-        If oTransaccionDB.ToString = Nothing Then
+        If sInicioTransaccion <> "SI" AndAlso oTransaccionDB Is Nothing Then
             _Err = True
             _ErrorStr = "Falta el valor de TransaccionDB"
         End If
