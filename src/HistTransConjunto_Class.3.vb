@@ -40,7 +40,7 @@ Partial Public Class HistTransConjunto_Class
         ' its history rows are summed, including rows that do not match the filters themselves.
         _SqlStr &= "      HistTransConjunto INNER JOIN (SELECT DISTINCT HistTransConjunto.IDContenedor,"
         _SqlStr &= "      Ubicacion.IDSector IDSector, Ubicacion.IDPasillo IDPasillo, Ubicacion.IDLado IDLado,"
-        _SqlStr &= "      Ubicacion.PosX PosX, Ubicacion.PosY PosY, HistTransConjunto.Posicion"
+        _SqlStr &= "      Ubicacion.PosX PosX, Ubicacion.PosY PosY"
         _SqlStr &= "      FROM"
         _SqlStr &= "         HistTransConjunto INNER JOIN DocumentoIngreso"
         _SqlStr &= "            ON HistTransConjunto.IDDocumentoIngreso = DocumentoIngreso.IDDocumentoIngreso"
