@@ -202,6 +202,20 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-07: container T9C1 with a third pallet Y3T1 (5 pieces) at position 2 while its other two are
+    ' at position 1: warehouse 4200 shows the container with the total of its three pallets, once.
+    <Fact>
+    Public Sub ContenedorConPalletsEnDistintasPosiciones()
+        If EnOtroDominio() Then Return
+        ConTarima(Contenedor & " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, CajaXConjunto, UnidadXCaja," &
+            " IDDocumentoIngreso, IDDetalleIngreso, LoteInterno, LoteProveedor, FechaCaducidad, Posicion, IDContenedor)" &
+            " Values ('Y3T1', 1, 'T9P1', 4200, 4200, 'A', 1, 'PZA', 5, 2, 5, 'T9DI1', 1, 'T9L1', 'LP1', '2030-01-01', 2, 'T9C1');", SinContenedor, Sub(DB, N)
+            Filtra(N, "Monitoreo de contenedores")
+            Assert.Contains("T9C1 MultiProducto Consolidado " & B & " 15 ", N.Texto)
+            Assert.Contains("Registros: 1", N.Texto)
+        End Sub)
+    End Sub
+
     ' MON-07: a container filter with no match shows none; the detail of a key that is no container
     ' (pallet T9T1) goes to that pallet's transactions.
     <Fact>
