@@ -235,6 +235,25 @@ Public Class InventariosTests
                   Assert.Contains(Pallet, N.Texto)
               End Sub)
     End Sub
+    ' INV-03: location 6600 counted twice by S9USR (pallet Y3T1 of 6 pieces in each count) and
+    ' inventoried: the pallet link of the monitor's inventoried button lists the pallet once per count.
+    <Fact>
+    Public Sub MonitoreoInventarioMuestraCadaConteoUnaVez()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim Cuenta As String = " Insert Into CuentaInventario (IDConjunto, NumeroConteo, IDCompania, IDProducto, IDTipoContenedor, IDContenedor, IDEstadoCalidad, IDBodega, IDUbicacion," &
+                      " CajaXConjunto, UnidadXCaja, Cantidad, FechaCaducidad) Values ('Y3T1', {0}, 1, 'S9P1', 1, 'Y3T1', 'A', 6600, 6600, 2, 5, 6, '2031-01-01');"
+                  DB.EjecutaQuery(DatosInicial & ";" & String.Format(Cuenta, 1) & String.Format(Cuenta, 2) &
+                      " Update UbicacionInventario Set IDEstadoInventario = 10, IDUsuario1 = '" & Usuario & "', IDUsuario2 = '" & Usuario & "' Where IDBodega = 6600 And IDUbicacion = 6600")
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdInventariada")).Sigue("inv_DetalleConjunto.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Y3T1 1 S9P1", N.Texto)
+                  Assert.Contains("Y3T1 2 S9P1", N.Texto)
+                  Assert.Contains("Registros: 2", N.Texto)
+              End Sub)
+    End Sub
     ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
     ' there: the close page's differences link shows them to be made into a pallet; its adjust link
     ' (a pop-up, accepted) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own,
