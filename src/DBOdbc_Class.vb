@@ -257,6 +257,7 @@ Public Class DBOdbc_Class
         Dim ds As New DataSet
         Try
             da.Fill(ds)
+            _Err = False
             Return ds.Tables(0)
         Catch ex As OdbcException
             ErrorDB(ex)
@@ -278,6 +279,7 @@ Public Class DBOdbc_Class
         Dim ds As New DataSet
         Try
             da.Fill(ds)
+            _Err = False
             Return ds.Tables(0).Rows(0)
         Catch ex As OdbcException
             ErrorDB(ex)
@@ -302,6 +304,7 @@ Public Class DBOdbc_Class
         Dim com As OdbcCommand = cn.CreateCommand()
         Try
             com.CommandText = QuerySql
+            _Err = False
             Return com.ExecuteScalar.ToString()
         Catch ex As OdbcException
             ErrorDB(ex)
