@@ -152,6 +152,7 @@ Public Class DBSql_Class
         Try
             sdaUsers.SelectCommand.CommandTimeout = 120
             sdaUsers.Fill(dsReturn, TableID1)
+            _Err = False
             Return dsReturn
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
@@ -242,6 +243,7 @@ Public Class DBSql_Class
 
         Try
             sdaUsers.Fill(dsReturn)
+            _Err = False
             ' With no table name, Fill names the first result set "Table". A query that returns no
             ' result set makes Tables(0) throw, which is caught, and the caller gets Nothing.
             Return dsReturn.Tables(0)
@@ -265,6 +267,7 @@ Public Class DBSql_Class
 
         Try
             sdaUsers.Fill(dsReturn)
+            _Err = False
             ' Only the first row is returned. A query with no rows throws in Rows(0), which is
             ' caught, so the caller gets Nothing with _Err set.
             Return dsReturn.Tables(0).Rows(0)
@@ -294,6 +297,7 @@ Public Class DBSql_Class
             ' the catch returns Nothing. A NULL in the first cell comes back as DBNull, which
             ' yields an empty string instead.
             rsReturn = cmd.ExecuteScalar().ToString()
+            _Err = False
             Return rsReturn
             'ErrorDB catch que solo pasa el error a la clase ErrorGral
         Catch deb As System.Data.SqlClient.SqlException
