@@ -352,7 +352,8 @@ Public Class OrigenImportacion_ClassWS
 
         ' Unlike _Agrega and _Modifica, this has no Try, so an exception from the DB object
         ' propagates to the caller.
-        Query = "DELETE FROM Origen"
+        Query = "DELETE FROM Origen WHERE IDOrigen = '" & SqlTexto(IDOrigen) & "'"
+        If IDCompania <> Nothing Then Query = Query & " AND IDCompania='" & SqlTexto(IDCompania.ToString()) & "'"
 
         DB.EjecutaQuery(Query)
         _Err = DB.Err
