@@ -100,6 +100,31 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
+    ' PAR-02: a destination added through Destino_ABC with its customer destination and the expiry
+    ' days left blank is saved, with the customer destination and no expiry days.
+    <Fact>
+    Public Sub DestinoConClienteYSinDiasCaducidad()
+        If EnOtroDominio() Then Return
+        Dim Url As New Uri(New TMS.ActualizaBitacora().Url)
+        ServicioPrueba.Inicia(Url.GetLeftPart(UriPartial.Authority) & "/LORSANIX/stubs/")
+        Dim DB As New DBNew_Class
+        Const Limpia As String = "Delete From Destino Where IDDestino = 'Y4D2701'; Delete From Zona Where IDZona = 2700"
+        DB.EjecutaQuery(Limpia & "; Insert Into Zona (IDZona, Nombre) Values (2700, 'Zona Y4')")
+        DatosPrueba.CreaUsuario("Y4USR")
+        Try
+            Dim N As Navegador = Navegador.Firmado("Y4USR")
+            N.Abre("/LORSANIX/Catalogos/Destino_ABC.aspx?IDDestino=0")
+            N.Acepta("txtIDDestino", "Y4D2701", "txtIDTipoDestino", "4", "txtIDPrioridad", "2", "txtIDZona", "2700", "txtIDCompania", "1",
+                "txtNombre", "Destino Y4", "txtRazonSocial", "Destino Y4 SA", "txtClienteDestinoID", "Y4C2701", "txtDiasCaducidad", "")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("Y4C2701|", DB.ObtienePrimerDato("Select Concat(IDCLienteDestino, '|', Coalesce(DiasCaducidad, '')) From Destino Where IDDestino = 'Y4D2701'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            DatosPrueba.BorraUsuario("Y4USR")
+        End Try
+    End Sub
+
     ' PAR-03: from the menu, the customer-destination list searches R4C, sorts by name and pages; a
     ' customer destination is added, edited and deleted through ClienteDestino_ABC.
     <Fact>
