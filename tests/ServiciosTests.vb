@@ -172,6 +172,25 @@ Public Class ServiciosTests
         If EnOtroDominio() Then Return
         RepetidoOInexistente("AgregaDestinoImportacion", AddressOf Destino, TablaDestino, "Delete From Destino Where IDDestino = 'W1DES02'", "W1DES02")
     End Sub
+    ' WS-02: removing one destination (X) leaves the company's other destinations in place.
+    <Fact>
+    Public Sub DestinoImportadoEliminaSoloElSuyo()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Destino Where IDDestino In ('Y4DES2701', 'Y4DES2702')"
+        DB.EjecutaQuery(Limpia & "; Insert Into Destino (IDDestino, IDTipoDestino, IDPrioridad, IDZona, IDCompania, Nombre)" &
+            " Values ('Y4DES2701', 1, 1, 1, 1, 'Y4 uno'), ('Y4DES2702', 1, 1, 1, 1, 'Y4 dos')")
+        Try
+            Assert.Equal("0", Resultado("AgregaDestinoImportacion", ServicioPrueba.Llama(Interfaz, "AgregaDestinoImportacion",
+                "<miListaDestino><DestinoImportacion_ClassWS><IDCompania>1</IDCompania><IDDestino>Y4DES2701</IDDestino>" &
+                "<IDTipoAfectacion>X</IDTipoAfectacion></DestinoImportacion_ClassWS></miListaDestino>")))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Destino Where IDDestino = 'Y4DES2701'"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Destino Where IDDestino = 'Y4DES2702'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' Calls IngresoWMS.asmx VerificacionAutomaticaPorConjunto for the pallet as user W1ADMIN.
     Private Shared Function Verifica(ByVal IDConjunto As String) As String
         Return ServicioPrueba.Llama("WebServices/IngresoWMS.asmx", "VerificacionAutomaticaPorConjunto", "<_IDConjunto>" & IDConjunto & "</_IDConjunto><_IDUsuario>W1ADMIN</_IDUsuario>")
