@@ -557,6 +557,8 @@ Public Class ProductoImportacion_ClassWS
 
         Dim Tabla As New DBNew_ClassWS
         Dim SQLStr As String = "DELETE FROM Producto"
+        SQLStr &= " WHERE IDCompania = " & SqlNumero(IDCompania)
+        SQLStr &= " AND IDProducto = '" & SqlTexto(IDProducto) & "'"
 
         Tabla.EjecutaQuery(SQLStr)
         _Err = Tabla.Err
