@@ -42,8 +42,13 @@ Public Class DBOleTransaccion_Class
     Public Sub commit()
         Try
             _dbTransaccion.Commit()
-        Catch ex As Exception
+        Catch ex As OleDbException
             _db.ErrorDB(ex)
+        Catch ex As Exception
+            ' Not an OLE DB error, so _db cannot translate it; it is recorded here instead.
+            Error_Class.ErrorGral(ex, _Err, _ErrorStr)
+            Dispose()
+            Exit Sub
         End Try
         ' Copy the error state before Dispose, because Dispose sets _db to Nothing.
         _Err = _db.Err
@@ -55,8 +60,13 @@ Public Class DBOleTransaccion_Class
     Public Sub rollback()
         Try
             _dbTransaccion.Rollback()
-        Catch ex As Exception
+        Catch ex As OleDbException
             _db.ErrorDB(ex)
+        Catch ex As Exception
+            ' Not an OLE DB error, so _db cannot translate it; it is recorded here instead.
+            Error_Class.ErrorGral(ex, _Err, _ErrorStr)
+            Dispose()
+            Exit Sub
         End Try
         _Err = _db.Err
         _ErrorStr = _db.ErrorStr
