@@ -86,6 +86,10 @@ Public Class Anden
 
         'Orden ascendente o descendente
         Anden.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Anden.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Anden.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(Anden)
         Anden = Nothing
 
@@ -128,6 +132,8 @@ Public Class Anden
             lblSort.Text = _CampoOrdena
             Anden.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Anden.CampoOrdena
+        ViewState("TipoOrdena") = Anden.TipoOrdena
 
         Grid(Anden)
         Anden = Nothing

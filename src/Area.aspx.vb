@@ -29,6 +29,10 @@ Public Class Area
         objRs.CampoOrdena = "A.IDBodega, A.IDNave, IDArea"
         lblSort.Text = objRs.CampoOrdena
         objRs.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objRs.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objRs.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Dim ds As DataSet
 
         If Trim(txtBusqueda.Text) = vbNullString Then
@@ -99,6 +103,8 @@ Public Class Area
             lblSort.Text = _CampoOrdena
             objRs.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objRs.CampoOrdena
+        ViewState("TipoOrdena") = objRs.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             ds = objRs.Selecciona(False)

@@ -37,6 +37,10 @@ Public Class Armado
         o.CampoOrdena = "IDArmado"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         o.IDCompania = CLng(Session.Item("Cia"))
         ' Comparing with Nothing matches an empty string, so blank or all-space text runs the
         ' unfiltered query.
@@ -102,6 +106,8 @@ Public Class Armado
             lblSort.Text = _CampoOrdena
             o.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o.CampoOrdena
+        ViewState("TipoOrdena") = o.TipoOrdena
 
         o.IDCompania = CLng(Session.Item("Cia"))
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -41,6 +41,10 @@ Public Class ArmadoOrigen
         mydata.CampoOrdena = "AO.IDArmado, AO.IDOrigen"
         lblSort.Text = mydata.CampoOrdena
         mydata.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            mydata.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            mydata.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         mydata.IDCompania = CLng(Session("Cia"))
 
         'Selecciona y llena la tabla
@@ -104,6 +108,8 @@ Public Class ArmadoOrigen
             lblSort.Text = _CampoOrdena
             mydata.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = mydata.CampoOrdena
+        ViewState("TipoOrdena") = mydata.TipoOrdena
 
         mydata.IDCompania = CLng(Session("Cia"))
 

@@ -32,6 +32,10 @@ Public Class BodegaCompaniaAnden
         lblSort.Text = oObj.CampoOrdena
 
         oObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         oObj.IDCompania = CLng(Session("Cia"))
         ' A blank or spaces-only search box equals Nothing in Visual Basic, so it runs the
@@ -102,6 +106,8 @@ Public Class BodegaCompaniaAnden
             lblSort.Text = _CampoOrdena
             oObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oObj.CampoOrdena
+        ViewState("TipoOrdena") = oObj.TipoOrdena
 
         oObj.IDCompania = CLng(Session("Cia"))
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -40,6 +40,10 @@ Public Class BodegaCompaniaCajon
         _bc_clase.CampoOrdena = "BC.IDBodega, BC.IDCompania, BC.IDAreaCajon, BC.IDPasilloCajon, BC.IDLadoCajon, BC.IDCajon"
         Me.lblSort.Text = _bc_clase.CampoOrdena
         _bc_clase.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _bc_clase.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _bc_clase.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _bc_clase.IDCompania = CLng(Session("Cia"))
         ' VB treats Nothing as an empty string here, so blank or all-space text means no
         ' search.
@@ -110,6 +114,8 @@ Public Class BodegaCompaniaCajon
             Me.lblSort.Text = _CampoOrdena
             _bc_clase.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _bc_clase.CampoOrdena
+        ViewState("TipoOrdena") = _bc_clase.TipoOrdena
         _bc_clase.IDCompania = CLng(Session("Cia"))
         If Trim(Me.txtBusqueda.Text) = Nothing Then
             _Ds = _bc_clase.Selecciona

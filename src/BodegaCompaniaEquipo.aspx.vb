@@ -35,6 +35,10 @@ Partial Public Class BodegaCompaniaEquipo
         oBodegaCompaniaEquipo.CampoOrdena = "BC.IDBodega, BC.IDCompania, BC.IDEquipo"
         lblSort.Text = oBodegaCompaniaEquipo.CampoOrdena
         oBodegaCompaniaEquipo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oBodegaCompaniaEquipo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oBodegaCompaniaEquipo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         oBodegaCompaniaEquipo.IDCompania = CLng(Session("Cia"))
         ' Blank or whitespace-only text means no filter.
         If Trim(txtBusqueda.Text) = vbNullString Then
@@ -102,6 +106,8 @@ Partial Public Class BodegaCompaniaEquipo
             lblSort.Text = _CampoOrdena
             oBodegaCompaniaEquipo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oBodegaCompaniaEquipo.CampoOrdena
+        ViewState("TipoOrdena") = oBodegaCompaniaEquipo.TipoOrdena
         oBodegaCompaniaEquipo.IDCompania = CLng(Session("Cia"))
         If Trim(txtBusqueda.Text) = vbNullString Then
             oDSTemp = oBodegaCompaniaEquipo.Selecciona()

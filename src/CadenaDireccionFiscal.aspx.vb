@@ -32,6 +32,10 @@ Public Class CadenaDireccionFiscal
         ' to decide the direction.
         lblSort.Text = intUsuarios.CampoOrdena
         intUsuarios.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            intUsuarios.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            intUsuarios.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Si no hay condicion de busqueda
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -100,6 +104,8 @@ Public Class CadenaDireccionFiscal
             lblSort.Text = _CampoOrdena
             intGrid.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = intGrid.CampoOrdena
+        ViewState("TipoOrdena") = intGrid.TipoOrdena
 
         'Si no hay Condicion de busqueda
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -27,6 +27,10 @@ Public Class ClienteDestino
         ' click on the IDClienteDestino header sorts descending.
         lblSort.Text = Cls.CampoOrdena
         Cls.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Cls.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Cls.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' A blank or all-space search box counts as no filter, because VB compares Nothing to a
         ' string as the empty string.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -95,6 +99,8 @@ Public Class ClienteDestino
             lblSort.Text = _CampoOrdena
             Cls.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Cls.CampoOrdena
+        ViewState("TipoOrdena") = Cls.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = Cls.Selecciona(False)
         Else

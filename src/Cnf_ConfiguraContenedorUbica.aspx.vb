@@ -41,6 +41,10 @@ Public Class ConfiguracionContenedorUbica
         ' same column.
         lblSort.Text = objConfiguracionContenedorUbica.CampoOrdena
         objConfiguracionContenedorUbica.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objConfiguracionContenedorUbica.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objConfiguracionContenedorUbica.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         objConfiguracionContenedorUbica.IDCompania = Session("Cia")
 
         ' A box holding only spaces counts as empty, so the unfiltered query runs.
@@ -104,6 +108,8 @@ Public Class ConfiguracionContenedorUbica
             lblSort.Text = _CampoOrdena
             objConfiguracionContenedorUbica.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objConfiguracionContenedorUbica.CampoOrdena
+        ViewState("TipoOrdena") = objConfiguracionContenedorUbica.TipoOrdena
         objConfiguracionContenedorUbica.IDCompania = Session("Cia")
 
         If Trim(txtBusqueda.Text) = Nothing Then

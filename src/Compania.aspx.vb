@@ -41,6 +41,10 @@ Public Class Compania
         Obj.CampoOrdena = "IDCompania"
         lblSort.Text = Obj.CampoOrdena
         Obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' A blank or whitespace-only search lists everything. Otherwise the search field is taken
         ' from the dropdown's position.
@@ -96,6 +100,8 @@ Public Class Compania
             lblSort.Text = _CampoOrdena
             Obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Obj.CampoOrdena
+        ViewState("TipoOrdena") = Obj.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             ds = Obj.Selecciona(False)

@@ -33,6 +33,10 @@ Public Class ConfiguracionCita
         lblSort.Text = cliente.CampoOrdena
 
         cliente.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            cliente.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            cliente.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         'Agregamos el valor del Id en session
         cliente.IDCompania = Session("Cia")
 
@@ -111,6 +115,8 @@ Public Class ConfiguracionCita
             lblSort.Text = _CampoOrdena
             cliente.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = cliente.CampoOrdena
+        ViewState("TipoOrdena") = cliente.TipoOrdena
         'Agregamos el valor del Id en session
         cliente.IDCompania = Session("Cia")
 

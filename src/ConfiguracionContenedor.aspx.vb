@@ -71,6 +71,10 @@ Public Class ConfiguracionContenedor
         objConfiguracionContenedor.CampoOrdena = "CC.IDBodega, CC.IDCompania, CC.IDTipoContenedor"
         lblSort.Text = objConfiguracionContenedor.CampoOrdena
         objConfiguracionContenedor.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objConfiguracionContenedor.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objConfiguracionContenedor.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         objConfiguracionContenedor.IDCompania = Session("Cia")
 
         Grid(objConfiguracionContenedor)
@@ -99,6 +103,8 @@ Public Class ConfiguracionContenedor
             lblSort.Text = _CampoOrdena
             objConfiguracionContenedor.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objConfiguracionContenedor.CampoOrdena
+        ViewState("TipoOrdena") = objConfiguracionContenedor.TipoOrdena
         objConfiguracionContenedor.IDCompania = Session("Cia")
 
         Grid(objConfiguracionContenedor)

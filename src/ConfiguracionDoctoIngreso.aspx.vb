@@ -71,6 +71,10 @@ Public Class ConfiguracionDoctoIngreso
         objConfiguracionDoctoIngreso.CampoOrdena = "CI.IDBodega, CI.IDCompania, CI.IDTipoIngreso, Entidad, Campo"
         lblSort.Text = objConfiguracionDoctoIngreso.CampoOrdena
         objConfiguracionDoctoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objConfiguracionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objConfiguracionDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         objConfiguracionDoctoIngreso.IDCompania = Session("Cia")
 
         Grid(objConfiguracionDoctoIngreso)
@@ -97,6 +101,8 @@ Public Class ConfiguracionDoctoIngreso
             lblSort.Text = _CampoOrdena
             objConfiguracionDoctoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objConfiguracionDoctoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = objConfiguracionDoctoIngreso.TipoOrdena
         objConfiguracionDoctoIngreso.IDCompania = Session("Cia")
 
         Grid(objConfiguracionDoctoIngreso)

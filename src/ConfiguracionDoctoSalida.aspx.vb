@@ -40,6 +40,10 @@ Public Class ConfiguracionDoctoSalida
         BD.CampoOrdena = "CS.IDBodega, CS.IDCompania, CS.IDTipoSalida, Entidad, Campo"
         lblSort.Text = BD.CampoOrdena
         BD.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            BD.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            BD.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         BD.IDCompania = Session("Cia")
         ' Trim of blank or whitespace-only text equals Nothing, so that text counts as no search
         ' and lists every row of the company.
@@ -108,6 +112,8 @@ Public Class ConfiguracionDoctoSalida
             lblSort.Text = _CampoOrdena
             BD.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = BD.CampoOrdena
+        ViewState("TipoOrdena") = BD.TipoOrdena
         BD.IDCompania = Session("Cia")
         If Trim(txtBusqueda.Text) = Nothing Then
             DS = BD.Selecciona()

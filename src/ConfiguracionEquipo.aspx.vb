@@ -74,6 +74,10 @@ Public Class ConfiguracionEquipo
         _ConfiguracionEquipo.CampoOrdena = "CE.IDEquipo,CE.IDConfiguracionEquipo"
         lblSort.Text = _ConfiguracionEquipo.CampoOrdena
         _ConfiguracionEquipo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _ConfiguracionEquipo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _ConfiguracionEquipo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_ConfiguracionEquipo)
         _ConfiguracionEquipo = Nothing
 
@@ -96,6 +100,8 @@ Public Class ConfiguracionEquipo
             lblSort.Text = _CampoOrdena
             _ConfiguracionEquipo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _ConfiguracionEquipo.CampoOrdena
+        ViewState("TipoOrdena") = _ConfiguracionEquipo.TipoOrdena
 
         Grid(_ConfiguracionEquipo)
 

@@ -115,6 +115,10 @@ Partial Class ConfiguracionProductoIngreso
         ' first column click always sorts ascending.
         Me.lblSort.Text = _ConfiguracionProductoIngreso.CampoOrdena
         _ConfiguracionProductoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _ConfiguracionProductoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _ConfiguracionProductoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Llena el grid
         Grid(_ConfiguracionProductoIngreso)
@@ -153,6 +157,8 @@ Partial Class ConfiguracionProductoIngreso
             Me.lblSort.Text = _CampoOrdena
             _ConfiguracionProductoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _ConfiguracionProductoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _ConfiguracionProductoIngreso.TipoOrdena
 
         'Llena el grid
         Grid(_ConfiguracionProductoIngreso)

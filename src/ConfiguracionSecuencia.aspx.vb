@@ -34,6 +34,10 @@ Public Class ConfiguracionSecuencia
         myObj.CampoOrdena = "CS.IDBodega, CS.IDCompania, CS.IDTipoSecuencia"
         lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         myObj.IDCompania = CLng(Session("Cia"))
 
         ' Trim gives "" and "" equals Nothing in Visual Basic, so a blank or whitespace-only
@@ -117,6 +121,8 @@ Public Class ConfiguracionSecuencia
             lblSort.Text = _CampoOrdena
             myObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = myObj.CampoOrdena
+        ViewState("TipoOrdena") = myObj.TipoOrdena
         myObj.IDCompania = CLng(Session("Cia"))
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = myObj.Selecciona

@@ -39,6 +39,10 @@ Public Class ConfiguracionSecuenciaB
         oDatos.CampoOrdena = "CS.IDBodega, CS.IDTipoSecuenciaB"
         lblSort.Text = oDatos.CampoOrdena
         oDatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Trim of an empty or blank box gives "", which equals Nothing in a VB string
         ' comparison, so whitespace-only input loads the unfiltered list.
@@ -115,6 +119,8 @@ Public Class ConfiguracionSecuenciaB
             lblSort.Text = _CampoOrdena
             oDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDatos.CampoOrdena
+        ViewState("TipoOrdena") = oDatos.TipoOrdena
 
         'Obtener
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -38,6 +38,10 @@ Public Class ConfiguracionSurtidoPC
         oData.CampoOrdena = "CSPC.IDBodega, CSPC.IDCompania, CSPC.IDProducto"
         lblSort.Text = oData.CampoOrdena
         oData.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oData.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oData.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         oData.IDCompania = Session("Cia")
         oData.IDUsuario = User.Identity.Name.Trim()
 
@@ -110,6 +114,8 @@ Public Class ConfiguracionSurtidoPC
             lblSort.Text = _CampoOrdena
             oData.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oData.CampoOrdena
+        ViewState("TipoOrdena") = oData.TipoOrdena
 
         oData.IDCompania = Session("Cia")
         oData.IDUsuario = User.Identity.Name.Trim()

@@ -35,6 +35,10 @@ Public Class ConversionProducto
         objConversionProducto.CampoOrdena = "CP.IDCompania, IDConversionProducto"
         lblSort.Text = objConversionProducto.CampoOrdena
         objConversionProducto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objConversionProducto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objConversionProducto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' A missing Session("Cia") converts to 0 instead of failing.
         objConversionProducto.IDCompania = CType(Session("Cia"), Long)
         ' Trim gives "" for blank or whitespace text, and "" = Nothing is True in VB, so such
@@ -97,6 +101,8 @@ Public Class ConversionProducto
             lblSort.Text = _CampoOrdena
             objConversionProducto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objConversionProducto.CampoOrdena
+        ViewState("TipoOrdena") = objConversionProducto.TipoOrdena
         objConversionProducto.IDCompania = CType(Session("Cia"), Long)
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = objConversionProducto.Selecciona()

@@ -41,6 +41,10 @@ Public Class CreaKardexAjuste
         iReg.CampoOrdena = "CKA.IDBodega, CKA.IDCompania, CKA.IDTipoTransaccion"
         lblSort.Text = iReg.CampoOrdena
         iReg.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            iReg.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            iReg.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         iReg.IDCompania = Session("Cia")
 
         ' Trim gives "" for blank or all-space input, and "" equals Nothing in VB string
@@ -116,6 +120,8 @@ Public Class CreaKardexAjuste
             lblSort.Text = _CampoOrdena
             iReg.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = iReg.CampoOrdena
+        ViewState("TipoOrdena") = iReg.TipoOrdena
         iReg.IDCompania = Session("Cia")
 
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -45,6 +45,10 @@ Public Class CreaKardexSalida
         o_busueda.CampoOrdena = "CKS.IDBodega, CKS.IDCompania, CKS.IDTipoSalida, CKS.IDTipoTransaccion"
         lblSort.Text = o_busueda.CampoOrdena
         o_busueda.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o_busueda.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o_busueda.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         o_busueda.IDCompania = CLng(Session("Cia"))
 
         ' Comparing to Nothing equals comparing to "", so a blank or all-space search lists
@@ -115,6 +119,8 @@ Public Class CreaKardexSalida
             lblSort.Text = _CampoOrdena
             o_busueda.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o_busueda.CampoOrdena
+        ViewState("TipoOrdena") = o_busueda.TipoOrdena
         o_busueda.IDCompania = CLng(Session("Cia"))
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = o_busueda.Selecciona()

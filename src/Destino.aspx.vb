@@ -43,6 +43,10 @@ Public Class Destino
         o_Destino.CampoOrdena = "IDDestino"
         lblSort.Text = o_Destino.CampoOrdena
         o_Destino.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o_Destino.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o_Destino.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' Blank or whitespace-only text lists everything; otherwise the dropdown index picks the
         ' search field.
         If Trim(txtBusqueda.Text) = vbNullString Then
@@ -111,6 +115,8 @@ Public Class Destino
             lblSort.Text = _CampoOrdena
             o_Destino.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o_Destino.CampoOrdena
+        ViewState("TipoOrdena") = o_Destino.TipoOrdena
         If Trim(txtBusqueda.Text) = vbNullString Then
             ds = o_Destino.Selecciona(False)
         Else

@@ -87,6 +87,10 @@ Public Class DiasCaducidadDestino
 
         'Orden ascendente o descendente
         DiasCaducidadDestino.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DiasCaducidadDestino.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DiasCaducidadDestino.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(DiasCaducidadDestino)
         DiasCaducidadDestino = Nothing
 
@@ -116,6 +120,8 @@ Public Class DiasCaducidadDestino
             lblSort.Text = _CampoOrdena
             DiasCaducidadDestino.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DiasCaducidadDestino.CampoOrdena
+        ViewState("TipoOrdena") = DiasCaducidadDestino.TipoOrdena
 
         Grid(DiasCaducidadDestino)
         DiasCaducidadDestino = Nothing

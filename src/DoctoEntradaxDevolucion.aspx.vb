@@ -89,6 +89,10 @@ Partial Class doc_DoctoEntradaXDevolucion
         DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
         lblSort.Text = DocumentoSalida.CampoOrdena
         DocumentoSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DocumentoSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(DocumentoSalida)
 
         DocumentoSalida = Nothing
@@ -123,6 +127,8 @@ Partial Class doc_DoctoEntradaXDevolucion
             lblSort.Text = _CampoOrdena
             DocumentoSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DocumentoSalida.CampoOrdena
+        ViewState("TipoOrdena") = DocumentoSalida.TipoOrdena
 
         Grid(DocumentoSalida)
 

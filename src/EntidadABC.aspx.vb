@@ -140,6 +140,10 @@ Public Class EntidadABC
         rClase.CampoOrdena = lblNombreCampo.Text
         lblSort.Text = rClase.CampoOrdena
         rClase.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            rClase.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            rClase.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim rDSDatos As DataSet
         ' In Visual Basic a string compared with Nothing is compared with an empty string. A blank
@@ -219,6 +223,8 @@ Public Class EntidadABC
             lblSort.Text = _CampoOrdena
             rClase.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = rClase.CampoOrdena
+        ViewState("TipoOrdena") = rClase.TipoOrdena
 
         Dim rDSDatos As DataSet
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -44,6 +44,10 @@ Public Class EntidadABCStr
         objGrid.CampoOrdena = lblNombreCampo.Text
         lblSort.Text = objGrid.CampoOrdena
         objGrid.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objGrid.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objGrid.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' A blank or all-space search compares equal to Nothing, so the unfiltered Selecciona is
         ' used.
@@ -107,6 +111,8 @@ Public Class EntidadABCStr
             lblSort.Text = _CampoOrdena
             objGrid.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objGrid.CampoOrdena
+        ViewState("TipoOrdena") = objGrid.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             _ds = objGrid.Selecciona(True)

@@ -103,6 +103,10 @@ Public Class EntidadC
         ' DESC.
         lblSort.Text = objEntidadC.CampoOrdena
         objEntidadC.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objEntidadC.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objEntidadC.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         '------------------------------------------------
         Dim dsCampos As Data.DataSet
         ' Trim leaves whitespace-only input empty, and an empty string equals Nothing in a VB
@@ -172,6 +176,8 @@ Public Class EntidadC
             lblSort.Text = _CampoOrdena
             objEntidadC.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objEntidadC.CampoOrdena
+        ViewState("TipoOrdena") = objEntidadC.TipoOrdena
         '---------------------------------------------------
         Dim dsCampos As Data.DataSet
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -35,6 +35,10 @@ Public Class EquipoUbicacion
         Datos.CampoOrdena = "EU.IDBodega, EU.IDEquipo, EU.IDUbicacion"
         lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Datos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Trim gives an empty string for blank or whitespace-only text, which equals Nothing here,
         ' so the unfiltered query is used.
@@ -133,6 +137,8 @@ Public Class EquipoUbicacion
             lblSort.Text = _CampoOrdena
             Datos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Datos.CampoOrdena
+        ViewState("TipoOrdena") = Datos.TipoOrdena
 
 
         If Trim(txtBusqueda.Text) = Nothing Then

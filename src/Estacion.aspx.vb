@@ -30,6 +30,10 @@ Public Class Estacion
         ' always sorts ascending.
         lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Datos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim myDataSet As DataSet
 
@@ -107,6 +111,8 @@ Public Class Estacion
             lblSort.Text = _CampoOrdena
             Datos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Datos.CampoOrdena
+        ViewState("TipoOrdena") = Datos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             myDataSet = Datos.Selecciona

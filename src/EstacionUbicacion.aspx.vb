@@ -42,6 +42,10 @@ Public Class EstacionUbicacion
 
         lblSort.Text = oDatos.CampoOrdena
         oDatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' VB compares Nothing as an empty string, so blank or whitespace-only text means no
         ' filter.
@@ -120,6 +124,8 @@ Public Class EstacionUbicacion
             lblSort.Text = _CampoOrdena
             oDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDatos.CampoOrdena
+        ViewState("TipoOrdena") = oDatos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             dtsDatos = oDatos.Selecciona()

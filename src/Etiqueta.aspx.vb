@@ -85,6 +85,10 @@ Public Class Etiqueta
 
         'Orden ascendente o descendente
         Etiqueta.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Etiqueta.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Etiqueta.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(Etiqueta)
         Etiqueta = Nothing
 
@@ -111,6 +115,8 @@ Public Class Etiqueta
             lblSort.Text = _CampoOrdena
             Etiqueta.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Etiqueta.CampoOrdena
+        ViewState("TipoOrdena") = Etiqueta.TipoOrdena
 
         Grid(Etiqueta)
         Etiqueta = Nothing

@@ -45,6 +45,10 @@ Public Class FechaNoLaborable
         DocumentType.CampoOrdena = "IDFechaNoLaborable"
             lblSort.Text = DocumentType.CampoOrdena
             DocumentType.TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                DocumentType.CampoOrdena = CStr(ViewState("CampoOrdena"))
+                DocumentType.TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
 
                 ' In Visual Basic an empty string equals Nothing, so an empty or all-blank search
                 ' box loads the unfiltered list.
@@ -116,6 +120,8 @@ HandleExit:
                 lblSort.Text = _CampoOrdena
                 DocumentType.TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = DocumentType.CampoOrdena
+            ViewState("TipoOrdena") = DocumentType.TipoOrdena
 
                 If Trim(txtBusqueda.Text) = Nothing Then
                     DS = DocumentType.Selecciona(False)

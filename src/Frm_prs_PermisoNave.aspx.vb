@@ -28,6 +28,10 @@ Public Class PermisoNave
         oPermisoNave.CampoOrdena = "PN.IDUsuario, PN.IDBodega, PN.IDNave" 'Orden de columna 
         Me.lblSort.Text = oPermisoNave.CampoOrdena
         oPermisoNave.TipoOrdena = "ASC"              'Tipo de ordenamiento
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oPermisoNave.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oPermisoNave.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' Blank or whitespace-only text loads every row. Otherwise the dropdown's index picks the
         ' search field.
         If Trim(txtBusqueda.Text) = vbNullString Then
@@ -98,6 +102,8 @@ Public Class PermisoNave
             Me.lblSort.Text = _CampoOrdena
             oPermisoNave.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oPermisoNave.CampoOrdena
+        ViewState("TipoOrdena") = oPermisoNave.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             'Actualiza Grid con todos los datos

@@ -30,6 +30,10 @@ Public Class ConfiguracionInventario
         _ConfiguracionInventario.CampoOrdena = "CI.IDCompania, CI.IDProducto, CI.IDTipoInventario"
         lblSort.Text = _ConfiguracionInventario.CampoOrdena
         _ConfiguracionInventario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _ConfiguracionInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _ConfiguracionInventario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _ConfiguracionInventario.IDCompania = CLng(Session("Cia"))
 
         ' Trim of a blank or all-space search gives "", which equals Nothing here, so the
@@ -108,6 +112,8 @@ Public Class ConfiguracionInventario
             lblSort.Text = _CampoOrdena
             _ConfiguracionInventario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _ConfiguracionInventario.CampoOrdena
+        ViewState("TipoOrdena") = _ConfiguracionInventario.TipoOrdena
         _ConfiguracionInventario.IDCompania = CLng(Session("Cia"))
 
         If Trim(txtBusqueda.Text) = Nothing Then

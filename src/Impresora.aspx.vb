@@ -30,6 +30,10 @@ Public Class Impresora
         Objeto.CampoOrdena = "IDImpresora"
         lblSort.Text = Objeto.CampoOrdena
         Objeto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Objeto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Objeto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         If Trim(txtBusqueda.Text) = Nothing Then
             ObjDataSet = Objeto.Selecciona(False)
         Else
@@ -71,6 +75,8 @@ Public Class Impresora
             lblSort.Text = _CampoOrdena
             Objeto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Objeto.CampoOrdena
+        ViewState("TipoOrdena") = Objeto.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             ObjDataSet = Objeto.Selecciona(False)
         Else

@@ -26,6 +26,10 @@ Public Class IngresoTransaccion
         _IngresoTransaccion.CampoOrdena = "IT.IDTipoIngreso, IT.IDTipoTransaccion"
         lblSort.Text = _IngresoTransaccion.CampoOrdena
         _IngresoTransaccion.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _IngresoTransaccion.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _IngresoTransaccion.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Se revisa si Hay FIltros
         Dim mydataset As DataSet
@@ -101,6 +105,8 @@ Public Class IngresoTransaccion
             lblSort.Text = _CampoOrdena
             _IngresoTransaccion.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _IngresoTransaccion.CampoOrdena
+        ViewState("TipoOrdena") = _IngresoTransaccion.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             mydataset = _IngresoTransaccion.Selecciona

@@ -32,6 +32,10 @@ Public Class kar_Kardex
         Datos.CampoOrdena = "FechaInicial, FechaFinal"
         lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Datos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Regresa conjunto de registros
         Datos.IDBodega = txtIDBodega.Text
@@ -94,6 +98,8 @@ Public Class kar_Kardex
             lblSort.Text = _CampoOrdena
             Datos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Datos.CampoOrdena
+        ViewState("TipoOrdena") = Datos.TipoOrdena
 
         'Regresa conjunto de registros
         Datos.IDBodega = txtIDBodega.Text

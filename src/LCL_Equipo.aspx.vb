@@ -43,6 +43,10 @@ Public Class Equipo
         Registros.CampoOrdena = "E.IDEquipo"
         lblSort.Text = Registros.CampoOrdena
         Registros.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Registros.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Registros.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Comparing to Nothing treats it as an empty string, so a blank or all-space search lists
         ' every record.
@@ -122,6 +126,8 @@ Public Class Equipo
             lblSort.Text = _CampoOrdena
             Registros.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Registros.CampoOrdena
+        ViewState("TipoOrdena") = Registros.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             dsTemp = Registros.Selecciona(False) '   Invoca la funci贸n del componente de comercio
         Else

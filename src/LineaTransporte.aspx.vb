@@ -29,6 +29,10 @@ Public Class LineaTransporte
         ObjDatos.CampoOrdena = "IDLineaTransporte"
         lblSort.Text = ObjDatos.CampoOrdena
         ObjDatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ObjDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ObjDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             DS = ObjDatos.Selecciona(False)
@@ -84,6 +88,8 @@ Public Class LineaTransporte
             lblSort.Text = _CampoOrdena
             ObjDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ObjDatos.CampoOrdena
+        ViewState("TipoOrdena") = ObjDatos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             DS = ObjDatos.Selecciona(False)

@@ -42,6 +42,10 @@ Public Class Modulo
         ObjectHandle.CampoOrdena = "M.IDSistema, IDModulo"
         lblSort.Text = ObjectHandle.CampoOrdena
         ObjectHandle.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ObjectHandle.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ObjectHandle.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' Comparing to Nothing in VB treats it as an empty string, so a blank or whitespace-only
         ' search loads the unfiltered list.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -118,6 +122,8 @@ Public Class Modulo
             lblSort.Text = _CampoOrdena
             ObjectHandle.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ObjectHandle.CampoOrdena
+        ViewState("TipoOrdena") = ObjectHandle.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             'Llama a la clase principal y actualiza el objeto de datos
             ObjDataSet = ObjectHandle.Selecciona(False)

@@ -103,6 +103,10 @@ Partial Class mon_MonitoreoConjuntoTarea
         Cj.CampoOrdena = "C.IDConjunto"
         lblSort.Text = Cj.CampoOrdena
         Cj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Cj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Cj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' AplicaFiltro calls this only when a warehouse is set; both IDs must be numeric for CLng.
         Cj.IDBodega = CLng(txtIDBodega.Text)
         Cj.IDCompania = CLng(txtIDCompania.Text)
@@ -177,6 +181,8 @@ Partial Class mon_MonitoreoConjuntoTarea
             lblSort.Text = _CampoOrdena
             Cj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Cj.CampoOrdena
+        ViewState("TipoOrdena") = Cj.TipoOrdena
         Cj.IDBodega = CLng(txtIDBodega.Text)
         Cj.IDCompania = CLng(txtIDCompania.Text)
         If txtIDConjunto.Text <> Nothing Then Cj.IDConjunto = txtIDConjunto.Text.Trim()

@@ -71,6 +71,10 @@ Public Class MotivoAjuste
 
         lblSort.Text = _MotivoAjuste.CampoOrdena
         _MotivoAjuste.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _MotivoAjuste.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _MotivoAjuste.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_MotivoAjuste)
 
@@ -99,6 +103,8 @@ Public Class MotivoAjuste
             lblSort.Text = _CampoOrdena
             _MotivoAjuste.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _MotivoAjuste.CampoOrdena
+        ViewState("TipoOrdena") = _MotivoAjuste.TipoOrdena
 
         Grid(_MotivoAjuste)
 

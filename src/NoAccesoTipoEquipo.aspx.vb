@@ -36,6 +36,10 @@ Public Class NoAccesoTipoEquipo
 
         lblSort.Text = ctlBcD.CampoOrdena
         ctlBcD.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ctlBcD.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ctlBcD.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' In VB a string compared with Nothing matches an empty string, so a blank or all-space
         ' search text means no filter is applied.
@@ -120,6 +124,8 @@ Public Class NoAccesoTipoEquipo
             lblSort.Text = _CampoOrdena
             ctlBcD.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ctlBcD.CampoOrdena
+        ViewState("TipoOrdena") = ctlBcD.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             dsTablas = ctlBcD.Selecciona()

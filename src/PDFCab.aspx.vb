@@ -32,6 +32,10 @@ Public Class PDFCab
         ' IDPDF sorts it descending.
         lblSort.Text = Obj.CampoOrdena
         Obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' In Visual Basic an empty string equals Nothing, so blank or whitespace-only text lists
         ' every row.
@@ -99,6 +103,8 @@ Public Class PDFCab
             lblSort.Text = _CampoOrdena
             Obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Obj.CampoOrdena
+        ViewState("TipoOrdena") = Obj.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = Obj.Selecciona

@@ -28,6 +28,10 @@ Public Class PasilloSurtido
             .CampoOrdena = "PS.IDBodega, PS.IDUbicacion, PS.IDCompania, PS.IDProducto"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             .IDCompania = CLng(Session("Cia"))
             If Trim(txtBusqueda.Text) = vbNullString Then
                 ds = .Selecciona()
@@ -97,6 +101,8 @@ Public Class PasilloSurtido
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             .IDCompania = CLng(Session("Cia"))
             If Trim(txtBusqueda.Text) = vbNullString Then
                 ds = .Selecciona()

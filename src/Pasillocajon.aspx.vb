@@ -28,6 +28,10 @@ Public Class PasilloCajon
         ' so the first column click always sorts ascending.
         lblSort.Text = oCls.CampoOrdena
         oCls.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oCls.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oCls.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Trim returns an empty string for blank or space-only text, and that equals Nothing here,
         ' so whitespace-only input loads every row unfiltered.
@@ -103,6 +107,8 @@ Public Class PasilloCajon
             lblSort.Text = _CampoOrdena
             oCls.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oCls.CampoOrdena
+        ViewState("TipoOrdena") = oCls.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             oDataSet = oCls.Selecciona(False)

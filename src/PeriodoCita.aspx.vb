@@ -36,6 +36,10 @@ Partial Class PeriodoCita
         oPeriodoCita.CampoOrdena = "IDPeriodoCita"
         lblSort.Text = oPeriodoCita.CampoOrdena
         oPeriodoCita.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oPeriodoCita.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oPeriodoCita.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             oDataSet = oPeriodoCita.Selecciona(False)
@@ -88,6 +92,8 @@ Partial Class PeriodoCita
             lblSort.Text = _CampoOrdena
             oPeriodoCita.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oPeriodoCita.CampoOrdena
+        ViewState("TipoOrdena") = oPeriodoCita.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             oDataSet = oPeriodoCita.Selecciona(False)

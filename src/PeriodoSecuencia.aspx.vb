@@ -60,6 +60,10 @@ Public Class PeriodoSecuencia
         o.CampoOrdena = "IDPeriodoSecuencia"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Si no hay una búsqueda
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -159,6 +163,8 @@ Public Class PeriodoSecuencia
             lblSort.Text = _CampoOrdena
             o.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o.CampoOrdena
+        ViewState("TipoOrdena") = o.TipoOrdena
 
         'Si no hay una búsqueda
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -32,6 +32,10 @@ Partial Public Class PermisoBodega
 
         lblSort.Text = _Consulta.CampoOrdena
         _Consulta.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Consulta.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Consulta.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim _dsPrn As DataSet
 
@@ -105,6 +109,8 @@ Partial Public Class PermisoBodega
             lblSort.Text = _CampoOrdena
             _Consulta.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Consulta.CampoOrdena
+        ViewState("TipoOrdena") = _Consulta.TipoOrdena
 
 
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -45,6 +45,10 @@ Public Class Producto
         lblSort.Text = Producto.CampoOrdena
 
         Producto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Producto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Producto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Producto.IDCompania = Session("Cia")
 
         Dim rsData As DataSet
@@ -134,6 +138,8 @@ Public Class Producto
             lblSort.Text = _CampoOrdena
             Producto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Producto.CampoOrdena
+        ViewState("TipoOrdena") = Producto.TipoOrdena
 
         Producto.IDCompania = Session("Cia")
 

@@ -35,6 +35,10 @@ Public Class ProductoConversion
         o.CampoOrdena = "PC.IDCompania, IDProductoOrigen"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         o.IDCompania = Session("Cia")
 
         ' Blank or whitespace-only search text lists every record of the company in
@@ -105,6 +109,8 @@ Public Class ProductoConversion
             lblSort.Text = _CampoOrdena
             o.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o.CampoOrdena
+        ViewState("TipoOrdena") = o.TipoOrdena
         o.IDCompania = Session("Cia")
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then

@@ -32,6 +32,10 @@ Public Class ProductoSustituto
         ' click always sorts ascending.
         lblSort.Text = GralDB.CampoOrdena
         GralDB.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            GralDB.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            GralDB.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         GralDB.IDCompania = Session("Cia")
         Dim rsDatos As DataSet
         ' An empty or all-blank search box compares equal to Nothing, so it returns the unfiltered
@@ -95,6 +99,8 @@ Public Class ProductoSustituto
             lblSort.Text = _CampoOrdena
             GralDB.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = GralDB.CampoOrdena
+        ViewState("TipoOrdena") = GralDB.TipoOrdena
         GralDB.IDCompania = Session("Cia")
         If Trim(txtBusqueda.Text) = Nothing Then
             rsDatos = GralDB.Selecciona()

@@ -26,6 +26,10 @@ Public Class ConfiguracionUbicacionEtiq
         lblSort.Text = obj.CampoOrdena
 
         obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim ds As DataSet
 
@@ -99,6 +103,8 @@ Public Class ConfiguracionUbicacionEtiq
             lblSort.Text = _CampoOrdena
             obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = obj.CampoOrdena
+        ViewState("TipoOrdena") = obj.TipoOrdena
 
         If (Trim(txtBusqueda.Text) = Nothing) Then 'Si no hay ningun criterio de busqueda
             ds = obj.Selecciona

@@ -31,6 +31,10 @@ Public Class RangoDefinicionAlmacenaje
         RangoDefinicionAlmacenaje.CampoOrdena = "RDA.IDBodega, RDA.IDCompania, RDA.IDDefinicionAlmacenaje, RDA.IDEstadoCalidad"
         lblSort.Text = RangoDefinicionAlmacenaje.CampoOrdena
         RangoDefinicionAlmacenaje.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            RangoDefinicionAlmacenaje.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            RangoDefinicionAlmacenaje.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         RangoDefinicionAlmacenaje.IDCompania = CLng(Session("Cia"))    'SELECT * FROM RangoDefinicionAlmacenaje WHERE (IDCompania = 1)
         ' Trim of a blank or spaces-only entry compares equal to Nothing, so an empty search lists
         ' every row of the company.
@@ -111,6 +115,8 @@ Public Class RangoDefinicionAlmacenaje
             lblSort.Text = _CampoOrdena
             RangoDefinicionAlmacenaje.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = RangoDefinicionAlmacenaje.CampoOrdena
+        ViewState("TipoOrdena") = RangoDefinicionAlmacenaje.TipoOrdena
 
         RangoDefinicionAlmacenaje.IDCompania = CLng(Session("Cia"))    'SELECT * FROM RangoDefinicionAlmacenaje WHERE (IDCompania = 1)
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -30,6 +30,10 @@ Public Class RangoDestino
         ' first click on any column header sorts ascending.
         lblSort.Text = _Login.CampoOrdena
         _Login.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Login.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Login.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _Login.IDCompania = CLng(Session("Cia"))
         'Ejecutamos el método Selecciona del Objeto _Login
         Dim _DS As DataSet
@@ -99,6 +103,8 @@ Public Class RangoDestino
             lblSort.Text = _CampoOrdena
             _Login.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Login.CampoOrdena
+        ViewState("TipoOrdena") = _Login.TipoOrdena
         _Login.IDCompania = CLng(Session("Cia"))
         'Ejecutamos el método Selecciona del Objeto _Login
         Dim _DS As DataSet

@@ -45,6 +45,10 @@ Public Class RangoOrigen
         ' the first column click after a default refresh always sorts ascending.
         lblSort.Text = x.CampoOrdena
         x.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            x.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            x.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Asigna campos de búsqueda
         x.IDCompania = CInt(CLng(Session("Cia")))
@@ -140,6 +144,8 @@ Public Class RangoOrigen
             lblSort.Text = _CampoOrdena
             x.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = x.CampoOrdena
+        ViewState("TipoOrdena") = x.TipoOrdena
 
         'Asigna campos de búsqueda
         x.IDCompania = CInt(CLng(Session("Cia")))

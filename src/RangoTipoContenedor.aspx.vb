@@ -42,6 +42,10 @@ Public Class RangoTipoContenedor
         ' next header click always sorts ascending.
         lblSort.Text = obRangoTipoContenedor.CampoOrdena
         obRangoTipoContenedor.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obRangoTipoContenedor.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obRangoTipoContenedor.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Both the plain and the filtered query are limited to the company held in the session.
         obRangoTipoContenedor.IDCompania = CInt(CLng(Session("Cia")))
@@ -144,6 +148,8 @@ Public Class RangoTipoContenedor
             lblSort.Text = _CampoOrdena
             obRangoTipoContenedor.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = obRangoTipoContenedor.CampoOrdena
+        ViewState("TipoOrdena") = obRangoTipoContenedor.TipoOrdena
 
         obRangoTipoContenedor.IDCompania = CInt(CLng(Session("Cia")))
 

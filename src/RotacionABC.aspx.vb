@@ -42,6 +42,10 @@ Public Class RotacionABC
         odatos.CampoOrdena = "IDRotacionABC"
         lblSort.Text = odatos.CampoOrdena
         odatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            odatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            odatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim ds As DataSet
 
@@ -96,6 +100,8 @@ Public Class RotacionABC
             lblSort.Text = _CampoOrdena
             odatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = odatos.CampoOrdena
+        ViewState("TipoOrdena") = odatos.TipoOrdena
 
         Dim ds As DataSet
 

@@ -30,6 +30,10 @@ Public Class RotacionSector
         odatos.CampoOrdena = "IDRotacionABC"
         lblSort.Text = odatos.CampoOrdena
         odatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            odatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            odatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Comparing a String to Nothing treats Nothing as an empty string, so a blank or all-space
         ' search lists every record.
@@ -86,6 +90,8 @@ Public Class RotacionSector
             lblSort.Text = _CampoOrdena
             odatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = odatos.CampoOrdena
+        ViewState("TipoOrdena") = odatos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             oDataSet = odatos.Selecciona()

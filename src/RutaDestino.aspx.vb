@@ -25,6 +25,10 @@ Public Class RutaDestino
         ' and the first click on a column sorts ascending.
         lblSort.Text = rd.CampoOrdena
         rd.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            rd.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            rd.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' Trim of blank or whitespace-only text gives an empty string, which VB treats as equal to
         ' Nothing, so the query runs unfiltered.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -100,6 +104,8 @@ Salir:
             lblSort.Text = _CampoOrdena
             rd.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = rd.CampoOrdena
+        ViewState("TipoOrdena") = rd.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = rd.Selecciona()
         Else

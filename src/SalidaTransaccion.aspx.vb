@@ -35,6 +35,10 @@ Public Class SalidaTransaccion
         salida.CampoOrdena = "ST.IDTipoSalida, ST.IDTipoTransaccion"
         lblSort.Text = salida.CampoOrdena
         salida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            salida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            salida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Comparing a String with Nothing treats Nothing as "", so a blank or all-space search
         ' uses the unfiltered query.
@@ -108,6 +112,8 @@ Public Class SalidaTransaccion
             lblSort.Text = _CampoOrdena
             salida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = salida.CampoOrdena
+        ViewState("TipoOrdena") = salida.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = salida.Selecciona

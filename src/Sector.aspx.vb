@@ -39,6 +39,10 @@ Public Class Sector
         ' column click after this always sorts ascending.
         lblSort.Text = objs.CampoOrdena
         objs.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objs.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objs.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Empty or blank search text compares equal to Nothing, so the full list is loaded.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -120,6 +124,8 @@ Public Class Sector
             lblSort.Text = _CampoOrdena
             objs.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objs.CampoOrdena
+        ViewState("TipoOrdena") = objs.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = objs.Selecciona(False)

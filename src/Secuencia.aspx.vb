@@ -82,6 +82,10 @@ Partial Class Secuencia
             .CampoOrdena = "S.IDBodega, S.IDCompania"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             .IDCompania = CLng(Session("Cia"))
 
             Dim ds As DataSet
@@ -155,6 +159,8 @@ Partial Class Secuencia
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
 
             .IDCompania = CLng(Session("Cia"))
 

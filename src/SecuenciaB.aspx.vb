@@ -49,6 +49,10 @@ Public Class SecuenciaB
         ' to it and sorts ascending, not descending.
         lblSort.Text = x.CampoOrdena 'guarda última columna ordenada.
         x.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            x.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            x.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Dim dts As DataSet
 
         ' Comparing with Nothing treats an empty string as equal, so a blank or all-space box
@@ -129,6 +133,8 @@ Public Class SecuenciaB
             lblSort.Text = _CampoOrdena
             x.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = x.CampoOrdena
+        ViewState("TipoOrdena") = x.TipoOrdena
 
         Dim dts As DataSet
 

@@ -115,6 +115,8 @@ Public Class sld_RegistraFaltanteCargaCamionDet
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
 
             Grid(o)
 
@@ -128,6 +130,10 @@ Public Class sld_RegistraFaltanteCargaCamionDet
             .CampoOrdena = "RS.IDProducto"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             Grid(o)
         End With
         o = Nothing

@@ -101,6 +101,10 @@ Public Class SubModuloHijo
         _Submodulo.CampoOrdena = "SM.IDSistema, SM.IDModulo, SM.IDSubModulo"
         lblSort.Text = _Submodulo.CampoOrdena
         _Submodulo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Submodulo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Submodulo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_Submodulo)
 
@@ -134,6 +138,8 @@ Public Class SubModuloHijo
             lblSort.Text = _CampoOrdena
             _Submodulo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Submodulo.CampoOrdena
+        ViewState("TipoOrdena") = _Submodulo.TipoOrdena
 
         Grid(_Submodulo)
 

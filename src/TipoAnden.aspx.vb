@@ -40,6 +40,10 @@ Public Class TipoAnden
         objDatos.CampoOrdena = "IDTipoAnden"
         lblSort.Text = objDatos.CampoOrdena
         objDatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Blank or whitespace-only search text means no filter.
         If Trim(txtBusqueda.Text) = vbNullString Then
@@ -113,6 +117,8 @@ SalirRefresh:
             lblSort.Text = _CampoOrdena
             objDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objDatos.CampoOrdena
+        ViewState("TipoOrdena") = objDatos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             dsDatos = objDatos.Selecciona(False)

@@ -49,6 +49,10 @@ Public Class TipoEmpaque
         ' Recording the ID column here means a later click on that header sorts it descending.
         lblSort.Text = objGrid.CampoOrdena
         objGrid.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objGrid.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objGrid.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         If Trim(txtBusqueda.Text) = vbNullString Then
             dsDatosGrid = objGrid.Selecciona
         Else
@@ -104,6 +108,8 @@ Public Class TipoEmpaque
             lblSort.Text = _CampoOrdena
             objGrid.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objGrid.CampoOrdena
+        ViewState("TipoOrdena") = objGrid.TipoOrdena
         If Trim(txtBusqueda.Text) = vbNullString Then
             dsDatosGrid = objGrid.Selecciona
         Else

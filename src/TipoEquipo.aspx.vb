@@ -31,6 +31,10 @@ Public Class TipoEquipo
         ' filtering or toggling paging drops any column sort.
         Me.lblSort.Text = Tipo.CampoOrdena
         Tipo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Tipo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Tipo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Esto si se usa searchbox
         If Trim(Me.txtBusqueda.Text) = Nothing Then
@@ -104,6 +108,8 @@ Public Class TipoEquipo
             Me.lblSort.Text = _CampoOrdena
             Tipo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Tipo.CampoOrdena
+        ViewState("TipoOrdena") = Tipo.TipoOrdena
 
         'Esto si se usa searchbox
         If Trim(Me.txtBusqueda.Text) = Nothing Then

@@ -34,6 +34,10 @@ Public Class TipoProcesoBitacora
         Datos.CampoOrdena = "IDTipoProcesoBitacora"
         Me.lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Datos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then
 
@@ -85,6 +89,8 @@ Public Class TipoProcesoBitacora
             Me.lblSort.Text = _CampoOrdena
             Datos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Datos.CampoOrdena
+        ViewState("TipoOrdena") = Datos.TipoOrdena
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then
 

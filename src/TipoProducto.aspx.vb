@@ -36,6 +36,10 @@ Public Class TipoProducto
         lblSort.Text = _Tipo.CampoOrdena
 
         _Tipo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Tipo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Tipo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
 
         Dim _Dataset As DataSet
@@ -107,6 +111,8 @@ Public Class TipoProducto
             lblSort.Text = _CampoOrdena
             _Tipo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Tipo.CampoOrdena
+        ViewState("TipoOrdena") = _Tipo.TipoOrdena
 
         Dim _Dataset As DataSet
 

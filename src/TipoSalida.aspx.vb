@@ -34,6 +34,10 @@ Public Class TipoSalida
         connection.CampoOrdena = "IDTipoSalida"
         lblSort.Text = connection.CampoOrdena
         connection.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            connection.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            connection.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Trim plus the comparison with Nothing treats blank and whitespace-only text as no
         ' search.
@@ -92,6 +96,8 @@ Public Class TipoSalida
             lblSort.Text = _CampoOrdena
             connection.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = connection.CampoOrdena
+        ViewState("TipoOrdena") = connection.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then        'Si está vacío se hace la selección normal
             dsDatos = connection.Selecciona(False)

@@ -28,6 +28,10 @@ Public Class TipoTransaccion
         oTipoTran.CampoOrdena = "IDTipoTransaccion"
         lblSort.Text = oTipoTran.CampoOrdena
         oTipoTran.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oTipoTran.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oTipoTran.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         If Trim(txtBusqueda.Text) = String.Empty Then
             oDataset = oTipoTran.Selecciona(False)
@@ -86,6 +90,8 @@ Public Class TipoTransaccion
             lblSort.Text = _CampoOrdena
             oTipoTran.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oTipoTran.CampoOrdena
+        ViewState("TipoOrdena") = oTipoTran.TipoOrdena
 
         If Trim(txtBusqueda.Text) = String.Empty Then
             oDataset = oTipoTran.Selecciona(False)

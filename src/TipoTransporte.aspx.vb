@@ -87,6 +87,10 @@ Public Class TipoTransporte
         _TipoTransporte.CampoOrdena = "IDTipoTransporte"
         lblSort.Text = _TipoTransporte.CampoOrdena
         _TipoTransporte.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _TipoTransporte.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _TipoTransporte.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_TipoTransporte)
         _TipoTransporte = Nothing
@@ -118,6 +122,8 @@ Public Class TipoTransporte
             lblSort.Text = _CampoOrdena
             _TipoTransporte.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _TipoTransporte.CampoOrdena
+        ViewState("TipoOrdena") = _TipoTransporte.TipoOrdena
 
         Grid(_TipoTransporte)
         _TipoTransporte = Nothing

@@ -40,6 +40,10 @@ Public Class TipoTransporteAnden
         mObj.CampoOrdena = "TA.IDTipoTransporte, TA.IDBodega, TA.IDAnden"
         lblSort.Text = mObj.CampoOrdena
         mObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            mObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            mObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
 
         ' VB compares Nothing equal to an empty string, so blank or whitespace-only text loads
@@ -107,6 +111,8 @@ Public Class TipoTransporteAnden
             lblSort.Text = _CampoOrdena
             mObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = mObj.CampoOrdena
+        ViewState("TipoOrdena") = mObj.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = mObj.Selecciona()

@@ -30,6 +30,10 @@ Partial Public Class TipoTransporteCajon
         ' paging checkbox all call this overload, so they reset to this default order.
         lblSort.Text = lcTipoTransporteCajon.CampoOrdena
         lcTipoTransporteCajon.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            lcTipoTransporteCajon.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            lcTipoTransporteCajon.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' A missing session value converts to 0 here.
         lcTipoTransporteCajon.IDTipoTransporte = CLng(Session("Cia"))
 
@@ -107,6 +111,8 @@ Partial Public Class TipoTransporteCajon
             lblSort.Text = _CampoOrdena
             lcTipoTransporteCajon.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = lcTipoTransporteCajon.CampoOrdena
+        ViewState("TipoOrdena") = lcTipoTransporteCajon.TipoOrdena
 
         lcTipoTransporteCajon.IDTipoTransporte = CLng(Session("Cia"))
 

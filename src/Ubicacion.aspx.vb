@@ -45,6 +45,10 @@ Public Class Ubicacion
         Ubicacion_C.CampoOrdena = "U.IDBodega, IDUbicacion"
         lblSort.Text = Ubicacion_C.CampoOrdena
         Ubicacion_C.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Ubicacion_C.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Ubicacion_C.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim dsReporte As DataSet
 
@@ -153,6 +157,8 @@ Public Class Ubicacion
             lblSort.Text = _CampoOrdena
             Ubicacion_C.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Ubicacion_C.CampoOrdena
+        ViewState("TipoOrdena") = Ubicacion_C.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             dsReporte = Ubicacion_C.Selecciona()

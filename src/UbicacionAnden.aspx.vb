@@ -28,6 +28,10 @@ Partial Public Class UbicacionAnden
         objBuscaDatos.CampoOrdena = "UA.IDBodega, UA.IDUbicacion, UA.IDAnden"
         lblSort.Text = objBuscaDatos.CampoOrdena
         objBuscaDatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objBuscaDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objBuscaDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' A blank or whitespace-only search compares equal to Nothing, so all rows are listed.
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = objBuscaDatos.Selecciona()
@@ -102,6 +106,8 @@ Partial Public Class UbicacionAnden
             lblSort.Text = _CampoOrdena
             objBuscaDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objBuscaDatos.CampoOrdena
+        ViewState("TipoOrdena") = objBuscaDatos.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             dsDatos = objBuscaDatos.Selecciona()
         Else

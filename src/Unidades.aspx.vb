@@ -44,6 +44,10 @@ Public Class UnidadTransporte
         objCatalogo.CampoOrdena = "IDUnidadTransporte"
         lblSort.Text = objCatalogo.CampoOrdena
         objCatalogo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objCatalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objCatalogo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' In VB a string equals Nothing when it is empty, so a blank or whitespace-only box lists
         ' everything.
@@ -117,6 +121,8 @@ Public Class UnidadTransporte
             lblSort.Text = _CampoOrdena
             objCatalogo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objCatalogo.CampoOrdena
+        ViewState("TipoOrdena") = objCatalogo.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = objCatalogo.Selecciona()

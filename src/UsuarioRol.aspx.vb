@@ -26,6 +26,10 @@ Partial Public Class UsuarioRol
         lcObj.CampoOrdena = "UR.IDUsuario, UR.IDRol"
         lblSort.Text = lcObj.CampoOrdena
         lcObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            lcObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            lcObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' VB treats Nothing as an empty string here, so blank or whitespace-only text means no
         ' filter and the full list is loaded.
@@ -90,6 +94,8 @@ Partial Public Class UsuarioRol
             lblSort.Text = _CampoOrdena
             lcObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = lcObj.CampoOrdena
+        ViewState("TipoOrdena") = lcObj.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             lcDS=lcObj.Selecciona()

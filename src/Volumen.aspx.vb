@@ -33,6 +33,10 @@ Public Class Volumen
         MiSeguridad.CampoOrdena = "IDVolumen"
         lblSort.Text = MiSeguridad.CampoOrdena
         MiSeguridad.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            MiSeguridad.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            MiSeguridad.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' A blank or all-space search box compares equal to Nothing, so the full list is loaded
         ' instead of a filtered one.
@@ -89,6 +93,8 @@ Public Class Volumen
             lblSort.Text = _CampoOrdena
             MiSeguridad.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = MiSeguridad.CampoOrdena
+        ViewState("TipoOrdena") = MiSeguridad.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = MiSeguridad.Selecciona()

@@ -52,6 +52,10 @@ Public Class Zona
         Zona.CampoOrdena = "IDZona"
         lblSort.Text = Zona.CampoOrdena
         Zona.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Zona.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Zona.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(Zona)
         Zona = Nothing
     End Sub
@@ -70,6 +74,8 @@ Public Class Zona
             lblSort.Text = _CampoOrdena
             Zona.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Zona.CampoOrdena
+        ViewState("TipoOrdena") = Zona.TipoOrdena
 
         Grid(Zona)
         Zona = Nothing

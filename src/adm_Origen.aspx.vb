@@ -37,6 +37,10 @@ Public Class Origen
         _Origen.CampoOrdena = "IDOrigen"
         lblSort.Text = _Origen.CampoOrdena
         _Origen.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Origen.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Origen.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' In VB an empty string equals Nothing, so blank or whitespace-only text lists every
         ' record.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -101,6 +105,8 @@ Public Class Origen
             lblSort.Text = _CampoOrdena
             _Origen.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Origen.CampoOrdena
+        ViewState("TipoOrdena") = _Origen.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             _Datos = _Origen.Selecciona()
         Else

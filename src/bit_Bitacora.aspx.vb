@@ -188,6 +188,10 @@ Public Class bit_Bitacora
         ' descending.
         lblSort.Text = bit.CampoOrdena
         bit.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            bit.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            bit.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         If txtIDBodega.Text <> Nothing Then
             bit.IDBodega = txtIDBodega.Text
         End If
@@ -267,6 +271,8 @@ Public Class bit_Bitacora
             lblSort.Text = _CampoOrdena
             bit.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = bit.CampoOrdena
+        ViewState("TipoOrdena") = bit.TipoOrdena
 
         If txtIDBodega.Text <> Nothing Then
             bit.IDBodega = txtIDBodega.Text

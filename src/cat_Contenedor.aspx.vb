@@ -25,6 +25,10 @@ Partial Public Class Contenedor
         ' IDContenedor then sorts descending.
         Me.lblSort.Text = lobjGeneral.CampoOrdena ' Valor Inicial de Ordenamiento
         lobjGeneral.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            lobjGeneral.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            lobjGeneral.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         lobjGeneral.IDCompania = Session("Cia")
 
         ' A blank or whitespace-only search text equals Nothing in VB, so it returns the
@@ -99,6 +103,8 @@ Partial Public Class Contenedor
             Me.lblSort.Text = _CampoOrdena
             lobjGeneral.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = lobjGeneral.CampoOrdena
+        ViewState("TipoOrdena") = lobjGeneral.TipoOrdena
 
         lobjGeneral.IDCompania = Session("Cia")
 

@@ -26,6 +26,10 @@ Public Class Lado
         l_Lado_Class.CampoOrdena = "L.IDBodega, L.IDNave, L.IDArea, L.IDSector, L.IDPasillo, IDLado"
         lblSort.Text = l_Lado_Class.CampoOrdena
         l_Lado_Class.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            l_Lado_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            l_Lado_Class.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim ds As DataSet
         ' Trim turns whitespace-only text into "", and VB treats "" as equal to Nothing, so a
@@ -97,6 +101,8 @@ Public Class Lado
             lblSort.Text = _CampoOrdena
             l_Lado_Class.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = l_Lado_Class.CampoOrdena
+        ViewState("TipoOrdena") = l_Lado_Class.TipoOrdena
 
         Dim ds As DataSet
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -38,6 +38,10 @@ Public Class Pasillo
 
             'define si se va a mostrar ascendente o descendente
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             ' Blank or whitespace-only search text loads all rows, because VB compares Nothing as
             ' an empty string.
             If Trim(txtBusqueda.Text) = Nothing Then
@@ -112,6 +116,8 @@ Public Class Pasillo
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             If Trim(txtBusqueda.Text) = Nothing Then
                 dsDatos = .Selecciona(False)
             Else

@@ -77,6 +77,10 @@ Public Class cit_CitaTransporte
         _Cita.CampoOrdena = "IDCitaTransporte"
         Me.lblSort.Text = _Cita.CampoOrdena
         _Cita.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Cita.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Cita.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_Cita)
 
@@ -104,6 +108,8 @@ Public Class cit_CitaTransporte
             Me.lblSort.Text = _CampoOrdena
             _Cita.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Cita.CampoOrdena
+        ViewState("TipoOrdena") = _Cita.TipoOrdena
         Grid(_Cita)
 
         _Cita = Nothing

@@ -243,6 +243,10 @@ Public Class cit_DoctosEntradaEnCita
                 .CampoOrdena = "DI.IDDocumentoIngreso"
                 lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"
+                If ViewState("CampoOrdena") IsNot Nothing Then
+                    .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                    .TipoOrdena = CStr(ViewState("TipoOrdena"))
+                End If
                 .IDCitaTransporte = txtIDCitaTransporte.Text.Trim
                 If (txtAplicaModuloPatios.Text = "NO") Then
                     dsDatos = .Selecciona(DocumentoIngreso_Class.OpcionConsulta.SeleccionaPendientesConCita)
@@ -313,6 +317,8 @@ Public Class cit_DoctosEntradaEnCita
                 lblSort.Text = _CampoOrdena
                 DocumentoIngreso.TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = DocumentoIngreso.CampoOrdena
+            ViewState("TipoOrdena") = DocumentoIngreso.TipoOrdena
 
             With DocumentoIngreso
                 .IDCitaTransporte = txtIDCitaTransporte.Text.Trim

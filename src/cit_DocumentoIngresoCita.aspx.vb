@@ -31,6 +31,10 @@ Public Class cit_DocumentoIngresoCita
         DocumentoIngreso.CampoOrdena = "IDDocumentoIngreso"
         lblSort.Text = DocumentoIngreso.CampoOrdena
         DocumentoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DocumentoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         DocumentoIngreso.IDBodega = CLng(ddlBodega.SelectedValue)
         DocumentoIngreso.IDCompania = CLng(Session("Cia"))
         DocumentoIngreso.IDOrigen = IDOrigen
@@ -82,6 +86,8 @@ Public Class cit_DocumentoIngresoCita
             lblSort.Text = _CampoOrdena
             DocumentoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DocumentoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = DocumentoIngreso.TipoOrdena
         DocumentoIngreso.IDBodega = CLng(ddlBodega.SelectedValue)
         DocumentoIngreso.IDCompania = CLng(Session("Cia"))
 

@@ -51,6 +51,10 @@ Public Class cit_IngresoCita
         c.CampoOrdena = "IDCitaTransporte"
         lblSort.Text = c.CampoOrdena
         c.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            c.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            c.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' txtIDBodega must hold a number here; CLng throws on any other text.
         c.IDBodega = CLng(txtIDBodega.Text)
 
@@ -123,6 +127,8 @@ Public Class cit_IngresoCita
             lblSort.Text = _CampoOrdena
             c.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = c.CampoOrdena
+        ViewState("TipoOrdena") = c.TipoOrdena
 
         c.IDBodega = CLng(txtIDBodega.Text)
 

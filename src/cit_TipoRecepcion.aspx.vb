@@ -38,6 +38,10 @@ Public Class cit_TipoRecepcion
         lo.CampoOrdena = "IDTipoRecepcion"
         lblSort.Text = lo.CampoOrdena
         lo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            lo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            lo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim dsTemp As DataSet
         ' Blank or whitespace-only search text counts as no filter and lists every row.
@@ -81,6 +85,8 @@ Public Class cit_TipoRecepcion
             lblSort.Text = _CampoOrdena
             lo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = lo.CampoOrdena
+        ViewState("TipoOrdena") = lo.TipoOrdena
 
         Dim dsTemp As DataSet
         If Trim(txtBusqueda.Text) = Nothing Then

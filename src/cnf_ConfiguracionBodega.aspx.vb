@@ -76,6 +76,10 @@ Public Class ConfiguracionBodega
         _ConfiguracionBodega.CampoOrdena = "CB.IDBodega"
         lblSort.Text = _ConfiguracionBodega.CampoOrdena
         _ConfiguracionBodega.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _ConfiguracionBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _ConfiguracionBodega.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_ConfiguracionBodega)
         _ConfiguracionBodega = Nothing
 
@@ -99,6 +103,8 @@ Public Class ConfiguracionBodega
             lblSort.Text = _CampoOrdena
             _ConfiguracionBodega.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _ConfiguracionBodega.CampoOrdena
+        ViewState("TipoOrdena") = _ConfiguracionBodega.TipoOrdena
         Grid(_ConfiguracionBodega)
         _ConfiguracionBodega = Nothing
     End Sub

@@ -71,6 +71,10 @@ Public Class ConfiguracionEstacion
         _ConfiguracionEstacion.CampoOrdena = "CE.IDBodega,CE.IDEstacion"
         lblSort.Text = _ConfiguracionEstacion.CampoOrdena
         _ConfiguracionEstacion.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _ConfiguracionEstacion.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _ConfiguracionEstacion.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_ConfiguracionEstacion)
         _ConfiguracionEstacion = Nothing
 
@@ -99,6 +103,8 @@ Public Class ConfiguracionEstacion
             lblSort.Text = _CampoOrdena
             _ConfiguracionEstacion.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _ConfiguracionEstacion.CampoOrdena
+        ViewState("TipoOrdena") = _ConfiguracionEstacion.TipoOrdena
 
         Grid(_ConfiguracionEstacion)
 

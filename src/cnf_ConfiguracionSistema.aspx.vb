@@ -39,6 +39,10 @@ Public Class ConfiguracionSistema
         objeto.CampoOrdena = "CS.IDSistema" 'Acomodo de --> lblSort.Text
         lblSort.Text = objeto.CampoOrdena
         objeto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objeto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objeto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' A string compared with Nothing is treated as empty, so blank or whitespace-only text
         ' means no filter.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -101,6 +105,8 @@ Public Class ConfiguracionSistema
             lblSort.Text = _CampoOrdena
             objeto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objeto.CampoOrdena
+        ViewState("TipoOrdena") = objeto.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             DS = objeto.Selecciona
         Else

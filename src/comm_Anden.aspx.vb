@@ -28,6 +28,10 @@ Public Class comm_Anden
         objAgen.CampoOrdena = "A.IDBodega, A.IDAnden"
         lblSort.Text = objAgen.CampoOrdena
         objAgen.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objAgen.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objAgen.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         objAgen.IDBodega = CLng(Request.QueryString.Get("BodegaID"))
         objAgen.IDCompania = Session.Item("Cia")
@@ -89,6 +93,8 @@ Public Class comm_Anden
             lblSort.Text = _CampoOrdena
             objAgen.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objAgen.CampoOrdena
+        ViewState("TipoOrdena") = objAgen.TipoOrdena
 
         objAgen.IDBodega = CLng(Request.QueryString.Get("BodegaID"))
         objAgen.IDCompania = Session.Item("Cia")

@@ -34,6 +34,10 @@ Public Class comm_AndenSP
         objAgen.CampoOrdena = "A.IDBodega, A.IDAnden"
         lblSort.Text = objAgen.CampoOrdena
         objAgen.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objAgen.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objAgen.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         objAgen.IDBodega = Request.QueryString.Get("BodegaID")
         objAgen.IDCompania = Session.Item("Cia")
@@ -105,6 +109,8 @@ Public Class comm_AndenSP
             lblSort.Text = _CampoOrdena
             objAgen.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objAgen.CampoOrdena
+        ViewState("TipoOrdena") = objAgen.TipoOrdena
 
         objAgen.IDBodega = Request.QueryString.Get("BodegaID")
         objAgen.IDCompania = Session.Item("Cia")

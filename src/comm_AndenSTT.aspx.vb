@@ -32,6 +32,10 @@ Partial Public Class comm_AndenSTT
         o.CampoOrdena = "A.IDBodega, A.IDAnden"
         Me.lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         o.IDBodega = CLng(Me.Page.Request.QueryString.Get("BodegaID"))
         o.IDCompania = Session("Cia")
@@ -96,6 +100,8 @@ Partial Public Class comm_AndenSTT
 			Me.lblSort.Text = _CampoOrdena
 			o.TipoOrdena = "ASC"
 		End If
+		ViewState("CampoOrdena") = o.CampoOrdena
+		ViewState("TipoOrdena") = o.TipoOrdena
 
 		o.IDBodega = CLng(Me.Page.Request.QueryString.Get("BodegaID"))
 		o.IDCompania = Session("Cia")

@@ -29,6 +29,10 @@ Partial Public Class comm_Armado
         o.CampoOrdena = "IDArmado"
         Me.lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         o.IDCompania = CLng(Server.HtmlDecode(Me.lblIDCompania.Text))
         o.IDProducto = Server.HtmlDecode(Me.lblIDProducto.Text)
@@ -75,6 +79,8 @@ Partial Public Class comm_Armado
             Me.lblSort.Text = _CampoOrdena
             o.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o.CampoOrdena
+        ViewState("TipoOrdena") = o.TipoOrdena
 
         o.IDCompania = CLng(Server.HtmlDecode(Me.lblIDCompania.Text))
         o.IDProducto = Server.HtmlDecode(Me.lblIDProducto.Text)

@@ -34,6 +34,10 @@ Public Class comm_Cajon
         Me.lblSort.Text = _Comb.CampoOrdena
 
         _Comb.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Comb.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Comb.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' A filter is set only when its list has a selection. An empty selection leaves that
         ' property unset, so it does not narrow the search.
@@ -92,6 +96,8 @@ Public Class comm_Cajon
             Me.lblSort.Text = _CampoOrdena
             _Comb.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Comb.CampoOrdena
+        ViewState("TipoOrdena") = _Comb.TipoOrdena
 
         If Me.ddlBodega.SelectedValue <> vbNullString Then _Comb.IDBodega = CType(Me.ddlBodega.SelectedValue, Integer)
 

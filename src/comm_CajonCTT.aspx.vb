@@ -43,6 +43,10 @@ Partial Public Class comm_CajonCTT
         obj.CampoOrdena = "C.IDCajon"
         lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' In VB a String compared with Nothing is compared with an empty string, so a blank combo
         ' entry adds no filter.
         If Not ddlBodega.SelectedValue = Nothing Then
@@ -106,6 +110,8 @@ Partial Public Class comm_CajonCTT
             Me.lblSort.Text = _CampoOrdena
             obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = obj.CampoOrdena
+        ViewState("TipoOrdena") = obj.TipoOrdena
 
         If Not ddlBodega.SelectedValue = Nothing Then
             obj.IDBodega = CInt(ddlBodega.SelectedValue)

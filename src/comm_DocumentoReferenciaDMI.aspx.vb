@@ -59,6 +59,10 @@ Public Class comm_DocumentoReferenciaDMI
         _DocumentoMovimientoInterno.CampoOrdena = "IDDocumentoMovimientoInterno"
         lblSort.Text = _DocumentoMovimientoInterno.CampoOrdena
         _DocumentoMovimientoInterno.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DocumentoMovimientoInterno.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DocumentoMovimientoInterno.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_DocumentoMovimientoInterno)
         _DocumentoMovimientoInterno = Nothing
@@ -76,6 +80,8 @@ Public Class comm_DocumentoReferenciaDMI
             lblSort.Text = _CampoOrdena
             _DocumentoMovimientoInterno.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DocumentoMovimientoInterno.CampoOrdena
+        ViewState("TipoOrdena") = _DocumentoMovimientoInterno.TipoOrdena
 
         Grid(_DocumentoMovimientoInterno)
         _DocumentoMovimientoInterno = Nothing

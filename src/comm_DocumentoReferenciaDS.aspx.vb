@@ -57,6 +57,10 @@ Public Class comm_DocumentoReferenciaDS
         _DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
         lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DocumentoSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_DocumentoSalida)
         _DocumentoSalida = Nothing
@@ -74,6 +78,8 @@ Public Class comm_DocumentoReferenciaDS
             lblSort.Text = _CampoOrdena
             _DocumentoSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DocumentoSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DocumentoSalida.TipoOrdena
 
         Grid(_DocumentoSalida)
         _DocumentoSalida = Nothing

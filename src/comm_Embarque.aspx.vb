@@ -29,6 +29,10 @@ Public Class comm_Embarque
         _Embarque.CampoOrdena = "IDEmbarque"
         lblSort.Text = _Embarque.CampoOrdena
         _Embarque.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Embarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Embarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         _Embarque.CampoBusca = "IDEmbarque"
         _Embarque.ValorBusca = txtIDEmbarque.Text.Trim
@@ -69,6 +73,8 @@ Public Class comm_Embarque
             lblSort.Text = _CampoOrdena
             _Embarque.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Embarque.CampoOrdena
+        ViewState("TipoOrdena") = _Embarque.TipoOrdena
 
         _Embarque.CampoBusca = "IDEmbarque"
         _Embarque.ValorBusca = txtIDEmbarque.Text.Trim

@@ -155,6 +155,10 @@ Partial Class comm_EntidadIDNom
         objCatalogo.CampoOrdena = lblNombreCampo.Text
         lblSort.Text = CStr(objCatalogo.CampoOrdena)
         objCatalogo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objCatalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objCatalogo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         'Según la entidad, se establece el valor o valores del objeto que funcionarán como ID en el método "Selecciona..."
         ValorID(objCatalogo)
         Dim dstDatos As DataSet
@@ -213,6 +217,8 @@ Partial Class comm_EntidadIDNom
             lblSort.Text = _CampoOrdena
             objCatalogo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objCatalogo.CampoOrdena
+        ViewState("TipoOrdena") = objCatalogo.TipoOrdena
         'Según la entidad, se establece el valor o valores del objeto que funcionarán como ID en el método "Selecciona..."
         ValorID(objCatalogo)
         Dim dstDatos As DataSet

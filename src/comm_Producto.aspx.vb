@@ -48,6 +48,10 @@ Public Class comm_Producto
         myObj.CampoOrdena = "Identificador"
         lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         myObj.IDCompania = Session("Cia")
 
         ' "Ninguno" means no value is chosen. The property is left unset so that this dimension is
@@ -133,6 +137,8 @@ Public Class comm_Producto
             lblSort.Text = _CampoOrdena
             myObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = myObj.CampoOrdena
+        ViewState("TipoOrdena") = myObj.TipoOrdena
         ' Only rows of the company held in Session("Cia") are listed.
         myObj.IDCompania = Session("Cia")
 

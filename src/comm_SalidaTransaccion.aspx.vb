@@ -38,6 +38,10 @@ Public Class comm_SalidaTransaccion
         myObj.CampoOrdena = "ST.IDTipoSalida,ST.IDTipoTransaccion"
         lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
 
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -87,6 +91,8 @@ Public Class comm_SalidaTransaccion
             lblSort.Text = _CampoOrdena
             myObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = myObj.CampoOrdena
+        ViewState("TipoOrdena") = myObj.TipoOrdena
 
 
         If Trim(txtBusqueda.Text) = Nothing Then

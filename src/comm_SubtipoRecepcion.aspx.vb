@@ -33,6 +33,10 @@ Partial Public Class comm_SubtipoRecepcion
         Clase.CampoOrdena = "STR.IDTipoRecepcion, IDSubtipoRecepcion"
         lblSort.Text = Clase.CampoOrdena
         Clase.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Clase.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Clase.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Clase.IDTipoRecepcion = CInt(Me.Request.QueryString.Get("IDTipoRecepcion"))
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then
@@ -83,6 +87,8 @@ Partial Public Class comm_SubtipoRecepcion
             lblSort.Text = _CampoOrdena
             Clase.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Clase.CampoOrdena
+        ViewState("TipoOrdena") = Clase.TipoOrdena
         Clase.IDTipoRecepcion = CInt(Me.Request.QueryString.Get("IDTipoRecepcion"))
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then

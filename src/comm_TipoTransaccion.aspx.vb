@@ -34,6 +34,10 @@ Partial Public Class comm_TipoTransaccion
         Clase.CampoOrdena = "T.IDTipoTransaccion"
         lblSort.Text = Clase.CampoOrdena
         Clase.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Clase.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Clase.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Clase.ListaClaseTipoTransaccion = Trim(Request.QueryString.Get("ListaClaseTipoTransaccion"))
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then
@@ -84,6 +88,8 @@ Partial Public Class comm_TipoTransaccion
             lblSort.Text = _CampoOrdena
             Clase.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Clase.CampoOrdena
+        ViewState("TipoOrdena") = Clase.TipoOrdena
         Clase.IDClaseTipoTransaccion = CInt(Request.QueryString.Get("ClaseTipoTransaccionID"))
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then

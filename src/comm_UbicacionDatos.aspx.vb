@@ -38,6 +38,10 @@ Public Class comm_UbicacionDatos
         myObj.CampoOrdena = "IDUbicacion"
         Me.lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myObj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Comparing a string with Nothing treats the empty string the same way, so a blank
         ' selection leaves that filter unset.
@@ -104,6 +108,8 @@ Public Class comm_UbicacionDatos
             Me.lblSort.Text = _CampoOrdena
             myObj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = myObj.CampoOrdena
+        ViewState("TipoOrdena") = myObj.TipoOrdena
 
         If Me.ddlBodega.SelectedValue <> Nothing Then
             myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)

@@ -38,6 +38,10 @@ Public Class comm_UnidadProducto
         ' Storing the default column here means the first click on its header sorts descending.
         Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            theClass.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            theClass.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim ds As DataSet
         ' Blank or whitespace-only text lists every row. Otherwise the picker index is turned into
@@ -87,6 +91,8 @@ Public Class comm_UnidadProducto
             Me.lblSort.Text = _CampoOrdena
             theClass.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = theClass.CampoOrdena
+        ViewState("TipoOrdena") = theClass.TipoOrdena
 
         Dim ds As DataSet
         If Trim(txtBusqueda.Text) = vbNullString Then

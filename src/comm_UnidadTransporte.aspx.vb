@@ -34,6 +34,10 @@ Public Class comm_UnidadTransporte
         theClass.CampoOrdena = "IDUnidadTransporte"
         Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            theClass.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            theClass.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The type is read again from the query string on every refresh, not from
         ' lblIDTipoTransporte. A non-numeric value makes CInt throw.
         theClass.IDTipoTransporte = CInt(Page.Request.QueryString.Get("TipoTransporteID"))
@@ -82,6 +86,8 @@ Public Class comm_UnidadTransporte
             Me.lblSort.Text = _CampoOrdena
             theClass.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = theClass.CampoOrdena
+        ViewState("TipoOrdena") = theClass.TipoOrdena
         ' This is set after the sort fields and before the query that filters on it.
         theClass.IDTipoTransporte = CInt(Page.Request.QueryString.Get("TipoTransporteID"))
         Dim ds As DataSet

@@ -37,6 +37,10 @@ Public Class comm_Usuario
         ' Recording the default column makes a first click on its header sort descending.
         Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            theClass.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            theClass.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim ds As DataSet
         ' Whitespace-only input counts as blank and lists all users.
@@ -84,6 +88,8 @@ Public Class comm_Usuario
             Me.lblSort.Text = _CampoOrdena
             theClass.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = theClass.CampoOrdena
+        ViewState("TipoOrdena") = theClass.TipoOrdena
 
         Dim ds As DataSet
         If Trim(txtBusqueda.Text) = vbNullString Then

@@ -25,6 +25,10 @@ Public Class comm_Volumen
         _Volumen.CampoOrdena = "IDVolumen"
         lblSort.Text = _Volumen.CampoOrdena
         _Volumen.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Volumen.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Volumen.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             _DtsReporte = _Volumen.Selecciona
@@ -62,6 +66,8 @@ Public Class comm_Volumen
             lblSort.Text = _CampoOrdena
             _Volumen.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Volumen.CampoOrdena
+        ViewState("TipoOrdena") = _Volumen.TipoOrdena
 
         If Trim(txtBusqueda.Text) = vbNullString Then
             _DtsReporte = _Volumen.Selecciona

@@ -82,6 +82,10 @@ Public Class con_AsignacionUbicacion
         ' column click still toggles against the previous sort.
         objContenedor.CampoOrdena = "Con.IDContenedor"
         objContenedor.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objContenedor.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objContenedor.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Ds = objContenedor.Selecciona(Contenedor_Class.OpcionConsulta.SeleccionaTipoTareaConDetalle)
         If objContenedor.Err Then
@@ -124,6 +128,8 @@ Public Class con_AsignacionUbicacion
             lblSort.Text = _CampoOrdena
             objContenedor.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objContenedor.CampoOrdena
+        ViewState("TipoOrdena") = objContenedor.TipoOrdena
 
         objContenedor.IDBodega = txtIDBodega.Text
         If Not txtIDConjunto.Text = Nothing Then

@@ -72,6 +72,10 @@ Public Class con_AsociaContenedor
 
         myConjunto.CampoOrdena = "IDConjunto"
         myConjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            myConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim myDataSet = myConjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendienteAduanado)
 
@@ -113,6 +117,8 @@ Public Class con_AsociaContenedor
             Me.lblSort.Text = _CampoOrdena
             myConjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = myConjunto.CampoOrdena
+        ViewState("TipoOrdena") = myConjunto.TipoOrdena
 
         myConjunto.IDBodega = CLng(txtIDBodega.Text)
 

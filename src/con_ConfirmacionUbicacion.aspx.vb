@@ -110,6 +110,10 @@ Public Class con_ConfirmacionUbicacion
         ' sorted column therefore sorts it DESC first.
         oGrid.CampoOrdena = "Con.IDContenedor"
         oGrid.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oGrid.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oGrid.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ds = oGrid.Selecciona(Contenedor_Class.OpcionConsulta.SeleccionaTipoTareaConDetalle)
         If oGrid.Err Then
@@ -154,6 +158,8 @@ Public Class con_ConfirmacionUbicacion
             lblSort.Text = _CampoOrdena
             oGrid.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oGrid.CampoOrdena
+        ViewState("TipoOrdena") = oGrid.TipoOrdena
 
         oGrid.IDBodega = txtIDBodega.Text
 

@@ -74,6 +74,10 @@ Public Class con_ContenedorDet
         Conjunto.CampoOrdena = "IDConjunto"
         lblSort.Text = Conjunto.CampoOrdena
         Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Conjunto.IDContenedor = Trim(txtIDContenedor.Text)
         dsReporte = Conjunto.SeleccionaBuscaGeneral(False)
 
@@ -131,6 +135,8 @@ Public Class con_ContenedorDet
             lblSort.Text = _CampoOrdena
             Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = Conjunto.TipoOrdena
         Conjunto.IDContenedor = Trim(txtIDContenedor.Text)
         dsReporte = Conjunto.SeleccionaBuscaGeneral(False)
 

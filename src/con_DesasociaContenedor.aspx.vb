@@ -50,6 +50,10 @@ Partial Public Class con_DesasociaContenedor
         ' The first load sorts ascending by set without touching lblSort.
         nconjunto.CampoOrdena = "IDConjunto"
         nconjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            nconjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            nconjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim dsDatos As DataSet
         dsDatos = nconjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendienteAduanadoConContenedor)
@@ -89,6 +93,8 @@ Partial Public Class con_DesasociaContenedor
             lblSort.Text = _CampoOrdena
             nconjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = nconjunto.CampoOrdena
+        ViewState("TipoOrdena") = nconjunto.TipoOrdena
 
         nconjunto.IDBodega = CLng(txtIDBodega.Text)
         If txtIDConjunto.Text <> Nothing Then

@@ -30,6 +30,10 @@ Partial Public Class con_ReimpresionContenedor
         objData.IDCompania = Session("Cia")
         objData.CampoOrdena = "C.IDContenedor"
         objData.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objData.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objData.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim objDataSet As DataSet
         ' Text in either lot box switches to the lot search; otherwise the general search runs.
@@ -71,6 +75,8 @@ Partial Public Class con_ReimpresionContenedor
             lblSort.Text = _CampoOrdena
             objData.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objData.CampoOrdena
+        ViewState("TipoOrdena") = objData.TipoOrdena
 
         ' Sorting applies only the container and company filters; the warehouse and lot boxes are
         ' not passed here.

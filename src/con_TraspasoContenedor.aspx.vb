@@ -100,6 +100,10 @@ Public Class con_TraspasoContenedor
 
         Cont_Class.CampoOrdena = "Con.IDContenedor"
         Cont_Class.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Cont_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Cont_Class.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Ds = Cont_Class.Selecciona(Contenedor_Class.OpcionConsulta.SeleccionaSinMovimientoPendiente)
 
@@ -144,6 +148,8 @@ Public Class con_TraspasoContenedor
             lblSort.Text = _CampoOrdena
             Cont_Class.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Cont_Class.CampoOrdena
+        ViewState("TipoOrdena") = Cont_Class.TipoOrdena
 
         Cont_Class.IDBodega = txtIDBodega.Text
 

@@ -53,6 +53,10 @@ Public Class diag_ConjSurtidosEnAlmacen
         myConjunto.CampoOrdena = "IDConjunto"
         lblSort.Text = myConjunto.CampoOrdena
         myConjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            myConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            myConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' txtIDBodega must hold a number, or CType raises an exception here, before the query
         ' runs.
@@ -121,6 +125,8 @@ Public Class diag_ConjSurtidosEnAlmacen
             myConjunto.TipoOrdena = "ASC"
 
         End If
+        ViewState("CampoOrdena") = myConjunto.CampoOrdena
+        ViewState("TipoOrdena") = myConjunto.TipoOrdena
 
         myConjunto.IDBodega = CType(txtIDBodega.Text, Long)
         myConjunto.IDCompania = CType(Session("Cia"), Long)

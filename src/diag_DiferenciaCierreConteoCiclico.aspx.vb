@@ -45,6 +45,10 @@ Public Class diag_DiferenciaCierreConteoCiclico
         objUbicacionProductoInventarioSis.CampoOrdena = "IDBodega, IDCompania, IDUbicacion, IDProducto"
         lblSort.Text = objUbicacionProductoInventarioSis.CampoOrdena
         objUbicacionProductoInventarioSis.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objUbicacionProductoInventarioSis.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objUbicacionProductoInventarioSis.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The warehouse textbox must hold a number, or CLng throws before any query runs.
         objUbicacionProductoInventarioSis.IDBodega = CLng(Me.txtIDBodega.Text)
         ' The company is taken from the session, not from txtIDCompania.
@@ -91,6 +95,8 @@ Public Class diag_DiferenciaCierreConteoCiclico
             Me.lblSort.Text = _CampoOrdena
             objUbicacionProductoInventarioSis.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objUbicacionProductoInventarioSis.CampoOrdena
+        ViewState("TipoOrdena") = objUbicacionProductoInventarioSis.TipoOrdena
         objUbicacionProductoInventarioSis.IDBodega = CLng(Me.txtIDBodega.Text)
         objUbicacionProductoInventarioSis.IDCompania = CLng(Session("Cia"))
         Me.txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))

@@ -35,6 +35,10 @@ Partial Class diag_DiferenciasAsignado
         lblSort.Text = Reporte.CampoOrdena
 
         Reporte.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Reporte.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Reporte.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' The warehouse must be a whole number, and the company is read from the session rather
         ' than from txtIDCompania.
@@ -81,6 +85,8 @@ Partial Class diag_DiferenciasAsignado
             lblSort.Text = _CampoOrdena
             Reporte.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Reporte.CampoOrdena
+        ViewState("TipoOrdena") = Reporte.TipoOrdena
 
         Reporte.IDBodega = CLng(txtIDBodega.Text)
         Reporte.IDCompania = CLng(Session.Item("Cia"))

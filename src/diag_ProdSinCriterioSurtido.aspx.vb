@@ -43,6 +43,10 @@ Public Class diag_ProdSinCriterioSurtido
         obj.CampoOrdena = "IDProducto"
         lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         '******************************************************************
         obj.IDCompania = CLng(Session("Cia"))
         Dim ds As DataSet = obj.Selecciona(Producto_Class.TipoConsulta.SinCriterioSurtido)
@@ -101,6 +105,8 @@ Public Class diag_ProdSinCriterioSurtido
             lblSort.Text = _CampoOrdena
             obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = obj.CampoOrdena
+        ViewState("TipoOrdena") = obj.TipoOrdena
         '******************************************************************
         obj.IDCompania = CLng(Session("Cia"))
         Dim ds As DataSet = obj.Selecciona(Producto_Class.TipoConsulta.SinCriterioSurtido)

@@ -71,6 +71,10 @@ Partial Class diag_VariablesRF
         objVariablesRF.CampoOrdena = "NombreVariable"
         lblSort.Text = objVariablesRF.CampoOrdena
         objVariablesRF.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objVariablesRF.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objVariablesRF.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(objVariablesRF)
 
         objVariablesRF = Nothing
@@ -91,6 +95,8 @@ Partial Class diag_VariablesRF
             lblSort.Text = _CampoOrdena
             objVariablesRF.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objVariablesRF.CampoOrdena
+        ViewState("TipoOrdena") = objVariablesRF.TipoOrdena
         Grid(objVariablesRF)
 
         objVariablesRF = Nothing

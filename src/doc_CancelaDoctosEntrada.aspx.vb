@@ -58,6 +58,10 @@ Public Class doc_CancelaDoctosEntrada
         ' descending.
         lblSort.Text = DocumentoIngreso.CampoOrdena
         DocumentoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DocumentoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Asignacion de propiedades al Objeto DocumentoIngreso.
         DocumentoIngreso.IDBodega = CLng(txtIDBodega.Text)
@@ -139,6 +143,8 @@ Public Class doc_CancelaDoctosEntrada
             lblSort.Text = _CampoOrdena
             DocumentoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DocumentoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = DocumentoIngreso.TipoOrdena
 
         'Asignacion de propiedades al Objeto DocumentoIngreso.
         DocumentoIngreso.IDBodega = CLng(txtIDBodega.Text)

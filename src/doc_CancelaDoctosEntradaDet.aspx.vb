@@ -29,6 +29,10 @@ Public Class doc_CancelaDoctosEntradaDet
         _DetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
         _DetalleIngreso.CampoOrdena = "IDDocumentoIngreso, IDDetalleIngreso"
         _DetalleIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim ds As DataSet = _DetalleIngreso.Selecciona()
 
@@ -78,6 +82,8 @@ Public Class doc_CancelaDoctosEntradaDet
             lblSort.Text = _CampoOrdena
             _DetalleIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleIngreso.TipoOrdena
         _DetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
 
         Dim ds As DataSet = _DetalleIngreso.Selecciona()

@@ -338,6 +338,10 @@ Partial Public Class doc_DoctoEntradaXDevolucionDet
 
         _DetalleSalida.CampoOrdena = "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida"
         _DetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_DetalleSalida)
         _DetalleSalida = Nothing
     End Sub
@@ -368,6 +372,8 @@ Partial Public Class doc_DoctoEntradaXDevolucionDet
             lblSort.Text = _CampoOrdena
             _DetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleSalida.TipoOrdena
 
         Grid(_DetalleSalida)
         _DetalleSalida = Nothing

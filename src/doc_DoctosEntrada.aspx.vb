@@ -131,6 +131,10 @@ Public Class doc_DoctosEntrada
         DocumentoIngreso_Class.CampoOrdena = "IDDocumentoIngreso"
         Me.lblSort.Text = DocumentoIngreso_Class.CampoOrdena
         DocumentoIngreso_Class.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DocumentoIngreso_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DocumentoIngreso_Class.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Llena el grid
         Me.Grid(DocumentoIngreso_Class)
@@ -165,6 +169,8 @@ Public Class doc_DoctosEntrada
             Me.lblSort.Text = _CampoOrdena
             DocumentoIngreso_Class.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DocumentoIngreso_Class.CampoOrdena
+        ViewState("TipoOrdena") = DocumentoIngreso_Class.TipoOrdena
 
         'Llena el grid
         Me.Grid(DocumentoIngreso_Class)

@@ -114,6 +114,10 @@ Partial Public Class doc_DoctosSalida
         _DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
         lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DocumentoSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_DocumentoSalida)
 
         _DocumentoSalida = Nothing
@@ -144,6 +148,8 @@ Partial Public Class doc_DoctosSalida
             lblSort.Text = _CampoOrdena
             _DocumentoSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DocumentoSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DocumentoSalida.TipoOrdena
         Grid(_DocumentoSalida)
 
         _DocumentoSalida = Nothing

@@ -30,6 +30,10 @@ Partial Class doc_IngresoDet
         cDetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
         cDetalleIngreso.CampoOrdena = "IDDocumentoIngreso, IDDetalleIngreso"
         cDetalleIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            cDetalleIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            cDetalleIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         dsDatos = cDetalleIngreso.Selecciona
         If cDetalleIngreso.Err Then
@@ -80,6 +84,8 @@ Partial Class doc_IngresoDet
             Me.lblSort.Text = _CampoOrdena
             cDetalleIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = cDetalleIngreso.CampoOrdena
+        ViewState("TipoOrdena") = cDetalleIngreso.TipoOrdena
         cDetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
 
         dsDatos = cDetalleIngreso.Selecciona

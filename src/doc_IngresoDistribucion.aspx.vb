@@ -107,6 +107,10 @@ Public Class doc_IngresoDistribucion
 
         _DistribucionIngreso.CampoOrdena = "Din.IDDocumentoIngreso,Din.IDDetalleIngreso,Din.IDDestino,Din.IDBodega"
         _DistribucionIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DistribucionIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DistribucionIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_DistribucionIngreso)
         _DistribucionIngreso = Nothing
 
@@ -142,6 +146,8 @@ Public Class doc_IngresoDistribucion
             lblSort.Text = _CampoOrdena
             _DistribucionIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DistribucionIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _DistribucionIngreso.TipoOrdena
 
         Grid(_DistribucionIngreso)
         _DistribucionIngreso = Nothing

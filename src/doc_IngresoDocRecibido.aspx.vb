@@ -180,6 +180,10 @@ Public Class doc_IngresoDocRecibido
         With oDatos
             .CampoOrdena = "DIR.IDDocumentoIngreso, DIR.IDDetalleIngreso"
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
         End With
 
         Call Grid(oDatos)
@@ -209,6 +213,8 @@ Public Class doc_IngresoDocRecibido
             lblSort.Text = _CampoOrdena
             oDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDatos.CampoOrdena
+        ViewState("TipoOrdena") = oDatos.TipoOrdena
 
         Call Grid(oDatos)
         oDatos = Nothing

@@ -84,6 +84,10 @@ Partial Class doc_SalidaDet
         oDetalleSalida.IDDocumentoSalida = Trim(txtDocto.Text)
         oDetalleSalida.CampoOrdena = "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida"
         oDetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oDetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oDetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         dtsDetalleSalida = oDetalleSalida.Selecciona()
         If oDetalleSalida.Err Then
@@ -126,6 +130,8 @@ Partial Class doc_SalidaDet
             lblSort.Text = _CampoOrdena
             oDetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDetalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = oDetalleSalida.TipoOrdena
         oDetalleSalida.IDDocumentoSalida = Trim(txtDocto.Text)
         dtsDetalleSalida = oDetalleSalida.Selecciona()
         If oDetalleSalida.Err Then

@@ -79,6 +79,10 @@ Public Class emb_SurtidoPorEstacion
             .CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             .IDBodega = CLng(txtIDBodega.Text)
             If txtListaEstaciones.Text <> Nothing Then
                 .ListaEstaciones = txtListaEstaciones.Text
@@ -139,6 +143,8 @@ Public Class emb_SurtidoPorEstacion
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             .IDBodega = CLng(txtIDBodega.Text)
             If txtListaEstaciones.Text <> Nothing Then
                 .ListaEstaciones = txtListaEstaciones.Text

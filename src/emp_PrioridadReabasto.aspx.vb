@@ -83,6 +83,10 @@ Public Class PrioridadReabasto
 			' Storing the field here means the next click on that column sorts it descending.
 			lblSort.Text = PrioridadReabasto.CampoOrdena
 			PrioridadReabasto.TipoOrdena = "ASC"
+			If ViewState("CampoOrdena") IsNot Nothing Then
+			    PrioridadReabasto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+			    PrioridadReabasto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+			End If
 			Grid(PrioridadReabasto)
 			PrioridadReabasto = Nothing
 		End Sub
@@ -100,6 +104,8 @@ Public Class PrioridadReabasto
 				lblSort.Text = _CampoOrdena
 				PrioridadReabasto.TipoOrdena = "ASC"
 			End If
+			ViewState("CampoOrdena") = PrioridadReabasto.CampoOrdena
+			ViewState("TipoOrdena") = PrioridadReabasto.TipoOrdena
 			Grid(PrioridadReabasto)
 			PrioridadReabasto = Nothing
 		End Sub

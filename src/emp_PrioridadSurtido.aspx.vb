@@ -83,6 +83,10 @@ Public Class PrioridadSurtido
 			' Storing the field here means the next click on that column sorts it descending.
 			lblSort.Text = PrioridadSurtido.CampoOrdena
 			PrioridadSurtido.TipoOrdena = "ASC"
+			If ViewState("CampoOrdena") IsNot Nothing Then
+			    PrioridadSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))
+			    PrioridadSurtido.TipoOrdena = CStr(ViewState("TipoOrdena"))
+			End If
 			Grid(PrioridadSurtido)
 			PrioridadSurtido = Nothing
 		End Sub
@@ -100,6 +104,8 @@ Public Class PrioridadSurtido
 				lblSort.Text = _CampoOrdena
 				PrioridadSurtido.TipoOrdena = "ASC"
 			End If
+			ViewState("CampoOrdena") = PrioridadSurtido.CampoOrdena
+			ViewState("TipoOrdena") = PrioridadSurtido.TipoOrdena
 			Grid(PrioridadSurtido)
 			PrioridadSurtido = Nothing
 		End Sub

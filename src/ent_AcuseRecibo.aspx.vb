@@ -288,6 +288,10 @@ Public Class ent_AcuseRecibo
         ' that same field sorts it descending.
         Me.lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _RecepcionDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Me.Grid(_RecepcionDoctoIngreso)
 
         _RecepcionDoctoIngreso = Nothing
@@ -321,6 +325,8 @@ Public Class ent_AcuseRecibo
             Me.lblSort.Text = _CampoOrdena
             _RecepcionDoctoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _RecepcionDoctoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _RecepcionDoctoIngreso.TipoOrdena
 
         Grid(_RecepcionDoctoIngreso)
 

@@ -103,6 +103,10 @@ Public Class ent_AsignacionUbicacion
 
         oConjunto.CampoOrdena = "C.IDConjunto"
         oConjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(oConjunto)
         oConjunto = Nothing
@@ -138,6 +142,8 @@ Public Class ent_AsignacionUbicacion
             lblSort.Text = _CampoOrdena
             oConjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oConjunto.CampoOrdena
+        ViewState("TipoOrdena") = oConjunto.TipoOrdena
         Grid(oConjunto)
 
         oConjunto = Nothing

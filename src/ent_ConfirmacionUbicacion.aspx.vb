@@ -97,6 +97,10 @@ Public Class ent_ConfirmacionUbicacion
         Dim _Conjunto As New Conjunto_Class()
         _Conjunto.CampoOrdena = "C.IDConjunto"
         _Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_Conjunto)
         _Conjunto = Nothing
     End Sub
@@ -128,6 +132,8 @@ Public Class ent_ConfirmacionUbicacion
             lblSort.Text = _CampoOrdena
             _Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = _Conjunto.TipoOrdena
         Grid(_Conjunto)
         _Conjunto = Nothing
         If Not ds Is Nothing Then

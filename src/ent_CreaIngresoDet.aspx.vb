@@ -99,6 +99,10 @@ Public Class ent_CreaIngresoDet
         DetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
         DetalleIngreso.CampoOrdena = "IDDocumentoIngreso, IDDetalleIngreso"
         DetalleIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DetalleIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DetalleIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         oDsDetalleIngreso = DetalleIngreso.Selecciona()
         If DetalleIngreso.Err() Then
             Call Common_Class.DisplayError(Me, DetalleIngreso.ErrorStr, False)
@@ -154,6 +158,8 @@ Public Class ent_CreaIngresoDet
             lblSort.Text = _CampoOrdena
             DetalleIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DetalleIngreso.CampoOrdena
+        ViewState("TipoOrdena") = DetalleIngreso.TipoOrdena
 
         DetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
         oDsDetalleIngreso = DetalleIngreso.Selecciona()

@@ -144,6 +144,10 @@ Public Class ent_CreaIngresoDetEnAnden
                 .CampoOrdena = "RDI.IDDocumentoIngreso"
                 lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"
+                If ViewState("CampoOrdena") IsNot Nothing Then
+                    .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                    .TipoOrdena = CStr(ViewState("TipoOrdena"))
+                End If
                 .IDRecepcionTransporte = txtIDRecepcion.Text.Trim
                 If Trim(txtBusqueda.Text) = vbNullString Then
                     oDataSet = .Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcion)
@@ -218,6 +222,8 @@ Public Class ent_CreaIngresoDetEnAnden
                     lblSort.Text = _CampoOrdena
                     .TipoOrdena = "ASC"
                 End If
+                ViewState("CampoOrdena") = .CampoOrdena
+                ViewState("TipoOrdena") = .TipoOrdena
                 .IDRecepcionTransporte = txtIDRecepcion.Text.Trim
                 If Trim(txtBusqueda.Text) = vbNullString Then
                     oDataSet = .Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcion)

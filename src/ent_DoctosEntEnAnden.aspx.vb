@@ -120,6 +120,10 @@ Public Class ent_DoctosEntEnAnden
         _DocumentoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
         Me.lblSort.Text = _DocumentoIngreso.CampoOrdena
         _DocumentoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DocumentoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         If Me.txtIDBodega.Text <> Nothing Then _DocumentoIngreso.IDBodega = Me.txtIDBodega.Text
         _DocumentoIngreso.IDCompania = Me.Session.Item("Cia")
@@ -182,6 +186,8 @@ Public Class ent_DoctosEntEnAnden
             Me.lblSort.Text = _CampoOrdena
             _DocumentoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DocumentoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _DocumentoIngreso.TipoOrdena
 
         If Me.txtIDBodega.Text <> Nothing Then _DocumentoIngreso.IDBodega = Me.txtIDBodega.Text
         _DocumentoIngreso.IDCompania = Me.Session.Item("Cia")

@@ -241,6 +241,10 @@ Public Class ent_DoctosEntradaEnAnden
             oReader.CampoOrdena = "RDI.IDDocumentoIngreso"
             lblSort.Text = oReader.CampoOrdena
             oReader.TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                oReader.CampoOrdena = CStr(ViewState("CampoOrdena"))
+                oReader.TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
 
             Grid(oReader)
         Else
@@ -286,6 +290,8 @@ Public Class ent_DoctosEntradaEnAnden
                 lblSort.Text = _CampoOrdena
                 oRecepcionDoctoIngreso.TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = oRecepcionDoctoIngreso.CampoOrdena
+            ViewState("TipoOrdena") = oRecepcionDoctoIngreso.TipoOrdena
 
             Grid(oRecepcionDoctoIngreso)
 

@@ -160,6 +160,10 @@ Partial Public Class ent_DocumentoEntrada
             _DocumentoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
             lblSort.Text = _DocumentoIngreso.CampoOrdena
             _DocumentoIngreso.TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                _DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+                _DocumentoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             Grid(_DocumentoIngreso)
         Else
             DGDatos.DataSource = Nothing
@@ -201,6 +205,8 @@ Partial Public Class ent_DocumentoEntrada
                 lblSort.Text = _CampoOrdena
                 _DocumentoIngreso.TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = _DocumentoIngreso.CampoOrdena
+            ViewState("TipoOrdena") = _DocumentoIngreso.TipoOrdena
             Grid(_DocumentoIngreso)
         Else
             DGDatos.DataSource = Nothing

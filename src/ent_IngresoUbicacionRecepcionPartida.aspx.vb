@@ -100,6 +100,10 @@ Partial Class ent_IngresoUbicacion
             .CampoOrdena = "C.IDConjunto"
             Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             Me.Grid(oConjunto)
         End With
         oConjunto = Nothing
@@ -129,6 +133,8 @@ Partial Class ent_IngresoUbicacion
                 Me.lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             '
             Me.Grid(oConjunto)
         End With

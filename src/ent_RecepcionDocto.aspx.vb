@@ -49,6 +49,10 @@ Public Class ent_RecepcionDocto
         oDetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
         oDetalleIngreso.CampoOrdena = "IDDocumentoIngreso, IDDetalleIngreso"
         oDetalleIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oDetalleIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oDetalleIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         dtsDetalleIngreso = oDetalleIngreso.Selecciona(DetalleIngreso_Class.OpcionConsulta.SeleccionaPendientes)
 
@@ -110,6 +114,8 @@ Public Class ent_RecepcionDocto
             lblSort.Text = _CampoOrdena
             oDetalleIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDetalleIngreso.CampoOrdena
+        ViewState("TipoOrdena") = oDetalleIngreso.TipoOrdena
         oDetalleIngreso.IDDocumentoIngreso = Trim(txtDocto.Text)
         dtsDetalleIngreso = oDetalleIngreso.Selecciona(DetalleIngreso_Class.OpcionConsulta.SeleccionaPendientes)
 

@@ -126,6 +126,10 @@ Partial Public Class ent_RecepcionPartidaDI
         ' unless its sort expression equals it.
         Me.lblSort.Text = _DistribucionIngreso.CampoOrdena
         _DistribucionIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DistribucionIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DistribucionIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'manda a traer informacion
         Call Grid(_DistribucionIngreso)
@@ -173,6 +177,8 @@ Partial Public Class ent_RecepcionPartidaDI
             Me.lblSort.Text = _CampoOrdena
             _DistribucionIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DistribucionIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _DistribucionIngreso.TipoOrdena
 
         'manda a traer informacion
         Call Grid(_DistribucionIngreso)

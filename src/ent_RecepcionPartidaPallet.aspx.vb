@@ -569,6 +569,10 @@ Public Class ent_RecepcionPartidaPallet
         DistribucionIngreso.CampoOrdena = "D.IDPrioridad"
         lblSort.Text = DistribucionIngreso.CampoOrdena
         DistribucionIngreso.TipoOrdena = "DESC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DistribucionIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DistribucionIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(DistribucionIngreso)
         DistribucionIngreso = Nothing
     End Sub
@@ -601,6 +605,8 @@ Public Class ent_RecepcionPartidaPallet
             lblSort.Text = _CampoOrdena
             DistribucionIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DistribucionIngreso.CampoOrdena
+        ViewState("TipoOrdena") = DistribucionIngreso.TipoOrdena
         Grid(DistribucionIngreso)
         DistribucionIngreso = Nothing
     End Sub

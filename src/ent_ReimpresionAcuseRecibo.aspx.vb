@@ -44,6 +44,10 @@ Public Partial Class ent_ReimpresionAcuseRecibo
             .CampoOrdena = "IDDocumentoIngreso"
             Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             ' CLng throws on a non-numeric warehouse ID; AplicaFiltro only calls here when the box
             ' is not empty.
             .IDBodega = CLng(Me.txtIDBodega.Text)
@@ -122,6 +126,8 @@ Public Partial Class ent_ReimpresionAcuseRecibo
             Me.lblSort.Text = _CampoOrdena
             oDocumentoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDocumentoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = oDocumentoIngreso.TipoOrdena
         oDocumentoIngreso.IDBodega = CLng(Me.txtIDBodega.Text)
         oDocumentoIngreso.IDCompania = CLng(Session("Cia"))
 

@@ -72,6 +72,10 @@ Public Class ent_ReimpresionConjunto
 
         objConjunto.CampoOrdena = "IDConjunto"
         objConjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ds = objConjunto.SeleccionaBuscaGeneral2(False)
 
         If objConjunto.Err Then
@@ -119,6 +123,8 @@ Public Class ent_ReimpresionConjunto
             lblSort.Text = _CampoOrdena
             objConjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objConjunto.CampoOrdena
+        ViewState("TipoOrdena") = objConjunto.TipoOrdena
 
         If txtIDConjunto.Text <> Nothing Then
             objConjunto.IDConjunto = Replace(Replace(txtIDConjunto.Text.Trim(), " ", ""), ",", "','")

@@ -148,6 +148,10 @@ Partial Class ent_VerificacionProducto
 
         mySearch.CampoOrdena = "C.IDConjunto"
         mySearch.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            mySearch.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            mySearch.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(mySearch)
 
         mySearch = Nothing
@@ -180,6 +184,8 @@ Partial Class ent_VerificacionProducto
             Me.lblSort.Text = _CampoOrdena
             mySearch.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = mySearch.CampoOrdena
+        ViewState("TipoOrdena") = mySearch.TipoOrdena
 
         Grid(mySearch)
 

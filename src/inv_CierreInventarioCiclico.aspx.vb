@@ -97,6 +97,10 @@ Public Class inv_CierreInventarioCiclico
         ' sorts ascending unless its sort expression is that same text.
         lblSort.Text = UbicacionInventario.CampoOrdena
         UbicacionInventario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            UbicacionInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            UbicacionInventario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The warehouse is required; CLng throws when txtIDBodega is empty or not numeric.
         UbicacionInventario.IDBodega = CLng(txtIDBodega.Text)
         UbicacionInventario.IDEstadoInventario = EstadoInventario.InventariadaListaParaAjuste
@@ -163,6 +167,8 @@ Public Class inv_CierreInventarioCiclico
             lblSort.Text = _CampoOrdena
             UbicacionInventario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = UbicacionInventario.CampoOrdena
+        ViewState("TipoOrdena") = UbicacionInventario.TipoOrdena
         UbicacionInventario.IDBodega = CLng(txtIDBodega.Text)
         UbicacionInventario.IDEstadoInventario = EstadoInventario.InventariadaListaParaAjuste
 

@@ -62,6 +62,10 @@ Public Class inv_CierreInventarioCiclico2
             .CampoOrdena = "U.IDBodega, U.IDUbicacion"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             .IDBodega = txtIDBodega.Text
             .IDEstadoInventario = EstadoInventario.InventariadaListaParaAjuste
             ' An empty box leaves that filter unset. Nave, Area and Sector go through CLng and
@@ -150,6 +154,8 @@ Public Class inv_CierreInventarioCiclico2
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             .IDBodega = txtIDBodega.Text
             .IDEstadoInventario = EstadoInventario.InventariadaListaParaAjuste
             If txtIDNave.Text <> Nothing Then

@@ -70,6 +70,10 @@ Public Class inv_CierreInventarioCiclicoDet
         UbicacionProductoInventarioSis.CampoOrdena = "IDCompania, IDProducto"
         lblSort.Text = UbicacionProductoInventarioSis.CampoOrdena
         UbicacionProductoInventarioSis.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            UbicacionProductoInventarioSis.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            UbicacionProductoInventarioSis.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(UbicacionProductoInventarioSis)
         UbicacionProductoInventarioSis = Nothing
     End Sub
@@ -93,6 +97,8 @@ Public Class inv_CierreInventarioCiclicoDet
             lblSort.Text = _CampoOrdena
             UbicacionProductoInventarioSis.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = UbicacionProductoInventarioSis.CampoOrdena
+        ViewState("TipoOrdena") = UbicacionProductoInventarioSis.TipoOrdena
 
         Grid(UbicacionProductoInventarioSis)
         UbicacionProductoInventarioSis = Nothing

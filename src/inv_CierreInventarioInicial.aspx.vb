@@ -62,6 +62,10 @@ Public Class inv_CierreInventarioInicial
         InventarioInicial.IDCompania = CLng(txtIDCompania.Text)
         InventarioInicial.CampoOrdena = "IDConjunto"
         InventarioInicial.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            InventarioInicial.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            InventarioInicial.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Dim ds As DataSet = InventarioInicial.Selecciona(InventarioInicial_Class.OpcionConsulta.CierreInventarioConteoUno)
         If InventarioInicial.Err Then
             Common_Class.DisplayError(Me, InventarioInicial.ErrorStr)
@@ -96,6 +100,8 @@ Public Class inv_CierreInventarioInicial
             lblSort.Text = _CampoOrdena
             InventarioInicial.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = InventarioInicial.CampoOrdena
+        ViewState("TipoOrdena") = InventarioInicial.TipoOrdena
         InventarioInicial.IDBodega = CLng(txtIDBodega.Text)
         InventarioInicial.IDCompania = CLng(txtIDCompania.Text)
         ds = InventarioInicial.Selecciona(InventarioInicial_Class.OpcionConsulta.CierreInventario)

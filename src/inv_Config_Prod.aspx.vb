@@ -41,6 +41,10 @@ Partial Class ConfiguracionProducto
         ' unless its sort expression matches this exact string.
         lblSort.Text = L_ConfiguracionProducto_Class.CampoOrdena
         L_ConfiguracionProducto_Class.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            L_ConfiguracionProducto_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            L_ConfiguracionProducto_Class.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         L_ConfiguracionProducto_Class.IDCompania = CLng(Session("Cia"))
         If Trim(txtBusqueda.Text) = vbNullString Then
@@ -134,6 +138,8 @@ EndFunction:
             lblSort.Text = _CampoOrdena
             L_ConfiguracionProducto_Class.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = L_ConfiguracionProducto_Class.CampoOrdena
+        ViewState("TipoOrdena") = L_ConfiguracionProducto_Class.TipoOrdena
 
         L_ConfiguracionProducto_Class.IDCompania = CLng(Session("Cia"))
 

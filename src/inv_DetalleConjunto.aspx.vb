@@ -126,6 +126,10 @@ Public Class inv_DetalleConjunto
         oCuentaInventario.CampoOrdena = "CI.IDConjunto, CI.NumeroConteo"
         lblSort.Text = oCuentaInventario.CampoOrdena
         oCuentaInventario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oCuentaInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oCuentaInventario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' CLng throws if the warehouse or location text is empty or not numeric.
         oCuentaInventario.IDBodega = CLng(txtIDBodega.Text)
@@ -214,6 +218,8 @@ Public Class inv_DetalleConjunto
             lblSort.Text = _CampoOrdena
             oCuentaInventario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oCuentaInventario.CampoOrdena
+        ViewState("TipoOrdena") = oCuentaInventario.TipoOrdena
 
         oCuentaInventario.IDBodega = CLng(txtIDBodega.Text)
         oCuentaInventario.ListaEstadoInventario = txtListaEstadoInventario.Text.Trim

@@ -105,6 +105,10 @@ Public Class inv_DetalleProducto
         _Datos.CampoOrdena = "IDCompania, IDProducto"
         lblSort.Text = _Datos.CampoOrdena
         _Datos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Datos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_Datos)
         _Datos = Nothing
     End Sub
@@ -129,6 +133,8 @@ Public Class inv_DetalleProducto
             lblSort.Text = _CampoOrdena
             _Datos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Datos.CampoOrdena
+        ViewState("TipoOrdena") = _Datos.TipoOrdena
         Grid(_Datos)
         _Datos = Nothing
     End Sub

@@ -75,6 +75,10 @@ Partial Public Class inv_DetalleUbicacion
         objUbicacionInventario.CampoOrdena = "U.IDBodega, U.IDUbicacion"
         lblSort.Text = objUbicacionInventario.CampoOrdena
         objUbicacionInventario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objUbicacionInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objUbicacionInventario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         objUbicacionInventario.IDBodega = CLng(txtIDBodega.Text)
         objUbicacionInventario.ListaEstadoInventario = ObtieneListaEstadoInventario(CInt(txtIDEstadoInventario.Text))
         If txtIDUbicacion.Text <> Nothing Then objUbicacionInventario.IDUbicacion = CLng(txtIDUbicacion.Text)
@@ -180,6 +184,8 @@ Partial Public Class inv_DetalleUbicacion
             lblSort.Text = _CampoOrdena
             objUbicacionInventario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objUbicacionInventario.CampoOrdena
+        ViewState("TipoOrdena") = objUbicacionInventario.TipoOrdena
         objUbicacionInventario.IDBodega = CLng(txtIDBodega.Text)
         objUbicacionInventario.ListaEstadoInventario = ObtieneListaEstadoInventario(CInt(txtIDEstadoInventario.Text))
         If txtIDUbicacion.Text <> Nothing Then objUbicacionInventario.IDUbicacion = CLng(txtIDUbicacion.Text)

@@ -399,6 +399,10 @@ Public Class inv_ExistenciaProdEdoCal
         ' A full refresh always sorts ascending. Descending order is reached only through the
         ' column toggle in refreshGrid with a sort expression.
         InventarioBodega.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            InventarioBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            InventarioBodega.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The lot option gets its own grid and its own filter set. Every other option goes through
         ' Grid.
         If CDbl(Me.rblOpcion.SelectedValue) = Opcion.LoteProveedor Then
@@ -479,6 +483,8 @@ Public Class inv_ExistenciaProdEdoCal
             Me.lblSort.Text = _CampoOrdena
             InventarioBodega.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = InventarioBodega.CampoOrdena
+        ViewState("TipoOrdena") = InventarioBodega.TipoOrdena
 
         Grid(InventarioBodega)
         InventarioBodega = Nothing

@@ -38,6 +38,10 @@ Partial Class inv_InicioInventarioCiclico
             .CampoOrdena = "U.IDBodega, U.IDUbicacion"
             lblSort.Text = ubic.CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
 
             ' A warehouse is required: CLng throws on an empty box. In VB, comparing a string with
             ' Nothing is also true for "", so empty filter boxes leave their properties unset.
@@ -130,6 +134,8 @@ Partial Class inv_InicioInventarioCiclico
             lblSort.Text = _CampoOrdena
             ubic.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ubic.CampoOrdena
+        ViewState("TipoOrdena") = ubic.TipoOrdena
 
         With ubic
             .IDBodega = CLng(txtIDBodega.Text)

@@ -42,6 +42,10 @@ Public Class kar_FechaAutoKardex
 		Me.lblSort.Text = _oBC.CampoOrdena
 
 		_oBC.TipoOrdena = "ASC"
+		If ViewState("CampoOrdena") IsNot Nothing Then
+		    _oBC.CampoOrdena = CStr(ViewState("CampoOrdena"))
+		    _oBC.TipoOrdena = CStr(ViewState("TipoOrdena"))
+		End If
 		' Both ID boxes must hold numbers here; CLng throws on empty or non-numeric text.
 		_oBC.IDBodega = CLng(Me.txtIDBodega.Text)
 		_oBC.IDCompania = CLng(Me.txtIDCompania.Text)
@@ -84,6 +88,8 @@ Public Class kar_FechaAutoKardex
 
 			_oEX.TipoOrdena = "ASC"
 		End If
+		ViewState("CampoOrdena") = _oEX.CampoOrdena
+		ViewState("TipoOrdena") = _oEX.TipoOrdena
 
 		_oEX.IDBodega = CLng(Me.txtIDBodega.Text)
 		_oEX.IDCompania = CLng(Me.txtIDCompania.Text)

@@ -34,6 +34,10 @@ Public Class kar_FechaKardex
         ' to descending.
         lblSort.Text = ui.CampoOrdena
         ui.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ui.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ui.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ui.IDBodega = CLng(txtIDBodega.Text)
         ui.IDCompania = CLng(txtIDCompania.Text)
         ui.FechaInicial = CDate(txtFechaKardex.Text.Trim)
@@ -71,6 +75,8 @@ Public Class kar_FechaKardex
             lblSort.Text = _CampoOrdena
             ui.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ui.CampoOrdena
+        ViewState("TipoOrdena") = ui.TipoOrdena
         ui.IDBodega = CLng(txtIDBodega.Text)
         ui.IDCompania = CLng(txtIDCompania.Text)
         ui.FechaInicial = CDate(txtFechaKardex.Text.Trim)

@@ -57,6 +57,10 @@ Public Class kar_KardexIngreso
             .CampoOrdena = "FechaInicial, FechaFinal"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             ' These conversions throw on empty or non-numeric text, so the boxes must hold the
             ' values set by InicializaForma.
             .IDBodega = CType(txtIDBodega.Text, Long)
@@ -97,6 +101,8 @@ Public Class kar_KardexIngreso
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             .IDBodega = CType(txtIDBodega.Text, Long)
             .IDCompania = CType(txtIDCompania.Text, Long)
             .FechaInicial = CType(txtFechaInicial.Text.Trim(), Date)

@@ -40,6 +40,10 @@ Public Class kar_KardexSalida
         ' the first click.
         lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' CLng and CDate throw on empty or malformed text. The values come from the query string,
         ' and the dates are parsed with the current culture.
@@ -80,6 +84,8 @@ Public Class kar_KardexSalida
             Me.lblSort.Text = _CampoOrdena
             obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = obj.CampoOrdena
+        ViewState("TipoOrdena") = obj.TipoOrdena
 
         obj.IDBodega = CLng(txtIDBodega.Text)
         obj.IDCompania = CLng(txtIDCompania.Text)

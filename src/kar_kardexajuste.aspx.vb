@@ -33,6 +33,10 @@ Partial Public Class kar_KardexAjuste
 		lblSort.text = L_Kardex.CampoOrdena
 
 		L_Kardex.TipoOrdena = "ASC"
+		If ViewState("CampoOrdena") IsNot Nothing Then
+		    L_Kardex.CampoOrdena = CStr(ViewState("CampoOrdena"))
+		    L_Kardex.TipoOrdena = CStr(ViewState("TipoOrdena"))
+		End If
 
 		' Asigna los parametros del SELECT
 		L_kardex.IDBodega = CLng(txtIDBodega.text)
@@ -76,6 +80,8 @@ Partial Public Class kar_KardexAjuste
 			lblSort.text = _CampoOrdena
 			L_Kardex.TipoOrdena = "ASC"
 		End If
+		ViewState("CampoOrdena") = L_Kardex.CampoOrdena
+		ViewState("TipoOrdena") = L_Kardex.TipoOrdena
 
 		' Asigna los parametros del SELECT
 		L_kardex.IDBodega = CLng(txtIDBodega.text)

@@ -42,6 +42,10 @@ Public Class ConfiguracionBodegaCompania
         ' ascending.
         lblSort.Text = miConfiguracionBodegaCompania.CampoOrdena
         miConfiguracionBodegaCompania.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            miConfiguracionBodegaCompania.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            miConfiguracionBodegaCompania.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         miConfiguracionBodegaCompania.IDCompania = CLng(Session("Cia"))
         miConfiguracionBodegaCompania.IDUsuario = User.Identity.Name.Trim
 
@@ -110,6 +114,8 @@ Public Class ConfiguracionBodegaCompania
             lblSort.Text = _CampoOrdena
             miConfiguracionBodegaCompania.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = miConfiguracionBodegaCompania.CampoOrdena
+        ViewState("TipoOrdena") = miConfiguracionBodegaCompania.TipoOrdena
 
         miConfiguracionBodegaCompania.IDCompania = CLng(Session("Cia"))
         miConfiguracionBodegaCompania.IDUsuario = User.Identity.Name.Trim

@@ -195,6 +195,10 @@ Public Class mi_Ajustes
 
         _Conjunto.CampoOrdena = "IDConjunto"
         _Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Me.Grid(_Conjunto)
 
@@ -231,6 +235,8 @@ Public Class mi_Ajustes
             lblSort.Text = _CampoOrdena
             _Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = _Conjunto.TipoOrdena
 
         Grid(_Conjunto)
 

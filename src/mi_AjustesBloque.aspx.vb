@@ -247,6 +247,10 @@ Public Class mi_AjustesBloque
 
         ConjuntoClass.CampoOrdena = "IDConjunto"
         ConjuntoClass.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ConjuntoClass.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ConjuntoClass.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(ConjuntoClass)
 
         ConjuntoClass = Nothing
@@ -285,6 +289,8 @@ Public Class mi_AjustesBloque
             lblSort.Text = _CampoOrdena
             ConjuntoClass.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ConjuntoClass.CampoOrdena
+        ViewState("TipoOrdena") = ConjuntoClass.TipoOrdena
 
         Grid(ConjuntoClass)
 

@@ -118,6 +118,10 @@ Public Class mi_AjustesProducto
         InventarioBodega.CampoOrdena = "v.IDBodega, B.Nombre, v.IDCompania, v.IDProducto, IDEstadoCalidad"
         lblSort.Text = InventarioBodega.CampoOrdena
         InventarioBodega.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            InventarioBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            InventarioBodega.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(InventarioBodega)
         InventarioBodega = Nothing
     End Sub
@@ -144,6 +148,8 @@ Public Class mi_AjustesProducto
             lblSort.Text = _CampoOrdena
             InventarioBodega.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = InventarioBodega.CampoOrdena
+        ViewState("TipoOrdena") = InventarioBodega.TipoOrdena
         Grid(InventarioBodega)
         InventarioBodega = Nothing
     End Sub

@@ -91,6 +91,10 @@ Partial Class mi_ControlCalidad
 
         miConjunto.CampoOrdena = "IDConjunto"
         miConjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            miConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            miConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Only pallets without a pending movement are listed.
         dsDatos = miConjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendiente)
@@ -143,6 +147,8 @@ Partial Class mi_ControlCalidad
             lblSort.Text = _CampoOrdena
             miConjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = miConjunto.CampoOrdena
+        ViewState("TipoOrdena") = miConjunto.TipoOrdena
 
         miConjunto.IDBodega = CLng(txtIDBodega.Text)
 

@@ -94,6 +94,10 @@ Public Class mi_DivisionConjunto
         C.IDCompania = txtIDCompania.Text
         C.CampoOrdena = "IDConjunto"
         C.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            C.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            C.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         DS = C.Selecciona(OpcionConsulta.SeleccionaSinMovimientoPendiente)
 
         If C.Err Then
@@ -136,6 +140,8 @@ Public Class mi_DivisionConjunto
             lblSort.Text = _CampoOrdena
             C.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = C.CampoOrdena
+        ViewState("TipoOrdena") = C.TipoOrdena
         C.IDBodega = CLng(txtIDBodega.Text)
         If txtIDConjunto.Text <> Nothing Then
             C.IDConjunto = Trim(txtIDConjunto.Text)

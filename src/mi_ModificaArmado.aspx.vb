@@ -125,6 +125,10 @@ Public Class mi_ModificaArmado
         ' click still compares against the last sorted column.
         _Conjunto.CampoOrdena = "IDConjunto"
         _Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ds = _Conjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendienteSinApartar)
         If _Conjunto.Err Then
@@ -170,6 +174,8 @@ Public Class mi_ModificaArmado
             lblSort.Text = _CampoOrdena
             _Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = _Conjunto.TipoOrdena
 
         _Conjunto.IDBodega = CLng(txtIDBodega.Text)
         If txtIDConjunto.Text <> Nothing Then

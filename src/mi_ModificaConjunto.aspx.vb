@@ -40,6 +40,10 @@ Public Class mi_ModificaConjunto
 
         _Conjunto.CampoOrdena = "IDConjunto"
         _Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         _Dataset = _Conjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendiente)
 
@@ -87,6 +91,8 @@ Public Class mi_ModificaConjunto
             lblSort.Text = _CampoOrdena
             _Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = _Conjunto.TipoOrdena
 
         _Conjunto.IDBodega = CLng(txtIDBodega.Text)
         If txtIDConjunto.Text <> Nothing Then _Conjunto.IDConjunto = Trim(txtIDConjunto.Text)

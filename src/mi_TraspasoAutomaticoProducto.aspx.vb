@@ -55,6 +55,10 @@ Public Class mi_TraspasoAutomaticoProducto
         'Seteo el campo default de ordenación
         ConjuntoDatos.CampoOrdena = "IDConjunto,Cantidad"
         ConjuntoDatos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ConjuntoDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ConjuntoDatos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim myDataSet As DataSet = ConjuntoDatos.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendiente)
         If ConjuntoDatos.Err Then
@@ -91,6 +95,8 @@ Public Class mi_TraspasoAutomaticoProducto
             lblSort.Text = _CampoOrdena
             ConjuntoDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ConjuntoDatos.CampoOrdena
+        ViewState("TipoOrdena") = ConjuntoDatos.TipoOrdena
         ConjuntoDatos.IDBodega = CType(txtIDBodega.Text, Long)
         If Not txtIDConjunto.Text = Nothing Then
             ConjuntoDatos.IDConjunto = Trim(txtIDConjunto.Text)

@@ -67,6 +67,10 @@ Partial Public Class mi_Traspasos
         ' Sorts by pallet ID ascending unless a column header was clicked.
         l_Movimiento_Class.CampoOrdena = "IDConjunto"
         l_Movimiento_Class.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            l_Movimiento_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            l_Movimiento_Class.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim l_DataSet As DataSet
         l_DataSet = l_Movimiento_Class.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaSinMovimientoPendiente)
@@ -111,6 +115,8 @@ Partial Public Class mi_Traspasos
             lblSort.Text = _CampoOrdena
             l_Movimiento_Class.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = l_Movimiento_Class.CampoOrdena
+        ViewState("TipoOrdena") = l_Movimiento_Class.TipoOrdena
 
         l_Movimiento_Class.IDBodega = CLng(txtIDBodega.Text)
 

@@ -82,6 +82,10 @@ Public Class mi_TraspasosAutomaticos
         ' The default order is IDConjunto ascending, and lblSort is left as it is.
         w_Objeto.CampoOrdena = "IDConjunto"
         w_Objeto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            w_Objeto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            w_Objeto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim w_DS As DataSet
 
@@ -132,6 +136,8 @@ Public Class mi_TraspasosAutomaticos
             lblSort.Text = _CampoOrdena
             w_Objeto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = w_Objeto.CampoOrdena
+        ViewState("TipoOrdena") = w_Objeto.TipoOrdena
 
         w_Objeto.IDBodega = CLng(txtIDBodega.Text)
 

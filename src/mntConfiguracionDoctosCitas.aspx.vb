@@ -46,6 +46,10 @@ Public Class ConfiguracionDoctoCita
             .CampoOrdena = "CDC.IDBodega, CDC.IDCompania, CDC.IDTipoRecepcion, Entidad, Campo"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
 
             ' A missing session value converts to 0 here.
             .IDCompania = CLng(Session.Item("Cia"))
@@ -115,6 +119,8 @@ Public Class ConfiguracionDoctoCita
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
 
             .IDCompania = CLng(Session.Item("Cia"))
 

@@ -102,6 +102,10 @@ Public Class mon_MonitoreoAndenDetEntrada
         _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
         lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _RecepcionDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_RecepcionDoctoIngreso)
 
@@ -135,6 +139,8 @@ Public Class mon_MonitoreoAndenDetEntrada
             lblSort.Text = _CampoOrdena
             _RecepcionDoctoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _RecepcionDoctoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _RecepcionDoctoIngreso.TipoOrdena
 
         Grid(_RecepcionDoctoIngreso)
 

@@ -29,6 +29,10 @@ Public Class mon_MonitoreoAndenDetSalida
             .CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
             Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             .IDBodega = txtIDBodega.Text
             ' A reception found for this dock takes precedence. Only when none is set does the
             ' query fall back to every line on the dock.
@@ -109,6 +113,8 @@ Public Class mon_MonitoreoAndenDetSalida
                 Me.lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             .IDBodega = txtIDBodega.Text
             If Me.txtIDRecepcion.Text.Trim() <> Nothing Then
                 .IDRecepcionTransporte = Me.txtIDRecepcion.Text.Trim()

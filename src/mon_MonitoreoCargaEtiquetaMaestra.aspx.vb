@@ -27,6 +27,10 @@ Public Class mon_MonitoreoCargaEtiquetaMaestra
         objRegistroSurtido.CampoOrdena = "RS.EtiquetaMaestra"
         lblSort.Text = objRegistroSurtido.CampoOrdena
         objRegistroSurtido.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objRegistroSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objRegistroSurtido.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         objRegistroSurtido.IDEmbarque = Trim(txtIDEmbarque.Text)
         objRegistroSurtido.IDDetalleEmbarque = txtIDDetalleEmbarque.Text
         Dim ds As DataSet = objRegistroSurtido.Selecciona(RegistroSurtido_Class.TipoConsulta.PorCargarCargandoCargadaEtiquetaMaestra)
@@ -79,6 +83,8 @@ Public Class mon_MonitoreoCargaEtiquetaMaestra
             lblSort.Text = _CampoOrdena
             objRegistroSurtido.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objRegistroSurtido.CampoOrdena
+        ViewState("TipoOrdena") = objRegistroSurtido.TipoOrdena
         objRegistroSurtido.IDEmbarque = Trim(txtIDEmbarque.Text)
         objRegistroSurtido.IDDetalleEmbarque = txtIDDetalleEmbarque.Text
         ds = objRegistroSurtido.Selecciona(RegistroSurtido_Class.TipoConsulta.PorCargarCargandoCargadaEtiquetaMaestra)

@@ -189,6 +189,10 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         _RegistroSurtido_Classorio.CampoOrdena = "RS.IDCompania, RS.IDProducto"
         lblSort.Text = _RegistroSurtido_Classorio.CampoOrdena
         _RegistroSurtido_Classorio.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _RegistroSurtido_Classorio.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _RegistroSurtido_Classorio.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _RegistroSurtido_Classorio.EtiquetaMaestra = txtEtiquetaMaestra.Text.Trim
         ' In Visual Basic an empty string equals Nothing, so an empty state box adds no state
         ' filter.
@@ -247,6 +251,8 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
             lblSort.Text = _CampoOrdena
             _RegistroSurtido_Classorio.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _RegistroSurtido_Classorio.CampoOrdena
+        ViewState("TipoOrdena") = _RegistroSurtido_Classorio.TipoOrdena
 
         _RegistroSurtido_Classorio.EtiquetaMaestra = txtEtiquetaMaestra.Text.Trim
         If txtIDEstadoRegistroSurtido.Text <> Nothing Then _RegistroSurtido_Classorio.IDEstadoRegistroSurtido = CType(txtIDEstadoRegistroSurtido.Text.Trim, Integer)

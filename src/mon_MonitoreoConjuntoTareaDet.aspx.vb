@@ -52,6 +52,10 @@ Public Class mon_MonitoreoConjuntoTareaDet
         lblSort.Text = _Cliente.CampoOrdena
 
         _Cliente.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Cliente.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Cliente.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _Cliente.IDConjunto = txtIDConjunto.Text.Trim
 
         Dim _Datos As DataSet = _Cliente.Selecciona()
@@ -107,6 +111,8 @@ Public Class mon_MonitoreoConjuntoTareaDet
             lblSort.Text = _CampoOrdena
             _Cliente.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Cliente.CampoOrdena
+        ViewState("TipoOrdena") = _Cliente.TipoOrdena
 
         _Cliente.IDConjunto = txtIDConjunto.Text.Trim
 

@@ -154,6 +154,10 @@ Partial Class mon_MonitoreoContenedorDet
         _Conjunto.CampoOrdena = "IDConjunto"
         Me.lblSort.Text = _Conjunto.CampoOrdena
         _Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Me.Grid(_Conjunto)
 
@@ -188,6 +192,8 @@ Partial Class mon_MonitoreoContenedorDet
             Me.lblSort.Text = _CampoOrdena
             _Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = _Conjunto.TipoOrdena
         Me.Grid(_Conjunto)
 
         _Conjunto = Nothing

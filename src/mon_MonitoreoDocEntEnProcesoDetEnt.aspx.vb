@@ -228,6 +228,10 @@ Public Class mon_MonitoreoDocEntEnProcesoDetEnt
         _DetalleIngreso.CampoOrdena = "DI.IDDocumentoIngreso, DI.IDDetalleIngreso"
         lblSort.Text = _DetalleIngreso.CampoOrdena
         _DetalleIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Call Grid(_DetalleIngreso)
 
@@ -258,6 +262,8 @@ Public Class mon_MonitoreoDocEntEnProcesoDetEnt
             lblSort.Text = _CampoOrdena
             _DetalleIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleIngreso.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleIngreso.TipoOrdena
 
         Call Grid(_DetalleIngreso)
 

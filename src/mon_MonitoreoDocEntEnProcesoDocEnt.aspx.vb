@@ -180,6 +180,10 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
         Me.lblSort.Text = oDocto.CampoOrdena
 
         oDocto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oDocto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oDocto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The warehouse and company must be numeric, because CLng throws on empty text.
         oDocto.IDBodega = CLng(Me.txtIDBodega.Text)
         oDocto.IDCompania = CLng(Me.txtIDCompania.Text)
@@ -283,6 +287,8 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
             Me.lblSort.Text = _CampoOrdena
             oDocto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDocto.CampoOrdena
+        ViewState("TipoOrdena") = oDocto.TipoOrdena
 
         oDocto.IDBodega = CLng(Me.txtIDBodega.Text)
         oDocto.IDCompania = CLng(Me.txtIDCompania.Text)

@@ -134,6 +134,10 @@ Public Class mon_MonitoreoDocSalEnProcesoDetSal
         _DetalleSalida.CampoOrdena = "DetS.IDDocumentoSalida, DetS.IDDetalleSalida, DetS.IDSubdetalleSalida"
         lblSort.Text = _DetalleSalida.CampoOrdena
         _DetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_DetalleSalida)
 
@@ -170,6 +174,8 @@ Public Class mon_MonitoreoDocSalEnProcesoDetSal
             lblSort.Text = _CampoOrdena
             _DetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleSalida.TipoOrdena
 
         Grid(_DetalleSalida)
 

@@ -39,6 +39,10 @@ Partial Class mon_MonitoreoDocSalEnProcesoDocSal
         md.CampoOrdena = "DS.IDDocumentoSalida"
         lblSort.Text = md.CampoOrdena
         md.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            md.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            md.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' CLng throws if the stored warehouse or company value is empty or not numeric.
         md.IDBodega = CLng(txtIDBodega.Text)
         md.IDCompania = CLng(txtIDCompania.Text)
@@ -134,6 +138,8 @@ Partial Class mon_MonitoreoDocSalEnProcesoDocSal
             lblSort.Text = _CampoOrdena
             md.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = md.CampoOrdena
+        ViewState("TipoOrdena") = md.TipoOrdena
         md.IDBodega = CLng(txtIDBodega.Text)
         md.IDCompania = CLng(txtIDCompania.Text)
 

@@ -185,6 +185,10 @@ Public Class mon_MonitoreoEmbarqueDet
         _DetalleEmbarque.CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
         lblSort.Text = _DetalleEmbarque.CampoOrdena
         _DetalleEmbarque.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleEmbarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_DetalleEmbarque)
 
@@ -216,6 +220,8 @@ Public Class mon_MonitoreoEmbarqueDet
             lblSort.Text = _CampoOrdena
             _DetalleEmbarque.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleEmbarque.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleEmbarque.TipoOrdena
 
         Grid(_DetalleEmbarque)
 

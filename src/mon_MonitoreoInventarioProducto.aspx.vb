@@ -102,6 +102,10 @@ Public Class mon_MonitoreoInventarioProducto
         lblSort.Text = Detalle.CampoOrdena
 
         Detalle.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Detalle.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Detalle.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The query always uses the session company, even when the IDCompania query string filled
         ' txtIDCompania with another value.
         Detalle.IDCompania = CLng(Session("Cia"))
@@ -255,6 +259,8 @@ Public Class mon_MonitoreoInventarioProducto
             lblSort.Text = _CampoOrdena
             Detalle.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Detalle.CampoOrdena
+        ViewState("TipoOrdena") = Detalle.TipoOrdena
 
 
         Detalle.IDCompania = CLng(Session("Cia"))

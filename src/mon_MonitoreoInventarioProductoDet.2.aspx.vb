@@ -41,6 +41,10 @@ Partial Class mon_MonitoreoInventarioProductoDetConjunto
         obj.CampoOrdena = "C.IDConjunto"
         lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         obj.IDBodega = CLng(txtIDBodega.Text)
         obj.IDCompania = CLng(txtIDCompania.Text)
@@ -117,6 +121,8 @@ Partial Class mon_MonitoreoInventarioProductoDetConjunto
             lblSort.Text = _CampoOrdena
             obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = obj.CampoOrdena
+        ViewState("TipoOrdena") = obj.TipoOrdena
 
         obj.IDBodega = CLng(txtIDBodega.Text)
         obj.IDBodega = CLng(txtIDBodega.Text)

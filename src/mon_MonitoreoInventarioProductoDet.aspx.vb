@@ -44,6 +44,10 @@ Public Class mon_MonitoreoInventarioProductoDet
         ' ASC.
         lblSort.Text = oConj.CampoOrdena
         oConj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oConj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oConj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' The text must be numeric and fit in an Integer; otherwise the conversion throws.
         oConj.IDBodega = CInt(CLng(txtIDBodega.Text))
         oConj.IDCompania = CInt(CLng(txtIDCompania.Text))
@@ -111,6 +115,8 @@ Public Class mon_MonitoreoInventarioProductoDet
             Me.lblSort.Text = _CampoOrdena
             oConj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oConj.CampoOrdena
+        ViewState("TipoOrdena") = oConj.TipoOrdena
         oConj.IDBodega = CInt(CLng(txtIDBodega.Text))
         oConj.IDCompania = CInt(CLng(txtIDCompania.Text))
         oConj.IDProducto = txtIDProducto.Text.Trim

@@ -31,6 +31,10 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
         lblSort.Text = iInventario.CampoOrdena
 
         iInventario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            iInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            iInventario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         iInventario.IDConjunto = txtIDConjunto.Text.Trim
 
@@ -92,6 +96,8 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
 
             iInventario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = iInventario.CampoOrdena
+        ViewState("TipoOrdena") = iInventario.TipoOrdena
 
         iInventario.IDConjunto = txtIDConjunto.Text.Trim
 

@@ -85,6 +85,10 @@ Public Class mon_MonitoreoProducto
         ' expression, so the first column click after this always sorts ASC.
         lblSort.Text = o_Producto.CampoOrdena
         o_Producto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o_Producto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o_Producto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
         o_Producto.IDCompania = txtIDCompania.Text
         txtNombreCompania.Text = Compania_Class.readIndex(txtIDCompania.Text)
@@ -162,6 +166,8 @@ Public Class mon_MonitoreoProducto
             lblSort.Text = _CampoOrdena
             oProducto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oProducto.CampoOrdena
+        ViewState("TipoOrdena") = oProducto.TipoOrdena
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
         oProducto.IDCompania = txtIDCompania.Text
         txtNombreCompania.Text = Compania_Class.readIndex(txtIDCompania.Text)

@@ -71,6 +71,10 @@ Public Class mon_MonitoreoProductoSinPicking
         _Producto.CampoOrdena = "P.IDCompania, P.IDProducto"
         lblSort.Text = _Producto.CampoOrdena
         _Producto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Producto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Producto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
 
 
@@ -125,6 +129,8 @@ Public Class mon_MonitoreoProductoSinPicking
             lblSort.Text = _CampoOrdena
             _Producto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Producto.CampoOrdena
+        ViewState("TipoOrdena") = _Producto.TipoOrdena
 
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
 

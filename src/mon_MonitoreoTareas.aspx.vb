@@ -38,6 +38,10 @@ Public Class mon_MonitoreoTareas
         lblSort.Text = objTar.CampoOrdena
 
         objTar.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objTar.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objTar.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         '#2 - Asigna valores del embarque actual
         objTar.IDBodega = CType(txtIDBodega.Text, Long)
@@ -96,6 +100,8 @@ Public Class mon_MonitoreoTareas
             lblSort.Text = _CampoOrdena
             objTar.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objTar.CampoOrdena
+        ViewState("TipoOrdena") = objTar.TipoOrdena
 
 
         '#2 - Asigna valores del embarque actual

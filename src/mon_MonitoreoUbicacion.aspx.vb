@@ -96,6 +96,10 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
         oCta.CampoOrdena = "U.IDBodega, U.IDUbicacion"
         lblSort.Text = oCta.CampoOrdena
         oCta.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oCta.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oCta.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' se asigna el contenido de la forma a la clase
         If Me.txtIDBodega.Text <> Nothing Then oCta.IDBodega = CLng(Me.txtIDBodega.Text)
@@ -188,6 +192,8 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
             lblSort.Text = _CampoOrdena
             oCta.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oCta.CampoOrdena
+        ViewState("TipoOrdena") = oCta.TipoOrdena
 
         ' se asigna el contenido de la forma a la clase
         If Me.txtIDBodega.Text <> Nothing Then oCta.IDBodega = CLng(Me.txtIDBodega.Text)

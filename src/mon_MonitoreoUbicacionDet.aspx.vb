@@ -30,6 +30,10 @@ Public Class mon_MonitoreoUbicacionDet
         o.CampoOrdena = "IDConjunto"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            o.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            o.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' These IDs must be numeric text; an empty or non-numeric value makes the conversion
         ' throw.
         o.IDBodega = CType(txtIDBodega.Text, Long)
@@ -83,6 +87,8 @@ Public Class mon_MonitoreoUbicacionDet
             lblSort.Text = _CampoOrdena
             o.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = o.CampoOrdena
+        ViewState("TipoOrdena") = o.TipoOrdena
         o.IDBodega = CType(txtIDBodega.Text, Long)
         o.IDCompania = CType(txtIDCompania.Text, Long)
         o.IDUbicacion = CType(txtIDUbicacion.Text, Long)

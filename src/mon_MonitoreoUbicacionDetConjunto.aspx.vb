@@ -70,6 +70,10 @@ Public Class mon_MonitoreoUbicacionDetConjunto
         TransConjunto.CampoOrdena = "TC.IDConjunto" 'Este es el Order Default
         lblSort.Text = TransConjunto.CampoOrdena
         TransConjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            TransConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            TransConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         TransConjunto.IDConjunto = txtIDConjunto.Text.Trim
         oRecordset = TransConjunto.Selecciona
         If TransConjunto.Err Then
@@ -121,6 +125,8 @@ Public Class mon_MonitoreoUbicacionDetConjunto
             lblSort.Text = _CampoOrdena
             TransConjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = TransConjunto.CampoOrdena
+        ViewState("TipoOrdena") = TransConjunto.TipoOrdena
         TransConjunto.IDConjunto = txtIDConjunto.Text.Trim
         oRecordset = TransConjunto.Selecciona
         If TransConjunto.Err Then

@@ -44,6 +44,10 @@ Partial Class CalendarioCompra
         [myClass].CampoOrdena = "CC.IDBodega, CC.IDCompania, CC.IDDivisionProducto, CC.Dia"
         lblSort.Text = [myClass].CampoOrdena
         [myClass].TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            [myClass].CampoOrdena = CStr(ViewState("CampoOrdena"))
+            [myClass].TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         [myClass].IDCompania = CLng(Session("Cia"))
 
@@ -116,6 +120,8 @@ Partial Class CalendarioCompra
             lblSort.Text = _CampoOrdena
             [myClass].TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = [myClass].CampoOrdena
+        ViewState("TipoOrdena") = [myClass].TipoOrdena
 
         [myClass].IDCompania = CLng(Session("Cia"))
 

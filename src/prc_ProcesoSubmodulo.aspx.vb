@@ -25,6 +25,10 @@ Public Class ProcesoSubmodulo
         pProcesoSubModulo.CampoOrdena = "PSM.IDSistema, PSM.IDModulo, PSM.IDSubmodulo"
         Me.lblSort.Text = pProcesoSubModulo.CampoOrdena
         pProcesoSubModulo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            pProcesoSubModulo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            pProcesoSubModulo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         pProcesoSubModulo.IDSistema = txtIDSistema.Text
         pProcesoSubModulo.IDModulo = txtIDModulo.Text
@@ -89,6 +93,8 @@ Public Class ProcesoSubmodulo
             Me.lblSort.Text = _CampoOrdena
             pProcesoSubModulo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = pProcesoSubModulo.CampoOrdena
+        ViewState("TipoOrdena") = pProcesoSubModulo.TipoOrdena
         pProcesoSubModulo.IDSistema = txtIDSistema.Text
         pProcesoSubModulo.IDModulo = txtIDModulo.Text
         pProcesoSubModulo.IDSubModulo = txtIDSubmodulo.Text

@@ -33,6 +33,10 @@ Public Class Caducidad
         Campos.CampoOrdena = "IDCaducidad"
         lblSort.Text = Campos.CampoOrdena
         Campos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Campos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Campos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Blank or whitespace-only text compares equal to Nothing after Trim, so it lists every
         ' row instead of searching.
@@ -96,6 +100,8 @@ Salta:
             lblSort.Text = _CampoOrdena
             Campos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Campos.CampoOrdena
+        ViewState("TipoOrdena") = Campos.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             MyTable = Campos.Selecciona()

@@ -279,6 +279,10 @@ Public Class prod_CompraProducto
         ' sorts ASC.
         lblSort.Text = vl_consulta.CampoOrdena
         vl_consulta.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            vl_consulta.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            vl_consulta.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Both IDs must be numeric text, since CLng throws on an empty or non-numeric box.
         vl_consulta.IDBodega = CLng(txtIDBodega.Text)
@@ -325,6 +329,8 @@ Public Class prod_CompraProducto
             lblSort.Text = _CampoOrdena
             vl_consulta.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = vl_consulta.CampoOrdena
+        ViewState("TipoOrdena") = vl_consulta.TipoOrdena
 
         vl_consulta.IDBodega = CLng(txtIDBodega.Text)
         vl_consulta.IDCompania = CLng(txtIDCompania.Text)

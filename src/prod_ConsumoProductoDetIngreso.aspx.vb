@@ -39,6 +39,10 @@ Partial Public Class prod_ConsumoProductoDetIngreso
         oConsultas.CampoOrdena = "DI.IDDocumentoIngreso"
         lblSort.Text = oConsultas.CampoOrdena
         oConsultas.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oConsultas.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oConsultas.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         'Criterios de Filtrado
         oConsultas.IDBodega = txtIDBodega.Text
         oConsultas.IDCompania = txtIDCompania.Text
@@ -91,6 +95,8 @@ Partial Public Class prod_ConsumoProductoDetIngreso
             lblSort.Text = _CampoOrdena
             oConsultas.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oConsultas.CampoOrdena
+        ViewState("TipoOrdena") = oConsultas.TipoOrdena
         'Criterios de Filtrado
         oConsultas.IDBodega = txtIDBodega.Text
         oConsultas.IDCompania = txtIDCompania.Text

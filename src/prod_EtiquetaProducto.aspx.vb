@@ -67,6 +67,10 @@ Public Class prod_EtiquetaProducto
         ' sorts ascending.
         lblSort.Text = prod.CampoOrdena
         prod.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            prod.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            prod.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'Si se asigna compañía
         prod.IDCompania = CLng(txtIDCompania.Text)
@@ -139,6 +143,8 @@ Public Class prod_EtiquetaProducto
             lblSort.Text = _CampoOrdena
             prod.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = prod.CampoOrdena
+        ViewState("TipoOrdena") = prod.TipoOrdena
 
         'Si se asigna compañía
         prod.IDCompania = CLng(txtIDCompania.Text)

@@ -45,6 +45,10 @@ Public Class prod_ProductividadUsuarioConsolidadoDet
         oTransConjuntoDet.CampoOrdena = "Trans.IDUsuario"
         lblSort.Text = oTransConjuntoDet.CampoOrdena
         oTransConjuntoDet.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oTransConjuntoDet.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oTransConjuntoDet.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         oTransConjuntoDet.IDBodega = CLng(txtIDBodega.Text)
         oTransConjuntoDet.IDCompania = CLng(txtIDCompania.Text)
@@ -123,6 +127,8 @@ Public Class prod_ProductividadUsuarioConsolidadoDet
             lblSort.Text = _CampoOrdena
             oTransConjuntoDet.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oTransConjuntoDet.CampoOrdena
+        ViewState("TipoOrdena") = oTransConjuntoDet.TipoOrdena
 
         oTransConjuntoDet.IDBodega = CLng(txtIDBodega.Text)
         oTransConjuntoDet.IDCompania = CLng(txtIDCompania.Text)

@@ -62,6 +62,10 @@ Public Class prod_ProductividadUsuarioConsolidadoDetTipoTransaccion
         Conjunto.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
         lblSort.Text = Conjunto.CampoOrdena
         Conjunto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Conjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Conjunto.IDBodega = CLng(txtIDBodega.Text)
         Conjunto.IDCompania = CLng(txtIDCompania.Text)
@@ -127,6 +131,8 @@ Public Class prod_ProductividadUsuarioConsolidadoDetTipoTransaccion
             lblSort.Text = _CampoOrdena
             Conjunto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Conjunto.CampoOrdena
+        ViewState("TipoOrdena") = Conjunto.TipoOrdena
 
         Conjunto.IDBodega = CLng(txtIDBodega.Text)
         Conjunto.IDCompania = CLng(txtIDCompania.Text)

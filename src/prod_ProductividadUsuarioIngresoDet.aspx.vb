@@ -51,6 +51,10 @@ Partial Class prod_ProductividadUsuarioIngresoDet
         Trans_Obj.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
         lblSort.Text = Trans_Obj.CampoOrdena
         Trans_Obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Trans_Obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Trans_Obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Trans_Obj.IDBodega = CLng(Me.txtIDBodega.Text)
         Trans_Obj.IDCompania = CLng(Me.txtIDCompania.Text)
 
@@ -124,6 +128,8 @@ Partial Class prod_ProductividadUsuarioIngresoDet
             Me.lblSort.Text = _CampoOrdena
             Trans_Obj.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Trans_Obj.CampoOrdena
+        ViewState("TipoOrdena") = Trans_Obj.TipoOrdena
 
         Trans_Obj.IDBodega = CLng(Me.txtIDBodega.Text)
         Trans_Obj.IDCompania = CLng(Me.txtIDCompania.Text)

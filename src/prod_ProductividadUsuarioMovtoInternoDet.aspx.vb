@@ -52,6 +52,10 @@ Partial Class prod_ProductividadUsuarioMovtoInternoDet
         laConsulta.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
         lblSort.Text = laConsulta.CampoOrdena
         laConsulta.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            laConsulta.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            laConsulta.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         laConsulta.IDBodega = CLng(txtIDBodega.Text)
         laConsulta.IDCompania = CLng(txtIDCompania.Text)
@@ -127,6 +131,8 @@ Partial Class prod_ProductividadUsuarioMovtoInternoDet
             lblSort.Text = _CampoOrdena
             laConsulta.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = laConsulta.CampoOrdena
+        ViewState("TipoOrdena") = laConsulta.TipoOrdena
 
         laConsulta.IDBodega = CLng(txtIDBodega.Text)
         laConsulta.IDCompania = CLng(txtIDCompania.Text)

@@ -57,6 +57,10 @@ Public Class prod_ProductividadUsuarioSalidaDet
         Tabla.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
         lblSort.Text = Tabla.CampoOrdena
         Tabla.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Tabla.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Tabla.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         '--- Aplica filtros ----
         '- Existencias -
@@ -133,6 +137,8 @@ Public Class prod_ProductividadUsuarioSalidaDet
             lblSort.Text = _CampoOrdena
             Tabla.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Tabla.CampoOrdena
+        ViewState("TipoOrdena") = Tabla.TipoOrdena
 
         '------------------- Aplica filtros ------------------
         '- Existencias -

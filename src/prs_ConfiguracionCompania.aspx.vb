@@ -38,6 +38,10 @@ Public Class ConfiguracionCompania
         lblSort.Text = detSvr.CampoOrdena
 
         detSvr.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            detSvr.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            detSvr.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         detSvr.IDCompania = Session("Cia")
 
@@ -130,6 +134,8 @@ SalirFinal:
             detSvr.TipoOrdena = "ASC"
 
         End If
+        ViewState("CampoOrdena") = detSvr.CampoOrdena
+        ViewState("TipoOrdena") = detSvr.TipoOrdena
         detSvr.IDCompania = Session("Cia")
 
         If Trim(txtBusqueda.Text) = vbNullString Then

@@ -80,6 +80,10 @@ Public Class ConfiguracionReabasto
         _ConfiguracionReabasto.CampoOrdena = "CR.IDBodega"
         lblSort.Text = _ConfiguracionReabasto.CampoOrdena
         _ConfiguracionReabasto.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _ConfiguracionReabasto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _ConfiguracionReabasto.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_ConfiguracionReabasto)
 
@@ -116,6 +120,8 @@ Public Class ConfiguracionReabasto
             lblSort.Text = _CampoOrdena
             _ConfiguracionReabasto.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _ConfiguracionReabasto.CampoOrdena
+        ViewState("TipoOrdena") = _ConfiguracionReabasto.TipoOrdena
 
         Grid(_ConfiguracionReabasto)
 

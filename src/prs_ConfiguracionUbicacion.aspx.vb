@@ -35,6 +35,10 @@ Partial Public Class ConfiguracionUbicacion
                              "CU.IDEstadoArmado, CU.IDEstadoCalidad, CU.IDUsoUbicacion"
         lblSort.Text = campos.CampoOrdena
         campos.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            campos.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            campos.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' The listing is limited to the company held in the session.
         campos.IDCompania = CType(Session("Cia"), Long)
@@ -115,6 +119,8 @@ Partial Public Class ConfiguracionUbicacion
             lblSort.Text = _CampoOrdena
             campos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = campos.CampoOrdena
+        ViewState("TipoOrdena") = campos.TipoOrdena
 
         campos.IDCompania = CType(Session("Cia"), Long)
         If Trim(txtBusqueda.Text) = Nothing Then

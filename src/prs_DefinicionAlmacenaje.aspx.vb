@@ -32,6 +32,10 @@ Public Class DefinicionAlmacenaje
         ' descending.
         lblSort.Text = Catalogo.CampoOrdena
         Catalogo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Catalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Catalogo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' VB compares Nothing as an empty string, so a blank or whitespace-only search loads every
         ' record.
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -101,6 +105,8 @@ Public Class DefinicionAlmacenaje
             lblSort.Text = _CampoOrdena
             Catalogo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Catalogo.CampoOrdena
+        ViewState("TipoOrdena") = Catalogo.TipoOrdena
         If Trim(txtBusqueda.Text) = Nothing Then
             dts = Catalogo.Selecciona(False)
         Else

@@ -59,6 +59,10 @@ Public Class prs_DesfirmarUsuario
         usuario.CampoOrdena = "IDUsuario"
         lblSort.Text = usuario.CampoOrdena
         usuario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            usuario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            usuario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         usuario.IDUsuario = User.Identity.Name
         ' A blank or whitespace-only search box compares equal to Nothing in VB, so it runs the
         ' unfiltered query.
@@ -116,6 +120,8 @@ Public Class prs_DesfirmarUsuario
             lblSort.Text = _CampoOrdena
             usuario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = usuario.CampoOrdena
+        ViewState("TipoOrdena") = usuario.TipoOrdena
 
         ds = usuario.Selecciona(Usuario_Class.OpcionConsulta.SeleccionaConectadosBloqueados)
         If usuario.Err Then

@@ -33,6 +33,10 @@ Public Class DetallePDF
         ' any column sort the user picked.
         clsDetallePDF.CampoOrdena = "IDPDF, IDDetallePDF"
         clsDetallePDF.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            clsDetallePDF.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            clsDetallePDF.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Dim ds As DataSet = clsDetallePDF.Selecciona()
         If (clsDetallePDF.Err) Then
             Common_Class.DisplayError(Me, clsDetallePDF.ErrorStr, False)
@@ -65,6 +69,8 @@ Public Class DetallePDF
             lblSort.Text = _CampoOrdena
             clsDetallePDF.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = clsDetallePDF.CampoOrdena
+        ViewState("TipoOrdena") = clsDetallePDF.TipoOrdena
         clsDetallePDF.IDPDF = txtIDPDF.Text
         Dim ds As DataSet = clsDetallePDF.Selecciona
 

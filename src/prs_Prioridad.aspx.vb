@@ -35,6 +35,10 @@ Public Class Prioridad
         ' descending.
         lblSort.Text = objPrioridad.CampoOrdena
         objPrioridad.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objPrioridad.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objPrioridad.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'ejecuta la consulta para obtener los registros
         If Trim(txtBusqueda.Text) = Nothing Then
@@ -104,6 +108,8 @@ Public Class Prioridad
             lblSort.Text = _CampoOrdena
             objPrioridad.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objPrioridad.CampoOrdena
+        ViewState("TipoOrdena") = objPrioridad.TipoOrdena
 
         'ejecuta la consulta para obtener los registros
         If Trim(txtBusqueda.Text) = Nothing Then

@@ -33,6 +33,10 @@ Partial Public Class Ruta
         oRuta.CampoOrdena = "IDRuta"
         lblSort.Text = oRuta.CampoOrdena
         oRuta.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oRuta.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oRuta.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Dim dsRuta As DataSet
 
@@ -101,6 +105,8 @@ Partial Public Class Ruta
             Me.lblSort.Text = _CampoOrdena
             oRuta.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oRuta.CampoOrdena
+        ViewState("TipoOrdena") = oRuta.TipoOrdena
 
         Dim dsRuta As DataSet
 

@@ -75,6 +75,10 @@ Public Class SubModulo
         _Submodulo.CampoOrdena = "SM.IDSistema, SM.IDModulo, SM.IDSubModulo"
         lblSort.Text = _Submodulo.CampoOrdena
         _Submodulo.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _Submodulo.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _Submodulo.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_Submodulo)
 
@@ -108,6 +112,8 @@ Public Class SubModulo
             lblSort.Text = _CampoOrdena
             _Submodulo.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _Submodulo.CampoOrdena
+        ViewState("TipoOrdena") = _Submodulo.TipoOrdena
 
         Grid(_Submodulo)
 

@@ -99,6 +99,8 @@ Public Class TipoEtiquetaMaestra
             lblSort.Text = _CampoOrdena
             _TipoEtiquetaMaestra.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _TipoEtiquetaMaestra.CampoOrdena
+        ViewState("TipoOrdena") = _TipoEtiquetaMaestra.TipoOrdena
 
         Grid(_TipoEtiquetaMaestra)
 
@@ -111,6 +113,10 @@ Public Class TipoEtiquetaMaestra
         _TipoEtiquetaMaestra.CampoOrdena = "IDTipoEtiquetaMaestra"
         lblSort.Text = _TipoEtiquetaMaestra.CampoOrdena
         _TipoEtiquetaMaestra.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _TipoEtiquetaMaestra.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _TipoEtiquetaMaestra.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_TipoEtiquetaMaestra)
 

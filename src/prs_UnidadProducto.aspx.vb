@@ -43,6 +43,10 @@ Public Class UnidadProducto
             ' header sorts it descending.
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             ' Text that is empty or only spaces counts as no search, and all records are loaded.
             If Trim(txtBusqueda.Text) = vbNullString Then
                 ds = .Selecciona()
@@ -114,6 +118,8 @@ Public Class UnidadProducto
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
 
             If Trim(txtBusqueda.Text) = vbNullString Then
                 ds = .Selecciona()

@@ -48,6 +48,10 @@ Public Class Usuario
         oUsuario.CampoOrdena = "IDUsuario"
         lblSort.Text = oUsuario.CampoOrdena
         oUsuario.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oUsuario.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oUsuario.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' VB treats Nothing as an empty string here, so an empty or blank search box loads the
         ' unfiltered list.
@@ -115,6 +119,8 @@ Public Class Usuario
             lblSort.Text = _CampoOrdena
             oUsuario.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oUsuario.CampoOrdena
+        ViewState("TipoOrdena") = oUsuario.TipoOrdena
 
         If Trim(txtBusqueda.Text) = Nothing Then
             ds = oUsuario.Selecciona()

@@ -31,6 +31,10 @@ Public Class UsuarioBodegaCompania
         mySelect.CampoOrdena = "UBC.IDUsuario, UBC.IDBodega, UBC.IDCompania" 'default sort expression
         lblSort.Text = mySelect.CampoOrdena 'Save the sort expression - in case its needed somewhere else
         mySelect.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            mySelect.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            mySelect.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Rows are limited to the company in the session.
         mySelect.IDCompania = Session("Cia")
@@ -111,6 +115,8 @@ Public Class UsuarioBodegaCompania
             lblSort.Text = _CampoOrdena
             mySelect.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = mySelect.CampoOrdena
+        ViewState("TipoOrdena") = mySelect.TipoOrdena
 
         mySelect.IDCompania = Session("Cia")
 

@@ -43,6 +43,10 @@ Public Class Nave
         oNave.CampoOrdena = "N.IDBodega, IDNave"          '1.2
         lblSort.Text = oNave.CampoOrdena
         oNave.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oNave.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oNave.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' Obtiene los datos
         Dim ds As DataSet
@@ -119,6 +123,8 @@ Public Class Nave
             lblSort.Text = _CampoOrdena
             oNave.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oNave.CampoOrdena
+        ViewState("TipoOrdena") = oNave.TipoOrdena
 
         ' Obtiene los datos
         Dim ds As DataSet

@@ -33,6 +33,10 @@ Public Class rec_DocumentoIngresoPatio
         ObjDocumentoIngreso.CampoOrdena = "IDDocumentoIngreso"
         lblSort.Text = ObjDocumentoIngreso.CampoOrdena
         ObjDocumentoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            ObjDocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            ObjDocumentoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ObjDocumentoIngreso.IDBodega = ddlBodega.SelectedValue
         ObjDocumentoIngreso.IDCompania = Session("Cia")
@@ -82,6 +86,8 @@ Public Class rec_DocumentoIngresoPatio
             lblSort.Text = _CampoOrdena
             ObjDocumentoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = ObjDocumentoIngreso.CampoOrdena
+        ViewState("TipoOrdena") = ObjDocumentoIngreso.TipoOrdena
 
 
         ObjDocumentoIngreso.IDBodega = ddlBodega.SelectedValue

@@ -72,6 +72,10 @@ Partial Class rec_DocumentoIngreso
 			.CampoOrdena = "IDDocumentoIngreso"
 			Me.lblSort.Text = .CampoOrdena
 			.TipoOrdena = "ASC"
+			If ViewState("CampoOrdena") IsNot Nothing Then
+			    .CampoOrdena = CStr(ViewState("CampoOrdena"))
+			    .TipoOrdena = CStr(ViewState("TipoOrdena"))
+			End If
 			.IDBodega = Me.ddlBodega.SelectedValue
 			.IDCompania = Me.Session.Item("Cia")
 			' The user and variable name go to the query only when the working list is not
@@ -144,6 +148,8 @@ Partial Class rec_DocumentoIngreso
 				Me.lblSort.Text = _CampoOrdena
 				.TipoOrdena = "ASC"
 			End If
+			ViewState("CampoOrdena") = .CampoOrdena
+			ViewState("TipoOrdena") = .TipoOrdena
 
 			.IDBodega = Me.ddlBodega.SelectedValue
 			.IDCompania = Me.Session.Item("Cia")

@@ -77,6 +77,10 @@ Public Class rec_SalidaRecepcion
         RecepcionTransporte.CampoOrdena = "IDRecepcionTransporte"
         Me.lblSort.Text = RecepcionTransporte.CampoOrdena
         RecepcionTransporte.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            RecepcionTransporte.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            RecepcionTransporte.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         ' This throws if txtIDBodega is not numeric or is outside the Int32 range.
         RecepcionTransporte.IDBodega = CInt(CLng(Me.txtIDBodega.Text))
 
@@ -150,6 +154,8 @@ Public Class rec_SalidaRecepcion
             Me.lblSort.Text = _CampoOrdena
             RecepcionTransporte.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = RecepcionTransporte.CampoOrdena
+        ViewState("TipoOrdena") = RecepcionTransporte.TipoOrdena
 
         RecepcionTransporte.IDBodega = CInt(CLng(Me.txtIDBodega.Text))
 

@@ -26,6 +26,10 @@ Partial Public Class rec_TipoRecepcion
         Entidad.CampoOrdena = "IDTipoRecepcion"
         Me.lblSort.Text = Entidad.CampoOrdena
         Entidad.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Entidad.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Entidad.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' A blank or spaces-only search text equals Nothing here, so it lists every row.
         If Trim(Me.txtBusqueda.Text) = Nothing Then
@@ -74,6 +78,8 @@ Partial Public Class rec_TipoRecepcion
             Me.lblSort.Text = _CampoOrdena
             Entidad.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Entidad.CampoOrdena
+        ViewState("TipoOrdena") = Entidad.TipoOrdena
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then
             ds = Entidad.Selecciona(False)

@@ -127,6 +127,10 @@ Public Class sld_CierreSurtido
         d.CampoOrdena = "DetS.IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
         Me.lblSort.Text = d.CampoOrdena
         d.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            d.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            d.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         d.IDEmbarque = Me.txtEmbarque.Text.Trim
         d.IDDetalleEmbarque = CLng(Me.txtDetEmbarque.Text)
         ds = d.Selecciona(DetalleSalida_Class.TipoConsulta.DetallesDeDetalleEmbarque)
@@ -167,6 +171,8 @@ Public Class sld_CierreSurtido
             Me.lblSort.Text = _CampoOrdena
             d.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = d.CampoOrdena
+        ViewState("TipoOrdena") = d.TipoOrdena
         d.IDEmbarque = Me.txtEmbarque.Text.Trim
         d.IDDetalleEmbarque = CLng(Me.txtDetEmbarque.Text)
         ds = d.Selecciona(DetalleSalida_Class.TipoConsulta.DetallesDeDetalleEmbarque)

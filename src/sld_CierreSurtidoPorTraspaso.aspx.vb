@@ -99,6 +99,10 @@ Partial Public Class sld_CierreSurtidoPorTraspaso
         _DocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
         lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DocumentoSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_DocumentoSalida)
         _DocumentoSalida = Nothing
@@ -131,6 +135,8 @@ Partial Public Class sld_CierreSurtidoPorTraspaso
             lblSort.Text = _CampoOrdena
             _DocumentoSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DocumentoSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DocumentoSalida.TipoOrdena
 
         'muestra el grid 
         Grid(_DocumentoSalida)

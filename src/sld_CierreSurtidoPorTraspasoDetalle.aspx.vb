@@ -585,6 +585,10 @@ Partial Public Class sld_CierreSurtidoPorTraspasoDetalle
         With dDetalleSalida
             .CampoOrdena = "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida"
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             Call Grid(dDetalleSalida)
         End With
         dDetalleSalida = Nothing
@@ -611,6 +615,8 @@ Partial Public Class sld_CierreSurtidoPorTraspasoDetalle
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             Grid(dDetalleSalida)
         End With
         dDetalleSalida = Nothing

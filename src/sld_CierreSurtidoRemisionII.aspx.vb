@@ -202,6 +202,10 @@ Public Class sld_CierreSurtidoRemisionII
 		prmDetalleSalida.CampoOrdena = "DetS.IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
 		lblSort.Text = prmDetalleSalida.CampoOrdena
 		prmDetalleSalida.TipoOrdena = "ASC"
+		If ViewState("CampoOrdena") IsNot Nothing Then
+		    prmDetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+		    prmDetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+		End If
 		prmDetalleSalida.IDEmbarque = txtEmbarque.Text.Trim
 		prmDetalleSalida.IDDetalleEmbarque = CLng(txtDetEmbarque.Text)
 		dtsDetallesSalida = prmDetalleSalida.Selecciona(DetalleSalida_Class.TipoConsulta.DetallesDeDetalleEmbarque)
@@ -248,6 +252,8 @@ Public Class sld_CierreSurtidoRemisionII
 			lblSort.Text = _CampoOrdena
 			prmDetalleSalida.TipoOrdena = "ASC"
 		End If
+		ViewState("CampoOrdena") = prmDetalleSalida.CampoOrdena
+		ViewState("TipoOrdena") = prmDetalleSalida.TipoOrdena
 		prmDetalleSalida.IDEmbarque = txtEmbarque.Text.Trim
 		prmDetalleSalida.IDDetalleEmbarque = CLng(txtDetEmbarque.Text)
 		dtsDetallesSalida = prmDetalleSalida.Selecciona(DetalleSalida_Class.TipoConsulta.DetallesDeDetalleEmbarque)

@@ -67,6 +67,10 @@ Public Class sld_DetalleEmbarque
         ' returns to this order while lblSort keeps the last column clicked.
         _DetalleEmbarque.CampoOrdena = "IDEmbarque, IDDetalleEmbarque"
         _DetalleEmbarque.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleEmbarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         _dtsDetalleEmbarque = _DetalleEmbarque.Selecciona
 
@@ -116,6 +120,8 @@ Public Class sld_DetalleEmbarque
             lblSort.Text = _CampoOrdena
             _DetalleEmbarque.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleEmbarque.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleEmbarque.TipoOrdena
 
         _DetalleEmbarque.IDEmbarque = Trim(txtDocto.Text)
         _dtsDetalleEmbarque = _DetalleEmbarque.Selecciona

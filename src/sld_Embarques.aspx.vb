@@ -34,6 +34,10 @@ Public Class sld_Embarques
         ' header sorts it DESC.
         lblSort.Text = Embarque.CampoOrdena
         Embarque.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Embarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Embarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         ' setea variables segun bodega
 
@@ -108,6 +112,8 @@ Public Class sld_Embarques
             lblSort.Text = _CampoOrdena
             Embarque.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Embarque.CampoOrdena
+        ViewState("TipoOrdena") = Embarque.TipoOrdena
 
         ' setea variables segun bodega
         Embarque.IDBodega = CLng(txtBodegaID.Text)

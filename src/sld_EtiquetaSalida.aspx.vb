@@ -105,6 +105,10 @@ Partial Class sld_EtiquetaSalida
             .CampoOrdena = "DS.IDDocumentoSalida"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
             Grid(_DocumentoSalida:=objDocumentoSalida)
         End With
 
@@ -140,6 +144,8 @@ Partial Class sld_EtiquetaSalida
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = .CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
             '******************************************************************
             Grid(_DocumentoSalida:=objDocumentoSalida)
             '******************************************************************

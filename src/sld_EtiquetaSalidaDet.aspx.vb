@@ -184,6 +184,10 @@ Salida:
 
         _DetalleSalida.CampoOrdena = "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida"
         _DetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         Grid(_DetalleSalida)
 
@@ -217,6 +221,8 @@ Salida:
             lblSort.Text = _CampoOrdena
             _DetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleSalida.TipoOrdena
 
         Call Grid(_DetalleSalida)
 

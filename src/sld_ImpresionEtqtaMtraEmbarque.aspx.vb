@@ -98,6 +98,10 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
         _DetalleEmbarque.CampoOrdena = "DE.IDBodega, DE.IDAnden, DE.IDEmbarque, DE.IDDetalleEmbarque"
         Me.lblSort.Text = _DetalleEmbarque.CampoOrdena
         _DetalleEmbarque.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleEmbarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _DetalleEmbarque.IDBodega = CLng(Me.txtIDBodega.Text)
 
         Grid(_DetalleEmbarque)
@@ -137,6 +141,8 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
             Me.lblSort.Text = _CampoOrdena
             _DetalleEmbarque.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleEmbarque.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleEmbarque.TipoOrdena
 
         Grid(_DetalleEmbarque)
 

@@ -101,6 +101,10 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
         DetalleTareaSurtido.CampoOrdena = "EtiquetaMaestra"
         lblSort.Text = DetalleTareaSurtido.CampoOrdena
         DetalleTareaSurtido.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            DetalleTareaSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            DetalleTareaSurtido.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(DetalleTareaSurtido)
 
         DetalleTareaSurtido = Nothing
@@ -120,6 +124,8 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
             lblSort.Text = _CampoOrdena
             DetalleTareaSurtido.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = DetalleTareaSurtido.CampoOrdena
+        ViewState("TipoOrdena") = DetalleTareaSurtido.TipoOrdena
         Grid(DetalleTareaSurtido)
 
         DetalleTareaSurtido = Nothing

@@ -105,6 +105,10 @@ Public Class sld_RegistraFaltanteCargaCamion
         lblSort.Text = _DetalleEmbarque.CampoOrdena
 
         _DetalleEmbarque.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleEmbarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         _DetalleEmbarque.IDBodega = txtIDBodega.Text
 
@@ -142,6 +146,8 @@ Public Class sld_RegistraFaltanteCargaCamion
             lblSort.Text = _CampoOrdena
             _DetalleEmbarque.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleEmbarque.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleEmbarque.TipoOrdena
 
         Grid(_DetalleEmbarque)
 

@@ -71,6 +71,10 @@ Partial Public Class sld_SurtidoDetalleSalida
         _detalleSalida.CampoOrdena = "DETS.IDDocumentoSalida,DETS.IDDetalleSalida,DETS.IDSubDetalleSalida"
         Me.lblSort.Text = _detalleSalida.CampoOrdena
         _detalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _detalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _detalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         _detalleSalida.IDEmbarque = Me.txtEmbarque.Text.Trim
         _detalleSalida.IDDetalleEmbarque = CType(Me.txtDetEmbarque.Text, Long)
         _detalleSalidaDS = _detalleSalida.Selecciona(DetalleSalida_Class.TipoConsulta.DetallesPorSurtir)
@@ -117,6 +121,8 @@ Partial Public Class sld_SurtidoDetalleSalida
             _detalleSalida.TipoOrdena = "ASC"
 
         End If
+        ViewState("CampoOrdena") = _detalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = _detalleSalida.TipoOrdena
 
         _detalleSalida.IDEmbarque = Me.txtEmbarque.Text.Trim
         ' Throws if txtDetEmbarque is empty or non-numeric. This can only happen if the first load

@@ -95,6 +95,10 @@ Partial Class sld_SurtidoDocumentoSalida
         Privilegio.CampoOrdena = "DS.IDDocumentoSalida"
         Me.lblSort.Text = Privilegio.CampoOrdena
         Privilegio.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Privilegio.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            Privilegio.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(Privilegio)
         Privilegio = Nothing
 
@@ -129,6 +133,8 @@ Partial Class sld_SurtidoDocumentoSalida
             Me.lblSort.Text = _CampoOrdena
             Privilegio.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = Privilegio.CampoOrdena
+        ViewState("TipoOrdena") = Privilegio.TipoOrdena
 
         Grid(Privilegio)
         Privilegio = Nothing

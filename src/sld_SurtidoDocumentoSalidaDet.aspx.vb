@@ -1012,6 +1012,10 @@ Public Class sld_SurtidoDocumentoSalidaDet
         ' The default order uses the three key columns in ascending order.
         _DetalleSalida.CampoOrdena = "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida"
         _DetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_DetalleSalida)
         _DetalleSalida = Nothing
     End Sub
@@ -1041,6 +1045,8 @@ Public Class sld_SurtidoDocumentoSalidaDet
             Me.lblSort.Text = _CampoOrdena
             _DetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = _DetalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DetalleSalida.TipoOrdena
         Grid(_DetalleSalida)
         _DetalleSalida = Nothing
     End Sub

@@ -1405,6 +1405,10 @@ Public Class sld_SurtidoListaSurtido
         objDetalleTareaSurtido.CampoOrdena = "U.IDSector,U.IDPasillo,U.IDLado,U.Posx,U.PosY,DTS.IDProducto,DTS.IDTarea"
         lblSort.Text = objDetalleTareaSurtido.CampoOrdena
         objDetalleTareaSurtido.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            objDetalleTareaSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            objDetalleTareaSurtido.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(objDetalleTareaSurtido)
 
         objDetalleTareaSurtido = Nothing
@@ -1430,6 +1434,8 @@ Public Class sld_SurtidoListaSurtido
             lblSort.Text = _CampoOrdena
             objDetalleTareaSurtido.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = objDetalleTareaSurtido.CampoOrdena
+        ViewState("TipoOrdena") = objDetalleTareaSurtido.TipoOrdena
         Grid(objDetalleTareaSurtido)
 
         objDetalleTareaSurtido = Nothing

@@ -121,6 +121,10 @@ lSalida:
         _DocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
         lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _DocumentoSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Grid(_DocumentoSalida)
 
         _DocumentoSalida = Nothing
@@ -170,6 +174,8 @@ lSalida:
             _DocumentoSalida.TipoOrdena = "ASC"
 
         End If
+        ViewState("CampoOrdena") = _DocumentoSalida.CampoOrdena
+        ViewState("TipoOrdena") = _DocumentoSalida.TipoOrdena
 
         Grid(_DocumentoSalida)
 

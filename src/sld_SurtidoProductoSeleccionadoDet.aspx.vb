@@ -897,6 +897,10 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
 
         oDetalleSalida.CampoOrdena = "IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida"
         oDetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            oDetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            oDetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
 
         'carga grid
         Grid(oDetalleSalida)
@@ -925,6 +929,8 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
             lblSort.Text = _CampoOrdena
             oDetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = oDetalleSalida.CampoOrdena
+        ViewState("TipoOrdena") = oDetalleSalida.TipoOrdena
 
         'carga grid
         Grid(oDetalleSalida)

@@ -35,6 +35,10 @@ Public Class sld_TipoEmbarque
         EntidadC.CampoOrdena = "IDTipoEmbarque"
         lblSort.Text = EntidadC.CampoOrdena
         EntidadC.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            EntidadC.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            EntidadC.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
         Dim DtUsuario As DataSet
         If Trim(txtBusqueda.Text) = vbNullString Then
             DtUsuario = EntidadC.Selecciona(False)
@@ -76,6 +80,8 @@ Public Class sld_TipoEmbarque
             lblSort.Text = _CampoOrdena
             EntidadC.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena") = EntidadC.CampoOrdena
+        ViewState("TipoOrdena") = EntidadC.TipoOrdena
 
         Dim DtUsuario As DataSet
         If Trim(txtBusqueda.Text) = vbNullString Then
