@@ -118,7 +118,8 @@ Public Class CatalogosUbicacionTests
             N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
             Assert.Contains("Registros: 10", N.Texto)
             N.Llena(N.Nombre("chkPaginacion"), "on").LigaDelGrid(">")
-            Assert.Matches("Q7 Zona 7718.*Q7 Zona 7719.*Registros: 2", N.Texto)
+            ' The second page keeps the descending sort by name.
+            Assert.Matches("Q7 Zona 7711.*Q7 Zona 7710.*Registros: 2", N.Texto)
             Assert.DoesNotContain("Q7 Zona Norte", N.Texto)
 
             N.Abre(Editar)

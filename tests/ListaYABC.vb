@@ -65,23 +65,23 @@ Friend Module ListaYABC
     End Sub
 
     ' Searches the list so that it shows the rows named Prefijo & "01" to Filas (eleven unless told),
-    ' sorts them by Columna twice (descending; once where the list is already sorted by it, Clics 1),
-    ' then turns on "Paginación" (Filas - 1 a page), goes to page 2 and turns paging off again.
+    ' turns on "Paginación" (Filas - 1 a page), sorts the rows by Columna twice (descending; once where
+    ' the list is already sorted by it, Clics 1), goes to page 2, which keeps the sort, and turns paging
+    ' off again.
     Public Sub BuscaOrdenaYPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Columna As String, ByVal Prefijo As String,
                                           Optional ByVal Filas As Integer = 11, Optional ByVal Clics As Integer = 2)
-        Dim Ultima As String = Prefijo & Filas.ToString("00"), Penultima As String = Prefijo & (Filas - 1).ToString("00")
+        Dim Ultima As String = Prefijo & Filas.ToString("00"), Primera As String = Prefijo & "01"
         Busca(N, Campo, Valor)
         Assert.True(N.Texto.Contains("Registros: " & Filas), N.Texto & Regex.Match(N.Html, "showErrorScript[^<]*").Value)
+        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
         For i As Integer = 1 To Clics
             ClicEnGrid(N, Columna)
         Next
-        Assert.True(N.Texto.IndexOf(Ultima) < N.Texto.IndexOf(Prefijo & "01"), N.Texto)
-        N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-        Assert.Contains(Penultima, N.Texto)
-        Assert.DoesNotContain(Ultima, N.Texto)
-        ClicEnGrid(N, "2")
         Assert.Contains(Ultima, N.Texto)
-        Assert.DoesNotContain(Penultima, N.Texto)
+        Assert.DoesNotContain(Primera, N.Texto)
+        ClicEnGrid(N, "2")
+        Assert.Contains(Primera, N.Texto)
+        Assert.DoesNotContain(Ultima, N.Texto)
         ' Paging off again (the page keeps the choice for the user's next visit).
         N.Llena(N.Nombre("chkPaginacion"), "").Evento(N.Nombre("chkPaginacion"))
     End Sub

@@ -138,9 +138,10 @@ Public Class PermisosTests
             N.Llena(N.Nombre("chkPaginacion"), "on").LigaDelGrid(">")
             Assert.Contains("Registros: 2", N.Texto)
 
-            N.Sigue("PermisoNave_ABC.aspx?IDUsuario=Q2ADM&amp;IDBodega=1&amp;IDNave=7211")
+            ' Page 2 keeps the descending sort: it holds the two lowest naves.
+            N.Sigue("PermisoNave_ABC.aspx?IDUsuario=Q2ADM&amp;IDBodega=1&amp;IDNave=7200")
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
-            Assert.Contains("value=""Nave Q2 7211""", N.Html)
+            Assert.Contains("value=""Nave Q2 7200""", N.Html)
             Assert.Contains("value=""Modificar""", N.Html)
             N.Clic(N.Nombre("cmdBorrar"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)

@@ -8,7 +8,8 @@ Public Class SeguridadTests
 
     ' On a list page: searches Campo = Valor (Total rows, the seeded OPERADOR not among them), sorts
     ' twice by the column headed Columna (descending: Primero shows before Ultimo), ticks paging and
-    ' goes to page 2 (PorPagina rows on the first page, the rest on the second).
+    ' goes to page 2 (PorPagina rows on the first page, the rest on the second), which keeps the sort
+    ' (Ultimo there, Primero not), and back to page 1.
     Private Shared Sub BuscaOrdenaPagina(ByVal N As Navegador, ByVal Campo As String, ByVal Valor As String, ByVal Total As Integer,
                                          ByVal Columna As String, ByVal Primero As String, ByVal Ultimo As String, ByVal PorPagina As Integer)
         N.Busca(Campo, Valor)
@@ -21,6 +22,9 @@ Public Class SeguridadTests
         Assert.Matches("Registros: " & PorPagina & "(?!\d)", N.Texto)
         N.LigaDelGrid("2")
         Assert.Matches("Registros: " & (Total - PorPagina) & "(?!\d)", N.Texto)
+        Assert.Contains(Ultimo, N.Texto)
+        Assert.DoesNotContain(Primero, N.Texto)
+        N.LigaDelGrid("1")
     End Sub
 
     ' A user of the tests, active (not connected) and operative unless told.
