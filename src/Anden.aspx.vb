@@ -71,8 +71,8 @@ Public Class Anden
     End Sub
 
     ''' <summary>
-    ''' Filtering, paging and switching paging all come here. Each one returns to the default
-    ''' ascending order and replaces lblSort, which ends any descending toggle.
+    ''' Filtering, paging and switching paging all come here. Each one keeps the last column
+    ''' sort (the default ascending order until one is chosen) and replaces lblSort.
     ''' </summary>
     Private Sub refreshGrid()
         ' 
@@ -233,7 +233,7 @@ Public Class Anden
 
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The index must be set before rebinding. The rebind uses the default sort.
+        ' The index must be set before rebinding. The rebind keeps the last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -24,8 +24,8 @@ Public Class Area
     Private Sub refreshGrid()
         Dim objRs As New Area_Class
 
-        ' This no-argument refresh always resets to the default ascending order, so paging,
-        ' filtering or toggling paging drops a column sort chosen earlier.
+        ' This no-argument refresh keeps the last column sort (the default ascending order until
+        ' one is chosen), so paging, filtering or toggling paging keeps a column sort chosen earlier.
         objRs.CampoOrdena = "A.IDBodega, A.IDNave, IDArea"
         lblSort.Text = objRs.CampoOrdena
         objRs.TipoOrdena = "ASC"

@@ -32,8 +32,8 @@ Public Class Armado
         Dim o As New Armado_Class
         Dim rs As DataSet
 
-        ' Every plain refresh (paging, filter, checkbox) goes back to IDArmado ascending and
-        ' records it, so a later click on IDArmado sorts DESC.
+        ' Every plain refresh (paging, filter, checkbox) keeps the last column sort (IDArmado
+        ' ascending until one is chosen) and records IDArmado, so a later click on IDArmado sorts DESC.
         o.CampoOrdena = "IDArmado"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"

@@ -217,8 +217,8 @@ Public Class BodegaCompaniaCajon
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The index must be set before the rebind. The no-argument refresh restores the
-        ' default sort, so changing page drops any column sort the user picked.
+        ' The index must be set before the rebind. The no-argument refresh keeps the last
+        ' column sort, so changing page keeps any column sort the user picked.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

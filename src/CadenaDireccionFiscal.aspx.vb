@@ -215,8 +215,8 @@ Public Class CadenaDireccionFiscal
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This overload sorts by CDF.IDDestino ASC, so a column sort does not carry over to the
-        ' new page.
+        ' This overload keeps the last column sort (CDF.IDDestino ASC until one is chosen), so a
+        ' column sort carries over to the new page.
         refreshGrid()
     End Sub
 

@@ -15,8 +15,9 @@ Public Class ClienteDestino
 
 #Region " Procedimientos Locales"
     ''' <summary>
-    ''' Reloads the grid sorted by IDClienteDestino ascending. Paging, filtering and the paging
-    ''' checkbox all come through here, so any column sort the user chose is dropped.
+    ''' Reloads the grid in the last column sort (IDClienteDestino ascending until one is chosen).
+    ''' Paging, filtering and the paging checkbox all come through here, so any column sort the
+    ''' user chose is kept.
     ''' </summary>
     Private Sub refreshGrid()
         Dim Cls As New ClienteDestino_Class

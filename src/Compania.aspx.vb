@@ -36,8 +36,8 @@ Public Class Compania
         Dim Obj As New Compania_Class
         Dim ds As DataSet
 
-        ' Every call without a field sorts by IDCompania ASC and records it in lblSort. A later
-        ' click on that column then sorts DESC.
+        ' Every call without a field keeps the last column sort (IDCompania ASC until one is chosen)
+        ' and records IDCompania in lblSort. A later click on that column then sorts DESC.
         Obj.CampoOrdena = "IDCompania"
         lblSort.Text = Obj.CampoOrdena
         Obj.TipoOrdena = "ASC"
@@ -224,7 +224,7 @@ Public Class Compania
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new index must be set before rebinding. The sort returns to IDCompania ASC.
+        ' The new index must be set before rebinding. The last column sort is kept.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         Me.refreshGrid()
     End Sub

@@ -230,7 +230,7 @@ Public Class ConfiguracionCita
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' refreshGrid binds with the current index, so it must be set first. refreshGrid() also
-        ' resets the sort to the default.
+        ' keeps the last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -214,8 +214,8 @@ Public Class ConfiguracionDoctoSalida
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new index must be set before refreshGrid binds the data. Paging also resets the sort
-        ' to the default order.
+        ' The new index must be set before refreshGrid binds the data. Paging also keeps the last
+        ' column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

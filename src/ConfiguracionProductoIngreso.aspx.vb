@@ -276,7 +276,7 @@ Partial Class ConfiguracionProductoIngreso
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         'Controla los datos a visualizar según la página en la que estemos
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This reloads with the default order, so any column sort chosen before is lost when
+        ' This reloads with the last column sort, so any column sort chosen before is kept when
         ' changing page.
         refreshGrid()
     End Sub
@@ -291,7 +291,7 @@ Partial Class ConfiguracionProductoIngreso
     End Sub
 
     ''' <summary>
-    ''' Like other reloads, this also resets the sort to the default order.
+    ''' Like other reloads, this also keeps the last column sort.
     ''' </summary>
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
         'Habilita/Deshabilita paginación

@@ -233,7 +233,7 @@ Public Class ConfiguracionSecuenciaB
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' The plain overload resets the sort to the default key, so changing pages drops any
+        ' The plain overload keeps the last column sort, so changing pages does not drop a
         ' column sort.
         refreshGrid()
     End Sub

@@ -225,8 +225,8 @@ Public Class ConfiguracionSurtidoPC
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page index is set before the rebind. refreshGrid uses the default sort, so any
-        ' header sort is dropped.
+        ' The page index is set before the rebind. refreshGrid keeps the last column sort, so a
+        ' header sort is kept.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -26,8 +26,8 @@ Public Class ConversionProducto
 #End Region
 
     ''' <summary>
-    ''' This always sorts by the default columns ascending and resets lblSort. Paging, filtering or
-    ''' toggling paging drops any column sort the user chose.
+    ''' This keeps the last column sort (the default columns ascending until one is chosen) and resets
+    ''' lblSort. Paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim objConversionProducto As New ConversionProducto_Class

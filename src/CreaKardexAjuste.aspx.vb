@@ -90,8 +90,8 @@ Public Class CreaKardexAjuste
         iReg = Nothing
     End Sub
     ''' <summary>
-    ''' This overload is used for sort clicks. The parameterless version always uses the default
-    ''' three-column ascending order.
+    ''' This overload is used for sort clicks. The parameterless version keeps the last column sort
+    ''' (the default three-column ascending order until one is chosen).
     ''' </summary>
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
         Dim iReg As New CreaKardexAjuste_Class

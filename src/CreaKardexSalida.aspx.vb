@@ -39,9 +39,9 @@ Public Class CreaKardexSalida
 
         o_busueda = New CreaKardexSalida_Class
 
-        ' This overload always sorts by the full default key ascending, so paging or filtering
-        ' drops any column sort. lblSort is set to the whole list, so the next header click never
-        ' counts as a repeat.
+        ' This overload keeps the last column sort (the full default key ascending until one is
+        ' chosen), so paging or filtering keeps it. lblSort is set to the whole list, so the next
+        ' header click never counts as a repeat.
         o_busueda.CampoOrdena = "CKS.IDBodega, CKS.IDCompania, CKS.IDTipoSalida, CKS.IDTipoTransaccion"
         lblSort.Text = o_busueda.CampoOrdena
         o_busueda.TipoOrdena = "ASC"

@@ -38,8 +38,8 @@ Public Class Destino
         Dim ds As DataSet
 
         o_Destino = New Destino_Class
-        ' This overload always sorts by IDDestino ascending, so paging, filtering and toggling
-        ' paging drop any column sort.
+        ' This overload keeps the last column sort (IDDestino ascending until one is chosen), so
+        ' paging, filtering and toggling paging keep it.
         o_Destino.CampoOrdena = "IDDestino"
         lblSort.Text = o_Destino.CampoOrdena
         o_Destino.TipoOrdena = "ASC"

@@ -122,7 +122,8 @@ Public Class EntidadABC
 #Region " Subs & Funtions "
 
     ''' <summary>
-    ''' Refreshes the grid sorted by the catalogue key in ascending order, with the current filter.
+    ''' Refreshes the grid in the last column sort (the catalogue key in ascending order until one
+    ''' is chosen), with the current filter.
     ''' lblSort is set to the key, so the next header click on the key sorts it DESC.
     ''' </summary>
     Private Sub refreshGrid()
@@ -580,8 +581,8 @@ Public Class EntidadABC
         '       no se selecciona o cuando se hace una busqueda
         '------------------------------------------------------------------------
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' refreshGrid() always sorts by the key in ascending order, so a sort picked from a column
-        ' header is not kept when moving to another page.
+        ' refreshGrid() keeps the last column sort (the key in ascending order until one is chosen),
+        ' so a sort picked from a column header is kept when moving to another page.
         refreshGrid()
     End Sub
 

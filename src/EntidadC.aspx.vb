@@ -90,8 +90,8 @@ Public Class EntidadC
     End Function
 
     ''' <summary>
-    ''' Every plain refresh, including paging, filtering and toggling paging, sorts ascending by the
-    ''' catalog's key column. Any column sort chosen earlier is dropped.
+    ''' Every plain refresh, including paging, filtering and toggling paging, keeps the last column
+    ''' sort (ascending by the catalog's key column until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
         Dim objEntidadC As Object

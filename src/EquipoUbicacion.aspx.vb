@@ -30,8 +30,8 @@ Public Class EquipoUbicacion
         Dim Datos As New EquipoUbicacion_Class
         Dim DatosDB As System.Data.DataSet
 
-        ' This is the default order for a plain refresh. It is also written to lblSort so a later
-        ' column click can be compared against it.
+        ' This is the default order for a plain refresh until a column sort is chosen. It is also
+        ' written to lblSort so a later column click can be compared against it.
         Datos.CampoOrdena = "EU.IDBodega, EU.IDEquipo, EU.IDUbicacion"
         lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"

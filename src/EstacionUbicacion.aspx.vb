@@ -36,8 +36,8 @@ Public Class EstacionUbicacion
 
         oDatos = New EstacionUbicacion_Class
 
-        ' Paging, filtering and the paging checkbox all use this overload, so they go back to this
-        ' default order.
+        ' Paging, filtering and the paging checkbox all use this overload, so they keep the last
+        ' column sort (this default order until one is chosen).
         oDatos.CampoOrdena = "EU.IDBodega, EU.IDEstacion, EU.IDUbicacion"
 
         lblSort.Text = oDatos.CampoOrdena

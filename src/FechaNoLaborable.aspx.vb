@@ -34,8 +34,9 @@ Public Class FechaNoLaborable
 #End Region
 
     ''' <summary>
-    ''' Always sorts ascending by IDFechaNoLaborable and stores that field in lblSort, so a first
-    ''' click on that column's header then sorts it descending.
+    ''' Keeps the last column sort (ascending by IDFechaNoLaborable until one is chosen) and stores
+    ''' IDFechaNoLaborable in lblSort, so a first click on that column's header then sorts it
+    ''' descending.
     ''' </summary>
     Private Sub refreshGrid()
         Dim DocumentType As New FechaNoLaborable_Class

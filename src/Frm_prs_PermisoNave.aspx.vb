@@ -231,8 +231,8 @@ Public Class PermisoNave
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page index must be set before the reload. The reload with no arguments goes back to
-        ' the default order, so changing page drops any column sort.
+        ' The page index must be set before the reload. The reload with no arguments keeps the
+        ' last column sort, so changing page keeps any column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

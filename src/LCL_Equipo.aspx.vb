@@ -38,8 +38,8 @@ Public Class Equipo
         Dim dsTemp As DataSet
         Dim Registros As Equipo_Class
         Registros = New Equipo_Class
-        ' The parameterless overload always sorts by E.IDEquipo ascending and overwrites lblSort.
-        ' Paging, filtering and toggling the checkbox therefore drop any column sort.
+        ' The parameterless overload keeps the last column sort (E.IDEquipo ascending until one is
+        ' chosen) and overwrites lblSort. Paging, filtering and toggling the checkbox keep the sort.
         Registros.CampoOrdena = "E.IDEquipo"
         lblSort.Text = Registros.CampoOrdena
         Registros.TipoOrdena = "ASC"

@@ -24,8 +24,8 @@ Public Class LineaTransporte
         Dim ObjDatos As New LineaTransporte_Class
         Dim DS As DataSet
 
-        ' Every refresh without a sort column goes back to ascending IDLineaTransporte. lblSort
-        ' keeps that field so a later click on its header gives DESC.
+        ' Every refresh without a sort column keeps the last column sort (ascending IDLineaTransporte
+        ' until one is chosen). lblSort keeps IDLineaTransporte so a later click on its header gives DESC.
         ObjDatos.CampoOrdena = "IDLineaTransporte"
         lblSort.Text = ObjDatos.CampoOrdena
         ObjDatos.TipoOrdena = "ASC"
@@ -196,8 +196,8 @@ Public Class LineaTransporte
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging rebinds through the overload that resets the order to ascending
-        ' IDLineaTransporte, so a column sort is not kept across pages.
+        ' Paging rebinds through the overload that keeps the last column sort, so a column sort is
+        ' kept across pages.
         Call refreshGrid()
     End Sub
 

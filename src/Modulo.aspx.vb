@@ -32,8 +32,8 @@ Public Class Modulo
 #End Region
 
     ''' <summary>
-    ''' Rebinds the grid in the default order, by system then module, always ascending, and applies
-    ''' the saved search text when there is any.
+    ''' Rebinds the grid in the last column sort (by system then module, ascending, until one is
+    ''' chosen) and applies the saved search text when there is any.
     ''' </summary>
     Private Sub refreshGrid()
         Dim ObjectHandle As Modulo_Class = New Modulo_Class()

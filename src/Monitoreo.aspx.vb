@@ -98,7 +98,7 @@ Partial Class mon_MonitoreoConjuntoTarea
         Dim Cj As New Conjunto_Class
         Dim ds As DataSet
 
-        ' The default order is always IDConjunto ascending, so paging and filtering drop any sort
+        ' The default order is IDConjunto ascending. Paging and filtering keep any sort
         ' chosen from a header.
         Cj.CampoOrdena = "C.IDConjunto"
         lblSort.Text = Cj.CampoOrdena
@@ -204,7 +204,7 @@ Partial Class mon_MonitoreoConjuntoTarea
                 DGDatos.DataBind()
                 RevisaTamanoGrid(chkPaginacion, TipoPaginacionMinima.PaginacionMinima1, DGDatos)
             Catch ex As Exception
-                ' Same recovery as in the default-sort overload: return to the first page and bind
+                ' Same recovery as in the no-argument overload: return to the first page and bind
                 ' again.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()

@@ -199,8 +199,8 @@ Public Class PDFCab
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid without an argument always resets the order to IDPDF ascending, so a page
-        ' change drops any column sort.
+        ' refreshGrid without an argument keeps the last column sort, so a page change keeps any
+        ' column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

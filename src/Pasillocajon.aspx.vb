@@ -234,7 +234,7 @@ Public Class PasilloCajon
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
 
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This uses the default order, so a column sort chosen earlier is not kept when the page
+        ' This keeps the last column sort, so a column sort chosen earlier is kept when the page
         ' changes.
         refreshGrid()
     End Sub

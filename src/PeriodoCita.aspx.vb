@@ -26,8 +26,8 @@ Partial Class PeriodoCita
 #Region " Rutinas para la búsqueda, paginación y ordenamiento "
 
     ''' <summary>
-    ''' The order is always reset to IDPeriodoCita ascending, so paging, filtering or toggling
-    ''' paging drops any column sort the user chose.
+    ''' The last column sort is kept (IDPeriodoCita ascending until one is chosen), so paging,
+    ''' filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim oPeriodoCita As New PeriodoCita_Class

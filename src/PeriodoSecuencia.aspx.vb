@@ -54,9 +54,9 @@ Public Class PeriodoSecuencia
         Dim o As New PeriodoSecuencia_Class
         Dim rs As DataSet
 
-        ' The no-argument refresh always sorts by IDPeriodoSecuencia ascending, so paging,
-        ' searching and toggling paging all go back to this order. lblSort is primed with the same
-        ' expression, so a first header click on that column sorts it descending.
+        ' The no-argument refresh keeps the last column sort, so paging, searching and toggling
+        ' paging keep it; until one is chosen it sorts by IDPeriodoSecuencia ascending. lblSort is
+        ' primed with that expression, so a first header click on that column sorts it descending.
         o.CampoOrdena = "IDPeriodoSecuencia"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"

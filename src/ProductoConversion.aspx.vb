@@ -24,9 +24,9 @@ Public Class ProductoConversion
 #Region " Mantenimiento de Tabla"
 
     ''' <summary>
-    ''' Default load: sorts ascending by company, then origin product. lblSort holds this composite
-    ''' value, which no column sort expression matches, so the first column click always sorts
-    ''' ascending.
+    ''' Default load: sorts ascending by company, then origin product, until a column sort is chosen,
+    ''' which is then kept. lblSort holds this composite value, which no column sort expression
+    ''' matches, so the first column click always sorts ascending.
     ''' </summary>
     Private Sub refreshGrid()
         Dim o As New ProductoConversion_Class
@@ -228,8 +228,7 @@ Public Class ProductoConversion
         End If
     End Sub
     ''' <summary>
-    ''' The new index must be set before refreshGrid binds. Paging rebinds with the default sort,
-    ''' not the last column sort.
+    ''' The new index must be set before refreshGrid binds. Paging rebinds with the last column sort.
     ''' </summary>
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         'Assign the new page num (index) to the DataGrid

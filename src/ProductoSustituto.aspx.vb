@@ -22,8 +22,8 @@ Public Class ProductoSustituto
 #End Region
 
     ''' <summary>
-    ''' Rebinds the grid in the default order. Page changes, filtering and the paging switch all
-    ''' come here, so any header sort is dropped.
+    ''' Rebinds the grid in the last column sort (the default order until one is chosen). Page
+    ''' changes, filtering and the paging switch all come here, so any header sort is kept.
     ''' </summary>
     Private Sub refreshGrid()
         Dim GralDB As New ProductoSustituto_Class

@@ -16,8 +16,8 @@ Public Class ConfiguracionUbicacionEtiq
     End Sub
 
     ''' <summary>
-    ''' Always binds in the default order (bodega, uso, tipo ascending) and resets lblSort, so
-    ''' paging, filtering or toggling paging drops any column sort the user chose.
+    ''' Binds in the last column sort (bodega, uso, tipo ascending until one is chosen) and resets
+    ''' lblSort, so paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim obj As New ConfiguracionUbicacionEtiq_Class

@@ -20,9 +20,9 @@ Public Class RangoDefinicionAlmacenaje
 
 #End Region
     ''' <summary>
-    ''' Binds the grid with the default four-column ascending sort. Paging, filtering and the paging
-    ''' checkbox all call this overload, so a column sort chosen by the user is dropped on those
-    ''' actions.
+    ''' Binds the grid with the last column sort (the default four-column ascending sort until one
+    ''' is chosen). Paging, filtering and the paging checkbox all call this overload, so a column
+    ''' sort chosen by the user is kept on those actions.
     ''' </summary>
     Private Sub refreshGrid()
         Dim dsDatos As DataSet

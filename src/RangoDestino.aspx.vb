@@ -208,8 +208,8 @@ Public Class RangoDestino
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() without arguments rebinds in the default order, so a column sort chosen
-        ' earlier is not kept when the page changes.
+        ' refreshGrid() without arguments rebinds in the last column sort, so a column sort chosen
+        ' earlier is kept when the page changes.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

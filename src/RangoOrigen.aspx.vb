@@ -288,7 +288,7 @@ Public Class RangoOrigen
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The new index must be set before the refresh, because binding uses CurrentPageIndex.
         ' Paging, filtering and the paging checkbox all call the overload without arguments, so
-        ' they reset any column sort to the default order.
+        ' they keep any column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         'Refresca el grid
         refreshGrid()

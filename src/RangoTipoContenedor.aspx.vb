@@ -27,8 +27,8 @@ Public Class RangoTipoContenedor
 
 #Region "LORSANIX"
     ''' <summary>
-    ''' Paging, filter and checkbox changes all rebuild through here, so each one drops any column
-    ''' sort and returns to the default order.
+    ''' Paging, filter and checkbox changes all rebuild through here, so each one keeps the last
+    ''' column sort (the default order until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
 
@@ -108,8 +108,7 @@ Public Class RangoTipoContenedor
 
     End Sub
     ''' <summary>
-    ''' Runs only for a header click. The sort lasts for that request only, because later refreshes
-    ''' use the default order.
+    ''' Runs only for a header click. Later refreshes keep the sort chosen here.
     ''' </summary>
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
 

@@ -33,8 +33,8 @@ Public Class RotacionABC
 
 #Region "subs y funciones genericos"
     ''' <summary>
-    ''' Paging, filtering and the paging checkbox all use this overload, so they reset the order to
-    ''' IDRotacionABC ascending whatever column was sorted last.
+    ''' Paging, filtering and the paging checkbox all use this overload, so they keep the column
+    ''' sorted last (IDRotacionABC ascending until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
         Dim odatos As New LORSANIX.RotacionABC_Class

@@ -25,8 +25,8 @@ Public Class RotacionSector
         Dim odatos As New RotacionSector_Class
         Dim oDataSet As DataSet
 
-        ' Every plain refresh, including paging and filtering, goes back to ascending
-        ' IDRotacionABC, so the next header click on IDRotacionABC sorts it descending.
+        ' Every plain refresh, including paging and filtering, keeps the last column sort and stores
+        ' IDRotacionABC in lblSort, so the next header click on IDRotacionABC sorts it descending.
         odatos.CampoOrdena = "IDRotacionABC"
         lblSort.Text = odatos.CampoOrdena
         odatos.TipoOrdena = "ASC"

@@ -244,7 +244,7 @@ Public Class SalidaTransaccion
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() rebuilds with the default order, so changing page drops a column sort.
+        ' refreshGrid() keeps the last column sort, so changing page does not drop a column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

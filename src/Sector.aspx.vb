@@ -24,8 +24,8 @@ Public Class Sector
 #End Region
 
     ''' <summary>
-    ''' This reloads in key order and drops any column sort, so paging, filtering and the paging
-    ''' checkbox all reset the sort.
+    ''' This reloads in the last column sort (key order until one is chosen), so paging, filtering
+    ''' and the paging checkbox all keep the sort.
     ''' </summary>
     Private Sub refreshGrid()
         Dim objs As New Sector_Class

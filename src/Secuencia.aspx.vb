@@ -399,8 +399,8 @@ Partial Class Secuencia
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page index is set before rebinding. refreshGrid() restores the default sort, so a
-        ' column sort chosen earlier is not kept.
+        ' The page index is set before rebinding. refreshGrid() keeps the last column sort, so a
+        ' column sort chosen earlier is kept.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -35,8 +35,8 @@ Public Class SecuenciaB
     End Function
 
     ''' <summary>
-    ''' Resets the sort to S.IDBodega ascending on every call, so paging, filtering or toggling
-    ''' paging drops any column sort chosen in the grid.
+    ''' Keeps the last column sort on every call (S.IDBodega ascending until one is chosen), so
+    ''' paging, filtering or toggling paging keeps any column sort chosen in the grid.
     ''' </summary>
     Private Sub refreshGrid()
 

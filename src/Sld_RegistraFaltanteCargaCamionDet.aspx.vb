@@ -140,8 +140,8 @@ Public Class sld_RegistraFaltanteCargaCamionDet
     End Sub
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
 
-        ' In VB an empty string equals Nothing, so an empty sort expression also uses the default
-        ' sort.
+        ' In VB an empty string equals Nothing, so an empty sort expression also goes to
+        ' refreshGrid(), which keeps the last column sort.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else
@@ -225,7 +225,7 @@ Public Class sld_RegistraFaltanteCargaCamionDet
     End Sub
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Rebinding without a field returns the list to the default product-ID sort.
+        ' Rebinding without a field keeps the last column sort (the product-ID sort until one is chosen).
         AplicaFiltro()
     End Sub
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
@@ -267,8 +267,8 @@ Public Class sld_RegistraFaltanteCargaCamionDet
         If _checksSeleccionados Then
             If _msgError = Nothing Then
                 Common_Class.DisplayMsg(Me, "Carga a Cero", "Exito en el proceso", False)
-                ' The grid is reloaded only when every selected product succeeded, and it returns
-                ' to the default sort.
+                ' The grid is reloaded only when every selected product succeeded, and it keeps the
+                ' last column sort.
                 Call refreshGrid()
             Else
                 Common_Class.DisplayMsg(Me, "Carga a Cero", "Ocurrio un error al registrar la carga a cero. " & _msgError, False)

@@ -34,9 +34,9 @@ Public Class TipoAnden
         Dim objDatos As New TipoAnden_Class
         Dim dsDatos As DataSet
 
-        ' Every call without a column resets the sort to IDTipoAnden ascending, so filtering,
-        ' paging or toggling paging drops the sort the user chose. Storing IDTipoAnden in the
-        ' label makes the next click on that column sort descending.
+        ' Every call without a column keeps the last column sort (IDTipoAnden ascending until one
+        ' is chosen), so filtering, paging or toggling paging keeps the sort the user chose.
+        ' Storing IDTipoAnden in the label makes the next click on that column sort descending.
         objDatos.CampoOrdena = "IDTipoAnden"
         lblSort.Text = objDatos.CampoOrdena
         objDatos.TipoOrdena = "ASC"

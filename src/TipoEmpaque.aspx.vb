@@ -39,7 +39,7 @@ Public Class TipoEmpaque
 
 #Region " General Functions "
     ''' <summary>
-    ''' Always binds sorted by IDTipoEmpaque ascending, whatever column the user last sorted on.
+    ''' Binds sorted by the column the user last sorted on, or by IDTipoEmpaque ascending if none.
     ''' </summary>
     Private Sub refreshGrid()
         Dim objGrid As New TipoEmpaque_Class
@@ -211,7 +211,7 @@ Public Class TipoEmpaque
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' refreshGrid() reapplies the ID sort, so a column sort does not carry over to the new
+        ' refreshGrid() reapplies the last column sort, so a column sort carries over to the new
         ' page.
         Call refreshGrid()
     End Sub

@@ -27,8 +27,8 @@ Public Class TipoEquipo
 
         'Orden inicial de la grid
         Tipo.CampoOrdena = "IDTipoEquipo"
-        ' Every call without a column resets the sort to IDTipoEquipo ascending, so paging,
-        ' filtering or toggling paging drops any column sort.
+        ' Every call without a column keeps the last column sort (IDTipoEquipo ascending until one
+        ' is chosen), so paging, filtering or toggling paging keeps any column sort.
         Me.lblSort.Text = Tipo.CampoOrdena
         Tipo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

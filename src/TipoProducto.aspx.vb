@@ -25,8 +25,8 @@ Public Class TipoProducto
 
 #End Region
     ''' <summary>
-    ''' Default load: always sorts by IDTipoProducto ascending, so paging or filtering drops any
-    ''' column sort the user chose.
+    ''' Default load: keeps the last column sort (IDTipoProducto ascending until one is chosen),
+    ''' so paging or filtering keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _Tipo As New TipoProducto_Class

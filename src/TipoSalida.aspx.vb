@@ -24,7 +24,8 @@ Public Class TipoSalida
 #End Region
 
     ''' <summary>
-    ''' Rebinds the grid sorted by IDTipoSalida ascending, keeping the current search and page.
+    ''' Rebinds the grid in the last column sort (IDTipoSalida ascending until one is chosen),
+    ''' keeping the current search and page.
     ''' </summary>
     Private Sub refreshGrid()
         Dim connection As New TipoSalida_Class

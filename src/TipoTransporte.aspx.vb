@@ -77,8 +77,8 @@ Public Class TipoTransporte
     End Sub
 
     ''' <summary>
-    ''' Always sorts ascending by IDTipoTransporte and resets lblSort, so paging, filtering or
-    ''' toggling paging drops any column sort the user chose.
+    ''' Keeps the last column sort (ascending by IDTipoTransporte until one is chosen) and resets
+    ''' lblSort, so paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _TipoTransporte As New TipoTransporte_Class

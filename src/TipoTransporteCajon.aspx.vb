@@ -27,7 +27,7 @@ Partial Public Class TipoTransporteCajon
         lcTipoTransporteCajon.CampoOrdena = "TC.IDTipoTransporte, TC.IDBodega, TC.IDAreaCajon, TC.IDPasilloCajon, TC.IDLadoCajon, TC.IDCajon"
         ' lblSort gets the full default list, which never equals a single column's sort
         ' expression, so the first click on any column sorts ascending. Paging, filtering and the
-        ' paging checkbox all call this overload, so they reset to this default order.
+        ' paging checkbox all call this overload, so they keep the last column sort.
         lblSort.Text = lcTipoTransporteCajon.CampoOrdena
         lcTipoTransporteCajon.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

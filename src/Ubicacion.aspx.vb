@@ -307,7 +307,7 @@ Public Class Ubicacion
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The grid does not change page by itself; the new index is stored before rebinding. This
-        ' rebind uses the default order, not the last clicked column.
+        ' rebind keeps the sort of the last clicked column.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
 

@@ -216,7 +216,7 @@ Partial Public Class UbicacionAnden
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() goes back to the default order, so a sort picked from a header isn't kept
+        ' refreshGrid() keeps the last column sort, so a sort picked from a header is kept
         ' across pages.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()

@@ -39,8 +39,9 @@ Public Class UnidadTransporte
         Dim objCatalogo As New UnidadTransporte_Class
         Dim ds As DataSet
 
-        ' Paging, filtering and the paging checkbox all reset the sort to IDUnidadTransporte ASC.
-        ' Because lblSort is set here, a later click on that column sorts it DESC.
+        ' Paging, filtering and the paging checkbox all keep the last column sort (IDUnidadTransporte
+        ' ASC until one is chosen). Because lblSort is set to IDUnidadTransporte here, a later click
+        ' on that column sorts it DESC.
         objCatalogo.CampoOrdena = "IDUnidadTransporte"
         lblSort.Text = objCatalogo.CampoOrdena
         objCatalogo.TipoOrdena = "ASC"

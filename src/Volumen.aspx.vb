@@ -23,8 +23,9 @@ Public Class Volumen
 #End Region
 
     ''' <summary>
-    ''' Always sorts by IDVolumen ascending and records it in lblSort. Paging or filtering therefore
-    ''' drops any column sort, and the next click on IDVolumen gives DESC.
+    ''' Keeps the last column sort (IDVolumen ascending until one is chosen) and records IDVolumen
+    ''' in lblSort. Paging or filtering therefore keeps any column sort, and the next click on
+    ''' IDVolumen gives DESC.
     ''' </summary>
     Private Sub refreshGrid()
         Dim MiSeguridad As New Volumen_Class

@@ -32,8 +32,8 @@ Public Class Origen
         Dim _Origen As New Origen_Class
         Dim _Datos As DataSet
 
-        ' This overload always sorts by IDOrigen ascending and stores it in lblSort, so a later
-        ' click on IDOrigen sorts descending.
+        ' This overload keeps the last column sort (IDOrigen ascending until one is chosen) and
+        ' stores IDOrigen in lblSort, so a later click on IDOrigen sorts descending.
         _Origen.CampoOrdena = "IDOrigen"
         lblSort.Text = _Origen.CampoOrdena
         _Origen.TipoOrdena = "ASC"
@@ -199,8 +199,8 @@ Public Class Origen
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() reapplies the IDOrigen ascending order, so a column sort chosen earlier
-        ' does not carry over to the new page.
+        ' refreshGrid() reapplies the last column sort, so a column sort chosen earlier
+        ' carries over to the new page.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -176,8 +176,8 @@ Public Class bit_Bitacora
 #End Region
 
     ''' <summary>
-    ''' Paging, filter and paging-toggle postbacks all come here, so they reset the order to
-    ''' IDBitacora ascending.
+    ''' Paging, filter and paging-toggle postbacks all come here, so they keep the last column
+    ''' sort (IDBitacora ascending until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
         Dim bit As New Bitacora_Class
@@ -335,7 +335,8 @@ Public Class bit_Bitacora
             txtNombreEquipo.Text = Nothing
         End If
 
-        ' An empty or missing sort expression uses the default IDBitacora ascending order.
+        ' An empty or missing sort expression keeps the last column sort (IDBitacora ascending until
+        ' one is chosen).
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else

@@ -20,9 +20,9 @@ Partial Public Class Contenedor
         Dim dsDatos As DataSet
         Dim lobjGeneral As New Contenedor_Class
         lobjGeneral.CampoOrdena = "IDContenedor"
-        ' Every call of this overload resets the sort to IDContenedor ascending, so paging,
-        ' filtering or toggling paging drops a column sort the user chose. A later click on
-        ' IDContenedor then sorts descending.
+        ' Every call of this overload keeps the last column sort (IDContenedor ascending until one
+        ' is chosen), so paging, filtering or toggling paging keeps a column sort the user chose.
+        ' A later click on IDContenedor then sorts descending.
         Me.lblSort.Text = lobjGeneral.CampoOrdena ' Valor Inicial de Ordenamiento
         lobjGeneral.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

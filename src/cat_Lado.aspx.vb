@@ -208,7 +208,7 @@ Public Class Lado
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() uses the default sort, so moving to another page drops any column sort the
+        ' refreshGrid() keeps the last column sort, so moving to another page keeps any column sort the
         ' user picked.
         DGDatos.CurrentPageIndex = e.NewPageIndex
 

@@ -24,8 +24,9 @@ Public Class Pasillo
 #End Region
 
     ''' <summary>
-    ''' The default refresh sorts ascending by the full location key and stores that whole list in
-    ''' lblSort. Because of that, the first column click after it is never taken as a repeat.
+    ''' The default refresh keeps the last column sort (ascending by the full location key until
+    ''' one is chosen) and stores that whole key list in lblSort. Because of that, the first column
+    ''' click after it is never taken as a repeat.
     ''' </summary>
     Private Sub refreshGrid()
         Dim dsDatos As DataSet

@@ -238,8 +238,8 @@ Public Class cit_DoctosEntradaEnCita
         Call ValidaCita()
         If (_Err = False) Then
             With DocumentoIngreso
-                ' Each call without a column resets the order to IDDocumentoIngreso ASC, and
-                ' lblSort records it so the next click on that column gives DESC.
+                ' Each call without a column keeps the last column sort (IDDocumentoIngreso ASC until one
+                ' is chosen), and lblSort records IDDocumentoIngreso so the next click on that column gives DESC.
                 .CampoOrdena = "DI.IDDocumentoIngreso"
                 lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"
@@ -373,7 +373,7 @@ Public Class cit_DoctosEntradaEnCita
         Else
             txtNombreAnden.Text = Nothing
         End If
-        ' An empty sort expression also matches Nothing here and takes the default order.
+        ' An empty sort expression also matches Nothing here and keeps the last column sort.
         If _CampoOrdena = Nothing Then
             Call refreshGrid()
         Else

@@ -46,8 +46,8 @@ Public Class cit_IngresoCita
         Dim c = New CitaTransporte_Class
         Dim ds As DataSet
 
-        ' Paging, filtering and the paging checkbox rebind here, so they always return to
-        ' ascending IDCitaTransporte order rather than the last clicked column.
+        ' Paging, filtering and the paging checkbox rebind here, so they keep the last clicked
+        ' column's sort (ascending IDCitaTransporte order until one is chosen).
         c.CampoOrdena = "IDCitaTransporte"
         lblSort.Text = c.CampoOrdena
         c.TipoOrdena = "ASC"

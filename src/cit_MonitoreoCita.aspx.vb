@@ -266,7 +266,7 @@ Public Class cit_MonitoreoCita
                 txtNombreTipoRecepcion.Text = Nothing
             End If
             If ConfiguracionBodegaCompania() Then
-                ' With no sort field, the default sort is applied and any sort toggle state is
+                ' With no sort field, the last column sort is kept and any sort toggle state is
                 ' reset.
                 If _CampoOrdena = Nothing Then
                     refreshGrid()
@@ -378,7 +378,7 @@ Public Class cit_MonitoreoCita
         Else
             Me.DGDatos1.AllowPaging = False
         End If
-        ' Reloading through AplicaFiltro also resets the sort to IDCitaTransporte ASC.
+        ' Reloading through AplicaFiltro also keeps the last column sort.
         AplicaFiltro()
     End Sub
 

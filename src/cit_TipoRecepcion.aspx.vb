@@ -33,8 +33,9 @@ Public Class cit_TipoRecepcion
     Private Sub refreshGrid()
 
         Dim lo As New EntidadC_Class(EntidadC_Class.Entidad.TipoRecepcion)
-        ' This overload always sorts by IDTipoRecepcion ascending, so paging or filtering drops
-        ' any column sort; storing the field makes the next click on it sort descending.
+        ' This overload keeps the last column sort (IDTipoRecepcion ascending until one is chosen),
+        ' so paging or filtering keeps it; storing IDTipoRecepcion makes the next click on it sort
+        ' descending.
         lo.CampoOrdena = "IDTipoRecepcion"
         lblSort.Text = lo.CampoOrdena
         lo.TipoOrdena = "ASC"

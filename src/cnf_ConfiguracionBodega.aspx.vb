@@ -204,7 +204,7 @@ Public Class ConfiguracionBodega
     'Grid--paging
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' Set before refreshing because Grid binds using CurrentPageIndex. refreshGrid() also
-        ' resets the order to CB.IDBodega ASC.
+        ' keeps the last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

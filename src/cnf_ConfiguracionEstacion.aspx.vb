@@ -197,8 +197,8 @@ Public Class ConfiguracionEstacion
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' refreshGrid() without arguments sorts by warehouse and station ascending, so any column
-        ' sort is dropped.
+        ' refreshGrid() without arguments keeps the last column sort, so any column
+        ' sort is kept.
         refreshGrid()
     End Sub
 #End Region

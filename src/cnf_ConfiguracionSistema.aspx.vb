@@ -34,8 +34,8 @@ Public Class ConfiguracionSistema
         Dim objeto As New ConfiguracionSistema_Class
         Dim DS As DataSet
 
-        ' This resets the order to the default ascending column, so paging or filtering drops any
-        ' column sort.
+        ' This keeps the last column sort (the default ascending column until one is chosen), so
+        ' paging or filtering keeps any column sort.
         objeto.CampoOrdena = "CS.IDSistema" 'Acomodo de --> lblSort.Text
         lblSort.Text = objeto.CampoOrdena
         objeto.TipoOrdena = "ASC"

@@ -249,8 +249,8 @@ Public Class comm_Cajon
 
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new page must be set before rebinding. refreshGrid() also resets the sort to IDCajon
-        ' ascending.
+        ' The new page must be set before rebinding. refreshGrid() also keeps the last column
+        ' sort.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         Me.refreshGrid()
     End Sub

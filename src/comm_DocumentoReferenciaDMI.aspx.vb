@@ -108,8 +108,8 @@ Public Class comm_DocumentoReferenciaDMI
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' Set before the refresh so the bind shows the requested page. The refresh also resets the
-        ' order to ID ascending.
+        ' Set before the refresh so the bind shows the requested page. The refresh also keeps the
+        ' last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

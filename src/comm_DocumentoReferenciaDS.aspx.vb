@@ -106,7 +106,7 @@ Public Class comm_DocumentoReferenciaDS
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' Set before the refresh so the bind shows the requested page, in ID ascending order.
+        ' Set before the refresh so the bind shows the requested page, in the last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

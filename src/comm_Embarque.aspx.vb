@@ -21,8 +21,9 @@ Public Class comm_Embarque
 #End Region
 
     ''' <summary>
-    ''' Searches IDEmbarque for the trimmed box value in ID ascending order. lblSort is set to that
-    ''' column, so a click on the ID header next sorts it descending.
+    ''' Searches IDEmbarque for the trimmed box value in the last column sort (ID ascending until one
+    ''' is chosen). lblSort is set to the ID column, so a click on the ID header next sorts it
+    ''' descending.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _Embarque As New Embarque_Class
@@ -115,8 +116,8 @@ Public Class comm_Embarque
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' Set before the refresh so the bind shows the requested page. The refresh also resets the
-        ' order to ID ascending.
+        ' Set before the refresh so the bind shows the requested page. The refresh also keeps the
+        ' last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

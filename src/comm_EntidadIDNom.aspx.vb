@@ -148,10 +148,10 @@ Partial Class comm_EntidadIDNom
     Private Sub refreshGrid()
         'Instrucciones para cargar el objeto Clase
         Dim objCatalogo As Object = Clase()
-        ' Every refresh from paging or filtering resets the order to ascending by the key column,
-        ' so a column sort chosen earlier is not kept when the page or the search changes. lblSort
-        ' records the key column so that a following click on the "ID" header toggles it to
-        ' descending.
+        ' Every refresh from paging or filtering keeps the last column sort (ascending by the key
+        ' column until one is chosen), so a column sort chosen earlier is kept when the page or the
+        ' search changes. lblSort records the key column so that a following click on the "ID"
+        ' header toggles it to descending.
         objCatalogo.CampoOrdena = lblNombreCampo.Text
         lblSort.Text = CStr(objCatalogo.CampoOrdena)
         objCatalogo.TipoOrdena = "ASC"

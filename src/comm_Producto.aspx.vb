@@ -36,8 +36,8 @@ Public Class comm_Producto
 #End Region
 
     ''' <summary>
-    ''' Used on first load, on Apply filter and on every page change, so each of these resets the
-    ''' order to Identificador ascending.
+    ''' Used on first load, on Apply filter and on every page change, so each of these keeps the
+    ''' last column sort (Identificador ascending until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
         Dim myObj As New Producto_Class

@@ -155,7 +155,7 @@ Public Class comm_SalidaTransaccion
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' Set before rebinding, which also brings the order back to the default.
+        ' Set before rebinding, which also keeps the last column sort.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

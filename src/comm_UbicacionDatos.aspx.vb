@@ -26,15 +26,16 @@ Public Class comm_UbicacionDatos
 #End Region
 
     ''' <summary>
-    ''' Binds the grid with the default sort and the current dropdown filters.
+    ''' Binds the grid with the last column sort (the default sort until one is chosen) and the
+    ''' current dropdown filters.
     ''' </summary>
     Private Sub refreshGrid()
         Dim myObj As New Ubicacion_Class
         Dim dsDatos As DataSet
 
-        ' Always starts from IDUbicacion ascending, so paging or changing a filter drops a column
-        ' sort picked earlier. lblSort is set so the next click on IDUbicacion sorts it
-        ' descending.
+        ' Starts from IDUbicacion ascending until a column sort is picked, and paging or changing a
+        ' filter keeps a column sort picked earlier. lblSort is set so the next click on IDUbicacion
+        ' sorts it descending.
         myObj.CampoOrdena = "IDUbicacion"
         Me.lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
@@ -305,8 +306,8 @@ Public Class comm_UbicacionDatos
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new page must be set before binding. The refresh also resets the sort to
-        ' IDUbicacion.
+        ' The new page must be set before binding. The refresh also keeps the last column
+        ' sort.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         Me.refreshGrid()
     End Sub

@@ -28,8 +28,8 @@ Public Class comm_UnidadProducto
 #End Region
 
     ''' <summary>
-    ''' Rebinds with the default sort, IDUnidadProducto ascending. Filtering and paging both come
-    ''' through here, so any header sort chosen earlier is dropped.
+    ''' Rebinds with the last column sort (IDUnidadProducto ascending until one is chosen).
+    ''' Filtering and paging both come through here, so any header sort chosen earlier is kept.
     ''' </summary>
     Private Sub refreshGrid()
         Dim theClass As New UnidadProducto_Class

@@ -29,8 +29,8 @@ Public Class comm_UnidadTransporte
     Private Sub refreshGrid()
         Dim theClass As New UnidadTransporte_Class
 
-        ' Rebinds sorted by IDUnidadTransporte ascending. Filtering and paging come through here,
-        ' so an earlier header sort is dropped.
+        ' Rebinds in the last column sort (IDUnidadTransporte ascending until one is chosen).
+        ' Filtering and paging come through here, so an earlier header sort is kept.
         theClass.CampoOrdena = "IDUnidadTransporte"
         Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"

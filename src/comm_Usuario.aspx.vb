@@ -27,8 +27,8 @@ Public Class comm_Usuario
 #End Region
 
     ''' <summary>
-    ''' Rebinds with IDUsuario ascending. Filtering and paging both call this, so they reset any
-    ''' header sort.
+    ''' Rebinds with the last column sort (IDUsuario ascending until one is chosen). Filtering and
+    ''' paging both call this, so they keep any header sort.
     ''' </summary>
     Private Sub refreshGrid()
         Dim theClass As New Usuario_Class

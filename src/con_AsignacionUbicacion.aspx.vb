@@ -178,7 +178,7 @@ Public Class con_AsignacionUbicacion
             txtNombreProducto.Text = Nothing
         End If
 
-        ' Without a sort expression the grid uses the default order.
+        ' Without a sort expression the grid keeps the last column sort.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else

@@ -213,7 +213,7 @@ Public Class con_ConfirmacionUbicacion
             txtNombreProducto.Text = Nothing
         End If
 
-        ' An empty sort expression also counts as Nothing here, so it uses the default order.
+        ' An empty sort expression also counts as Nothing here, so it keeps the last column sort.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else
@@ -376,7 +376,7 @@ Public Class con_ConfirmacionUbicacion
 
         If Seleccionado Then
             If ConfirmoTodos Then
-                ' After success the grid is reloaded with the default container order.
+                ' After success the grid is reloaded, keeping the last column sort.
                 AplicaFiltro()
                 Common_Class.DisplayMsg(Me, "Confirmacion de ubicacion", "Confirmacion de ubicacion completado con exito", False)
             End If

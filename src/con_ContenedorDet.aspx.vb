@@ -68,9 +68,9 @@ Public Class con_ContenedorDet
         Dim Conjunto As New Conjunto_Class
         Dim dsReporte As DataSet
 
-        ' This always resets the order to IDConjunto ascending, so paging or toggling paging drops
-        ' a column sort the user chose. Because lblSort becomes IDConjunto, the next click on that
-        ' column sorts descending.
+        ' This keeps the last column sort (IDConjunto ascending until one is chosen), so paging or
+        ' toggling paging keeps a column sort the user chose. Because lblSort becomes IDConjunto,
+        ' the next click on that column sorts descending.
         Conjunto.CampoOrdena = "IDConjunto"
         lblSort.Text = Conjunto.CampoOrdena
         Conjunto.TipoOrdena = "ASC"

@@ -211,8 +211,8 @@ Public Class con_TraspasoContenedor
             txtNombreProducto.Text = Nothing
         End If
 
-        ' An empty SortExpression also equals Nothing, so it falls back to the default sort by
-        ' container.
+        ' An empty SortExpression also equals Nothing, so it keeps the last column sort (by
+        ' container until one is chosen).
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else

@@ -205,8 +205,7 @@ Public Class diag_ConjSurtidosEnAlmacen
 
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The new page index must be set before refreshGrid, because DataBind renders whatever
-        ' CurrentPageIndex holds. The reload also uses the default IDConjunto ASC order, not the
-        ' last clicked sort.
+        ' CurrentPageIndex holds. The reload also keeps the last clicked sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

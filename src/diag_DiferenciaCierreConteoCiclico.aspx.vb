@@ -40,8 +40,8 @@ Public Class diag_DiferenciaCierreConteoCiclico
         Dim objUbicacionProductoInventarioSis As New UbicacionProductoInventarioSis_Class
         Dim Ds As DataSet
 
-        ' Paging, the filter and the paging switch always reload in this default order and reset
-        ' lblSort to it.
+        ' Paging, the filter and the paging switch keep the last column sort (this default order
+        ' until one is chosen) and reset lblSort to this default order.
         objUbicacionProductoInventarioSis.CampoOrdena = "IDBodega, IDCompania, IDUbicacion, IDProducto"
         lblSort.Text = objUbicacionProductoInventarioSis.CampoOrdena
         objUbicacionProductoInventarioSis.TipoOrdena = "ASC"

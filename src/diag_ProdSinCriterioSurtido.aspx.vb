@@ -31,8 +31,9 @@ Public Class diag_ProdSinCriterioSurtido
 #End Region
 
     ''' <summary>
-    ''' Rebinds the grid sorted by IDProducto ascending and stores that column in lblSort, so any
-    ''' earlier sort choice is dropped when paging, filtering or after inserts.
+    ''' Rebinds the grid in the last column sort (IDProducto ascending until one is chosen) and
+    ''' stores IDProducto in lblSort, so an earlier sort choice is kept when paging, filtering or
+    ''' after inserts.
     ''' </summary>
     Private Sub refreshGrid()
         '******************************************************************

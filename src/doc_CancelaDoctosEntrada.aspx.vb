@@ -459,8 +459,8 @@ Public Class doc_CancelaDoctosEntrada
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' Paging calls refreshGrid directly, which skips date validation and returns the order to
-        ' IDDocumentoIngreso ascending.
+        ' Paging calls refreshGrid directly, which skips date validation and keeps the last column
+        ' sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub
@@ -488,7 +488,7 @@ Public Class doc_CancelaDoctosEntrada
             DGDatos.AllowPaging = True
         End If
 
-        ' Toggling paging also returns the order to IDDocumentoIngreso ascending.
+        ' Toggling paging also keeps the last column sort.
         refreshGrid()
     End Sub
 

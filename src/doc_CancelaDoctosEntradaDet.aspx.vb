@@ -19,9 +19,9 @@ Public Class doc_CancelaDoctosEntradaDet
 #End Region
 
     ''' <summary>
-    ''' Rebinds the lines of the document in txtDocto in the default order (document, then line).
-    ''' Paging and the paging toggle call this overload, so a column chosen by sorting is not kept
-    ''' when the page changes.
+    ''' Rebinds the lines of the document in txtDocto in the last column sort (document, then line,
+    ''' until one is chosen). Paging and the paging toggle call this overload, so a column chosen by
+    ''' sorting is kept when the page changes.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _DetalleIngreso As New DetalleIngreso_Class

@@ -816,8 +816,8 @@ Partial Public Class doc_DoctoEntradaXDevolucionDet
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging reloads through the parameterless refreshGrid, which uses the default order, so a
-        ' column sort is not kept across pages.
+        ' Paging reloads through the parameterless refreshGrid, which keeps the last column sort, so a
+        ' column sort is kept across pages.
         refreshGrid()
     End Sub
 

@@ -190,7 +190,7 @@ Partial Public Class doc_DoctosSalida
         If txtBodegaID.Text <> Nothing Then
             txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
             ' In Visual Basic an empty string compares equal to Nothing. An empty sort expression
-            ' therefore also takes the default sort.
+            ' therefore also keeps the last column sort.
             If _CampoOrdena = Nothing Then
                 refreshGrid()
             Else

@@ -74,7 +74,7 @@ Public Class emb_SurtidoPorEstacion
         Dim ds As DataSet
 
         With DetalleEmbarqueController
-            ' Default order, also used after paging or re-filtering, so those actions drop any
+            ' Default order until a column sort is chosen. Paging and re-filtering keep any
             ' column sort the user chose.
             .CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
             lblSort.Text = .CampoOrdena

@@ -74,7 +74,7 @@ Public Class PrioridadReabasto
 
 		''' <summary>
 		''' Default order is IDPrioridadReabasto ascending. Paging, filtering and the paging
-		''' checkbox all come through here, so they drop any column sort.
+		''' checkbox all come through here, so they keep any column sort.
 		''' </summary>
 		Private Sub refreshGrid()
 			Dim PrioridadReabasto As New PrioridadReabasto_Class

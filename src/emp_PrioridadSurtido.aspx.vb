@@ -74,7 +74,7 @@ Public Class PrioridadSurtido
 
 		''' <summary>
 		''' Default order is IDPrioridadSurtido ascending. Paging, filtering and the paging checkbox
-		''' all come through here, so they drop any column sort.
+		''' all come through here, so they keep any column sort.
 		''' </summary>
 		Private Sub refreshGrid()
 			Dim PrioridadSurtido As New PrioridadSurtido_Class

@@ -174,7 +174,7 @@ Public Class ent_AsignacionUbicacion
             End If
 
             ' In VB a string compared with Nothing is also equal when it is "", so an empty sort
-            ' expression falls back to the default order.
+            ' expression keeps the last column sort.
             If _CampoOrdena = Nothing Then
                 refreshGrid()
             Else

@@ -139,8 +139,8 @@ Public Class ent_CreaIngresoDetEnAnden
         Dim oDataSet As DataSet = Nothing
         If Not _Err Then
             With oDoctoIngreso
-                ' Paging, filtering and the paging checkbox all come through here, so they reset
-                ' the order to this column ASC and set lblSort to it.
+                ' Paging, filtering and the paging checkbox all come through here, so they keep
+                ' the last column sort (this column ASC until one is chosen) and set lblSort to this column.
                 .CampoOrdena = "RDI.IDDocumentoIngreso"
                 lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"

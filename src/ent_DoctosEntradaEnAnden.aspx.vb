@@ -229,8 +229,8 @@ Public Class ent_DoctosEntradaEnAnden
 
 
     ''' <summary>
-    ''' Default listing: sorted by document id ascending, and lblSort records that column as the
-    ''' current sort.
+    ''' Default listing: keeps the last column sort (document id ascending until one is chosen), and
+    ''' lblSort records the document id column as the current sort.
     ''' </summary>
     Private Sub refreshGrid()
 
@@ -322,8 +322,8 @@ Public Class ent_DoctosEntradaEnAnden
 
 
     ''' <summary>
-    ''' Refreshes names and reloads the grid. Without a sort column the list goes back to document
-    ''' id ascending, which also happens on every page change.
+    ''' Refreshes names and reloads the grid. Without a sort column the list keeps the last column
+    ''' sort, which also happens on every page change.
     ''' </summary>
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
 

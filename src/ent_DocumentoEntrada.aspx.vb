@@ -155,8 +155,8 @@ Partial Public Class ent_DocumentoEntrada
         ' txtAplicaModuloPatios, which ItemDataBound reads for every row.
         ConfiguracionBodegaCompania()
         If Not _Err Then
-            ' Paging, Apply Filter and the paging checkbox all come here, so each one resets the
-            ' order to IDDocumentoIngreso ascending.
+            ' Paging, Apply Filter and the paging checkbox all come here, so each one keeps the
+            ' last column sort (IDDocumentoIngreso ascending until one is chosen).
             _DocumentoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
             lblSort.Text = _DocumentoIngreso.CampoOrdena
             _DocumentoIngreso.TipoOrdena = "ASC"

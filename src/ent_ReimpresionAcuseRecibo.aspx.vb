@@ -250,8 +250,8 @@ Public Partial Class ent_ReimpresionAcuseRecibo
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This goes through refreshGrid() without an argument, so changing page resets the sort to
-        ' IDDocumentoIngreso ascending.
+        ' This goes through refreshGrid() without an argument, so changing page keeps the last
+        ' column sort.
         AplicaFiltro()
     End Sub
 

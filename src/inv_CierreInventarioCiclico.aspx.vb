@@ -577,8 +577,8 @@ Public Class inv_CierreInventarioCiclico
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new index must be set before rebinding. AplicaFiltro without an argument uses the
-        ' default sort, so a header sort is not kept across pages.
+        ' The new index must be set before rebinding. AplicaFiltro without an argument keeps the
+        ' last column sort, so a header sort is kept across pages.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         AplicaFiltro()
     End Sub
@@ -594,7 +594,7 @@ Public Class inv_CierreInventarioCiclico
 
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
         If Not chkPaginacion.Checked Then
-            ' Rebinding here also uses the default sort.
+            ' Rebinding here also keeps the last column sort.
             DGDatos.AllowPaging = False
         Else
             DGDatos.AllowPaging = True
@@ -648,7 +648,7 @@ Public Class inv_CierreInventarioCiclico
 
             If bSelected = True Then
                 ' The grid is refreshed and the success message shown only when every selected
-                ' location closed. The refresh returns to the default sort.
+                ' location closed. The refresh keeps the last column sort.
                 If wok Then
                     'Muestra lo que hay 
                     refreshGrid()

@@ -649,7 +649,7 @@ Public Class inv_CierreInventarioCiclico2
             Next
             If _Marcado = True Then
                 If _CierreInventario Then
-                    ' Rebinds with the default order and the current filters.
+                    ' Rebinds with the last column sort and the current filters.
                     refreshGrid()
                     ' At least one product in the closed locations had no PasilloSurtido created;
                     ' the close itself still succeeded.

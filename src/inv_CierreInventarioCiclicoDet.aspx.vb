@@ -280,7 +280,7 @@ Public Class inv_CierreInventarioCiclicoDet
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() resets the sort to the default, so a page change drops any column sort.
+        ' refreshGrid() keeps the last column sort, so a page change keeps any column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

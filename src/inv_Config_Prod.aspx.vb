@@ -303,8 +303,8 @@ EndFunction:
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This calls the overload without a column, so changing page goes back to the default
-        ' warehouse, company and product ascending order.
+        ' This calls the overload without a column, which keeps the last column sort when changing
+        ' page.
         refreshGrid()
     End Sub
 

@@ -404,7 +404,7 @@ Public Class inv_DetalleConjunto
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' The grid is rebound with the default order, so a column sort chosen earlier is not kept
+        ' The grid is rebound with the last column sort, so a column sort chosen earlier is kept
         ' across page changes.
         refreshGrid()
     End Sub

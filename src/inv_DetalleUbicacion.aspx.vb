@@ -218,7 +218,7 @@ Partial Public Class inv_DetalleUbicacion
             Common_Class.DisplayError(Me, objUbicacionInventario.ErrorStr, False)
         Else
             DGDatos.DataSource = dstDatos
-            ' The same page-index recovery as the unsorted refresh: an out-of-range
+            ' The same page-index recovery as the no-argument refresh: an out-of-range
             ' CurrentPageIndex makes DataBind throw, and the catch retries from page 0.
             Try
                 chkPaginacion.Enabled = True
@@ -375,8 +375,8 @@ Partial Public Class inv_DetalleUbicacion
 
 #Region " Private Sub DGDatos_PageIndexChanged"
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page index is set before rebinding. The rebind uses the default sort, so paging
-        ' drops any header sort.
+        ' The page index is set before rebinding. The rebind keeps the last column sort, so paging
+        ' keeps any header sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

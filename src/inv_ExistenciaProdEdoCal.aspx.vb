@@ -396,8 +396,9 @@ Public Class inv_ExistenciaProdEdoCal
         End If
         Me.lblSort.Text = InventarioBodega.CampoOrdena
 
-        ' A full refresh always sorts ascending. Descending order is reached only through the
-        ' column toggle in refreshGrid with a sort expression.
+        ' A full refresh sorts ascending until a column sort is chosen, then keeps that sort.
+        ' Descending order is reached only through the column toggle in refreshGrid with a sort
+        ' expression.
         InventarioBodega.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             InventarioBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -585,8 +586,8 @@ Public Class inv_ExistenciaProdEdoCal
         ' The grid is refreshed only when the warehouse check returned no message. Otherwise the
         ' grid is emptied and the message is shown.
         If msg_error = Nothing Then
-            ' With no sort expression the full default ordering is rebuilt. With one, only that
-            ' column is used.
+            ' With no sort expression the last column sort is kept (the full default ordering until one
+            ' is chosen). With one, only that column is used.
             If _CampoOrdena = Nothing Then
                 refreshGrid()
             Else

@@ -335,8 +335,8 @@ Partial Class inv_InicioInventarioCiclico
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' Paging goes through AplicaFiltro, which rebinds with the default order, so any header
-        ' sort is lost.
+        ' Paging goes through AplicaFiltro, which rebinds with the last column sort, so any header
+        ' sort is kept.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         AplicaFiltro()
     End Sub

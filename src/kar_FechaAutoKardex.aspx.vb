@@ -31,8 +31,8 @@ Public Class kar_FechaAutoKardex
 	'Metodos propios
 
 	Private Sub refreshGrid()
-		' Reloads the grid in the default order, ascending by FechaInicial then FechaFinal, so
-		' paging and the filter button always drop any header sort.
+		' Reloads the grid in the last column sort (ascending by FechaInicial then FechaFinal until
+		' one is chosen), so paging and the filter button keep any header sort.
 		Dim _oBC As New Kardex_Class
 		Dim ds As DataSet
 

@@ -52,8 +52,8 @@ Public Class kar_KardexIngreso
     Private Sub refreshGrid()
 
         With New KardexIngreso_Class
-            ' This always uses the default columns in ascending order and stores them in lblSort,
-            ' so a later header click on one of those columns sorts it DESC.
+            ' This uses the default columns in ascending order until a column sort is chosen, and
+            ' stores them in lblSort, so a later header click on one of those columns sorts it DESC.
             .CampoOrdena = "FechaInicial, FechaFinal"
             lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"

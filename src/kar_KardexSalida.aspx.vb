@@ -167,7 +167,7 @@ Public Class kar_KardexSalida
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' This rebinds with the default order, so a column sort chosen earlier is not kept across
+        ' This rebinds with the last column sort, so a column sort chosen earlier is kept across
         ' pages.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         Me.refreshGrid()

@@ -28,8 +28,8 @@ Partial Public Class kar_KardexAjuste
 
 		' Recuerda el nuevo campo por el que esta ordenada la tabla
 		L_Kardex.CampoOrdena = "FechaInicial, FechaFinal"
-		' Paging and filtering always go back to the default ascending sort by dates, not to the
-		' field last clicked.
+		' Paging and filtering keep the sort of the field last clicked (the default ascending sort
+		' by dates until one is chosen).
 		lblSort.text = L_Kardex.CampoOrdena
 
 		L_Kardex.TipoOrdena = "ASC"

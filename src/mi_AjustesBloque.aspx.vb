@@ -335,8 +335,8 @@ Public Class mi_AjustesBloque
                 txtNombreMotivoAjuste.Text = Nothing
             End If
 
-            ' An empty sort expression also counts as Nothing, so it takes the default ascending
-            ' sort.
+            ' An empty sort expression also counts as Nothing, so it keeps the last column sort (the
+            ' default ascending sort until one is chosen).
             If _CampoOrdena = Nothing Then
                 refreshGrid()
             Else

@@ -121,8 +121,8 @@ Public Class mi_ModificaArmado
             _Conjunto.LoteInterno = Trim(txtLoteInterno.Text)
         End If
         _Conjunto.IDCompania = txtIDCompania.Text
-        ' This always sorts ascending by IDConjunto. lblSort is left unchanged, so the next header
-        ' click still compares against the last sorted column.
+        ' This sorts ascending by IDConjunto until a column sort is chosen. lblSort is left
+        ' unchanged, so the next header click still compares against the last sorted column.
         _Conjunto.CampoOrdena = "IDConjunto"
         _Conjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

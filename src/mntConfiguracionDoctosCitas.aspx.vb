@@ -33,8 +33,8 @@ Public Class ConfiguracionDoctoCita
 #Region "Procedimientos"
 
     ''' <summary>
-    ''' Paging, filtering and the paging checkbox all rebind through this overload, which resets to
-    ''' the default order. Any column sort chosen earlier is dropped.
+    ''' Paging, filtering and the paging checkbox all rebind through this overload, which keeps
+    ''' the last column sort (the default order until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
         Dim lcConfiguracionDocCita As New ConfiguracionDocumentoCita_Class

@@ -343,7 +343,7 @@ Public Class mon_MonitoreoAndenDetEntrada
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The rebind uses the default ascending document order, so changing page drops any column
+        ' The rebind keeps the last column sort, so changing page keeps any column
         ' sort chosen earlier.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
@@ -368,7 +368,7 @@ Public Class mon_MonitoreoAndenDetEntrada
     End Sub
 
     ''' <summary>
-    ''' Switching paging on or off rebinds with the default sort.
+    ''' Switching paging on or off rebinds with the last column sort.
     ''' </summary>
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
         If chkPaginacion.Checked = False Then

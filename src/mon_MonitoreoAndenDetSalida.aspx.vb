@@ -25,7 +25,7 @@ Public Class mon_MonitoreoAndenDetSalida
         Dim objDataSet As DataSet
         With MIB01_ADO
             ' The default order is ascending by shipment and then by line. Paging and the paging
-            ' checkbox also land here, so they drop any column sort the user picked.
+            ' checkbox also land here, so they keep any column sort the user picked.
             .CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
             Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
@@ -427,7 +427,7 @@ Public Class mon_MonitoreoAndenDetSalida
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' CurrentPageIndex must be set before the rebind. The rebind itself goes through
-        ' refreshGrid, which restores the default sort and reselects the first row of the new
+        ' refreshGrid, which keeps the last column sort and reselects the first row of the new
         ' page.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
@@ -458,7 +458,7 @@ Public Class mon_MonitoreoAndenDetSalida
     End Sub
 
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
-        ' Toggling paging rebinds with the default sort. An index past the last page is reset by
+        ' Toggling paging rebinds with the last column sort. An index past the last page is reset by
         ' the catch in refreshGrid.
         If Not (Me.chkPaginacion.Checked) Then
             Me.DGDatos.AllowPaging = False

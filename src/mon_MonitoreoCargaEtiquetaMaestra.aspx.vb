@@ -19,8 +19,8 @@ Public Class mon_MonitoreoCargaEtiquetaMaestra
 
 #End Region
     ''' <summary>
-    ''' Always sorts by RS.EtiquetaMaestra ascending and resets lblSort, so paging or switching
-    ''' paging drops any column sort chosen before.
+    ''' Keeps the last column sort (RS.EtiquetaMaestra ascending until one is chosen) and resets
+    ''' lblSort, so paging or switching paging keeps any column sort chosen before.
     ''' </summary>
     Private Sub refreshGrid()
         Dim objRegistroSurtido As New RegistroSurtido_Class

@@ -355,7 +355,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
     End Sub
 
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' AplicaFiltro is called with no sort field, so paging goes back to the default order.
+        ' AplicaFiltro is called with no sort field, so paging keeps the last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         AplicaFiltro()
     End Sub

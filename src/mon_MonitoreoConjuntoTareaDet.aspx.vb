@@ -42,9 +42,9 @@ Public Class mon_MonitoreoConjuntoTareaDet
 
 #End Region
     ''' <summary>
-    ''' Binds the grid in the default order, ascending on TC.IDConjunto, for the batch in
-    ''' txtIDConjunto. Paging and the paging checkbox come back here, so they also reset to this
-    ''' order.
+    ''' Binds the grid in the last column sort (ascending on TC.IDConjunto until one is chosen),
+    ''' for the batch in txtIDConjunto. Paging and the paging checkbox come back here, so they also
+    ''' keep that sort.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _Cliente As New TransConjunto_Class

@@ -149,8 +149,8 @@ Partial Class mon_MonitoreoContenedorDet
         Dim ds As DataSet
         Dim _Conjunto As New Conjunto_Class
 
-        ' Paging and the paging checkbox come through here, so they always return to IDConjunto
-        ' ascending.
+        ' Paging and the paging checkbox come through here, so they keep the last column sort
+        ' (IDConjunto ascending until one is chosen).
         _Conjunto.CampoOrdena = "IDConjunto"
         Me.lblSort.Text = _Conjunto.CampoOrdena
         _Conjunto.TipoOrdena = "ASC"

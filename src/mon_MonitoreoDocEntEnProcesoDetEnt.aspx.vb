@@ -445,7 +445,7 @@ Public Class mon_MonitoreoDocEntEnProcesoDetEnt
         ' Set before rebinding so that the new page is the one bound.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         ' Page changes, paging toggles and option changes call the parameterless refreshGrid,
-        ' which resets the sort to document and line ID ascending.
+        ' which keeps the last column sort.
         Call refreshGrid()
     End Sub
 

@@ -679,7 +679,7 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
     End Sub
 
     ''' <summary>
-    ''' Changing the page rebinds with the default sort by document ID, not the last column sort.
+    ''' Changing the page rebinds with the last column sort, not the default sort by document ID.
     ''' </summary>
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex

@@ -292,7 +292,7 @@ Public Class mon_MonitoreoDocSalEnProcesoDetSal
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
 
-        ' refreshGrid() applies the default sort, so a header sort chosen earlier is not kept when
+        ' refreshGrid() keeps the last column sort, so a header sort chosen earlier is kept when
         ' the page changes.
         DGDatos.CurrentPageIndex = e.NewPageIndex
 
@@ -311,7 +311,7 @@ Public Class mon_MonitoreoDocSalEnProcesoDetSal
     End Sub
 
     ''' <summary>
-    ''' Changing the paging setting rebinds with the default sort.
+    ''' Changing the paging setting rebinds with the last column sort.
     ''' </summary>
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
         If chkPaginacion.Checked = False Then

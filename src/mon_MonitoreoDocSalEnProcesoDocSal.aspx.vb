@@ -296,8 +296,8 @@ Partial Class mon_MonitoreoDocSalEnProcesoDocSal
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The new page index must be set before binding, because DataBind reads it.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This overload always sorts by DS.IDDocumentoSalida ascending, so changing page does not
-        ' keep a column sort chosen earlier.
+        ' This overload keeps the last column sort, so changing page keeps a column sort chosen
+        ' earlier.
         refreshGrid()
     End Sub
 

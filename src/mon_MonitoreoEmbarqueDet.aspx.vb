@@ -371,8 +371,8 @@ Public Class mon_MonitoreoEmbarqueDet
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' The parameterless refresh restores the default ascending sort, so changing the page
-        ' drops any column sort.
+        ' The parameterless refresh keeps the last column sort, so changing the page
+        ' keeps any column sort.
         refreshGrid()
     End Sub
     Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound

@@ -462,8 +462,8 @@ Public Class mon_MonitoreoInventarioProducto
         AplicaFiltro(e.SortExpression)
     End Sub
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new page is bound in the default order of refreshGrid(), because no sort expression
-        ' is passed here.
+        ' The new page is bound through refreshGrid(), which keeps the last column sort, because no
+        ' sort expression is passed here.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         AplicaFiltro()
     End Sub

@@ -30,8 +30,8 @@ Partial Class mon_MonitoreoInventarioProductoDetConjunto
 
 
     ''' <summary>
-    ''' Always sorts by C.IDConjunto ASC and resets lblSort, so paging or toggling paging drops a
-    ''' sort the user picked.
+    ''' Keeps the last column sort (C.IDConjunto ASC until one is chosen) and resets lblSort, so
+    ''' paging or toggling paging keeps a sort the user picked.
     ''' </summary>
     Private Sub refreshGrid()
         Dim obj As New Conjunto_Class

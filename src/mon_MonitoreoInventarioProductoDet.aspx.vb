@@ -212,7 +212,7 @@ Public Class mon_MonitoreoInventarioProductoDet
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging rebinds with the default order and replaces any column sort the user chose.
+        ' Paging rebinds with the last column sort the user chose.
         refreshGrid()
     End Sub
 

@@ -186,7 +186,7 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This reload uses the default order, so a column sort chosen earlier is replaced by
+        ' This reload keeps the last column sort, so a column sort chosen earlier is not replaced by
         ' TC.IDConjunto ascending.
         refreshGrid()
     End Sub
@@ -207,7 +207,7 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
         Else
             DGDatos.AllowPaging = True
         End If
-        ' Rebinding here also restores the default sort.
+        ' Rebinding here also keeps the last column sort.
         refreshGrid()
     End Sub
 

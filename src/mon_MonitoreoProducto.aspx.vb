@@ -73,7 +73,8 @@ Public Class mon_MonitoreoProducto
     End Enum
 
     ''' <summary>
-    ''' Binds the grid with the current filters, sorted by company and then product ascending.
+    ''' Binds the grid with the current filters, in the last column sort (company and then product
+    ''' ascending until one is chosen).
     ''' </summary>
     Private Sub refreshGrid()
         Dim o_Producto As New Producto_Class
@@ -250,8 +251,8 @@ Public Class mon_MonitoreoProducto
             txtNombreProducto.Text = Nothing
         End If
 
-        ' Without a sort expression the grid uses the default order, which also resets the stored
-        ' sort column.
+        ' Without a sort expression the grid keeps the last column sort, and lblSort is reset to the
+        ' default order.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else
@@ -337,7 +338,7 @@ Public Class mon_MonitoreoProducto
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The page index must be set before rebinding. AplicaFiltro is called without a sort
-        ' expression, so paging rebinds with the default company and product order.
+        ' expression, so paging rebinds with the last column sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         AplicaFiltro()
     End Sub

@@ -61,8 +61,8 @@ Public Class mon_MonitoreoProductoSinPicking
     End Sub
 
     ''' <summary>
-    ''' This always resets the order to the default ascending key, so a filter, page change or
-    ''' paging toggle drops any column sort the user chose.
+    ''' This keeps the last column sort (the default ascending key until one is chosen), so a
+    ''' filter, page change or paging toggle keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
 
@@ -200,8 +200,8 @@ Public Class mon_MonitoreoProductoSinPicking
         End If
 
 
-        ' An empty sort expression also compares equal to Nothing here and takes the default-order
-        ' path.
+        ' An empty sort expression also compares equal to Nothing here and takes the refreshGrid()
+        ' path, which keeps the last column sort.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else

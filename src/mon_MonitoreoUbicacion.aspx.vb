@@ -91,7 +91,7 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
         Dim lds As DataSet
 
         ' The default order is written to lblSort, so the first column click after this always
-        ' sorts ASC. Paging, the checkbox and the filter button all come back here and drop any
+        ' sorts ASC. Paging, the checkbox and the filter button all come back here and keep any
         ' column sort.
         oCta.CampoOrdena = "U.IDBodega, U.IDUbicacion"
         lblSort.Text = oCta.CampoOrdena

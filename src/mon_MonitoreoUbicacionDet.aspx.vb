@@ -25,8 +25,8 @@ Public Class mon_MonitoreoUbicacionDet
         Dim o As New Conjunto_Class
         Dim ds As DataSet
 
-        ' The default refresh always sorts by IDConjunto ascending and stores it in lblSort, so a
-        ' click on that header next sorts descending.
+        ' The default refresh keeps the last column sort (IDConjunto ascending until one is chosen)
+        ' and stores IDConjunto in lblSort, so a click on that header next sorts descending.
         o.CampoOrdena = "IDConjunto"
         lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"

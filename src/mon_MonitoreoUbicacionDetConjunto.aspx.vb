@@ -228,8 +228,8 @@ Public Class mon_MonitoreoUbicacionDetConjunto
         ' The new page index must be set before rebinding, because DataBind renders whichever page
         ' CurrentPageIndex names.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging rebinds with the default order, TC.IDConjunto ascending, not with the column last
-        ' chosen for sorting.
+        ' Paging rebinds with the column last chosen for sorting (TC.IDConjunto ascending until one
+        ' is chosen).
         refreshGrid()
     End Sub
 

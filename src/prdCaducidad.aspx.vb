@@ -22,8 +22,8 @@ Public Class Caducidad
 #End Region
 
     ''' <summary>
-    ''' Always sorts by IDCaducidad ascending and stores that column in lblSort, so a later header
-    ''' click on IDCaducidad switches it to descending.
+    ''' Keeps the last column sort (IDCaducidad ascending until one is chosen) and stores IDCaducidad
+    ''' in lblSort, so a later header click on IDCaducidad switches it to descending.
     ''' </summary>
     Private Sub refreshGrid()
         ' Despliega todos los renglones

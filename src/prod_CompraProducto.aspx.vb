@@ -466,7 +466,7 @@ Public Class prod_CompraProducto
             DGDatos.AllowPaging = True
         End If
 
-        ' Requerying through AplicaFiltro also resets the sort to the default order.
+        ' Requerying through AplicaFiltro also keeps the last column sort.
         AplicaFiltro()
     End Sub
 

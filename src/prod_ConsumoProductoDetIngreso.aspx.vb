@@ -179,7 +179,7 @@ Partial Public Class prod_ConsumoProductoDetIngreso
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging reloads with the default order, DI.IDDocumentoIngreso ascending.
+        ' Paging reloads with the last column sort (DI.IDDocumentoIngreso ascending until one is chosen).
         refreshGrid()
     End Sub
 #End Region

@@ -57,7 +57,8 @@ Public Class prod_EtiquetaProducto
 #End Region
 
     ''' <summary>
-    ''' Loads the grid in the default order, using the same filters as the sorting overload.
+    ''' Loads the grid in the last column sort (the default order until one is chosen), using the
+    ''' same filters as the sorting overload.
     ''' </summary>
     Private Sub refreshGrid()
         'Genera el DataGrid con la información de la base de datos
@@ -268,7 +269,7 @@ Public Class prod_EtiquetaProducto
             txtNombreProducto.Text = Nothing
         End If
 
-        ' Without a sort field the grid goes back to the default order.
+        ' Without a sort field the grid keeps the last column sort.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else
@@ -363,8 +364,8 @@ Public Class prod_EtiquetaProducto
             If ImpresionOK Then
                 ImpresionOK = GeneraArchivo(Extension, CadenaEtiqueta)
                 If ImpresionOK Then
-                    ' Rebinding recreates the rows, so ticks and quantities are cleared and the
-                    ' default order comes back.
+                    ' Rebinding recreates the rows, so ticks and quantities are cleared. The last column
+                    ' sort is kept.
                     AplicaFiltro()
                     Common_Class.DisplayMsg(Me, "Etiqueta de producto", "Impresión completada con exito", False)
                 End If

@@ -40,8 +40,8 @@ Public Class prod_ProductividadUsuarioConsolidadoDet
         Dim oDataSet As DataSet
         Dim oTransConjuntoDet As New TransConjunto_Class
 
-        ' Paging and toggling paging call this overload, so they always return to ascending
-        ' Trans.IDUsuario and drop any column sort the user picked.
+        ' Paging and toggling paging call this overload, so they keep the last column sort
+        ' (ascending Trans.IDUsuario until one is chosen).
         oTransConjuntoDet.CampoOrdena = "Trans.IDUsuario"
         lblSort.Text = oTransConjuntoDet.CampoOrdena
         oTransConjuntoDet.TipoOrdena = "ASC"

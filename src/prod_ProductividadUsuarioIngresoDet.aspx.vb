@@ -250,7 +250,7 @@ Partial Class prod_ProductividadUsuarioIngresoDet
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid() restores the default sort, so a column sort does not carry over to another
+        ' refreshGrid() keeps the last column sort, so a column sort carries over to another
         ' page.
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()

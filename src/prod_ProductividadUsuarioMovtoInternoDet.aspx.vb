@@ -44,8 +44,8 @@ Partial Class prod_ProductividadUsuarioMovtoInternoDet
         End If
     End Sub
     ''' <summary>
-    ''' This always restores the default order by user and type. Paging or toggling the paging
-    ''' box after a column sort therefore drops that sort.
+    ''' This keeps the last column sort (the default order by user and type until one is chosen).
+    ''' Paging or toggling the paging box after a column sort therefore keeps that sort.
     ''' </summary>
     Private Sub refreshGrid()
         Dim laConsulta As New TransConjunto_Class

@@ -247,7 +247,7 @@ Public Class prod_ProductividadUsuarioSalidaDet
     End Sub
 
     ''' <summary>
-    ''' Rebinding through refreshGrid() also resets the sort to the default order.
+    ''' Rebinding through refreshGrid() also keeps the last column sort.
     ''' </summary>
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' Indica la nueva pagina a visualizar

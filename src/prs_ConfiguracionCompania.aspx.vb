@@ -312,8 +312,8 @@ SalirFinal:
     ' *
     ' ******************************************************************
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new index must be set before rebinding. The default sort is then applied again, so
-        ' any earlier column sort is lost.
+        ' The new index must be set before rebinding. The last column sort is then applied again, so
+        ' any earlier column sort is kept.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
 

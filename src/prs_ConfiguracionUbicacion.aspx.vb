@@ -23,8 +23,8 @@ Partial Public Class ConfiguracionUbicacion
 #End Region
 
     ''' <summary>
-    ''' Rebinds the grid with the default ascending sort over every key column and stores that sort
-    ''' in lblSort.
+    ''' Rebinds the grid with the last column sort (the default ascending sort over every key column
+    ''' until one is chosen) and stores that default sort in lblSort.
     ''' </summary>
     Private Sub refreshGrid()
 

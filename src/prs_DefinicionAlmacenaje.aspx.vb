@@ -27,9 +27,9 @@ Public Class DefinicionAlmacenaje
 
         'Seleccionar todos los registros. OrdenarGrid:Si/No
         Catalogo.CampoOrdena = "IDDefinicionAlmacenaje"
-        ' Paging and filtering reload in ID ascending order and drop any column sort. Because
-        ' lblSort is set here, the next click on the "IDDefinicionAlmacenaje" expression sorts
-        ' descending.
+        ' Paging and filtering keep the last column sort (ID ascending order until one is chosen).
+        ' Because lblSort is set here, the next click on the "IDDefinicionAlmacenaje" expression
+        ' sorts descending.
         lblSort.Text = Catalogo.CampoOrdena
         Catalogo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -50,8 +50,8 @@ Public Class prs_DesfirmarUsuario
 #End Region
 #Region "refreshGrid"
     ''' <summary>
-    ''' Default listing, always ordered by IDUsuario ascending. Storing that column in lblSort means
-    ''' a click on the same header next reverses the order.
+    ''' Default listing, ordered by IDUsuario ascending until a column sort is chosen, which is then
+    ''' kept. Storing IDUsuario in lblSort means a click on the same header next reverses the order.
     ''' </summary>
     Private Sub refreshGrid()
         Dim usuario As New Usuario_Class

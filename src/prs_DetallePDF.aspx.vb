@@ -29,8 +29,8 @@ Public Class DetallePDF
     Private Sub refreshGrid()
         Dim clsDetallePDF As New DetallePDF_Class
         clsDetallePDF.IDPDF = txtIDPDF.Text
-        ' This overload always uses the fixed ascending order, so paging, saving or deleting drops
-        ' any column sort the user picked.
+        ' This overload keeps the last column sort (the fixed ascending order until one is chosen), so
+        ' paging, saving or deleting keeps any column sort the user picked.
         clsDetallePDF.CampoOrdena = "IDPDF, IDDetallePDF"
         clsDetallePDF.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

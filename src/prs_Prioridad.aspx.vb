@@ -30,9 +30,9 @@ Public Class Prioridad
         Dim ds As DataSet
 
         objPrioridad.CampoOrdena = "IDPrioridad"
-        ' Every plain refresh (first load, filter, paging, checkbox) goes back to IDPrioridad
-        ' ascending, dropping any column sort. A later click on IDPrioridad therefore sorts it
-        ' descending.
+        ' Every plain refresh (first load, filter, paging, checkbox) keeps the last column sort
+        ' (IDPrioridad ascending until one is chosen). Because lblSort is set to IDPrioridad, a later
+        ' click on IDPrioridad sorts it descending.
         lblSort.Text = objPrioridad.CampoOrdena
         objPrioridad.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

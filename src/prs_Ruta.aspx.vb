@@ -20,8 +20,8 @@ Partial Public Class Ruta
 #Region "Control de la forma"
 
     ''' <summary>
-    ''' Default load: sorted by IDRuta ASC. The label is set to "IDRuta", so a header click on that
-    ''' expression sorts DESC first.
+    ''' Default load: keeps the last column sort (IDRuta ASC until one is chosen). The label is set to
+    ''' "IDRuta", so a header click on that expression sorts DESC first.
     ''' </summary>
     Private Sub refreshGrid()
         ' **************************************************************************************
@@ -261,7 +261,7 @@ Partial Public Class Ruta
         ' ***************************************************************************************
 
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' refreshGrid() with no argument resets the sort to IDRuta ASC, so any column sort is lost
+        ' refreshGrid() with no argument keeps the last column sort, so any column sort is kept
         ' when the page changes.
         refreshGrid()
 
@@ -290,7 +290,7 @@ Partial Public Class Ruta
             DGDatos.AllowPaging = True
         End If
 
-        ' The grid is rebound so the paging change shows now, again with the default sort.
+        ' The grid is rebound so the paging change shows now, again with the last column sort.
         refreshGrid()
 
     End Sub

@@ -185,8 +185,8 @@ Public Class SubModulo
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging, filtering and toggling paging rebind with the default order, so any column sort
-        ' is dropped.
+        ' Paging, filtering and toggling paging rebind with the last column sort, so any column sort
+        ' is kept.
         refreshGrid()
     End Sub
 

@@ -195,9 +195,8 @@ Public Class TipoEtiquetaMaestra
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The new page index must be set before rebinding. refreshGrid() also resets sorting to
-        ' IDTipoEtiquetaMaestra ascending, so a column sort is lost on paging, filtering or
-        ' toggling paging.
+        ' The new page index must be set before rebinding. refreshGrid() also keeps the last column
+        ' sort, so a column sort is kept on paging, filtering or toggling paging.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -230,8 +230,8 @@ Public Class UnidadProducto
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' refreshGrid without an argument sorts by IDUnidadProducto ascending again, so changing
-        ' page drops any header sort.
+        ' refreshGrid without an argument keeps the last column sort, so changing
+        ' page keeps any header sort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

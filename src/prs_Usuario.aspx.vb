@@ -42,9 +42,9 @@ Public Class Usuario
         Dim oUsuario As New Usuario_Class
         Dim ds As DataSet
 
-        ' This overload always sorts by IDUsuario ascending and stores it in lblSort. A later
-        ' click on the IDUsuario header therefore sorts descending. Paging and filtering also come
-        ' back to this order.
+        ' This overload keeps the last column sort (IDUsuario ascending until one is chosen) and
+        ' stores IDUsuario in lblSort. A later click on the IDUsuario header therefore sorts
+        ' descending. Paging and filtering also keep the last column sort.
         oUsuario.CampoOrdena = "IDUsuario"
         lblSort.Text = oUsuario.CampoOrdena
         oUsuario.TipoOrdena = "ASC"

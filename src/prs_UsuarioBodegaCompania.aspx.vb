@@ -26,8 +26,8 @@ Public Class UsuarioBodegaCompania
         Dim mySelect As New UsuarioBodegaCompania_Class
         Dim mydataset As DataSet
 
-        ' Every call here restores the default sort, so paging, filtering or toggling paging drops
-        ' any column sort.
+        ' Every call here keeps the last column sort (the default sort until one is chosen), so
+        ' paging, filtering or toggling paging keeps any column sort.
         mySelect.CampoOrdena = "UBC.IDUsuario, UBC.IDBodega, UBC.IDCompania" 'default sort expression
         lblSort.Text = mySelect.CampoOrdena 'Save the sort expression - in case its needed somewhere else
         mySelect.TipoOrdena = "ASC"

@@ -261,8 +261,8 @@ Public Class Nave
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The new index must be set before rebinding or the grid stays on the old page.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' refreshGrid() without arguments resets to the default order, so the new page follows
-        ' IDBodega, IDNave.
+        ' refreshGrid() without arguments keeps the last column sort, so the new page follows
+        ' it (IDBodega, IDNave until one is chosen).
         refreshGrid()
     End Sub
 
@@ -281,7 +281,7 @@ Public Class Nave
             DGDatos.AllowPaging = True
         End If
 
-        ' Rebinding here also resets the order to the default sort.
+        ' Rebinding here also keeps the last column sort.
         refreshGrid()
     End Sub
 

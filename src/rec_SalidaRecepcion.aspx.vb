@@ -270,8 +270,8 @@ Public Class rec_SalidaRecepcion
                     Me.txtNombreTipoRecepcion.Text = LORSANIX.EntidadC_Class.readIndex(CInt(Me.txtIDTipoRecepcion.Text), LORSANIX.EntidadC_Class.Entidad.TipoRecepcion)
                 End If
 
-                ' An empty sort expression reloads with the default ascending order by
-                ' IDRecepcionTransporte.
+                ' An empty sort expression reloads with the last column sort (ascending by
+                ' IDRecepcionTransporte until one is chosen).
                 If _CampoOrdena = Nothing Then
                     Me.refreshGrid()
                 Else

@@ -21,8 +21,9 @@ Partial Public Class rec_TipoRecepcion
     Private Sub refreshGrid()
         Dim Entidad As New EntidadC_Class(EntidadC_Class.Entidad.TipoRecepcion)
         Dim ds As DataSet
-        ' Filtering and paging always reload ascending by IDTipoRecepcion, and the label records
-        ' it so that clicking that column next gives descending.
+        ' Filtering and paging keep the last column sort (ascending by IDTipoRecepcion until one is
+        ' chosen), and the label records IDTipoRecepcion so that clicking that column next gives
+        ' descending.
         Entidad.CampoOrdena = "IDTipoRecepcion"
         Me.lblSort.Text = Entidad.CampoOrdena
         Entidad.TipoOrdena = "ASC"

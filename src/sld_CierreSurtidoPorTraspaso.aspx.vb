@@ -230,7 +230,7 @@ Partial Public Class sld_CierreSurtidoPorTraspaso
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The new page is set before requerying; AplicaFiltro with no argument rebinds in the
-        ' default order, ascending by document id.
+        ' last column sort (ascending by document id until one is chosen).
         DGDatos.CurrentPageIndex = e.NewPageIndex
         AplicaFiltro()
     End Sub

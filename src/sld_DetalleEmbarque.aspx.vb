@@ -63,8 +63,8 @@ Public Class sld_DetalleEmbarque
         Dim _dtsDetalleEmbarque As DataSet
 
         _DetalleEmbarque.IDEmbarque = Trim(txtDocto.Text)
-        ' Always the fixed order. After an add, delete, page change or paging toggle the grid
-        ' returns to this order while lblSort keeps the last column clicked.
+        ' The fixed order until a column sort is chosen. After an add, delete, page change or paging
+        ' toggle the grid keeps the last column sort, and lblSort keeps the last column clicked.
         _DetalleEmbarque.CampoOrdena = "IDEmbarque, IDDetalleEmbarque"
         _DetalleEmbarque.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
@@ -986,7 +986,7 @@ Public Class sld_DetalleEmbarque
     End Sub
 
     ''' <summary>
-    ''' The grid is rebound so the paging change shows at once, using the default sort order.
+    ''' The grid is rebound so the paging change shows at once, using the last column sort.
     ''' </summary>
     Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
         If chkPaginacion.Checked = False Then

@@ -244,7 +244,7 @@ Public Class sld_Embarques
         ' The grid keeps no data source across postbacks, so the new page index is set and the
         ' data is queried again.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' A call without a sort column goes back to IDEmbarque ASC, so changing pages drops the
+        ' A call without a sort column keeps the last column sort, so changing pages keeps the
         ' chosen sort.
         AplicaFiltro()
     End Sub

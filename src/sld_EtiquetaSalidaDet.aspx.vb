@@ -490,7 +490,7 @@ Salida:
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
 
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Paging rebinds with the default ascending order, not the last column sorted.
+        ' Paging rebinds with the last column sort.
         refreshGrid()
 
     End Sub

@@ -194,8 +194,8 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
 
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Rebinding uses the default ascending EtiquetaMaestra order, so a column sort chosen
-        ' earlier is not kept across pages.
+        ' Rebinding keeps the last column sort, so a column sort chosen
+        ' earlier is kept across pages.
         refreshGrid()
     End Sub
 

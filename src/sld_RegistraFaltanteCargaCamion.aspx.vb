@@ -217,7 +217,7 @@ Public Class sld_RegistraFaltanteCargaCamion
     End Sub
 
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page change reloads with the default sort, which also resets lblSort.
+        ' The page change reloads with the last column sort, and also resets lblSort.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

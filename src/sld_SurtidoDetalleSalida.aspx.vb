@@ -61,8 +61,9 @@ Partial Public Class sld_SurtidoDetalleSalida
     End Sub
 
     ''' <summary>
-    ''' Default load in the fixed key order. It also writes that order to lblSort, so a later sort
-    ''' on an expression equal to that string starts as DESC.
+    ''' Default load in the fixed key order until a column sort is chosen, which is then kept. It
+    ''' also writes the key order to lblSort, so a later sort on an expression equal to that string
+    ''' starts as DESC.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _detalleSalida As New DetalleSalida_Class

@@ -331,7 +331,7 @@ lSalida:
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' Rebinding without a field resets the sort to IDDocumentoSalida ascending.
+        ' Rebinding without a field keeps the last column sort.
         AplicaFiltro()
     End Sub
 

@@ -26,9 +26,9 @@ Public Class sld_TipoEmbarque
 
 
     ''' <summary>
-    ''' Always sorts ascending by IDTipoEmbarque and stores that field in lblSort, so a later header
-    ''' click on IDTipoEmbarque sorts it descending. A search is applied only when the trimmed text
-    ''' is not empty.
+    ''' Keeps the last column sort (ascending by IDTipoEmbarque until one is chosen) and stores
+    ''' IDTipoEmbarque in lblSort, so a later header click on IDTipoEmbarque sorts it descending. A
+    ''' search is applied only when the trimmed text is not empty.
     ''' </summary>
     Private Sub refreshGrid()
         Dim EntidadC As New EntidadC_Class(EntidadC_Class.Entidad.TipoEmbarque)
@@ -147,8 +147,8 @@ Public Class sld_TipoEmbarque
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page index must be set before rebinding. refreshGrid() resets the sort to
-        ' IDTipoEmbarque ASC, so changing page drops any column sort chosen by a header click.
+        ' The page index must be set before rebinding. refreshGrid() keeps the last column sort, so
+        ' changing page keeps any column sort chosen by a header click.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
 
