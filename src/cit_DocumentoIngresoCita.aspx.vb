@@ -121,6 +121,10 @@ Public Class cit_DocumentoIngresoCita
         CitaDoctoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
         lblSort.Text = CitaDoctoIngreso.CampoOrdena
         CitaDoctoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena1") IsNot Nothing Then
+            CitaDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+            CitaDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+        End If
         CitaDoctoIngreso.IDCitaTransporte = txtIDCitaTransporte.Text.Trim
         Tabla = CitaDoctoIngreso.Selecciona(CitaDoctoIngreso_Class.OpcionConsulta.SeleccionaXCita)
         If CitaDoctoIngreso.Err Then
@@ -163,6 +167,8 @@ Public Class cit_DocumentoIngresoCita
             lblSort.Text = _CampoOrdena
             CitaDoctoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = CitaDoctoIngreso.CampoOrdena
+        ViewState("TipoOrdena1") = CitaDoctoIngreso.TipoOrdena
         CitaDoctoIngreso.IDCitaTransporte = txtIDCitaTransporte.Text.Trim
         Tabla = CitaDoctoIngreso.Selecciona(CitaDoctoIngreso_Class.OpcionConsulta.SeleccionaXCita)
         If CitaDoctoIngreso.Err Then

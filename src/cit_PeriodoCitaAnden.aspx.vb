@@ -242,6 +242,10 @@ Public Class cit_PeriodoCitaAnden
         _PeriodoCita.CampoOrdena = "IDPeriodoCita"
         lblSort.Text = _PeriodoCita.CampoOrdena
         _PeriodoCita.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena1") IsNot Nothing Then
+            _PeriodoCita.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+            _PeriodoCita.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+        End If
         Grid1(_PeriodoCita)
         _PeriodoCita = Nothing
     End Sub
@@ -263,6 +267,8 @@ Public Class cit_PeriodoCitaAnden
             lblSort.Text = _CampoOrdena
             _PeriodoCita.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = _PeriodoCita.CampoOrdena
+        ViewState("TipoOrdena1") = _PeriodoCita.TipoOrdena
         Grid1(_PeriodoCita)
         _PeriodoCita = Nothing
     End Sub

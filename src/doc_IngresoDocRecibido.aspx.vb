@@ -92,8 +92,8 @@ Public Class doc_IngresoDocRecibido
         End If
     End Sub
     ''' <summary>
-    ''' This is the default order, by document and detail id. Page changes and paging toggles call
-    ''' it too, so they drop any column sort the user chose.
+    ''' This is the default order, by document and detail id, until a column sort is chosen. Page
+    ''' changes and paging toggles call it too, and keep the sort the user chose.
     ''' </summary>
     Private Sub refreshGrid1()
         Dim oDatos As New TransDetalleIngreso_Class
@@ -101,6 +101,10 @@ Public Class doc_IngresoDocRecibido
         With oDatos
             .CampoOrdena = "IDDocumentoIngreso, IDDetalleIngreso"
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena1") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena1"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena1"))
+            End If
         End With
 
         Call Grid1(oDatos)
@@ -133,6 +137,8 @@ Public Class doc_IngresoDocRecibido
             lblSort.Text = _CampoOrdena
             oDatos.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = oDatos.CampoOrdena
+        ViewState("TipoOrdena1") = oDatos.TipoOrdena
 
         Call Grid1(oDatos)
         oDatos = Nothing

@@ -236,6 +236,10 @@ Public Class ent_DoctosEntEnAnden
             _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
             Me.lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
             _RecepcionDoctoIngreso.TipoOrdena = "ASC"
+            If ViewState("CampoOrdena1") IsNot Nothing Then
+                _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+                _RecepcionDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+            End If
 
             _RecepcionDoctoIngreso.IDRecepcionTransporte = Me.txtIDRecepcion.Text.Trim
             _Docto = _RecepcionDoctoIngreso.Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcion)
@@ -283,6 +287,8 @@ Public Class ent_DoctosEntEnAnden
                 Me.lblSort.Text = _CampoOrdena
                 _RecepcionDoctoIngreso.TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena1") = _RecepcionDoctoIngreso.CampoOrdena
+            ViewState("TipoOrdena1") = _RecepcionDoctoIngreso.TipoOrdena
             _RecepcionDoctoIngreso.IDRecepcionTransporte = Me.txtIDRecepcion.Text.Trim
             _Docto = _RecepcionDoctoIngreso.Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcion)
             If _RecepcionDoctoIngreso.Err Then

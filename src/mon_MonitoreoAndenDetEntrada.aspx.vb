@@ -199,6 +199,10 @@ Public Class mon_MonitoreoAndenDetEntrada
         _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
         lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena1") IsNot Nothing Then
+            _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+            _RecepcionDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+        End If
 
         Grid1(_RecepcionDoctoIngreso)
 
@@ -225,6 +229,8 @@ Public Class mon_MonitoreoAndenDetEntrada
             lblSort.Text = _CampoOrdena
             _RecepcionDetIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = _RecepcionDetIngreso.CampoOrdena
+        ViewState("TipoOrdena1") = _RecepcionDetIngreso.TipoOrdena
 
         Grid1(_RecepcionDetIngreso)
 
@@ -360,7 +366,7 @@ Public Class mon_MonitoreoAndenDetEntrada
     End Sub
 
     ''' <summary>
-    ''' Selecting a document reloads its lines with the default sort.
+    ''' Selecting a document reloads its lines with the last column sort of the line grid.
     ''' </summary>
     Private Sub DGDatos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDatos.SelectedIndexChanged
         txtIDDocumentoIngreso.Text = DGDatos.SelectedItem.Cells(0).Text
@@ -388,7 +394,7 @@ Public Class mon_MonitoreoAndenDetEntrada
     End Sub
 
     ''' <summary>
-    ''' The line grid keeps the new page but rebinds with the default sort.
+    ''' The line grid keeps the new page and the last column sort.
     ''' </summary>
     Private Sub DGDatos1_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos1.PageIndexChanged
         DGDatos1.CurrentPageIndex = e.NewPageIndex

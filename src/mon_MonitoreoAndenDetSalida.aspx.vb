@@ -164,6 +164,10 @@ Public Class mon_MonitoreoAndenDetSalida
             .CampoOrdena = "IDDocumentoSalida"
             Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena1") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena1"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena1"))
+            End If
             .IDBodega = txtIDBodega.Text
             .IDCompania = txtIDCompania.Text
             ' The shipment keys come from the row last selected in DGDatos, so this grid is empty
@@ -224,6 +228,8 @@ Public Class mon_MonitoreoAndenDetSalida
                 Me.lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena1") = .CampoOrdena
+            ViewState("TipoOrdena1") = .TipoOrdena
             .IDBodega = txtIDBodega.Text
             .IDCompania = txtIDCompania.Text
             .IDEmbarque = Me.txtIDEmbarque.Text.Trim()
@@ -270,6 +276,10 @@ Public Class mon_MonitoreoAndenDetSalida
             .CampoOrdena = "IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
             Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
+            If ViewState("CampoOrdena2") IsNot Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena2"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena2"))
+            End If
             .IDDocumentoSalida = Me.txtIDDocumentoSalida.Text.Trim()
             objDataSet = .Selecciona()
             If .Err Then
@@ -320,6 +330,8 @@ Public Class mon_MonitoreoAndenDetSalida
                 Me.lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena2") = .CampoOrdena
+            ViewState("TipoOrdena2") = .TipoOrdena
             .IDDocumentoSalida = Me.txtIDDocumentoSalida.Text.Trim()
             objDataSet = .Selecciona()
             If .Err Then

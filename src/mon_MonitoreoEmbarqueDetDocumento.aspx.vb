@@ -290,6 +290,10 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         _RegistroSurtido.CampoOrdena = "IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,FechaHoraSurtido"
         lblSort.Text = _RegistroSurtido.CampoOrdena
         _RegistroSurtido.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena6") IsNot Nothing Then
+            _RegistroSurtido.CampoOrdena = CStr(ViewState("CampoOrdena6"))
+            _RegistroSurtido.TipoOrdena = CStr(ViewState("TipoOrdena6"))
+        End If
         Call Grid6(_RegistroSurtido)
         _RegistroSurtido = Nothing
 
@@ -319,6 +323,8 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
             lblSort.Text = _CampoOrdena
             _RegistroSurtido.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena6") = _RegistroSurtido.CampoOrdena
+        ViewState("TipoOrdena6") = _RegistroSurtido.TipoOrdena
         Call Grid6(_RegistroSurtido)
         _RegistroSurtido = Nothing
 
@@ -778,6 +784,10 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         _DesgloseDetalleTareaSurtido.CampoOrdena = "IDTarea"
         lblSort.Text = _DesgloseDetalleTareaSurtido.CampoOrdena
         _DesgloseDetalleTareaSurtido.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena3") IsNot Nothing Then
+            _DesgloseDetalleTareaSurtido.CampoOrdena = CStr(ViewState("CampoOrdena3"))
+            _DesgloseDetalleTareaSurtido.TipoOrdena = CStr(ViewState("TipoOrdena3"))
+        End If
         Call Grid3(_DesgloseDetalleTareaSurtido)
         _DesgloseDetalleTareaSurtido = Nothing
 
@@ -800,6 +810,8 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
             lblSort.Text = _CampoOrdena
             _DesgloseDetalleTareaSurtido.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena3") = _DesgloseDetalleTareaSurtido.CampoOrdena
+        ViewState("TipoOrdena3") = _DesgloseDetalleTareaSurtido.TipoOrdena
         Call Grid3(_DesgloseDetalleTareaSurtido)
         _DesgloseDetalleTareaSurtido = Nothing
 
@@ -989,6 +1001,10 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         _DetalleSalida.CampoOrdena = "IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
         lblSort.Text = _DetalleSalida.CampoOrdena
         _DetalleSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena2") IsNot Nothing Then
+            _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena2"))
+            _DetalleSalida.TipoOrdena = CStr(ViewState("TipoOrdena2"))
+        End If
         Call Grid2(_DetalleSalida)
         _DetalleSalida = Nothing
 
@@ -1017,6 +1033,8 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
             lblSort.Text = _CampoOrdena
             _DetalleSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena2") = _DetalleSalida.CampoOrdena
+        ViewState("TipoOrdena2") = _DetalleSalida.TipoOrdena
         Call Grid2(_DetalleSalida)
 
         _DetalleSalida = Nothing
@@ -1178,6 +1196,10 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         _DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
         lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena1") IsNot Nothing Then
+            _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+            _DocumentoSalida.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+        End If
         Call Grid1(_DocumentoSalida)
         _DocumentoSalida = Nothing
 
@@ -1202,6 +1224,8 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
             lblSort.Text = _CampoOrdena
             _DocumentoSalida.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = _DocumentoSalida.CampoOrdena
+        ViewState("TipoOrdena1") = _DocumentoSalida.TipoOrdena
         Call Grid1(_DocumentoSalida)
 
         _DocumentoSalida = Nothing

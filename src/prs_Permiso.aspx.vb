@@ -58,6 +58,10 @@ Public Class Permiso
         objPermiso.CampoOrdena = "PSM.IDSistema,PSM.IDModulo,PSM.IDSubmodulo,PSM.IDProceso"
         lblSort1.Text = objPermiso.CampoOrdena
         objPermiso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena1") IsNot Nothing Then
+            objPermiso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+            objPermiso.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+        End If
         ' CInt throws if the role box is empty or not numeric.
         objPermiso.IDRol = CInt(txtRol.Text)
 
@@ -124,6 +128,8 @@ Public Class Permiso
             lblSort1.Text = _CampoOrdena
             objPermiso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = objPermiso.CampoOrdena
+        ViewState("TipoOrdena1") = objPermiso.TipoOrdena
 
         objPermiso.IDRol = CInt(txtRol.Text)
 
@@ -161,6 +167,10 @@ Public Class Permiso
 
         lblSort2.Text = objPermiso.CampoOrdena
         objPermiso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena2") IsNot Nothing Then
+            objPermiso.CampoOrdena = CStr(ViewState("CampoOrdena2"))
+            objPermiso.TipoOrdena = CStr(ViewState("TipoOrdena2"))
+        End If
         objPermiso.IDRol = CInt(txtRol.Text)
 
         Dim dsDatos As DataSet
@@ -213,6 +223,8 @@ Public Class Permiso
             lblSort2.Text = _CampoOrdena
             objPermiso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena2") = objPermiso.CampoOrdena
+        ViewState("TipoOrdena2") = objPermiso.TipoOrdena
 
 
         objPermiso.IDRol = CInt(txtRol.Text)

@@ -129,6 +129,10 @@ Public Class rec_DocumentoIngresoPatio
         ObjRecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
         lblSort.Text = ObjRecepcionDoctoIngreso.CampoOrdena
         ObjRecepcionDoctoIngreso.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena1") IsNot Nothing Then
+            ObjRecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
+            ObjRecepcionDoctoIngreso.TipoOrdena = CStr(ViewState("TipoOrdena1"))
+        End If
 
         ObjRecepcionDoctoIngreso.IDRecepcionTransporte = txtIDRecepcion.Text.Trim
         objDocumentosDB = ObjRecepcionDoctoIngreso.Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcion)
@@ -171,6 +175,8 @@ Public Class rec_DocumentoIngresoPatio
             lblSort.Text = _CampoOrdena
             ObjRecepcionDoctoIngreso.TipoOrdena = "ASC"
         End If
+        ViewState("CampoOrdena1") = ObjRecepcionDoctoIngreso.CampoOrdena
+        ViewState("TipoOrdena1") = ObjRecepcionDoctoIngreso.TipoOrdena
 
         ObjRecepcionDoctoIngreso.IDRecepcionTransporte = txtIDRecepcion.Text.Trim
         objDocumentosDB = ObjRecepcionDoctoIngreso.Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcion)

@@ -194,6 +194,10 @@ Partial Class rec_DocumentoIngreso
 			.CampoOrdena = "DI.IDDocumentoIngreso"
 			Me.lblSort.Text = .CampoOrdena
 			.TipoOrdena = "ASC"
+			If ViewState("CampoOrdena1") IsNot Nothing Then
+			    .CampoOrdena = CStr(ViewState("CampoOrdena1"))
+			    .TipoOrdena = CStr(ViewState("TipoOrdena1"))
+			End If
 			.IDBodega = Me.ddlBodega.SelectedValue
 			.IDCompania = Me.Session.Item("Cia")
 			If Me.txtListaDocumentos.Text <> Nothing Then
@@ -248,6 +252,8 @@ Partial Class rec_DocumentoIngreso
 				Me.lblSort.Text = _CampoOrdena
 				.TipoOrdena = "ASC"
 			End If
+			ViewState("CampoOrdena1") = .CampoOrdena
+			ViewState("TipoOrdena1") = .TipoOrdena
 
 			.IDBodega = Me.ddlBodega.SelectedValue
 			.IDCompania = Me.Session.Item("Cia")
