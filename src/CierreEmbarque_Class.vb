@@ -1173,7 +1173,7 @@ Public Class CierreEmbarque_Class
             Me._ErrorStr = "Falta el Rol"
         End If
 
-        If _TransaccionDB.ToString = Nothing Then
+        If _TransaccionDB Is Nothing Then
             Me._Err = True
             Me._ErrorStr = "Falta el valor de TransaccionDB"
         End If
