@@ -198,9 +198,10 @@ Public Class ConfiguracionEstacion_ABC
         If Not _Seguridad.Valida(User.Identity.Name, CInt(Session.Item("Rol")), 1, 5, 229) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' The last argument differs between editing an existing record (IDBodega not "0") and
-            ' adding a new one, so the Accept button follows the matching permission.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" Then
+            ' The last argument differs between editing an existing record (IDBodega and IDEstacion
+            ' not both "0", as in Actualiza) and adding a new one, so the Accept button follows the
+            ' matching permission.
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDEstacion") = "0") Then
                 Me.cmdAceptar.Visible = _Seguridad.Valida(User.Identity.Name, CInt(Session.Item("Rol")), 1, 5, 229, 4)
             Else
                 Me.cmdAceptar.Visible = _Seguridad.Valida(User.Identity.Name, CInt(Session.Item("Rol")), 1, 5, 229, 2)
