@@ -85,6 +85,7 @@ Public Class ConfiguracionDoctoCita_ABC
         ddlEditable.SelectedIndex = 0
         ddlModificable.SelectedIndex = 0
         txtValorDefault.Text = CType(Nothing, String)
+        txtCadena.Text = CType(Nothing, String)
         ' Runs after the entity index is reset, so the field list matches the first entity.
         LlenaComboCampos()
         ddlObligatorio.SelectedIndex = 1
