@@ -54,6 +54,7 @@ Public Class ConfiguracionDoctoSalida_ABC
         ddlEditable.SelectedIndex = 0
         ddlModificable.SelectedIndex = 0
         txtValorDefault.Text = Nothing
+        txtCadena.Text = Nothing
         ddlObligatorio.SelectedIndex = 1
         LlenaComboCampos()
     End Sub
