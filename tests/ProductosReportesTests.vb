@@ -79,7 +79,7 @@ Public Class ProductosReportesTests
     End Sub
 
     ' PRO-07 prod_CompraProducto: con 1 pieza disponible lo que hay que ordenar (15) pasa del mínimo y
-    ' no se registra nada; sin calendario para el día el cálculo se rechaza con su mensaje y los
+    ' también se registra; sin calendario para el día el cálculo se rechaza con su mensaje y los
     ' requerimientos registrados antes se quedan.
     <Fact>
     Public Sub CompraSinRequerimientoOSinCalendario()
@@ -88,9 +88,9 @@ Public Class ProductosReportesTests
             N.Abre("/LORSANIX/Productividad/prod_CompraProducto.aspx")
             N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdCalcular"))
             Assert.Equal("", N.ErrorServidor)
-            Assert.DoesNotContain("U3P1", N.Texto)
-            Assert.Equal("0", CStr(DB.ObtienePrimerDato("Select Count(*) From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
-            DB.EjecutaQuery("Insert Into RequerimientoProducto (IDCompania, IDProducto, CantidadPorOrdenar, EsProductoSustituto) Values (1, 'U3P1', 5, 'NO');" &
+            Assert.Contains("20 1 4 15 NO", N.Texto)
+            Assert.Equal("15", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            DB.EjecutaQuery("Update RequerimientoProducto Set CantidadPorOrdenar = 5 Where IDCompania = 1 And IDProducto = 'U3P1';" &
                             " Delete From CalendarioCompra Where IDBodega = 4500")
             N.Clic(N.Nombre("cmdCalcular"))
             Assert.Equal("", N.ErrorServidor)
