@@ -159,6 +159,30 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
+    ' CFG-03: a warehouse-company setting added for warehouse 2400 with a product conversion receipt
+    ' type (Tipo Ingreso 2) keeps that type.
+    <Fact>
+    Public Sub ConfiguracionBodegaCompaniaAltaGuardaTipoIngresoConversion()
+        If EnOtroDominio() Then Return
+        Const Limpia As String = "Delete From ConfiguracionBodegaCompania Where IDBodega = 2400; Delete From Bodega Where IDBodega = 2400"
+        Dim DB As New LORSANIX.DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.CreaUsuario("Y1USR")
+        Try
+            DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (2400, 'Bodega Y1', 'Razon Y1')")
+            Dim N As Navegador = Navegador.Firmado("Y1USR")
+            N.Abre("/LORSANIX/Catalogos/ConfiguracionBodegaCompania_ABC.aspx?IDBodega=0&IDCompania=0")
+            LlenaYAcepta(N, {"txtIDBodega", "2400", "txtIDCompania", "1", "txtDiasVigenciaDocumento", "15", "txtIDTipoImpresion", "1",
+                "ddlProductoConversionTipoIngreso", "2"})
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Información agregada", N.Html)
+            Assert.Equal("2", DB.ObtienePrimerDato("Select Coalesce(ProductoConversionTipoIngreso, 'nulo') From ConfiguracionBodegaCompania Where IDBodega = 2400 And IDCompania = 1").ToString())
+        Finally
+            DB.EjecutaQuery(Limpia)
+            DatosPrueba.BorraUsuario("Y1USR")
+        End Try
+    End Sub
+
     ' Companies 8601 to 8611 (Compania R6 01 to 11) with their settings, and 8620 (Compania R6 Nueva).
     Private Const LimpiaConfiguracionCompaniaR6 As String = "Delete From Compania Where IDCompania Between 8600 And 8699; Delete From ConfiguracionCompania Where IDCompania Between 8600 And 8699"
     Private Shared Function ConfiguracionCompaniaR6() As String
