@@ -298,6 +298,31 @@ Public Class ConfiguracionOperacionTests
             "Select ValorDefault From ConfiguracionDocumentoIngreso Where IDBodega = 8702", "Nota R7")
     End Sub
 
+    ' CFG-19: after a field setting of warehouse 2400 is added with a default (the destination, the
+    ' first field), the next one added on the same page, for another receipt type, has no default.
+    <Fact>
+    Public Sub DoctoIngresoSegundaAltaSinValorAnterior()
+        If EnOtroDominio() Then Return
+        Const Limpia As String = "Delete From ConfiguracionDocumentoIngreso Where IDBodega = 2400; Delete From Bodega Where IDBodega = 2400"
+        Dim DB As New DBNew_Class
+        DB.EjecutaQuery(Limpia)
+        DatosPrueba.CreaUsuario("Y1USR")
+        Try
+            DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (2400, 'Bodega Y1', 'Razon Y1')")
+            Dim N As Navegador = Navegador.Firmado("Y1USR")
+            N.Abre("/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&Entidad=0&Campo=0")
+            LlenaYAcepta(N, {"txtIDBodega", "2400", "txtIDTipoIngreso", "1", "txtCadena", "Y1D"})
+            Assert.Contains("Información agregada", N.Html)
+            LlenaYAcepta(N, {"txtIDBodega", "2400", "txtIDTipoIngreso", "2"})
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("[Y1D]", DB.ObtienePrimerDato("Select Concat('[', Coalesce(ValorDefault, ''), ']') From ConfiguracionDocumentoIngreso Where IDBodega = 2400 And IDTipoIngreso = 1"))
+            Assert.Equal("[]", DB.ObtienePrimerDato("Select Concat('[', Coalesce(ValorDefault, ''), ']') From ConfiguracionDocumentoIngreso Where IDBodega = 2400 And IDTipoIngreso = 2"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            DatosPrueba.BorraUsuario("Y1USR")
+        End Try
+    End Sub
+
     ' CFG-18: from the menu, the container type to location use rules list searches the warehouses
     ' "Bodega R7", sorts by warehouse both ways and pages by ten; a rule is added, viewed, edited
     ' and deleted through ConfiguracionContenedorUbicaUbica_ABC.
