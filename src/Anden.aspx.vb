@@ -82,7 +82,7 @@ Public Class Anden
 
         'Campos que se van a presentar y orden en que se muestran
         Anden.CampoOrdena = "A.IDBodega, IDAnden"
-        lblSort.Text = Anden.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Anden.CampoOrdena
 
         'Orden ascendente o descendente
         Anden.TipoOrdena = "ASC"

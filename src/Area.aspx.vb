@@ -27,7 +27,7 @@ Public Class Area
         ' This no-argument refresh keeps the last column sort (the default ascending order until
         ' one is chosen), so paging, filtering or toggling paging keeps a column sort chosen earlier.
         objRs.CampoOrdena = "A.IDBodega, A.IDNave, IDArea"
-        lblSort.Text = objRs.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objRs.CampoOrdena
         objRs.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objRs.CampoOrdena = CStr(ViewState("CampoOrdena"))

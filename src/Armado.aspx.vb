@@ -35,7 +35,7 @@ Public Class Armado
         ' Every plain refresh (paging, filter, checkbox) keeps the last column sort (IDArmado
         ' ascending until one is chosen) and records IDArmado, so a later click on IDArmado sorts DESC.
         o.CampoOrdena = "IDArmado"
-        lblSort.Text = o.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o.CampoOrdena = CStr(ViewState("CampoOrdena"))

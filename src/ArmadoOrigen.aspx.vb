@@ -39,7 +39,7 @@ Public Class ArmadoOrigen
         ' This is the default order. lblSort keeps it so the first column click is compared
         ' against it.
         mydata.CampoOrdena = "AO.IDArmado, AO.IDOrigen"
-        lblSort.Text = mydata.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = mydata.CampoOrdena
         mydata.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             mydata.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -29,7 +29,7 @@ Public Class BodegaCompaniaAnden
         Dim dsDatos As DataSet
 
         oObj.CampoOrdena = "BC.IDBodega, BC.IDCompania, BC.IDAnden"
-        lblSort.Text = oObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oObj.CampoOrdena
 
         oObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

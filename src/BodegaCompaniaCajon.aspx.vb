@@ -38,7 +38,7 @@ Public Class BodegaCompaniaCajon
         Dim _Ds As DataSet
         ' The default order follows the full key of a bin.
         _bc_clase.CampoOrdena = "BC.IDBodega, BC.IDCompania, BC.IDAreaCajon, BC.IDPasilloCajon, BC.IDLadoCajon, BC.IDCajon"
-        Me.lblSort.Text = _bc_clase.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _bc_clase.CampoOrdena
         _bc_clase.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _bc_clase.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -33,7 +33,7 @@ Partial Public Class BodegaCompaniaEquipo
         ' lblSort holds the full default order string, so the first header click never matches it
         ' and always sorts ASC.
         oBodegaCompaniaEquipo.CampoOrdena = "BC.IDBodega, BC.IDCompania, BC.IDEquipo"
-        lblSort.Text = oBodegaCompaniaEquipo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oBodegaCompaniaEquipo.CampoOrdena
         oBodegaCompaniaEquipo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oBodegaCompaniaEquipo.CampoOrdena = CStr(ViewState("CampoOrdena"))

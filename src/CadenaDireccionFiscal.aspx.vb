@@ -30,7 +30,7 @@ Public Class CadenaDireccionFiscal
         intUsuarios.CampoOrdena = "CDF.IDDestino"
         ' lblSort holds the last key sorted ascending, which refreshGrid(String) compares against
         ' to decide the direction.
-        lblSort.Text = intUsuarios.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = intUsuarios.CampoOrdena
         intUsuarios.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             intUsuarios.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -26,7 +26,7 @@ Public Class ClienteDestino
         Cls.CampoOrdena = "IDClienteDestino"
         ' lblSort keeps the current sort field between requests. Setting it here means the next
         ' click on the IDClienteDestino header sorts descending.
-        lblSort.Text = Cls.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Cls.CampoOrdena
         Cls.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Cls.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -39,7 +39,7 @@ Public Class ConfiguracionContenedorUbica
         objConfiguracionContenedorUbica.CampoOrdena = "CCU.IDBodega, CCU.IDCompania, CCU.IDTipoContenedor, CCU.IDUsoUbicacion"
         ' lblSort keeps the current sort so the sort overload can detect a repeated click on the
         ' same column.
-        lblSort.Text = objConfiguracionContenedorUbica.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objConfiguracionContenedorUbica.CampoOrdena
         objConfiguracionContenedorUbica.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objConfiguracionContenedorUbica.CampoOrdena = CStr(ViewState("CampoOrdena"))

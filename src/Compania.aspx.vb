@@ -39,7 +39,7 @@ Public Class Compania
         ' Every call without a field keeps the last column sort (IDCompania ASC until one is chosen)
         ' and records IDCompania in lblSort. A later click on that column then sorts DESC.
         Obj.CampoOrdena = "IDCompania"
-        lblSort.Text = Obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Obj.CampoOrdena
         Obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -30,7 +30,7 @@ Public Class ConfiguracionCita
         cliente.CampoOrdena = "CC.IDBodega, CC.IDCompania, CC.IDTipoRecepcion"
         ' The label holds the whole default list, not a column name, so no column counts as
         ' already sorted.
-        lblSort.Text = cliente.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = cliente.CampoOrdena
 
         cliente.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -69,7 +69,7 @@ Public Class ConfiguracionContenedor
 
         'Preparar el grid
         objConfiguracionContenedor.CampoOrdena = "CC.IDBodega, CC.IDCompania, CC.IDTipoContenedor"
-        lblSort.Text = objConfiguracionContenedor.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objConfiguracionContenedor.CampoOrdena
         objConfiguracionContenedor.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objConfiguracionContenedor.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -69,7 +69,7 @@ Public Class ConfiguracionDoctoIngreso
 
         'Preparar el grid
         objConfiguracionDoctoIngreso.CampoOrdena = "CI.IDBodega, CI.IDCompania, CI.IDTipoIngreso, Entidad, Campo"
-        lblSort.Text = objConfiguracionDoctoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objConfiguracionDoctoIngreso.CampoOrdena
         objConfiguracionDoctoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objConfiguracionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -38,7 +38,7 @@ Public Class ConfiguracionDoctoSalida
         ' lblSort gets the whole default list, which never equals a single column's sort
         ' expression. The first column click after this always sorts ascending.
         BD.CampoOrdena = "CS.IDBodega, CS.IDCompania, CS.IDTipoSalida, Entidad, Campo"
-        lblSort.Text = BD.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = BD.CampoOrdena
         BD.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             BD.CampoOrdena = CStr(ViewState("CampoOrdena"))

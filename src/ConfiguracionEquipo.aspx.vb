@@ -72,7 +72,7 @@ Public Class ConfiguracionEquipo
 
         Dim _ConfiguracionEquipo As New ConfiguracionEquipo_Class
         _ConfiguracionEquipo.CampoOrdena = "CE.IDEquipo,CE.IDConfiguracionEquipo"
-        lblSort.Text = _ConfiguracionEquipo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _ConfiguracionEquipo.CampoOrdena
         _ConfiguracionEquipo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionEquipo.CampoOrdena = CStr(ViewState("CampoOrdena"))

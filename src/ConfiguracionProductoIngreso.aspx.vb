@@ -113,7 +113,7 @@ Partial Class ConfiguracionProductoIngreso
         _ConfiguracionProductoIngreso.CampoOrdena = "CI.IDBodega, CI.IDCompania, CI.IDProducto"
         ' The label keeps the whole default order. No column sort expression equals it, so the
         ' first column click always sorts ascending.
-        Me.lblSort.Text = _ConfiguracionProductoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _ConfiguracionProductoIngreso.CampoOrdena
         _ConfiguracionProductoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionProductoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

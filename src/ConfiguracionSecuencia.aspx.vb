@@ -32,7 +32,7 @@ Public Class ConfiguracionSecuencia
         Dim dsDatos As DataSet
 
         myObj.CampoOrdena = "CS.IDBodega, CS.IDCompania, CS.IDTipoSecuencia"
-        lblSort.Text = myObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))

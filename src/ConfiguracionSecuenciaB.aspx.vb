@@ -37,7 +37,7 @@ Public Class ConfiguracionSecuenciaB
         ' This default key never equals a single column's sort expression, so the first click
         ' on any column sorts ascending.
         oDatos.CampoOrdena = "CS.IDBodega, CS.IDTipoSecuenciaB"
-        lblSort.Text = oDatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oDatos.CampoOrdena
         oDatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

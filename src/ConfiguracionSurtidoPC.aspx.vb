@@ -36,7 +36,7 @@ Public Class ConfiguracionSurtidoPC
         ' lblSort gets the full three-column list, which never equals a single header's sort
         ' expression. The first header click after any refresh is therefore always ASC.
         oData.CampoOrdena = "CSPC.IDBodega, CSPC.IDCompania, CSPC.IDProducto"
-        lblSort.Text = oData.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oData.CampoOrdena
         oData.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oData.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -33,7 +33,7 @@ Public Class ConversionProducto
         Dim objConversionProducto As New ConversionProducto_Class
         Dim dsDatos As DataSet
         objConversionProducto.CampoOrdena = "CP.IDCompania, IDConversionProducto"
-        lblSort.Text = objConversionProducto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objConversionProducto.CampoOrdena
         objConversionProducto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objConversionProducto.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -39,7 +39,7 @@ Public Class CreaKardexAjuste
         Dim Datos As DataSet
 
         iReg.CampoOrdena = "CKA.IDBodega, CKA.IDCompania, CKA.IDTipoTransaccion"
-        lblSort.Text = iReg.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = iReg.CampoOrdena
         iReg.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             iReg.CampoOrdena = CStr(ViewState("CampoOrdena"))

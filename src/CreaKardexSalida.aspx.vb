@@ -43,7 +43,7 @@ Public Class CreaKardexSalida
         ' chosen), so paging or filtering keeps it. lblSort is set to the whole list, so the next
         ' header click never counts as a repeat.
         o_busueda.CampoOrdena = "CKS.IDBodega, CKS.IDCompania, CKS.IDTipoSalida, CKS.IDTipoTransaccion"
-        lblSort.Text = o_busueda.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o_busueda.CampoOrdena
         o_busueda.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o_busueda.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -41,7 +41,7 @@ Public Class Destino
         ' This overload keeps the last column sort (IDDestino ascending until one is chosen), so
         ' paging, filtering and toggling paging keep it.
         o_Destino.CampoOrdena = "IDDestino"
-        lblSort.Text = o_Destino.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o_Destino.CampoOrdena
         o_Destino.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o_Destino.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -83,7 +83,7 @@ Public Class DiasCaducidadDestino
 
         'Campos que se van a presentar y orden en que se muestran
         DiasCaducidadDestino.CampoOrdena = "CDCD.IDDestino, CDCD.IDTipoSalida"
-        lblSort.Text = DiasCaducidadDestino.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DiasCaducidadDestino.CampoOrdena
 
         'Orden ascendente o descendente
         DiasCaducidadDestino.TipoOrdena = "ASC"

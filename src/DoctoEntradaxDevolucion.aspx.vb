@@ -87,7 +87,7 @@ Partial Class doc_DoctoEntradaXDevolucion
         Dim DocumentoSalida As New DocumentoSalida_Class
 
         DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
-        lblSort.Text = DocumentoSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DocumentoSalida.CampoOrdena
         DocumentoSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -139,7 +139,7 @@ Public Class EntidadABC
         Dim rClase As Object
         rClase = Clase()
         rClase.CampoOrdena = lblNombreCampo.Text
-        lblSort.Text = rClase.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = rClase.CampoOrdena
         rClase.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             rClase.CampoOrdena = CStr(ViewState("CampoOrdena"))

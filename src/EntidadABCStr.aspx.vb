@@ -42,7 +42,7 @@ Public Class EntidadABCStr
         objGrid = Clase()
         '---- Inicializa el grid
         objGrid.CampoOrdena = lblNombreCampo.Text
-        lblSort.Text = objGrid.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objGrid.CampoOrdena
         objGrid.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objGrid.CampoOrdena = CStr(ViewState("CampoOrdena"))

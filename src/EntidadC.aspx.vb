@@ -101,7 +101,7 @@ Public Class EntidadC
         objEntidadC.CampoOrdena = lblNombreCampo.Text
         ' Storing the key column as the last sort lets a header click on that column next give
         ' DESC.
-        lblSort.Text = objEntidadC.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objEntidadC.CampoOrdena
         objEntidadC.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objEntidadC.CampoOrdena = CStr(ViewState("CampoOrdena"))

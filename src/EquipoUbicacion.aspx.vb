@@ -33,7 +33,7 @@ Public Class EquipoUbicacion
         ' This is the default order for a plain refresh until a column sort is chosen. It is also
         ' written to lblSort so a later column click can be compared against it.
         Datos.CampoOrdena = "EU.IDBodega, EU.IDEquipo, EU.IDUbicacion"
-        lblSort.Text = Datos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))

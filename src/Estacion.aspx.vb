@@ -28,7 +28,7 @@ Public Class Estacion
         ' lblSort keeps the field of the current ascending sort for the toggle in the sort
         ' handler. The default order never equals a single column name, so the first column click
         ' always sorts ascending.
-        lblSort.Text = Datos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))

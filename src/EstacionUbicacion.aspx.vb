@@ -40,7 +40,7 @@ Public Class EstacionUbicacion
         ' column sort (this default order until one is chosen).
         oDatos.CampoOrdena = "EU.IDBodega, EU.IDEstacion, EU.IDUbicacion"
 
-        lblSort.Text = oDatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oDatos.CampoOrdena
         oDatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

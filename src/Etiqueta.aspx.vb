@@ -81,7 +81,7 @@ Public Class Etiqueta
 
         'Campo por el que se ordena (Etiqueta_Class lo escribe entre corchetes: una sola columna de Etiqueta)
         Etiqueta.CampoOrdena = "IDEtiqueta"
-        lblSort.Text = Etiqueta.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Etiqueta.CampoOrdena
 
         'Orden ascendente o descendente
         Etiqueta.TipoOrdena = "ASC"

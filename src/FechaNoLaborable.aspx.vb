@@ -44,7 +44,7 @@ Public Class FechaNoLaborable
 
 
         DocumentType.CampoOrdena = "IDFechaNoLaborable"
-            lblSort.Text = DocumentType.CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DocumentType.CampoOrdena
             DocumentType.TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 DocumentType.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -26,7 +26,7 @@ Public Class PermisoNave
         ' lblSort keeps this three-column string, which never equals a single sort expression, so
         ' the first column click after a reload always sorts ascending.
         oPermisoNave.CampoOrdena = "PN.IDUsuario, PN.IDBodega, PN.IDNave" 'Orden de columna 
-        Me.lblSort.Text = oPermisoNave.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = oPermisoNave.CampoOrdena
         oPermisoNave.TipoOrdena = "ASC"              'Tipo de ordenamiento
         If ViewState("CampoOrdena") IsNot Nothing Then
             oPermisoNave.CampoOrdena = CStr(ViewState("CampoOrdena"))

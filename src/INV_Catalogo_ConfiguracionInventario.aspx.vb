@@ -28,7 +28,7 @@ Public Class ConfiguracionInventario
 
         ' The default order is company, then product, then inventory type, all ascending.
         _ConfiguracionInventario.CampoOrdena = "CI.IDCompania, CI.IDProducto, CI.IDTipoInventario"
-        lblSort.Text = _ConfiguracionInventario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _ConfiguracionInventario.CampoOrdena
         _ConfiguracionInventario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -28,7 +28,7 @@ Public Class Impresora
         Dim Objeto As New Impresora_Class
         Dim ObjDataSet As System.Data.DataSet
         Objeto.CampoOrdena = "IDImpresora"
-        lblSort.Text = Objeto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Objeto.CampoOrdena
         Objeto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Objeto.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -24,7 +24,7 @@ Public Class IngresoTransaccion
         Dim _IngresoTransaccion As New IngresoTransaccion_Class
         
         _IngresoTransaccion.CampoOrdena = "IT.IDTipoIngreso, IT.IDTipoTransaccion"
-        lblSort.Text = _IngresoTransaccion.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _IngresoTransaccion.CampoOrdena
         _IngresoTransaccion.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _IngresoTransaccion.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -30,7 +30,7 @@ Public Class kar_Kardex
         ' lblSort is seeded with the default order, so a first click on a header whose sort
         ' expression is exactly these fields sorts them descending.
         Datos.CampoOrdena = "FechaInicial, FechaFinal"
-        lblSort.Text = Datos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))

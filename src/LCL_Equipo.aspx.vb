@@ -41,7 +41,7 @@ Public Class Equipo
         ' The parameterless overload keeps the last column sort (E.IDEquipo ascending until one is
         ' chosen) and overwrites lblSort. Paging, filtering and toggling the checkbox keep the sort.
         Registros.CampoOrdena = "E.IDEquipo"
-        lblSort.Text = Registros.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Registros.CampoOrdena
         Registros.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Registros.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -27,7 +27,7 @@ Public Class LineaTransporte
         ' Every refresh without a sort column keeps the last column sort (ascending IDLineaTransporte
         ' until one is chosen). lblSort keeps IDLineaTransporte so a later click on its header gives DESC.
         ObjDatos.CampoOrdena = "IDLineaTransporte"
-        lblSort.Text = ObjDatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ObjDatos.CampoOrdena
         ObjDatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             ObjDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

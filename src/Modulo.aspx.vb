@@ -40,7 +40,7 @@ Public Class Modulo
         Dim ObjDataSet As DataSet
 
         ObjectHandle.CampoOrdena = "M.IDSistema, IDModulo"
-        lblSort.Text = ObjectHandle.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ObjectHandle.CampoOrdena
         ObjectHandle.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             ObjectHandle.CampoOrdena = CStr(ViewState("CampoOrdena"))

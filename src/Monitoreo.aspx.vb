@@ -101,7 +101,7 @@ Partial Class mon_MonitoreoConjuntoTarea
         ' The default order is IDConjunto ascending. Paging and filtering keep any sort
         ' chosen from a header.
         Cj.CampoOrdena = "C.IDConjunto"
-        lblSort.Text = Cj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Cj.CampoOrdena
         Cj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Cj.CampoOrdena = CStr(ViewState("CampoOrdena"))

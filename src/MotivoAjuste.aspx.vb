@@ -69,7 +69,7 @@ Public Class MotivoAjuste
 
         _MotivoAjuste.CampoOrdena = "IDMotivoAjuste"
 
-        lblSort.Text = _MotivoAjuste.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _MotivoAjuste.CampoOrdena
         _MotivoAjuste.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _MotivoAjuste.CampoOrdena = CStr(ViewState("CampoOrdena"))

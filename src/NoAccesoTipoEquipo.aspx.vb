@@ -34,7 +34,7 @@ Public Class NoAccesoTipoEquipo
 
         ctlBcD.CampoOrdena = "NTE.IDTipoEquipo, NTE.IDBodega"
 
-        lblSort.Text = ctlBcD.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ctlBcD.CampoOrdena
         ctlBcD.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             ctlBcD.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -30,7 +30,7 @@ Public Class PDFCab
         Obj.CampoOrdena = "IDPDF"
         ' lblSort records the last ascending sort column across postbacks, so a first click on
         ' IDPDF sorts it descending.
-        lblSort.Text = Obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Obj.CampoOrdena
         Obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

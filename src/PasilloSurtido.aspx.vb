@@ -26,7 +26,7 @@ Public Class PasilloSurtido
             ' lblSort gets the full default list, which no single header expression matches, so
             ' the first click on any header always sorts ascending.
             .CampoOrdena = "PS.IDBodega, PS.IDUbicacion, PS.IDCompania, PS.IDProducto"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

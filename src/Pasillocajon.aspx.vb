@@ -26,7 +26,7 @@ Public Class PasilloCajon
         oCls.CampoOrdena = "P.IDBodega, P.IDAreaCajon, IDPasilloCajon"
         ' lblSort holds the full default order, which no single column's sort expression equals,
         ' so the first column click always sorts ascending.
-        lblSort.Text = oCls.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oCls.CampoOrdena
         oCls.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oCls.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -34,7 +34,7 @@ Partial Class PeriodoCita
         Dim oDataSet As DataSet
 
         oPeriodoCita.CampoOrdena = "IDPeriodoCita"
-        lblSort.Text = oPeriodoCita.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oPeriodoCita.CampoOrdena
         oPeriodoCita.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oPeriodoCita.CampoOrdena = CStr(ViewState("CampoOrdena"))

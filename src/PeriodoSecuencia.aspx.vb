@@ -58,7 +58,7 @@ Public Class PeriodoSecuencia
         ' paging keep it; until one is chosen it sorts by IDPeriodoSecuencia ascending. lblSort is
         ' primed with that expression, so a first header click on that column sorts it descending.
         o.CampoOrdena = "IDPeriodoSecuencia"
-        lblSort.Text = o.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -30,7 +30,7 @@ Partial Public Class PermisoBodega
 
         _Consulta.CampoOrdena = "PB.IDUsuario, PB.IDBodega"
 
-        lblSort.Text = _Consulta.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Consulta.CampoOrdena
         _Consulta.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Consulta.CampoOrdena = CStr(ViewState("CampoOrdena"))

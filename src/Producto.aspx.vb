@@ -42,7 +42,7 @@ Public Class Producto
         ' ascending.
         Producto.CampoOrdena = "P.IDCompania, IDProducto"
 
-        lblSort.Text = Producto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Producto.CampoOrdena
 
         Producto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

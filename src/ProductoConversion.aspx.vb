@@ -33,7 +33,7 @@ Public Class ProductoConversion
         Dim _Ds As DataSet
 
         o.CampoOrdena = "PC.IDCompania, IDProductoOrigen"
-        lblSort.Text = o.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -30,7 +30,7 @@ Public Class ProductoSustituto
         GralDB.CampoOrdena = "PS.IDDestino, PS.IDCompania, PS.IDProductoBase, PS.IDProductoSustituto"
         ' This combined string never equals a single header's sort expression, so the next header
         ' click always sorts ascending.
-        lblSort.Text = GralDB.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = GralDB.CampoOrdena
         GralDB.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             GralDB.CampoOrdena = CStr(ViewState("CampoOrdena"))

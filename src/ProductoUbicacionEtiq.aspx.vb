@@ -23,7 +23,7 @@ Public Class ConfiguracionUbicacionEtiq
         Dim obj As New ConfiguracionUbicacionEtiq_Class
 
         obj.CampoOrdena = "CUE.IDBodega, CUE.IDUsoUbicacion, CUE.IDTipoUbicacion" 'Campo Default para ordenar
-        lblSort.Text = obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena
 
         obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

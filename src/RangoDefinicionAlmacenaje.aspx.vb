@@ -29,7 +29,7 @@ Public Class RangoDefinicionAlmacenaje
         Dim RangoDefinicionAlmacenaje As New RangoDefinicionAlmacenaje_Class
 
         RangoDefinicionAlmacenaje.CampoOrdena = "RDA.IDBodega, RDA.IDCompania, RDA.IDDefinicionAlmacenaje, RDA.IDEstadoCalidad"
-        lblSort.Text = RangoDefinicionAlmacenaje.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = RangoDefinicionAlmacenaje.CampoOrdena
         RangoDefinicionAlmacenaje.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             RangoDefinicionAlmacenaje.CampoOrdena = CStr(ViewState("CampoOrdena"))

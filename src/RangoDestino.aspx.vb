@@ -28,7 +28,7 @@ Public Class RangoDestino
         _Login.CampoOrdena = "RD.IDBodega, RD.IDCompania, RD.IDDestino, RD.IDEstadoCalidad"
         ' lblSort holds the full default order string, which matches no single column name, so the
         ' first click on any column header sorts ascending.
-        lblSort.Text = _Login.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Login.CampoOrdena
         _Login.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Login.CampoOrdena = CStr(ViewState("CampoOrdena"))

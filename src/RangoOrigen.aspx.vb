@@ -43,7 +43,7 @@ Public Class RangoOrigen
         x.CampoOrdena = "RO.IDBodega, RO.IDCompania, RO.IDOrigen, RO.IDEstadoCalidad"
         ' lblSort keeps the default composite order, which no single sort expression matches, so
         ' the first column click after a default refresh always sorts ascending.
-        lblSort.Text = x.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = x.CampoOrdena
         x.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             x.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -40,7 +40,7 @@ Public Class RangoTipoContenedor
         obRangoTipoContenedor.CampoOrdena = "RTC.IDBodega, RTC.IDCompania, RTC.IDTipoContenedor"
         ' lblSort gets the whole default list, which matches no column's SortExpression, so the
         ' next header click always sorts ascending.
-        lblSort.Text = obRangoTipoContenedor.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obRangoTipoContenedor.CampoOrdena
         obRangoTipoContenedor.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             obRangoTipoContenedor.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -40,7 +40,7 @@ Public Class RotacionABC
         Dim odatos As New LORSANIX.RotacionABC_Class
 
         odatos.CampoOrdena = "IDRotacionABC"
-        lblSort.Text = odatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = odatos.CampoOrdena
         odatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             odatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

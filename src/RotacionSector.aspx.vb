@@ -28,7 +28,7 @@ Public Class RotacionSector
         ' Every plain refresh, including paging and filtering, keeps the last column sort and stores
         ' IDRotacionABC in lblSort, so the next header click on IDRotacionABC sorts it descending.
         odatos.CampoOrdena = "IDRotacionABC"
-        lblSort.Text = odatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = odatos.CampoOrdena
         odatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             odatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -23,7 +23,7 @@ Public Class RutaDestino
         rd.CampoOrdena = "RD.IDRuta, RD.IDDestino"
         ' lblSort holds the combined default order, so no single-column sort command matches it
         ' and the first click on a column sorts ascending.
-        lblSort.Text = rd.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = rd.CampoOrdena
         rd.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             rd.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -33,7 +33,7 @@ Public Class SalidaTransaccion
         Dim dsDatos As DataSet
 
         salida.CampoOrdena = "ST.IDTipoSalida, ST.IDTipoTransaccion"
-        lblSort.Text = salida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = salida.CampoOrdena
         salida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             salida.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -37,7 +37,7 @@ Public Class Sector
 
         ' The label holds the full key list, which never equals a single column name, so the first
         ' column click after this always sorts ascending.
-        lblSort.Text = objs.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objs.CampoOrdena
         objs.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objs.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -80,7 +80,7 @@ Partial Class Secuencia
             ' This default never equals a grid SortExpression, so the first column click always
             ' sorts ascending.
             .CampoOrdena = "S.IDBodega, S.IDCompania"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

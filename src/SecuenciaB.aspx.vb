@@ -47,7 +47,7 @@ Public Class SecuenciaB
 
         ' The qualified name is stored, so a later click on the IDBodega header compares unequal
         ' to it and sorts ascending, not descending.
-        lblSort.Text = x.CampoOrdena 'guarda última columna ordenada.
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = x.CampoOrdena 'guarda última columna ordenada.
         x.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             x.CampoOrdena = CStr(ViewState("CampoOrdena"))

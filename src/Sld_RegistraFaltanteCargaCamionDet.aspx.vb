@@ -128,7 +128,7 @@ Public Class sld_RegistraFaltanteCargaCamionDet
         Dim o As New RegistroSurtido_Class
         With o
             .CampoOrdena = "RS.IDProducto"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

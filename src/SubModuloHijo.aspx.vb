@@ -99,7 +99,7 @@ Public Class SubModuloHijo
         ' The default order spans several columns, so no single column's sort expression matches
         ' lblSort and the first click on any column sorts ascending.
         _Submodulo.CampoOrdena = "SM.IDSistema, SM.IDModulo, SM.IDSubModulo"
-        lblSort.Text = _Submodulo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Submodulo.CampoOrdena
         _Submodulo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Submodulo.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -38,7 +38,7 @@ Public Class TipoAnden
         ' is chosen), so filtering, paging or toggling paging keeps the sort the user chose.
         ' Storing IDTipoAnden in the label makes the next click on that column sort descending.
         objDatos.CampoOrdena = "IDTipoAnden"
-        lblSort.Text = objDatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objDatos.CampoOrdena
         objDatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

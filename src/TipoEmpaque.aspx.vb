@@ -47,7 +47,7 @@ Public Class TipoEmpaque
 
         objGrid.CampoOrdena = "IDTipoEmpaque"
         ' Recording the ID column here means a later click on that header sorts it descending.
-        lblSort.Text = objGrid.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objGrid.CampoOrdena
         objGrid.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objGrid.CampoOrdena = CStr(ViewState("CampoOrdena"))

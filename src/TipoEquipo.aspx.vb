@@ -29,7 +29,7 @@ Public Class TipoEquipo
         Tipo.CampoOrdena = "IDTipoEquipo"
         ' Every call without a column keeps the last column sort (IDTipoEquipo ascending until one
         ' is chosen), so paging, filtering or toggling paging keeps any column sort.
-        Me.lblSort.Text = Tipo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = Tipo.CampoOrdena
         Tipo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Tipo.CampoOrdena = CStr(ViewState("CampoOrdena"))

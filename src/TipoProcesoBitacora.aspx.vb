@@ -32,7 +32,7 @@ Public Class TipoProcesoBitacora
         Dim ds As DataSet
 
         Datos.CampoOrdena = "IDTipoProcesoBitacora"
-        Me.lblSort.Text = Datos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = Datos.CampoOrdena
         Datos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))

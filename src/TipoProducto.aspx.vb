@@ -33,7 +33,7 @@ Public Class TipoProducto
 
         _Tipo.CampoOrdena = "IDTipoProducto"
         ' Stored so that clicking the IDTipoProducto header next turns the order to DESC.
-        lblSort.Text = _Tipo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Tipo.CampoOrdena
 
         _Tipo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -33,7 +33,7 @@ Public Class TipoSalida
 
         ' Storing the column in lblSort means a later click on that header sorts descending.
         connection.CampoOrdena = "IDTipoSalida"
-        lblSort.Text = connection.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = connection.CampoOrdena
         connection.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             connection.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -26,7 +26,7 @@ Public Class TipoTransaccion
         Dim oDataset As DataSet
 
         oTipoTran.CampoOrdena = "IDTipoTransaccion"
-        lblSort.Text = oTipoTran.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oTipoTran.CampoOrdena
         oTipoTran.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oTipoTran.CampoOrdena = CStr(ViewState("CampoOrdena"))

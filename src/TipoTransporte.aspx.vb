@@ -85,7 +85,7 @@ Public Class TipoTransporte
         '    Inicializamos los campos first time
 
         _TipoTransporte.CampoOrdena = "IDTipoTransporte"
-        lblSort.Text = _TipoTransporte.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _TipoTransporte.CampoOrdena
         _TipoTransporte.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _TipoTransporte.CampoOrdena = CStr(ViewState("CampoOrdena"))

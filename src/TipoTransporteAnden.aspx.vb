@@ -38,7 +38,7 @@ Public Class TipoTransporteAnden
         Dim mObj As New TipoTransporteAnden_Class
 
         mObj.CampoOrdena = "TA.IDTipoTransporte, TA.IDBodega, TA.IDAnden"
-        lblSort.Text = mObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = mObj.CampoOrdena
         mObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             mObj.CampoOrdena = CStr(ViewState("CampoOrdena"))

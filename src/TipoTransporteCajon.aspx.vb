@@ -28,7 +28,7 @@ Partial Public Class TipoTransporteCajon
         ' lblSort gets the full default list, which never equals a single column's sort
         ' expression, so the first click on any column sorts ascending. Paging, filtering and the
         ' paging checkbox all call this overload, so they keep the last column sort.
-        lblSort.Text = lcTipoTransporteCajon.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = lcTipoTransporteCajon.CampoOrdena
         lcTipoTransporteCajon.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             lcTipoTransporteCajon.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -43,7 +43,7 @@ Public Class Ubicacion
         ' lblSort holds this default order, which no single column's sort expression equals, so
         ' the first column click after any refresh sorts ascending.
         Ubicacion_C.CampoOrdena = "U.IDBodega, IDUbicacion"
-        lblSort.Text = Ubicacion_C.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Ubicacion_C.CampoOrdena
         Ubicacion_C.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Ubicacion_C.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -26,7 +26,7 @@ Partial Public Class UbicacionAnden
         ' lblSort starts with this combined default, which no column click matches, so the first
         ' click on any column sorts ascending.
         objBuscaDatos.CampoOrdena = "UA.IDBodega, UA.IDUbicacion, UA.IDAnden"
-        lblSort.Text = objBuscaDatos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objBuscaDatos.CampoOrdena
         objBuscaDatos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objBuscaDatos.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -43,7 +43,7 @@ Public Class UnidadTransporte
         ' ASC until one is chosen). Because lblSort is set to IDUnidadTransporte here, a later click
         ' on that column sorts it DESC.
         objCatalogo.CampoOrdena = "IDUnidadTransporte"
-        lblSort.Text = objCatalogo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objCatalogo.CampoOrdena
         objCatalogo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objCatalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))

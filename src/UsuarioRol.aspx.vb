@@ -24,7 +24,7 @@ Partial Public Class UsuarioRol
         Dim lcDS As DataSet
 
         lcObj.CampoOrdena = "UR.IDUsuario, UR.IDRol"
-        lblSort.Text = lcObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = lcObj.CampoOrdena
         lcObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             lcObj.CampoOrdena = CStr(ViewState("CampoOrdena"))

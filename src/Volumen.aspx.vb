@@ -32,7 +32,7 @@ Public Class Volumen
         Dim ds As DataSet
 
         MiSeguridad.CampoOrdena = "IDVolumen"
-        lblSort.Text = MiSeguridad.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = MiSeguridad.CampoOrdena
         MiSeguridad.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             MiSeguridad.CampoOrdena = CStr(ViewState("CampoOrdena"))

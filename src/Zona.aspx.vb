@@ -50,7 +50,7 @@ Public Class Zona
         Dim Zona As New Zona_Class
 
         Zona.CampoOrdena = "IDZona"
-        lblSort.Text = Zona.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Zona.CampoOrdena
         Zona.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Zona.CampoOrdena = CStr(ViewState("CampoOrdena"))

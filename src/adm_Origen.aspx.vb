@@ -35,7 +35,7 @@ Public Class Origen
         ' This overload keeps the last column sort (IDOrigen ascending until one is chosen) and
         ' stores IDOrigen in lblSort, so a later click on IDOrigen sorts descending.
         _Origen.CampoOrdena = "IDOrigen"
-        lblSort.Text = _Origen.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Origen.CampoOrdena
         _Origen.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Origen.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -186,7 +186,7 @@ Public Class bit_Bitacora
         bit.CampoOrdena = "IDBitacora"
         ' Storing the default field means a click on the IDBitacora header next sorts it
         ' descending.
-        lblSort.Text = bit.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = bit.CampoOrdena
         bit.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             bit.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -23,7 +23,7 @@ Partial Public Class Contenedor
         ' Every call of this overload keeps the last column sort (IDContenedor ascending until one
         ' is chosen), so paging, filtering or toggling paging keeps a column sort the user chose.
         ' A later click on IDContenedor then sorts descending.
-        Me.lblSort.Text = lobjGeneral.CampoOrdena ' Valor Inicial de Ordenamiento
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = lobjGeneral.CampoOrdena ' Valor Inicial de Ordenamiento
         lobjGeneral.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             lobjGeneral.CampoOrdena = CStr(ViewState("CampoOrdena"))

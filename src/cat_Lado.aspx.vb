@@ -24,7 +24,7 @@ Public Class Lado
         Dim l_Lado_Class As New Lado_Class
 
         l_Lado_Class.CampoOrdena = "L.IDBodega, L.IDNave, L.IDArea, L.IDSector, L.IDPasillo, IDLado"
-        lblSort.Text = l_Lado_Class.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = l_Lado_Class.CampoOrdena
         l_Lado_Class.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             l_Lado_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -35,7 +35,7 @@ Public Class Pasillo
             .CampoOrdena = "P.IDBodega, P.IDNave, P.IDArea, P.IDSector, IDPasillo"
 
             'indica por cual columna se encuentra ordenado el datagrid
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
 
             'define si se va a mostrar ascendente o descendente
             .TipoOrdena = "ASC"

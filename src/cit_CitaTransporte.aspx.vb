@@ -75,7 +75,7 @@ Public Class cit_CitaTransporte
 
         ' lblSort starts on this column, so the first click on its header sorts DESC.
         _Cita.CampoOrdena = "IDCitaTransporte"
-        Me.lblSort.Text = _Cita.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _Cita.CampoOrdena
         _Cita.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Cita.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -241,7 +241,7 @@ Public Class cit_DoctosEntradaEnCita
                 ' Each call without a column keeps the last column sort (IDDocumentoIngreso ASC until one
                 ' is chosen), and lblSort records IDDocumentoIngreso so the next click on that column gives DESC.
                 .CampoOrdena = "DI.IDDocumentoIngreso"
-                lblSort.Text = .CampoOrdena
+                If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"
                 If ViewState("CampoOrdena") IsNot Nothing Then
                     .CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -29,7 +29,7 @@ Public Class cit_DocumentoIngresoCita
 
         IDOrigen = Request.QueryString.Get("IDOrigen")
         DocumentoIngreso.CampoOrdena = "IDDocumentoIngreso"
-        lblSort.Text = DocumentoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DocumentoIngreso.CampoOrdena
         DocumentoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -119,7 +119,7 @@ Public Class cit_DocumentoIngresoCita
         Dim Tabla As DataSet
 
         CitaDoctoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
-        lblSort.Text = CitaDoctoIngreso.CampoOrdena
+        If ViewState("CampoOrdena1") Is Nothing Then lblSort.Text = CitaDoctoIngreso.CampoOrdena
         CitaDoctoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena1") IsNot Nothing Then
             CitaDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))

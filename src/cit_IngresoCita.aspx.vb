@@ -49,7 +49,7 @@ Public Class cit_IngresoCita
         ' Paging, filtering and the paging checkbox rebind here, so they keep the last clicked
         ' column's sort (ascending IDCitaTransporte order until one is chosen).
         c.CampoOrdena = "IDCitaTransporte"
-        lblSort.Text = c.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = c.CampoOrdena
         c.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             c.CampoOrdena = CStr(ViewState("CampoOrdena"))

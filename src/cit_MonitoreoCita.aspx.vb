@@ -190,7 +190,7 @@ Public Class cit_MonitoreoCita
         Dim _Cita As New CitaTransporte_Class
         ' Stored in lblSort so that a later click on IDCitaTransporte flips to DESC.
         _Cita.CampoOrdena = "IDCitaTransporte"
-        Me.lblSort.Text = _Cita.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _Cita.CampoOrdena
         _Cita.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Cita.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -240,7 +240,7 @@ Public Class cit_PeriodoCitaAnden
         Dim _PeriodoCita As New PeriodoCita_Class
 
         _PeriodoCita.CampoOrdena = "IDPeriodoCita"
-        lblSort.Text = _PeriodoCita.CampoOrdena
+        If ViewState("CampoOrdena1") Is Nothing Then lblSort.Text = _PeriodoCita.CampoOrdena
         _PeriodoCita.TipoOrdena = "ASC"
         If ViewState("CampoOrdena1") IsNot Nothing Then
             _PeriodoCita.CampoOrdena = CStr(ViewState("CampoOrdena1"))

@@ -37,7 +37,7 @@ Public Class cit_TipoRecepcion
         ' so paging or filtering keeps it; storing IDTipoRecepcion makes the next click on it sort
         ' descending.
         lo.CampoOrdena = "IDTipoRecepcion"
-        lblSort.Text = lo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = lo.CampoOrdena
         lo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             lo.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -74,7 +74,7 @@ Public Class ConfiguracionBodega
         ' lblSort gets "CB.IDBodega", which never equals the "IDBodega" sort expression, so the
         ' first click on that column after this is ASC.
         _ConfiguracionBodega.CampoOrdena = "CB.IDBodega"
-        lblSort.Text = _ConfiguracionBodega.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _ConfiguracionBodega.CampoOrdena
         _ConfiguracionBodega.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))

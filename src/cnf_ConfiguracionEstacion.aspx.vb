@@ -69,7 +69,7 @@ Public Class ConfiguracionEstacion
         Dim _ConfiguracionEstacion As New ConfiguracionEstacion_Class
         _ConfiguracionEstacion.IDUsuario = User.Identity.Name
         _ConfiguracionEstacion.CampoOrdena = "CE.IDBodega,CE.IDEstacion"
-        lblSort.Text = _ConfiguracionEstacion.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _ConfiguracionEstacion.CampoOrdena
         _ConfiguracionEstacion.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionEstacion.CampoOrdena = CStr(ViewState("CampoOrdena"))

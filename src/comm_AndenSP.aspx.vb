@@ -32,7 +32,7 @@ Public Class comm_AndenSP
 
         'Campos para el ordenamiento
         objAgen.CampoOrdena = "A.IDBodega, A.IDAnden"
-        lblSort.Text = objAgen.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objAgen.CampoOrdena
         objAgen.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objAgen.CampoOrdena = CStr(ViewState("CampoOrdena"))

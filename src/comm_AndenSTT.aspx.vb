@@ -30,7 +30,7 @@ Partial Public Class comm_AndenSTT
         Dim o As New Anden_Class
 
         o.CampoOrdena = "A.IDBodega, A.IDAnden"
-        Me.lblSort.Text = o.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -27,7 +27,7 @@ Partial Public Class comm_Armado
         Dim o As New Armado_Class
 
         o.CampoOrdena = "IDArmado"
-        Me.lblSort.Text = o.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -31,7 +31,7 @@ Public Class comm_Cajon
         ' IDCajon header sorts descending.
         _Comb.CampoOrdena = "IDCajon"
 
-        Me.lblSort.Text = _Comb.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _Comb.CampoOrdena
 
         _Comb.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

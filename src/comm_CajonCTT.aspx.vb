@@ -41,7 +41,7 @@ Partial Public Class comm_CajonCTT
         ' Every unsorted refresh resets lblSort to C.IDCajon. A later header click on that column
         ' therefore sorts it DESC.
         obj.CampoOrdena = "C.IDCajon"
-        lblSort.Text = obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -57,7 +57,7 @@ Public Class comm_DocumentoReferenciaDMI
     Private Sub refreshGrid()
         Dim _DocumentoMovimientoInterno As New DocumentoMovimientoInterno_Class
         _DocumentoMovimientoInterno.CampoOrdena = "IDDocumentoMovimientoInterno"
-        lblSort.Text = _DocumentoMovimientoInterno.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DocumentoMovimientoInterno.CampoOrdena
         _DocumentoMovimientoInterno.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DocumentoMovimientoInterno.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -55,7 +55,7 @@ Public Class comm_DocumentoReferenciaDS
     Private Sub refreshGrid()
         Dim _DocumentoSalida As New DocumentoSalida_Class
         _DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
-        lblSort.Text = _DocumentoSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -28,7 +28,7 @@ Public Class comm_Embarque
     Private Sub refreshGrid()
         Dim _Embarque As New Embarque_Class
         _Embarque.CampoOrdena = "IDEmbarque"
-        lblSort.Text = _Embarque.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Embarque.CampoOrdena
         _Embarque.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Embarque.CampoOrdena = CStr(ViewState("CampoOrdena"))

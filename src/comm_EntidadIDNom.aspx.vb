@@ -153,7 +153,7 @@ Partial Class comm_EntidadIDNom
         ' search changes. lblSort records the key column so that a following click on the "ID"
         ' header toggles it to descending.
         objCatalogo.CampoOrdena = lblNombreCampo.Text
-        lblSort.Text = CStr(objCatalogo.CampoOrdena)
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = CStr(objCatalogo.CampoOrdena)
         objCatalogo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objCatalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -46,7 +46,7 @@ Public Class comm_Producto
         ' lblSort keeps the column last sorted ascending, so a later click on the Identificador
         ' header sorts descending.
         myObj.CampoOrdena = "Identificador"
-        lblSort.Text = myObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -36,7 +36,7 @@ Public Class comm_SalidaTransaccion
         ' The default order is by exit type, then transaction type. lblSort keeps this whole list,
         ' so a header click turns descending only if its sort expression is exactly this text.
         myObj.CampoOrdena = "ST.IDTipoSalida,ST.IDTipoTransaccion"
-        lblSort.Text = myObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))

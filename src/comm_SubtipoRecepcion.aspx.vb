@@ -31,7 +31,7 @@ Partial Public Class comm_SubtipoRecepcion
         Dim Ds As DataSet
 
         Clase.CampoOrdena = "STR.IDTipoRecepcion, IDSubtipoRecepcion"
-        lblSort.Text = Clase.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Clase.CampoOrdena
         Clase.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Clase.CampoOrdena = CStr(ViewState("CampoOrdena"))

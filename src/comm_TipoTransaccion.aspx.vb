@@ -32,7 +32,7 @@ Partial Public Class comm_TipoTransaccion
         Dim Ds As DataSet
 
         Clase.CampoOrdena = "T.IDTipoTransaccion"
-        lblSort.Text = Clase.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Clase.CampoOrdena
         Clase.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Clase.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -37,7 +37,7 @@ Public Class comm_UbicacionDatos
         ' filter keeps a column sort picked earlier. lblSort is set so the next click on IDUbicacion
         ' sorts it descending.
         myObj.CampoOrdena = "IDUbicacion"
-        Me.lblSort.Text = myObj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = myObj.CampoOrdena
         myObj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             myObj.CampoOrdena = CStr(ViewState("CampoOrdena"))

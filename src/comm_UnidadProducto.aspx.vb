@@ -36,7 +36,7 @@ Public Class comm_UnidadProducto
 
         theClass.CampoOrdena = "IDUnidadProducto"
         ' Storing the default column here means the first click on its header sorts descending.
-        Me.lblSort.Text = theClass.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             theClass.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -32,7 +32,7 @@ Public Class comm_UnidadTransporte
         ' Rebinds in the last column sort (IDUnidadTransporte ascending until one is chosen).
         ' Filtering and paging come through here, so an earlier header sort is kept.
         theClass.CampoOrdena = "IDUnidadTransporte"
-        Me.lblSort.Text = theClass.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             theClass.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -35,7 +35,7 @@ Public Class comm_Usuario
 
         theClass.CampoOrdena = "IDUsuario"
         ' Recording the default column makes a first click on its header sort descending.
-        Me.lblSort.Text = theClass.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = theClass.CampoOrdena
         theClass.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             theClass.CampoOrdena = CStr(ViewState("CampoOrdena"))

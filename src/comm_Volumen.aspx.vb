@@ -23,7 +23,7 @@ Public Class comm_Volumen
         Dim _DtsReporte As DataSet
 
         _Volumen.CampoOrdena = "IDVolumen"
-        lblSort.Text = _Volumen.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Volumen.CampoOrdena
         _Volumen.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Volumen.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -72,7 +72,7 @@ Public Class con_ContenedorDet
         ' toggling paging keeps a column sort the user chose. Because lblSort becomes IDConjunto,
         ' the next click on that column sorts descending.
         Conjunto.CampoOrdena = "IDConjunto"
-        lblSort.Text = Conjunto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Conjunto.CampoOrdena
         Conjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -51,7 +51,7 @@ Public Class diag_ConjSurtidosEnAlmacen
 
         ' lblSort is reset to IDConjunto, so a later header click on IDConjunto sorts it DESC.
         myConjunto.CampoOrdena = "IDConjunto"
-        lblSort.Text = myConjunto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = myConjunto.CampoOrdena
         myConjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             myConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -43,7 +43,7 @@ Public Class diag_DiferenciaCierreConteoCiclico
         ' Paging, the filter and the paging switch keep the last column sort (this default order
         ' until one is chosen) and reset lblSort to this default order.
         objUbicacionProductoInventarioSis.CampoOrdena = "IDBodega, IDCompania, IDUbicacion, IDProducto"
-        lblSort.Text = objUbicacionProductoInventarioSis.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objUbicacionProductoInventarioSis.CampoOrdena
         objUbicacionProductoInventarioSis.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objUbicacionProductoInventarioSis.CampoOrdena = CStr(ViewState("CampoOrdena"))

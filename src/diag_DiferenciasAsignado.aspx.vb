@@ -32,7 +32,7 @@ Partial Class diag_DiferenciasAsignado
         ' Stored in lblSort too, so a header whose sort expression equals this default sorts
         ' descending on its first click.
         Reporte.CampoOrdena = "IDBodega, IDCompania, IDProducto, IDEstadoCalidad"
-        lblSort.Text = Reporte.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Reporte.CampoOrdena
 
         Reporte.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

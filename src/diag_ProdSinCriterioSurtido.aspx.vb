@@ -42,7 +42,7 @@ Public Class diag_ProdSinCriterioSurtido
         '******************************************************************
         'Inicializa campo de ordenamiento
         obj.CampoOrdena = "IDProducto"
-        lblSort.Text = obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -69,7 +69,7 @@ Partial Class diag_VariablesRF
         Dim objVariablesRF As New VariablesRF_Class
 
         objVariablesRF.CampoOrdena = "NombreVariable"
-        lblSort.Text = objVariablesRF.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objVariablesRF.CampoOrdena
         objVariablesRF.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objVariablesRF.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -56,7 +56,7 @@ Public Class doc_CancelaDoctosEntrada
         DocumentoIngreso.CampoOrdena = "IDDocumentoIngreso"
         ' Recording the default column means a later header click on IDDocumentoIngreso sorts it
         ' descending.
-        lblSort.Text = DocumentoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DocumentoIngreso.CampoOrdena
         DocumentoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -129,7 +129,7 @@ Public Class doc_DoctosEntrada
         Dim DocumentoIngreso_Class As New DocumentoIngreso_Class
 
         DocumentoIngreso_Class.CampoOrdena = "IDDocumentoIngreso"
-        Me.lblSort.Text = DocumentoIngreso_Class.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = DocumentoIngreso_Class.CampoOrdena
         DocumentoIngreso_Class.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             DocumentoIngreso_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))

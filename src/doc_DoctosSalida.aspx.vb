@@ -112,7 +112,7 @@ Partial Public Class doc_DoctosSalida
         ' The default sort is recorded in lblSort, so the first click on this column sorts
         ' descending.
         _DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
-        lblSort.Text = _DocumentoSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -77,7 +77,7 @@ Public Class emb_SurtidoPorEstacion
             ' Default order until a column sort is chosen. Paging and re-filtering keep any
             ' column sort the user chose.
             .CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

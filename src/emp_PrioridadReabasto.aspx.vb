@@ -81,7 +81,7 @@ Public Class PrioridadReabasto
 			'Carga las propiedades para llenar el grid
 			PrioridadReabasto.CampoOrdena = "IDPrioridadReabasto"
 			' Storing the field here means the next click on that column sorts it descending.
-			lblSort.Text = PrioridadReabasto.CampoOrdena
+			If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = PrioridadReabasto.CampoOrdena
 			PrioridadReabasto.TipoOrdena = "ASC"
 			If ViewState("CampoOrdena") IsNot Nothing Then
 			    PrioridadReabasto.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -81,7 +81,7 @@ Public Class PrioridadSurtido
 			'Carga las propiedades para llenar el grid
 			PrioridadSurtido.CampoOrdena = "IDPrioridadSurtido"
 			' Storing the field here means the next click on that column sorts it descending.
-			lblSort.Text = PrioridadSurtido.CampoOrdena
+			If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = PrioridadSurtido.CampoOrdena
 			PrioridadSurtido.TipoOrdena = "ASC"
 			If ViewState("CampoOrdena") IsNot Nothing Then
 			    PrioridadSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))

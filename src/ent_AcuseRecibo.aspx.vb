@@ -286,7 +286,7 @@ Public Class ent_AcuseRecibo
 
         ' Starts from the class default sort field in ascending order, so a first header click on
         ' that same field sorts it descending.
-        Me.lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -142,7 +142,7 @@ Public Class ent_CreaIngresoDetEnAnden
                 ' Paging, filtering and the paging checkbox all come through here, so they keep
                 ' the last column sort (this column ASC until one is chosen) and set lblSort to this column.
                 .CampoOrdena = "RDI.IDDocumentoIngreso"
-                lblSort.Text = .CampoOrdena
+                If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"
                 If ViewState("CampoOrdena") IsNot Nothing Then
                     .CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -118,7 +118,7 @@ Public Class ent_DoctosEntEnAnden
         Dim _Docto As DataSet
 
         _DocumentoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
-        Me.lblSort.Text = _DocumentoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _DocumentoIngreso.CampoOrdena
         _DocumentoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -234,7 +234,7 @@ Public Class ent_DoctosEntEnAnden
         Me.Recepcion()
         If Not _Err Then
             _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
-            Me.lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
+            If ViewState("CampoOrdena1") Is Nothing Then Me.lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
             _RecepcionDoctoIngreso.TipoOrdena = "ASC"
             If ViewState("CampoOrdena1") IsNot Nothing Then
                 _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))

@@ -239,7 +239,7 @@ Public Class ent_DoctosEntradaEnAnden
         Recepcion()
         If Not _Err Then
             oReader.CampoOrdena = "RDI.IDDocumentoIngreso"
-            lblSort.Text = oReader.CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oReader.CampoOrdena
             oReader.TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 oReader.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -158,7 +158,7 @@ Partial Public Class ent_DocumentoEntrada
             ' Paging, Apply Filter and the paging checkbox all come here, so each one keeps the
             ' last column sort (IDDocumentoIngreso ascending until one is chosen).
             _DocumentoIngreso.CampoOrdena = "DI.IDDocumentoIngreso"
-            lblSort.Text = _DocumentoIngreso.CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DocumentoIngreso.CampoOrdena
             _DocumentoIngreso.TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 _DocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

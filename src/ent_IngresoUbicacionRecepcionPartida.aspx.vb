@@ -98,7 +98,7 @@ Partial Class ent_IngresoUbicacion
         oConjunto = New Conjunto_Class
         With oConjunto
             .CampoOrdena = "C.IDConjunto"
-            Me.lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

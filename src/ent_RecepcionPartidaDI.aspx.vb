@@ -124,7 +124,7 @@ Partial Public Class ent_RecepcionPartidaDI
         _DistribucionIngreso.CampoOrdena = "Din.IDDocumentoIngreso,Din.IDDetalleIngreso,Din.IDDestino,Din.IDBodega"
         ' The first column click compares against this full string, so a click sorts ascending
         ' unless its sort expression equals it.
-        Me.lblSort.Text = _DistribucionIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _DistribucionIngreso.CampoOrdena
         _DistribucionIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DistribucionIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -567,7 +567,7 @@ Public Class ent_RecepcionPartidaPallet
         ' matches a column name compared in the overload, so the first column sort after this is
         ' ascending.
         DistribucionIngreso.CampoOrdena = "D.IDPrioridad"
-        lblSort.Text = DistribucionIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DistribucionIngreso.CampoOrdena
         DistribucionIngreso.TipoOrdena = "DESC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             DistribucionIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

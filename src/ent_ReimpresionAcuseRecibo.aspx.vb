@@ -42,7 +42,7 @@ Public Partial Class ent_ReimpresionAcuseRecibo
             ' The default sort is stored in lblSort, so a later click on that same column header
             ' sorts it descending.
             .CampoOrdena = "IDDocumentoIngreso"
-            Me.lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -95,7 +95,7 @@ Public Class inv_CierreInventarioCiclico
         UbicacionInventario.CampoOrdena = "U.IDBodega, U.IDUbicacion"
         ' lblSort gets the default field list, so the first header click after a default load
         ' sorts ascending unless its sort expression is that same text.
-        lblSort.Text = UbicacionInventario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = UbicacionInventario.CampoOrdena
         UbicacionInventario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             UbicacionInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))

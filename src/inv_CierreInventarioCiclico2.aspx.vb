@@ -60,7 +60,7 @@ Public Class inv_CierreInventarioCiclico2
         objUbicacionInventario = New UbicacionInventario_Class
         With objUbicacionInventario
             .CampoOrdena = "U.IDBodega, U.IDUbicacion"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -68,7 +68,7 @@ Public Class inv_CierreInventarioCiclicoDet
         ' The default sort is written to lblSort so a later header click on this same expression
         ' toggles to DESC.
         UbicacionProductoInventarioSis.CampoOrdena = "IDCompania, IDProducto"
-        lblSort.Text = UbicacionProductoInventarioSis.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = UbicacionProductoInventarioSis.CampoOrdena
         UbicacionProductoInventarioSis.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             UbicacionProductoInventarioSis.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -39,7 +39,7 @@ Partial Class ConfiguracionProducto
         L_ConfiguracionProducto_Class.CampoOrdena = "CP.IDBodega, CP.IDCompania, CP.IDProducto"
         ' The stored sort text is the full default list, so the first header click sorts ascending
         ' unless its sort expression matches this exact string.
-        lblSort.Text = L_ConfiguracionProducto_Class.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = L_ConfiguracionProducto_Class.CampoOrdena
         L_ConfiguracionProducto_Class.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             L_ConfiguracionProducto_Class.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -124,7 +124,7 @@ Public Class inv_DetalleConjunto
         'Se ocupo el estado SinContar(0)
         'para identificar todos los estados.
         oCuentaInventario.CampoOrdena = "CI.IDConjunto, CI.NumeroConteo"
-        lblSort.Text = oCuentaInventario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oCuentaInventario.CampoOrdena
         oCuentaInventario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oCuentaInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -103,7 +103,7 @@ Public Class inv_DetalleProducto
         ' The default order is company and then product, ascending. lblSort records it so a click
         ' on the same expression reverses it.
         _Datos.CampoOrdena = "IDCompania, IDProducto"
-        lblSort.Text = _Datos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Datos.CampoOrdena
         _Datos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Datos.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -73,7 +73,7 @@ Partial Public Class inv_DetalleUbicacion
         ' The default order is also written to lblSort. Because it differs from any single
         ' column's expression, the first header click always sorts ASC.
         objUbicacionInventario.CampoOrdena = "U.IDBodega, U.IDUbicacion"
-        lblSort.Text = objUbicacionInventario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objUbicacionInventario.CampoOrdena
         objUbicacionInventario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objUbicacionInventario.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -394,7 +394,7 @@ Public Class inv_ExistenciaProdEdoCal
                     End Select
             End Select
         End If
-        Me.lblSort.Text = InventarioBodega.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = InventarioBodega.CampoOrdena
 
         ' A full refresh sorts ascending until a column sort is chosen, then keeps that sort.
         ' Descending order is reached only through the column toggle in refreshGrid with a sort

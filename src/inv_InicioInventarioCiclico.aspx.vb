@@ -36,7 +36,7 @@ Partial Class inv_InicioInventarioCiclico
             ' This default order is also stored in lblSort. It never equals a column
             ' SortExpression, so the first header click after a filter always sorts ascending.
             .CampoOrdena = "U.IDBodega, U.IDUbicacion"
-            lblSort.Text = ubic.CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ubic.CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

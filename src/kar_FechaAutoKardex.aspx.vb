@@ -39,7 +39,7 @@ Public Class kar_FechaAutoKardex
 		_oBC.CampoOrdena = "FechaInicial, FechaFinal"
 		' The label remembers the current sort field, so a header click on the same field sorts
 		' descending.
-		Me.lblSort.Text = _oBC.CampoOrdena
+		If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _oBC.CampoOrdena
 
 		_oBC.TipoOrdena = "ASC"
 		If ViewState("CampoOrdena") IsNot Nothing Then

@@ -32,7 +32,7 @@ Public Class kar_FechaKardex
         ui.CampoOrdena = "FechaInicial, FechaFinal"
         ' Recording the default order lets a click on a header with this same expression switch it
         ' to descending.
-        lblSort.Text = ui.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ui.CampoOrdena
         ui.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             ui.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -55,7 +55,7 @@ Public Class kar_KardexIngreso
             ' This uses the default columns in ascending order until a column sort is chosen, and
             ' stores them in lblSort, so a later header click on one of those columns sorts it DESC.
             .CampoOrdena = "FechaInicial, FechaFinal"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

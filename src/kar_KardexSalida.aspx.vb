@@ -38,7 +38,7 @@ Public Class kar_KardexSalida
         obj.CampoOrdena = "FechaInicial, FechaFinal"
         ' Recording the default order lets a column whose sort expression matches it reverse on
         ' the first click.
-        lblSort.Text = obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

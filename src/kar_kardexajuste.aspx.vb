@@ -30,7 +30,7 @@ Partial Public Class kar_KardexAjuste
 		L_Kardex.CampoOrdena = "FechaInicial, FechaFinal"
 		' Paging and filtering keep the sort of the field last clicked (the default ascending sort
 		' by dates until one is chosen).
-		lblSort.text = L_Kardex.CampoOrdena
+		If ViewState("CampoOrdena") Is Nothing Then lblSort.text = L_Kardex.CampoOrdena
 
 		L_Kardex.TipoOrdena = "ASC"
 		If ViewState("CampoOrdena") IsNot Nothing Then

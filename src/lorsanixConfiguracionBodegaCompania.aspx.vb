@@ -40,7 +40,7 @@ Public Class ConfiguracionBodegaCompania
         miConfiguracionBodegaCompania.CampoOrdena = "CBC.IDBodega, CBC.IDCompania"
         ' This stores the default field list, so the first header click never matches it and sorts
         ' ascending.
-        lblSort.Text = miConfiguracionBodegaCompania.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = miConfiguracionBodegaCompania.CampoOrdena
         miConfiguracionBodegaCompania.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             miConfiguracionBodegaCompania.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -116,7 +116,7 @@ Public Class mi_AjustesProducto
         FiltroDisponible(InventarioBodega)
         '--------------------------------------------------------------
         InventarioBodega.CampoOrdena = "v.IDBodega, B.Nombre, v.IDCompania, v.IDProducto, IDEstadoCalidad"
-        lblSort.Text = InventarioBodega.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = InventarioBodega.CampoOrdena
         InventarioBodega.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             InventarioBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))

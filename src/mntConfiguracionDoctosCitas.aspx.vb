@@ -44,7 +44,7 @@ Public Class ConfiguracionDoctoCita
             ' lblSort holds the whole default list here, which never equals a single column's sort
             ' expression. So the first column click after this always sorts ascending.
             .CampoOrdena = "CDC.IDBodega, CDC.IDCompania, CDC.IDTipoRecepcion, Entidad, Campo"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

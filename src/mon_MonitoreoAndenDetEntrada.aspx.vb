@@ -100,7 +100,7 @@ Public Class mon_MonitoreoAndenDetEntrada
         Dim _RecepcionDoctoIngreso As New RecepcionDoctoIngreso_Class
 
         _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
-        lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -197,7 +197,7 @@ Public Class mon_MonitoreoAndenDetEntrada
         ' lblSort is shared with the document grid, so this overwrites the sort state that
         ' refreshGrid(String) compares against.
         _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
-        lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
+        If ViewState("CampoOrdena1") Is Nothing Then lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena1") IsNot Nothing Then
             _RecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))

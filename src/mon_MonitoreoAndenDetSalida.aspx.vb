@@ -27,7 +27,7 @@ Public Class mon_MonitoreoAndenDetSalida
             ' The default order is ascending by shipment and then by line. Paging and the paging
             ' checkbox also land here, so they keep any column sort the user picked.
             .CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
-            Me.lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -162,7 +162,7 @@ Public Class mon_MonitoreoAndenDetSalida
         Dim objDataSet As DataSet
         With MIB02_ADO
             .CampoOrdena = "IDDocumentoSalida"
-            Me.lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena1") Is Nothing Then Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena1") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena1"))
@@ -274,7 +274,7 @@ Public Class mon_MonitoreoAndenDetSalida
             ' The default order is by document, line and sub-line. This grid has no selection, so
             ' the cascade stops here.
             .CampoOrdena = "IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
-            Me.lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena2") Is Nothing Then Me.lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena2") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena2"))

@@ -187,7 +187,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
 
         ' This default is stored in lblSort, so the first click on any column always sorts ASC.
         _RegistroSurtido_Classorio.CampoOrdena = "RS.IDCompania, RS.IDProducto"
-        lblSort.Text = _RegistroSurtido_Classorio.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _RegistroSurtido_Classorio.CampoOrdena
         _RegistroSurtido_Classorio.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _RegistroSurtido_Classorio.CampoOrdena = CStr(ViewState("CampoOrdena"))

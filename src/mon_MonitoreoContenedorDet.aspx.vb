@@ -152,7 +152,7 @@ Partial Class mon_MonitoreoContenedorDet
         ' Paging and the paging checkbox come through here, so they keep the last column sort
         ' (IDConjunto ascending until one is chosen).
         _Conjunto.CampoOrdena = "IDConjunto"
-        Me.lblSort.Text = _Conjunto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _Conjunto.CampoOrdena
         _Conjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))

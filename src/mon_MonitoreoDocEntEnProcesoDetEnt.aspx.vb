@@ -226,7 +226,7 @@ Public Class mon_MonitoreoDocEntEnProcesoDetEnt
     Dim _DetalleIngreso As New DetalleIngreso_Class
 
         _DetalleIngreso.CampoOrdena = "DI.IDDocumentoIngreso, DI.IDDetalleIngreso"
-        lblSort.Text = _DetalleIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DetalleIngreso.CampoOrdena
         _DetalleIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DetalleIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))

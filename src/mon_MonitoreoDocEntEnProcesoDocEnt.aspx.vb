@@ -177,7 +177,7 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
         'Titulo de la columna que ordena
         oDocto.CampoOrdena = "DI.IDDocumentoIngreso"
         'Le enviamos el nombre de la columna que ordena
-        Me.lblSort.Text = oDocto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = oDocto.CampoOrdena
 
         oDocto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

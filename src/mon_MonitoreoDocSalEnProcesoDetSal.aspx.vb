@@ -132,7 +132,7 @@ Public Class mon_MonitoreoDocSalEnProcesoDetSal
         ' This is the default order. lblSort keeps it so that a later header click can be compared
         ' with the current sort.
         _DetalleSalida.CampoOrdena = "DetS.IDDocumentoSalida, DetS.IDDetalleSalida, DetS.IDSubdetalleSalida"
-        lblSort.Text = _DetalleSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DetalleSalida.CampoOrdena
         _DetalleSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

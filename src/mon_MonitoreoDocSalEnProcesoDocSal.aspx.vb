@@ -37,7 +37,7 @@ Partial Class mon_MonitoreoDocSalEnProcesoDocSal
 
         ' Configura el campo por el cual queremos ordenar
         md.CampoOrdena = "DS.IDDocumentoSalida"
-        lblSort.Text = md.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = md.CampoOrdena
         md.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             md.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -183,7 +183,7 @@ Public Class mon_MonitoreoEmbarqueDet
 
         ' Default order: by shipment, then by detail line.
         _DetalleEmbarque.CampoOrdena = "DE.IDEmbarque, DE.IDDetalleEmbarque"
-        lblSort.Text = _DetalleEmbarque.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DetalleEmbarque.CampoOrdena
         _DetalleEmbarque.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -288,7 +288,7 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         Dim _RegistroSurtido As New RegistroSurtido_Class
 
         _RegistroSurtido.CampoOrdena = "IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida,FechaHoraSurtido"
-        lblSort.Text = _RegistroSurtido.CampoOrdena
+        If ViewState("CampoOrdena6") Is Nothing Then lblSort.Text = _RegistroSurtido.CampoOrdena
         _RegistroSurtido.TipoOrdena = "ASC"
         If ViewState("CampoOrdena6") IsNot Nothing Then
             _RegistroSurtido.CampoOrdena = CStr(ViewState("CampoOrdena6"))
@@ -782,7 +782,7 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         Dim _DesgloseDetalleTareaSurtido As New DesgloseDetalleTareaSurtido_Class
 
         _DesgloseDetalleTareaSurtido.CampoOrdena = "IDTarea"
-        lblSort.Text = _DesgloseDetalleTareaSurtido.CampoOrdena
+        If ViewState("CampoOrdena3") Is Nothing Then lblSort.Text = _DesgloseDetalleTareaSurtido.CampoOrdena
         _DesgloseDetalleTareaSurtido.TipoOrdena = "ASC"
         If ViewState("CampoOrdena3") IsNot Nothing Then
             _DesgloseDetalleTareaSurtido.CampoOrdena = CStr(ViewState("CampoOrdena3"))
@@ -999,7 +999,7 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         Dim _DetalleSalida As New DetalleSalida_Class
 
         _DetalleSalida.CampoOrdena = "IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
-        lblSort.Text = _DetalleSalida.CampoOrdena
+        If ViewState("CampoOrdena2") Is Nothing Then lblSort.Text = _DetalleSalida.CampoOrdena
         _DetalleSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena2") IsNot Nothing Then
             _DetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena2"))
@@ -1194,7 +1194,7 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         Dim _DocumentoSalida As New DocumentoSalida_Class
 
         _DocumentoSalida.CampoOrdena = "IDDocumentoSalida"
-        lblSort.Text = _DocumentoSalida.CampoOrdena
+        If ViewState("CampoOrdena1") Is Nothing Then lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena1") IsNot Nothing Then
             _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena1"))

@@ -99,7 +99,7 @@ Public Class mon_MonitoreoInventarioProducto
         Dim Detalle As New InventarioBodega_Class
 
         Detalle.CampoOrdena = "IB.IDBodega, IB.IDCompania, IB.IDProducto, IB.IDEstadoCalidad"
-        lblSort.Text = Detalle.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Detalle.CampoOrdena
 
         Detalle.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -39,7 +39,7 @@ Partial Class mon_MonitoreoInventarioProductoDetConjunto
         Dim Tipo_Consulta As Integer
 
         obj.CampoOrdena = "C.IDConjunto"
-        lblSort.Text = obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena
         obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

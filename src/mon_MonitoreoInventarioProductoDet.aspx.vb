@@ -42,7 +42,7 @@ Public Class mon_MonitoreoInventarioProductoDet
         oConj.CampoOrdena = "U.IDUsoUbicacion, U.IDTipoUbicacion, C.IDEstadoCalidad"
         ' This stores the whole default field list, so the first click on any column always sorts
         ' ASC.
-        lblSort.Text = oConj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oConj.CampoOrdena
         oConj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oConj.CampoOrdena = CStr(ViewState("CampoOrdena"))

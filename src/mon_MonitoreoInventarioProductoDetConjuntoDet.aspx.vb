@@ -28,7 +28,7 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
 
         iInventario.CampoOrdena = "TC.IDConjunto"
 
-        lblSort.Text = iInventario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = iInventario.CampoOrdena
 
         iInventario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

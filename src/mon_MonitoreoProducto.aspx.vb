@@ -84,7 +84,7 @@ Public Class mon_MonitoreoProducto
         o_Producto.CampoOrdena = "P.IDCompania, P.IDProducto"
         ' The label holds the mapped default expression, which never equals a column's sort
         ' expression, so the first column click after this always sorts ASC.
-        lblSort.Text = o_Producto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o_Producto.CampoOrdena
         o_Producto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o_Producto.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -69,7 +69,7 @@ Public Class mon_MonitoreoProductoSinPicking
         Dim _Producto As New Producto_Class, dsDatos As DataSet
 
         _Producto.CampoOrdena = "P.IDCompania, P.IDProducto"
-        lblSort.Text = _Producto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Producto.CampoOrdena
         _Producto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Producto.CampoOrdena = CStr(ViewState("CampoOrdena"))

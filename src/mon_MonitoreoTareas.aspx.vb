@@ -35,7 +35,7 @@ Public Class mon_MonitoreoTareas
 
         'Preparo para imprimir o enviar al Grid
         objTar.CampoOrdena = "T.FechaHora"
-        lblSort.Text = objTar.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objTar.CampoOrdena
 
         objTar.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -94,7 +94,7 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
         ' sorts ASC. Paging, the checkbox and the filter button all come back here and keep any
         ' column sort.
         oCta.CampoOrdena = "U.IDBodega, U.IDUbicacion"
-        lblSort.Text = oCta.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oCta.CampoOrdena
         oCta.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oCta.CampoOrdena = CStr(ViewState("CampoOrdena"))

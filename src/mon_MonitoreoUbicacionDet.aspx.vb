@@ -28,7 +28,7 @@ Public Class mon_MonitoreoUbicacionDet
         ' The default refresh keeps the last column sort (IDConjunto ascending until one is chosen)
         ' and stores IDConjunto in lblSort, so a click on that header next sorts descending.
         o.CampoOrdena = "IDConjunto"
-        lblSort.Text = o.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             o.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -68,7 +68,7 @@ Public Class mon_MonitoreoUbicacionDetConjunto
         Dim oRecordset As DataSet
 
         TransConjunto.CampoOrdena = "TC.IDConjunto" 'Este es el Order Default
-        lblSort.Text = TransConjunto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = TransConjunto.CampoOrdena
         TransConjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             TransConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))

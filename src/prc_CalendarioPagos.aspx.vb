@@ -42,7 +42,7 @@ Partial Class CalendarioCompra
         ' lblSort gets the full default column list, so the first header click never matches it
         ' and always sorts ascending.
         [myClass].CampoOrdena = "CC.IDBodega, CC.IDCompania, CC.IDDivisionProducto, CC.Dia"
-        lblSort.Text = [myClass].CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = [myClass].CampoOrdena
         [myClass].TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             [myClass].CampoOrdena = CStr(ViewState("CampoOrdena"))

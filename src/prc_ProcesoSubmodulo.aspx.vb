@@ -23,7 +23,7 @@ Public Class ProcesoSubmodulo
         ' The label keeps this default so that the first column click never matches it and always
         ' sorts ascending.
         pProcesoSubModulo.CampoOrdena = "PSM.IDSistema, PSM.IDModulo, PSM.IDSubmodulo"
-        Me.lblSort.Text = pProcesoSubModulo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = pProcesoSubModulo.CampoOrdena
         pProcesoSubModulo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             pProcesoSubModulo.CampoOrdena = CStr(ViewState("CampoOrdena"))

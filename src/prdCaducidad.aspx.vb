@@ -31,7 +31,7 @@ Public Class Caducidad
         Dim Campos As New Caducidad_Class
 
         Campos.CampoOrdena = "IDCaducidad"
-        lblSort.Text = Campos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Campos.CampoOrdena
         Campos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Campos.CampoOrdena = CStr(ViewState("CampoOrdena"))

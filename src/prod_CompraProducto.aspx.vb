@@ -277,7 +277,7 @@ Public Class prod_CompraProducto
         vl_consulta.CampoOrdena = "RP.IDCompania, RP.IDProducto"
         ' lblSort starts as the default field list, so the first header click never matches it and
         ' sorts ASC.
-        lblSort.Text = vl_consulta.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = vl_consulta.CampoOrdena
         vl_consulta.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             vl_consulta.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -66,7 +66,7 @@ Public Class prod_EtiquetaProducto
         prod.CampoOrdena = "P.IDCompania, P.IDProducto"
         ' lblSort holds the order string here, so the next header click compares against it and
         ' sorts ascending.
-        lblSort.Text = prod.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = prod.CampoOrdena
         prod.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             prod.CampoOrdena = CStr(ViewState("CampoOrdena"))

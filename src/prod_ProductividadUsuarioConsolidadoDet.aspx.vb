@@ -43,7 +43,7 @@ Public Class prod_ProductividadUsuarioConsolidadoDet
         ' Paging and toggling paging call this overload, so they keep the last column sort
         ' (ascending Trans.IDUsuario until one is chosen).
         oTransConjuntoDet.CampoOrdena = "Trans.IDUsuario"
-        lblSort.Text = oTransConjuntoDet.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oTransConjuntoDet.CampoOrdena
         oTransConjuntoDet.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oTransConjuntoDet.CampoOrdena = CStr(ViewState("CampoOrdena"))

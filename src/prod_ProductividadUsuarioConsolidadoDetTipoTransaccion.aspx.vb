@@ -60,7 +60,7 @@ Public Class prod_ProductividadUsuarioConsolidadoDetTipoTransaccion
 
         Conjunto = New TransConjunto_Class
         Conjunto.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
-        lblSort.Text = Conjunto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Conjunto.CampoOrdena
         Conjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))

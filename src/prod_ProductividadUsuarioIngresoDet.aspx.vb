@@ -49,7 +49,7 @@ Partial Class prod_ProductividadUsuarioIngresoDet
 
         ' lblSort gets the compound default, so the first click on any column sorts ASC.
         Trans_Obj.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
-        lblSort.Text = Trans_Obj.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Trans_Obj.CampoOrdena
         Trans_Obj.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Trans_Obj.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -50,7 +50,7 @@ Partial Class prod_ProductividadUsuarioMovtoInternoDet
     Private Sub refreshGrid()
         Dim laConsulta As New TransConjunto_Class
         laConsulta.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
-        lblSort.Text = laConsulta.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = laConsulta.CampoOrdena
         laConsulta.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             laConsulta.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -55,7 +55,7 @@ Public Class prod_ProductividadUsuarioSalidaDet
 
         '----- Ordena -------
         Tabla.CampoOrdena = "Trans.IDUsuario, Trans.IDTipoTransaccion"
-        lblSort.Text = Tabla.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Tabla.CampoOrdena
         Tabla.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Tabla.CampoOrdena = CStr(ViewState("CampoOrdena"))

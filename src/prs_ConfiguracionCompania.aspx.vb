@@ -35,7 +35,7 @@ Public Class ConfiguracionCompania
         ' lblSort gets the prefixed name here, so a first click on the IDCompania header
         ' ("IDCompania") does not match it and sorts ASC rather than DESC.
         detSvr.CampoOrdena = "CC.IDCompania"
-        lblSort.Text = detSvr.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = detSvr.CampoOrdena
 
         detSvr.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

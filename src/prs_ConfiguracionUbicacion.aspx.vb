@@ -33,7 +33,7 @@ Partial Public Class ConfiguracionUbicacion
 
         campos.CampoOrdena = "CU.IDBodega, CU.IDCompania, CU.IDTipoIngreso, CU.IDTipoContenedor, " & _
                              "CU.IDEstadoArmado, CU.IDEstadoCalidad, CU.IDUsoUbicacion"
-        lblSort.Text = campos.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = campos.CampoOrdena
         campos.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             campos.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -30,7 +30,7 @@ Public Class DefinicionAlmacenaje
         ' Paging and filtering keep the last column sort (ID ascending order until one is chosen).
         ' Because lblSort is set here, the next click on the "IDDefinicionAlmacenaje" expression
         ' sorts descending.
-        lblSort.Text = Catalogo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Catalogo.CampoOrdena
         Catalogo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Catalogo.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -57,7 +57,7 @@ Public Class prs_DesfirmarUsuario
         Dim usuario As New Usuario_Class
         Dim ds As DataSet
         usuario.CampoOrdena = "IDUsuario"
-        lblSort.Text = usuario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = usuario.CampoOrdena
         usuario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             usuario.CampoOrdena = CStr(ViewState("CampoOrdena"))

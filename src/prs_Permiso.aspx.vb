@@ -56,7 +56,7 @@ Public Class Permiso
         Dim objPermiso As New Permiso_Class
 
         objPermiso.CampoOrdena = "PSM.IDSistema,PSM.IDModulo,PSM.IDSubmodulo,PSM.IDProceso"
-        lblSort1.Text = objPermiso.CampoOrdena
+        If ViewState("CampoOrdena1") Is Nothing Then lblSort1.Text = objPermiso.CampoOrdena
         objPermiso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena1") IsNot Nothing Then
             objPermiso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
@@ -165,7 +165,7 @@ Public Class Permiso
         ' The assigned-permissions list is also ordered by role, after the four ID columns.
         objPermiso.CampoOrdena = "Per.IDSistema,Per.IDModulo,Per.IDSubmodulo,Per.IDProceso,Per.IDRol"
 
-        lblSort2.Text = objPermiso.CampoOrdena
+        If ViewState("CampoOrdena2") Is Nothing Then lblSort2.Text = objPermiso.CampoOrdena
         objPermiso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena2") IsNot Nothing Then
             objPermiso.CampoOrdena = CStr(ViewState("CampoOrdena2"))

@@ -33,7 +33,7 @@ Public Class Prioridad
         ' Every plain refresh (first load, filter, paging, checkbox) keeps the last column sort
         ' (IDPrioridad ascending until one is chosen). Because lblSort is set to IDPrioridad, a later
         ' click on IDPrioridad sorts it descending.
-        lblSort.Text = objPrioridad.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objPrioridad.CampoOrdena
         objPrioridad.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objPrioridad.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -31,7 +31,7 @@ Partial Public Class Ruta
         Dim oRuta As New Ruta_Class
 
         oRuta.CampoOrdena = "IDRuta"
-        lblSort.Text = oRuta.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oRuta.CampoOrdena
         oRuta.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oRuta.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -73,7 +73,7 @@ Public Class SubModulo
         ' which never equals a column's sort expression, so the first column click always sorts
         ' ascending.
         _Submodulo.CampoOrdena = "SM.IDSistema, SM.IDModulo, SM.IDSubModulo"
-        lblSort.Text = _Submodulo.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Submodulo.CampoOrdena
         _Submodulo.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _Submodulo.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -111,7 +111,7 @@ Public Class TipoEtiquetaMaestra
         Dim _TipoEtiquetaMaestra As New TipoEtiquetaMaestra_Class
 
         _TipoEtiquetaMaestra.CampoOrdena = "IDTipoEtiquetaMaestra"
-        lblSort.Text = _TipoEtiquetaMaestra.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _TipoEtiquetaMaestra.CampoOrdena
         _TipoEtiquetaMaestra.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _TipoEtiquetaMaestra.CampoOrdena = CStr(ViewState("CampoOrdena"))

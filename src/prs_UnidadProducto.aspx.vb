@@ -41,7 +41,7 @@ Public Class UnidadProducto
             .CampoOrdena = "IDUnidadProducto"
             ' Setting lblSort to the default column means the first click on the IDUnidadProducto
             ' header sorts it descending.
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -46,7 +46,7 @@ Public Class Usuario
         ' stores IDUsuario in lblSort. A later click on the IDUsuario header therefore sorts
         ' descending. Paging and filtering also keep the last column sort.
         oUsuario.CampoOrdena = "IDUsuario"
-        lblSort.Text = oUsuario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oUsuario.CampoOrdena
         oUsuario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oUsuario.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -29,7 +29,7 @@ Public Class UsuarioBodegaCompania
         ' Every call here keeps the last column sort (the default sort until one is chosen), so
         ' paging, filtering or toggling paging keeps any column sort.
         mySelect.CampoOrdena = "UBC.IDUsuario, UBC.IDBodega, UBC.IDCompania" 'default sort expression
-        lblSort.Text = mySelect.CampoOrdena 'Save the sort expression - in case its needed somewhere else
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = mySelect.CampoOrdena 'Save the sort expression - in case its needed somewhere else
         mySelect.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             mySelect.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -41,7 +41,7 @@ Public Class Nave
         ' lblSort takes this two-column default, which matches no column's SortExpression, so the
         ' first click on any column sorts ascending.
         oNave.CampoOrdena = "N.IDBodega, IDNave"          '1.2
-        lblSort.Text = oNave.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oNave.CampoOrdena
         oNave.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oNave.CampoOrdena = CStr(ViewState("CampoOrdena"))

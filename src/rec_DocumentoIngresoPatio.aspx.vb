@@ -31,7 +31,7 @@ Public Class rec_DocumentoIngresoPatio
         Dim ObjDocumentoIngreso As New DocumentoIngreso_Class
         Dim objDocumentosDB As DataSet
         ObjDocumentoIngreso.CampoOrdena = "IDDocumentoIngreso"
-        lblSort.Text = ObjDocumentoIngreso.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ObjDocumentoIngreso.CampoOrdena
         ObjDocumentoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             ObjDocumentoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -127,7 +127,7 @@ Public Class rec_DocumentoIngresoPatio
         Dim ObjRecepcionDoctoIngreso As New RecepcionDoctoIngreso_Class
         Dim objDocumentosDB As DataSet
         ObjRecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
-        lblSort.Text = ObjRecepcionDoctoIngreso.CampoOrdena
+        If ViewState("CampoOrdena1") Is Nothing Then lblSort.Text = ObjRecepcionDoctoIngreso.CampoOrdena
         ObjRecepcionDoctoIngreso.TipoOrdena = "ASC"
         If ViewState("CampoOrdena1") IsNot Nothing Then
             ObjRecepcionDoctoIngreso.CampoOrdena = CStr(ViewState("CampoOrdena1"))

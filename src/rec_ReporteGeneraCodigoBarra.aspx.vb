@@ -70,7 +70,7 @@ Partial Class rec_DocumentoIngreso
 		DI = New DocumentoIngreso_Class
 		With DI
 			.CampoOrdena = "IDDocumentoIngreso"
-			Me.lblSort.Text = .CampoOrdena
+			If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = .CampoOrdena
 			.TipoOrdena = "ASC"
 			If ViewState("CampoOrdena") IsNot Nothing Then
 			    .CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -192,7 +192,7 @@ Partial Class rec_DocumentoIngreso
 		DI = New DocumentoIngreso_Class
 		With DI
 			.CampoOrdena = "DI.IDDocumentoIngreso"
-			Me.lblSort.Text = .CampoOrdena
+			If ViewState("CampoOrdena1") Is Nothing Then Me.lblSort.Text = .CampoOrdena
 			.TipoOrdena = "ASC"
 			If ViewState("CampoOrdena1") IsNot Nothing Then
 			    .CampoOrdena = CStr(ViewState("CampoOrdena1"))

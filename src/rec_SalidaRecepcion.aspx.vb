@@ -75,7 +75,7 @@ Public Class rec_SalidaRecepcion
         Dim ds As System.Data.DataSet
 
         RecepcionTransporte.CampoOrdena = "IDRecepcionTransporte"
-        Me.lblSort.Text = RecepcionTransporte.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = RecepcionTransporte.CampoOrdena
         RecepcionTransporte.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             RecepcionTransporte.CampoOrdena = CStr(ViewState("CampoOrdena"))

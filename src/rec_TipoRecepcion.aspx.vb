@@ -25,7 +25,7 @@ Partial Public Class rec_TipoRecepcion
         ' chosen), and the label records IDTipoRecepcion so that clicking that column next gives
         ' descending.
         Entidad.CampoOrdena = "IDTipoRecepcion"
-        Me.lblSort.Text = Entidad.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = Entidad.CampoOrdena
         Entidad.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Entidad.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -125,7 +125,7 @@ Public Class sld_CierreSurtido
         Dim ds As DataSet
 
         d.CampoOrdena = "DetS.IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
-        Me.lblSort.Text = d.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = d.CampoOrdena
         d.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             d.CampoOrdena = CStr(ViewState("CampoOrdena"))

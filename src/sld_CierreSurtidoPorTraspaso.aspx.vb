@@ -97,7 +97,7 @@ Partial Public Class sld_CierreSurtidoPorTraspaso
 
         _DocumentoSalida = New DocumentoSalida_Class
         _DocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
-        lblSort.Text = _DocumentoSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

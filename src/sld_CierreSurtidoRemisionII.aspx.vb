@@ -200,7 +200,7 @@ Public Class sld_CierreSurtidoRemisionII
 
 
 		prmDetalleSalida.CampoOrdena = "DetS.IDDocumentoSalida,IDDetalleSalida,IDSubDetalleSalida"
-		lblSort.Text = prmDetalleSalida.CampoOrdena
+		If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = prmDetalleSalida.CampoOrdena
 		prmDetalleSalida.TipoOrdena = "ASC"
 		If ViewState("CampoOrdena") IsNot Nothing Then
 		    prmDetalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

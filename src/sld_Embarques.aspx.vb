@@ -32,7 +32,7 @@ Public Class sld_Embarques
         Embarque.CampoOrdena = "IDEmbarque"
         ' The default sort records IDEmbarque as the current column, so the first click on that
         ' header sorts it DESC.
-        lblSort.Text = Embarque.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Embarque.CampoOrdena
         Embarque.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Embarque.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -103,7 +103,7 @@ Partial Class sld_EtiquetaSalida
         Dim objDocumentoSalida As New DocumentoSalida_Class
         With objDocumentoSalida
             .CampoOrdena = "DS.IDDocumentoSalida"
-            lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))

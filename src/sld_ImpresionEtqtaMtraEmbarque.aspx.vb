@@ -96,7 +96,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
         ' This default multi-column order never equals a column sort expression, so the first
         ' header click after a refresh always sorts ascending.
         _DetalleEmbarque.CampoOrdena = "DE.IDBodega, DE.IDAnden, DE.IDEmbarque, DE.IDDetalleEmbarque"
-        Me.lblSort.Text = _DetalleEmbarque.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _DetalleEmbarque.CampoOrdena
         _DetalleEmbarque.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))

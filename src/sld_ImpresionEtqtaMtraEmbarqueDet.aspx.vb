@@ -99,7 +99,7 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
         Dim DetalleTareaSurtido As New DetalleTareaSurtido_Class
 
         DetalleTareaSurtido.CampoOrdena = "EtiquetaMaestra"
-        lblSort.Text = DetalleTareaSurtido.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = DetalleTareaSurtido.CampoOrdena
         DetalleTareaSurtido.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             DetalleTareaSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -102,7 +102,7 @@ Public Class sld_RegistraFaltanteCargaCamion
         ' This default list is stored in lblSort, so the first header click after a filter never
         ' matches it and always sorts ascending.
         _DetalleEmbarque.CampoOrdena = "DE.IDBodega, DE.IDAnden, DE.IDEmbarque, DE.IDDetalleEmbarque"
-        lblSort.Text = _DetalleEmbarque.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DetalleEmbarque.CampoOrdena
 
         _DetalleEmbarque.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

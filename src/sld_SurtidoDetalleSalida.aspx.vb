@@ -70,7 +70,7 @@ Partial Public Class sld_SurtidoDetalleSalida
         Dim _detalleSalidaDS As DataSet
 
         _detalleSalida.CampoOrdena = "DETS.IDDocumentoSalida,DETS.IDDetalleSalida,DETS.IDSubDetalleSalida"
-        Me.lblSort.Text = _detalleSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _detalleSalida.CampoOrdena
         _detalleSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _detalleSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -93,7 +93,7 @@ Partial Class sld_SurtidoDocumentoSalida
 
         ' With no column chosen, the list sorts by document number ascending.
         Privilegio.CampoOrdena = "DS.IDDocumentoSalida"
-        Me.lblSort.Text = Privilegio.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = Privilegio.CampoOrdena
         Privilegio.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             Privilegio.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -1403,7 +1403,7 @@ Public Class sld_SurtidoListaSurtido
 
         ' The default order follows the location coordinates, then product and task.
         objDetalleTareaSurtido.CampoOrdena = "U.IDSector,U.IDPasillo,U.IDLado,U.Posx,U.PosY,DTS.IDProducto,DTS.IDTarea"
-        lblSort.Text = objDetalleTareaSurtido.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objDetalleTareaSurtido.CampoOrdena
         objDetalleTareaSurtido.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objDetalleTareaSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -119,7 +119,7 @@ lSalida:
         '  del proveedor seleccionado.
 
         _DocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
-        lblSort.Text = _DocumentoSalida.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DocumentoSalida.CampoOrdena
         _DocumentoSalida.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _DocumentoSalida.CampoOrdena = CStr(ViewState("CampoOrdena"))

@@ -33,7 +33,7 @@ Public Class sld_TipoEmbarque
     Private Sub refreshGrid()
         Dim EntidadC As New EntidadC_Class(EntidadC_Class.Entidad.TipoEmbarque)
         EntidadC.CampoOrdena = "IDTipoEmbarque"
-        lblSort.Text = EntidadC.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = EntidadC.CampoOrdena
         EntidadC.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             EntidadC.CampoOrdena = CStr(ViewState("CampoOrdena"))
