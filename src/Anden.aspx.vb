@@ -72,7 +72,7 @@ Public Class Anden
 
     ''' <summary>
     ''' Filtering, paging and switching paging all come here. Each one keeps the last column
-    ''' sort (the default ascending order until one is chosen) and replaces lblSort.
+    ''' sort (the default ascending order until one is chosen) and replaces lblSort while no column sort was chosen.
     ''' </summary>
     Private Sub refreshGrid()
         ' 

@@ -33,7 +33,7 @@ Public Class Armado
         Dim rs As DataSet
 
         ' Every plain refresh (paging, filter, checkbox) keeps the last column sort (IDArmado
-        ' ascending until one is chosen) and records IDArmado, so a later click on IDArmado sorts DESC.
+        ' ascending until one is chosen) and, until then, records IDArmado, so a later click on IDArmado sorts DESC.
         o.CampoOrdena = "IDArmado"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"

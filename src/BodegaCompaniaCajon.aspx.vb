@@ -106,7 +106,7 @@ Public Class BodegaCompaniaCajon
         ' Clicking the same column twice sorts it descending and clears the label, so a third
         ' click sorts ascending again. The label holds the raw sort expression, which never
         ' equals the default multi-column list, so the first click on any column after a load
-        ' or page change is ascending.
+        ' is ascending.
         If _CampoOrdena = Me.lblSort.Text Then
             Me.lblSort.Text = Nothing
             _bc_clase.TipoOrdena = "DESC"

@@ -207,7 +207,7 @@ Partial Public Class BodegaCompaniaEquipo
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The new index must be set before rebinding. refreshGrid() also resets lblSort to the
-        ' default order.
+        ' default order until a column sort is chosen.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

@@ -37,7 +37,7 @@ Public Class Compania
         Dim ds As DataSet
 
         ' Every call without a field keeps the last column sort (IDCompania ASC until one is chosen)
-        ' and records IDCompania in lblSort. A later click on that column then sorts DESC.
+        ' and records IDCompania in lblSort while no column sort was chosen. A later click on that column then sorts DESC.
         Obj.CampoOrdena = "IDCompania"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Obj.CampoOrdena
         Obj.TipoOrdena = "ASC"

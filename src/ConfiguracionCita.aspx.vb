@@ -105,7 +105,7 @@ Public Class ConfiguracionCita
                 cliente.CampoOrdena = _CampoOrdena
         End Select
         ' lblSort keeps the last clicked sort expression. Clicking the same column again sorts
-        ' DESC and clears the label, so a third click goes back to ASC. After refreshGrid() it
+        ' DESC and clears the label, so a third click goes back to ASC. After refreshGrid() with no column sort chosen it
         ' holds the full default list, which never equals a single column's expression, so the
         ' first click after that is always ASC.
         If _CampoOrdena = lblSort.Text Then         'Ya estaba ordenado en la columna, cambia de Ascendente a Descendente o viceversa

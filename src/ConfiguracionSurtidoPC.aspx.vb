@@ -34,7 +34,7 @@ Public Class ConfiguracionSurtidoPC
         Dim odataset As DataSet
 
         ' lblSort gets the full three-column list, which never equals a single header's sort
-        ' expression. The first header click after any refresh is therefore always ASC.
+        ' expression. The first header click after any refresh is therefore always ASC while no column sort was chosen.
         oData.CampoOrdena = "CSPC.IDBodega, CSPC.IDCompania, CSPC.IDProducto"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oData.CampoOrdena
         oData.TipoOrdena = "ASC"

@@ -27,7 +27,7 @@ Public Class ConversionProducto
 
     ''' <summary>
     ''' This keeps the last column sort (the default columns ascending until one is chosen) and resets
-    ''' lblSort. Paging, filtering or toggling paging keeps any column sort the user chose.
+    ''' lblSort until a column sort is chosen. Paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim objConversionProducto As New ConversionProducto_Class

@@ -40,7 +40,7 @@ Public Class CreaKardexSalida
         o_busueda = New CreaKardexSalida_Class
 
         ' This overload keeps the last column sort (the full default key ascending until one is
-        ' chosen), so paging or filtering keeps it. lblSort is set to the whole list, so the next
+        ' chosen), so paging or filtering keeps it. lblSort is set to the whole list until a column sort is chosen, so the next
         ' header click never counts as a repeat.
         o_busueda.CampoOrdena = "CKS.IDBodega, CKS.IDCompania, CKS.IDTipoSalida, CKS.IDTipoTransaccion"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o_busueda.CampoOrdena

@@ -124,7 +124,7 @@ Public Class EntidadABC
     ''' <summary>
     ''' Refreshes the grid in the last column sort (the catalogue key in ascending order until one
     ''' is chosen), with the current filter.
-    ''' lblSort is set to the key, so the next header click on the key sorts it DESC.
+    ''' lblSort is set to the key until a column sort is chosen, so the next header click on the key sorts it DESC.
     ''' </summary>
     Private Sub refreshGrid()
         '------------------------------------------------------------------------

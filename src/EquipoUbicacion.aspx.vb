@@ -129,7 +129,7 @@ Public Class EquipoUbicacion
 
         ' A second click on the same column sorts descending and clears lblSort, so a third click
         ' sorts ascending again. The first click after a plain refresh never matches, because
-        ' refreshGrid() stores the full default order string in lblSort.
+        ' refreshGrid() stores the full default order string in lblSort while no column sort was chosen.
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             Datos.TipoOrdena = "DESC"

@@ -35,7 +35,7 @@ Public Class FechaNoLaborable
 
     ''' <summary>
     ''' Keeps the last column sort (ascending by IDFechaNoLaborable until one is chosen) and stores
-    ''' IDFechaNoLaborable in lblSort, so a first click on that column's header then sorts it
+    ''' IDFechaNoLaborable in lblSort while no column sort was chosen, so a first click on that column's header then sorts it
     ''' descending.
     ''' </summary>
     Private Sub refreshGrid()

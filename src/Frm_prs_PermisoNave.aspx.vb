@@ -24,7 +24,7 @@ Public Class PermisoNave
         Dim ds As DataSet
 
         ' lblSort keeps this three-column string, which never equals a single sort expression, so
-        ' the first column click after a reload always sorts ascending.
+        ' the first column click after a reload always sorts ascending while no column sort was chosen.
         oPermisoNave.CampoOrdena = "PN.IDUsuario, PN.IDBodega, PN.IDNave" 'Orden de columna 
         If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = oPermisoNave.CampoOrdena
         oPermisoNave.TipoOrdena = "ASC"              'Tipo de ordenamiento

@@ -39,7 +39,7 @@ Public Class Equipo
         Dim Registros As Equipo_Class
         Registros = New Equipo_Class
         ' The parameterless overload keeps the last column sort (E.IDEquipo ascending until one is
-        ' chosen) and overwrites lblSort. Paging, filtering and toggling the checkbox keep the sort.
+        ' chosen) and overwrites lblSort while no column sort was chosen. Paging, filtering and toggling the checkbox keep the sort.
         Registros.CampoOrdena = "E.IDEquipo"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Registros.CampoOrdena
         Registros.TipoOrdena = "ASC"

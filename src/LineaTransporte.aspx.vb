@@ -25,7 +25,7 @@ Public Class LineaTransporte
         Dim DS As DataSet
 
         ' Every refresh without a sort column keeps the last column sort (ascending IDLineaTransporte
-        ' until one is chosen). lblSort keeps IDLineaTransporte so a later click on its header gives DESC.
+        ' until one is chosen). Until then lblSort keeps IDLineaTransporte so a later click on its header gives DESC.
         ObjDatos.CampoOrdena = "IDLineaTransporte"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ObjDatos.CampoOrdena
         ObjDatos.TipoOrdena = "ASC"

@@ -101,7 +101,7 @@ Partial Public Class PermisoBodega
         ' Clicking the same column twice sorts it descending and clears lblSort, so a third click
         ' goes back to ascending. lblSort holds the raw sort expression, while refreshGrid()
         ' stores "PB.IDUsuario, PB.IDBodega", so the first column click after a plain refresh is
-        ' always ascending.
+        ' always ascending while no column sort was chosen.
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             _Consulta.TipoOrdena = "DESC"

@@ -17,7 +17,7 @@ Public Class ConfiguracionUbicacionEtiq
 
     ''' <summary>
     ''' Binds in the last column sort (bodega, uso, tipo ascending until one is chosen) and resets
-    ''' lblSort, so paging, filtering or toggling paging keeps any column sort the user chose.
+    ''' lblSort until a column sort is chosen, so paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim obj As New ConfiguracionUbicacionEtiq_Class

@@ -107,7 +107,7 @@ Public Class RangoDefinicionAlmacenaje
         End Select
         ' A second click on the same column sorts DESC and clears lblSort, so a third click sorts
         ' ASC again. lblSort holds the bare column name, while the default sort stores the full
-        ' prefixed list, so the first click after a reload always sorts ASC.
+        ' prefixed list, so the first click after a reload always sorts ASC while no column sort was chosen.
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             RangoDefinicionAlmacenaje.TipoOrdena = "DESC"

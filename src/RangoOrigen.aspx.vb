@@ -42,7 +42,7 @@ Public Class RangoOrigen
         'Asigna campo y tipo de ordenamiento
         x.CampoOrdena = "RO.IDBodega, RO.IDCompania, RO.IDOrigen, RO.IDEstadoCalidad"
         ' lblSort keeps the default composite order, which no single sort expression matches, so
-        ' the first column click after a default refresh always sorts ascending.
+        ' the first column click after a default refresh always sorts ascending while no column sort was chosen.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = x.CampoOrdena
         x.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -26,7 +26,7 @@ Public Class RotacionSector
         Dim oDataSet As DataSet
 
         ' Every plain refresh, including paging and filtering, keeps the last column sort and stores
-        ' IDRotacionABC in lblSort, so the next header click on IDRotacionABC sorts it descending.
+        ' IDRotacionABC in lblSort while no column sort was chosen, so the next header click on IDRotacionABC sorts it descending.
         odatos.CampoOrdena = "IDRotacionABC"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = odatos.CampoOrdena
         odatos.TipoOrdena = "ASC"

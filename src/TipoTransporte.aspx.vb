@@ -78,7 +78,7 @@ Public Class TipoTransporte
 
     ''' <summary>
     ''' Keeps the last column sort (ascending by IDTipoTransporte until one is chosen) and resets
-    ''' lblSort, so paging, filtering or toggling paging keeps any column sort the user chose.
+    ''' lblSort until a column sort is chosen, so paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
     Private Sub refreshGrid()
         Dim _TipoTransporte As New TipoTransporte_Class

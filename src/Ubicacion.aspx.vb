@@ -41,7 +41,7 @@ Public Class Ubicacion
     Private Sub refreshGrid()
         Dim Ubicacion_C As New Ubicacion_Class
         ' lblSort holds this default order, which no single column's sort expression equals, so
-        ' the first column click after any refresh sorts ascending.
+        ' the first column click after any refresh sorts ascending while no column sort was chosen.
         Ubicacion_C.CampoOrdena = "U.IDBodega, IDUbicacion"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Ubicacion_C.CampoOrdena
         Ubicacion_C.TipoOrdena = "ASC"

@@ -40,7 +40,7 @@ Public Class UnidadTransporte
         Dim ds As DataSet
 
         ' Paging, filtering and the paging checkbox all keep the last column sort (IDUnidadTransporte
-        ' ASC until one is chosen). Because lblSort is set to IDUnidadTransporte here, a later click
+        ' ASC until one is chosen). Because lblSort is set to IDUnidadTransporte here until then, a later click
         ' on that column sorts it DESC.
         objCatalogo.CampoOrdena = "IDUnidadTransporte"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objCatalogo.CampoOrdena

@@ -24,7 +24,7 @@ Public Class Volumen
 
     ''' <summary>
     ''' Keeps the last column sort (IDVolumen ascending until one is chosen) and records IDVolumen
-    ''' in lblSort. Paging or filtering therefore keeps any column sort, and the next click on
+    ''' in lblSort while no column sort was chosen. Paging or filtering therefore keeps any column sort, and the next click on
     ''' IDVolumen gives DESC.
     ''' </summary>
     Private Sub refreshGrid()

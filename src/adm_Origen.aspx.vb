@@ -33,7 +33,7 @@ Public Class Origen
         Dim _Datos As DataSet
 
         ' This overload keeps the last column sort (IDOrigen ascending until one is chosen) and
-        ' stores IDOrigen in lblSort, so a later click on IDOrigen sorts descending.
+        ' stores IDOrigen in lblSort while no column sort was chosen, so a later click on IDOrigen sorts descending.
         _Origen.CampoOrdena = "IDOrigen"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Origen.CampoOrdena
         _Origen.TipoOrdena = "ASC"

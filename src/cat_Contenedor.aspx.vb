@@ -22,7 +22,7 @@ Partial Public Class Contenedor
         lobjGeneral.CampoOrdena = "IDContenedor"
         ' Every call of this overload keeps the last column sort (IDContenedor ascending until one
         ' is chosen), so paging, filtering or toggling paging keeps a column sort the user chose.
-        ' A later click on IDContenedor then sorts descending.
+        ' A later click on IDContenedor then sorts descending while no column sort was chosen.
         If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = lobjGeneral.CampoOrdena ' Valor Inicial de Ordenamiento
         lobjGeneral.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

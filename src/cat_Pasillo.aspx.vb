@@ -25,7 +25,7 @@ Public Class Pasillo
 
     ''' <summary>
     ''' The default refresh keeps the last column sort (ascending by the full location key until
-    ''' one is chosen) and stores that whole key list in lblSort. Because of that, the first column
+    ''' one is chosen) and stores that whole key list in lblSort while no column sort was chosen. Because of that, the first column
     ''' click after it is never taken as a repeat.
     ''' </summary>
     Private Sub refreshGrid()

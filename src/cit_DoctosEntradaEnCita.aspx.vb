@@ -239,7 +239,7 @@ Public Class cit_DoctosEntradaEnCita
         If (_Err = False) Then
             With DocumentoIngreso
                 ' Each call without a column keeps the last column sort (IDDocumentoIngreso ASC until one
-                ' is chosen), and lblSort records IDDocumentoIngreso so the next click on that column gives DESC.
+                ' is chosen), and until then lblSort records IDDocumentoIngreso so the next click on that column gives DESC.
                 .CampoOrdena = "DI.IDDocumentoIngreso"
                 If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"

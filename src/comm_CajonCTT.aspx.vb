@@ -38,7 +38,7 @@ Partial Public Class comm_CajonCTT
 
         Dim obj As New Cajon_Class
 
-        ' Every unsorted refresh resets lblSort to C.IDCajon. A later header click on that column
+        ' Every unsorted refresh resets lblSort to C.IDCajon until a column sort is chosen. A later header click on that column
         ' therefore sorts it DESC.
         obj.CampoOrdena = "C.IDCajon"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena

@@ -22,7 +22,7 @@ Public Class comm_Embarque
 
     ''' <summary>
     ''' Searches IDEmbarque for the trimmed box value in the last column sort (ID ascending until one
-    ''' is chosen). lblSort is set to the ID column, so a click on the ID header next sorts it
+    ''' is chosen). lblSort is set to the ID column until a column sort is chosen, so a click on the ID header next sorts it
     ''' descending.
     ''' </summary>
     Private Sub refreshGrid()

@@ -150,7 +150,7 @@ Partial Class comm_EntidadIDNom
         Dim objCatalogo As Object = Clase()
         ' Every refresh from paging or filtering keeps the last column sort (ascending by the key
         ' column until one is chosen), so a column sort chosen earlier is kept when the page or the
-        ' search changes. lblSort records the key column so that a following click on the "ID"
+        ' search changes. Until then lblSort records the key column so that a following click on the "ID"
         ' header toggles it to descending.
         objCatalogo.CampoOrdena = lblNombreCampo.Text
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = CStr(objCatalogo.CampoOrdena)

@@ -34,7 +34,7 @@ Public Class comm_UbicacionDatos
         Dim dsDatos As DataSet
 
         ' Starts from IDUbicacion ascending until a column sort is picked, and paging or changing a
-        ' filter keeps a column sort picked earlier. lblSort is set so the next click on IDUbicacion
+        ' filter keeps a column sort picked earlier. Until then lblSort is set so the next click on IDUbicacion
         ' sorts it descending.
         myObj.CampoOrdena = "IDUbicacion"
         If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = myObj.CampoOrdena

@@ -69,7 +69,7 @@ Public Class con_ContenedorDet
         Dim dsReporte As DataSet
 
         ' This keeps the last column sort (IDConjunto ascending until one is chosen), so paging or
-        ' toggling paging keeps a column sort the user chose. Because lblSort becomes IDConjunto,
+        ' toggling paging keeps a column sort the user chose. Because lblSort becomes IDConjunto while no column sort was chosen,
         ' the next click on that column sorts descending.
         Conjunto.CampoOrdena = "IDConjunto"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Conjunto.CampoOrdena

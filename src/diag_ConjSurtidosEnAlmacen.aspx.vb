@@ -49,7 +49,7 @@ Public Class diag_ConjSurtidosEnAlmacen
         Dim myDataSet As DataSet
 
 
-        ' lblSort is reset to IDConjunto, so a later header click on IDConjunto sorts it DESC.
+        ' lblSort is reset to IDConjunto while no column sort was chosen, so a later header click on IDConjunto sorts it DESC.
         myConjunto.CampoOrdena = "IDConjunto"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = myConjunto.CampoOrdena
         myConjunto.TipoOrdena = "ASC"

@@ -41,7 +41,7 @@ Public Class diag_DiferenciaCierreConteoCiclico
         Dim Ds As DataSet
 
         ' Paging, the filter and the paging switch keep the last column sort (this default order
-        ' until one is chosen) and reset lblSort to this default order.
+        ' until one is chosen) and reset lblSort to this default order while no column sort was chosen.
         objUbicacionProductoInventarioSis.CampoOrdena = "IDBodega, IDCompania, IDUbicacion, IDProducto"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objUbicacionProductoInventarioSis.CampoOrdena
         objUbicacionProductoInventarioSis.TipoOrdena = "ASC"

@@ -32,7 +32,7 @@ Public Class diag_ProdSinCriterioSurtido
 
     ''' <summary>
     ''' Rebinds the grid in the last column sort (IDProducto ascending until one is chosen) and
-    ''' stores IDProducto in lblSort, so an earlier sort choice is kept when paging, filtering or
+    ''' stores IDProducto in lblSort while no column sort was chosen, so an earlier sort choice is kept when paging, filtering or
     ''' after inserts.
     ''' </summary>
     Private Sub refreshGrid()

@@ -140,7 +140,7 @@ Public Class ent_CreaIngresoDetEnAnden
         If Not _Err Then
             With oDoctoIngreso
                 ' Paging, filtering and the paging checkbox all come through here, so they keep
-                ' the last column sort (this column ASC until one is chosen) and set lblSort to this column.
+                ' the last column sort (this column ASC until one is chosen) and set lblSort to this column while no column sort was chosen.
                 .CampoOrdena = "RDI.IDDocumentoIngreso"
                 If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
                 .TipoOrdena = "ASC"

@@ -230,7 +230,7 @@ Public Class ent_DoctosEntradaEnAnden
 
     ''' <summary>
     ''' Default listing: keeps the last column sort (document id ascending until one is chosen), and
-    ''' lblSort records the document id column as the current sort.
+    ''' lblSort records the document id column as the current sort while no column sort was chosen.
     ''' </summary>
     Private Sub refreshGrid()
 

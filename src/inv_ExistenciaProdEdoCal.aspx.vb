@@ -475,7 +475,7 @@ Public Class inv_ExistenciaProdEdoCal
 
         ' Clicking the same column again flips the order. The first click sorts ASC and remembers
         ' the expression. The second click matches it, sorts DESC and clears the memory, so a
-        ' third click sorts ASC again. After a full refresh lblSort holds a compound order list
+        ' third click sorts ASC again. After a full refresh with no column sort chosen lblSort holds a compound order list
         ' that no column expression equals, so the next column click always starts ASC.
         If _CampoOrdena = Me.lblSort.Text Then
             Me.lblSort.Text = Nothing

@@ -34,7 +34,7 @@ Partial Class inv_InicioInventarioCiclico
         With ubic
 
             ' This default order is also stored in lblSort. It never equals a column
-            ' SortExpression, so the first header click after a filter always sorts ascending.
+            ' SortExpression, so the first header click after a filter always sorts ascending while no column sort was chosen.
             .CampoOrdena = "U.IDBodega, U.IDUbicacion"
             If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = ubic.CampoOrdena
             .TipoOrdena = "ASC"

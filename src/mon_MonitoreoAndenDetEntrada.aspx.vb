@@ -195,7 +195,7 @@ Public Class mon_MonitoreoAndenDetEntrada
         Dim _RecepcionDoctoIngreso As New RecepcionDetIngreso_Class
 
         ' lblSort is shared with the document grid, so this overwrites the sort state that
-        ' refreshGrid(String) compares against.
+        ' refreshGrid(String) compares against while no column sort was chosen for this grid.
         _RecepcionDoctoIngreso.CampoOrdena = "RDI.IDDocumentoIngreso"
         If ViewState("CampoOrdena1") Is Nothing Then lblSort.Text = _RecepcionDoctoIngreso.CampoOrdena
         _RecepcionDoctoIngreso.TipoOrdena = "ASC"

@@ -103,7 +103,7 @@ Public Class mon_MonitoreoAndenDetSalida
                 Case Else
                     .CampoOrdena = _CampoOrdena
             End Select
-            ' lblSort is shared by all three grids and every default refresh overwrites it, so
+            ' lblSort is shared by all three grids and every default refresh overwrites it while no column sort was chosen for its grid, so
             ' this toggle compares against whichever grid wrote it last. A repeated click on the
             ' same column sorts DESC and clears the label, so a third click sorts ASC again.
             If _CampoOrdena = Me.lblSort.Text Then

@@ -20,7 +20,7 @@ Public Class mon_MonitoreoCargaEtiquetaMaestra
 #End Region
     ''' <summary>
     ''' Keeps the last column sort (RS.EtiquetaMaestra ascending until one is chosen) and resets
-    ''' lblSort, so paging or switching paging keeps any column sort chosen before.
+    ''' lblSort until a column sort is chosen, so paging or switching paging keeps any column sort chosen before.
     ''' </summary>
     Private Sub refreshGrid()
         Dim objRegistroSurtido As New RegistroSurtido_Class

@@ -281,7 +281,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         If txtIDEstadoRegistroSurtido.Text <> Nothing Then _
             txtNombreEstadoRegistroSurtido.Text = EntidadC_Class.readIndex(CType(txtIDEstadoRegistroSurtido.Text, Integer), EntidadC_Class.Entidad.EstadoRegistroSurtido)
 
-        ' No sort field means the default refreshGrid, which also resets lblSort.
+        ' No sort field means the default refreshGrid, which also resets lblSort while no column sort was chosen.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else

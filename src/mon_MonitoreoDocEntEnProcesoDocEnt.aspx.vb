@@ -278,7 +278,7 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
         Dim dsDocto As DataSet
         ' lblSort holds the field of the last ascending sort. Clicking the same column again sorts
         ' descending and clears it, so a third click sorts ascending. After the parameterless
-        ' refreshGrid the label holds "DI.IDDocumentoIngreso", which is not equal to the sort
+        ' refreshGrid with no column sort chosen the label holds "DI.IDDocumentoIngreso", which is not equal to the sort
         ' expression "IDDocumentoIngreso".
         If _CampoOrdena = Me.lblSort.Text Then
             Me.lblSort.Text = Nothing

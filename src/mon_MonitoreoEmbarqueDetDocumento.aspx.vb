@@ -314,7 +314,7 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         End Select
         ' Clicking the same field twice sorts descending and clears lblSort, so a third click
         ' sorts ascending again. For example: IDProducto ASC, then DESC, then ASC. lblSort is
-        ' shared by all six grids, and the default refreshes rewrite it, so the comparison is
+        ' shared by all six grids, and the default refreshes rewrite it unless their grid keeps a column sort, so the comparison is
         ' against whichever grid set it last.
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing

@@ -30,7 +30,7 @@ Partial Class mon_MonitoreoInventarioProductoDetConjunto
 
 
     ''' <summary>
-    ''' Keeps the last column sort (C.IDConjunto ASC until one is chosen) and resets lblSort, so
+    ''' Keeps the last column sort (C.IDConjunto ASC until one is chosen) and resets lblSort until a column sort is chosen, so
     ''' paging or toggling paging keeps a sort the user picked.
     ''' </summary>
     Private Sub refreshGrid()

@@ -252,7 +252,7 @@ Public Class mon_MonitoreoProducto
         End If
 
         ' Without a sort expression the grid keeps the last column sort, and lblSort is reset to the
-        ' default order.
+        ' default order while no column sort was chosen.
         If _CampoOrdena = Nothing Then
             refreshGrid()
         Else

@@ -26,7 +26,7 @@ Public Class mon_MonitoreoUbicacionDet
         Dim ds As DataSet
 
         ' The default refresh keeps the last column sort (IDConjunto ascending until one is chosen)
-        ' and stores IDConjunto in lblSort, so a click on that header next sorts descending.
+        ' and stores IDConjunto in lblSort while no column sort was chosen, so a click on that header next sorts descending.
         o.CampoOrdena = "IDConjunto"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = o.CampoOrdena
         o.TipoOrdena = "ASC"

@@ -23,7 +23,7 @@ Public Class Caducidad
 
     ''' <summary>
     ''' Keeps the last column sort (IDCaducidad ascending until one is chosen) and stores IDCaducidad
-    ''' in lblSort, so a later header click on IDCaducidad switches it to descending.
+    ''' in lblSort while no column sort was chosen, so a later header click on IDCaducidad switches it to descending.
     ''' </summary>
     Private Sub refreshGrid()
         ' Despliega todos los renglones

@@ -24,7 +24,7 @@ Partial Public Class ConfiguracionUbicacion
 
     ''' <summary>
     ''' Rebinds the grid with the last column sort (the default ascending sort over every key column
-    ''' until one is chosen) and stores that default sort in lblSort.
+    ''' until one is chosen) and stores that default sort in lblSort while no column sort was chosen.
     ''' </summary>
     Private Sub refreshGrid()
 

@@ -28,7 +28,7 @@ Public Class DefinicionAlmacenaje
         'Seleccionar todos los registros. OrdenarGrid:Si/No
         Catalogo.CampoOrdena = "IDDefinicionAlmacenaje"
         ' Paging and filtering keep the last column sort (ID ascending order until one is chosen).
-        ' Because lblSort is set here, the next click on the "IDDefinicionAlmacenaje" expression
+        ' Because lblSort is set here while no column sort was chosen, the next click on the "IDDefinicionAlmacenaje" expression
         ' sorts descending.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = Catalogo.CampoOrdena
         Catalogo.TipoOrdena = "ASC"

@@ -120,7 +120,7 @@ Public Class Permiso
 
         ' The label holds the last ascending sort field. Clicking the same header again sorts
         ' descending and clears the label, so a third click goes ascending. The default refresh
-        ' stores the multi-column list, so the first header click is always ascending.
+        ' stores the multi-column list, so the first header click is always ascending while no column sort was chosen.
         If _CampoOrdena = lblSort1.Text Then
             lblSort1.Text = Nothing
             objPermiso.TipoOrdena = "DESC"

@@ -31,7 +31,7 @@ Public Class Prioridad
 
         objPrioridad.CampoOrdena = "IDPrioridad"
         ' Every plain refresh (first load, filter, paging, checkbox) keeps the last column sort
-        ' (IDPrioridad ascending until one is chosen). Because lblSort is set to IDPrioridad, a later
+        ' (IDPrioridad ascending until one is chosen). Because lblSort is set to IDPrioridad until then, a later
         ' click on IDPrioridad sorts it descending.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objPrioridad.CampoOrdena
         objPrioridad.TipoOrdena = "ASC"

@@ -21,7 +21,7 @@ Partial Public Class Ruta
 
     ''' <summary>
     ''' Default load: keeps the last column sort (IDRuta ASC until one is chosen). The label is set to
-    ''' "IDRuta", so a header click on that expression sorts DESC first.
+    ''' "IDRuta" until a column sort is chosen, so a header click on that expression sorts DESC first.
     ''' </summary>
     Private Sub refreshGrid()
         ' **************************************************************************************

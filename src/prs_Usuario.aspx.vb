@@ -43,7 +43,7 @@ Public Class Usuario
         Dim ds As DataSet
 
         ' This overload keeps the last column sort (IDUsuario ascending until one is chosen) and
-        ' stores IDUsuario in lblSort. A later click on the IDUsuario header therefore sorts
+        ' stores IDUsuario in lblSort while no column sort was chosen. A later click on the IDUsuario header therefore sorts
         ' descending. Paging and filtering also keep the last column sort.
         oUsuario.CampoOrdena = "IDUsuario"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oUsuario.CampoOrdena

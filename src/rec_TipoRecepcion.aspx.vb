@@ -22,7 +22,7 @@ Partial Public Class rec_TipoRecepcion
         Dim Entidad As New EntidadC_Class(EntidadC_Class.Entidad.TipoRecepcion)
         Dim ds As DataSet
         ' Filtering and paging keep the last column sort (ascending by IDTipoRecepcion until one is
-        ' chosen), and the label records IDTipoRecepcion so that clicking that column next gives
+        ' chosen), and until then the label records IDTipoRecepcion so that clicking that column next gives
         ' descending.
         Entidad.CampoOrdena = "IDTipoRecepcion"
         If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = Entidad.CampoOrdena

@@ -94,7 +94,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
         Dim _DetalleEmbarque As New DetalleEmbarque_Class
 
         ' This default multi-column order never equals a column sort expression, so the first
-        ' header click after a refresh always sorts ascending.
+        ' header click after a refresh always sorts ascending while no column sort was chosen.
         _DetalleEmbarque.CampoOrdena = "DE.IDBodega, DE.IDAnden, DE.IDEmbarque, DE.IDDetalleEmbarque"
         If ViewState("CampoOrdena") Is Nothing Then Me.lblSort.Text = _DetalleEmbarque.CampoOrdena
         _DetalleEmbarque.TipoOrdena = "ASC"

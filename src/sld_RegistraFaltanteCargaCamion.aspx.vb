@@ -100,7 +100,7 @@ Public Class sld_RegistraFaltanteCargaCamion
         Dim _DetalleEmbarque As New DetalleEmbarque_Class
 
         ' This default list is stored in lblSort, so the first header click after a filter never
-        ' matches it and always sorts ascending.
+        ' matches it and always sorts ascending while no column sort was chosen.
         _DetalleEmbarque.CampoOrdena = "DE.IDBodega, DE.IDAnden, DE.IDEmbarque, DE.IDDetalleEmbarque"
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _DetalleEmbarque.CampoOrdena
 
@@ -217,7 +217,7 @@ Public Class sld_RegistraFaltanteCargaCamion
     End Sub
 
     Private Sub dgDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
-        ' The page change reloads with the last column sort, and also resets lblSort.
+        ' The page change reloads with the last column sort, and also resets lblSort while no column sort was chosen.
         DGDatos.CurrentPageIndex = e.NewPageIndex
         refreshGrid()
     End Sub

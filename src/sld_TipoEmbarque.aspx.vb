@@ -27,7 +27,7 @@ Public Class sld_TipoEmbarque
 
     ''' <summary>
     ''' Keeps the last column sort (ascending by IDTipoEmbarque until one is chosen) and stores
-    ''' IDTipoEmbarque in lblSort, so a later header click on IDTipoEmbarque sorts it descending. A
+    ''' IDTipoEmbarque in lblSort while no column sort was chosen, so a later header click on IDTipoEmbarque sorts it descending. A
     ''' search is applied only when the trimmed text is not empty.
     ''' </summary>
     Private Sub refreshGrid()
