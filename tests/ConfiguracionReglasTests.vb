@@ -238,7 +238,8 @@ Public Class ConfiguracionReglasTests
                 Assert.Contains("R9 ET 01", N.Texto)
                 Busca(N, "Extension", "R9X")
                 Assert.Contains("Registros: 11", N.Texto)
-                BuscaOrdenaYPagina(N, "Nombre", "R9 ET", "Nombre", "R9 ET ")
+                ' The search keeps the ascending sort by name, so one more click sorts it descending.
+                BuscaOrdenaYPagina(N, "Nombre", "R9 ET", "Nombre", "R9 ET ", Clics:=1)
 
                 AltaDesdeLista(N, "Etiqueta_ABC.aspx?IDEtiqueta=0", "txtID", "8920", "txtNombre", "R9 ET Nuevo", "txtIDTipoEtiqueta", "2", "txtExtension", "zpl", "txtLineasDetalle", "3")
                 Assert.Equal((CLng(DB.ObtienePrimerDato("Select Max(IDEtiqueta) From Etiqueta")) + 1).ToString(), N.Valor("txtID"))
