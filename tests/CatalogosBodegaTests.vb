@@ -136,22 +136,19 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
     ' CAT-01: an entry-and-exit dock that a shipment in picking still names keeps its use when it is
-    ' changed to entry only (warehouse 1600, user W4USR).
+    ' changed to entry only.
     <Fact>
     Public Sub AndenEntradaSalidaEnSurtidoNoPasaAEntrada()
         If EnOtroDominio() Then Return
-        DatosPrueba.Corre("W4USR", "Delete From Anden Where IDBodega = 1600; Delete From DetalleEmbarque Where IDEmbarque = 'W4EMB'; Delete From Bodega Where IDBodega = 1600;" &
-            " Delete From TipoAnden Where IDTipoAnden = 1600; Delete From ClaseTipoAnden Where IDClaseTipoAnden = 1600",
-            "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (1600, 'Bodega W4', 'Bodega W4');" &
-            " Insert Into ClaseTipoAnden (IDClaseTipoAnden, Nombre) Values (1600, 'Clase W4'); Insert Into TipoAnden (IDTipoAnden, IDClaseTipoAnden, Nombre) Values (1600, 1600, 'Tipo W4');" &
-            " Insert Into Anden (IDBodega, IDAnden, IDTipoAnden, IDEstadoAnden, IDUsoAnden, IDBloqueo, Nombre, CargaPiso) Values (1600, 1601, 1600, 1, 3, 1, 'Anden W4', 'SI');" &
-            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque) Values ('W4EMB', 1, 1600, 1601, 4)",
+        DatosPrueba.Corre(UsuarioQ5, LimpiaBodegaQ5 & "; Delete From DetalleEmbarque Where IDEmbarque = 'Q5EMB'",
+            BodegaQ5 & ";" & AndenQ5(6, "Anden Q5 06", 3) &
+            " Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDBodega, IDAnden, IDEstadoEmbarque) Values ('Q5EMB', 1, 7500, 6, 4)",
             Sub(DB)
-                Dim N As Navegador = Navegador.Firmado("W4USR")
-                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=1600&IDAnden=1601")
+                Dim N As Navegador = Navegador.Firmado(UsuarioQ5)
+                N.Abre("/LORSANIX/Catalogos/Anden_ABC.aspx?IDBodega=7500&IDAnden=6")
                 N.Llena(N.Nombre("txtIDUsoAnden"), "1").Clic(N.Nombre("cmdAceptar"))
                 Assert.Contains("usandose en surtido", N.Html)
-                Assert.Equal("3", DB.ObtienePrimerDato("Select IDUsoAnden From Anden Where IDBodega = 1600 And IDAnden = 1601"))
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDUsoAnden From Anden Where IDBodega = 7500 And IDAnden = 6"))
             End Sub)
     End Sub
 

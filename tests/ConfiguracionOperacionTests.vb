@@ -298,29 +298,21 @@ Public Class ConfiguracionOperacionTests
             "Select ValorDefault From ConfiguracionDocumentoIngreso Where IDBodega = 8702", "Nota R7")
     End Sub
 
-    ' CFG-19: after a field setting of warehouse 2400 is added with a default (the destination, the
+    ' CFG-19: after a field setting of warehouse 8702 is added with a default (the destination, the
     ' first field), the next one added on the same page, for another receipt type, has no default.
     <Fact>
     Public Sub DoctoIngresoSegundaAltaSinValorAnterior()
         If EnOtroDominio() Then Return
-        Const Limpia As String = "Delete From ConfiguracionDocumentoIngreso Where IDBodega = 2400; Delete From Bodega Where IDBodega = 2400"
-        Dim DB As New DBNew_Class
-        DB.EjecutaQuery(Limpia)
-        DatosPrueba.CreaUsuario("Y1USR")
-        Try
-            DB.EjecutaQuery("Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (2400, 'Bodega Y1', 'Razon Y1')")
-            Dim N As Navegador = Navegador.Firmado("Y1USR")
-            N.Abre("/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&Entidad=0&Campo=0")
-            LlenaYAcepta(N, {"txtIDBodega", "2400", "txtIDTipoIngreso", "1", "txtCadena", "Y1D"})
-            Assert.Contains("Información agregada", N.Html)
-            LlenaYAcepta(N, {"txtIDBodega", "2400", "txtIDTipoIngreso", "2"})
-            Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("[Y1D]", DB.ObtienePrimerDato("Select Concat('[', Coalesce(ValorDefault, ''), ']') From ConfiguracionDocumentoIngreso Where IDBodega = 2400 And IDTipoIngreso = 1"))
-            Assert.Equal("[]", DB.ObtienePrimerDato("Select Concat('[', Coalesce(ValorDefault, ''), ']') From ConfiguracionDocumentoIngreso Where IDBodega = 2400 And IDTipoIngreso = 2"))
-        Finally
-            DB.EjecutaQuery(Limpia)
-            DatosPrueba.BorraUsuario("Y1USR")
-        End Try
+        ConDatos(BodegasR7(2),
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionDoctoIngreso_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoIngreso=0&Entidad=0&Campo=0")
+                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDTipoIngreso", "1", "txtCadena", "Y1D"})
+                Assert.Contains("Información agregada", N.Html)
+                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDTipoIngreso", "2"})
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("[Y1D]", DB.ObtienePrimerDato("Select Concat('[', Coalesce(ValorDefault, ''), ']') From ConfiguracionDocumentoIngreso Where IDBodega = 8702 And IDTipoIngreso = 1"))
+                Assert.Equal("[]", DB.ObtienePrimerDato("Select Concat('[', Coalesce(ValorDefault, ''), ']') From ConfiguracionDocumentoIngreso Where IDBodega = 8702 And IDTipoIngreso = 2"))
+            End Sub)
     End Sub
 
     ' CFG-18: from the menu, the container type to location use rules list searches the warehouses
@@ -390,11 +382,11 @@ Public Class ConfiguracionOperacionTests
     <Fact>
     Public Sub UbicacionCambiaTipoRango()
         If EnOtroDominio() Then Return
-        ConDatosY2("Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, " & ColumnasUbicacion & ") Values (2501, 1, 1, 1, 1, 'A', 1, 1, 1)",
+        ConDatos(BodegasR7(2) & " Insert Into ConfiguracionUbicacion (IDBodega, IDCompania, " & ColumnasUbicacion & ") Values (8702, 1, 1, 1, 1, 'A', 1, 1, 1)",
             Sub(DB, N)
-                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacion_ABC.aspx?IDBodega=2501&IDCompania=1&IDTipoIngreso=1&IDTipoContenedor=1&IDEstadoArmado=1&IDEstadoCalidad=A&IDUsoUbicacion=1")
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacion_ABC.aspx?IDBodega=8702&IDCompania=1&IDTipoIngreso=1&IDTipoContenedor=1&IDEstadoArmado=1&IDEstadoCalidad=A&IDUsoUbicacion=1")
                 LlenaYAcepta(N, {"txtIDTipoRangoUbicacion", "2", "txtPrioridad", "3"})
-                Assert.Equal("2|3", DB.ObtienePrimerDato("Select Concat(IDTipoRangoUbicacion, '|', Prioridad) From ConfiguracionUbicacion Where IDBodega = 2501"))
+                Assert.Equal("2|3", DB.ObtienePrimerDato("Select Concat(IDTipoRangoUbicacion, '|', Prioridad) From ConfiguracionUbicacion Where IDBodega = 8702"))
             End Sub)
     End Sub
 
@@ -403,27 +395,13 @@ Public Class ConfiguracionOperacionTests
     <Fact>
     Public Sub UbicacionEtiqSinEtiquetaNoSeAgrega()
         If EnOtroDominio() Then Return
-        ConDatosY2("",
+        ConDatos(BodegasR7(2),
             Sub(DB, N)
                 N.Abre("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq_ABC.aspx?IDBodega=0&IDUsoUbicacion=0&IDTipoUbicacion=0")
-                LlenaYAcepta(N, {"txtIDBodega", "2501", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDEtiqueta", ""})
+                LlenaYAcepta(N, {"txtIDBodega", "8702", "txtIDUsoUbicacion", "1", "txtIDTipoUbicacion", "1", "txtIDEtiqueta", ""})
                 Assert.Contains("Etiqueta inválida", N.Html)
-                Assert.Equal("", DB.ObtienePrimerDato("Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 2501"))
+                Assert.Equal("", DB.ObtienePrimerDato("Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702"))
             End Sub)
-    End Sub
-
-    ' Runs a test signed in as Y2USR on warehouse 2501 (tag Y2, warehouses 2500 to 2599) and the rows
-    ' Alta, all removed before and after.
-    Private Shared Sub ConDatosY2(ByVal Alta As String, ByVal Prueba As Action(Of DBNew_Class, Navegador))
-        Dim Limpia As String = String.Join(";", Array.ConvertAll(New String() {"Bodega", "BodegaCompania", "ConfiguracionUbicacion", "ConfiguracionUbicacionEtiq"},
-            Function(Tabla) "Delete From " & Tabla & " Where IDBodega Between 2500 And 2599"))
-        DatosPrueba.Prepara("Y2USR", Limpia, "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (2501, 'Bodega Y2', 'Bodega Y2');" &
-            " Insert Into BodegaCompania (IDBodega, IDCompania) Values (2501, 1)" & If(Alta = "", "", "; " & Alta))
-        Try
-            Prueba(New DBNew_Class, Navegador.Firmado("Y2USR"))
-        Finally
-            DatosPrueba.Quita("Y2USR", Limpia)
-        End Try
     End Sub
 
     Private Const ColumnasUbicacion As String = "IDTipoIngreso, IDTipoContenedor, IDEstadoArmado, IDEstadoCalidad, IDUsoUbicacion, IDTipoRangoUbicacion, Prioridad"
