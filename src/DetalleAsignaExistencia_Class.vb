@@ -194,20 +194,20 @@ Public Class DetalleAsignaExistencia_Class
         strSQL += " IDDetalleAsignaExistencia,IDBodega,IDCompania,IDProducto,IDTipoContenedor,"
         strSQL += " IDEstadoCalidad,IDTipoLote,Lote,UnidadXCaja,CajaXConjunto,CantidadAsignada)"
         strSQL += " VALUES ('"
-        strSQL += Me.IDDocumentoSalida & "',"
+        strSQL += Replace(Me.IDDocumentoSalida, "'", "''") & "',"
         strSQL += Me.IDDetalleSalida.ToString & ","
         strSQL += Me.IDSubDetalleSalida.ToString & ","
         strSQL += Me.IDDetalleAsignaExistencia.ToString & ","
         strSQL += Me.IDBodega.ToString & ","
         strSQL += Me.IDCompania.ToString & ",'"
-        strSQL += Me.IDProducto & "',"
+        strSQL += Replace(Me.IDProducto, "'", "''") & "',"
         strSQL += IIf(Me.IDTipoContenedor = 0, "NULL", Me.IDTipoContenedor.ToString) + ","
-        strSQL += IIf(Me.IDEstadoCalidad = Nothing, "NULL", "'" & Me.IDEstadoCalidad & "'") + ","
-        strSQL += IIf(Me.IDTipoLote = Nothing, "NULL", "'" & Me.IDTipoLote & "'") + ","
-        strSQL += IIf(Me.Lote = Nothing, "NULL", "'" & Me.Lote & "'") + ","
-        strSQL += IIf(Me.UnidadXCaja = 0, "NULL", Me.UnidadXCaja.ToString) + ","
+        strSQL += IIf(Me.IDEstadoCalidad = Nothing, "NULL", "'" & Replace(Me.IDEstadoCalidad, "'", "''") & "'") + ","
+        strSQL += IIf(Me.IDTipoLote = Nothing, "NULL", "'" & Replace(Me.IDTipoLote, "'", "''") & "'") + ","
+        strSQL += IIf(Me.Lote = Nothing, "NULL", "'" & Replace(Me.Lote, "'", "''") & "'") + ","
+        strSQL += IIf(Me.UnidadXCaja = 0, "NULL", Me.UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL += IIf(Me.CajaXConjunto = 0, "NULL", Me.CajaXConjunto.ToString) + ","
-        strSQL += IIf(Me.CantidadAsignada = 0, "NULL", Me.CantidadAsignada.ToString) + ")"
+        strSQL += IIf(Me.CantidadAsignada = 0, "NULL", Me.CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ")"
         If _EsTransaccion Then
             objDB.EjecutaDB(strSQL, Me.Comando)
         Else
@@ -220,7 +220,7 @@ Public Class DetalleAsignaExistencia_Class
         Dim objDB As Object = TipoDB("strConnSQL")
         Dim strSQL As String
         strSQL = "DELETE FROM DetalleAsignaExistencia"
-        strSQL += " WHERE IDDocumentoSalida = '" & Me.IDDocumentoSalida & "'"
+        strSQL += " WHERE IDDocumentoSalida = '" & Replace(Me.IDDocumentoSalida, "'", "''") & "'"
         strSQL += "   AND IDDetalleSalida = " & Me.IDDetalleSalida.ToString
         strSQL += "   AND IDSubDetalleSalida = " & Me.IDSubDetalleSalida.ToString
         strSQL += "   AND IDDetalleAsignaExistencia = " & Me.IDDetalleAsignaExistencia.ToString
@@ -330,7 +330,7 @@ Public Class DetalleAsignaExistencia_Class
                 strSQL += " where CSPC.idbodega =DAE.IDBodega"
                 strSQL += " and CSPC.IDCompania = DAE.IDCompania"
                 strSQL += " and CSPC.IDProducto = DAE.IDProducto)"
-                strSQL += " AND DetS.IDEmbarque = '" & Me.IDEmbarque & "'"
+                strSQL += " AND DetS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "'"
                 strSQL += " AND DetS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
                 strSQL += " AND DetS.SecuenciaCarga = " & Me.SecuenciaCarga.ToString
                 strSQL += " GROUP BY DAE.IDCompania,DAE.IDProducto,DAE.IDEstadoCalidad,DAE.IDTipoContenedor, "
@@ -405,7 +405,7 @@ Public Class DetalleAsignaExistencia_Class
                 strSQL += " DAE.IDSubDetalleSalida = DetS.IDSubDetalleSalida INNER JOIN"
                 strSQL += " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida INNER JOIN"
                 strSQL += " CriterioSurtido AS CriSur ON DAE.IDCompania = CriSur.IDCompania AND DAE.IDProducto = CriSur.IDProducto"
-                strSQL += " INNER JOIN Producto P ON DetS.IDProducto = P.IDProducto "
+                strSQL += " INNER JOIN Producto P ON DetS.IDCompania = P.IDCompania AND DetS.IDProducto = P.IDProducto "
                 strSQL += " WHERE DetS.IDEmbarque = '" & Me.IDEmbarque & "'"
                 strSQL += " AND DetS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
                 strSQL += " AND (CriSur.Pesar = 'SI' "
