@@ -377,9 +377,9 @@ Public Class DetalleConjuntoTraspaso_Class
         ' before Agrega. Calling ToString on Nothing throws NullReferenceException before any
         ' SQL runs.
         SRegistros = SRegistros & "'" & _CadenaSQL(IDConjunto.ToString) & "', "
-        ' Cantidad is formatted with the current culture's ToString. The value has already
-        ' been rounded to nDECIMALES places by the property.
-        SRegistros = SRegistros & Cantidad.ToString() & ","
+        ' Cantidad is formatted with the invariant culture, so the decimal separator is always
+        ' a point. The value has already been rounded to nDECIMALES places by the property.
+        SRegistros = SRegistros & Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         SRegistros = SRegistros & "'" & _CadenaSQL(IDDocumentoSalida) & "', "
         SRegistros = SRegistros & IDDetalleSalida.ToString & ", "
         SRegistros = SRegistros & IDSubDetalleSalida.ToString & ", "
@@ -497,8 +497,8 @@ Public Class DetalleConjuntoTraspaso_Class
         SRegistros = SRegistros & " IDDetalleSalida = " & IDDetalleSalida.ToString() & ","
         SRegistros = SRegistros & " IDSubDetalleSalida = " & IDSubDetalleSalida.ToString() & ","
         SRegistros = SRegistros & " IDUsuario = " & "'" & _CadenaSQL(IDUsuario) & "', "
-        ' Unlike Agrega, a zero IDEquipo is written here as 0, not as NULL.
-        SRegistros = SRegistros & " IDEquipo = " & Me.IDEquipo.ToString() & ","
+        ' As in Agrega, a zero IDEquipo is written as NULL, not as 0.
+        SRegistros = SRegistros & " IDEquipo = " & IIf(IDEquipo = 0, "NULL", Me.IDEquipo.ToString()) & ","
         ' A zero IDEstadoTarea becomes NULL. FechaHoraTraspaso left at Date.MinValue, which is
         ' what Reinicia sets, is replaced by the server's GetDate(). Any other date is
         ' formatted by ConvierteFechaHora.
