@@ -208,15 +208,14 @@ Partial Public Class DetalleEmbarque_Class
             Else
                 _SurtidoDestinoAutomatico = True
             End If
-        Else
-            If Not Datos Is Nothing Then
-                Datos.Dispose()
-                Datos = Nothing
-            End If
-            If Not Tabla Is Nothing Then
-                Tabla.Dispose()
-                Tabla = Nothing
-            End If
+        End If
+        If Not Datos Is Nothing Then
+            Datos.Dispose()
+            Datos = Nothing
+        End If
+        If Not Tabla Is Nothing Then
+            Tabla.Dispose()
+            Tabla = Nothing
         End If
     End Function
 #End Region
