@@ -186,6 +186,22 @@ Partial Public Class DetalleEmbarque_Class
 
     End Function
 
+    Private Function _CuentaEstadoEmbarqueEstadoSurtido() As String
+
+        Dim STR_Qry As String
+
+        STR_Qry = " SELECT Count(*) AS nRegistros"
+        STR_Qry = STR_Qry & " FROM DetalleEmbarque DE,Embarque E"
+        STR_Qry = STR_Qry & " WHERE DE.IDEmbarque = E.IDEmbarque"
+        STR_Qry = STR_Qry & " AND E.IDBodega = " & IDBodega.ToString
+        STR_Qry = STR_Qry & " AND E.IDCompania = " & IDCompania.ToString
+        STR_Qry = STR_Qry & " AND DE.IDEstadoEmbarque = " & IDEstadoEmbarque.ToString
+        STR_Qry = STR_Qry & " AND DE.IDEstadoSurtido = " & IDEstadoSurtido.ToString
+
+        _CuentaEstadoEmbarqueEstadoSurtido = STR_Qry
+
+    End Function
+
     ''' <summary>
     ''' Only lines with CargaCamion = 'SI' are counted, so lines that do not go on the truck never
     ''' count here.
@@ -306,6 +322,8 @@ Partial Public Class DetalleEmbarque_Class
                 CadenaCuenta = _CuentaTodos()
             Case OpcionCuenta.CuentaEstadoEmbarque
                 CadenaCuenta = _CuentaEstadoEmbarque()
+            Case OpcionCuenta.CuentaEstadoEmbarqueEstadoSurtido
+                CadenaCuenta = _CuentaEstadoEmbarqueEstadoSurtido()
             Case OpcionCuenta.CuentaEstadoEmbarqueEstadoSurtidoEstadoCargaSICC
                 CadenaCuenta = _CuentaEstadoEmbarqueEstadoSurtidoEstadoCargaSICC()
             Case OpcionCuenta.CuentaSurtidoCargadoListoCierre
@@ -455,8 +473,7 @@ Partial Public Class DetalleEmbarque_Class
                                 "IDEstadoSurtido,IDEstadoCarga,IDEstadoPresurtido," & _
                                 "IDEstadoEmpaque,Placas,NumeroEconomico," & _
                                 "Peso,Volumen,CargaPiso,CargaCamion," & _
-                                "FactorPeso,FactorVolumen,MultipleAnden," & _
-                                "IDDetalleEmbarque", ddlBusqueda)
+                                "FactorPeso,FactorVolumen,MultipleAnden", ddlBusqueda)
 
             Case "Monitoreo"
 
