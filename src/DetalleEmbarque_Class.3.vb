@@ -282,7 +282,10 @@ Partial Public Class DetalleEmbarque_Class
             strCadenaConsulta = strCadenaConsulta & " AND E.IDBodega IN "
             strCadenaConsulta = strCadenaConsulta & " (SELECT IDBodega FROM UsuarioBodegaCompania "
             strCadenaConsulta = strCadenaConsulta & " WHERE IDUsuario = '" & Replace(Me.IDUsuario, "'", "''") & "'"
-            strCadenaConsulta = strCadenaConsulta & " AND IDCompania = " & Me.IDCompania.ToString & ")"
+            If Me.IDCompania <> 0 Then
+                strCadenaConsulta = strCadenaConsulta & " AND IDCompania = " & Me.IDCompania.ToString
+            End If
+            strCadenaConsulta = strCadenaConsulta & ")"
 
         End If
 
@@ -354,7 +357,10 @@ Partial Public Class DetalleEmbarque_Class
             strCadenaConsulta = strCadenaConsulta & " AND E.IDBodega IN "
             strCadenaConsulta = strCadenaConsulta & " (SELECT IDBodega FROM UsuarioBodegaCompania "
             strCadenaConsulta = strCadenaConsulta & " WHERE IDUsuario = '" & Replace(Me.IDUsuario, "'", "''") & "'"
-            strCadenaConsulta = strCadenaConsulta & " AND IDCompania = " & Me.IDCompania.ToString & ")"
+            If Me.IDCompania <> 0 Then
+                strCadenaConsulta = strCadenaConsulta & " AND IDCompania = " & Me.IDCompania.ToString
+            End If
+            strCadenaConsulta = strCadenaConsulta & ")"
 
         End If
         strCadenaConsulta = strCadenaConsulta & _ClausulaOrdenamiento()
