@@ -31,9 +31,9 @@ Partial Public Class DetalleEmbarque_Class
         Strsql += " FROM EstadoEmbarque EE,"
         Strsql += "Embarque E,Bodega B, Compania C,"
         Strsql += " DetalleEmbarque DE "
-        ' Attaches the output lines so CantidadAsignada can be summed. The WHERE conditions on DE
-        ' and EE drop output rows that have no shipment line.
-        Strsql += " RIGHT JOIN DetalleSalida DetSal ON DetSal.IDEmbarque = DE.IDEmbarque AND DetSal.IDDetalleEmbarque = DE.IDDetalleEmbarque "
+        ' Attaches the output lines so CantidadAsignada can be summed. Shipment lines with no
+        ' output lines are kept, with a null sum.
+        Strsql += " LEFT JOIN DetalleSalida DetSal ON DetSal.IDEmbarque = DE.IDEmbarque AND DetSal.IDDetalleEmbarque = DE.IDDetalleEmbarque "
         Strsql += " LEFT JOIN EstadoSurtido ES ON ES.IDEstadoSurtido = DE.IDEstadoSurtido "
         Strsql += " LEFT JOIN EstadoCarga EC ON EC.IDEstadoCarga = DE.IDEstadoCarga "
         Strsql += " LEFT JOIN Anden A ON A.IDBodega = DE.IDBodega AND A.IDAnden = DE.IDAnden "
@@ -281,8 +281,9 @@ Partial Public Class DetalleEmbarque_Class
         Strsql += " LEFT JOIN EstadoCarga EC ON EC.IDEstadoCarga = DE.IDEstadoCarga "
         Strsql += " LEFT JOIN EstadoPresurtido EP ON EP.IDEstadoPresurtido = DE.IDEstadoPresurtido "
         Strsql += " LEFT JOIN EstadoEmpaque EEmp ON EEmp.IDEstadoEmpaque = DE.IDEstadoEmpaque "
-        ' Embarque is not joined in this query, so there is no company or user restriction.
-        Strsql += " WHERE DE.IDEstadoEmbarque = EE.IDEstadoEmbarque"
+        ' Embarque is joined only on the shipment key, so there is no company or user restriction.
+        Strsql += " WHERE DE.IDEmbarque = E.IDEmbarque"
+        Strsql += " AND DE.IDEstadoEmbarque = EE.IDEstadoEmbarque"
         Strsql += " AND DE.IDTipoAgrupacion = TA.IDTipoAgrupacion"
         Strsql += " AND DE.IDBodega = " + IDBodega.ToString
         Strsql += " AND DE.IDAnden = " + IDAnden.ToString
