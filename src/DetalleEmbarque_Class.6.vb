@@ -191,7 +191,7 @@ Partial Public Class DetalleEmbarque_Class
                 sSQL += " )"
             End If
         Else
-            sSQL += " AND (DTS.IDEstadoTarea IN (1,2,3,5,6)))"
+            sSQL += " AND (DTS.IDEstadoTarea IN (1,2,3,5,6))"
         End If
 
         sSQL += " GROUP BY DetS.IDEmbarque, DetS.IDDetalleEmbarque, "
@@ -226,7 +226,7 @@ Partial Public Class DetalleEmbarque_Class
                 sSQL += " )"
             End If
         Else
-            sSQL += " AND (DTS.IDEstadoTarea IN (1,2,3,5,6)))"
+            sSQL += " AND (DTS.IDEstadoTarea IN (1,2,3,5,6))"
         End If
 
         sSQL += " GROUP BY DetS.IDEmbarque, DetS.IDDetalleEmbarque, DetE.IDAnden,"
@@ -260,7 +260,7 @@ Partial Public Class DetalleEmbarque_Class
                 sSQL += " )"
             End If
         Else
-            sSQL += " AND (DTS.IDEstadoTarea IN (1,2,3,5,6)))"
+            sSQL += " AND (DTS.IDEstadoTarea IN (1,2,3,5,6))"
         End If
 
         sSQL += " GROUP BY DetS.IDEmbarque, DetS.IDDetalleEmbarque, "
