@@ -533,7 +533,7 @@ Public Class DetalleEtiqueta_Class
                 _ErrorStr = "No se encontraron registros en la tabla CamposEtiqueta con el IDTipoEtiqueta = " & iIDTipoEtiqueta.ToString
             End If
         Catch ex As Exception
-            _Err = oDB.Err
+            _Err = True
             _ErrorStr = ex.Message
         End Try
 
