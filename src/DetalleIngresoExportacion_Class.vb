@@ -184,7 +184,7 @@ Public Class DetalleIngresoExportacion_Class
 #Region "Metodos Privados"
 
     Private Sub _Agrega()
-        Dim DB As Object = TipoDB("strConnSQL")
+        Dim DB As Object = TipoDB("strConnInterfaz")
         Dim sSQL As String
 
         sSQL = "INSERT INTO DetalleIngresoExportacion (IDDocumentoIngreso,IDDetalleIngreso,IDCompania,IDProducto,"
@@ -320,7 +320,11 @@ Public Class DetalleIngresoExportacion_Class
         sSQL = _CreaCadenaEliminacion(TipoEliminacion)
 
         'Ejecuta la instrucción SQL
-        DB.EjecutaDB(sSQL)
+        If _EsTransaccion Then
+            DB.EjecutaDB(sSQL, Comando)
+        Else
+            DB.EjecutaDB(sSQL)
+        End If
         _Err = DB.Err
         _ErrorStr = DB.ErrorStr
 
