@@ -357,14 +357,17 @@ Public Class DetalleIngresoImport_Class
             qrySQLConsulta = "SELECT  IDproducto FROM Producto WHERE IDProducto='" & TextoSQL(lista(j).IDProducto) & _
                              "' AND IDCompania='" & TextoSQL(lista(j).IDCompania) & "'"
             cConnDB.ObtienePrimerUltimoDato(qrySQLConsulta)
-            ' A failed query also leaves PrimerValorConsulta as Nothing, so a database error is
-            ' reported like a missing product. An empty-string result compares equal to Nothing as
-            ' well.
+            ' A failed query is returned as an error message instead of a missing product. An
+            ' empty-string result compares equal to Nothing as well.
+            If cConnDB.Err Then
+                _Err = True
+                _ErrorStr = cConnDB.ErrorStr
+                Return " Error al consultar el producto " & lista(j).IDProducto & ": " & cConnDB.ErrorStr
+            End If
             If cConnDB.PrimerValorConsulta = Nothing Then
-                If j = 0 Then
+                If msg = "" Then
                     msg = " El producto no existe "
                 End If
-                msg = " El producto no existe "
                 msg = msg & lista(j).IDProducto & ","
 
             End If
@@ -407,26 +410,26 @@ Public Class DetalleIngresoImport_Class
         ' chosen.
         qrySQL = qrySQL & IIf(FechaFactura = Nothing, "NULL", FormateaFecha(FechaFactura)) & ","
         qrySQL = qrySQL & IIf(FechaCaducidad = Nothing, "NULL", FormateaFecha(FechaCaducidad)) & ","
-        ' Double.ToString follows the current culture, and the statement expects a period as the
-        ' decimal separator.
-        qrySQL = qrySQL & IIf(CantidadImportada = Nothing, "NULL", CantidadImportada.ToString) & ","
+        ' Doubles are written with the invariant culture, so the decimal separator is a period as
+        ' the statement expects.
+        qrySQL = qrySQL & IIf(CantidadImportada = Nothing, "NULL", CantidadImportada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         ' CantidadPedida is always written, so 0 is stored as 0 here, not NULL.
-        qrySQL = qrySQL & CantidadPedida.ToString & ","
-        qrySQL = qrySQL & IIf(CantidadRecibida = Nothing, "NULL", CantidadRecibida.ToString) & ","
-        qrySQL = qrySQL & IIf(CantidadAduana = Nothing, "NULL", CantidadAduana.ToString) & ","
-        qrySQL = qrySQL & IIf(Precio = Nothing, "NULL", Precio.ToString) & ","
-        qrySQL = qrySQL & IIf(Costo = Nothing, "NULL", Costo.ToString) & ","
-        qrySQL = qrySQL & IIf(Importe = Nothing, "NULL", Importe.ToString) & ","
-        qrySQL = qrySQL & IIf(IVA = Nothing, "NULL", IVA.ToString) & ","
-        qrySQL = qrySQL & IIf(IEPS = Nothing, "NULL", IEPS.ToString) & ","
+        qrySQL = qrySQL & CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        qrySQL = qrySQL & IIf(CantidadRecibida = Nothing, "NULL", CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        qrySQL = qrySQL & IIf(CantidadAduana = Nothing, "NULL", CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        qrySQL = qrySQL & IIf(Precio = Nothing, "NULL", Precio.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        qrySQL = qrySQL & IIf(Costo = Nothing, "NULL", Costo.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        qrySQL = qrySQL & IIf(Importe = Nothing, "NULL", Importe.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        qrySQL = qrySQL & IIf(IVA = Nothing, "NULL", IVA.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        qrySQL = qrySQL & IIf(IEPS = Nothing, "NULL", IEPS.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         qrySQL = qrySQL & IIf(Observacion = Nothing, "NULL", "'" & TextoSQL(Observacion) & "'") & ","
         qrySQL = qrySQL & IIf(Nota1 = Nothing, "NULL", "'" & TextoSQL(Nota1) & "'") & ","
         qrySQL = qrySQL & IIf(Nota2 = Nothing, "NULL", "'" & TextoSQL(Nota2) & "'") & ","
-        qrySQL = qrySQL & IIf(CantidadAux = Nothing, "NULL", CantidadAux.ToString) & ","
+        qrySQL = qrySQL & IIf(CantidadAux = Nothing, "NULL", CantidadAux.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         qrySQL = qrySQL & IIf(FechaFabricacion = Nothing, "NULL", FormateaFecha(FechaFabricacion)) & ","
         qrySQL = qrySQL & IIf(IDEstadoCalidad = Nothing, "NULL", "'" & TextoSQL(IDEstadoCalidad) & "'") & ","
         qrySQL = qrySQL & IIf(CajaXConjunto = Nothing, "NULL", CajaXConjunto.ToString) & ","
-        qrySQL = qrySQL & IIf(UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString) & ")"
+        qrySQL = qrySQL & IIf(UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ")"
 
         ' Runs on a fresh DBNew_ClassWS with its own connection, and copies the outcome into this
         ' line's Err and ErrorStr.
