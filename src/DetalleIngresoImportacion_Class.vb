@@ -256,7 +256,11 @@ Public Class DetalleIngresoImportacion_Class
 
         strSQL = _CreaCadenaEliminacion(TipoEliminacion)
 
-        objConn.EjecutaDB(strSQL)
+        If _EsTransaccion Then
+            objConn.EjecutaDB(strSQL, Comando)
+        Else
+            objConn.EjecutaDB(strSQL)
+        End If
 
         _Err = objConn.Err
         _ErrorStr = objConn.ErrorStr
@@ -408,6 +412,8 @@ Public Class DetalleIngresoImportacion_Class
             objDatos = objConn.SeleccionaDB(strSQL, "DetalleIngresoImportacion")
         End If
         If Not objConn.err Then
+            _Err = objConn.Err
+            _ErrorStr = objConn.ErrorStr
             objTabla = objDatos.Tables(0)
             If objTabla.Rows.Count > 0 Then
                 ' A NULL count gives Nothing, which becomes 0 in the Integer.
