@@ -151,8 +151,8 @@ Public Class DetalleIngresoRecibido_Class
         strSQL &= IDDetalleIngreso.ToString & ",'"
         strSQL &= Replace(IDEstadoCalidad, "'", "''") & "',"
         strSQL &= IDBodega.ToString & ","
-        strSQL &= CantidadRecibida.ToString & ","
-        strSQL &= CantidadAduana.ToString & ")"
+        strSQL &= CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL &= CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
         If _EsTransaccion Then
             objDB.EjecutaDB(strSQL, Comando)
@@ -197,21 +197,21 @@ Public Class DetalleIngresoRecibido_Class
         Dim strSQL As String = "UPDATE DetalleIngresoRecibido SET "
         Select Case CType(TipoModificacion, DetalleIngresoRecibido_Class.TipoModificacion)
             Case DetalleIngresoRecibido_Class.TipoModificacion.GeneralRecibida
-                strSQL &= " CantidadRecibida = " & CantidadRecibida.ToString
+                strSQL &= " CantidadRecibida = " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case DetalleIngresoRecibido_Class.TipoModificacion.GeneralAduana
-                strSQL &= " CantidadAduana = " & CantidadAduana.ToString
+                strSQL &= " CantidadAduana = " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case DetalleIngresoRecibido_Class.TipoModificacion.Recibida
                 ' Increments the current column value instead of replacing it. For example, a
                 ' stored value of 5 and CantidadRecibida 3 gives 8. The column is passed through
                 ' FtoCampoCantidad before the addition.
-                strSQL &= " CantidadRecibida = " & General_Module.FtoCampoCantidad("CantidadRecibida") & " + " & CantidadRecibida.ToString
+                strSQL &= " CantidadRecibida = " & General_Module.FtoCampoCantidad("CantidadRecibida") & " + " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case DetalleIngresoRecibido_Class.TipoModificacion.Aduana
-                strSQL &= " CantidadAduana = " & General_Module.FtoCampoCantidad("CantidadAduana") & " + " & CantidadAduana.ToString
+                strSQL &= " CantidadAduana = " & General_Module.FtoCampoCantidad("CantidadAduana") & " + " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case DetalleIngresoRecibido_Class.TipoModificacion.RecibidaAduana
                 ' The trailing comma separates the two assignments in one SET clause. Both columns
                 ' change in a single statement.
-                strSQL &= " CantidadRecibida = " & General_Module.FtoCampoCantidad("CantidadRecibida") & " + " & CantidadRecibida.ToString & ","
-                strSQL &= " CantidadAduana = " & General_Module.FtoCampoCantidad("CantidadAduana") & " + " & CantidadAduana.ToString
+                strSQL &= " CantidadRecibida = " & General_Module.FtoCampoCantidad("CantidadRecibida") & " + " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+                strSQL &= " CantidadAduana = " & General_Module.FtoCampoCantidad("CantidadAduana") & " + " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End Select
         ' The WHERE clause uses the same four-part key as _Elimina, so only one line is updated.
         strSQL &= " WHERE IDDocumentoIngreso = '" & Replace(IDDocumentoIngreso, "'", "''") & "'"
@@ -475,8 +475,10 @@ Public Class DetalleIngresoRecibido_Class
         Else
             dtsEntidad = objDB.SeleccionaDB(strSQL, "DetalleIngresoRecibido")
         End If
-        ' On success, _Err and _ErrorStr are not written. Only the failure path copies the error.
+        ' _Err and _ErrorStr are copied from the database object on both success and failure.
         If Not objDB.err Then
+            _Err = objDB.Err
+            _ErrorStr = objDB.ErrorStr
             dtbEntidad = dtsEntidad.Tables(0)
             If dtbEntidad.Rows.Count > 0 Then
                 ' A NULL count becomes Nothing, which converts to 0 in the Integer.
