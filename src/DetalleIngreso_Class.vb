@@ -520,7 +520,7 @@ Public Class DetalleIngreso_Class
         Cmd = Cmd & " AND DI.IDCompania = " & IDCompania.ToString
         Cmd = Cmd & " AND DI.IDProducto = '" & _Texto(IDProducto) & "'"
         Cmd += " GROUP BY DI.IDDocumentoIngreso, D.IDOrigen, O.Nombre, DI.CantidadPedida, DI.CantidadRecibida,"
-        Cmd += " DI.CantidadAduana, D.FechaDocumento, D.FechaInicio, D.FechaFin"
+        Cmd += " DI.CantidadAduana, D.FechaDocumento, D.FechaInicio, D.FechaFin, DI.CajaXConjunto, DI.UnidadXCaja"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing OrElse Not _OrdenValido() Then
             Cmd = Cmd & " ORDER BY DI.IDDocumentoIngreso"
         Else
@@ -1267,7 +1267,7 @@ Public Class DetalleIngreso_Class
         Db = TipoDB("strConnSQL")
 
         Ds = _SeleccionaDesgloseHist()
-        If Db.Err = False Then
+        If _Err = False Then
             Dt = Ds.Tables(0)
             ' SUM with no GROUP BY returns one row even when the history is empty. Its columns are
             ' then NULL and count as 0 below.
@@ -1283,7 +1283,7 @@ Public Class DetalleIngreso_Class
         ' Option 0 returns this document line's rows for IDRecepcionTransporte, ordered by
         ' document and invoice. That order decides which rows are filled first.
         Ds = _SeleccionaDesglose(0, 1)
-        If Db.Err = False Then
+        If _Err = False Then
             Dt = Ds.Tables(0)
             If Dt.Rows.Count > 0 Then
                 For Each Dr As DataRow In Dt.Rows
