@@ -519,9 +519,16 @@ Public Class DetallePDF_Class
         ' The highest line number exists only within one template, so IDPDF must be set.
         strSQL = "Select Max(IDDetallePDF) From DetallePDF"
         strSQL += " WHERE IDPDF = " & IDPDF.ToString
-        ' This call never passes Comando, even when _EsTransaccion is True. Val turns a
-        ' non-numeric result into 0.
-        _Maximo = Val(dbTrans.CampoDB(strSQL))
+        ' Inside a transaction the query goes through Comando. Val turns a non-numeric result
+        ' into 0.
+        If _EsTransaccion Then
+            Dim dtsMaximo As DataSet = dbTrans.SeleccionaDB(strSQL, "DetallePDF", Comando)
+            If dbTrans.Err = False AndAlso Not dtsMaximo Is Nothing AndAlso dtsMaximo.Tables(0).Rows.Count > 0 AndAlso Not dtsMaximo.Tables(0).Rows(0).IsNull(0) Then
+                _Maximo = Val(dtsMaximo.Tables(0).Rows(0).Item(0).ToString)
+            End If
+        Else
+            _Maximo = Val(dbTrans.CampoDB(strSQL))
+        End If
 
         _Err = dbTrans.Err
         _ErrorStr = dbTrans.ErrorStr
@@ -619,7 +626,7 @@ Public Class DetallePDF_Class
     End Function
 
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
-        _ComboBusqueda("IDPDF,IDDetallePDF,Campo,SaltoLinea,Valor", ddlBusqueda)
+        _ComboBusqueda("IDPDF,Campo,Objeto,Valor", ddlBusqueda)
     End Sub
 
     Public Function ComboSeleccion(ByVal Seleccion As Integer) As String
