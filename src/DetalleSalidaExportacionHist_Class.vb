@@ -464,7 +464,7 @@ Public Class DetalleSalidaExportacionHist_Class
 
         ' Rounding to nDECIMALES happens in the property, before this test. With nDECIMALES =
         ' 2, a value of 0.004 becomes 0 and is written as NULL.
-        strAgrega &= IIf(UnidadXCaja = 0, "NULL", UnidadXCaja.ToString) & ","
+        strAgrega &= IIf(UnidadXCaja = 0, "NULL", UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         strAgrega &= IIf(CajaXConjunto = 0, "NULL", CajaXConjunto.ToString) & ","
 
         strAgrega &= IIf(IDMotivoCancelacion = 0, "NULL", IDMotivoCancelacion.ToString) & ","
@@ -476,10 +476,10 @@ Public Class DetalleSalidaExportacionHist_Class
 
         strAgrega &= IIf(DocumentoAlternativo = Nothing, "NULL", "'" & _EscapaComillas(DocumentoAlternativo) & "'") & ","
 
-        strAgrega &= IIf(CantidadImportada = 0, "NULL", CantidadImportada.ToString) & ","
-        strAgrega &= IIf(CantidadRequerida = 0, "NULL", CantidadRequerida.ToString) & ","
-        strAgrega &= IIf(CantidadAsignada = 0, "NULL", CantidadAsignada.ToString) & ","
-        strAgrega &= IIf(CantidadCargada = 0, "NULL", CantidadCargada.ToString) & ","
+        strAgrega &= IIf(CantidadImportada = 0, "NULL", CantidadImportada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strAgrega &= IIf(CantidadRequerida = 0, "NULL", CantidadRequerida.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strAgrega &= IIf(CantidadAsignada = 0, "NULL", CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strAgrega &= IIf(CantidadCargada = 0, "NULL", CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
         strAgrega &= IIf(Observacion = Nothing, "NULL", "'" & _EscapaComillas(Observacion) & "'") & ","
         strAgrega &= IIf(Nota1 = Nothing, "NULL", "'" & _EscapaComillas(Nota1) & "'") & ","
