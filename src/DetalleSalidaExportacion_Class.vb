@@ -431,7 +431,7 @@ Public Class DetalleSalidaExportacion_Class
 
         strSQL &= IIf(Me.IDTipoLote = Nothing, "NULL", "'" & _EscapaTexto(Me.IDTipoLote) & "'") & ","
 
-        strSQL &= IIf(Me.UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString) & ","
+        strSQL &= IIf(Me.UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
         strSQL &= IIf(Me.CajaXConjunto = Nothing, "NULL", CajaXConjunto.ToString) & ","
 
@@ -447,13 +447,13 @@ Public Class DetalleSalidaExportacion_Class
 
         strSQL &= IIf(Me.DocumentoAlternativo = Nothing, "NULL", "'" & _EscapaTexto(Me.DocumentoAlternativo) & "'") & ","
 
-        strSQL &= IIf(Me.CantidadImportada = Nothing, "NULL", CantidadImportada.ToString) & ","
+        strSQL &= IIf(Me.CantidadImportada = Nothing, "NULL", CantidadImportada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
-        strSQL &= IIf(Me.CantidadRequerida = Nothing, "NULL", CantidadRequerida.ToString) & ","
+        strSQL &= IIf(Me.CantidadRequerida = Nothing, "NULL", CantidadRequerida.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
-        strSQL &= IIf(Me.CantidadAsignada = Nothing, "NULL", Me.CantidadAsignada.ToString) & ","
+        strSQL &= IIf(Me.CantidadAsignada = Nothing, "NULL", Me.CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
-        strSQL &= IIf(Me.CantidadCargada = Nothing, "NULL", Me.CantidadCargada.ToString) & ","
+        strSQL &= IIf(Me.CantidadCargada = Nothing, "NULL", Me.CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
         strSQL &= IIf(Me.Observacion = Nothing, "NULL", "'" & _EscapaTexto(Me.Observacion) & "'") & ","
 
@@ -789,7 +789,7 @@ Public Class DetalleSalidaExportacion_Class
 
     ''' <summary>
     ''' Returns the Integer count as a Double. It gives 0 when there is no row, a NULL or an error.
-    ''' On success, _Err and _ErrorStr keep their earlier values.
+    ''' _Err and _ErrorStr are copied from the connection on every call.
     ''' </summary>
     Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
 
@@ -815,6 +815,9 @@ Public Class DetalleSalidaExportacion_Class
             ds = nomConn.SeleccionaDB(strSQL, "DetalleSalidaExportacion")
 
         End If
+
+        _Err = nomConn.Err
+        _ErrorStr = nomConn.ErrorStr
 
         If Not nomConn.err Then
 
