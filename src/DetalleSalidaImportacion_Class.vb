@@ -332,7 +332,11 @@ Public Class DetalleSalidaImportacion_Class
 
         strCadenaDB = _CreaCadenaEliminacion(TipoEliminacion)
 
-        objDB.EjecutaDB(strCadenaDB)
+        If _EsTransaccion Then
+            objDB.EjecutaDB(strCadenaDB, Comando)
+        Else
+            objDB.EjecutaDB(strCadenaDB)
+        End If
 
         _Err = objDB.Err
         _ErrorStr = objDB.ErrorStr
@@ -518,7 +522,10 @@ Public Class DetalleSalidaImportacion_Class
             objDato = objDB.SeleccionaDB(strSQL, "DetalleSalidaImportacion")
         End If
 
-        ' _Err and _ErrorStr are assigned only in the failure branch.
+        ' _Err and _ErrorStr always take the outcome of this query.
+        _Err = objDB.Err
+        _ErrorStr = objDB.ErrorStr
+
         If Not objDB.err Then
 
             objTabla = objDato.Tables(0)
