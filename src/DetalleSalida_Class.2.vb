@@ -258,8 +258,8 @@ Partial Public Class DetalleSalida_Class
                 str1 &= " WHERE IDEmbarque = '" & TextoSQL(IDEmbarque) & "'"
                 str1 &= " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
                 str1 &= " AND IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
-                str1 &= " AND ( (CantidadSurtida > 0 OR CantidadSurtida IS NOT NULL)"
-                str1 &= " OR (CantidadCargada > 0 OR CantidadCargada IS NOT NULL) )"
+                str1 &= " AND ( (CantidadSurtida > 0 AND CantidadSurtida IS NOT NULL)"
+                str1 &= " OR (CantidadCargada > 0 AND CantidadCargada IS NOT NULL) )"
 
                 'Carga Remision a Camion
             Case TipoModificacion.CargaRemisionCamion
