@@ -352,7 +352,8 @@ Partial Public Class DetalleSalida_Class
                 Cadena += " WHERE IDEmbarque = '" & IDEmbarque & "'"
                 Cadena += " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
                 Cadena += " AND NOT EXISTS "
-                Cadena += " (SELECT IDCompania,IDProducto FROM CriterioSurtido)"
+                Cadena += " (SELECT CriS.IDCompania,CriS.IDProducto FROM CriterioSurtido CriS"
+                Cadena += " WHERE CriS.IDCompania = DetalleSalida.IDCompania AND CriS.IDProducto = DetalleSalida.IDProducto)"
 
             Case "ORA"
 
