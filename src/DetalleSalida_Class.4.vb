@@ -91,7 +91,7 @@ Partial Public Class DetalleSalida_Class
                         " 	LEFT JOIN EstadoEmpaque EE ON DS.IDEstadoEmpaque = EE.IDEstadoEmpaque " & _
                         " 	LEFT JOIN EstadoCarga EC ON DS.IDEstadoCarga = EC.IDEstadoCarga " & _
                         " 	LEFT JOIN Procedencia P ON DS.IDProcedencia = P.IDProcedencia " & _
-                        " WHERE  DS.IDDocumentoSalida = '" & IDDocumentoSalida & "'" & _
+                        " WHERE  DS.IDDocumentoSalida = '" & Strings.Replace(IDDocumentoSalida, "'", "''") & "'" & _
                         " 	AND ((DS.IDEmbarque is null and DS.IDDetalleEmbarque is null) " & _
                         " 		   OR(DS.IDEmbarque IS NOT NULL AND DS.IDDetalleEmbarque IS NOT NULL " & _
                         " 		        AND IDEmbarque + STR(IDDetalleEmbarque) IN ( SELECT IDEmbarque + STR(IDDetalleEmbarque) FROM DetalleEmbarque WHERE IDEstadoEmbarque = 2 " & _
