@@ -281,7 +281,7 @@ Partial Public Class DetalleSalida_Class
         ' both CampoOrdena and TipoOrdena. If either is Nothing the default is used, which also
         ' keeps the helpers below from receiving Nothing.
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            sSQL = sSQL & " ORDER BY TransC.IDDocumentoSalida"
+            sSQL = sSQL & " ORDER BY IDDocumentoSalida"
         Else
             ' Only a bracketed field name and ASC or DESC reach the query text, both produced by
             ' the helpers below.
