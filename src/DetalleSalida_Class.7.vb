@@ -18,12 +18,11 @@ Partial Public Class DetalleSalida_Class
     ''' collapse into one.
     ''' </summary>
     Private Function _CreaCadenaDetallesDeUnDocumentoPorProductoConsumoPorPeriodo(ByVal iTipoReporte As Integer) As Object
-        ' Requested and assigned quantities are summed once per joined transaction row. Two
-        ' transactions at the same FechaHora on a detail line with CantidadRequerida 10 give
-        ' CantidadRequerida 20.
+        ' Transactions are first totalled per detail line and FechaHora, so each detail line's
+        ' requested and assigned quantities are summed once per timestamp.
         Dim sCadena As String = "((SELECT TransC.FechaHora, TransC.IDDocumentoSalida, SUM(ISNULL(DS.CantidadRequerida, 0)) AS CantidadRequerida, SUM(ISNULL(DS.CantidadAsignada, 0)) "
         sCadena &= " AS CantidadAsignada, SUM(ISNULL(TransC.Cantidad, 0)) AS CantidadSurtida, 0 AS CantidadCargada"
-        sCadena &= " FROM TransConjunto AS TransC INNER JOIN"
+        sCadena &= " FROM (SELECT FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto, SUM(ISNULL(Cantidad, 0)) AS Cantidad FROM TransConjunto GROUP BY FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto) AS TransC INNER JOIN"
         sCadena &= " DetalleSalida AS DS ON TransC.IDDocumentoSalida = DS.IDDocumentoSalida AND TransC.IDDetalleSalida = DS.IDDetalleSalida AND "
         sCadena &= " TransC.IDSubDetalleSalida = DS.IDSubDetalleSalida INNER JOIN"
         sCadena &= " DocumentoSalida AS DocS ON DS.IDDocumentoSalida = DocS.IDDocumentoSalida INNER JOIN"
@@ -61,7 +60,7 @@ Partial Public Class DetalleSalida_Class
         sCadena &= " UNION "
         sCadena &= "(SELECT TransC.FechaHora, TransC.IDDocumentoSalida, SUM(ISNULL(DS.CantidadRequerida, 0)) AS CantidadRequerida, SUM(ISNULL(DS.CantidadAsignada, 0)) "
         sCadena &= " AS CantidadAsignada, SUM(ISNULL(TransC.Cantidad, 0)) AS CantidadSurtida, 0 AS CantidadCargada"
-        sCadena &= " FROM TransConjunto AS TransC INNER JOIN"
+        sCadena &= " FROM (SELECT FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto, SUM(ISNULL(Cantidad, 0)) AS Cantidad FROM TransConjunto GROUP BY FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto) AS TransC INNER JOIN"
         sCadena &= " DetalleSalida AS DS ON TransC.IDDocumentoSalida = DS.IDDocumentoSalida AND TransC.IDDetalleSalida = DS.IDDetalleSalida AND "
         sCadena &= " TransC.IDSubDetalleSalida = DS.IDSubDetalleSalida INNER JOIN"
         sCadena &= " DocumentoSalida AS DocS ON DS.IDDocumentoSalida = DocS.IDDocumentoSalida INNER JOIN"
@@ -146,7 +145,7 @@ Partial Public Class DetalleSalida_Class
         sCadena &= " UNION ALL "
         sCadena &= "((SELECT HTransC.FechaHora, HTransC.IDDocumentoSalida, SUM(ISNULL(DS.CantidadRequerida, 0)) AS CantidadRequerida, SUM(ISNULL(DS.CantidadAsignada, 0)) "
         sCadena &= " AS CantidadAsignada, SUM(ISNULL(HTransC.Cantidad, 0)) AS CantidadSurtida, 0 AS CantidadCargada"
-        sCadena &= " FROM HistTransConjunto AS HTransC INNER JOIN"
+        sCadena &= " FROM (SELECT FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto, SUM(ISNULL(Cantidad, 0)) AS Cantidad FROM HistTransConjunto GROUP BY FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto) AS HTransC INNER JOIN"
         sCadena &= " DetalleSalida AS DS ON HTransC.IDDocumentoSalida = DS.IDDocumentoSalida AND HTransC.IDDetalleSalida = DS.IDDetalleSalida AND "
         sCadena &= " HTransC.IDSubDetalleSalida = DS.IDSubDetalleSalida INNER JOIN"
         ' Unlike the current-table groups, DocumentoSalida is joined on the transaction's document
@@ -176,7 +175,7 @@ Partial Public Class DetalleSalida_Class
         sCadena &= " UNION "
         sCadena &= "(SELECT HTransC.FechaHora, HTransC.IDDocumentoSalida, SUM(ISNULL(DS.CantidadRequerida, 0)) AS CantidadRequerida, SUM(ISNULL(DS.CantidadAsignada, 0)) "
         sCadena &= " AS CantidadAsignada, SUM(ISNULL(HTransC.Cantidad, 0)) AS CantidadSurtida, 0 AS CantidadCargada"
-        sCadena &= " FROM HistTransConjunto AS HTransC INNER JOIN"
+        sCadena &= " FROM (SELECT FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto, SUM(ISNULL(Cantidad, 0)) AS Cantidad FROM HistTransConjunto GROUP BY FechaHora, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDTipoTransaccion, IDCompania, IDProducto) AS HTransC INNER JOIN"
         sCadena &= " DetalleSalida AS DS ON HTransC.IDDocumentoSalida = DS.IDDocumentoSalida AND HTransC.IDDetalleSalida = DS.IDDetalleSalida AND "
         sCadena &= " HTransC.IDSubDetalleSalida = DS.IDSubDetalleSalida INNER JOIN"
         sCadena &= " DocumentoSalida AS DocS ON HTransC.IDDocumentoSalida = DocS.IDDocumentoSalida INNER JOIN"
