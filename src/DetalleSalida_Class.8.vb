@@ -134,7 +134,7 @@ Partial Public Class DetalleSalida_Class
         ' When either CampoOrdena or TipoOrdena is unset, a fixed default order is used instead of
         ' _CadenaOrdena.
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
-            sCadena = sCadena & " ORDER BY TransC.IDDocumentoMovimientoInterno"
+            sCadena = sCadena & " ORDER BY IDDocumentoSalida"
         Else
             sCadena = sCadena & " ORDER BY " & _CadenaOrdena()
         End If
