@@ -654,9 +654,9 @@ Partial Public Class DetalleSalida_Class
         If UnidadXCaja = Nothing Then
             strSQL.Append("NULL")
         Else
-            ' Append(Double) formats with the thread's current culture, so the statement relies on
-            ' a culture whose decimal separator is a period.
-            strSQL.Append(UnidadXCaja)
+            ' Append(Double) would format with the thread's current culture, so decimals are
+            ' formatted with the invariant culture to keep a period as the decimal separator.
+            strSQL.Append(UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         ' CajaXConjunto is a Long, so a count of 0 is also written as NULL.
@@ -747,49 +747,49 @@ Partial Public Class DetalleSalida_Class
         If CantidadImportada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadImportada)
+            strSQL.Append(CantidadImportada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadRequerida = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadRequerida)
+            strSQL.Append(CantidadRequerida.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadAsignada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadAsignada)
+            strSQL.Append(CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadXPresurtir = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadXPresurtir)
+            strSQL.Append(CantidadXPresurtir.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadPresurtida = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadPresurtida)
+            strSQL.Append(CantidadPresurtida.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadSurtida = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadSurtida)
+            strSQL.Append(CantidadSurtida.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadEmpacada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadEmpacada)
+            strSQL.Append(CantidadEmpacada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If CantidadCargada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadCargada)
+            strSQL.Append(CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         If EtiquetaMaestra = Nothing Then
@@ -931,7 +931,7 @@ Partial Public Class DetalleSalida_Class
         If UnidadXCaja = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(UnidadXCaja)
+            strSQL.Append(UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CajaXConjunto = ")
@@ -1028,56 +1028,56 @@ Partial Public Class DetalleSalida_Class
         If CantidadImportada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadImportada)
+            strSQL.Append(CantidadImportada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadRequerida = ")
         If CantidadRequerida = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadRequerida)
+            strSQL.Append(CantidadRequerida.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadAsignada = ")
         If CantidadAsignada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadAsignada)
+            strSQL.Append(CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadXPresurtir = ")
         If CantidadXPresurtir = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadXPresurtir)
+            strSQL.Append(CantidadXPresurtir.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadPresurtida = ")
         If CantidadPresurtida = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadPresurtida)
+            strSQL.Append(CantidadPresurtida.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadSurtida = ")
         If CantidadSurtida = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadSurtida)
+            strSQL.Append(CantidadSurtida.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadEmpacada = ")
         If CantidadEmpacada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadEmpacada)
+            strSQL.Append(CantidadEmpacada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" CantidadCargada = ")
         If CantidadCargada = Nothing Then
             strSQL.Append("NULL")
         Else
-            strSQL.Append(CantidadCargada)
+            strSQL.Append(CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture))
         End If
         strSQL.Append(",")
         strSQL.Append(" EtiquetaMaestra = ")
