@@ -460,7 +460,11 @@ Public Class DetalleSurtidoExportacion_Class : Inherits EntidadGenerica_Class
 
         Sql = _CreaCadenaEliminacion(TipoEliminacion)
 
-        Cnn.EjecutaDB(Sql)
+        If _EsTransaccion = True Then
+            Cnn.EjecutaDB(Sql, Comando)
+        Else
+            Cnn.EjecutaDB(Sql)
+        End If
 
         _Err = Cnn.Err
         _ErrorStr = Cnn.ErrorStr
