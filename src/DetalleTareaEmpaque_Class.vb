@@ -171,7 +171,7 @@ Public Class DetalleTareaEmpaque_Class
         ' _SeleccionaProceso turns NULL back into 0.
         strSQL += IIf(IDDetalleEmbarque = 0, "NULL", IDDetalleEmbarque.ToString) & ","
         strSQL += IIf(IDUsuario = Nothing, "NULL", "'" & _TextoSQL(IDUsuario) & "'") & ","
-        strSQL += CantidadXEmpacar.ToString() & ")"
+        strSQL += CantidadXEmpacar.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
         ' In transaction mode the statement runs on the caller's command, so it commits or rolls
         ' back together with the caller's other statements.
@@ -250,7 +250,7 @@ Public Class DetalleTareaEmpaque_Class
         strSQL += " IDEmbarque = " & IIf(IDEmbarque = Nothing, "NULL", "'" & _TextoSQL(IDEmbarque) & "'") & ","
         strSQL += " IDDetalleEmbarque = " & IIf(IDDetalleEmbarque = 0, "NULL", IDDetalleEmbarque.ToString) & ","
         strSQL += " IDUsuario = " & IIf(IDUsuario = Nothing, "NULL", "'" & _TextoSQL(IDUsuario) & "'") & ","
-        strSQL += " CantidadXEmpacar = " & CantidadXEmpacar.ToString
+        strSQL += " CantidadXEmpacar = " & CantidadXEmpacar.ToString(System.Globalization.CultureInfo.InvariantCulture)
         strSQL += " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
         strSQL += " AND IDEmpaque = '" & _TextoSQL(IDEmpaque) & "'"
 
@@ -412,6 +412,7 @@ Public Class DetalleTareaEmpaque_Class
                 ' _Agrega and _Modifica that 0 means NULL.
                 IDDetalleEmbarque = IIf(objTable.Rows(0).IsNull("IDDetalleEmbarque"), Nothing, objTable.Rows(0)("IDDetalleEmbarque"))
                 IDUsuario = IIf(objTable.Rows(0).IsNull("IDUsuario"), Nothing, objTable.Rows(0)("IDUsuario"))
+                CantidadXEmpacar = objTable.Rows(0)("CantidadXEmpacar")
             Else
                 ' No row for the key counts as an error. The message names both key values so the
                 ' failing lookup can be traced.
