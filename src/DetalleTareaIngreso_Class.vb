@@ -201,6 +201,7 @@ Public Class DetalleTareaIngreso_Class
         Dim strBase As String = "DELETE FROM DetalleTareaIngreso"
         Select Case TipoEliminacion
             Case TipoElimina.IDTarea
+                strBase &= " WHERE IDTarea = '" & Replace(IDTarea, "'", "''") & "'"
         End Select
         Return strBase
     End Function
