@@ -522,6 +522,7 @@ Public Class DetalleTareaResurtido_Class
                 strCadena = strCadena & " AND IDEstadoTarea = 8"
             Case TipoModicacion.ModificaPrioridad
                 strCadena = strCadena & " FechaHoraSolicitud = " & FormateaFechaHora(FechaHoraSolicitud)
+                strCadena = strCadena & " WHERE IDTarea = '" & _Escapa(IDTarea) & "'"
         End Select
 
         Return strCadena
