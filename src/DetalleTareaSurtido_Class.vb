@@ -475,6 +475,11 @@ Public Class DetalleTareaSurtido_Class
         End Set
     End Property
 
+    Private Function _TextoSQL(ByVal Valor As String) As String
+        If Valor Is Nothing Then Return Valor
+        Return Valor.Replace("'", "''")
+    End Function
+
     Private Sub _Agrega()
         Dim GestorDB = TipoDB("strConnSQL")
         Dim strSQL As String
@@ -498,29 +503,29 @@ Public Class DetalleTareaSurtido_Class
 
         strSQL = strSQL & " AplicaSurtidoConsolidado,EtiquetaMaestra)"
 
-        strSQL = strSQL & " VALUES ('" & IDTarea & "',"
+        strSQL = strSQL & " VALUES ('" & _TextoSQL(IDTarea) & "',"
         strSQL = strSQL & IDBodega.ToString & ","
         strSQL = strSQL & IDCompania.ToString & ","
         strSQL = strSQL & IDTipoMovimiento.ToString & ","
         strSQL = strSQL & IDEstadoTarea.ToString & ",'"
-        strSQL = strSQL & IDProducto & "',"
-        strSQL = strSQL & IIf(IDEstadoCalidad = Nothing, "NULL", "'" & IDEstadoCalidad & "'") & ","
+        strSQL = strSQL & _TextoSQL(IDProducto) & "',"
+        strSQL = strSQL & IIf(IDEstadoCalidad = Nothing, "NULL", "'" & _TextoSQL(IDEstadoCalidad) & "'") & ","
         strSQL = strSQL & IIf(IDTipoContenedor = Nothing, "NULL", IDTipoContenedor.ToString) & ","
-        strSQL = strSQL & IIf(Lote = Nothing, "NULL", "'" & Lote & "'") & ","
-        strSQL = strSQL & IIf(IDTipoLote = Nothing, "NULL", "'" & IDTipoLote & "'") & ","
+        strSQL = strSQL & IIf(Lote = Nothing, "NULL", "'" & _TextoSQL(Lote) & "'") & ","
+        strSQL = strSQL & IIf(IDTipoLote = Nothing, "NULL", "'" & _TextoSQL(IDTipoLote) & "'") & ","
         strSQL = strSQL & IIf(UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString) & ","
         strSQL = strSQL & IIf(CajaXConjunto = Nothing, "NULL", CajaXConjunto.ToString) & ","
         strSQL = strSQL & IIf(CantidadRequerida = Nothing, "NULL", CantidadRequerida.ToString) & ","
         strSQL = strSQL & IIf(CantidadPresurtida = Nothing, "NULL", CantidadPresurtida.ToString) & ","
         strSQL = strSQL & IIf(CantidadSurtida = Nothing, "NULL", CantidadSurtida.ToString) & ","
-        strSQL = strSQL & IIf(IDUsuario = Nothing, "NULL", "'" & IDUsuario & "'") & ","
+        strSQL = strSQL & IIf(IDUsuario = Nothing, "NULL", "'" & _TextoSQL(IDUsuario) & "'") & ","
         strSQL = strSQL & IIf(IDEquipo = Nothing, "NULL", IDEquipo.ToString) & ","
-        strSQL = strSQL & IIf(IDDocumentoSalida = Nothing, "NULL", "'" & IDDocumentoSalida & "'") & ","
-        strSQL = strSQL & IIf(IDEmbarque = Nothing, "NULL", "'" & IDEmbarque & "'") & ","
+        strSQL = strSQL & IIf(IDDocumentoSalida = Nothing, "NULL", "'" & _TextoSQL(IDDocumentoSalida) & "'") & ","
+        strSQL = strSQL & IIf(IDEmbarque = Nothing, "NULL", "'" & _TextoSQL(IDEmbarque) & "'") & ","
         strSQL = strSQL & IIf(IDDetalleEmbarque = Nothing, "NULL", IDDetalleEmbarque.ToString) & ","
-        strSQL = strSQL & IIf(IDOrdenPresurtido = Nothing, "NULL", "'" & IDOrdenPresurtido & "'") & ","
+        strSQL = strSQL & IIf(IDOrdenPresurtido = Nothing, "NULL", "'" & _TextoSQL(IDOrdenPresurtido) & "'") & ","
         strSQL = strSQL & IIf(SecuenciaCarga = Nothing, "NULL", SecuenciaCarga.ToString) & ","
-        strSQL = strSQL & IIf(IDConjunto = Nothing, "NULL", "'" & IDConjunto & "'") & ","
+        strSQL = strSQL & IIf(IDConjunto = Nothing, "NULL", "'" & _TextoSQL(IDConjunto) & "'") & ","
         strSQL = strSQL & IIf(PrioridadPasilloSurtido = Nothing, "NULL", PrioridadPasilloSurtido.ToString) & ","
         strSQL = strSQL & IIf(NumeroPaquete = Nothing, "NULL", NumeroPaquete.ToString) & ","
         strSQL = strSQL & IIf(NumeroSubpaquete = Nothing, "NULL", NumeroSubpaquete.ToString) & ","
@@ -530,11 +535,11 @@ Public Class DetalleTareaSurtido_Class
         strSQL = strSQL & IIf(IDUbicacionDestino = Nothing, "NULL", IDUbicacionDestino.ToString) & ","
         strSQL = strSQL & IIf(IDAnden = Nothing, "NULL", IDAnden.ToString) & ","
         strSQL = strSQL & IIf(TiempoSurtido = Nothing, "NULL", TiempoSurtido.ToString) & ","
-        strSQL = strSQL & IIf(AsignaExistencias = Nothing, "NULL", "'" & AsignaExistencias & "'") & ","
-        strSQL = strSQL & IIf(SurtidoInterno = Nothing, "NULL", "'" & SurtidoInterno & "'") & ","
+        strSQL = strSQL & IIf(AsignaExistencias = Nothing, "NULL", "'" & _TextoSQL(AsignaExistencias) & "'") & ","
+        strSQL = strSQL & IIf(SurtidoInterno = Nothing, "NULL", "'" & _TextoSQL(SurtidoInterno) & "'") & ","
         strSQL = strSQL & IIf(Fase = Nothing, "NULL", Fase.ToString) & ",'"
-        strSQL = strSQL & AplicaSurtidoConsolidado & "',"
-        strSQL = strSQL & IIf(EtiquetaMaestra = Nothing, "NULL", "'" & EtiquetaMaestra & "'") & ")"
+        strSQL = strSQL & _TextoSQL(AplicaSurtidoConsolidado) & "',"
+        strSQL = strSQL & IIf(EtiquetaMaestra = Nothing, "NULL", "'" & _TextoSQL(EtiquetaMaestra) & "'") & ")"
         If _EsTransaccion = True Then
             GestorDB.EjecutaDB(strSQL, Comando)
         Else
@@ -550,7 +555,7 @@ Public Class DetalleTareaSurtido_Class
         Dim GestorDB = TipoDB("strConnSQL")
         Dim strSQL As String
         strSQL = "DELETE FROM DetalleTareaSurtido"
-        strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
+        strSQL = strSQL & " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
 
         If _EsTransaccion = True Then
             GestorDB.EjecutaDB(strSQL, Comando)
@@ -567,10 +572,10 @@ Public Class DetalleTareaSurtido_Class
 
         Select Case TipoEliminacion
             Case TipoElimina.TodoEmbarque
-                strSQL = strSQL & " WHERE IDEmbarque = '" & IDEmbarque & "'"
+                strSQL = strSQL & " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
                 strSQL = strSQL & " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
             Case TipoElimina.CamionRemision
-                strSQL = strSQL & " WHERE IDTarea ='" & IDTarea & "'"
+                strSQL = strSQL & " WHERE IDTarea ='" & _TextoSQL(IDTarea) & "'"
                 strSQL = strSQL & " AND IDEstadoTarea in (7,8,9) "
         End Select
 
@@ -600,25 +605,25 @@ Public Class DetalleTareaSurtido_Class
         strSQL = strSQL & " IDCompania = " & IDCompania.ToString & ","
         strSQL = strSQL & " IDTipoMovimiento = " & IDTipoMovimiento.ToString & ","
         strSQL = strSQL & " IDEstadoTarea = " & IDEstadoTarea.ToString & ","
-        strSQL = strSQL & " IDProducto = '" & IDProducto & "',"
+        strSQL = strSQL & " IDProducto = '" & _TextoSQL(IDProducto) & "',"
 
-        strSQL = strSQL & " IDEstadoCalidad = " & IIf(IDEstadoCalidad = Nothing, "NULL", "'" & IDEstadoCalidad & "'") & ","
+        strSQL = strSQL & " IDEstadoCalidad = " & IIf(IDEstadoCalidad = Nothing, "NULL", "'" & _TextoSQL(IDEstadoCalidad) & "'") & ","
         strSQL = strSQL & " IDTipoContenedor = " & IIf(IDTipoContenedor = Nothing, "NULL", IDTipoContenedor.ToString) & ","
-        strSQL = strSQL & " Lote = " & IIf(Lote = Nothing, "NULL", "'" & Lote & "'") & ","
-        strSQL = strSQL & " IDTipoLote = " & IIf(IDTipoLote = Nothing, "NULL", "'" & IDTipoLote & "'") & ","
+        strSQL = strSQL & " Lote = " & IIf(Lote = Nothing, "NULL", "'" & _TextoSQL(Lote) & "'") & ","
+        strSQL = strSQL & " IDTipoLote = " & IIf(IDTipoLote = Nothing, "NULL", "'" & _TextoSQL(IDTipoLote) & "'") & ","
         strSQL = strSQL & " UnidadXCaja = " & IIf(UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString) & ","
         strSQL = strSQL & " CajaXConjunto = " & IIf(CajaXConjunto = Nothing, "NULL", CajaXConjunto.ToString) & ","
         strSQL = strSQL & " CantidadRequerida = " & IIf(CantidadRequerida = Nothing, "NULL", CantidadRequerida.ToString) & ","
         strSQL = strSQL & " CantidadPresurtida = " & IIf(CantidadPresurtida = Nothing, "NULL", CantidadPresurtida.ToString) & ","
         strSQL = strSQL & " CantidadSurtida = " & IIf(CantidadSurtida = Nothing, "NULL", CantidadSurtida.ToString) & ","
-        strSQL = strSQL & " IDUsuario = " & IIf(IDUsuario = Nothing, "NULL", "'" & IDUsuario & "'") & ","
+        strSQL = strSQL & " IDUsuario = " & IIf(IDUsuario = Nothing, "NULL", "'" & _TextoSQL(IDUsuario) & "'") & ","
         strSQL = strSQL & " IDEquipo = " & IIf(IDEquipo = Nothing, "NULL", IDEquipo.ToString) & ","
-        strSQL = strSQL & " IDDocumentoSalida = " & IIf(IDDocumentoSalida = Nothing, "NULL", "'" & IDDocumentoSalida & "'") & ","
-        strSQL = strSQL & " IDEmbarque = " & IIf(IDEmbarque = Nothing, "NULL", "'" & IDEmbarque & "'") & ","
+        strSQL = strSQL & " IDDocumentoSalida = " & IIf(IDDocumentoSalida = Nothing, "NULL", "'" & _TextoSQL(IDDocumentoSalida) & "'") & ","
+        strSQL = strSQL & " IDEmbarque = " & IIf(IDEmbarque = Nothing, "NULL", "'" & _TextoSQL(IDEmbarque) & "'") & ","
         strSQL = strSQL & " IDDetalleEmbarque = " & IIf(IDDetalleEmbarque = Nothing, "NULL", IDDetalleEmbarque.ToString) & ","
-        strSQL = strSQL & " IDOrdenPresurtido = " & IIf(IDOrdenPresurtido = Nothing, "NULL", "'" & IDOrdenPresurtido & "'") & ","
+        strSQL = strSQL & " IDOrdenPresurtido = " & IIf(IDOrdenPresurtido = Nothing, "NULL", "'" & _TextoSQL(IDOrdenPresurtido) & "'") & ","
         strSQL = strSQL & " SecuenciaCarga = " & IIf(SecuenciaCarga = Nothing, "NULL", SecuenciaCarga.ToString) & ","
-        strSQL = strSQL & " IDConjunto = " & IIf(IDConjunto = Nothing, "NULL", "'" & IDConjunto & "'") & ","
+        strSQL = strSQL & " IDConjunto = " & IIf(IDConjunto = Nothing, "NULL", "'" & _TextoSQL(IDConjunto) & "'") & ","
         strSQL = strSQL & " PrioridadPasilloSurtido = " & IIf(PrioridadPasilloSurtido = Nothing, "NULL", PrioridadPasilloSurtido.ToString) & ","
         strSQL = strSQL & " NumeroPaquete = " & IIf(NumeroPaquete = Nothing, "NULL", NumeroPaquete.ToString) & ","
         strSQL = strSQL & " NumeroSubpaquete = " & IIf(NumeroSubpaquete = Nothing, "NULL", NumeroSubpaquete.ToString) & ","
@@ -628,12 +633,12 @@ Public Class DetalleTareaSurtido_Class
         strSQL = strSQL & " IDUbicacionDestino = " & IIf(IDUbicacionDestino = Nothing, "NULL", IDUbicacionDestino.ToString) & ","
         strSQL = strSQL & " IDAnden = " & IIf(IDAnden = Nothing, "NULL", IDAnden.ToString) & ","
         strSQL = strSQL & " TiempoSurtido = " & IIf(TiempoSurtido = Nothing, "NULL", TiempoSurtido.ToString) & ","
-        strSQL = strSQL & " AsignaExistencias = " & IIf(AsignaExistencias = Nothing, "NULL", "'" & AsignaExistencias & "'") & ","
-        strSQL = strSQL & " SurtidoInterno = " & IIf(SurtidoInterno = Nothing, "NULL", "'" & SurtidoInterno & "'") & ","
+        strSQL = strSQL & " AsignaExistencias = " & IIf(AsignaExistencias = Nothing, "NULL", "'" & _TextoSQL(AsignaExistencias) & "'") & ","
+        strSQL = strSQL & " SurtidoInterno = " & IIf(SurtidoInterno = Nothing, "NULL", "'" & _TextoSQL(SurtidoInterno) & "'") & ","
         strSQL = strSQL & " Fase = " & IIf(Fase = Nothing, "NULL", Fase.ToString) & ","
-        strSQL = strSQL & " AplicaSurtidoConsolidado = '" & AplicaSurtidoConsolidado & "',"
-        strSQL = strSQL & " EtiquetaMaestra = " & IIf(EtiquetaMaestra = Nothing, "NULL", "'" & EtiquetaMaestra & "'")
-        strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
+        strSQL = strSQL & " AplicaSurtidoConsolidado = '" & _TextoSQL(AplicaSurtidoConsolidado) & "',"
+        strSQL = strSQL & " EtiquetaMaestra = " & IIf(EtiquetaMaestra = Nothing, "NULL", "'" & _TextoSQL(EtiquetaMaestra) & "'")
+        strSQL = strSQL & " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
 
         If _EsTransaccion = True Then
             GestorDB.EjecutaDB(strSQL, Comando)
@@ -710,7 +715,8 @@ Public Class DetalleTareaSurtido_Class
                 strSQL = strSQL & "                   C.IDProducto, C.IDEstadoCalidad"
                 strSQL = strSQL & "            FROM Conjunto AS C LEFT OUTER JOIN"
                 strSQL = strSQL & "            ConjuntoTarea AS CT ON C.IDConjunto = CT.IDConjunto "
-                strSQL = strSQL & "            AND C.IDUbicacion IS NOT NULL AND CT.IDTipoTarea <> 5) AS Con"
+                strSQL = strSQL & "            AND CT.IDTipoTarea <> 5"
+                strSQL = strSQL & "            WHERE C.IDUbicacion IS NOT NULL AND CT.IDConjunto IS NULL) AS Con"
                 strSQL = strSQL & " ON DTS.IDBodega = Con.IDBodega"
                 strSQL = strSQL & " AND DTS.IDUbicacionOrigen = Con.IDUbicacion"
                 strSQL = strSQL & " AND DTS.IDCompania = Con.IDCompania"
@@ -727,7 +733,7 @@ Public Class DetalleTareaSurtido_Class
     Private Function _CreaCadenaModLiberaSecuenciaCarga() As String
         Dim strSQL As String
         strSQL = "UPDATE DetalleTareaSurtido SET IDEstadoTarea = 1" & _
-                 " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+                 " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                  " AND SecuenciaCarga = " & SecuenciaCarga.ToString & _
                  " AND IDEstadoTarea = 14 "
@@ -735,8 +741,8 @@ Public Class DetalleTareaSurtido_Class
     End Function
     Private Function _CreaCadenaModAsignaEtiquetaMaestra() As String
         Dim strSQL As String
-        strSQL = "UPDATE DetalleTareaSurtido SET EtiquetaMaestra = '" & EtiquetaMaestra & "'" & _
-                 " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+        strSQL = "UPDATE DetalleTareaSurtido SET EtiquetaMaestra = '" & _TextoSQL(EtiquetaMaestra) & "'" & _
+                 " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                  " AND SecuenciaCarga = " & SecuenciaCarga.ToString
         Return strSQL
@@ -747,13 +753,13 @@ Public Class DetalleTareaSurtido_Class
         strSQL = "UPDATE DetalleTareaSurtido SET NumeroPaquete = " & NumeroPaquete.ToString
         strSQL = strSQL & " WHERE IDTipoMovimiento <> 1"
         strSQL = strSQL & " AND IDEstadoTarea = 5"
-        strSQL = strSQL & " AND IDUsuario ='" & IDUsuario & "'"
+        strSQL = strSQL & " AND IDUsuario ='" & _TextoSQL(IDUsuario) & "'"
         strSQL = strSQL & " AND IDEquipo = " & IDEquipo.ToString
         strSQL = strSQL & " AND IDBodega = " & IDBodega.ToString
         strSQL = strSQL & " AND IDCompania =" & IDCompania.ToString
-        strSQL = strSQL & " AND IDProducto = '" & IDProducto & "'"
+        strSQL = strSQL & " AND IDProducto = '" & _TextoSQL(IDProducto) & "'"
         strSQL = strSQL & " AND IDTipoMovimiento = " & IDTipoMovimiento.ToString
-        strSQL = strSQL & " AND IDEstadoCalidad = '" & IDEstadoCalidad & "'"
+        strSQL = strSQL & " AND IDEstadoCalidad = '" & _TextoSQL(IDEstadoCalidad) & "'"
 
         If IDTipoContenedor <> Nothing Then
             strSQL = strSQL & " AND IDTipoContenedor = " & IDTipoContenedor.ToString
@@ -762,13 +768,13 @@ Public Class DetalleTareaSurtido_Class
         End If
 
         If IDTipoLote <> Nothing Then
-            strSQL = strSQL & " AND IDTipoLote = '" & IDTipoLote & "'"
+            strSQL = strSQL & " AND IDTipoLote = '" & _TextoSQL(IDTipoLote) & "'"
         Else
             strSQL = strSQL & " AND IDTipoLote IS NULL"
         End If
 
         If Lote <> Nothing Then
-            strSQL = strSQL & " AND Lote = '" & Lote & "'"
+            strSQL = strSQL & " AND Lote = '" & _TextoSQL(Lote) & "'"
         Else
             strSQL = strSQL & " AND Lote IS NULL"
         End If
@@ -786,8 +792,8 @@ Public Class DetalleTareaSurtido_Class
         End If
 
 
-        strSQL = strSQL & " AND AsignaExistencias = '" & AsignaExistencias & "'"
-        strSQL = strSQL & " AND SurtidoInterno = '" & SurtidoInterno & "'"
+        strSQL = strSQL & " AND AsignaExistencias = '" & _TextoSQL(AsignaExistencias) & "'"
+        strSQL = strSQL & " AND SurtidoInterno = '" & _TextoSQL(SurtidoInterno) & "'"
 
 
         Return strSQL
@@ -799,7 +805,7 @@ Public Class DetalleTareaSurtido_Class
                  " IDEquipo = NULL," & _
                  " NumeroPaquete = NULL" & _
                  " WHERE IDEstadoTarea = 5" & _
-                 " AND IDUsuario = '" & IDUsuario & "'" & _
+                 " AND IDUsuario = '" & _TextoSQL(IDUsuario) & "'" & _
                  " AND IDEquipo = " & IDEquipo.ToString
 
         Return strSQL
@@ -812,7 +818,7 @@ Public Class DetalleTareaSurtido_Class
                  " IDEquipo = NULL," & _
                  " NumeroPaquete = NULL" & _
                  " WHERE IDEstadoTarea = 5" & _
-                 " AND IDUsuario = '" & IDUsuario & "'" & _
+                 " AND IDUsuario = '" & _TextoSQL(IDUsuario) & "'" & _
                  " AND IDEquipo = " & IDEquipo.ToString & _
                  " AND NumeroPaquete = " & NumeroPaquete.ToString
 
@@ -822,7 +828,7 @@ Public Class DetalleTareaSurtido_Class
     Private Function _CreaCadenaTareaConjuntoCompletoPesarSurtidoCajas() As String
         Dim strSQL As String
         strSQL = "UPDATE DetalleTareaSurtido SET IDTipoMovimiento = 2" & _
-                 " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+                 " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                  " AND IDTipoMovimiento = 1" & _
                  " AND STR(IDCompania) + IDProducto IN (SELECT STR(IDCompania) + IDProducto" & _
@@ -836,7 +842,7 @@ Public Class DetalleTareaSurtido_Class
     Private Function _CreaCadenaCancelaSurtido() As String
         Dim strSQL As String
         strSQL = "UPDATE DetalleTareaSurtido SET IDEstadoTarea = 13" & _
-                 " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+                 " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                  " AND IDEstadoTarea <= 6"
         Return strSQL
@@ -850,12 +856,12 @@ Public Class DetalleTareaSurtido_Class
         Select Case TipoModicacion
             Case TipoModicacion.UbicacionSurtir
                 strSQL = strSQL & " IDUbicacionOrigen = " & IDUbicacionOrigen.ToString & ","
-                strSQL = strSQL & " IDConjunto = '" & IDConjunto & "'"
-                strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
+                strSQL = strSQL & " IDConjunto = '" & _TextoSQL(IDConjunto) & "'"
+                strSQL = strSQL & " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
             Case TipoModicacion.ConfirmaCancelacion
                 strSQL = strSQL & " IDEstadoTarea = 11 "
                 strSQL = strSQL & " WHERE IDEstadoTarea = 10"
-                strSQL = strSQL & " AND  IDEmbarque = '" & IDEmbarque & "'"
+                strSQL = strSQL & " AND  IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
                 strSQL = strSQL & " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
             Case TipoModicacion.LiberacionTareas
                 strSQL = strSQL & " IDEstadoTarea = 1, "
@@ -864,7 +870,7 @@ Public Class DetalleTareaSurtido_Class
                 strSQL = strSQL & " AND IDBodega = " & IDBodega.ToString
                 strSQL = strSQL & " AND IDUbicacionOrigen = " & IDUbicacionOrigen.ToString
                 strSQL = strSQL & " AND IDCompania = " & IDCompania.ToString
-                strSQL = strSQL & " AND IDProducto = '" & IDProducto & "'"
+                strSQL = strSQL & " AND IDProducto = '" & _TextoSQL(IDProducto) & "'"
             Case TipoModicacion.TareasConfirmarCancelacion
                 strSQL = strSQL & " IDEstadoTarea = 11 "
                 strSQL = strSQL & " WHERE ((CantidadSurtida IS NOT NULL"
@@ -885,7 +891,7 @@ Public Class DetalleTareaSurtido_Class
 
             Case TipoModicacion.AgregaRequerida
                 strSQL = strSQL & " CantidadRequerida = " & FtoCampoCantidad("CantidadRequerida") & " + " & CantidadRequerida.ToString
-                strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
+                strSQL = strSQL & " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
             Case TipoModicacion.ReprocesaTareas
                 strSQL = _CreaCadenaReprocesaTareas()
 
@@ -999,7 +1005,7 @@ Public Class DetalleTareaSurtido_Class
             strSQL = strSQL & " Estacion AS E ON EU.IDEstacion = E.IDEstacion"
         End If
         strSQL = strSQL & " WHERE DTS.IDUbicacionOrigen IS NOT NULL"
-        strSQL = strSQL & " AND DTS.IDEmbarque = '" & IDEmbarque & "'"
+        strSQL = strSQL & " AND DTS.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
         strSQL = strSQL & " AND DTS.IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         If IDEstacion <> Nothing Then
             strSQL = strSQL & " AND E.IDBodega = " & IDBodega.ToString
@@ -1020,7 +1026,7 @@ Public Class DetalleTareaSurtido_Class
         strSQL = strSQL & " DetalleSalida AS DS ON DDTS.IDDocumentoSalida = DS.IDDocumentoSalida AND DDTS.IDDetalleSalida = DS.IDDetalleSalida AND "
         strSQL = strSQL & " DDTS.IDSubDetalleSalida = DS.IDSubDetalleSalida"
         strSQL = strSQL & " WHERE DTS.IDUbicacionOrigen IS NULL"
-        strSQL = strSQL & " AND DTS.IDEmbarque = '" & IDEmbarque & "'"
+        strSQL = strSQL & " AND DTS.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
         strSQL = strSQL & " AND DTS.IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             strSQL = strSQL & " ORDER BY DTS.IDProducto, DTS.IDUbicacionOrigen"
@@ -1120,7 +1126,7 @@ Public Class DetalleTareaSurtido_Class
                   " EstadoTarea AS ET ON DT.IDEstadoTarea = ET.IDEstadoTarea INNER JOIN" & _
                   " Producto AS P ON DT.IDCompania = P.IDCompania AND DT.IDProducto = P.IDProducto INNER JOIN" & _
                   " Anden AS A ON DT.IDBodega = A.IDBodega AND DT.IDAnden = A.IDAnden" & _
-                  " WHERE IDTarea = '" & IDTarea & "'"
+                  " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
 
 
         Return strSQL
@@ -1132,7 +1138,7 @@ Public Class DetalleTareaSurtido_Class
                 " EstacionUbicacion AS EU ON DTS.IDBodega = EU.IDBodega AND DTS.IDUbicacionOrigen = EU.IDUbicacion INNER JOIN" & _
                 " Estacion AS E ON EU.IDEstacion = E.IDEstacion" & _
                 " WHERE DTS.IDBodega = " & IDBodega.ToString & _
-                " AND DTS.IDEmbarque = '" & IDEmbarque & "'" & _
+                " AND DTS.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                 " AND DTS.IdDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                 " AND DTS.SecuenciaCarga = " & SecuenciaCarga.ToString & _
                 " AND DTS.IDEstadoTarea = 4" & _
@@ -1154,7 +1160,7 @@ Public Class DetalleTareaSurtido_Class
                  " EstadoTarea AS ET ON DTS.IDEstadoTarea = ET.IDEstadoTarea INNER JOIN" & _
                  " DefinicionAlmacenaje AS DA ON P.IDDefinicionAlmacenaje = DA.IDDefinicionAlmacenaje INNER JOIN" & _
                  " EstacionUbicacion AS EU ON DTS.IDBodega = EU.IDBodega AND DTS.IDUbicacionOrigen = EU.IDUbicacion" & _
-                 " WHERE DTS.IDEmbarque = '" & IDEmbarque & "'" & _
+                 " WHERE DTS.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND DTS.IdDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                  " AND DTS.SecuenciaCarga = " & SecuenciaCarga.ToString & _
                  " AND DTS.IDEstadoTarea = 4" & _
@@ -1184,7 +1190,7 @@ Public Class DetalleTareaSurtido_Class
         strSQL = strSQL & " EstadoTarea AS ET ON DT.IDEstadoTarea = ET.IDEstadoTarea INNER JOIN"
         strSQL = strSQL & " Producto AS P ON DT.IDCompania = P.IDCompania AND DT.IDProducto = P.IDProducto INNER JOIN"
         strSQL = strSQL & " Anden AS A ON DT.IDBodega = A.IDBodega AND DT.IDAnden = A.IDAnden"
-        strSQL = strSQL & " WHERE DT.IDEmbarque = '" & IDEmbarque & "'"
+        strSQL = strSQL & " WHERE DT.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
         strSQL = strSQL & " AND DT.IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
 
 
@@ -1202,7 +1208,7 @@ Public Class DetalleTareaSurtido_Class
                  " FROM DetalleTareaSurtido" & _
                  " WHERE IDTipoMovimiento <> 1 " & _
                  " AND IDEstadoTarea = 5" & _
-                 " AND IDUsuario = '" & IDUsuario & "'" & _
+                 " AND IDUsuario = '" & _TextoSQL(IDUsuario) & "'" & _
                  " AND IDEquipo = " & IDEquipo.ToString & _
                  " GROUP BY IDBodega,IDCompania,IDProducto,IDTipoMovimiento,IDEstadoCalidad,IDTipoContenedor," & _
                  " IDTipoLote,Lote,UnidadXCaja,CajaXConjunto,AsignaExistencias," & _
@@ -1223,7 +1229,7 @@ Public Class DetalleTareaSurtido_Class
                  " FROM DetalleTareaSurtido " & _
                  " WHERE IDEstadoTarea = 5" & _
                  " AND IDTipoMovimiento <> 1" & _
-                 " AND IDUsuario = '" & IDUsuario & "'" & _
+                 " AND IDUsuario = '" & _TextoSQL(IDUsuario) & "'" & _
                  " AND IDEquipo = " & IDEquipo.ToString
         If NumeroPaquete <> Nothing Then
             strSQL = strSQL & " AND NumeroPaquete = " & NumeroPaquete.ToString
@@ -1251,7 +1257,7 @@ Public Class DetalleTareaSurtido_Class
                  " FROM DetalleTareaSurtido" & _
                  " WHERE IDEstadoTarea = 5" & _
                  " AND IDTipoMovimiento = 1" & _
-                 " AND IDUsuario = '" & IDUsuario & "'" & _
+                 " AND IDUsuario = '" & _TextoSQL(IDUsuario) & "'" & _
                  " AND IDEquipo = " & IDEquipo.ToString
         Return strSQL
     End Function
@@ -1261,7 +1267,7 @@ Public Class DetalleTareaSurtido_Class
         strSQL = "SELECT IDTarea,CantidadRequerida," & FtoCampoCantidad("CantidadSurtida") & " As CantidadSurtida" & _
                  " FROM DetalleTareaSurtido" & _
                  " WHERE IDEstadoTarea = 5" & _
-                 " AND IDUsuario = '" & IDUsuario & "'" & _
+                 " AND IDUsuario = '" & _TextoSQL(IDUsuario) & "'" & _
                  " AND IDEquipo = " & IDEquipo.ToString & _
                  " AND NumeroPaquete = " & NumeroPaquete.ToString
 
@@ -1280,7 +1286,7 @@ Public Class DetalleTareaSurtido_Class
         Dim strSQL As String
         strSQL = " SELECT IDEmbarque,IDDetalleEmbarque,Max(SecuenciaCarga) as SecuenciaCarga" & _
                  " FROM DetalleTareaSurtido " & _
-                 " WHERE idEmbarque = '" & IDEmbarque & "'" & _
+                 " WHERE idEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND iddetalleEmbarque = " & IDDetalleEmbarque.ToString & _
                  " AND SecuenciaCarga < " & SecuenciaCarga.ToString & _
                  " GROUP BY IDEmbarque,IDDetalleEmbarque"
@@ -1290,7 +1296,7 @@ Public Class DetalleTareaSurtido_Class
         Dim strSQL As String
         strSQL = " SELECT EtiquetaMaestra, SecuenciaCarga"
         strSQL = strSQL & " FROM DetalleTareaSurtido "
-        strSQL = strSQL & " WHERE IDEmbarque = '" & IDEmbarque & "'"
+        strSQL = strSQL & " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
         strSQL = strSQL & " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         strSQL = strSQL & " GROUP BY EtiquetaMaestra, SecuenciaCarga"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
@@ -1309,7 +1315,7 @@ Public Class DetalleTareaSurtido_Class
                  "       AND ISNULL(DTS.IDTipoContenedor,'0')=ISNULL(DTS2.IDTipoContenedor,'0') AND ISNULL(DTS.Lote,'0')=ISNULL(DTS2.Lote,'0') AND ISNULL(DTS.IDTipoLote,'0')=ISNULL(DTS2.IDTipoLote,'0')" & _
                  "       AND ISNULL(DTS.UnidadXCaja,'0')=ISNULL(DTS2.UnidadXCaja,'0') AND ISNULL(DTS.CajaXConjunto,'0')=ISNULL(DTS2.CajaXConjunto,'0')" & _
                  "       AND DTS.IDEmbarque=DTS2.IDEmbarque AND DTS.IDDetalleEmbarque=DTS2.IDDetalleEmbarque" & _
-                 " WHERE DTS.IDTarea='" & IDTarea & "'"
+                 " WHERE DTS.IDTarea='" & _TextoSQL(IDTarea) & "'"
         Return strSQL
     End Function
 
@@ -1325,10 +1331,10 @@ Public Class DetalleTareaSurtido_Class
                 strSQL = strSQL & " DTS.IDEstadoCalidad, DTS.CantidadRequerida,P.SeEmpaca,DTS.Lote, DTS.UnidadXCaja, DTS.CajaXConjunto"
                 strSQL = strSQL & " FROM DetalleTareaSurtido AS DTS INNER JOIN"
                 strSQL = strSQL & " Producto AS P ON DTS.IDCompania = P.IDCompania AND DTS.IDProducto = P.IDProducto"
-                strSQL = strSQL & " WHERE DTS.IDEmbarque = '" & IDEmbarque & "'"
+                strSQL = strSQL & " WHERE DTS.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
                 strSQL = strSQL & " AND DTS.IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
                 strSQL = strSQL & " AND SecuenciaCarga = " & SecuenciaCarga.ToString
-                strSQL = strSQL & " AND AsignaExistencias = '" & AsignaExistencias & "'"
+                strSQL = strSQL & " AND AsignaExistencias = '" & _TextoSQL(AsignaExistencias) & "'"
                 strSQL = strSQL & " ORDER BY DTS.IDProducto"
 
             Case TipoConsulta.TareasConfirmarCancelacion
@@ -1365,7 +1371,7 @@ Public Class DetalleTareaSurtido_Class
                 strSQL = strSQL & " Producto AS P ON DTS.IDCompania = P.IDCompania AND DTS.IDProducto = P.IDProducto INNER JOIN"
                 strSQL = strSQL & " EstadoTarea AS ET ON DTS.IDEstadoTarea = ET.IDEstadoTarea INNER JOIN"
                 strSQL = strSQL & " DefinicionAlmacenaje AS DA ON P.IDDefinicionAlmacenaje = DA.IDDefinicionAlmacenaje"
-                strSQL = strSQL & " WHERE DTS.IDEmbarque = '" & IDEmbarque & "'"
+                strSQL = strSQL & " WHERE DTS.IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
                 strSQL = strSQL & " AND DTS.IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
                 strSQL = strSQL & " AND DTS.SecuenciaCarga = " & SecuenciaCarga.ToString
                 strSQL = strSQL & " AND DTS.IDEstadoTarea not in (4,8)"
@@ -1456,7 +1462,7 @@ Public Class DetalleTareaSurtido_Class
         strSQL = strSQL & " AplicaSurtidoConsolidado,EtiquetaMaestra"
 
         strSQL = strSQL & " FROM DetalleTareaSurtido"
-        strSQL = strSQL & " WHERE IDTarea = '" & IDTarea & "'"
+        strSQL = strSQL & " WHERE IDTarea = '" & _TextoSQL(IDTarea) & "'"
 
         If _EsTransaccion = True Then
             dsDatos = GestorDB.SeleccionaDB(strSQL, "DetalleTareaSurtido", Comando)
@@ -1602,7 +1608,7 @@ Public Class DetalleTareaSurtido_Class
             strSQL = strSQL & " AND IDBodega = " & IDBodega.ToString
         End If
         If IDEmbarque <> Nothing Then
-            strSQL = strSQL & " AND IDEmbarque = '" & IDEmbarque & "'"
+            strSQL = strSQL & " AND IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'"
         End If
         If IDDetalleEmbarque <> Nothing Then
             strSQL = strSQL & " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
@@ -1688,7 +1694,7 @@ Public Class DetalleTareaSurtido_Class
 
         strSQL = "SELECT Count(*) as nRegistros"
         strSQL = strSQL & " FROM DetalleTareaSurtido"
-        strSQL = strSQL & " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+        strSQL = strSQL & " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         If SecuenciaCarga <> Nothing Then
             strSQL = strSQL & " AND SecuenciaCarga = " & SecuenciaCarga.ToString
@@ -1706,6 +1712,9 @@ Public Class DetalleTareaSurtido_Class
             If dtDatos.Rows.Count > 0 Then
                 nTotRegs = IIf(dtDatos.Rows(0).IsNull("nRegistros"), Nothing, dtDatos.Rows(0).Item("nRegistros"))
             End If
+        Else
+            _Err = GestorDB.Err
+            _ErrorStr = GestorDB.ErrorStr
         End If
 
         GestorDB = Nothing
@@ -1732,7 +1741,7 @@ Public Class DetalleTareaSurtido_Class
 
         strSQL = "SELECT Count(*) as nRegistros"
         strSQL = strSQL & " FROM DetalleTareaSurtido"
-        strSQL = strSQL & " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+        strSQL = strSQL & " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         strSQL = strSQL & " AND IDEstadoTarea in (7,8)"
         If SecuenciaCarga <> Nothing Then
@@ -1751,6 +1760,9 @@ Public Class DetalleTareaSurtido_Class
             If dtDatos.Rows.Count > 0 Then
                 nTotRegs = IIf(dtDatos.Rows(0).IsNull("nRegistros"), Nothing, dtDatos.Rows(0).Item("nRegistros"))
             End If
+        Else
+            _Err = GestorDB.Err
+            _ErrorStr = GestorDB.ErrorStr
         End If
         If Not dsDatos Is Nothing Then
             dsDatos.Dispose()
@@ -1774,7 +1786,7 @@ Public Class DetalleTareaSurtido_Class
 
         strSQL = "SELECT Count(*) as nRegistros"
         strSQL = strSQL & " FROM DetalleTareaSurtido"
-        strSQL = strSQL & " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+        strSQL = strSQL & " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         strSQL = strSQL & " AND IDEstadoTarea < 7"
         If _EsTransaccion = True Then
@@ -1790,6 +1802,9 @@ Public Class DetalleTareaSurtido_Class
             If dtDatos.Rows.Count > 0 Then
                 nTotRegs = IIf(dtDatos.Rows(0).IsNull("nRegistros"), Nothing, dtDatos.Rows(0).Item("nRegistros"))
             End If
+        Else
+            _Err = GestorDB.Err
+            _ErrorStr = GestorDB.ErrorStr
         End If
         If Not dsDatos Is Nothing Then
             dsDatos.Dispose()
@@ -1845,14 +1860,14 @@ Public Class DetalleTareaSurtido_Class
         strSQL = "SELECT Count(*) as nRegistros" & _
                  " FROM  DetalleTareaSurtido" & _
                  " WHERE IDEstadoTarea = 10 " & _
-                 " AND IDEmbarque = '" & IDEmbarque & "'" & _
+                 " AND IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
                  " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
         Return strSQL
     End Function
     Private Function _CreaCadenaCuentaDetalleTareaPorSurtirPorEmbarque() As String
         Dim strSQL As String
         strSQL = "SELECT Count(*) AS nRegistros FROM DetalleTareaSurtido" & _
-        " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+        " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
         " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
         " AND IDEstadoTarea IN (1,2,3,4,6,12,14)"
 
@@ -1861,7 +1876,7 @@ Public Class DetalleTareaSurtido_Class
     Private Function _CreaCadenaCuentaDetalleTareaPorSurtirPorEmbarqueB() As String
         Dim strSQL As String
         strSQL = "SELECT Count(*) AS nRegistros FROM DetalleTareaSurtido" & _
-        " WHERE IDEmbarque = '" & IDEmbarque & "'" & _
+        " WHERE IDEmbarque = '" & _TextoSQL(IDEmbarque) & "'" & _
         " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString & _
         " AND IDEstadoTarea IN (1,2,3,4,5,6,12,14)"
 
@@ -1870,7 +1885,7 @@ Public Class DetalleTareaSurtido_Class
     Private Function _CreaCadenaCuentaTareasDeEtiqMtra() As String
         Dim strSQL As String
         strSQL = "SELECT Count(*) AS nRegistros FROM DetalleTareaSurtido" & _
-                 " WHERE EtiquetaMaestra = '" & EtiquetaMaestra & "'"
+                 " WHERE EtiquetaMaestra = '" & _TextoSQL(EtiquetaMaestra) & "'"
 
         Return strSQL
     End Function
