@@ -204,9 +204,9 @@ Public Class DiasCaducidadDestino_ABC
         ' values are kept, not overwritten.
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name
-            ' Only IDDestino is checked here, so a link with a non-zero IDDestino loads the stored
-            ' record and switches the button to "Modificar".
-            If Request.QueryString.Get("IDDestino") <> "0" Then
+            ' Both keys are checked here, so only a link with non-zero IDDestino and IDTipoSalida
+            ' loads the stored record and switches the button to "Modificar".
+            If Request.QueryString.Get("IDDestino") <> "0" And Request.QueryString.Get("IDTipoSalida") <> "0" Then
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
                 refreshCampos()
