@@ -297,7 +297,11 @@ Public Class DistribucionIngresoExportacion_Class
         Dim cSQL As String
 
         cSQL = _CreaCadenaEliminacion(TipoEliminacion)
-        conn.EjecutaDB(cSQL)
+        If _EsTransaccion = True Then
+            conn.EjecutaDB(cSQL, Comando)
+        Else
+            conn.EjecutaDB(cSQL)
+        End If
 
         _Err = conn.Err
         _ErrorStr = conn.ErrorStr
