@@ -129,16 +129,16 @@ Public Class DistribucionIngresoImport_Class
         'ID Destino
         query = query & Replace(Me.IDDestino, "'", "''") & "',"
         'Id Bodega
-        query = query & Me.IDBodega & ",'"
+        query = query & Me.IDBodega & ","
         ' In VB an empty string also equals Nothing, so a blank lot takes the same branch as an
         ' unset one.
-        query = query + ((IIf((Me.LoteFabricante = Nothing), "NULL", Replace(Me.LoteFabricante, "'", "''"))) & "','")
-        query = query + ((IIf((Me.LoteProveedor = Nothing), "NULL", Replace(Me.LoteProveedor, "'", "''"))) & "',")
-        query = query & Me.CantidadPedida & ","
+        query = query + ((IIf((Me.LoteFabricante = Nothing), "NULL", "'" & Replace(Me.LoteFabricante, "'", "''") & "'")) & ",")
+        query = query + ((IIf((Me.LoteProveedor = Nothing), "NULL", "'" & Replace(Me.LoteProveedor, "'", "''") & "'")) & ",")
+        query = query & Me.CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         ' A received or customs quantity of zero is stored as NULL, while the ordered quantity is
         ' always written as its number.
-        query = query + ((IIf((Me.CantidadRecibida = 0), "NULL", Me.CantidadRecibida)) & ",")
-        query = query & ((IIf((Me.CantidadAduana = 0), "NULL", Me.CantidadAduana)))
+        query = query + ((IIf((Me.CantidadRecibida = 0), "NULL", Me.CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture))) & ",")
+        query = query & ((IIf((Me.CantidadAduana = 0), "NULL", Me.CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture))))
         query = query & ")"
         bd.EjecutaQuery(query)
         ' The outcome of the database call is copied onto this object, so callers read Err and
@@ -164,7 +164,7 @@ Public Class DistribucionIngresoImport_Class
             bd.ObtienePrimerUltimoDato(query)
 
             If bd.PrimerValorConsulta = Nothing Then
-                If i = 0 Then
+                If errorStr = "" Then
                     errorStr = " El destino no existe "
                 End If
                 ' Missing destinations A and B at positions 0 and 1 give " El destino no existe
