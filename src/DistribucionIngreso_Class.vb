@@ -1054,7 +1054,7 @@ Public Class DistribucionIngreso_Class
         Dim dstCuenta As DataSet
         Dim dtrCuenta As DataTable
         Dim DB As Object, cadOuter As String
-        Dim nCuenta As Integer = 0
+        Dim nCuenta As Double = 0
 
         ' Conexión a la base de datos
         DB = TipoDB("strConnSQL")
