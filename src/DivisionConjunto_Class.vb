@@ -495,6 +495,11 @@ Public Class DivisionConjunto_Class
         oTransConjunto = Nothing
     End Sub
     Private Sub _DivisionConjuntoEmpaque()
+        If Me.Cantidad <= 0 Then
+            Me._Err = True
+            Me._ErrorStr = "La cantidad para dividir el pallet no puede ser menor a 0."
+            Exit Sub
+        End If
         ' Equal and larger quantities are rejected, as in _DivisionConjunto.
         If Me.Cantidad <> Me._Conjunto.Cantidad Then
             If Me.Cantidad < Me._Conjunto.Cantidad Then
@@ -686,13 +691,13 @@ Public Class DivisionConjunto_Class
                             Me._ErrorStr = "No hay division de producto porque el pallet " & Me._Conjunto.IDConjunto & " esta en movimiento en conjunto tarea"
                         End If
                     Else
-                        Me._Err = Me._Conjunto.Err
-                        Me._ErrorStr = Me._Conjunto.ErrorStr
+                        Me._Err = .Err
+                        Me._ErrorStr = .ErrorStr
                     End If
                 End If
             Else
-                Me._Err = Me._Conjunto.Err
-                Me._ErrorStr = Me._Conjunto.ErrorStr
+                Me._Err = .Err
+                Me._ErrorStr = .ErrorStr
             End If
         End With
         oConjuntoTarea = Nothing
@@ -730,13 +735,13 @@ Public Class DivisionConjunto_Class
                             Me._ErrorStr = "No hay division de producto porque el pallet " & Me._Conjunto.IDConjunto & " esta en movimiento en conjunto tarea"
                         End If
                     Else
-                        Me._Err = Me._Conjunto.Err
-                        Me._ErrorStr = Me._Conjunto.ErrorStr
+                        Me._Err = .Err
+                        Me._ErrorStr = .ErrorStr
                     End If
                 End If
             Else
-                Me._Err = Me._Conjunto.Err
-                Me._ErrorStr = Me._Conjunto.ErrorStr
+                Me._Err = .Err
+                Me._ErrorStr = .ErrorStr
             End If
         End With
         oConjuntoTarea = Nothing
