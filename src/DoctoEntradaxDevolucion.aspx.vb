@@ -33,8 +33,7 @@ Partial Class doc_DoctoEntradaXDevolucion
 
     Private Sub Grid(ByVal _DocumentoSalida As DocumentoSalida_Class)
 
-        ' Only reached from AplicaFiltro when txtBodegaID is not empty. Non-numeric text makes the
-        ' conversion throw.
+        ' Only reached from AplicaFiltro when txtBodegaID holds a number.
         _DocumentoSalida.IDBodega = CType(txtBodegaID.Text, Long)
         _DocumentoSalida.IDCompania = CType(Session("Cia"), Long)
 
@@ -165,8 +164,9 @@ Partial Class doc_DoctoEntradaXDevolucion
 
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
 
-        ' With no warehouse the description is cleared and the grid is left as it is.
-        If txtBodegaID.Text <> Nothing Then
+        ' With no warehouse, or a non-numeric one, the description is cleared and the grid is left
+        ' as it is.
+        If txtBodegaID.Text <> Nothing AndAlso IsNumeric(txtBodegaID.Text) Then
             txtBodegaDesc.Text = Bodega_Class.readIndex(CType(txtBodegaID.Text, Long))
             If _CampoOrdena = Nothing Then
                 refreshGrid()
@@ -183,7 +183,7 @@ Partial Class doc_DoctoEntradaXDevolucion
         Dim oVariable As New VariablesPC_Class
 
         txtBodegaID.Text = oVariable.ObtieneValor(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString + ".IDBodega")
-        txtBodegaID.Text = CStr(1)
+        If txtBodegaID.Text = Nothing Then txtBodegaID.Text = CStr(1)
 
         oVariable = Nothing
 
