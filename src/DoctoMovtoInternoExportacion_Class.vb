@@ -19,7 +19,7 @@ Public Class DoctoMovtoInternoExportacion_Class
 
     ''' <summary>
     ''' Setting Comando also turns on _EsTransaccion, and it stays on. From then on, Agrega,
-    ''' Modifica, Selecciona and CuentaPorCondicion all run on that command.
+    ''' Modifica, Elimina, Selecciona and CuentaPorCondicion all run on that command.
     ''' </summary>
     Property Comando() As Object
         Get
@@ -215,13 +215,17 @@ Public Class DoctoMovtoInternoExportacion_Class
         Return SQL
     End Function
     ''' <summary>
-    ''' Deletion always runs on its own connection through EjecutaDB(SQL), even when Comando has
-    ''' been set, so it is not part of that transaction.
+    ''' Deletion runs on Comando when it has been set, so it is part of that transaction;
+    ''' otherwise it runs on its own connection through EjecutaDB(SQL).
     ''' </summary>
     Private Sub _Elimina(ByVal TipoEliminacion As TipoEliminacion)
         Dim Db As Object = TipoDB("strConnInterfaz")
         Dim SQL As String = _CreaCadenaEliminacion(TipoEliminacion)
-        Db.EjecutaDB(SQL)
+        If _EsTransaccion = True Then
+            Db.EjecutaDB(SQL, Me.Comando)
+        Else
+            Db.EjecutaDB(SQL)
+        End If
         Me._Err = Db.Err
         Me._ErrorStr = Db.ErrorStr
     End Sub
@@ -341,6 +345,8 @@ Public Class DoctoMovtoInternoExportacion_Class
             Ds = Db.SeleccionaDB(SQL, "DocumentoIngresoExportacion")
         End If
         If Not Db.err Then
+            _Err = Db.Err
+            _ErrorStr = Db.ErrorStr
             Dt = Ds.Tables(0)
             If Dt.Rows.Count > 0 Then
                 ' A NULL count becomes Nothing, which converts to 0 in the Integer.
