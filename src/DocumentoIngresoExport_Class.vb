@@ -302,10 +302,10 @@ Public Class DocumentoIngresoExport_Class
 
         lComandoSQL = "SELECT DI.IDDocumentoIngreso, DI.IDBodega, DI.IDCompania, DI.IDTipoIngreso, DI.IDEstadoIngreso, DI.IDProcedencia,"
         lComandoSQL = lComandoSQL & " DI.IDOrigen, DI.IDCondicionIngreso, DI.IDDestino, DI.DocumentoReferencia, DI.DocumentoAlternativo, DI.FechaDocumento,"
-        lComandoSQL = lComandoSQL & " DI.FechaInicio, DI.FechaFin, DeI.Observacion, DeI.Nota1, DI.Nota2, DI.IDEstadoInterfaz, DI.DateTime, DI.IDClaseMotivoAjuste, DI.IDMotivoAjuste,"
+        lComandoSQL = lComandoSQL & " DI.FechaInicio, DI.FechaFin, DI.Observacion, DI.Nota1, DI.Nota2, DI.IDEstadoInterfaz, DI.DateTime, DI.IDClaseMotivoAjuste, DI.IDMotivoAjuste,"
         lComandoSQL = lComandoSQL & " DeI.IDDetalleIngreso,DeI.IDProducto, DeI.IDEstadoIngreso, DeI.LoteFabricante, DeI.LoteProveedor, DeI.FacturaOriginal,"
         lComandoSQL = lComandoSQL & " DeI.NumeroPartidaOriginal, DeI.FechaFactura, DeI.FechaCaducidad, DeI.CantidadImportada, DeI.CantidadPedida, DeI.CantidadRecibida,"
-        lComandoSQL = lComandoSQL & " DeI.CantidadAduana, DeI.Precio, DeI.Costo, DeI.Importe,DeI.IVA,DeI.IEPS,DeI.Observacion,DeI.Nota1,DeI.Nota2,DeI.IDEstadoCalidad"
+        lComandoSQL = lComandoSQL & " DeI.CantidadAduana, DeI.Precio, DeI.Costo, DeI.Importe,DeI.IVA,DeI.IEPS,DeI.Observacion AS ObservacionDetalle,DeI.Nota1 AS Nota1Detalle,DeI.Nota2 AS Nota2Detalle,DeI.IDEstadoCalidad"
         ' The join also matches IDEstadoInterfaz, so a header whose lines have all left state 1
         ' returns no rows and does not appear.
         lComandoSQL = lComandoSQL & " FROM DocumentoIngresoExportacion DI(NOLOCK)"
@@ -490,9 +490,9 @@ Public Class DocumentoIngresoExport_Class
                         lListaDetalleIngreso(lIndiceDetalle).Importe = IIf(lData.Rows(lRow).IsNull("Importe"), Nothing, lData.Rows(lRow)("Importe"))
                         lListaDetalleIngreso(lIndiceDetalle).IVA = IIf(lData.Rows(lRow).IsNull("IVA"), Nothing, lData.Rows(lRow)("IVA"))
                         lListaDetalleIngreso(lIndiceDetalle).IEPS = IIf(lData.Rows(lRow).IsNull("IEPS"), Nothing, lData.Rows(lRow)("IEPS"))
-                        lListaDetalleIngreso(lIndiceDetalle).Observacion = IIf(lData.Rows(lRow).IsNull("Observacion"), Nothing, lData.Rows(lRow)("Observacion"))
-                        lListaDetalleIngreso(lIndiceDetalle).Nota1 = IIf(lData.Rows(lRow).IsNull("Nota1"), Nothing, lData.Rows(lRow)("Nota1"))
-                        lListaDetalleIngreso(lIndiceDetalle).Nota2 = IIf(lData.Rows(lRow).IsNull("Nota2"), Nothing, lData.Rows(lRow)("Nota2"))
+                        lListaDetalleIngreso(lIndiceDetalle).Observacion = IIf(lData.Rows(lRow).IsNull("ObservacionDetalle"), Nothing, lData.Rows(lRow)("ObservacionDetalle"))
+                        lListaDetalleIngreso(lIndiceDetalle).Nota1 = IIf(lData.Rows(lRow).IsNull("Nota1Detalle"), Nothing, lData.Rows(lRow)("Nota1Detalle"))
+                        lListaDetalleIngreso(lIndiceDetalle).Nota2 = IIf(lData.Rows(lRow).IsNull("Nota2Detalle"), Nothing, lData.Rows(lRow)("Nota2Detalle"))
                         lListaDetalleIngreso(lIndiceDetalle).IDEstadoCalidad = IIf(lData.Rows(lRow).IsNull("IDEstadoCalidad"), Nothing, lData.Rows(lRow)("IDEstadoCalidad"))
                         lListaDetalleIngreso(lIndiceDetalle).IDEstadoInterfaz = IIf(lData.Rows(lRow).IsNull("IDEstadoInterfaz"), Nothing, lData.Rows(lRow)("IDEstadoInterfaz"))
 
