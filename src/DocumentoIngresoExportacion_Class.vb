@@ -361,7 +361,11 @@ Public Class DocumentoIngresoExportacion_Class
         cConn = TipoDB("strConnInterfaz")
         cSQL = _CreaCadenaEliminacion(TipoEliminacion)
 
-        cConn.EjecutaDB(cSQL)
+        If _EsTransaccion Then
+            cConn.EjecutaDB(cSQL, Comando)
+        Else
+            cConn.EjecutaDB(cSQL)
+        End If
         _Err = cConn.Err()
         _ErrorStr = cConn.ErrorStr()
     End Sub
