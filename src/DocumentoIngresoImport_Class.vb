@@ -323,9 +323,9 @@ Public Class DocumentoIngresoImport_Class
             narchivo = "SELECT IDDocumentoIngreso FROM DocumentoIngreso where IDDocumentoIngreso='" & SqlTexto(lista(cont).IDDocumentoIngreso) & "'"
             DataW.ObtienePrimerUltimoDato(narchivo)
             If DataW.PrimerValorConsulta = Nothing Then
-                ValidaDocumentoIngreso = Nothing
+                ' A missing document adds nothing and keeps the IDs already collected.
             Else
-                If cont > 0 Then ValidaDocumentoIngreso = " El Documento ya existe "
+                If ValidaDocumentoIngreso = "" Then ValidaDocumentoIngreso = " El Documento ya existe "
 
                 ValidaDocumentoIngreso = ValidaDocumentoIngreso & lista(cont).IDDocumentoIngreso & ","
             End If
