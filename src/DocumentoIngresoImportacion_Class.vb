@@ -301,7 +301,6 @@ Public Class DocumentoIngresoImportacion_Class
         StrSQL = StrSQL & IDEstadoInterfaz.ToString & ","
         StrSQL = StrSQL & FormateaFechaHora(FechaHora) + ")"
 
-        DB.EjecutaQuery(StrSQL)
         If _EsTransaccion Then
             DB.EjecutaDB(StrSQL, Comando)
         Else
