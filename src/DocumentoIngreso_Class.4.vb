@@ -38,7 +38,7 @@ Partial Public Class DocumentoIngreso_Class
 
                 cad += "SELECT DI.IDDocumentoIngreso, DI.DocumentoReferencia, DI.IDOrigen,"
                 cad += " O.Nombre NombreOrigen, DI.IDDestino, D.Nombre NombreDestino,"
-                cad += " DetI.FacturaOriginal, DetI.IDDetalleIngreso, DetI.IDProducto, P.Nombre NombreProducto, NULL CantidadDisponible,NULL CantidadImportada,"
+                cad += " DetI.FacturaOriginal, DetI.IDDetalleIngreso, DetI.IDProducto, P.Nombre NombreProducto, NULL CantidadDisponible,"
                 cad += " DetI.LoteProveedor,"
 
             Case DocumentoIngreso_Class.OpcionConsulta.SeleccionaTotalDoctosAgrupadoOrigen, DocumentoIngreso_Class.OpcionConsulta.SeleccionaTotalDoctosSFAgrupadoOrigen
