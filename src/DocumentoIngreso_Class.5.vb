@@ -25,8 +25,8 @@ Partial Public Class DocumentoIngreso_Class
         cad += " Origen AS O ON DI.IDOrigen = O.IDOrigen "
         ' Only these two options need a destination. Every other option keeps documents without a
         ' destination through the LEFT OUTER JOIN.
-        If OpcionConsulta = OpcionConsulta.SeleccionaTotalDoctosAgrupadoDestino _
-            Or OpcionConsulta = OpcionConsulta.SeleccionaTotalDoctosAgrupadoDestinoProducto Then
+        If OpcionConsulta = OpcionConsulta.SeleccionaTotalDoctosSFAgrupadoDestino _
+            Or OpcionConsulta = OpcionConsulta.SeleccionaTotalDoctosSFAgrupadoDestinoProducto Then
             cad += " INNER JOIN Destino AS D ON DI.IDDestino = D.IDDestino "
         Else
             cad += " LEFT OUTER JOIN Destino AS D ON DI.IDDestino = D.IDDestino "
