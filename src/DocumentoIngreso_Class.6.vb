@@ -13,23 +13,23 @@ Partial Public Class DocumentoIngreso_Class
         CadSQL = CadProducto
         If IDBodega <> 0 Then CadSQL += " AND vDIAD.IDBodega = " & IDBodega.ToString
         If IDCompania <> 0 Then CadSQL += " AND vDIAD.IDCompania = " & IDCompania.ToString
-        If IDDocumentoIngreso <> Nothing Then CadSQL += " AND vDIAD.IDDocumentoIngreso = '" & IDDocumentoIngreso & "'"
-        If IDOrigen <> Nothing Then CadSQL += " AND vDIAD.IDOrigen = '" & IDOrigen & "'"
+        If IDDocumentoIngreso <> Nothing Then CadSQL += " AND vDIAD.IDDocumentoIngreso = '" & Replace(IDDocumentoIngreso, "'", "''") & "'"
+        If IDOrigen <> Nothing Then CadSQL += " AND vDIAD.IDOrigen = '" & Replace(IDOrigen, "'", "''") & "'"
         Select Case OpcionConsulta
             Case DocumentoIngreso_Class.OpcionConsulta.SeleccionaCuentaDoctosAgrupadoDocto
                 If IDDestino <> Nothing Then _
-                    CadSQL += " AND (vDIAD.IDDestino = '" & IDDestino & "' OR " & _
-                                    "vDIAD.IDDocumentoIngreso IN (SELECT DISTINCT IDDocumentoIngreso FROM DistribucionIngreso WHERE IDDestino =  '" & IDDestino & "'))"
+                    CadSQL += " AND (vDIAD.IDDestino = '" & Replace(IDDestino, "'", "''") & "' OR " & _
+                                    "vDIAD.IDDocumentoIngreso IN (SELECT DISTINCT IDDocumentoIngreso FROM DistribucionIngreso WHERE IDDestino =  '" & Replace(IDDestino, "'", "''") & "'))"
             Case DocumentoIngreso_Class.OpcionConsulta.SeleccionaCuentaDoctosAgrupadoOrigen
                 If IDDestino <> Nothing Then _
-                    CadSQL += " AND (vDIAD.IDDestino = '" & IDDestino & "' OR " & _
-                                    "vDIAD.IDDocumentoIngreso IN (SELECT DISTINCT IDDocumentoIngreso FROM DistribucionIngreso WHERE IDDestino =  '" & IDDestino & "'))"
+                    CadSQL += " AND (vDIAD.IDDestino = '" & Replace(IDDestino, "'", "''") & "' OR " & _
+                                    "vDIAD.IDDocumentoIngreso IN (SELECT DISTINCT IDDocumentoIngreso FROM DistribucionIngreso WHERE IDDestino =  '" & Replace(IDDestino, "'", "''") & "'))"
             Case DocumentoIngreso_Class.OpcionConsulta.SeleccionaCuentaDoctosAgrupadoDestino
                 If IDDestino <> Nothing Then _
-                    CadSQL += " AND (vDIAD.IDDestino = '" & IDDestino & "' OR " & _
-                                    "vDIAD.IDDocumentoIngreso IN (SELECT DISTINCT IDDocumentoIngreso FROM DistribucionIngreso WHERE IDDestino =  '" & IDDestino & "'))"
+                    CadSQL += " AND (vDIAD.IDDestino = '" & Replace(IDDestino, "'", "''") & "' OR " & _
+                                    "vDIAD.IDDocumentoIngreso IN (SELECT DISTINCT IDDocumentoIngreso FROM DistribucionIngreso WHERE IDDestino =  '" & Replace(IDDestino, "'", "''") & "'))"
             Case DocumentoIngreso_Class.OpcionConsulta.SeleccionaCuentaDoctosAgrupadoDistribucionIngreso
-                If IDDestino <> Nothing Then CadSQL += " AND vDIAD.IDDestino = '" & IDDestino & "'"
+                If IDDestino <> Nothing Then CadSQL += " AND vDIAD.IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
         End Select
         If FechaInicial <> Nothing Then CadSQL += " AND fTDIA.FechaHoraMin >= " & FormateaFecha(FechaInicial)
         If FechaFinal <> Nothing Then CadSQL += " AND fTDIA.FechaHoraMin < " & FormateaFecha(FechaFinal)
@@ -60,10 +60,10 @@ Partial Public Class DocumentoIngreso_Class
         If IDCompania <> Nothing Then CadSQL = CadSQL + " AND DI.IDCompania = " + IDCompania.ToString
         ' Filtas los documentos de la lista del usuario
         CadSQL += " AND DI.IDDocumentoIngreso IN (SELECT Valor FROM VariablesPC"
-        CadSQL = CadSQL + " WHERE IDUsuario = '" + IDUsuario + "'"
-        CadSQL = CadSQL + " AND NombreVariable LIKE '" + NombreVariable + "%')"
+        CadSQL = CadSQL + " WHERE IDUsuario = '" + Replace(IDUsuario, "'", "''") + "'"
+        CadSQL = CadSQL + " AND NombreVariable LIKE '" + Replace(NombreVariable, "'", "''") + "%')"
 
-        If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
+        If CampoOrdena = Nothing OrElse TipoOrdena = Nothing OrElse Not _OrdenValido() Then
             CadSQL += " ORDER BY IDDocumentoIngreso"
         Else
             CadSQL = CadSQL + " ORDER BY " + CampoOrdena + " " + TipoOrdena
@@ -92,14 +92,17 @@ Partial Public Class DocumentoIngreso_Class
         If IDCompania <> Nothing Then CadSQL = CadSQL + " AND DI.IDCompania = " + IDCompania.ToString
         ' Filtas los documentos de la lista del usuario
         CadSQL += " AND DI.IDDocumentoIngreso IN (SELECT Valor FROM VariablesPC"
-        CadSQL = CadSQL + " WHERE IDUsuario = '" + IDUsuario + "'"
-        CadSQL = CadSQL + " AND NombreVariable LIKE '" + NombreVariable + "%')"
-        If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
+        CadSQL = CadSQL + " WHERE IDUsuario = '" + Replace(IDUsuario, "'", "''") + "'"
+        CadSQL = CadSQL + " AND NombreVariable LIKE '" + Replace(NombreVariable, "'", "''") + "%')"
+        If CampoOrdena = Nothing OrElse TipoOrdena = Nothing OrElse Not _OrdenValido() Then
             CadSQL += " ORDER BY IDDocumentoIngreso"
         Else
             CadSQL = CadSQL + " ORDER BY " + CampoOrdena + " " + TipoOrdena
         End If
         Return CadSQL
+    End Function
+    Private Function _OrdenValido() As Boolean
+        Return _EsIdentificadorOrden(Trim(CampoOrdena)) And (UCase(Trim(TipoOrdena)) = "ASC" Or UCase(Trim(TipoOrdena)) = "DESC")
     End Function
     Private Function _CreaCadenaSeleccionaCargoRutaVigente() As String
         Dim CadSQL As String
@@ -270,7 +273,7 @@ Partial Public Class DocumentoIngreso_Class
         cadSQL += " CondicionIngreso AS CI ON DI.IDCondicionIngreso = CI.IDCondicionIngreso LEFT OUTER JOIN"
         cadSQL += " Destino AS D ON DI.IDDestino = D.IDDestino"
         cadSQL += " /*, DesgloseIngresoFactura DE*/ "
-        cadSQL = cadSQL + " WHERE DI.IDDocumentoIngreso = '" + IDDocumentoIngreso + "'"
+        cadSQL = cadSQL + " WHERE DI.IDDocumentoIngreso = '" + Replace(IDDocumentoIngreso, "'", "''") + "'"
         If _EsTransaccion Then
             _SeleccionaDesgloseIngreso = objDB.SeleccionaDB(cadSQL, "DocumentoIngreso", Comando)
         Else
