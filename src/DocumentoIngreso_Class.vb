@@ -233,7 +233,7 @@ Partial Public Class DocumentoIngreso_Class
             Return _IDClaseMotivoAjuste
         End Get
         Set(ByVal Value As String)
-            _IDClaseMotivoAjuste = Value
+            _IDClaseMotivoAjuste = IIf(String.IsNullOrEmpty(Value), 0, Value)
         End Set
     End Property
 
@@ -242,7 +242,7 @@ Partial Public Class DocumentoIngreso_Class
             Return _IDMotivoAjuste
         End Get
         Set(ByVal Value As String)
-            _IDMotivoAjuste = Value
+            _IDMotivoAjuste = IIf(String.IsNullOrEmpty(Value), 0, Value)
         End Set
     End Property
 
@@ -479,8 +479,8 @@ Partial Public Class DocumentoIngreso_Class
         ConsultaSQL = ConsultaSQL + IIf(Observacion = Nothing, "NULL", "'" + Replace(Observacion, "'", "''") + "'") + ","
         ConsultaSQL = ConsultaSQL + IIf(Nota1 = Nothing, "NULL", "'" + Replace(Nota1, "'", "''") + "'") + ","
         ConsultaSQL = ConsultaSQL + IIf(Nota2 = Nothing, "NULL", "'" + Replace(Nota2, "'", "''") + "'") + ","
-        ConsultaSQL = ConsultaSQL + IIf(IDClaseMotivoAjuste = Nothing, "NULL", IDClaseMotivoAjuste) + ","
-        ConsultaSQL = ConsultaSQL + IIf(IDMotivoAjuste = Nothing, "NULL", IDMotivoAjuste) + ")"
+        ConsultaSQL = ConsultaSQL + IIf(_IDClaseMotivoAjuste = 0, "NULL", _IDClaseMotivoAjuste.ToString) + ","
+        ConsultaSQL = ConsultaSQL + IIf(_IDMotivoAjuste = 0, "NULL", _IDMotivoAjuste.ToString) + ")"
         '-----------------------------------------------------------------------------
         'Ejecuta la consulta SQL en La Base de Datos.
         '-----------------------------------------------------------------------------
