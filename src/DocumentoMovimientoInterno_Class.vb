@@ -695,10 +695,10 @@ Public Class DocumentoMovimientoInterno_Class
         End If
         strSQL += _CreaAgrupadoDoctos(OpcionConsulta)
 
-        ' Falls back to ordering by the document key when no sort is given, so _CadenaOrdena never
-        ' runs without a column.
+        ' Falls back to ordering by the document key (by date for the reason groupings, which do not
+        ' group by the key) when no sort is given, so _CadenaOrdena never runs without a column.
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            strSQL += " ORDER BY DMI.IDDocumentoMovimientoInterno"
+            strSQL += IIf(OpcionConsulta = OpcionConsulta.SeleccionaTotalDoctosAgrupadoDocto, " ORDER BY DMI.IDDocumentoMovimientoInterno", " ORDER BY DMI.FechaDocumento")
         Else
             strSQL = strSQL & _CadenaOrdena()
         End If
@@ -1126,7 +1126,7 @@ Public Class DocumentoMovimientoInterno_Class
 
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
 
-        _ComboBusqueda("IDDocumentoMovimientoInterno, IDBodega, Bodega, IDMotivoAjuste, MotivoAjuste, IDMotivoControlCalidad, ControlCalidad, DocumentoReferencia", ddlBusqueda)
+        _ComboBusqueda("IDDocumentoMovimientoInterno, IDBodega, Bodega, IDMotivoAjuste, MotivoAjuste, IDMotivoControlCalidad, MotivoControlCalidad, DocumentoReferencia", ddlBusqueda)
 
     End Sub
 
