@@ -262,6 +262,7 @@ Public Class DocumentoSalidaExport_Class
         If IDTipoSalida <> Nothing Then
             Sql = Sql & " AND DS.IDTipoSalida = " & IDTipoSalida.ToString & ""
         End If
+        Sql += " ORDER BY DS.IDCompania,DS.IDDocumentoSalida,DeS.IDDetalleSalida,DeS.IDSubDetalleSalida"
         ' The connection is switched to the interface database before the query runs. Err and
         ' ErrorStr keep the outcome of this call until the next query.
         db.CambiaCadenaConexionInterfaz()
@@ -293,7 +294,7 @@ Public Class DocumentoSalidaExport_Class
             Sql = Sql & " AND DS.IDCompania = '" & Replace(IDCompania.ToString, "'", "''") & "'"
         End If
         If IDTipoSalida <> Nothing Then
-            Sql = Sql & " AND DS.IDTipoIngreso = " & IDTipoSalida.ToString & ""
+            Sql = Sql & " AND DS.IDTipoSalida = " & IDTipoSalida.ToString & ""
         End If
         db.CambiaCadenaConexionInterfaz()
         _SeleccionaDocumentoSalidaPendienteSQL = db.ObtienConsulta(Sql)
@@ -323,7 +324,7 @@ Public Class DocumentoSalidaExport_Class
             Sql = Sql & " AND DS.IDCompania = '" & Replace(IDCompania.ToString, "'", "''") & "'"
         End If
         If IDTipoSalida <> Nothing Then
-            Sql = Sql & " AND DS.IDTipoIngreso = " & IDTipoSalida.ToString & ""
+            Sql = Sql & " AND DS.IDTipoSalida = " & IDTipoSalida.ToString & ""
         End If
         db.CambiaCadenaConexionInterfaz()
         _SeleccionaTipoSalidaPendientes = db.ObtienConsulta(Sql)
@@ -615,6 +616,8 @@ Public Class DocumentoSalidaExport_Class
 
         db.CambiaCadenaConexionInterfaz()
         db.EjecutaQuery(Sql)
+        _Err = db.Err()
+        _ErrorStr = db.ErrorStr
         db = Nothing
     End Sub
 
