@@ -24,7 +24,7 @@ Public Class DocumentoSalidaExportacionHist_Class
             Return _Comando
         End Get
         Set(ByVal Value As Object)
-            ' Setting a command makes inserts, updates, selects and counts run on it.
+            ' Setting a command makes inserts, updates, deletes, selects and counts run on it.
             ' _EsTransaccion is never cleared, so this object cannot go back to running on its own
             ' connection.
             Me._Comando = Value
@@ -124,7 +124,7 @@ Public Class DocumentoSalidaExportacionHist_Class
         strSQL = strSQL & FormateaFecha(Me.FechaDocumento) & ","
         strSQL = strSQL & FormateaFecha(Me.FechaInicio) & ","
         strSQL = strSQL & FormateaFecha(Me.FechaFin) & ","
-        strSQL = strSQL & IIf(Me.Cantidad = Nothing, "NULL", Me.Cantidad.ToString) & ","
+        strSQL = strSQL & IIf(Me.Cantidad = Nothing, "NULL", Me.Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         strSQL = strSQL & IIf(Me.FechaCaducidad = Nothing, "NULL", FormateaFecha(Me.FechaCaducidad)) & ","
         strSQL = strSQL & IIf(Me.Observacion = Nothing, "NULL", "'" & Replace(Me.Observacion, "'", "''") & "'") & ","
         strSQL = strSQL & IIf(Me.Nota1 = Nothing, "NULL", "'" & Replace(Me.Nota1, "'", "''") & "'") & ","
@@ -165,8 +165,12 @@ Public Class DocumentoSalidaExportacionHist_Class
     Private Sub _Elimina(ByVal TipoEliminacion As TipoEliminacion)
         Dim objDB As Object = TipoDB("strConnInterfaz")
         Dim strSQL As String = _CreaCadenaEliminacion(TipoEliminacion)
-        ' Runs without Comando even when one has been set.
-        objDB.EjecutaDB(strSQL)
+        ' Runs on Comando when one has been set.
+        If _EsTransaccion Then
+            objDB.EjecutaDB(strSQL, Comando)
+        Else
+            objDB.EjecutaDB(strSQL)
+        End If
         Me._Err = objDB.Err
         Me._ErrorStr = objDB.ErrorStr
     End Sub
