@@ -60,7 +60,7 @@ Public Class DocumentoSalidaExportacion_Class
         Set(value As Object)
             _Comando = value
             ' Any assignment turns transaction mode on, even assigning Nothing, and nothing turns
-            ' it off. After that, inserts, updates, selects and counts are passed this command.
+            ' it off. After that, inserts, updates, deletes, selects and counts are passed this command.
             _EsTransaccion = True
         End Set
     End Property
@@ -455,8 +455,11 @@ Public Class DocumentoSalidaExportacion_Class
 
         strSQL = _CreaCadenaEliminacion(TipoEliminacion)
 
-        ' The Comando command is not passed to this call.
-        nConn.EjecutaDB(strSQL)
+        If _EsTransaccion Then
+            nConn.EjecutaDB(strSQL, Comando)
+        Else
+            nConn.EjecutaDB(strSQL)
+        End If
 
         _Err = nConn.Err
         _ErrorStr = nConn.ErrorStr
@@ -595,13 +598,15 @@ Public Class DocumentoSalidaExportacion_Class
         End If
 
         If Not nConn.err Then
+            _Err = nConn.Err
+            _ErrorStr = nConn.ErrorStr
             oDt = oDs.Tables(0)
             If oDt.Rows.Count > 0 Then
                 ' A NULL count becomes Nothing, which reads as 0 once stored in an Integer.
                 vReg = IIf(oDt.Rows(0).IsNull("nRegistros"), Nothing, oDt.Rows(0).Item("nRegistros"))
             End If
         Else
-            ' _Err and _ErrorStr are only copied here, when the count fails.
+            ' _Err and _ErrorStr are copied here when the count fails.
             _Err = nConn.Err
             _ErrorStr = nConn.ErrorStr
         End If
