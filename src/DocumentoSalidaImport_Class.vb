@@ -256,7 +256,7 @@ Public Class DocumentoSalidaImport_Class
             query &= FormateaFecha(Me.FechaDocumento) & ","
             query &= FormateaFecha(Me.FechaInicio) & ","
             query &= IIf(Me.FechaFin = Nothing, FormateaFecha(Now.AddDays(modSumaDiasFechaFinS)), FormateaFecha(Me.FechaFin.AddDays(modSumaDiasFechaFinS))) & ","
-            query &= IIf(Me.Cantidad = Nothing, "NULL", Me.Cantidad.ToString()) & ","
+            query &= IIf(Me.Cantidad = Nothing, "NULL", Me.Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
             query &= IIf(Me.FechaCaducidad = Nothing, "NULL", FormateaFecha(Me.FechaCaducidad)) & ","
             query &= IIf(Me.Observacion = Nothing, "NULL", "'" & Comillas(Me.Observacion) & "'") & ","
             query &= IIf(Me.Nota1 = Nothing, "NULL", "'" & Comillas(Me.Nota1) & "'") & ","
