@@ -7,6 +7,7 @@ Partial Public Class DocumentoSalida_Class
         Cadena = "SELECT DS.IDDocumentoSalida, DS.DocumentoReferencia, DS.DocumentoAlternativo, " +
             "DS.IDDestino, D.Nombre AS NombreDestino, DS.FechaInicio, DS.FechaFin"
         Cadena += " FROM DocumentoSalida AS DS INNER JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
+        Cadena += " LEFT OUTER JOIN TipoSalida AS TS ON DS.IDTipoSalida = TS.IDTipoSalida"
         Cadena += " WHERE DS.IDBodega = " + Me.IDBodega.ToString
         Cadena += " AND DS.IDCompania = " + Me.IDCompania.ToString
         If Me.IDOrigen <> Nothing Then Cadena += " AND DS.IDOrigen = '" + Me.IDOrigen + "'"
@@ -16,19 +17,19 @@ Partial Public Class DocumentoSalida_Class
         'SELECCIONA SEGUN EL CAMPO DE BUSQUEDA
         Select Case Me.CampoBusca
             Case "IDDocumentoSalida"
-                Cadena += " AND DS.IDDocumentoSalida LIKE '" + Me.ValorBusca + "%'"
+                Cadena += " AND DS.IDDocumentoSalida LIKE '" + Replace(Me.ValorBusca, "'", "''") + "%'"
             Case "IDTipoSalida"
-                Cadena += " AND DS.IDTipoSalida = " + Me.ValorBusca
+                Cadena += " AND DS.IDTipoSalida = '" + Replace(Me.ValorBusca, "'", "''") + "'"
             Case "TipoSalida"
-                Cadena += " AND TS.Nombre LIKE '" + Me.ValorBusca + "%'"
+                Cadena += " AND TS.Nombre LIKE '" + Replace(Me.ValorBusca, "'", "''") + "%'"
             Case "IDDestino"
-                Cadena += " AND DS.IDDestino LIKE '" + Me.ValorBusca + "%'"
+                Cadena += " AND DS.IDDestino LIKE '" + Replace(Me.ValorBusca, "'", "''") + "%'"
             Case "Destino"
-                Cadena += " AND D.Nombre LIKE '" + Me.ValorBusca + "%'"
+                Cadena += " AND D.Nombre LIKE '" + Replace(Me.ValorBusca, "'", "''") + "%'"
             Case "IDOrigen"
-                Cadena += " AND DS.IDOrigen LIKE '" + Me.ValorBusca + "%'"
+                Cadena += " AND DS.IDOrigen LIKE '" + Replace(Me.ValorBusca, "'", "''") + "%'"
             Case "DocumentoReferencia"
-                Cadena += " AND DS.DocumentoReferencia LIKE '" + Me.ValorBusca + "%'"
+                Cadena += " AND DS.DocumentoReferencia LIKE '" + Replace(Me.ValorBusca, "'", "''") + "%'"
         End Select
 
         Cadena += " AND DS.IDDocumentosalida IN (SELECT IDDocumentoSalida"
@@ -207,7 +208,7 @@ Partial Public Class DocumentoSalida_Class
         Cadena += " GrupoProducto AS GP ON P.IDGrupoProducto = GP.IDGrupoProducto LEFT OUTER JOIN"
         Cadena += " FamiliaProducto AS FP ON P.IDFamiliaProducto = FP.IDFamiliaProducto INNER JOIN"
         Cadena += " LineaVenta AS LV ON P.IDLineaVenta = LV.IDLineaVenta LEFT OUTER JOIN"
-        Cadena += " InventarioBodega AS I ON DS.IDBodega = I.IDBodega AND DetS.IDCompania = I.IDCompania AND DetS.IDProducto = I.IDProducto"
+        Cadena += " InventarioBodega AS I ON DS.IDBodega = I.IDBodega AND DetS.IDCompania = I.IDCompania AND DetS.IDProducto = I.IDProducto AND I.IDEstadoCalidad = 'A'"
         Cadena += " WHERE DetS.IDEmbarque IS NULL"
         Cadena += " AND DetS.IDDetalleEmbarque IS NULL"
         If Not bHistorico Then
@@ -216,7 +217,6 @@ Partial Public Class DocumentoSalida_Class
             Cadena += " AND DetS.IDMotivoCancelacion = 4"
         End If
         Cadena += " AND (DetS.CantidadAsignada IS NULL OR (DetS.CantidadRequerida > DetS.CantidadAsignada))"
-        Cadena += " AND I.IDEstadoCalidad = 'A'"
         Cadena += " AND DS.IDBodega = " + Me.IDBodega.ToString
         Cadena += " AND DS.IDCompania = " + Me.IDCompania.ToString
         If Me.IDDestino <> Nothing Then Cadena += " AND DS.IDDestino = '" + Me.IDDestino + "'"
@@ -234,7 +234,7 @@ Partial Public Class DocumentoSalida_Class
         Cadena += " GROUP BY DetS.IDProducto, P.Nombre, ISNULL(I.Inventario,0) - ISNULL(I.Asignado,0)"
 
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
-            Cadena += " ORDER BY DS.IDProducto"
+            Cadena += " ORDER BY DetS.IDProducto"
         Else
             Cadena += " ORDER BY " + Me.CampoOrdena + " " + Me.TipoOrdena
         End If
