@@ -99,13 +99,16 @@ Partial Public Class DocumentoSalida_Class
         cad &= " WHERE DS.IDDocumentoSalida IN (SELECT DISTINCT DS.IDDocumentoSalida FROM DetalleSalida AS DS CROSS JOIN DetalleEmbarque AS DE"
         cad &= " WHERE (DS.IDEmbarque = DE.IDEmbarque"
         cad &= " AND DS.IDDetalleEmbarque = DE.IDDetalleEmbarque"
-        ' The shipment filters sit inside the first branch only. Lines with no shipment still
-        ' satisfy the OR branch whatever IDEmbarque or IDDetalleEmbarque holds.
+        ' The shipment filters are repeated in the OR branch. Lines with no shipment satisfy it
+        ' only when IDEmbarque and IDDetalleEmbarque add no filter.
         If Me.IDEmbarque <> Nothing Then cad &= " AND DS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "'"
         If Me.IDDetalleEmbarque <> 0 Then cad &= " AND DS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
         cad &= " AND DE.IDEstadoEmbarque < 7)"
         ' This closes the subquery, so from here DS again means DocumentoSalida.
-        cad &= " OR (DS.IDEmbarque IS NULL AND DS.IDDetalleEmbarque IS NULL) )"
+        cad &= " OR (DS.IDEmbarque IS NULL AND DS.IDDetalleEmbarque IS NULL AND DS.IDMotivoCancelacion IS NULL"
+        If Me.IDEmbarque <> Nothing Then cad &= " AND DS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "'"
+        If Me.IDDetalleEmbarque <> 0 Then cad &= " AND DS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
+        cad &= ") )"
         If Me.IDBodega <> 0 Then cad &= " AND DS.IDBodega = " & Me.IDBodega.ToString
         If Me.IDCompania <> 0 Then cad &= " AND DS.IDCompania = " & Me.IDCompania.ToString
         If Me.IDEquipo <> 0 Then cad &= " AND EDS.IDEquipo = " & Me.IDEquipo.ToString
