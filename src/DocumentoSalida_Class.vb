@@ -604,7 +604,7 @@ Partial Public Class DocumentoSalida_Class
         sSQL &= FormateaFecha(_FechaFin) & ","
         ' Reads through the property, so the rounded quantity is inserted. A quantity of exactly
         ' zero goes in as NULL.
-        sSQL &= IIf(Cantidad = Nothing, "NULL", Cantidad.ToString) & ","
+        sSQL &= IIf(Cantidad = Nothing, "NULL", Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         ' An unset expiry equals the default Date value and becomes NULL. IIf evaluates both
         ' branches, so FormateaFecha still runs on that default.
         sSQL &= IIf(_FechaCaducidad = Nothing, "NULL", FormateaFecha(_FechaCaducidad)) & ","
