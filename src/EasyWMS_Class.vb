@@ -109,7 +109,7 @@ Public Class EasyWMS_Class
             Case TipoDato.Alfanumerico
                 _result = True
             Case TipoDato.Booleano
-                If _cadena = 1 Or _cadena = 0 Then
+                If IsNumeric(_cadena) AndAlso (_cadena = 1 Or _cadena = 0) Then
                     _result = True
                 End If
             Case Else
@@ -134,9 +134,9 @@ Public Class EasyWMS_Class
 
             Select Case _tipoDato
                 Case TipoDato.Alfanumerico
-                    ' PadRight never truncates. A value longer than _length widens the field and
-                    ' shifts every later column.
-                    _result = _cadena.PadRight(_length, " ")
+                    ' A value longer than _length is cut to _length so every later column keeps
+                    ' its position.
+                    _result = _cadena.PadRight(_length, " ").Substring(0, _length)
                 Case TipoDato.Numerico
                     Dim _valores() = _cadena.Split(".")
                     _result = _valores(0).ToString.PadLeft(_length, "0")
@@ -235,6 +235,7 @@ Public Class EasyWMS_Class
         ' path separator.
         Dim _RutaArchivo As String = System.Configuration.ConfigurationSettings.AppSettings.GetValues("strRutaArchivosWebS").GetValue(0) & _NombreArchivo & ".txt"
 
+        _Err = False
         FormateaLista(_Lista)
 
         If Not _Err Then
@@ -348,12 +349,15 @@ Public Class EasyWMS_Class
             fileContents = System.IO.File.ReadAllBytes(OrigenArchivo & NombreArchivo)
             'Copiamos la información al stream de conexión y cerramos
             Dim str As System.IO.Stream = conn.GetRequestStream()
-            str.Write(fileContents, 0, fileContents.Length)
-
-            ' Closing the request stream completes the upload. The local file is deleted only
-            ' after that step succeeds.
-            str.Close()
-            str.Dispose()
+            Try
+                str.Write(fileContents, 0, fileContents.Length)
+            Finally
+                ' Closing the request stream completes the upload. The local file is deleted only
+                ' after that step succeeds.
+                str.Close()
+                str.Dispose()
+            End Try
+            conn.GetResponse().Close()
 
             System.IO.File.Delete(OrigenArchivo & NombreArchivo)
 
@@ -361,6 +365,7 @@ Public Class EasyWMS_Class
             Return True
 
         Catch ex As Exception
+            conn.Abort()
             Return False
         End Try
 
