@@ -147,8 +147,8 @@ Public Class Empaque_Class
         sSQL = sSQL & IDTipoEmpaque.ToString & ","
         sSQL = sSQL & IDEstadoEmpaque.ToString & ",'"
         sSQL = sSQL & Replace(Nombre, "'", "''") & "',"
-        sSQL = sSQL & Peso.ToString & ","
-        sSQL = sSQL & Volumen.ToString & ","
+        sSQL = sSQL & Peso.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        sSQL = sSQL & Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         ' A string equal to Nothing is stored as NULL. In VB, an empty string also compares equal
         ' to Nothing, so "" becomes NULL too.
         sSQL = sSQL + IIf(Observacion = Nothing, "NULL", "'" & Replace(Observacion, "'", "''") & "'") + ","
@@ -186,8 +186,8 @@ Public Class Empaque_Class
         sSQL = sSQL & " IDTipoEmpaque   = " & IDTipoEmpaque.ToString & ","
         sSQL = sSQL & " IDEstadoEmpaque = " & IDEstadoEmpaque.ToString & ","
         sSQL = sSQL & " Nombre          = '" & Replace(Nombre, "'", "''") & "',"
-        sSQL = sSQL & " Peso            = " & Peso.ToString & ","
-        sSQL = sSQL & " Volumen         = " & Volumen.ToString & ","
+        sSQL = sSQL & " Peso            = " & Peso.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        sSQL = sSQL & " Volumen         = " & Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         sSQL = sSQL & " Observacion     = " + IIf(Observacion = Nothing, "NULL", "'" & Replace(Observacion, "'", "''") & "'") + ","
         sSQL = sSQL & " Nota1           = " + IIf(Nota1 = Nothing, "NULL", "'" & Replace(Nota1, "'", "''") & "'") + ","
         sSQL = sSQL & " Nota2           = " + IIf(Nota2 = Nothing, "NULL", "'" & Replace(Nota2, "'", "''") & "'")
@@ -266,17 +266,17 @@ Public Class Empaque_Class
                 ' Val reads leading digits only. "12abc" gives 12, and non-numeric text gives 0.
                 sSQL = sSQL & " AND E.IDTipoEmpaque = " & Val(ValorBusca)
             Case "TipoEmpaque"
-                sSQL = sSQL & " AND E.TipoEmpaque LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+                sSQL = sSQL & " AND TE.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDEstadoEmpaque"
                 sSQL = sSQL & " AND E.IDEstadoEmpaque = " & Val(ValorBusca)
             Case "EstadoEmpaque"
-                sSQL = sSQL & " AND E.EstadoEmpaque LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+                sSQL = sSQL & " AND EE.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "Nombre"
                 sSQL = sSQL & " AND E.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "Peso"
-                sSQL = sSQL & " AND E.Peso = " & Val(ValorBusca)
+                sSQL = sSQL & " AND E.Peso = " & Val(ValorBusca).ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case "Volumen"
-                sSQL = sSQL & " AND E.Volumen = " & Val(ValorBusca)
+                sSQL = sSQL & " AND E.Volumen = " & Val(ValorBusca).ToString(System.Globalization.CultureInfo.InvariantCulture)
         End Select
         If Not _OrdenValido() Then
             sSQL = sSQL + " ORDER BY IDEmpaque"
@@ -296,8 +296,8 @@ Public Class Empaque_Class
         Dim itblData As Data.DataTable
         ds = _SeleccionaLlave()
         If Not _Err Then
-            ' Only the first row is used. Observacion, Nota1 and Nota2 are not copied and keep
-            ' their current values.
+            ' Only the first row is used. A NULL Observacion, Nota1 or Nota2 is loaded as
+            ' Nothing.
             itblData = ds.Tables(0)
             If itblData.Rows.Count > 0 Then
                 IDEmpaque = itblData.Rows(0).Item("IDEmpaque")
@@ -308,6 +308,9 @@ Public Class Empaque_Class
                 Nombre = itblData.Rows(0).Item("Nombre")
                 Peso = itblData.Rows(0).Item("Peso")
                 Volumen = itblData.Rows(0).Item("Volumen")
+                Observacion = IIf(IsDBNull(itblData.Rows(0).Item("Observacion")), Nothing, itblData.Rows(0).Item("Observacion"))
+                Nota1 = IIf(IsDBNull(itblData.Rows(0).Item("Nota1")), Nothing, itblData.Rows(0).Item("Nota1"))
+                Nota2 = IIf(IsDBNull(itblData.Rows(0).Item("Nota2")), Nothing, itblData.Rows(0).Item("Nota2"))
             Else
                 _Err = True
                 _ErrorStr = "Falta información en la entidad Empaque para IDEmpaque " & IDEmpaque
