@@ -56,9 +56,14 @@ Partial Class EntidadABC_ABC
             ' An Identificador of "0" means a new entry that uses the ID typed in txtID. Any other
             ' value is the ID of the entry being edited, and the textbox is ignored.
             If Me.Page.Request.QueryString.Get("Identificador") = "0" Then
-                ' CInt raises an exception when the text is empty or not numeric. Maximo only
+                ' An empty or non-numeric text is reported to the user and nothing is saved. Maximo only
                 ' fills in a suggestion, and the user may overwrite it.
-                .ID = CInt(txtID.Text)
+                Try
+                    .ID = CInt(txtID.Text)
+                Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                    Common_Class.DisplayError(Me, "El identificador debe ser un número válido")
+                    Exit Sub
+                End Try
                 .Agrega()
             Else
                 .ID = CInt(Me.Page.Request.QueryString.Get("Identificador"))
