@@ -272,9 +272,9 @@ Public Class EntidadABCStr_Class
         If Not _Err Then
             dt = ds.Tables(0)
             ComboBox.Items.Clear()
-            ' The list always starts with a "Ninguno" item whose Value equals its text, so catalog
-            ' entries begin at index 1.
-            ComboBox.Items.Add("Ninguno")
+            ' When bNinguna is set, the list starts with a "Ninguno" item whose Value equals its text,
+            ' so catalog entries begin at index 1.
+            If bNinguna Then ComboBox.Items.Add("Ninguno")
             If dt.Rows.Count > 0 Then
                 For Each row In dt.Rows
                     ComboBox.Items.Add(row("Nombre"))
