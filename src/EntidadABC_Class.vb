@@ -317,9 +317,11 @@ Public Class EntidadABC_Class
             dtbConsulta = dtsConsulta.Tables(0)
 
             ComboBox.Items.Clear()
-            ' "Ninguno" is placed first with no explicit value, so its value is its text and real
-            ' entries start at index 1.
-            ComboBox.Items.Add("Ninguno")
+            ' When bNinguna is set, "Ninguno" is placed first with no explicit value, so its value
+            ' is its text and real entries start at index 1.
+            If bNinguna Then
+                ComboBox.Items.Add("Ninguno")
+            End If
             If dtbConsulta.Rows.Count > 0 Then
                 For Each dtrConsulta In dtbConsulta.Rows
                     ComboBox.Items.Add(dtrConsulta.Item("Nombre"))
