@@ -278,6 +278,9 @@ Public Class EntidadC_Class
     End Function
 
     Public Function SeleccionaLlave(Optional ByVal bNombre As Boolean = False) As DataSet
+        If Not bNombre Then
+            Return _SeleccionaLlave()
+        End If
         Return _SeleccionaLlave(bNombre)
     End Function
 
