@@ -90,13 +90,13 @@ Public Class EntidadImportacionABC_Class
         Objeto = TipoDB("strConnInterfaz")
 
         If Not bClase Then
-            SQLStr = "INSERT INTO " & _NombreTabla & " (" & _NombreCampo & ",Nombre)"
+            SQLStr = "INSERT INTO " & _NombreTabla & " (" & _NombreCampo & ",Nombre," & _NombreCampo1 & ",IDEstadoInterfaz,DateTime)"
             SQLStr = SQLStr & " VALUES ('"
             ' Single quotes in ID and Nombre are doubled so they stay inside the SQL string
             ' literal. Table and column names are not escaped and come only from the constructor.
             SQLStr = SQLStr & Replace(ID, "'", "''") & "',"
         Else
-            SQLStr = "INSERT INTO " & _NombreTabla & " (" & _NombreCampo & "," & _NombreCampo1 & ",Nombre)"
+            SQLStr = "INSERT INTO " & _NombreTabla & " (" & _NombreCampo & "," & _NombreCampo2 & ",Nombre," & _NombreCampo1 & ",IDEstadoInterfaz,DateTime)"
             SQLStr = SQLStr & " VALUES ('"
             SQLStr = SQLStr & Replace(ID, "'", "''") & "',"
             ' In the class variant, IDClase goes between the key and Nombre, following the order
@@ -271,8 +271,9 @@ Public Class EntidadImportacionABC_Class
         SQLStr = SQLStr & _CreaCuentaCondicion(OpcionCuenta)
 
         DataSet = Conexion.SeleccionaDB(SQLStr, Me._NombreTabla)
-        ' _Err is only set on failure, so a flag left from an earlier call survives a successful
-        ' count.
+        ' _Err and _ErrorStr are copied from the connection after every count.
+        _Err = Conexion.Err
+        _ErrorStr = Conexion.ErrorStr
         If Not Conexion.err Then
             DataTable = DataSet.Tables(0)
             If DataTable.Rows.Count > 0 Then
