@@ -103,6 +103,11 @@ Public Class EquipoUbicacion_ABC
     Private Function ValidaUbicacion() As Boolean
         Dim oUbi As Ubicacion_Class
 
+        If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDUbicacion.Text) Then
+            Common_Class.DisplayError(Me, "Capture una bodega y una ubicacion validas")
+            Return (False)
+        End If
+
         oUbi = New Ubicacion_Class
 
         oUbi.IDBodega = CInt(CLng(txtIDBodega.Text))
