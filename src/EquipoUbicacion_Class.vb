@@ -489,8 +489,9 @@ Public Class EquipoUbicacion_Class
         Else
             Ds = MiConexion.SeleccionaDB(StrSelect, "EquipoUbicacion")
         End If
-        ' _Err and _ErrorStr are written only on failure, so a successful count leaves any earlier
-        ' values in place.
+        ' _Err and _ErrorStr are copied from the connection after every count.
+        _Err = MiConexion.Err
+        _ErrorStr = MiConexion.ErrorStr
         If Not MiConexion.err Then
             Dt = Ds.Tables(0)
             If Dt.Rows.Count > 0 Then
@@ -525,6 +526,7 @@ Public Class EquipoUbicacion_Class
     End Function
 
     Public Function Selecciona(ByVal OpcionConsulta As OpcionConsulta) As DataSet
+        If OpcionConsulta = EquipoUbicacion_Class.OpcionConsulta.SeleccionaLlave Then Return _SeleccionaLlave()
         Return _Selecciona(CInt(OpcionConsulta))
     End Function
 
