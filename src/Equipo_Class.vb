@@ -518,8 +518,8 @@ Public Class Equipo_Class
         strSentencia = strSentencia & " E.NumeroEconomico, E.NumeroContenedores"
         strSentencia = strSentencia & " FROM Equipo AS E INNER JOIN"
         strSentencia = strSentencia & " TipoEquipo AS TE ON E.IDTipoEquipo = TE.IDTipoEquipo LEFT OUTER JOIN"
-        strSentencia = strSentencia & " Usuario AS U ON E.IDUsuario = U.IDUsuario CROSS JOIN"
-        strSentencia = strSentencia & " EstadoEquipo AS EE"
+        strSentencia = strSentencia & " Usuario AS U ON E.IDUsuario = U.IDUsuario LEFT OUTER JOIN"
+        strSentencia = strSentencia & " EstadoEquipo AS EE ON E.IDEstadoEquipo = EE.IDEstadoEquipo"
         ' This condition only gives the optional filters below a WHERE, so each can start with
         ' AND. Rows whose IDEstadoEquipo is NULL do not satisfy it.
         strSentencia = strSentencia & " WHERE E.IDEstadoEquipo = E.IDEstadoEquipo"
@@ -573,9 +573,9 @@ Public Class Equipo_Class
                 Me.IDTipoEquipo = CInt(dtTabla.Rows.Item(0).Item("IDTipoEquipo"))
                 Me.IDEstadoEquipo = CInt(dtTabla.Rows.Item(0).Item("IDEstadoEquipo"))
                 Me.IDUsuario = IIf(dtTabla.Rows.Item(0).IsNull("IDUsuario"), Nothing, dtTabla.Rows.Item(0).Item("IDUsuario"))
-                ' Nombre is read with CStr, so a NULL Nombre in the row raises an exception
-                ' instead of becoming Nothing.
-                Me.Nombre = CStr(dtTabla.Rows.Item(0).Item("Nombre"))
+                ' A NULL Nombre in the row becomes Nothing, as _Agrega stores an empty name as
+                ' NULL.
+                Me.Nombre = IIf(dtTabla.Rows.Item(0).IsNull("Nombre"), Nothing, dtTabla.Rows.Item(0).Item("Nombre"))
                 Me.Garantia = IIf(dtTabla.Rows.Item(0).IsNull("Garantia"), Nothing, dtTabla.Rows.Item(0).Item("Garantia"))
                 Me.FechaVenceGarantia = IIf(dtTabla.Rows.Item(0).IsNull("FechaVenceGarantia"), Nothing, dtTabla.Rows.Item(0).Item("FechaVenceGarantia"))
                 Me.FechaServicioAnterior = IIf(dtTabla.Rows.Item(0).IsNull("FechaServicioAnterior"), Nothing, dtTabla.Rows.Item(0).Item("FechaServicioAnterior"))
@@ -651,7 +651,7 @@ Public Class Equipo_Class
                 Me.IDTipoEquipo = CInt(dtTabla.Rows.Item(0).Item("IDTipoEquipo"))
                 Me.IDEstadoEquipo = CInt(dtTabla.Rows.Item(0).Item("IDEstadoEquipo"))
                 Me.IDUsuario = IIf(dtTabla.Rows.Item(0).IsNull("IDUsuario"), Nothing, dtTabla.Rows.Item(0).Item("IDUsuario"))
-                Me.Nombre = CStr(dtTabla.Rows.Item(0).Item("Nombre"))
+                Me.Nombre = IIf(dtTabla.Rows.Item(0).IsNull("Nombre"), Nothing, dtTabla.Rows.Item(0).Item("Nombre"))
                 Me.Garantia = IIf(dtTabla.Rows.Item(0).IsNull("Garantia"), Nothing, dtTabla.Rows.Item(0).Item("Garantia"))
                 Me.FechaVenceGarantia = IIf(dtTabla.Rows.Item(0).IsNull("FechaVenceGarantia"), Nothing, dtTabla.Rows.Item(0).Item("FechaVenceGarantia"))
                 Me.FechaServicioAnterior = IIf(dtTabla.Rows.Item(0).IsNull("FechaServicioAnterior"), Nothing, dtTabla.Rows.Item(0).Item("FechaServicioAnterior"))
@@ -704,7 +704,7 @@ Public Class Equipo_Class
         Dim bValida As Boolean = False
 
         ' Busqueda por IDEquipo
-        If IsNumeric(_IDEquipo) Then
+        If IsNumeric(_IDEquipo) AndAlso Math.Abs(Math.Round(CDbl(_IDEquipo))) <= Integer.MaxValue Then
             Me.IDEquipo = CInt(_IDEquipo)
             _SeleccionaProceso()
 
@@ -760,11 +760,18 @@ Public Class Equipo_Class
         Dim bValida As Boolean = False
 
         ' Busqueda por IDUsuario
+        Dim strNumeroSerie As String = Me.NumeroSerie
+        Dim strNumeroEconomico As String = Me.NumeroEconomico
+        Me.NumeroSerie = Nothing
+        Me.NumeroEconomico = Nothing
         Me.IDUsuario = _IDUsuario
         _SeleccionaProcesoGeneral()
 
         If Not Err Then
             bValida = True
+        Else
+            Me.NumeroSerie = strNumeroSerie
+            Me.NumeroEconomico = strNumeroEconomico
         End If
 
         Return bValida
@@ -806,13 +813,13 @@ Public Class Equipo_Class
                         If IDUsuario = _IDUsuario Then
                             _Err = Nothing
                             _ErrorStr = Nothing
+                            ' This branch saves state 2 and keeps the user already recorded.
+                            IDEstadoEquipo = 2
+                            _Modifica()
                         Else
                             _Err = True
                             _ErrorStr = "El equipo esta en uso por el usuario " & IDUsuario
                         End If
-                        ' This branch saves state 2 and keeps whichever user is already recorded.
-                        IDEstadoEquipo = 2
-                        _Modifica()
                     End If
 
                 ' In this state nothing is saved; only Err and ErrorStr change.
@@ -843,11 +850,16 @@ Public Class Equipo_Class
 
         ' En caso de error no sigue continua el proceso
         If _Valida(_IDEquipo) Then
-            ' Runs only when _Valida found the equipment. The current state and user are not
-            ' checked before resetting them.
-            Me.IDEstadoEquipo = 1
-            Me.IDUsuario = Nothing
-            _Modifica()
+            ' Runs only when _Valida found the equipment. The current state is not checked, and
+            ' the user is reset only when none or the given user is recorded.
+            If Me.IDUsuario = Nothing OrElse Me.IDUsuario = _IDUsuario Then
+                Me.IDEstadoEquipo = 1
+                Me.IDUsuario = Nothing
+                _Modifica()
+            Else
+                _Err = True
+                _ErrorStr = "El equipo esta en uso por el usuario " & IDUsuario
+            End If
         End If
 
     End Sub
