@@ -451,6 +451,9 @@ Public Class EstacionImpresora_Class
     End Function
 
     Public Function Selecciona(ByVal OpcionConsulta As EstacionImpresora_Class.OpcionConsulta) As DataSet
+        If OpcionConsulta = EstacionImpresora_Class.OpcionConsulta.SeleccionaLlave Then
+            Return _SeleccionaLlave()
+        End If
         Return _Selecciona(CInt(OpcionConsulta))
     End Function
 
