@@ -407,7 +407,7 @@ Public Class EstacionPasilloSurtido_Class
             Case "IDCompania" : Consulta = Consulta & " AND EPS.IDCompania = '" & _TextoSeguro(ValorBusca) & "'"
             Case "Compania" : Consulta = Consulta & " AND C.Nombre LIKE '" & _TextoSeguro(ValorBusca) & "%'"
             Case "IDProducto" : Consulta = Consulta & " AND EPS.IDProducto  LIKE '" & _TextoSeguro(ValorBusca) & "%'"
-            Case "Producto" : Consulta = Consulta & " AND P.Producto LIKE '" & _TextoSeguro(ValorBusca) & "%'"
+            Case "Producto" : Consulta = Consulta & " AND P.Nombre LIKE '" & _TextoSeguro(ValorBusca) & "%'"
         End Select
 
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing AndAlso _OrdenValido() Then
@@ -561,7 +561,7 @@ Public Class EstacionPasilloSurtido_Class
             Case TipoBusqueda.IDPasillo : Return "IDPasillo"
             Case TipoBusqueda.IDLado : Return "IDLado"
             Case TipoBusqueda.PosX : Return "PosX"
-            Case TipoBusqueda.PosY : Return "PoxY"
+            Case TipoBusqueda.PosY : Return "PosY"
             Case TipoBusqueda.IDCompania : Return "IDCompania"
             Case TipoBusqueda.Compania : Return "Compania"
             Case TipoBusqueda.IDProducto : Return "IDProducto"
