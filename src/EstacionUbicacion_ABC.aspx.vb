@@ -91,6 +91,11 @@ Public Class EstacionUbicacion_ABC
     Private Function ValidaUbicacion() As Boolean
         Dim _Ubicacion As Ubicacion_Class
 
+        If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDUbicacion.Text) Then
+            Common_Class.DisplayError(Me, "La bodega y la ubicacion deben ser numericas")
+            Return False
+        End If
+
         _Ubicacion = New Ubicacion_Class
         _Ubicacion.IDBodega = CLng(txtIDBodega.Text)
         _Ubicacion.IDUbicacion = CLng(txtIDUbicacion.Text)
