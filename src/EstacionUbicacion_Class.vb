@@ -475,8 +475,7 @@ Public Class EstacionUbicacion_Class
                 _Capacidad = dtb.Rows(0).Item("Capacidad")
 
             Else
-                ' No rows counts as an error. For SeleccionXUbicacion no message is set here, so
-                ' _ErrorStr keeps the value copied from the last DB call.
+                ' No rows counts as an error, and a message is set for each option.
                 _Err = True
 
                 Select Case OpcionConsulta
@@ -490,6 +489,11 @@ Public Class EstacionUbicacion_Class
                         _ErrorStr = "Falta información en la entidad EstacionUbicacion" _
                                     & " para el IDBodega " & IDBodega.ToString _
                                     & " IDEstacion " & IDEstacion.ToString
+
+                    Case OpcionConsulta.SeleccionXUbicacion
+                        _ErrorStr = "Falta información en la entidad EstacionUbicacion" _
+                                    & " para el IDBodega " & IDBodega.ToString _
+                                    & " IDUbicacion " & IDUbicacion.ToString
 
                 End Select
 
@@ -690,9 +694,10 @@ Public Class EstacionUbicacion_Class
             dts = DB.SeleccionaDB(sSQL, "EstacionUbicacion")
         End If
 
-        ' The outcome is copied only on failure. On success _Err and _ErrorStr keep whatever they
-        ' held before, unlike the other methods.
+        ' The outcome is copied on success and on failure, as in the other methods.
         If Not DB.err Then
+            _Err = DB.Err
+            _ErrorStr = DB.ErrorStr
             dtb = dts.Tables(0)
 
             If dtb.Rows.Count > 0 Then
@@ -735,6 +740,7 @@ Public Class EstacionUbicacion_Class
     End Function
     '***********************************************************
     Public Function Selecciona(ByVal OpcionConsulta As OpcionConsulta) As DataSet
+        If OpcionConsulta = OpcionConsulta.SeleccionaLlave Then Return _SeleccionaLlave()
         Return _Selecciona(OpcionConsulta)
     End Function
     '***********************************************************
