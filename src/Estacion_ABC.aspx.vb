@@ -70,7 +70,7 @@ Public Class Estacion_ABC
         End If
         oEstacion = Nothing
         ' The return value is read back from the text box, so it matches what the user now sees.
-        Maximo = CInt(txtIDEstacion.Text)
+        If txtIDEstacion.Text <> Nothing Then Maximo = CInt(txtIDEstacion.Text)
     End Function
 
     Private Sub Actualiza()
@@ -88,6 +88,7 @@ Public Class Estacion_ABC
                 oEstacion.IDEstacion = txtIDEstacion.Text
             Else
                 oEstacion.IDEstacion = Maximo()
+                If txtIDEstacion.Text = Nothing Then Exit Sub
             End If
 
             oEstacion.Agrega()
