@@ -154,7 +154,7 @@ Public Class EtiquetaEmpaque_Class
         Dim DBEtiquetaEmpaque As Object = TipoDB("strConnSQL")
 
         Dim strSQL As String = "DELETE FROM EtiquetaEmpaque"
-        strSQL &= " WHERE EtiquetaMaestra = '" & Replace(EtiquetaEmpaque.ToString, "'", "''") & "'"
+        strSQL &= " WHERE EtiquetaEmpaque = '" & Replace(EtiquetaEmpaque.ToString, "'", "''") & "'"
 
 
         If _EsTransaccion = True Then
@@ -275,13 +275,13 @@ Public Class EtiquetaEmpaque_Class
         Return "SELECT A.EtiquetaMaestra, A.IDBodega, B.Nombre AS NombreBodega, A.IDEmbarque, SUM(A.CantidadSurtida) AS CantidadSurtida" & _
         " FROM RegistroSurtido AS A WITH (NOLOCK) LEFT OUTER JOIN Bodega AS B WITH (NOLOCK) ON A.IDBodega = B.IDBodega" & _
         " WHERE A.IDEmbarque = '" & Replace(IDEmbarque, "'", "''") & "'" & _
-        " AND A.EtiquetaMaestra NOT IN (" & _ListaEtiquetas() & ")" & _
+        If(_ListaEtiquetas().Trim = "", "", " AND A.EtiquetaMaestra NOT IN (" & _ListaEtiquetas() & ")") & _
         " GROUP BY A.EtiquetaMaestra, A.IDBodega, B.Nombre, A.IDEmbarque" & _
         " UNION" & _
         " SELECT A.EtiquetaMaestra AS EtiquetaEmpaque, A.IDBodega, B.Nombre AS NombreBodega, A.IDEmbarque, SUM(A.CantidadSurtida) AS CantidadSurtida" & _
         " FROM HistRegistroSurtido AS A WITH (NOLOCK) LEFT OUTER JOIN Bodega AS B WITH (NOLOCK) ON A.IDBodega = B.IDBodega" & _
         " WHERE A.IDEmbarque = '" & Replace(IDEmbarque, "'", "''") & "'" & _
-        " AND A.EtiquetaMaestra NOT IN (" & _ListaEtiquetas() & ")" & _
+        If(_ListaEtiquetas().Trim = "", "", " AND A.EtiquetaMaestra NOT IN (" & _ListaEtiquetas() & ")") & _
         " GROUP BY A.EtiquetaMaestra, A.IDBodega, B.Nombre, A.IDEmbarque"
     End Function
 
@@ -438,7 +438,7 @@ Public Class EtiquetaEmpaque_Class
         If IDBascula <> 0 Then
             strSQL &= " IDBascula = " & IDBascula.ToString
         End If
-        If Peso <> 0 And IDBascula <> 0 And IDEmbarque <> Nothing Then
+        If (Peso <> 0 Or IDBascula <> 0) And IDEmbarque <> Nothing Then
             strSQL &= " , "
         End If
 
@@ -455,7 +455,11 @@ Public Class EtiquetaEmpaque_Class
         strSQL &= " AND EtiquetaEmpaque = '" & Replace(EtiquetaEmpaque.Trim, "'", "''") & "'"
 
 
-        DBEtiquetaEmpaque.EjecutaDB(strSQL)
+        If _EsTransaccion = True Then
+            DBEtiquetaEmpaque.EjecutaDB(strSQL, Comando)
+        Else
+            DBEtiquetaEmpaque.EjecutaDB(strSQL)
+        End If
         _Err = DBEtiquetaEmpaque.Err
         _ErrorStr = DBEtiquetaEmpaque.ErrorStr
 
