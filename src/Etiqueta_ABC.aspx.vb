@@ -82,6 +82,10 @@ Public Class Etiqueta_ABC
         _Etiqueta.LineasDetalle = CInt(Me.txtLineasDetalle.Text)
     End Sub
     Private Sub Actualiza()
+        If Not IsNumeric(Me.txtIDTipoEtiqueta.Text) OrElse Not IsNumeric(Me.txtLineasDetalle.Text) Then
+            Common_Class.DisplayError(Me, "El tipo de etiqueta y las líneas de detalle deben ser numéricos")
+            Exit Sub
+        End If
         Dim _Etiqueta As New Etiqueta_Class
         AsignaPropiedades(_Etiqueta)
         If Me.Request.QueryString.Get("IDEtiqueta") = "0" Then
