@@ -46,6 +46,11 @@ Public Class ExportExcel_Class
 			xlApp.Quit()
 		Catch Ex As Exception
 			MsgBox(Ex.Message, MsgBoxStyle.Critical, "Error al exportar a Excel")
+			Try
+				If xlWorkBook IsNot Nothing Then xlWorkBook.Close(False)
+			Catch
+			End Try
+			xlApp.Quit()
 			Return False
 		End Try
 

@@ -22,7 +22,7 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Workbook
         Public ReadOnly Property Worksheets As New Sheets
 
-        Public Sub Close()
+        Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
         End Sub
     End Class
 
