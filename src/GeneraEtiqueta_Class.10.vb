@@ -360,10 +360,10 @@ Partial Public Class GeneraEtiqueta_Class
                     '
                     If Not Err Then
                         ' With no lstConjuntos, every set gets a label. Otherwise only sets whose
-                        ' ID text InStr finds anywhere in the list are printed.
+                        ' ID appears as a whole entry in the list are printed.
                         If lstConjuntos = Nothing Then
                             Call _NivelImpresion(CadenaEtiqueta)
-                        ElseIf InStr(lstConjuntos, _IDConjunto) > 0 Then
+                        ElseIf _ConjuntoEnLista() Then
                             Call _NivelImpresion(CadenaEtiqueta)
                         End If
                     End If
@@ -518,10 +518,10 @@ Partial Public Class GeneraEtiqueta_Class
                     '
                     If Not Err Then
                         ' The same filter applies as for the whole document: an empty lstConjuntos
-                        ' prints every set, otherwise only sets whose ID text appears in the list.
+                        ' prints every set, otherwise only sets whose ID appears as a whole entry in the list.
                         If lstConjuntos = Nothing Then
                             Call _NivelImpresion(CadenaEtiqueta)
-                        ElseIf InStr(lstConjuntos, _IDConjunto) > 0 Then
+                        ElseIf _ConjuntoEnLista() Then
                             Call _NivelImpresion(CadenaEtiqueta)
                         End If
                     End If
@@ -634,5 +634,11 @@ Partial Public Class GeneraEtiqueta_Class
         '
         ConfiguracionEmpaque_cls = Nothing
     End Sub 'Configuracion
+    Private Function _ConjuntoEnLista() As Boolean
+        '
+        ' Indica si el IDConjunto actual aparece como entrada completa en lstConjuntos
+        '
+        Return System.Text.RegularExpressions.Regex.IsMatch(lstConjuntos, "(?<![0-9A-Za-z])" & System.Text.RegularExpressions.Regex.Escape(CStr(_IDConjunto)) & "(?![0-9A-Za-z])")
+    End Function
 #End Region 'Métodos
 End Class
