@@ -238,9 +238,8 @@ Partial Public Class GeneraEtiqueta_Class
     ''' print file is written.
     ''' </summary>
     Private Function _EtiquetaEmpaqueNoImpresionmgh() As Boolean
-        ' True means success here. The flag starts True and turns False only when taking a number
-        ' or adding the packing record fails. A failure inside _DetalleEtiqueta sets _Err but
-        ' leaves the flag True.
+        ' True means success here. The flag starts True and turns False only when taking a number,
+        ' building the label detail in _DetalleEtiqueta or adding the packing record fails.
         Dim lbError As Boolean = True
         Dim loSecuencia As New SecuenciaB_Class(SecuenciaB_Class.Entidad.SecuenciaEmpaque)
         Dim lsCadenaEtiqueta As String = ""
@@ -274,6 +273,9 @@ Partial Public Class GeneraEtiqueta_Class
                         _ErrorStr = _EtiquetaEmpaque.ErrorStr
                         Exit For
                     End If
+                Else
+                    lbError = False
+                    Exit For
                 End If
             Else
                 lbError = False
@@ -875,9 +877,10 @@ Partial Public Class GeneraEtiqueta_Class
     End Sub
 
     Public Sub GeneraArchivo(ByVal sIDUsuario As String, ByVal iIDEtiqueta As Integer, ByVal iTipoEtiqueta As TipoEtiqueta, ByVal sExtension As String, ByVal sCadenaEtiqueta As String, Optional ByVal iNumeroArchivo As Integer = 1)
-        ' Unlike the other public methods, this one does not reset _Err and _ErrorStr first. An
-        ' error left on this instance by an earlier call therefore stops the file from being
-        ' written.
+        ' Like the other public methods, this one resets _Err and _ErrorStr first, so only the
+        ' checks below decide whether the file is written.
+        _Err = False
+        _ErrorStr = Nothing
         If sIDUsuario = Nothing Then
             _Err = True
             _ErrorStr = "Falta el IDUsuario"
