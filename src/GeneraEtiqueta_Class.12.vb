@@ -467,6 +467,8 @@ Partial Public Class GeneraEtiqueta_Class
             End If
         Catch ex As Exception
             Return False
+        Finally
+            obj.Dispose()
         End Try
     End Function
 
@@ -504,7 +506,7 @@ Partial Public Class GeneraEtiqueta_Class
                     Documentos = Documentos & dr("IDDocumentoSalida").ToString() & ","
                     contaFilas = contaFilas + 1
                 Next
-                If contaFilas > 1 Then
+                If contaFilas > 0 Then
                     Documentos = Documentos.Remove(Documentos.Length - 1)
                 End If
 
@@ -643,7 +645,7 @@ Partial Public Class GeneraEtiqueta_Class
 
                 Linea &= vbCrLf
                 Linea &= dt.Rows(i)("IDPRODUCTO").ToString.PadRight(12, " ")
-                Linea &= dt.Rows(i)("EAN13").ToString.PadRight(10, " ")
+                Linea &= dt.Rows(i)("EAN13").ToString.PadRight(16, " ")
                 Linea &= dt.Rows(i)("NOMBREPRODUCTO").ToString.PadRight(24, " ")
                 Linea &= dt.Rows(i)("CANTIDAD").ToString.PadLeft(8, " ")
                 Linea &= dt.Rows(i)("UnidadXCaja").ToString.PadLeft(7, " ")
@@ -767,7 +769,7 @@ Partial Public Class GeneraEtiqueta_Class
     End Sub
 
     Public Sub generaEtiquetaEmpaqueTemp(ByVal CadenaEtiqueta As String, ByVal iNumeroArchivo As Integer)
-        _ArchivoEtiquetaEmpaqueTemp(CadenaEtiqueta, TipoEtiqueta.Empaque, 1)
+        _ArchivoEtiquetaEmpaqueTemp(CadenaEtiqueta, TipoEtiqueta.Empaque, iNumeroArchivo)
     End Sub
 
 
