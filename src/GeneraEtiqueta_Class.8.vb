@@ -104,11 +104,11 @@ Partial Public Class GeneraEtiqueta_Class
         Try
             dNumeroCajas = dCantidad / dUnidadXCaja
             dNumeroCajas = Fix(dNumeroCajas)
-            ' CInt rounds the remainder to the nearest whole number, with halves going to the even
-            ' number. At 20.3 units the remainder 0.3 becomes 0, so no extra box is counted. At
-            ' 25.5 units it becomes 6. A zero UnidadXCaja gives a NaN remainder, CInt throws, and
-            ' the catch returns 0 boxes with _Err set.
-            RestoCajas = CInt(dCantidad Mod dUnidadXCaja)
+            ' The remainder is rounded up to a whole number. At 20.3 units the remainder 0.3
+            ' becomes 1, so an extra box is counted. At 25.5 units it becomes 6. A zero
+            ' UnidadXCaja gives a NaN remainder, CInt throws, and the catch returns 0 boxes with
+            ' _Err set.
+            RestoCajas = CInt(Math.Ceiling(dCantidad Mod dUnidadXCaja))
             If RestoCajas > 0 Then
                 dNumeroCajas += 1
             End If
