@@ -1465,7 +1465,8 @@ Partial Public Class GeneraEtiqueta_Class
                     ' callers must check _Err after this call. The message is the exception text
                     ' followed by a space and a file path.
                     _Err = True
-                    _ErrorStr = ex.Message + Space(1) + sRuta
+                    _ErrorStr = ex.Message + Space(1) + sRuta2
+                    _CierraArchivo(sw)
                 End Try
             Else
                 ' This is the same write as the packing-list branch, but into the label folder. It
@@ -1480,6 +1481,7 @@ Partial Public Class GeneraEtiqueta_Class
                 Catch ex As Exception
                     _Err = True
                     _ErrorStr = ex.Message + Space(1) + sRuta
+                    _CierraArchivo(sw)
                 End Try
             End If
         Else
@@ -1495,10 +1497,20 @@ Partial Public Class GeneraEtiqueta_Class
             Catch ex As Exception
                 _Err = True
                 _ErrorStr = ex.Message + Space(1) + sRuta
+                _CierraArchivo(sw)
             End Try
         End If
 
         k = Nothing
+    End Sub
+
+    Private Sub _CierraArchivo(ByVal sw As StreamWriter)
+        If Not (sw Is Nothing) Then
+            Try
+                sw.Close()
+            Catch
+            End Try
+        End If
     End Sub
 
     ' <add> ID: 11
