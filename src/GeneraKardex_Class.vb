@@ -532,7 +532,7 @@ Public Class GeneraKardex_Class
 		If bEncontro = True Then
 			Dim dCantidadEntrada As Double
 
-			dCantidadEntrada = _ArregloKardexSalida(iPos).Cantidad + (CDbl(sTipo & 1) * dCantidad)
+			dCantidadEntrada = _ArregloKardexSalida(iPos).Cantidad + dCantidad
 
 			_ArregloKardexSalida(iPos).Cantidad = dCantidadEntrada
 
@@ -596,7 +596,7 @@ Public Class GeneraKardex_Class
 				iUBound = (CDbl(_ArregloKardexSalida.GetUpperBound(0)))
 				' A slot with no IDProducto is the placeholder from ReDim (0). The first entry for
 				' a product reuses it instead of growing the array, and later entries are appended
-				' at the end.
+				' and moved back into key order.
 				If _ArregloKardexSalida(iUBound).IDProducto <> Nothing Then
 					iUBound = iUBound + 1
 					ReDim Preserve _ArregloKardexSalida(iUBound)
@@ -604,6 +604,14 @@ Public Class GeneraKardex_Class
 				_ArregloKardexSalida(iUBound).Reinicia()
 
 				_ArregloKardexSalida(iUBound).Asigna(sIDProducto, iIDTipoSalida, iIDTipoTransaccion, dCantidad, sTipo)
+
+				Dim iInserta As Integer = CInt(iUBound)
+				Do While iInserta > 0 AndAlso String.Compare(_ArregloKardexSalida(iInserta - 1).IDProductoTipoSalidaTipoTransaccion, _ArregloKardexSalida(iInserta).IDProductoTipoSalidaTipoTransaccion) > 0
+					Dim KardexSalidaTemporal As KardexSalida = _ArregloKardexSalida(iInserta - 1)
+					_ArregloKardexSalida(iInserta - 1) = _ArregloKardexSalida(iInserta)
+					_ArregloKardexSalida(iInserta) = KardexSalidaTemporal
+					iInserta = iInserta - 1
+				Loop
 
 				_BuscaEnCreaKardexSalida = True
 			End If
@@ -644,7 +652,7 @@ Public Class GeneraKardex_Class
 		If bEncontro = True Then
 			Dim dCantidadEntrada As Double
 
-			dCantidadEntrada = _ArregloKardexAjuste(iPos).Cantidad + (CDbl(sTipo & 1) * dCantidad)
+			dCantidadEntrada = _ArregloKardexAjuste(iPos).Cantidad + dCantidad
 
 			_ArregloKardexAjuste(iPos).Cantidad = dCantidadEntrada
 
@@ -704,6 +712,14 @@ Public Class GeneraKardex_Class
 
 				_ArregloKardexAjuste(iUBound).Asigna(sIDProducto, iIDTipoTransaccion, dCantidad, sTipo)
 
+				Dim iInserta As Integer = CInt(iUBound)
+				Do While iInserta > 0 AndAlso String.Compare(_ArregloKardexAjuste(iInserta - 1).IDProductoTipoTransaccion, _ArregloKardexAjuste(iInserta).IDProductoTipoTransaccion) > 0
+					Dim KardexAjusteTemporal As KardexAjuste = _ArregloKardexAjuste(iInserta - 1)
+					_ArregloKardexAjuste(iInserta - 1) = _ArregloKardexAjuste(iInserta)
+					_ArregloKardexAjuste(iInserta) = KardexAjusteTemporal
+					iInserta = iInserta - 1
+				Loop
+
 				_BuscaEnCreaKardexAjuste = True
 
 			End If
@@ -745,7 +761,7 @@ Public Class GeneraKardex_Class
 		If bEncontro = True Then
 			Dim dCantidadEntrada As Double
 
-			dCantidadEntrada = _ArregloKardexIngreso(iPos).Cantidad + (CDbl(sTipo & 1) * dCantidad)
+			dCantidadEntrada = _ArregloKardexIngreso(iPos).Cantidad + dCantidad
 
 			_ArregloKardexIngreso(iPos).Cantidad = dCantidadEntrada
 
@@ -809,6 +825,14 @@ Public Class GeneraKardex_Class
 				_ArregloKardexIngreso(iUBound).Reinicia()
 
 				_ArregloKardexIngreso(iUBound).Asigna(sIDProducto, iIDTipoIngreso, iIDTipoTransaccion, dCantidad, sTipo)
+
+				Dim iInserta As Integer = CInt(iUBound)
+				Do While iInserta > 0 AndAlso String.Compare(_ArregloKardexIngreso(iInserta - 1).IDProductoTipoIngresoTipoTransaccion, _ArregloKardexIngreso(iInserta).IDProductoTipoIngresoTipoTransaccion) > 0
+					Dim KardexIngresoTemporal As KardexIngreso = _ArregloKardexIngreso(iInserta - 1)
+					_ArregloKardexIngreso(iInserta - 1) = _ArregloKardexIngreso(iInserta)
+					_ArregloKardexIngreso(iInserta) = KardexIngresoTemporal
+					iInserta = iInserta - 1
+				Loop
 
 				_BuscaEnCreaKardexIngreso = True
 			End If
@@ -942,7 +966,7 @@ Public Class GeneraKardex_Class
 
     End Sub
 
-    Private Function _IniciaInventarioInicial(ByVal sIDProducto As String) As Integer
+    Private Function _IniciaInventarioInicial(ByVal sIDProducto As String) As Double
 
         Dim iLimpieza As Integer
         Dim iMedio As Integer
