@@ -490,7 +490,7 @@ Module General_Module
                 esFecha = False
             End Try
             If esFecha = True Then
-                If tvDia > 0 AndAlso tvDia < 32 Then
+                If IsNumeric(tvDia) AndAlso IsNumeric(tvMes) AndAlso tvDia > 0 AndAlso tvDia < 32 Then
                     If tvMes > 0 AndAlso tvMes < 13 Then
                         Select Case tvMes
                             Case 1, 3, 5, 7, 8, 10, 12
@@ -665,7 +665,7 @@ Module General_Module
         End If
         While PosFinal >= 0
             PosFinal = Cadena.IndexOf(CadenaBusca, PosActual)
-            If PosFinal > 0 Then
+            If PosFinal >= 0 Then
                 CadenaE = Cadena.Substring(PosActual, PosFinal - PosActual)
                 BuscaEliminaCadena = BuscaEliminaCadena + CadenaE
                 PosAnterior = PosFinal
@@ -822,7 +822,7 @@ Module General_Module
         End If
         While PosFinal >= 0
             PosFinal = Cadena.IndexOf(",", PosActual)
-            If PosFinal > 0 Then
+            If PosFinal >= 0 Then
 
                 CadenaE = Cadena.Substring(PosActual, PosFinal - PosActual)
                 ddlBusqueda.Items.Add(CadenaE.Trim)
@@ -937,6 +937,7 @@ Module General_Module
         sQuery = sQuery & "    ROLLBACK TRAN" & vbCrLf
         sQuery = sQuery & " END CATCH" & vbCrLf
         sRespuesta = clsDB.ObtienePrimerDato(sQuery)
+        Return sRespuesta
     End Function
 
 
