@@ -149,8 +149,8 @@ Module General_ModuleWS
     Public Function MandaMail(ByRef Para As String, ByRef Asunto As String,
                               ByRef Mensaje As String, Optional ByRef ArchivoAdjunto As String = "") As Boolean
         Dim cFrom As String
-        Dim Smtp As SmtpClient
-        Dim Correo As MailMessage
+        Dim Smtp As SmtpClient = Nothing
+        Dim Correo As MailMessage = Nothing
 
         Try
             cFrom = modCorreoElectronicoDe
@@ -173,6 +173,9 @@ Module General_ModuleWS
             ' Logged under interface type 0 with mail turned off, so a failing mail server does
             ' not try to send again.
             ErrorInterfaz(0, Ex.Message, False)
+        Finally
+            If Correo IsNot Nothing Then Correo.Dispose()
+            If Smtp IsNot Nothing Then Smtp.Dispose()
         End Try
     End Function
 
