@@ -51,7 +51,7 @@ Public Class GrupoDistancia_Class
         Dim strSQL As String
 
         strSQL = "INSERT INTO GrupoDistancia(IDGrupoUbicacionO, IDGrupoUbicacionD, Distancia)"
-        strSQL = strSQL & " VALUES (" & IDGrupoUbicacionO.ToString & "," & IDGrupoUbicacionD.ToString & "," & System.Convert.ToDouble(Distancia) & ")"
+        strSQL = strSQL & " VALUES (" & IDGrupoUbicacionO.ToString & "," & IDGrupoUbicacionD.ToString & "," & System.Convert.ToDouble(Distancia).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
 
 		objDB.EjecutaDB(strSQL)
         ' The outcome is reported only through Err and ErrorStr; callers check these after each
@@ -82,7 +82,7 @@ Public Class GrupoDistancia_Class
         Dim strSQL As String
 
         strSQL = "UPDATE GrupoDistancia"
-        strSQL = strSQL & " SET Distancia = '" & System.Convert.ToDouble(Distancia) & "'"
+        strSQL = strSQL & " SET Distancia = '" & System.Convert.ToDouble(Distancia).ToString(Globalization.CultureInfo.InvariantCulture) & "'"
         strSQL = strSQL & " WHERE IDGrupoUbicacionO = " & IDGrupoUbicacionO.ToString
         strSQL = strSQL & " AND IDGrupoUbicacionD = " & IDGrupoUbicacionD.ToString
 
@@ -131,9 +131,9 @@ Public Class GrupoDistancia_Class
 
 		' A CampoBusca outside these three adds no WHERE, so every row comes back, still ordered.
 		Select Case CampoBusca
-			Case "UbicacionOrigen"
+			Case "UbicacionOrigen", "GrupoUbicacionOrigen"
 				strSQL = strSQL & " WHERE IDGrupoUbicacionO = " & _ValorNumerico(ValorBusca)
-			Case "UbicacionDestino"
+			Case "UbicacionDestino", "GrupoUbicacionDestino"
 				strSQL = strSQL & " WHERE IDGrupoUbicacionD = " & _ValorNumerico(ValorBusca)
 			Case "Distancia"
 				strSQL = strSQL & " WHERE Distancia = " & _ValorNumerico(ValorBusca)
