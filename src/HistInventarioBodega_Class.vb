@@ -376,7 +376,7 @@ Public Class HistInventarioBodega_Class
         Sql &= " IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario)"
         ' Each single quote in the text fields is doubled so the value stays inside its SQL
         ' literal. For example, lot A'1 becomes 'A''1'.
-        Sql = Sql & " VALUES(" & IDBodega.ToString & "," & IDCompania.ToString & ",'" & Replace(IDProducto, "'", "''") & "'," & IDTipoContenedor.ToString & ",'" & Replace(IDEstadoCalidad, "'", "''") & "','" & Replace(LoteInterno, "'", "''") & "'," & CajaXConjunto.ToString & "," & UnidadXCaja.ToString & "," & Asignado.ToString & "," & Inventario.ToString & ")"
+        Sql = Sql & " VALUES(" & IDBodega.ToString & "," & IDCompania.ToString & ",'" & Replace(IDProducto, "'", "''") & "'," & IDTipoContenedor.ToString & ",'" & Replace(IDEstadoCalidad, "'", "''") & "','" & Replace(LoteInterno, "'", "''") & "'," & CajaXConjunto.ToString & "," & UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Asignado.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Inventario.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
         If _EsTransaccion Then
 
@@ -725,12 +725,14 @@ Public Class HistInventarioBodega_Class
 
         ' One sort item is an optionally bracketed identifier, optionally prefixed by dotted
         ' qualifiers, and optionally followed by ASC or DESC. CampoOrdena may list several items
-        ' separated by commas. For example, CampoOrdena "HIB.Inventario" with TipoOrdena "desc"
+        ' separated by commas. The last item takes its direction from TipoOrdena only.
+        ' For example, CampoOrdena "HIB.Inventario" with TipoOrdena "desc"
         ' passes and gives ORDER BY HIB.Inventario desc.
-        Dim Campo As String = "(\[?\w+\]?\.)*\[?\w+\]?(\s+(ASC|DESC))?"
+        Dim Nombre As String = "(\[?\w+\]?\.)*\[?\w+\]?"
+        Dim Campo As String = Nombre & "(\s+(ASC|DESC))?"
 
         ' TipoOrdena must be exactly ASC or DESC in any case, with surrounding spaces allowed.
-        Return Regex.IsMatch(CStr(CampoOrdena), "^\s*" & Campo & "(\s*,\s*" & Campo & ")*\s*$", RegexOptions.IgnoreCase) AndAlso _
+        Return Regex.IsMatch(CStr(CampoOrdena), "^\s*(" & Campo & "\s*,\s*)*" & Nombre & "\s*$", RegexOptions.IgnoreCase) AndAlso _
             Regex.IsMatch(CStr(TipoOrdena), "^\s*(ASC|DESC)\s*$", RegexOptions.IgnoreCase)
 
     End Function
@@ -799,7 +801,7 @@ Public Class HistInventarioBodega_Class
 
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
 
-        _ComboBusqueda("IDDocumentoIngreso", ddlBusqueda)
+        _ComboBusqueda("IDBodega", ddlBusqueda)
 
     End Sub
 
