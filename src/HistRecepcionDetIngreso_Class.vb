@@ -144,9 +144,9 @@ Public Class HistRecepcionDetIngreso_Class
     ' 'O''B'.
     strSQL &= " VALUES ('" & Replace(IDRecepcionTransporte, "'", "''") & "','" & Replace(IDDocumentoIngreso, "'", "''") & "',"
     strSQL &= IDDetalleIngreso.ToString & ","
-    strSQL &= CantidadPedida.ToString & ","
-    strSQL &= CantidadRecibida.ToString & ","
-    strSQL &= CantidadAduana.ToString & ")"
+    strSQL &= CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+    strSQL &= CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+    strSQL &= CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
     If _EsTransaccion Then
       dbCnn.EjecutaDB(strSQL, Comando)
@@ -221,9 +221,9 @@ Public Class HistRecepcionDetIngreso_Class
     Dim strSQL As String
 
     strSQL = "UPDATE HistRecepcionDetIngreso"
-    strSQL &= " SET CantidadPedida = " & CantidadPedida.ToString & ","
-    strSQL &= " CantidadRecibida = " & CantidadRecibida.ToString & ","
-    strSQL &= " CantidadAduana = " & CantidadAduana.ToString
+    strSQL &= " SET CantidadPedida = " & CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+    strSQL &= " CantidadRecibida = " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+    strSQL &= " CantidadAduana = " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
     strSQL &= " WHERE IDRecepcionTransporte = '" & Replace(IDRecepcionTransporte, "'", "''") & "'"
     strSQL &= " AND IDDocumentoIngreso = '" & Replace(IDDocumentoIngreso, "'", "''") & "'"
     strSQL &= " AND IDDetalleIngreso = " & IDDetalleIngreso.ToString
@@ -242,21 +242,21 @@ Public Class HistRecepcionDetIngreso_Class
 
     Select Case TipoModificacion
       Case HistRecepcionDetIngreso_Class.TipoModificacion.GeneralPedida
-        strSQL &= " CantidadPedida = " & CantidadPedida.ToString
+        strSQL &= " CantidadPedida = " & CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture)
       Case HistRecepcionDetIngreso_Class.TipoModificacion.GeneralRecibida
-        strSQL &= " CantidadRecibida = " & CantidadRecibida.ToString
+        strSQL &= " CantidadRecibida = " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)
       Case HistRecepcionDetIngreso_Class.TipoModificacion.GeneralAduana
-        strSQL &= " CantidadAduana = " & CantidadAduana.ToString
+        strSQL &= " CantidadAduana = " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
       Case HistRecepcionDetIngreso_Class.TipoModificacion.Pedida
         ' Pedida, Recibida and Aduana add the property value to the stored column, while the
         ' General options overwrite it. For example, with 10 stored and CantidadRecibida = 4,
         ' Recibida leaves 14 and GeneralRecibida leaves 4. Each call touches only one column.
-        strSQL &= " CantidadPedida = CantidadPedida + " & CantidadPedida.ToString
+        strSQL &= " CantidadPedida = CantidadPedida + " & CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture)
       Case HistRecepcionDetIngreso_Class.TipoModificacion.Recibida
-        strSQL &= " CantidadRecibida = " & FtoCampoCantidad("CantidadRecibida") & " + " & CantidadRecibida.ToString
+        strSQL &= " CantidadRecibida = " & FtoCampoCantidad("CantidadRecibida") & " + " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)
       Case HistRecepcionDetIngreso_Class.TipoModificacion.Aduana
-        strSQL &= " CantidadAduana = " & FtoCampoCantidad("CantidadAduana") & " + " & CantidadAduana.ToString
+        strSQL &= " CantidadAduana = " & FtoCampoCantidad("CantidadAduana") & " + " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
     End Select
     Return strSQL
   End Function
