@@ -605,6 +605,9 @@ Public Class HistRecepcionDoctoIngreso_Class
 				TmpDataSet = _SeleccionaLlave()
 			Case Is = LORSANIX.HistRecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXDoctoIngreso
 				TmpDataSet = _Selecciona(OpcionConsulta)
+			Case Else
+				_Err = True
+				_ErrorStr = "Opción de consulta no válida para SeleccionaProceso en la entidad HistRecepcionDoctoIngreso"
 		End Select
 
 		If _Err = False Then
