@@ -131,7 +131,7 @@ Public Class HistTransCitaTransporte_Class
         ' Deletes the rows matching all four key values.
         Dim strSQL As String = "DELETE FROM HistTransCitaTransporte"
         strSQL += " WHERE IDCitaTransporte = '" & _Texto(IDCitaTransporte) & "'"
-        strSQL += " AND FechaHora = " & FormateaFecha(FechaHora)
+        strSQL += " AND FechaHora = " & FormateaFechaHora(FechaHora)
         strSQL += " AND IDUsuario = '" & _Texto(IDUsuario) & "'"
         strSQL += " AND IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
@@ -381,7 +381,7 @@ Public Class HistTransCitaTransporte_Class
         strSQL += " NoEcoTractor, NoEcoRemolque1, NoEcoRemolque2, Observacion, Nota1, Nota2"
         strSQL += " FROM HistTransCitaTransporte"
         strSQL += " WHERE IDCitaTransporte = '" & _Texto(IDCitaTransporte) & "'"
-        strSQL += " AND FechaHora = " & FormateaFecha(FechaHora)
+        strSQL += " AND FechaHora = " & FormateaFechaHora(FechaHora)
         strSQL += " AND IDUsuario = '" & _Texto(IDUsuario) & "'"
         strSQL += " AND IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
