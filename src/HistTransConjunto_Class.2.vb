@@ -219,12 +219,12 @@ Partial Public Class HistTransConjunto_Class
 
             Select Case OpcionConsulta
                 '20111005 - INFCPO - No. 88 - Tipo Transacción Crea Conjunto
-                Case HistTransConjunto_Class.OpcionConsulta.CreaConjunto
+                Case HistTransConjunto_Class.OpcionConsulta.CreaConjunto, HistTransConjunto_Class.OpcionConsulta.CreaConjuntoXAgrupadoContenedor
                     ' Same type list as the outer filter; the subquery must look only at these
                     ' types.
                     SQL.Append(" WHERE IDTipoTransaccion IN (1,16,17,21,42,43,51,54,56)")
                     '20111005 - INFCPO - No. 88
-                Case HistTransConjunto_Class.OpcionConsulta.VerificaConjunto
+                Case HistTransConjunto_Class.OpcionConsulta.VerificaConjunto, HistTransConjunto_Class.OpcionConsulta.VerificaConjuntoCeroXAgrupadoContenedor
                     SQL.Append(" WHERE IDTipoTransaccion IN (2)")
 
                 Case HistTransConjunto_Class.OpcionConsulta.VerificaConjuntoCero
@@ -233,7 +233,7 @@ Partial Public Class HistTransConjunto_Class
                 Case HistTransConjunto_Class.OpcionConsulta.AjustaACero
                     SQL.Append(" WHERE IDTipoTransaccion IN (8)")
 
-                Case HistTransConjunto_Class.OpcionConsulta.SalidaConjunto
+                Case HistTransConjunto_Class.OpcionConsulta.SalidaConjunto, HistTransConjunto_Class.OpcionConsulta.SalidaConjuntoXAgrupadoContenedor
                     SQL.Append(" WHERE IDTipoTransaccion IN (7)")
             End Select
 
@@ -248,8 +248,9 @@ Partial Public Class HistTransConjunto_Class
                 SQL.Append(" AND IDCompania = ")
                 SQL.Append(Me.IDCompania.ToString)
             End If
-            ' Grouping by IDConjunto gives one maximum FechaHora per unit, and the outer FechaHora
-            ' is matched against that set with IN.
+            ' The subquery is tied to the outer unit, so it gives that unit's maximum FechaHora,
+            ' and the outer FechaHora is matched against it with IN.
+            SQL.Append(" AND IDConjunto = HTC.IDConjunto")
             SQL.Append(" GROUP BY IDConjunto)")
 
         End If
