@@ -174,7 +174,7 @@ Partial Public Class HistTransConjunto_Class
         cad &= _ContenedoresHistoricoPorEmbarque(OpcionConsulta, cadOuter)
 
         If (CampoOrdena = Nothing Or TipoOrdena = Nothing) OrElse Not _OrdenValido() Then
-            cad &= " ORDER BY IDContenedor, FechaHora"
+            cad &= " ORDER BY IDConjunto"
         Else
             cad &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
         End If
@@ -320,6 +320,7 @@ Partial Public Class HistTransConjunto_Class
         StrSelecciona &= " Destino AS D ON HTC.IDDestino = D.IDDestino" & vbCrLf
         ' Single quotes in IDConjunto are doubled so the value stays inside its literal.
         StrSelecciona &= " WHERE HTC.IDConjunto = '" & Replace(IDConjunto, "'", "''") & "'" & vbCrLf
+        StrSelecciona &= " ORDER BY HTC.FechaHora ASC" & vbCrLf
 
         Dim dts As DataSet
         If _EsTransaccion Then
