@@ -145,7 +145,7 @@ Public Class HistTransRecepcionTransporte_Class
         strSql = "DELETE FROM HistTransRecepcionTransporte"
         ' Deletes a single history entry matched on all four key columns.
         strSql = strSql & " WHERE IDRecepcionTransporte = '" & _EscapaTexto(IDRecepcionTransporte) & "'"
-        strSql = strSql & " AND FechaHora = " & FormateaFecha(FechaHora)
+        strSql = strSql & " AND FechaHora = " & FormateaFechaHora(FechaHora)
         strSql = strSql & " AND IDUsuario = '" & _EscapaTexto(IDUsuario) & "'"
         strSql = strSql & " AND IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
@@ -290,7 +290,7 @@ Public Class HistTransRecepcionTransporte_Class
 
         ' All four key properties must be set before the call, because each one is matched.
         strSql = strSql & " WHERE HTR.IDRecepcionTransporte = '" & _EscapaTexto(IDRecepcionTransporte) & "'"
-        strSql = strSql & " AND HTR.FechaHora = " & FormateaFecha(FechaHora)
+        strSql = strSql & " AND HTR.FechaHora = " & FormateaFechaHora(FechaHora)
         strSql = strSql & " AND HTR.IDUsuario = '" & _EscapaTexto(IDUsuario) & "'"
         strSql = strSql & " AND HTR.IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
@@ -500,7 +500,7 @@ Public Class HistTransRecepcionTransporte_Class
             Case TipoBusqueda.IDCitaTransporte
                 _ComboSeleccion = "IDCitaTransporte"
             Case TipoBusqueda.PlacasTractor
-                _ComboSeleccion = "PlacasTractor"
+                _ComboSeleccion = "PlacaTractor"
             Case TipoBusqueda.NoEcoTractor
                 _ComboSeleccion = "NoEcoTractor"
         End Select
@@ -539,7 +539,7 @@ Public Class HistTransRecepcionTransporte_Class
     End Sub
 
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
-        _ComboBusqueda("IDRecepcionTransporte, IDTipoRecepcion, TipoRecepcion, PlacasTractor, NoEcoTractor, IDCitaTransporte", ddlBusqueda)
+        _ComboBusqueda("IDRecepcionTransporte, IDTipoRecepcion, TipoRecepcion, IDCitaTransporte, PlacasTractor, NoEcoTractor", ddlBusqueda)
     End Sub
 
     Public Function ComboSeleccion(ByVal Seleccion As Integer) As String
