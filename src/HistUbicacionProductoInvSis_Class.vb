@@ -693,7 +693,7 @@ Public Class HistUbicacionProductoInvSis_Class
         '' Ordena 
         If CampoOrdena = Nothing Or TipoOrdena = Nothing OrElse Not _OrdenValido() Then
             'Coloca el orden por default
-            strSQL = strSQL & " ORDER BY HUPI.IDBodega, HUPI.IDUbicacion, HUPI.IDCompania, HUPI.IDProducto"
+            strSQL = strSQL & IIf(OpcionConsulta = OpcionConsulta.PorUbicacionEstadoInventarioAgrupadoProducto, " ORDER BY HUPI.IDCompania, HUPI.IDProducto", " ORDER BY HUPI.IDBodega, HUPI.IDUbicacion, HUPI.IDCompania, HUPI.IDProducto")
         Else
             'Ordena por el campo seleccionado
             strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
@@ -827,7 +827,7 @@ Public Class HistUbicacionProductoInvSis_Class
         '' Ordena 
         If CampoOrdena = Nothing Or TipoOrdena = Nothing OrElse Not _OrdenValido() Then
             'Coloca el orden por default
-            strSQL = strSQL & " ORDER BY HUPI.IDBodega, HUPI.IDUbicacion, HUPI.IDCompania, HUPI.IDProducto"
+            strSQL = strSQL & IIf(OpcionConsulta = OpcionConsulta.DiferenciaSistemaConteoCiclicoAgrupadoProducto, " ORDER BY HUPI.IDCompania, HUPI.IDProducto", " ORDER BY HUPI.IDBodega, HUPI.IDUbicacion, HUPI.IDCompania, HUPI.IDProducto")
         Else
             'Ordena por el campo seleccionado
             strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
