@@ -345,12 +345,16 @@ Public Class HistUbicacionProductoInv_Class
         ' Any CampoOrdena or TipoOrdena that fails these patterns falls back to the default order
         ' with no error set. CampoOrdena may be a comma list of names made of letters, digits,
         ' underscores, dots and brackets, each with an optional ASC or DESC. TipoOrdena must be
-        ' exactly ASC or DESC. TipoOrdena is appended once, so it applies only to the last column.
+        ' exactly ASC or DESC. TipoOrdena is appended once, so it applies only to the last column,
+        ' and it is left out when that column already carries ASC or DESC.
         ' For example, "HUPI.IDProducto DESC, B.Nombre" with "ASC" gives " ORDER BY
         ' HUPI.IDProducto DESC, B.Nombre ASC".
         If Not Regex.IsMatch(sCampo, "^\s*[\w\.\[\]]+(\s+(ASC|DESC))?(\s*,\s*[\w\.\[\]]+(\s+(ASC|DESC))?)*\s*$", RegexOptions.IgnoreCase) _
             OrElse Not Regex.IsMatch(sTipo, "^(ASC|DESC)$", RegexOptions.IgnoreCase) Then
             Return " ORDER BY " & OrdenPredeterminado
+        End If
+        If Regex.IsMatch(sCampo, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+            Return " ORDER BY " & sCampo
         End If
         Return " ORDER BY " & sCampo & " " & sTipo
     End Function
@@ -595,7 +599,7 @@ Public Class HistUbicacionProductoInv_Class
                 ' CantidadSis and Diferencia are fixed at 0 here. CantidadCC is the sum of the
                 ' grouped quantities, so rows of 5 and 3 with the same grouping key give 8.
                 ' FechaCaducidadCC is the latest expiry in the group.
-                sSQL &= " 0 CantidadSis, SUM(Cantidad) AS CantidadCC, 0 Diferencia, Max(HUPI.FechaCaducidad) FechaCaducidadCC, HUPI.IDUsuario"
+                sSQL &= " 0 CantidadSis, SUM(Cantidad) AS CantidadCC, 0 Diferencia, Max(HUPI.FechaCaducidad) FechaCaducidadCC, Max(HUPI.IDUsuario) IDUsuario"
 
             Case OpcionConsulta.PorUbicacionEstadoInventarioAgrupadoProducto
                 ' The location columns are returned as NULL, so both grouping options yield the
@@ -605,7 +609,7 @@ Public Class HistUbicacionProductoInv_Class
                 sSQL &= " HUPI.IDCompania, C.Nombre NombreCompania,"
                 sSQL &= " HUPI.IDProducto, P.Nombre NombreProducto, HUPI.FechaHora,"
                 sSQL &= " HUPI.IDEstadoInventario, EI.Nombre As NombreEstadoInventario,"
-                sSQL &= " 0 CantidadSis, SUM(Cantidad) AS CantidadCC, 0 Diferencia, Max(HUPI.FechaCaducidad) FechaCaducidadCC, HUPI.IDUsuario"
+                sSQL &= " 0 CantidadSis, SUM(Cantidad) AS CantidadCC, 0 Diferencia, Max(HUPI.FechaCaducidad) FechaCaducidadCC, Max(HUPI.IDUsuario) IDUsuario"
 
         End Select
         Return sSQL
@@ -667,7 +671,11 @@ Public Class HistUbicacionProductoInv_Class
 
         sSQL &= _CreaAgrupadoEstadoInventario(OpcionConsulta)
 
-        sSQL &= _CreaOrden("HUPI.IDBodega, HUPI.IDUbicacion, HUPI.IDCompania, HUPI.IDProducto")
+        If OpcionConsulta = OpcionConsulta.PorUbicacionEstadoInventarioAgrupadoProducto Then
+            sSQL &= _CreaOrden("HUPI.IDCompania, HUPI.IDProducto")
+        Else
+            sSQL &= _CreaOrden("HUPI.IDBodega, HUPI.IDUbicacion, HUPI.IDCompania, HUPI.IDProducto")
+        End If
 
         Return sSQL
     End Function
