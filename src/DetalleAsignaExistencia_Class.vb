@@ -236,8 +236,8 @@ Public Class DetalleAsignaExistencia_Class
         Dim strSQL As String = "UPDATE DetalleAsignaExistencia SET "
         Select Case OpcionModificacion
             Case TipoModificacion.CantidadAsignada
-                strSQL += " CantidadAsignada = CantidadAsignada + " & Me.CantidadAsignada.ToString
-                strSQL += " WHERE IDDocumentoSalida = '" & Me.IDDocumentoSalida & "'"
+                strSQL += " CantidadAsignada = CantidadAsignada + " & Me.CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)
+                strSQL += " WHERE IDDocumentoSalida = '" & Replace(Me.IDDocumentoSalida, "'", "''") & "'"
                 strSQL += "   AND IDDetalleSalida = " & Me.IDDetalleSalida.ToString
                 strSQL += "   AND IDSubDetalleSalida = " & Me.IDSubDetalleSalida.ToString
                 strSQL += "   AND IDDetalleAsignaExistencia = " & Me.IDDetalleAsignaExistencia.ToString
@@ -262,15 +262,15 @@ Public Class DetalleAsignaExistencia_Class
         strSQL = "UPDATE DetalleAsignaExistencia SET "
         strSQL += " IDBodega = " & Me.IDBodega.ToString & ","
         strSQL += " IDCompania = " & Me.IDCompania.ToString & ","
-        strSQL += " IDProducto = '" & Me.IDProducto & "',"
+        strSQL += " IDProducto = '" & Replace(Me.IDProducto, "'", "''") & "',"
         strSQL += " IDTipoContenedor = " + IIf(Me.IDTipoContenedor = 0, "NULL", Me.IDTipoContenedor.ToString) + ","
-        strSQL += " IDEstadoCalidad = " + IIf(Me.IDEstadoCalidad = Nothing, "NULL", "'" & Me.IDEstadoCalidad & "'") + ","
-        strSQL += " IDTipoLote = " + IIf(Me.IDTipoLote = Nothing, "NULL", "'" & Me.IDTipoLote & "'") + ","
-        strSQL += " Lote = " + IIf(Me.Lote = Nothing, "NULL", "'" & Me.Lote & "'") + ","
-        strSQL += " UnidadXCaja = " + IIf(Me.UnidadXCaja = 0, "NULL", Me.UnidadXCaja.ToString) + ","
+        strSQL += " IDEstadoCalidad = " + IIf(Me.IDEstadoCalidad = Nothing, "NULL", "'" & Replace(Me.IDEstadoCalidad, "'", "''") & "'") + ","
+        strSQL += " IDTipoLote = " + IIf(Me.IDTipoLote = Nothing, "NULL", "'" & Replace(Me.IDTipoLote, "'", "''") & "'") + ","
+        strSQL += " Lote = " + IIf(Me.Lote = Nothing, "NULL", "'" & Replace(Me.Lote, "'", "''") & "'") + ","
+        strSQL += " UnidadXCaja = " + IIf(Me.UnidadXCaja = 0, "NULL", Me.UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL += " CajaXConjunto = " + IIf(Me.CajaXConjunto = 0, "NULL", Me.CajaXConjunto.ToString) + ","
-        strSQL += " CantidadAsignada = " + IIf(Me.CantidadAsignada = 0, "NULL", Me.CantidadAsignada.ToString)
-        strSQL += " WHERE IDDocumentoSalida = '" & Me.IDDocumentoSalida & "'"
+        strSQL += " CantidadAsignada = " + IIf(Me.CantidadAsignada = 0, "NULL", Me.CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture))
+        strSQL += " WHERE IDDocumentoSalida = '" & Replace(Me.IDDocumentoSalida, "'", "''") & "'"
         strSQL += "   AND IDDetalleSalida = " & Me.IDDetalleSalida.ToString
         strSQL += "   AND IDSubDetalleSalida = " & Me.IDSubDetalleSalida.ToString
         strSQL += "   AND IDDetalleAsignaExistencia = " & Me.IDDetalleAsignaExistencia.ToString
@@ -351,9 +351,9 @@ Public Class DetalleAsignaExistencia_Class
                 strSQL += " AND DAE.IDDetalleSalida  = DetS.IDDetalleSalida "
                 strSQL += " AND DAE.IDSubDetalleSalida =  DetS.IDSubDetalleSalida "
                 strSQL += " AND DAE.IDCompania = " & Me.IDCompania.ToString & " "
-                strSQL += " AND DAE.IDProducto = '" & Me.IDProducto & "' "
-                strSQL += " AND DAE.IDEstadoCalidad = '" & Me.IDEstadoCalidad & "' "
-                strSQL += " AND DetS.IDEmbarque = '" & Me.IDEmbarque & "' "
+                strSQL += " AND DAE.IDProducto = '" & Replace(Me.IDProducto, "'", "''") & "' "
+                strSQL += " AND DAE.IDEstadoCalidad = '" & Replace(Me.IDEstadoCalidad, "'", "''") & "' "
+                strSQL += " AND DetS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "' "
                 strSQL += " AND DetS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString & " "
                 strSQL += " AND DetS.SecuenciaCarga = " & Me.SecuenciaCarga.ToString & " "
                 If Me.IDTipoContenedor <> 0 Then
@@ -362,17 +362,17 @@ Public Class DetalleAsignaExistencia_Class
                     strSQL += " AND DAE.IDTipoContenedor IS NULL"
                 End If
                 If Me.IDTipoLote <> Nothing Then
-                    strSQL += " AND DAE.IDTipoLote = '" & Me.IDTipoLote & "'"
+                    strSQL += " AND DAE.IDTipoLote = '" & Replace(Me.IDTipoLote, "'", "''") & "'"
                 Else
                     strSQL += " AND DAE.IDTipoLote IS NULL"
                 End If
                 If Me.Lote <> Nothing Then
-                    strSQL += " AND DAE.Lote = '" & Me.Lote & "'"
+                    strSQL += " AND DAE.Lote = '" & Replace(Me.Lote, "'", "''") & "'"
                 Else
                     strSQL += " AND DAE.Lote IS NULL"
                 End If
                 If Me.UnidadXCaja <> 0 Then
-                    strSQL += " AND DAE.UnidadXCaja = " & Me.UnidadXCaja.ToString
+                    strSQL += " AND DAE.UnidadXCaja = " & Me.UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 Else
                     strSQL += " AND DAE.UnidadXCaja IS NULL"
                 End If
@@ -406,7 +406,7 @@ Public Class DetalleAsignaExistencia_Class
                 strSQL += " ConfiguracionSurtido AS CS ON DS.IDBodega = CS.IDBodega AND DS.IDCompania = CS.IDCompania AND DS.IDTipoSalida = CS.IDTipoSalida INNER JOIN"
                 strSQL += " CriterioSurtido AS CriSur ON DAE.IDCompania = CriSur.IDCompania AND DAE.IDProducto = CriSur.IDProducto"
                 strSQL += " INNER JOIN Producto P ON DetS.IDCompania = P.IDCompania AND DetS.IDProducto = P.IDProducto "
-                strSQL += " WHERE DetS.IDEmbarque = '" & Me.IDEmbarque & "'"
+                strSQL += " WHERE DetS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "'"
                 strSQL += " AND DetS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
                 strSQL += " AND (CriSur.Pesar = 'SI' "
                 strSQL += " OR (CriSur.Pesar = 'NO' "
