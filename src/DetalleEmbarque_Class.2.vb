@@ -30,14 +30,14 @@ Partial Public Class DetalleEmbarque_Class
         strSQLString += " IDTipoCargaCamion= " & IIf(IDTipoCargaCamion = 0, "NULL", IDTipoCargaCamion.ToString) & ","
         strSQLString += " Placas = " & IIf(Placas = Nothing, "NULL", "'" & Replace(Placas, "'", "''") & "'") & ","
         strSQLString += " NumeroEconomico =  " & IIf(NumeroEconomico = Nothing, "NULL", "'" & Replace(NumeroEconomico, "'", "''") & "'") & ","
-        strSQLString += " Peso = " & IIf(Peso = 0, "NULL", Peso.ToString) & ","
-        strSQLString += " Volumen = " & IIf(Volumen = 0, "NULL", Volumen.ToString) & ","
+        strSQLString += " Peso = " & IIf(Peso = 0, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strSQLString += " Volumen = " & IIf(Volumen = 0, "NULL", Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         strSQLString += " CargaPiso = " & IIf(CargaPiso = Nothing, "NULL", "'" & Replace(CargaPiso, "'", "''") & "'") & ","
         strSQLString += " CargaCamion = " & IIf(CargaCamion = Nothing, "NULL", "'" & Replace(CargaCamion, "'", "''") & "'") & ","
         strSQLString += " AplicaSurtidoConsolidado = " & IIf(AplicaSurtidoConsolidado = Nothing, "NULL", "'" & Replace(AplicaSurtidoConsolidado, "'", "''") & "'") & ","
         strSQLString += " CierraEmbarqueAutomatico = " & IIf(CierraEmbarqueAutomatico = Nothing, "NULL", "'" & Replace(CierraEmbarqueAutomatico, "'", "''") & "'") & ","
-        strSQLString += " FactorPeso = " & IIf(FactorPeso = 0, "NULL", FactorPeso.ToString) & ","
-        strSQLString += " FactorVolumen = " & IIf(FactorVolumen = 0, "NULL", FactorVolumen.ToString) & ","
+        strSQLString += " FactorPeso = " & IIf(FactorPeso = 0, "NULL", FactorPeso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strSQLString += " FactorVolumen = " & IIf(FactorVolumen = 0, "NULL", FactorVolumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         strSQLString += " MultipleAnden = " & IIf(MultipleAnden = Nothing, "NULL", "'" & Replace(MultipleAnden, "'", "''") & "'") & ","
         strSQLString += " Observacion = " & IIf(Observacion = Nothing, "NULL", "'" & Replace(Observacion, "'", "''") & "'") & ","
         strSQLString += " Nota1 = " & IIf(Nota1 = Nothing, "NULL", "'" & Replace(Nota1, "'", "''") & "'") & ","
@@ -66,8 +66,8 @@ Partial Public Class DetalleEmbarque_Class
         Dim strSQLString As String = "UPDATE DetalleEmbarque SET "
         Select Case OpcionModificacion
             Case TipoModificacion.PorArmado
-                strSQLString += " Volumen = " & Volumen.ToString & ","
-                strSQLString += " Peso = " & Peso.ToString & ","
+                strSQLString += " Volumen = " & Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+                strSQLString += " Peso = " & Peso.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
                 strSQLString += " IDEstadoEmbarque = " & IDEstadoEmbarque.ToString
                 strSQLString += " WHERE IDEmbarque = '" & Replace(IDEmbarque, "'", "''") & "'"
                 strSQLString += " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
