@@ -489,8 +489,7 @@ Public Class DetalleIngresoExportacion_Class
     End Function
 
     ''' <summary>
-    ''' Returns 0 when the query fails or the count is NULL. _Err and _ErrorStr are only written on
-    ''' failure, so earlier values stay after a successful count.
+    ''' Returns 0 when the query fails or the count is NULL.
     ''' </summary>
     Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
         Dim DB As Object
@@ -511,6 +510,8 @@ Public Class DetalleIngresoExportacion_Class
         End If
 
         If Not DB.err Then
+            _Err = DB.Err
+            _ErrorStr = DB.ErrorStr
             CuentaDataTable = CuentaDataSet.Tables(0)
             If CuentaDataTable.Rows.Count > 0 Then
                 nRegistros = IIf(CuentaDataTable.Rows(0).IsNull("nRegistros"), Nothing, CuentaDataTable.Rows(0).Item("nRegistros"))
