@@ -346,6 +346,23 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
+    ' SAL-03: with T4P picked on the PC and its code also used by another company (4700), the release
+    ' makes picking tasks for the 10 pieces assigned, not for 10 per company.
+    <Fact>
+    Public Sub LiberacionConPesoNoSumaElProductoDeOtraCompania()
+        If EnOtroDominio() Then Return
+        Dim OtraCompania As String = "Delete From Producto Where IDCompania = 4700 And IDProducto = 'T4P'"
+        ConEmbarque(SurtidoEnPC & "; " & OtraCompania & "; Insert Into Producto (IDCompania, IDProducto, Nombre, ProductoActivo) Values (4700, 'T4P', 'Aceite K1', 'ACTIVO')",
+            Sub(DB)
+                Try
+                    Libera()
+                    Assert.Equal("10", DB.ObtienePrimerDato("Select Round(Sum(CantidadRequerida), 0) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+                Finally
+                    DB.EjecutaQuery(OtraCompania)
+                End Try
+            End Sub)
+    End Sub
+
     ' SAL-03: the releasable shipments of warehouse 1 (T4L01 to T4L11, scheduled) sorted by shipment
     ' descending keep that order when paged: T4L11 on the first page, T4L01 on the second.
     <Fact>
