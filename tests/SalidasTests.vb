@@ -464,6 +464,19 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
+    ' SAL-04: in a warehouse with no stations, the pending picks by station (all stations) list the
+    ' released shipment.
+    <Fact>
+    Public Sub VistaPorEstacionSinEstacionesListaElEmbarque()
+        If EnOtroDominio() Then Return
+        ConEmbarque("",
+            Sub(DB)
+                Dim N As Navegador = Libera()
+                Filtra(N, "Surtido pendiente por estación")
+                Assert.Contains("T4EMB", N.Texto)
+            End Sub)
+    End Sub
+
     ' Product T4P picked on the PC in warehouse 1: its release leaves the picking task in manual
     ' process (state 12).
     Private Const SurtidoEnPC As String = "Insert Into ConfiguracionSurtidoPC (IDBodega, IDCompania, IDProducto) Values (1, 1, 'T4P')"
