@@ -204,21 +204,21 @@ Public Class DetalleIngresoImportacion_Class
                         IIf(Me.NumeroPartidaOriginal = Nothing, "NULL", NumeroPartidaOriginal.ToString) & "," & _
                         IIf(Me.FechaFactura = Nothing, "NULL", FormateaFecha(FechaFactura)) & "," & _
                         IIf(Me.FechaCaducidad = Nothing, "NULL", FormateaFecha(FechaCaducidad)) & "," & _
-                        IIf(Me.CantidadImportada = Nothing, "NULL", CantidadImportada.ToString) & "," & _
-                        CantidadPedida.ToString & "," & _
-                        IIf(Me.CantidadRecibida = Nothing, "NULL", CantidadRecibida.ToString) & "," & _
-                        IIf(Me.CantidadAduana = Nothing, "NULL", CantidadAduana.ToString) & "," & _
-                        IIf(Me.Precio = Nothing, "NULL", Precio.ToString) & "," & _
-                        IIf(Me.Costo = Nothing, "NULL", Costo.ToString) & "," & _
-                        IIf(Me.Importe = Nothing, "NULL", Importe.ToString) & "," & _
-                        IIf(Me.IVA = Nothing, "NULL", IVA.ToString) & "," & _
-                        IIf(Me.IEPS = Nothing, "NULL", IEPS.ToString) & "," & _
+                        IIf(Me.CantidadImportada = Nothing, "NULL", CantidadImportada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        CantidadPedida.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
+                        IIf(Me.CantidadRecibida = Nothing, "NULL", CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        IIf(Me.CantidadAduana = Nothing, "NULL", CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        IIf(Me.Precio = Nothing, "NULL", Precio.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        IIf(Me.Costo = Nothing, "NULL", Costo.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        IIf(Me.Importe = Nothing, "NULL", Importe.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        IIf(Me.IVA = Nothing, "NULL", IVA.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                        IIf(Me.IEPS = Nothing, "NULL", IEPS.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
                         IIf(Me.Observacion = Nothing, "NULL", "'" & _Comillas(Observacion) & "'") & "," & _
                         IIf(Me.Nota1 = Nothing, "NULL", "'" & _Comillas(Nota1) & "'") & "," & _
                         IIf(Me.Nota2 = Nothing, "NULL", "'" & _Comillas(Nota2) & "'") & "," & _
                         IDEstadoInterfaz.ToString & "," & _
                             FormateaFechaHora(FechaHora) & "," & _
-                        IIf(Me.CantidadAux = Nothing, "NULL", CantidadAux.ToString) & "," & _
+                        IIf(Me.CantidadAux = Nothing, "NULL", CantidadAux.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
                           IIf(Me.FechaFabricacion = Nothing, "NULL", FormateaFecha(FechaFabricacion)) & "," & _
                         IIf(Me.IDEstadoCalidad = Nothing, "NULL", "'" & _Comillas(IDEstadoCalidad) & "'") & ")"
 
