@@ -596,15 +596,15 @@ Public Class Tarea_Class : Inherits EntidadGenerica_Class
                 strCadena &= " FROM DetalleTareaSurtido AS DTS"
                 strCadena &= " LEFT JOIN (Conjunto AS C LEFT JOIN ConjuntoTarea AS CT"
                 strCadena &= "            ON C.IDConjunto = CT.IDConjunto "
-                strCadena &= "            AND C.IDUbicacion IS NOT NULL AND CT.IDTipoTarea <> 5)"
+                strCadena &= "            AND CT.IDTipoTarea <> 5)"
                 strCadena &= " ON DTS.IDBodega = C.IDBodega"
                 strCadena &= " AND DTS.IDUbicacionOrigen = C.IDUbicacion"
                 strCadena &= " AND DTS.IDCompania = C.IDCompania"
                 strCadena &= " AND DTS.IDProducto = C.IDProducto"
                 strCadena &= " AND DTS.IDEstadoCalidad = C.IDEstadoCalidad"
+                strCadena &= " AND C.IDUbicacion IS NOT NULL AND CT.IDConjunto IS NULL"
                 strCadena &= " WHERE DTS.IDEstadoTarea = 4"
-                strCadena &= " AND C.IDBodega IS NULL"
-                strCadena &= " AND CT.IDConjunto IS NULL)"
+                strCadena &= " AND C.IDBodega IS NULL)"
                 Return strCadena
             Case "ORA"
 
