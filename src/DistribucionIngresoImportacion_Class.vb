@@ -219,9 +219,6 @@ Public Class DistribucionIngresoImportacion_Class
         Return strCADENA
     End Function
 
-    ''' <summary>
-    ''' Deletes always go through the connection alone, whatever Comando holds.
-    ''' </summary>
     Private Sub _Elimina(ByVal TipoEliminacion As TipoEliminacion)
         Dim objConnectionDB As Object
         Dim strCommandString As String
@@ -230,7 +227,11 @@ Public Class DistribucionIngresoImportacion_Class
 
         strCommandString = _CreaCadenaEliminacion(TipoEliminacion)
 
-        objConnectionDB.EjecutaDB(strCommandString)
+        If _EsTransaccion Then
+            objConnectionDB.EjecutaDB(strCommandString, Comando)
+        Else
+            objConnectionDB.EjecutaDB(strCommandString)
+        End If
 
         ' _Err and _ErrorStr are overwritten after every call, so they reflect only the last
         ' statement.
