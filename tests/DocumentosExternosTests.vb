@@ -138,6 +138,31 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
+    ' WS-01 Interfaz.asmx AgregaDocumentoIngresoImportacion: a line's distribution sent without lots
+    ' stores both lots as NULL, not as the text NULL.
+    <Fact>
+    Public Sub InterfazImportaDistribucionSinLotesComoNulos()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DocumentoIngreso Where IDDocumentoIngreso = 'K3WS01'; Delete From DetalleIngreso Where IDDocumentoIngreso = 'K3WS01';" &
+            " Delete From DistribucionIngreso Where IDDocumentoIngreso = 'K3WS01'; Delete From BitacoraWebService Where Mensaje Like 'K3WS01%'"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Dim Respuesta As String = ServicioPrueba.Llama("WebServices/Interfaz.asmx", "AgregaDocumentoIngresoImportacion",
+                "<miListaDocumentoIngreso><DocumentoIngresoImport_Class><IDDocumentoIngreso>K3WS01</IDDocumentoIngreso><IDBodega>1</IDBodega>" &
+                "<IDCompania>1</IDCompania><IDTipoIngreso>1</IDTipoIngreso><IDEstadoIngreso>1</IDEstadoIngreso><IDProcedencia>1</IDProcedencia><IDOrigen>B7ORI</IDOrigen><IDCondicionIngreso>1</IDCondicionIngreso>" &
+                "<DetalleIngresoImportacion><DetalleIngresoImport_Class><IDDocumentoIngreso>K3WS01</IDDocumentoIngreso><IDDetalleIngreso>1</IDDetalleIngreso>" &
+                "<IDProducto>B7P01</IDProducto><IDEstadoIngreso>1</IDEstadoIngreso><CantidadImportada>40</CantidadImportada><CantidadPedida>40</CantidadPedida><IDEstadoCalidad>A</IDEstadoCalidad>" &
+                "<DistribucionIngresoImportacion><DistribucionIngresoImport_Class><IDDocumentoIngreso>K3WS01</IDDocumentoIngreso><IDDetalleIngreso>1</IDDetalleIngreso>" &
+                "<IDDestino>K3D1</IDDestino><CantidadPedida>40</CantidadPedida></DistribucionIngresoImport_Class></DistribucionIngresoImportacion>" &
+                "</DetalleIngresoImport_Class></DetalleIngresoImportacion></DocumentoIngresoImport_Class></miListaDocumentoIngreso>")
+            Assert.Contains("<AgregaDocumentoIngresoImportacionResult>1</AgregaDocumentoIngresoImportacionResult>", Respuesta)
+            Assert.Equal("K3D1 - -", DB.ObtienePrimerDato("Select Concat(IDDestino, ' ', IsNull(LoteFabricante, '-'), ' ', IsNull(LoteProveedor, '-')) From DistribucionIngreso Where IDDocumentoIngreso = 'K3WS01'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' WS-02 Interfaz.asmx AgregaOrigenImportacion: the host's company code is translated through the
     ' interface database's VALORREFERENCIA and the supplier is added to that company's catalogue.
     <Fact>
