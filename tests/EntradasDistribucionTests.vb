@@ -97,4 +97,24 @@ Public Class EntradasDistribucionTests
             Assert.Equal("", EtiquetaEnCola(Etiqueta))
         End Sub)
     End Sub
+
+    ' ENT-01 ent_RecepcionPartida: the quantity the distribution still waits for keeps its fraction
+    ' (6 and 2.5 ordered, nothing received: 8.5), so a receipt of 8.5 matches it.
+    <Fact>
+    Public Sub CantidadPendienteDeDistribucionConservaDecimales()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Borra As String = "Delete From DistribucionIngreso Where IDDocumentoIngreso = 'K3DI1'"
+        DB.EjecutaQuery(Borra)
+        Try
+            DB.EjecutaQuery("Insert Into DistribucionIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDDestino, IDBodega, CantidadPedida) Values ('K3DI1', 1, 'K3D1', 1, 6), ('K3DI1', 1, 'K3D2', 1, 2.5)")
+            Dim Distribucion As New DistribucionIngreso_Class
+            Distribucion.IDDocumentoIngreso = "K3DI1"
+            Distribucion.IDDetalleIngreso = 1
+            Distribucion.IDBodega = 1
+            Assert.Equal(8.5, Distribucion.CuentaPorCondicion(DistribucionIngreso_Class.OpcionCuenta.CuentaCantidadPedida))
+        Finally
+            DB.EjecutaQuery(Borra)
+        End Try
+    End Sub
 End Class
