@@ -353,4 +353,33 @@ Public Class RadioSurtidoTests
             Call New DBNew_Class().EjecutaQuery("Update ConfiguracionBodegaCompania Set IDSurtidoSeleccion = " & Seleccion & " Where IDBodega = 1 And IDCompania = 1")
         End Try
     End Sub
+
+    ' ra_Surtido (Resurtido_Class.SolicitaResurtidoConPrioridad): raising the priority of one
+    ' replenishment task moves that task's request time only; the other task K3RT2 keeps its own.
+    <Fact>
+    Public Sub PrioridadDeResurtidoCambiaSoloSuTarea()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Borra As String = "Delete From DetalleTareaResurtido Where IDTarea Like 'K3RT%'"
+        DB.EjecutaQuery(Borra)
+        DB.EjecutaQuery("Insert Into DetalleTareaResurtido (IDTarea, IDCompania, IDProducto, IDBodega, IDUbicacionDestino, IDTipoReposicion, FechaHoraSolicitud, IDEstadoTarea)" &
+            " Values ('K3RT1', 1, 'K3P1', 5800, 5800, 1, '20240305 10:00:00', 1), ('K3RT2', 1, 'K3P2', 5800, 5801, 1, '20240305 10:00:00', 1)")
+        Dim Transaccion As Object = TipoTransaccionDB("strConnSQL")
+        Try
+            Dim Tarea As New DetalleTareaResurtido_Class
+            Tarea.Comando = Transaccion.Cmd
+            Tarea.IDTarea = "K3RT1"
+            Tarea.FechaHoraSolicitud = New DateTime(2024, 3, 1, 8, 0, 0)
+            Tarea.Modifica(DetalleTareaResurtido_Class.TipoModicacion.ModificaPrioridad)
+            Assert.False(Tarea.Err, Tarea.ErrorStr)
+            Dim Otra As New DetalleTareaResurtido_Class
+            Otra.Comando = Transaccion.Cmd
+            Otra.IDTarea = "K3RT2"
+            Otra.SeleccionaProceso()
+            Assert.Equal(New DateTime(2024, 3, 5, 10, 0, 0), Otra.FechaHoraSolicitud)
+        Finally
+            Transaccion.RollBack()
+            DB.EjecutaQuery(Borra)
+        End Try
+    End Sub
 End Class
