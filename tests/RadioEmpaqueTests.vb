@@ -447,6 +447,19 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
+    ' RF-26 ra_ResurtidoSustituto: taking 0 pieces of the substitute's pallet splits no empty pallet
+    ' from it.
+    <Fact>
+    Public Sub ResurtidoSustitutoSinPiezasNoDivideElPallet()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaSustituto, Sustituto,
+            Sub(DB)
+                Dim N As Navegador = HastaElPalletSustituto()
+                N.Llena(N.Nombre("txtCantidadConf"), "0").Llena(N.Nombre("txtPalletConf"), "V5T1").Clic(N.Nombre("cmdAceptaResurtido"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where ConjuntoOrigen = 'V5T1'"))
+            End Sub, Modelo)
+    End Sub
+
     ' The substitute replenishment from the menu, its variables cleared first: station 3510, then (unless
     ' told) its aisle location 3511 and Siguiente, up to the substitute's pallet at the storage location.
     Private Shared Function HastaElPalletSustituto(Optional ByVal HastaElPallet As Boolean = True) As Navegador
