@@ -369,7 +369,7 @@ Public Class DocumentoSalidaExportacion_Class
         strSQL &= FormateaFecha(FechaDocumento) & ","
         strSQL &= FormateaFecha(FechaInicio) & ","
         strSQL &= FormateaFecha(FechaFin) & ","
-        strSQL += IIf(Cantidad = 0, "NULL", Cantidad.ToString) + ","
+        strSQL += IIf(Cantidad = 0, "NULL", Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         ' An unset Date holds its default value, and that is the value compared with Nothing here.
         strSQL += IIf(FechaCaducidad = Nothing, "NULL", FormateaFecha(FechaCaducidad)) + ","
         strSQL += IIf(Observacion = Nothing, "NULL", "'" & _EscapaTexto(Observacion) & "'") + ","
