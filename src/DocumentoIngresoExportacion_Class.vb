@@ -492,6 +492,8 @@ Public Class DocumentoIngresoExportacion_Class
         End If
 
         If Not cConn.err Then
+            _Err = cConn.Err
+            _ErrorStr = cConn.ErrorStr
             oDataTable = oDataSet.Tables(0)
             If oDataTable.Rows.Count > 0 Then
                 ' A null count becomes 0 through the Integer conversion.
