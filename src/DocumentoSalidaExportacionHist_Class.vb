@@ -259,8 +259,7 @@ Public Class DocumentoSalidaExportacionHist_Class
     End Function
 
     ''' <summary>
-    ''' Returns 0 on error or when no row comes back. _Err and _ErrorStr are written only on
-    ''' failure, so a value left by an earlier call stays after a successful count.
+    ''' Returns 0 on error or when no row comes back. _Err and _ErrorStr take this call's outcome.
     ''' </summary>
     Private Function _CuentaPorCondicion(ByVal OpcionCuenta As OpcionCuenta) As Double
         Dim nRegistros As Integer = 0
@@ -275,6 +274,8 @@ Public Class DocumentoSalidaExportacionHist_Class
             Dataset = objDB.SeleccionaDB(strSQL, "DocumentoSalidaExportacionHist")
         End If
         If Not objDB.err Then
+            _Err = objDB.Err
+            _ErrorStr = objDB.ErrorStr
             Tabla = Dataset.Tables(0)
             With Tabla
                 If .Rows.Count > 0 Then
