@@ -37,7 +37,7 @@ Public Class DocumentoIngresoImportacion_Class
 #Region "   Propiedades"
     ''' <summary>
     ''' Assigning any value, even Nothing, sets _EsTransaccion for the rest of this object's life.
-    ''' From then on every insert, update and select passes Comando to DB. Elimina never does.
+    ''' From then on every insert, update, delete and select passes Comando to DB.
     ''' </summary>
     Public Property Comando() As Object
         Get
@@ -338,9 +338,11 @@ Public Class DocumentoIngresoImportacion_Class
         Dim DB As Object = TipoDB("strConnInterfaz")
         Dim StrSQL As String = _CreaCadenaEliminacion(TipoEliminacion)
 
-        ' This always runs on its own connection, outside Comando, even when a transaction was
-        ' assigned.
-        DB.EjecutaDB(StrSQL)
+        If _EsTransaccion Then
+            DB.EjecutaDB(StrSQL, Comando)
+        Else
+            DB.EjecutaDB(StrSQL)
+        End If
         _Err = DB.Err
         _ErrorStr = DB.ErrorStr
     End Sub
