@@ -603,6 +603,8 @@ Public Class DocumentoIngresoExport_Class
         Next
         oDatos.CambiaCadenaConexionInterfaz()
         oDatos.EjecutaQuery(lComandoSQLEncabezado)
+        _Err = oDatos.Err
+        _ErrorStr = oDatos.ErrorStr
         oDatos = Nothing
     End Sub
 
