@@ -369,4 +369,24 @@ Public Class DocumentosTests
             Assert.DoesNotContain("S3DI05", Tabla(N, "DGDatos"))
         End Sub)
     End Sub
+
+    Private Const LimpiaK4 As String = "Delete From DetalleIngreso Where IDDocumentoIngreso Like 'K4%'; Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'K4%';" &
+        " Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'K4%'; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'K4%'"
+
+    ' DOC-01 doc_IngresoHea: a new receipt, with no adjustment made, is kept without adjustment class or reason.
+    <Fact>
+    Public Sub DocumentoDeEntradaNuevoSinMotivoDeAjuste()
+        If EnOtroDominio() Then Return
+        ConDatos("", Sub(DB, N)
+            Try
+                N.Abre("/LORSANIX/Documentos/doc_IngresoHea.aspx?IDDocumentoIngreso=0&IDBodega=1&IDTipoIngreso=9801&NombreTipoIngreso=Ingreso%20S3")
+                N.Llena(N.Nombre("txtDocto"), "K4DI03").Llena(N.Nombre("txtOrigenID"), "S3ORI").Llena(N.Nombre("txtDoctoReferencia"), "FAC-K403").Clic(N.Nombre("cmdAceptar"))
+                SinError(N)
+                Assert.Equal("- -", DB.ObtienePrimerDato("Select Concat(IsNull(IDClaseMotivoAjuste, '-'), ' ', IsNull(IDMotivoAjuste, '-')) From DocumentoIngreso Where IDDocumentoIngreso = 'K4DI03'"))
+            Finally
+                DB.EjecutaQuery(LimpiaK4)
+            End Try
+        End Sub)
+    End Sub
+
 End Class
