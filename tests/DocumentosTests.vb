@@ -389,4 +389,23 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
+    ' DOC-05 doc_AnalisisDoctoIngreso: grouped by destination, S3ORI's received documents give only the
+    ' one sent to S3DES; the one without a destination stays out of the groups and the totals.
+    <Fact>
+    Public Sub AnalisisPorDestinoSinLoQueNoTieneDestino()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("K4DI01", 3, "2024-03-05") & Recibido("K4DI01", "2024-03-06") & Documento("K4DI02", 3, "2024-03-05") & Recibido("K4DI02", "2024-03-06") &
+                 " Update DocumentoIngreso Set IDDestino = 'S3DES' Where IDDocumentoIngreso = 'K4DI02'", Sub(DB, N)
+            Try
+                N.DesdeMenu("men_IndexManejoFisico", "Análisis de documento de ingreso")
+                N.Llena(N.Nombre("chkVisible"), "on").Evento(N.Nombre("chkVisible"))
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDOrigen"), "S3ORI").Clic(N.Nombre("cmdAplicaFiltroT"))
+                N.Llena(N.Nombre("rblOpcion"), "4").Evento(N.Nombre("rblOpcion") & "$3")
+                SinError(N)
+                Assert.Contains(" S3DES Destino S3 30 30 30 30 0 0 0 100 Registros: 1 Total: 30 ", Tabla(N, "DGDatos"))
+            Finally
+                DB.EjecutaQuery(LimpiaK4)
+            End Try
+        End Sub)
+    End Sub
 End Class
