@@ -122,6 +122,10 @@ Public Class UbicacionAnden_ABC
     End Function
     Private Function ValidaUbicacion() As Boolean
         Dim _Ubicacion As New Ubicacion_Class
+        If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDUbicacion.Text) Then
+            Common_Class.DisplayError(Me, "La bodega y la ubicacion deben ser numericas")
+            Return False
+        End If
         _Ubicacion.IDBodega = CLng(txtIDBodega.Text)
         _Ubicacion.IDUbicacion = CLng(txtIDUbicacion.Text)
 
