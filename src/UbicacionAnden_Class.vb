@@ -540,8 +540,9 @@ Public Class UbicacionAnden_Class
             DS = General.SeleccionaDB(SQL, "UbicacionAnden")
         End If
 
-        ' _Err and _ErrorStr are written only when the query fails. On success they keep whatever
-        ' an earlier call left in them.
+        ' _Err and _ErrorStr are copied from the connection after every count.
+        _Err = General.Err
+        _ErrorStr = General.ErrorStr
         If Not General.err Then
             DT = DS.Tables(0)
             If DT.Rows.Count > 0 Then
@@ -577,6 +578,7 @@ Public Class UbicacionAnden_Class
         Return _Selecciona()
     End Function
     Public Function Selecciona(ByVal OpcionConsulta As OpcionConsulta) As DataSet
+        If OpcionConsulta = OpcionConsulta.SeleccionaLlave Then Return _SeleccionaLlave()
         Return _Selecciona(OpcionConsulta)
     End Function
 
