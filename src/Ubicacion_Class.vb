@@ -1329,7 +1329,7 @@ Public Class Ubicacion_Class
             Case TipoBusqueda.PosX
                 strSeleccion = "PosX"
             Case TipoBusqueda.PosY
-                strSeleccion = "PoxY"
+                strSeleccion = "PosY"
             Case TipoBusqueda.NombreUbicacion
                 strSeleccion = "NombreUbicacion"
         End Select
