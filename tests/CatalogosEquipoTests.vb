@@ -467,4 +467,23 @@ Public Class CatalogosEquipoTests
         DatosPrueba.Corre(Usuario, SinEstacionUbicacion, ConTrazo & "; " & Estaciones, Sub(DB) RechazaUbicaciones(DB, "EstacionUbicacion", "IDEstacion", "7870", "7871",
                                                                               "No se puede agregar o modificar porque la ubicacion ya pertenece a otra estacion"))
     End Sub
+
+    ' CAT-26, CAT-28: saving an assignment with the location left blank shows a message, not a
+    ' server error, and stores nothing.
+    <Fact>
+    Public Sub UbicacionEnBlancoNoSeGuarda()
+        If EnOtroDominio() Then Return
+        Dim Limpia As String = "Delete From EquipoUbicacion Where IDEquipo = 6770; Delete From EstacionUbicacion Where IDEstacion = 6770"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                For Each Llave As String() In New String()() {New String() {"EquipoUbicacion", "IDEquipo"}, New String() {"EstacionUbicacion", "IDEstacion"}}
+                    Dim N As Navegador = Firmado()
+                    N.Abre("/LORSANIX/Catalogos/" & Llave(0) & "_ABC.aspx?IDBodega=0&" & Llave(1) & "=0&IDUbicacion=0")
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre(Llave(1).Replace("ID", "txtID")), "6770").Llena(N.Nombre("txtIDUbicacion"), "").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.NotEqual("", MensajeError(N))
+                    Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From " & Llave(0) & " Where " & Llave(1) & " = 6770"))
+                Next
+            End Sub)
+    End Sub
 End Class
