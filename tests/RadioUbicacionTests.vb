@@ -541,4 +541,39 @@ Public Class RadioUbicacionTests
                 Assert.Equal("", DB.ObtienePrimerDato("Select IsNull(Convert(varchar(20), IDUbicacion), '') From Conjunto Where IDConjunto = 'V2CJ1'"))
             End Sub)
     End Sub
+
+    ' Forklifts 6770 and 6771 (type 6770, with serial and economic numbers), free, for the equipment
+    ' sign-in of RF-11 (Equipo_Class, as ra_ArrastreDirigido signs it in and the RF pages release it).
+    Private Const Montacargas6770 As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (6770, 'Montacargas K6');" &
+        " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroSerie, NumeroEconomico, NumeroContenedores) Values (6770, 6770, 1, 'Montacargas K6', 'K6S0', 'K6E0', 1), (6771, 6770, 1, 'Otro K6', 'K6S1', 'K6E1', 1)"
+    Private Const LimpiaMontacargas6770 As String = "Delete From TipoEquipo Where IDTipoEquipo = 6770; Delete From Equipo Where IDEquipo In (6770, 6771)"
+
+    ' RF-11: a user who has signed in forklift 6770 is refused a second one, which stays free.
+    <Fact>
+    Public Sub EquipoFirmadoNoFirmaUnSegundoEquipo()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("K6RF", LimpiaMontacargas6770, Montacargas6770,
+            Sub(DB)
+                Dim Equipo As New LORSANIX.Equipo_Class
+                Equipo.Aparta("6770", "K6RF")
+                Assert.False(Equipo.Err, Equipo.ErrorStr)
+                Equipo = New LORSANIX.Equipo_Class
+                Equipo.Aparta("6771", "K6RF")
+                Assert.Equal("El usuario K6RF esta firmado en el equipo 6770", Equipo.ErrorStr)
+                Assert.Equal("1 -", DB.ObtienePrimerDato("Select Concat(IDEstadoEquipo, ' ', IsNull(IDUsuario, '-')) From Equipo Where IDEquipo = 6771"))
+            End Sub)
+    End Sub
+
+    ' RF-11: releasing a forklift that another user has signed in leaves it signed in to that user.
+    <Fact>
+    Public Sub EquipoDeOtroUsuarioNoSeLibera()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("K6RF", LimpiaMontacargas6770, Montacargas6770 & "; Update Equipo Set IDEstadoEquipo = 2, IDUsuario = 'K6OTRO' Where IDEquipo = 6770",
+            Sub(DB)
+                Dim Equipo As New LORSANIX.Equipo_Class
+                Equipo.Libera("6770", "K6RF")
+                Assert.True(Equipo.Err)
+                Assert.Equal("2 K6OTRO", DB.ObtienePrimerDato("Select Concat(IDEstadoEquipo, ' ', IsNull(IDUsuario, '-')) From Equipo Where IDEquipo = 6770"))
+            End Sub)
+    End Sub
 End Class
