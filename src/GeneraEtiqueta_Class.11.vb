@@ -221,6 +221,8 @@ Partial Public Class GeneraEtiqueta_Class
                         _ErrorStr = _EtiquetaEmpaque.ErrorStr
                         Exit For
                     End If
+                Else
+                    Exit For
                 End If
             Else
                 Trans.Rollback()
