@@ -228,7 +228,7 @@ Public Class RadioExternosTests
             Assert.Contains("*********LISTA DE EMPAQUE / PACKING LIST *************", Lista)
             Assert.Contains("Destino:   Tienda G8" & vbCrLf & "Empaque:   G8EE50" & vbCrLf & "Usuario:   G7OPERADOR", Lista)
             Assert.Contains("Documento de Salida: G8DS50", Lista)
-            Assert.Contains("G8P".PadRight(12) & "7501234567501" & "Jabon G8".PadRight(24) & "6".PadLeft(8) & "2".PadLeft(7) & "3".PadLeft(10), Lista)
+            Assert.Contains("G8P".PadRight(12) & "7501234567501".PadRight(16) & "Jabon G8".PadRight(24) & "6".PadLeft(8) & "2".PadLeft(7) & "3".PadLeft(10), Lista)
         Finally
             If Modulo IsNot Nothing Then DatosPrueba.Ajuste("ModuloPackingList", Modulo)
             DB.EjecutaQuery(Limpia & ";" & QuitaOperador)
@@ -287,7 +287,7 @@ Public Class RadioExternosTests
             Assert.Contains("no hay tareas de surtido", N.Texto)
             Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoRegistroSurtido From RegistroSurtido Where EtiquetaMaestra = 'G7EM13' And IDAnden = 9713"))
             Dim Lista As String = File.ReadAllText(Archivo)
-            Assert.Contains("Cliente: G7D13 Tienda G7" & vbCrLf & "Etiqueta Maestra:    G7EM13" & vbCrLf & "Documento(s) Salida: G7DS13," & vbCrLf & "Usuario: G7OPERADOR" & vbCrLf & "Anden: 9713", Lista)
+            Assert.Contains("Cliente: G7D13 Tienda G7" & vbCrLf & "Etiqueta Maestra:    G7EM13" & vbCrLf & "Documento(s) Salida: G7DS13" & vbCrLf & "Usuario: G7OPERADOR" & vbCrLf & "Anden: 9713", Lista)
             Assert.Contains("G7P".PadRight(14) & " " & "Jabon G7".PadRight(55) & " " & "4".PadLeft(6), Lista)
         Finally
             DB.EjecutaQuery(Limpia & ";" & QuitaPallet & ";" & QuitaOperador)
