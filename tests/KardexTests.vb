@@ -153,6 +153,19 @@ Public Class KardexTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From FechaKardex Where IDBodega = 5301"))
             End Sub)
     End Sub
+    ' KAR-01: dos salidas del mismo tipo (5 y 3) se acumulan en un renglón de 8, y T3P1 cierra en 9
+    ' (entran 20, se ajustan 3, salen 8).
+    <Fact>
+    Public Sub DosSalidasDelMismoTipoSeSuman()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & MovimientosT3() & Movimiento("HistTransConjunto", 5303, Now.AddMinutes(-30), 3, Salida:="'T3DS1'"),
+            Sub(DB)
+                GeneraKardex("5300")
+                Dim Inicio As String = DB.ObtienePrimerDato("Select FechaInicial From FechaKardex Where IDBodega = 5300 And IDCompania = 1")
+                Assert.Equal("0|9", Saldo(DB, CDate(Inicio).ToString("yyyy-MM-dd HH:mm:ss")))
+                Assert.Equal("8", DB.ObtienePrimerDato("Select Cantidad From KardexSalida Where IDBodega = 5300 And IDProducto = 'T3P1' And IDTipoSalida = 5300 And IDTipoTransaccion = 5303"))
+            End Sub)
+    End Sub
     ' Un periodo de kardex automático de T3P1 en la bodega 5300 y la compañía 1, el 15/01/2026 de la
     ' hora Inicio a la hora Fin, con sus columnas Columnas y valores Valores (los demás sin dato).
     Private Shared Function AutoKardexT3(ByVal Inicio As Integer, ByVal Fin As Integer, ByVal Columnas As String, ByVal Valores As String) As String
