@@ -166,6 +166,21 @@ Public Class KardexTests
                 Assert.Equal("8", DB.ObtienePrimerDato("Select Cantidad From KardexSalida Where IDBodega = 5300 And IDProducto = 'T3P1' And IDTipoSalida = 5300 And IDTipoTransaccion = 5303"))
             End Sub)
     End Sub
+    ' KAR-01: un cierre anterior con fracción (12.5) abre el siguiente kardex sin redondear: con la
+    ' entrada nueva de 4, T3P1 cierra en 16.5.
+    <Fact>
+    Public Sub KardexSiguienteAbreConElCierreFraccionario()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, DatosT3 & MovimientosT3(),
+            Sub(DB)
+                GeneraKardex("5300")
+                DB.EjecutaQuery("Update Kardex Set InventarioFinal = 12.5 Where IDBodega = 5300 And IDCompania = 1 And IDProducto = 'T3P1'")
+                Dim Fin As Date = CDate(DB.ObtienePrimerDato("Select FechaFinal From FechaKardex Where IDBodega = 5300 And IDCompania = 1"))
+                DB.EjecutaQuery(Movimiento("TransConjunto", 5301, Fin, 4, Ingreso:="'T3DI1'"))
+                GeneraKardex("5300")
+                Assert.Equal("12.5|16.5", Saldo(DB, Fin.ToString("yyyy-MM-dd HH:mm:ss")))
+            End Sub)
+    End Sub
     ' Un periodo de kardex automático de T3P1 en la bodega 5300 y la compañía 1, el 15/01/2026 de la
     ' hora Inicio a la hora Fin, con sus columnas Columnas y valores Valores (los demás sin dato).
     Private Shared Function AutoKardexT3(ByVal Inicio As Integer, ByVal Fin As Integer, ByVal Columnas As String, ByVal Valores As String) As String
