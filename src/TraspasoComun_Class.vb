@@ -927,8 +927,8 @@ Public Class TraspasoComun_Class
     End Function
     ''' <summary>
     ''' Rounds boxes up. For example, 25 units at 12 per box gives Fix(2.08) = 2, and the remainder
-    ''' 1 adds a box, for 3. CInt rounds the remainder, so a fractional remainder of 0.5 or less
-    ''' adds no box. A zero UnidadXCaja makes the Double division non-finite. CInt of the resulting
+    ''' 1 adds a box, for 3. The remainder is rounded up, so any fractional remainder adds a
+    ''' box. A zero UnidadXCaja makes the Double division non-finite. CInt of the resulting
     ''' NaN remainder throws OverflowException, which is caught into _Err, and 0 is returned.
     ''' </summary>
     Protected Function _CuentaCajas(ByVal dCantidad As Double, ByVal dUnidadXCaja As Double) As Integer
@@ -937,7 +937,7 @@ Public Class TraspasoComun_Class
             Dim dCajas As Double
             dCajas = dCantidad / dUnidadXCaja
             dCajas = Fix(dCajas)
-            If CInt(dCantidad Mod dUnidadXCaja) > 0 Then
+            If CInt(Math.Ceiling(dCantidad Mod dUnidadXCaja)) > 0 Then
                 dCajas += 1
             End If
             _CuentaCajas = dCajas
