@@ -1168,11 +1168,11 @@ Public Class TraspasoContenedor_Class
         Try
             Dim dCajas As Double = dCantidad / dUnidadXCaja
             dCajas = Fix(dCajas)
-            ' The remainder goes through CInt, which rounds. A fractional remainder below 0.5 adds
-            ' no box: 24.4 units at 12 per box gives 2 boxes. With UnidadXCaja 0, Double division
+            ' The remainder is rounded up, so any fractional remainder adds a box: 24.4 units at
+            ' 12 per box gives 3 boxes. With UnidadXCaja 0, Double division
             ' does not throw. Any exception from the conversions is caught below and reported
             ' through _Err, and the result stays 0.
-            If CInt(dCantidad Mod dUnidadXCaja) > 0 Then
+            If CInt(Math.Ceiling(dCantidad Mod dUnidadXCaja)) > 0 Then
                 dCajas = dCajas + 1
             End If
             _CuentaCajas = dCajas
