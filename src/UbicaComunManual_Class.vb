@@ -372,9 +372,9 @@ Public Class UbicaComunManual_Class
         Try
             iNumCajas = dCantidad / dUnidadXCaja
             iNumCajas = Fix(iNumCajas)
-            ' CInt rounds the remainder. A fractional remainder that rounds to 0, such as 0.4 of a
-            ' unit, adds no extra box.
-            If CInt(dCantidad Mod dUnidadXCaja) > 0 Then
+            ' The remainder is rounded up, so a fractional remainder such as 0.4 of a unit adds an
+            ' extra box.
+            If CInt(Math.Ceiling(dCantidad Mod dUnidadXCaja)) > 0 Then
                 iNumCajas = iNumCajas + 1
             End If
             _CuentaCajas = iNumCajas
