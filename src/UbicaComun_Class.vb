@@ -301,10 +301,10 @@ Public Class UbicaComun_Class
         Try
             dNumeroCajas = dCantidad / dUnidadXCaja
             dNumeroCajas = Fix(dNumeroCajas)
-            ' CInt rounds the remainder to even, so a fractional remainder of 0.5 or less adds no
-            ' box: 24.4 units at 12 per box gives 2. A zero units-per-box makes the remainder NaN.
+            ' The remainder is rounded up, so any fractional remainder adds a box: 24.4 units at
+            ' 12 per box gives 3. A zero units-per-box makes the remainder NaN.
             ' The conversion then throws, and the method returns 0 with the error flag set.
-            If CInt(dCantidad Mod dUnidadXCaja) > 0 Then
+            If CInt(Math.Ceiling(dCantidad Mod dUnidadXCaja)) > 0 Then
                 dNumeroCajas += 1
             End If
             iNumeroCajas = dNumeroCajas
