@@ -561,8 +561,8 @@ Public Class Ajuste_Class
 
     ''' <summary>
     ''' Boxes are rounded up. With 30 units and 12 per box, 2.5 truncates to 2 and the remainder 6
-    ''' adds one box, giving 3. The remainder passes through CInt, so 24.4 units with 12 per box
-    ''' leaves 0.4, which rounds to 0, giving 2 boxes.
+    ''' adds one box, giving 3. The remainder is rounded up, so 24.4 units with 12 per box leaves
+    ''' 0.4, which also adds a box, giving 3.
     ''' </summary>
     Private Function _CuentaCajas(ByVal dCantidad As Double, ByVal dUnidadXCaja As Double) As Integer
         _CuentaCajas = 0
@@ -570,7 +570,7 @@ Public Class Ajuste_Class
             Dim nAux As Double
             nAux = dCantidad / dUnidadXCaja
             nAux = Fix(nAux)
-            If CInt(dCantidad Mod dUnidadXCaja) > 0 Then
+            If CInt(Math.Ceiling(dCantidad Mod dUnidadXCaja)) > 0 Then
                 nAux = nAux + 1
             End If
             _CuentaCajas = nAux
