@@ -274,7 +274,7 @@ Public Class EmpaqueExternosTests
             Dim Texto As String = File.ReadAllText(Lista, Text.Encoding.Default)
             Assert.Contains("Empaque:   F7EE5", Texto)
             Assert.Contains("Documento de Salida: F7DS5", Texto)
-            Assert.Contains(vbCrLf & "F7P5        7500000009605Libro F7                      24      6         4" & vbCrLf, Texto)
+            Assert.Contains(vbCrLf & "F7P5        7500000009605   Libro F7                      24      6         4" & vbCrLf, Texto)
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Etiqueta) : File.Delete(Lista)
@@ -456,7 +456,7 @@ Public Class EmpaqueExternosTests
             Dim Texto As String = File.ReadAllText(Lista, Text.Encoding.Default)
             Assert.Contains("Empaque:   F7EE3", Texto)
             Assert.Contains("Documento de Salida: F7DS3B", Texto)
-            Assert.Contains(vbCrLf & "F7P3B       7500000009603Libro F7                      12      6         2" & vbCrLf, Texto)
+            Assert.Contains(vbCrLf & "F7P3B       7500000009603   Libro F7                      12      6         2" & vbCrLf, Texto)
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Lista)
