@@ -187,6 +187,20 @@ Public Class ProductosReportesTests
                                                   "No se ha indicado la fecha inicial", "La fecha de final debe ser mayor o igual a la fecha inicial"))
     End Sub
 
+    ' PRO-08 prod_ProductoSinMovimiento: una fecha inicial mal tecleada (una O en lugar del cero) se
+    ' rechaza con su mensaje, sin error del servidor.
+    <Fact>
+    Public Sub ProductosSinMovimientoFechaMalTecleada()
+        If EnOtroDominio() Then Return
+        ConTarima("", Sub(DB, N)
+                          N.Abre("/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx")
+                          N.Llena(N.Nombre("txtIDBodega"), "4500").Llena(N.Nombre("txtFechaInicial"), "O1/01/2024").Llena(N.Nombre("txtFechaFinal"), "02/01/2024")
+                          N.Clic(N.Nombre("cmdAplicaFiltro"))
+                          Assert.Equal("", N.ErrorServidor)
+                          Assert.Contains("El formato de la fecha inicial o la fecha son incorrectos", N.Html)
+                      End Sub)
+    End Sub
+
     ' Movimientos del pallet U3T1 por U3USR: ubicado hoy (actual) y creado en 2024 (histórico).
     Private Const Movimientos As String =
         " Insert Into TransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad, IDUnidadMedida, CajaXConjunto, UnidadXCaja)" &
