@@ -407,7 +407,7 @@ Public Class HistInventarioBodega_Class
         Sql = Sql & " AND IDTipoContenedor = " & IDTipoContenedor.ToString & " AND IDEstadoCalidad = '" & Replace(IDEstadoCalidad, "'", "''") & "'"
         Sql = Sql & " AND LoteInterno = '" & Replace(LoteInterno.ToString, "'", "''") & "'"
         Sql = Sql & " AND CajaXConjunto = " & CajaXConjunto.ToString
-        Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString
+        Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
         If _EsTransaccion Then
 
@@ -437,17 +437,17 @@ Public Class HistInventarioBodega_Class
         Sql = "UPDATE HistInventarioBodega SET "
         Select Case TipoModificacion
             Case HistInventarioBodega_Class.TipoModificacion.General
-                Sql = Sql & " Asignado = " & Asignado.ToString & ","
-                Sql = Sql & " Inventario = " & Inventario.ToString
+                Sql = Sql & " Asignado = " & Asignado.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+                Sql = Sql & " Inventario = " & Inventario.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case HistInventarioBodega_Class.TipoModificacion.Inventario
                 ' Adds a delta rather than assigning, so concurrent adjustments accumulate. For
                 ' example, stored 10 with Inventario = -2.5 leaves 7.5.
-                Sql = Sql & " Inventario = Inventario + " & Inventario.ToString
+                Sql = Sql & " Inventario = Inventario + " & Inventario.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case HistInventarioBodega_Class.TipoModificacion.Asignado
-                Sql = Sql & " Asignado = Asignado + " & Asignado.ToString
+                Sql = Sql & " Asignado = Asignado + " & Asignado.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Case HistInventarioBodega_Class.TipoModificacion.InventarioAsignado
-                Sql = Sql & " Asignado = Asignado + " & Asignado.ToString & ","
-                Sql = Sql & " Inventario = Inventario + " & Inventario.ToString
+                Sql = Sql & " Asignado = Asignado + " & Asignado.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+                Sql = Sql & " Inventario = Inventario + " & Inventario.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End Select
         ' Matches on the full eight-field key, so at most the one position it names is changed. If
         ' no row matches, nothing is updated.
@@ -455,7 +455,7 @@ Public Class HistInventarioBodega_Class
         Sql = Sql & " AND IDTipoContenedor = " & IDTipoContenedor.ToString & " AND IDEstadoCalidad = '" & Replace(IDEstadoCalidad, "'", "''") & "'"
         Sql = Sql & " AND LoteInterno = '" & Replace(LoteInterno.ToString, "'", "''") & "'"
         Sql = Sql & " AND CajaXConjunto = " & CajaXConjunto.ToString
-        Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString
+        Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
         If _EsTransaccion Then
 
@@ -546,7 +546,7 @@ Public Class HistInventarioBodega_Class
         Sql = Sql & " AND HIB.IDTipoContenedor = " & IDTipoContenedor.ToString & " AND HIB.IDEstadoCalidad = '" & Replace(IDEstadoCalidad, "'", "''") & "'"
         Sql = Sql & " AND LoteInterno = '" & Replace(LoteInterno.ToString, "'", "''") & "'"
         Sql = Sql & " AND CajaXConjunto = " & CajaXConjunto.ToString
-        Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString
+        Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
         Dim ds As DataSet
 
@@ -638,7 +638,7 @@ Public Class HistInventarioBodega_Class
         If IDEstadoCalidad <> Nothing Then Sql = Sql & " AND HIB.IDEstadoCalidad = '" & Replace(IDEstadoCalidad, "'", "''") & "'"
         If LoteInterno <> Nothing Then Sql = Sql & " AND LoteInterno = '" & Replace(LoteInterno, "'", "''") & "'"
         If CajaXConjunto <> 0 Then Sql = Sql & " AND CajaXConjunto = " & CajaXConjunto.ToString
-        If UnidadXCaja <> 0 Then Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString
+        If UnidadXCaja <> 0 Then Sql = Sql & " AND UnidadXCaja = " & UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
         If Not _OrdenValido() Then
             Sql = Sql & " ORDER BY HIB.IDBodega, HIB.IDCompania, HIB.IDProducto, HIB.IDTipoContenedor, HIB.IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja"
         Else
