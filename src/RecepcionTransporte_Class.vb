@@ -1110,7 +1110,7 @@ Public Class RecepcionTransporte_Class
             Case TipoBusqueda.IDCitaTransporte
                 sCampo = "IDCitaTransporte"
             Case TipoBusqueda.PlacasTractor
-                sCampo = "PlacasTractor"
+                sCampo = "PlacaTractor"
             Case TipoBusqueda.NoEcoTractor
                 sCampo = "NoEcoTractor"
         End Select
@@ -1408,7 +1408,7 @@ Public Class RecepcionTransporte_Class
     End Function
 
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
-        Me._ComboBusqueda("IDRecepcionTransporte, IDTipoRecepcion, TipoRecepcion, PlacasTractor, NoEcoTractor, IDCitaTransporte, IDDocumentoIngreso", ddlBusqueda)
+        Me._ComboBusqueda("IDRecepcionTransporte, IDTipoRecepcion, TipoRecepcion, IDCitaTransporte, PlacasTractor, NoEcoTractor, IDDocumentoIngreso", ddlBusqueda)
     End Sub
 
     Public Function ComboSeleccion(ByVal Seleccion As Integer) As String
