@@ -39,8 +39,8 @@ Partial Public Class HistTransConjunto_Class
         ' The outer query joins back on IDContenedor alone, so once a container qualifies, all of
         ' its history rows are summed, including rows that do not match the filters themselves.
         _SqlStr &= "      HistTransConjunto INNER JOIN (SELECT DISTINCT HistTransConjunto.IDContenedor,"
-        _SqlStr &= "      Ubicacion.IDSector IDSector, Ubicacion.IDPasillo IDPasillo, Ubicacion.IDLado IDLado,"
-        _SqlStr &= "      Ubicacion.PosX PosX, Ubicacion.PosY PosY"
+        _SqlStr &= "      MAX(Ubicacion.IDSector) IDSector, MAX(Ubicacion.IDPasillo) IDPasillo, MAX(Ubicacion.IDLado) IDLado,"
+        _SqlStr &= "      MAX(Ubicacion.PosX) PosX, MAX(Ubicacion.PosY) PosY"
         _SqlStr &= "      FROM"
         _SqlStr &= "         HistTransConjunto INNER JOIN DocumentoIngreso"
         _SqlStr &= "            ON HistTransConjunto.IDDocumentoIngreso = DocumentoIngreso.IDDocumentoIngreso"
@@ -110,12 +110,12 @@ Partial Public Class HistTransConjunto_Class
             _SqlStr &= " AND HistTransConjunto.LoteFabricante LIKE '" & Replace(LoteFabricante, "'", "''") & "%'"
         End If
 
-        ' This text is inserted before the derived table's closing parenthesis, so it continues
+        ' This text is inserted before the derived table's GROUP BY, so it continues
         ' that WHERE clause. It must be empty or start with AND, and it limits which containers
         ' qualify, not which rows are summed.
         _SqlStr &= _ArmaTipoTransaccion(OpcionConsulta)
 
-        _SqlStr &= "         ) Contenedor"
+        _SqlStr &= "         GROUP BY HistTransConjunto.IDContenedor) Contenedor"
         _SqlStr &= "         ON HistTransConjunto.IDContenedor = Contenedor.IDContenedor"
         ' History rows whose product is missing from Producto for the same company are left out of
         ' the totals.
@@ -506,7 +506,7 @@ Partial Public Class HistTransConjunto_Class
         End If
 
         ' ORDER BY is appended once, after any UNION ALL, so it sorts the combined result.
-        _SqlStr &= _ArmaOrdenamiento("DI.IDDocumentoIngreso")
+        _SqlStr &= _ArmaOrdenamiento("IDDocumentoIngreso")
 
         Return _SqlStr
 
