@@ -317,10 +317,10 @@ Public Class HistUbicacionProductoInvSis_Class
             Return False
         End If
         ' CampoOrdena may be one or more comma-separated names, optionally dotted and each
-        ' optionally followed by ASC or DESC. "HUPI.IDProducto, P.Nombre" passes, while "P.Nombre
-        ' (x)" fails. TipoOrdena must be exactly ASC or DESC, ignoring case and surrounding
-        ' spaces.
-        Return System.Text.RegularExpressions.Regex.IsMatch(Campo, "^\s*\w+(\.\w+)*(\s+(ASC|DESC))?(\s*,\s*\w+(\.\w+)*(\s+(ASC|DESC))?)*\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase) _
+        ' optionally followed by ASC or DESC, except the last, which takes TipoOrdena.
+        ' "HUPI.IDProducto, P.Nombre" passes, while "P.Nombre (x)" fails. TipoOrdena must be
+        ' exactly ASC or DESC, ignoring case and surrounding spaces.
+        Return System.Text.RegularExpressions.Regex.IsMatch(Campo, "^\s*(\w+(\.\w+)*(\s+(ASC|DESC))?\s*,\s*)*\w+(\.\w+)*\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase) _
             AndAlso System.Text.RegularExpressions.Regex.IsMatch(Tipo, "^\s*(ASC|DESC)\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
     End Function
 
