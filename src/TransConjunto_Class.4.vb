@@ -371,7 +371,7 @@ Partial Public Class TransConjunto_Class
         _ContenedoresPorEmbarque &= _ContenedoresHistoricoPorEmbarque(OpcionConsulta, cadOuter)
         ' The sortable names are the union's output columns. Container IDs from the grouped halves
         ' are sorted under IDConjunto.
-        _ContenedoresPorEmbarque &= _ClausulaOrden("IDContenedor, FechaHora",
+        _ContenedoresPorEmbarque &= _ClausulaOrden("IDConjunto",
             "IDConjunto", "IDDocumentoSalida", "DocumentoReferencia", "DocumentoAlternativo", "IDProducto", "NombreProducto", "IDUbicacion",
             "IDSector", "IDPasillo", "IDLado", "PosX", "PosY", "IDDestino", "NombreDestino", "Cantidad")
 
