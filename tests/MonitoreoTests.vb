@@ -104,6 +104,21 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-06: in the history of created pallets of warehouse 6900, pallet K8T2, created again by a
+    ' cyclic count after a first creation at the same time as pallet K8T4's, is listed once.
+    <Fact>
+    Public Sub HistoricoDePalletsCreadosMuestraCadaPalletUnaVez()
+        If EnOtroDominio() Then Return
+        Dim K8 As Func(Of String, String, Integer, String) = Function(IDConjunto, FechaHora, Tipo) Transaccion("HistTransConjunto", IDConjunto, FechaHora, Tipo, 4).Replace("T9", "K8").Replace(B.ToString(), "6900")
+        DatosMovimiento.ConTarima(6900, "K8", "K8USR", K8("K8T2", "2024-01-10 09:00:00", 1) & K8("K8T2", "2024-01-11 09:00:00", 17) & K8("K8T4", "2024-01-10 09:00:00", 1), "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
+            N.Llena(N.Nombre("txtIDBodega"), "6900").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("K8T4 K8P1", N.Texto)
+            Assert.Contains("Registros: 2", N.Texto)
+        End Sub)
+    End Sub
+
     ' MON-06: a product with no pallet shows none; in the history a period whose start is after its
     ' end, or a date not written as a date, is refused with its message.
     <Fact>
