@@ -182,7 +182,7 @@ Public Class TransCitaTransporte_Class
 
         CadenaSQL = "DELETE FROM TransCitaTransporte"
         CadenaSQL &= " WHERE IDCitaTransporte = '" & _Comillas(IDCitaTransporte) & "'"
-        CadenaSQL &= " AND FechaHora = " & FormateaFecha(FechaHora)
+        CadenaSQL &= " AND FechaHora = " & FormateaFechaHora(FechaHora)
         CadenaSQL &= " AND IDUsuario = '" & _Comillas(IDUsuario) & "'"
         CadenaSQL &= " AND IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
@@ -269,7 +269,7 @@ Public Class TransCitaTransporte_Class
         CadenaSQL &= " NoEcoTractor, NoEcoRemolque1, NoEcoRemolque2, Observacion, Nota1, Nota2"
         CadenaSQL &= " FROM TransCitaTransporte"
         CadenaSQL &= " WHERE IDCitaTransporte = '" & _Comillas(IDCitaTransporte) & "'"
-        CadenaSQL &= " AND FechaHora = " & FormateaFecha(FechaHora)
+        CadenaSQL &= " AND FechaHora = " & FormateaFechaHora(FechaHora)
         CadenaSQL &= " AND IDUsuario = '" & _Comillas(IDUsuario) & "'"
         CadenaSQL &= " AND IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
