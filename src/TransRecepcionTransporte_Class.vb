@@ -205,7 +205,7 @@ Public Class TransRecepcionTransporte_Class
         strSQL &= " WHERE IDRecepcionTransporte = '" & _EscapaComillas(IDRecepcionTransporte) & "'"
         ' All four key fields are required here. If any of them differs from the stored row,
         ' nothing is deleted and no error is raised.
-        strSQL &= " AND FechaHora = " & FormateaFecha(FechaHora)
+        strSQL &= " AND FechaHora = " & FormateaFechaHora(FechaHora)
 
         strSQL &= " AND IDUsuario = '" & _EscapaComillas(IDUsuario) & "'"
         strSQL &= " AND IDTipoTransaccion = " & IDTipoTransaccion.ToString
@@ -384,7 +384,7 @@ Public Class TransRecepcionTransporte_Class
 
         ' All four key fields are always applied here, with no skipping on default values.
         strSQL &= " WHERE TR.IDRecepcionTransporte = '" & _EscapaComillas(IDRecepcionTransporte) & "'"
-        strSQL &= " AND TR.FechaHora = " & FormateaFecha(FechaHora)
+        strSQL &= " AND TR.FechaHora = " & FormateaFechaHora(FechaHora)
         strSQL &= " AND TR.IDUsuario = '" & _EscapaComillas(IDUsuario) & "'"
         strSQL &= " AND TR.IDTipoTransaccion = " & IDTipoTransaccion.ToString
 
