@@ -378,10 +378,10 @@ Public Class DetalleIngresoRecibido_Class
             strSQL &= " AND DIR.IDBodega = " & IDBodega.ToString
         End If
         If CantidadRecibida <> Nothing Then
-            strSQL &= " AND DIR.CantidadRecibida = " & CantidadRecibida.ToString
+            strSQL &= " AND DIR.CantidadRecibida = " & CantidadRecibida.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
         If CantidadAduana <> Nothing Then
-            strSQL &= " AND DIR.CantidadAduana = " & CantidadAduana.ToString
+            strSQL &= " AND DIR.CantidadAduana = " & CantidadAduana.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             strSQL &= " ORDER BY DIR.IDDocumentoIngreso, DIR.IDDetalleIngreso, DIR.IDEstadoCalidad, DIR.IDBodega"
