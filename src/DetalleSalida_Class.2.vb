@@ -92,28 +92,28 @@ Partial Public Class DetalleSalida_Class
                 str1 &= " IDEstadoAsignacion = " & IDEstadoAsignacion.ToString & ","
                 ' Adds CantidadAsignada to the current allocated amount rather than overwriting
                 ' it, so the property must hold the increment for this call.
-                str1 &= " CantidadAsignada = " & FtoCampoCantidad("CantidadAsignada") & " + " & CantidadAsignada.ToString
+                str1 &= " CantidadAsignada = " & FtoCampoCantidad("CantidadAsignada") & " + " & CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
                 str1 &= "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
 
             Case TipoModificacion.CantidadRequerida
-                str1 &= " CantidadRequerida = " & CantidadRequerida.ToString
+                str1 &= " CantidadRequerida = " & CantidadRequerida.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
                 str1 &= "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
 
             Case TipoModificacion.CantidadAsignada
-                str1 &= " CantidadAsignada = " & CantidadAsignada.ToString
+                str1 &= " CantidadAsignada = " & CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
                 str1 &= "   AND IDSubDetalleSalida = " & IDSubDetalleSalida.ToString
 
             Case TipoModificacion.CantidadXPresurtir
-                str1 &= " CantidadXPresurtir = " & CantidadXPresurtir.ToString
+                str1 &= " CantidadXPresurtir = " & CantidadXPresurtir.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
@@ -197,7 +197,7 @@ Partial Public Class DetalleSalida_Class
                 str1 &= " IDEstadoSurtido = " & IDEstadoSurtido.ToString & ","
                 ' This is an increment like the allocation case: CantidadSurtida holds the
                 ' quantity picked in this step.
-                str1 &= " CantidadSurtida = " & FtoCampoCantidad("CantidadSurtida") & " + " & CantidadSurtida.ToString
+                str1 &= " CantidadSurtida = " & FtoCampoCantidad("CantidadSurtida") & " + " & CantidadSurtida.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= " AND IDDetalleSalida = " & IDDetalleSalida.ToString
@@ -207,7 +207,7 @@ Partial Public Class DetalleSalida_Class
             ' The shipment link is cleared in the same statement.
             Case TipoModificacion.DesAsignaExistencia
                 str1 &= " IDEstadoAsignacion = " & IDEstadoAsignacion.ToString & ","
-                str1 &= " CantidadAsignada = " & FtoCampoCantidad("CantidadAsignada") & " + " & CantidadAsignada.ToString & ","
+                str1 &= " CantidadAsignada = " & FtoCampoCantidad("CantidadAsignada") & " + " & CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
                 str1 &= " IDEmbarque = NULL, IDDetalleEmbarque = NULL"
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
@@ -217,7 +217,7 @@ Partial Public Class DetalleSalida_Class
             Case TipoModificacion.PorCargaCamion
                 ' CantidadCargada is the quantity loaded in this step and is added to what is
                 ' already stored.
-                str1 &= " CantidadCargada = " & FtoCampoCantidad("CantidadCargada") & " + " & CantidadCargada.ToString
+                str1 &= " CantidadCargada = " & FtoCampoCantidad("CantidadCargada") & " + " & CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
@@ -225,7 +225,7 @@ Partial Public Class DetalleSalida_Class
 
             Case TipoModificacion.AgregaRequerida
 
-                str1 &= " CantidadRequerida = " & FtoCampoCantidad("CantidadRequerida") & " + " & CantidadRequerida.ToString
+                str1 &= " CantidadRequerida = " & FtoCampoCantidad("CantidadRequerida") & " + " & CantidadRequerida.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
@@ -233,7 +233,7 @@ Partial Public Class DetalleSalida_Class
 
             Case TipoModificacion.AgregaAsignada
 
-                str1 &= " CantidadAsignada = " & FtoCampoCantidad("CantidadAsignada") & " + " & CantidadAsignada.ToString
+                str1 &= " CantidadAsignada = " & FtoCampoCantidad("CantidadAsignada") & " + " & CantidadAsignada.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 str1 &= " WHERE IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'"
                 str1 &= "   AND IDDetalleSalida = " & IDDetalleSalida.ToString
