@@ -52,7 +52,7 @@ Partial Public Class DetalleSalida_Class
         End If
 
         If UnidadXCaja <> 0 And CajaXConjunto <> 0 Then
-            cadena = cadena + " AND DETS.UnidadXCaja = " + UnidadXCaja.ToString
+            cadena = cadena + " AND DETS.UnidadXCaja = " + UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
             cadena = cadena + " AND DETS.CajaXConjunto = " + CajaXConjunto.ToString
         Else
             cadena = cadena + " AND DETS.UnidadXCaja IS NULL"
