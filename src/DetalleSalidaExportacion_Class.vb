@@ -9,8 +9,7 @@ Public Class DetalleSalidaExportacion_Class
     Inherits EntidadGenerica_Class
 
     ''' <summary>
-    ''' Setting Comando routes inserts, updates, selects and counts through that command. Deletes
-    ''' never use it, even when it is set.
+    ''' Setting Comando routes inserts, updates, deletes, selects and counts through that command.
     ''' </summary>
     Private _Comando As Object
 
@@ -540,7 +539,11 @@ Public Class DetalleSalidaExportacion_Class
 
         Dim strSQL As String = _CreaCadenaEliminacion(TipoEliminacion)
 
-        nomConn.EjecutaDB(strSQL)
+        If _EsTransaccion Then
+            nomConn.EjecutaDB(strSQL, Me.Comando)
+        Else
+            nomConn.EjecutaDB(strSQL)
+        End If
 
         _Err = nomConn.Err
         _ErrorStr = nomConn.ErrorStr
