@@ -86,7 +86,7 @@ Public Class DetalleSalidaExportacionHist_Class
 
     ''' <summary>
     ''' Setting Comando marks the object as transactional, and nothing shown here clears that
-    ''' flag. From then on the insert, update, select and count run on this command.
+    ''' flag. From then on the insert, update, delete, select and count run on this command.
     ''' </summary>
     Public Property Comando() As Object
         Get
@@ -566,7 +566,11 @@ Public Class DetalleSalidaExportacionHist_Class
 
         '-- Crea y ejecuta la instrucción
         Dim strEliminacion As String = _CreaCadenaEliminacion(TipoEliminacion)
-        ADOLibrary.EjecutaDB(strEliminacion)
+        If _EsTransaccion = True Then
+            ADOLibrary.EjecutaDB(strEliminacion, Comando)
+        Else
+            ADOLibrary.EjecutaDB(strEliminacion)
+        End If
 
         _Err = ADOLibrary.Err
         _ErrorStr = ADOLibrary.ErrorStr
