@@ -824,6 +824,9 @@ Public Class DetalleSalidaExportacionHist_Class
 
         End If
 
+        _Err = ADOLibrary.Err
+        _ErrorStr = ADOLibrary.ErrorStr
+
         If Not ADOLibrary.err Then
             dt = ds.Tables(0)
             If dt.Rows.Count > 0 Then
