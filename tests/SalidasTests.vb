@@ -406,6 +406,20 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
+    ' SAL-03: a shipment whose product T4P has no picking criterion is not released: the page names
+    ' the product and the line stays scheduled (state 2).
+    <Fact>
+    Public Sub LiberacionPideCriterioDeSurtido()
+        If EnOtroDominio() Then Return
+        ConEmbarque("Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'T4P'",
+            Sub(DB)
+                Dim N As Navegador = AbreLiberacion()
+                N.Clic(N.Nombre("cmdGenerarSurtido"))
+                Assert.True(N.Html.Contains("no tienen configuración en criterio surtido: T4P"), Aviso(N))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoEmbarque From DetalleEmbarque Where IDEmbarque = 'T4EMB' And IDDetalleEmbarque = 1"))
+            End Sub)
+    End Sub
+
     ' Station 5400 of warehouse 1 over the pallet's location 5401, and the product's storage class 2
     ' (one the class list offers).
     Private Const ConEstacion As String =
