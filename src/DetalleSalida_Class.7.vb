@@ -256,7 +256,7 @@ Partial Public Class DetalleSalida_Class
         ' Or evaluates both sides. An empty or Nothing value in either property falls back to the
         ' default order.
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            sCadena &= " ORDER BY TransC.IDDocumentoSalida"
+            sCadena &= " ORDER BY IDDocumentoSalida"
         Else
             ' The field is bracket-delimited and the direction reduced to ASC or DESC before
             ' either enters the statement. The ORDER BY applies to the whole union.
@@ -391,7 +391,7 @@ Partial Public Class DetalleSalida_Class
         ' Same ordering rule as the consumption query: an empty or Nothing value in either
         ' property selects the default.
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            sCadena &= " ORDER BY TransC.IDDocumentoMovimientoInterno"
+            sCadena &= " ORDER BY IDDocumentoSalida"
         Else
             sCadena = sCadena & " ORDER BY " & _DelimitaCampoOrdena(CampoOrdena) & " " & _DireccionOrdena(TipoOrdena)
         End If
