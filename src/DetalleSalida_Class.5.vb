@@ -692,7 +692,7 @@ Partial Public Class DetalleSalida_Class
         If Not _OrdenValido() Then
             ' In a UNION the ORDER BY applies to the combined result. The caller's field must name
             ' a column of the select list.
-            strSQL &= " ORDER BY DS.IDDocumentoSalida"
+            strSQL &= " ORDER BY IDDocumentoSalida"
         Else
             strSQL &= " ORDER BY " & Me.CampoOrdena & " " & Me.TipoOrdena
         End If
