@@ -57,7 +57,7 @@ Partial Public Class DocumentoSalida_Class
         strSQL += " FechaDocumento = " + FormateaFecha(Me.FechaDocumento) + ","
         strSQL += " FechaInicio = " + FormateaFecha(Me.FechaInicio) + ","
         strSQL += " FechaFin = " + FormateaFecha(Me.FechaFin) + ","
-        strSQL += " Cantidad = " + IIf(Me.Cantidad = Nothing, "NULL", Me.Cantidad.ToString) + ","
+        strSQL += " Cantidad = " + IIf(Me.Cantidad = Nothing, "NULL", Me.Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL += " FechaCaducidad = " + IIf(Me.FechaCaducidad = Nothing, "NULL", FormateaFecha(Me.FechaCaducidad)) + ","
         strSQL += " Observacion= " + IIf(Me.Observacion = Nothing, "NULL", "'" & EscapaComillas(Me.Observacion) & "'") + ","
         strSQL += " Nota1 = " + IIf(Me.Nota1 = Nothing, "NULL", "'" & EscapaComillas(Me.Nota1) & "'") + ","
