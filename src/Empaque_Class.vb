@@ -335,8 +335,8 @@ Public Class Empaque_Class
         If IDTipoEmpaque <> Nothing Then sSQL = sSQL & " AND E.IDTipoEmpaque = " & IDTipoEmpaque.ToString
         If IDEstadoEmpaque <> Nothing Then sSQL = sSQL & " AND E.IDEstadoEmpaque = " & IDEstadoEmpaque.ToString
         If Nombre <> Nothing Then sSQL = sSQL & " AND E.Nombre = '" & Replace(Nombre, "'", "''") & "'"
-        If Peso <> Nothing Then sSQL = sSQL & " AND E.Peso = " & Peso.ToString
-        If Volumen <> Nothing Then sSQL = sSQL & " AND E.Volumen = " & Volumen.ToString
+        If Peso <> Nothing Then sSQL = sSQL & " AND E.Peso = " & Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)
+        If Volumen <> Nothing Then sSQL = sSQL & " AND E.Volumen = " & Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)
         If Not _OrdenValido() Then
             sSQL = sSQL + " ORDER BY IDEmpaque"
         Else
