@@ -351,9 +351,9 @@ Public Class TipoProducto_Class
             oDT = oDS.Tables(0)
 
             ComboBox.Items.Clear()
-            ' This item has no value set, so ListItem.Value returns its text "Ninguno", not a
-            ' number.
-            ComboBox.Items.Add("Ninguno")
+            ' When bNinguna is set, this item has no value set, so ListItem.Value returns its text
+            ' "Ninguno", not a number.
+            If bNinguna Then ComboBox.Items.Add("Ninguno")
 
             If oDT.Rows.Count > 0 Then
                 For Each oDR In oDT.Rows
