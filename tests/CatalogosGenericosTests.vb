@@ -261,6 +261,20 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
+    ' CAT-33: Alta with the number left empty shows its message and adds nothing.
+    <Fact>
+    Public Sub CatalogoNumericoSinNumeroNoSeAgrega()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "Delete From FamiliaProducto Where Nombre Like 'Familia K5%'", "Insert Into FamiliaProducto (IDFamiliaProducto, Nombre) Values (6000, 'Familia K5 6000')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Familia de productos")
+                N.Abre(N.Destino("cmdAlta")).Acepta("txtID", "", "txtNombre", "Familia K5")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("El identificador debe ser un número válido", N.Html)
+                Assert.Equal("0", Cuenta("From FamiliaProducto Where Nombre = 'Familia K5'"))
+            End Sub)
+    End Sub
+
     Private Const LimpiaCentrosQ9 As String = "Delete From CentroCosto Where IDCentroCosto Like 'Q9%'"
 
     ' CAT-34: cost centres (EntidadABCStr.aspx?Entidad=CentroCosto), from the catalogue menu:
