@@ -257,6 +257,23 @@ Public Class SalidasTests
                 End Sub))
     End Sub
 
+    ' SAL-02: with its shipment line being picked (state 3, a finished picking task of T4USR), the
+    ' assigned document T4DS is not offered for stock release.
+    <Fact>
+    Public Sub DesasignacionNoOfreceDocumentoEnSurtido()
+        If EnOtroDominio() Then Return
+        ConEmbarque("Update DetalleEmbarque Set IDEstadoEmbarque = 3 Where IDEmbarque = 'T4EMB';" &
+                    " Insert Into DetalleTareaSurtido (IDTarea, IDBodega, IDCompania, IDEstadoTarea, IDUsuario, IDEmbarque, IDDetalleEmbarque) Values ('K5T1', 1, 1, 5, 'T4USR', 'T4EMB', 1)",
+            Sub(DB) ConAsignacion(DB,
+                Sub()
+                    Dim N As Navegador = Navegador.Firmado(Usuario)
+                    N.DesdeMenu("men_IndexManejoFisico", "Desasignación de existencias")
+                    N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.DoesNotContain("DocumentoSalidaID=T4DS", N.Html)
+                End Sub))
+    End Sub
+
     ' SAL-02: assigning with no document ticked only asks for one; a whole-document back order (type
     ' 1) asking 20 pieces when 10 are in stock gets nothing and stays listed to assign.
     <Fact>
