@@ -522,10 +522,7 @@ Public Class DetallePDF_Class
         ' Inside a transaction the query goes through Comando. Val turns a non-numeric result
         ' into 0.
         If _EsTransaccion Then
-            Dim dtsMaximo As DataSet = dbTrans.SeleccionaDB(strSQL, "DetallePDF", Comando)
-            If dbTrans.Err = False AndAlso Not dtsMaximo Is Nothing AndAlso dtsMaximo.Tables(0).Rows.Count > 0 AndAlso Not dtsMaximo.Tables(0).Rows(0).IsNull(0) Then
-                _Maximo = Val(dtsMaximo.Tables(0).Rows(0).Item(0).ToString)
-            End If
+            _Maximo = Val(dbTrans.CampoDB(strSQL, Comando))
         Else
             _Maximo = Val(dbTrans.CampoDB(strSQL))
         End If
