@@ -75,12 +75,21 @@ Public Class IDTipoTransporteAnden_ABC
         If Request.QueryString.Get("IDTipoTransporte") = "0" And _
         Request.QueryString.Get("IDBodega") = "0" And _
         Request.QueryString.Get("IDAnden") = "0" Then
-            ' An empty or non-numeric text box makes these conversions throw before Agrega is
-            ' called.
-            TipoTransporteAnden.IDTipoTransporte = CInt(Me.txtIDTipoTransporte.Text)
-            TipoTransporteAnden.IDBodega = CLng(Me.txtIDBodega.Text)
-            TipoTransporteAnden.IDAnden = CInt(Me.txtIDAnden.Text)
+            ' An empty or non-numeric text box shows an error and nothing is added.
+            Try
+                TipoTransporteAnden.IDTipoTransporte = CInt(Me.txtIDTipoTransporte.Text)
+                TipoTransporteAnden.IDBodega = CLng(Me.txtIDBodega.Text)
+                TipoTransporteAnden.IDAnden = CInt(Me.txtIDAnden.Text)
+            Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                Common_Class.DisplayError(Me, "Las claves deben ser numéricas")
+                TipoTransporteAnden = Nothing
+                Exit Sub
+            End Try
             TipoTransporteAnden.Agrega()
+        Else
+            Common_Class.DisplayError(Me, "No se agregó la información")
+            TipoTransporteAnden = Nothing
+            Exit Sub
         End If
 
         If TipoTransporteAnden.Err Then
