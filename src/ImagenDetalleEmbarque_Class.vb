@@ -40,7 +40,7 @@ Public Class ImagenDetalleEmbarque_Class
         strSQL = strSQL & " VALUES ('" & Replace(IDEmbarque, "'", "''") & "'," & IDDetalleEmbarque.ToString & ","
         strSQL = strSQL & IDImagen.ToString & "," & IDServidor.ToString & ","
         strSQL = strSQL & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & "'" & FechaHora.ToString & "','"
+        strSQL = strSQL & "'" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','"
         strSQL = strSQL & Replace(Observacion, "'", "''") & "')"
 
         objBD.EjecutaDB(strSQL)
@@ -127,7 +127,7 @@ Public Class ImagenDetalleEmbarque_Class
         Select Case CampoBusca
             Case "IDEmbarque"
                 strSQL = strSQL & " WHERE IDEmbarque LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
-            Case "ImagenEmbarque"
+            Case "IDImagen"
                 strSQL = strSQL & " WHERE IDImagen = '" & Replace(ValorBusca, "'", "''") & "'"
         End Select
         strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
