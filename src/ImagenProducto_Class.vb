@@ -49,7 +49,7 @@ Public Class ImagenProducto_Class
         strSQL = strSQL & " VALUES (" & IDCompania.ToString & ",'" & Replace(IDProducto, "'", "''") & "',"
         strSQL = strSQL & IDImagen.ToString & "," & IDServidor.ToString & ","
         strSQL = strSQL & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & "'" & FechaHora.ToString & "','" & Replace(Observacion, "'", "''") & "')"
+        strSQL = strSQL & "'" & FechaHora.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Observacion, "'", "''") & "')"
 
         o_tdb.EjecutaDB(strSQL)
 
@@ -152,7 +152,7 @@ Public Class ImagenProducto_Class
         Select Case CampoBusca
             Case "IDProducto"
                 strSQL = strSQL & " WHERE IDProducto LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
-            Case "ImagenProducto"
+            Case "IDImagen"
                 strSQL = strSQL & " WHERE IDImagen = '" & Replace(ValorBusca, "'", "''") & "'"
         End Select
 
