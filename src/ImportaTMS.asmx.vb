@@ -54,15 +54,18 @@ Public Class ImportaTMS
             _DetalleEmbarque.CargaCamion = "NO"
             _DetalleEmbarque.AplicaSurtidoConsolidado = ConfiguracionDocumentoEmbarque_Class.readValorDefault(_Embarque.IDBodega, _Embarque.IDCompania, 1, "DetalleEmbarque", "AplicaSurtidoConsolidado")
             _DetalleEmbarque.CierraEmbarqueAutomatico = ConfiguracionDocumentoEmbarque_Class.readValorDefault(_Embarque.IDBodega, _Embarque.IDCompania, 1, "DetalleEmbarque", "CierraEmbarqueAutomatico")
-            _DetalleEmbarque.MultipleAnden = ConfiguracionDocumentoEmbarque_Class.readValorDefault(_Embarque.IDBodega, _Embarque.IDCompania, 1, "DetalleEmbarque", "CierraEmbarqueAutomatico")
-            _DetalleEmbarque.LiberaTareasSecuencias = ConfiguracionDocumentoEmbarque_Class.readValorDefault(_Embarque.IDBodega, _Embarque.IDCompania, 1, "DetalleEmbarque", "MultipleAnden")
+            _DetalleEmbarque.MultipleAnden = ConfiguracionDocumentoEmbarque_Class.readValorDefault(_Embarque.IDBodega, _Embarque.IDCompania, 1, "DetalleEmbarque", "MultipleAnden")
+            _DetalleEmbarque.LiberaTareasSecuencias = ConfiguracionDocumentoEmbarque_Class.readValorDefault(_Embarque.IDBodega, _Embarque.IDCompania, 1, "DetalleEmbarque", "LiberaTareasSecuencias")
             _DetalleEmbarque.Agrega()
 
             If _DetalleEmbarque.Err = False Then
                 For i = 0 To _ListaDocumentoSalida.Count - 1
-                    ' Each call overwrites the message, so the caller gets the result of the last
-                    ' document only: "1" on success, otherwise its error text.
-                    _mensaje = IncorporaEmbarque(_ListaDocumentoSalida(i).IDDocumentoSalida, _TransaccionDB, _Embarque.IDEmbarque, 1, _Embarque.IDBodega, _Embarque.IDCompania)
+                    ' The first error text is kept; the caller gets "1" only when every document
+                    ' succeeds.
+                    Dim _resultado As String = IncorporaEmbarque(_ListaDocumentoSalida(i).IDDocumentoSalida, _TransaccionDB, _Embarque.IDEmbarque, 1, _Embarque.IDBodega, _Embarque.IDCompania)
+                    If _mensaje = "" Or _mensaje = "1" Then
+                        _mensaje = _resultado
+                    End If
                 Next
             Else
                 _mensaje = _DetalleEmbarque.ErrorStr
