@@ -2264,6 +2264,7 @@ Public Class IngresoComun_Class
                 _Rollback()
             End If
         End If
+        _DB.Dispose()
     End Sub
 
     ''' <summary>
@@ -2312,6 +2313,7 @@ Public Class IngresoComun_Class
             creado = False
         Finally
             _ImpresionEtiqueta = Nothing
+            _DB.Dispose()
             _DB = Nothing
         End Try
 
