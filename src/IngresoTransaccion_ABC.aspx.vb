@@ -64,10 +64,18 @@ Public Class IngresoTransaccion_ABC
     Private Sub Actualiza()
         Dim oIngresoTransaccion As New IngresoTransaccion_Class
 
-        ' Both boxes must hold integers; an empty or non-numeric value throws
-        ' InvalidCastException.
-        oIngresoTransaccion.IDTipoIngreso = CType(txtIDTipoIngreso.Text, Integer)
-        oIngresoTransaccion.IDTipoTransaccion = CType(txtIDTipoTransaccion.Text, Integer)
+        ' Both boxes must hold integers; an empty or non-numeric value shows an error
+        ' message and nothing is added.
+        Try
+            oIngresoTransaccion.IDTipoIngreso = CType(txtIDTipoIngreso.Text, Integer)
+            oIngresoTransaccion.IDTipoTransaccion = CType(txtIDTipoTransaccion.Text, Integer)
+        Catch ex As InvalidCastException
+            Common_Class.DisplayError(Me, "Los identificadores deben ser números enteros", False)
+            Exit Sub
+        Catch ex As OverflowException
+            Common_Class.DisplayError(Me, "Los identificadores deben ser números enteros", False)
+            Exit Sub
+        End Try
         oIngresoTransaccion.Agrega()
 
         If oIngresoTransaccion.Err Then
