@@ -1209,9 +1209,8 @@ Public Class IngresoUbicacion_Class
                     dCantidad = dRestoConjunto
                     dRestoConjunto = 0
                 Else
-                    ' Fix drops any fraction of the pallet size, so a full pallet's quantity is
-                    ' always a whole number.
-                    dCantidad = Fix(dConjuntoUnidad)
+                    ' A full pallet's quantity is the whole pallet size, including any fraction.
+                    dCantidad = dConjuntoUnidad
                 End If
 
                 ArregloCantidadConjunto(Elemento) = dCantidad
@@ -1527,9 +1526,8 @@ Public Class IngresoUbicacion_Class
                     If IDArmado > 0 Then
                         _DatosArmado()
                     Else
-                        ' The overload taking a document and line never sets these two fields.
-                        ' There they keep the values from any earlier call on the same instance,
-                        ' and are 0 on a new instance.
+                        ' The overload taking a document and line sets these two fields to 0,
+                        ' so a search is always made there.
                         If _UnidadXCaja = 0 Or _CajaXConjunto = 0 Then
                             _BuscaArmado()
                         End If
@@ -1732,6 +1730,7 @@ Public Class IngresoUbicacion_Class
                 If Ubicacion.Capacidad > iCapacidad Then
                     _Err = False
                     _ErrorStr = Nothing
+                    _ProcesaUbicacion()
                 Else
                     _ModificaEstadoUbicacion(Ubicacion, EstadoUbicacion.Ocupado)
                     _ProcesaUbicacion()
@@ -1742,10 +1741,13 @@ Public Class IngresoUbicacion_Class
                         _ErrorStr = "No existe capacidad en la ubicacion para la cantidad total del producto que se quiere ingresar"
                     End If
                 End If
+            Else
+                _ProcesaUbicacion()
             End If
         Else
             _Err = Ubicacion.Err
             _ErrorStr = Ubicacion.ErrorStr
+            _ProcesaUbicacion()
         End If
 
         Ubicacion = Nothing
@@ -1800,11 +1802,6 @@ Public Class IngresoUbicacion_Class
             IDTipoTransaccion = TipoTransaccion.CreaConjuntoPorIngresoDeProductoAUnaUbicacion
             _AgregaDocumentoIngreso()
 
-            ' Removing before adding keeps a single "Documento" entry per user. This store is not
-            ' given the transaction's command.
-            VariablesPC.Elimina(IDUsuario, "Documento")
-            VariablesPC.Agrega(IDUsuario, "Documento", IDDocumentoIngreso)
-
             If _Err = False Then
                 ' The new document has a single line, numbered 1.
                 _IDDetalleIngreso = 1
@@ -1839,6 +1836,13 @@ Public Class IngresoUbicacion_Class
 
         ' Runs whatever the outcome, so the transaction opened above is always closed.
         _Procesa()
+
+        If _Err = False Then
+            ' Removing before adding keeps a single "Documento" entry per user. This store is not
+            ' given the transaction's command.
+            VariablesPC.Elimina(IDUsuario, "Documento")
+            VariablesPC.Agrega(IDUsuario, "Documento", IDDocumentoIngreso)
+        End If
 
         ' Labels print only after a successful commit. A label error sets _Err, but the booked
         ' stock is not undone.
@@ -2323,6 +2327,8 @@ Public Class IngresoUbicacion_Class
             IDArmado = iIDArmado
             LoteFabricante = sLoteFabricante
             LoteProveedor = sLoteProveedor
+            _UnidadXCaja = 0
+            _CajaXConjunto = 0
             FechaCaducidad = dFechaCaducidad
             Cantidad = dCantidad
             Observacion = sObservacion
