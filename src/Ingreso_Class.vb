@@ -176,8 +176,8 @@ Public Class Ingreso_Class
     End Sub
 
     ''' <summary>
-    ''' Same as the overload above, but the document step uses the caller's TransaccionDB instead of
-    ''' setting the transaction flags.
+    ''' Same as the overload above, but the document step joins the caller's TransaccionDB and
+    ''' leaves it open for the caller to end.
     ''' </summary>
     Public Sub CreaIngreso(ByVal sIDDocumentoIngreso As String, ByVal lIDBodega As Long, ByVal sIDUsuario As String, ByVal iIDTipoContenedor As Integer, ByVal sIDEstadoCalidad As String, ByVal iIDUbicacion As Long, ByVal iIDRol As Integer, ByVal iIDNivelImpresionEtiqueta As Integer, ByRef oTransaccionDB As Object, Optional ByVal sIDContenedor As String = Nothing, Optional ByVal sIDDestino As String = Nothing)
         _Err = False
@@ -241,8 +241,9 @@ Public Class Ingreso_Class
             IDNivelImpresionEtiqueta = iIDNivelImpresionEtiqueta
             IDContenedor = sIDContenedor
             IDDestino = sIDDestino
-            ' InicioTransaccion and FinTransaccion are not assigned in this overload, so the step
-            ' runs with whatever values this instance last held.
+            ' The step joins the caller's transaction and does not end it.
+            InicioTransaccion = "NO"
+            FinTransaccion = "NO"
             TransaccionDB = oTransaccionDB
             ' Passing True matches the other overloads that hand a caller-supplied TransaccionDB
             ' to the base step.
