@@ -19,12 +19,15 @@ Public Class Interfaz
         Dim ErrorPrueba As String = ""
         Dim SalidaOK As Boolean = True
         Dim vNumeroRegistros As Integer
+        Dim ErrFallo As String = Nothing
 
         Try
             i = 0
 
-            miListaDocumentoIngreso(i).IDCompania = General_ModuleWS.ReferenciaValor(1, "IDCompania", miListaDocumentoIngreso(i).IDCompania, General_ModuleWS.OpcionReferencia.VALORWMS)
-            miListaDocumentoIngreso(i).IDBodega = General_ModuleWS.ReferenciaValor(1, "IDBodega", miListaDocumentoIngreso(i).IDBodega, General_ModuleWS.OpcionReferencia.VALORWMS)
+            For i = 0 To miListaDocumentoIngreso.Count - 1
+                miListaDocumentoIngreso(i).IDCompania = General_ModuleWS.ReferenciaValor(1, "IDCompania", miListaDocumentoIngreso(i).IDCompania, General_ModuleWS.OpcionReferencia.VALORWMS)
+                miListaDocumentoIngreso(i).IDBodega = General_ModuleWS.ReferenciaValor(1, "IDBodega", miListaDocumentoIngreso(i).IDBodega, General_ModuleWS.OpcionReferencia.VALORWMS)
+            Next
 
             For i = 0 To miListaDocumentoIngreso.Count - 1
                 If General_ModuleWS.ValidaDatos = "SI" And i = 0 Then
@@ -63,6 +66,7 @@ Public Class Interfaz
                                 General_ModuleWS.ErrorInterfaz(1, miListaDocumentoIngreso(i).DetalleIngresoImportacion(j).ErrorStr & ErrorPrueba, False)
                                 Err = "3 : " & miListaDocumentoIngreso(i).DetalleIngresoImportacion(j).ErrorStr
                                 miListaDocumentoIngreso(i).Elimina()
+                                Exit For
                             Else
                                 Try
                                     vNumeroRegistros = miListaDocumentoIngreso(i).DetalleIngresoImportacion(j).DistribucionIngresoImportacion.Count
@@ -83,6 +87,7 @@ Public Class Interfaz
                                 End If
                             End If
                         Next
+                        If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
                     End If
                 Next
             End If
@@ -92,6 +97,7 @@ Public Class Interfaz
             Return "3 : " & ex.Message
         End Try
 
+        If ErrFallo IsNot Nothing Then Err = ErrFallo
         Return Err
     End Function
 
@@ -100,6 +106,7 @@ Public Class Interfaz
 
         Dim i, j As Integer
         Dim Err As String = Nothing
+        Dim ErrFallo As String = Nothing
 
         Try
             For i = 0 To miListaDocumentoSalida.Count - 1
@@ -127,6 +134,7 @@ Public Class Interfaz
                             miListaDocumentoSalida(i).Elimina()
                         End If
                     Next
+                    If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
                 End If
             Next
 
@@ -136,6 +144,7 @@ Public Class Interfaz
             Return "3 : " & ex.Message
         End Try
 
+        If ErrFallo IsNot Nothing Then Err = ErrFallo
         Return Err
     End Function
 
@@ -203,6 +212,7 @@ Public Class Interfaz
 
         Dim i As Integer
         Dim strError As String = Nothing
+        Dim strFallo As String = Nothing
 
         For i = 0 To miListaProducto.Count - 1
 
@@ -253,12 +263,14 @@ Public Class Interfaz
             ElseIf miListaProducto(i).IDTipoAfectacion = "X" Then
                 strError = miListaProducto(i).Elimina()
             End If
+            If strError <> "1" AndAlso strError <> "0" AndAlso strFallo Is Nothing Then strFallo = strError
         Next
         If General_ModuleWS.modProductoConfig = "SI" Then
 
             General_ModuleWS.CargaConfiguracionProducto()
         End If
 
+        If strFallo IsNot Nothing Then strError = strFallo
         Return strError
 
     End Function
@@ -366,7 +378,7 @@ Public Class Interfaz
             vFechaActual = Today()
 
             If vFechaActual >= vFechaInicio Then
-                If Microsoft.VisualBasic.Day(vFechaActual) = Microsoft.VisualBasic.Day(vFechaInicio) Then
+                If vFechaActual = CDate(vFechaInicio).Date Then
                     vSecuencia = vSecuencia + 1
                     If vPrefijo.Length = 1 Then
                         If vSecuencia = 999999 Then
