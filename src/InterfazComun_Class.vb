@@ -285,7 +285,7 @@ Public Class InterfazComun_Class
         Dim Cuenta As Double
         Dim _Existe As Boolean = False
         If _IDUbicacion <> Nothing Then
-            _Ubicacion_Class.IDCompania = _IDBodega
+            _Ubicacion_Class.IDBodega = _IDBodega
             _Ubicacion_Class.IDUbicacion = _IDUbicacion
             Cuenta = _Ubicacion_Class.CuentaPorCondicion(Ubicacion_Class.OpcionCuenta.CuentaPorLlave)
             If _Ubicacion_Class.Err = False Then
@@ -572,9 +572,9 @@ Public Class InterfazComun_Class
                 Else
                     _Existe = False
                     _Err = True
-                    ' Appends like _ExisteProducto, so origins reported earlier on this instance
-                    ' appear again in this message.
-                    _ErrorStrConcatena += _IDOrigen + " , "
+                    ' Replaces the list like _ExisteDestino, so the message names only this
+                    ' origin.
+                    _ErrorStrConcatena = _IDOrigen + " , "
                     _ErrorStr = "...... Error, el documento tiene el origen " + _ErrorStrConcatena + " que no se encuentra en el LORSANIX"
                     _RegistraBitacora(_TipoIntercambio, _ErrorStr)
                 End If
