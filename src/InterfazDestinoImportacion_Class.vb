@@ -440,7 +440,7 @@ Public Class InterfazDestinoImportacion_Class
                         ' the limit is already processed and marked. Rows not reached stay
                         ' ParaImportar for the next run.
                         totitemsi = totitemsi + 1
-                        If totitemsi > _LimiteItems Then
+                        If totitemsi >= _LimiteItems Then
                             _Err = True
                             _ErrorStr = "Se llego al maximo numero de registros a procesar que son " & _LimiteItems.ToString() & ". Ejecute de nuevo la interfaz"
                             _RegistraBitacora(TipoIntercambio.CatalogoDestinoImportacion, "...... " & _ErrorStr)
