@@ -77,8 +77,8 @@ Public Class InterfazDocumentoIngresoExportacion_Class
     ''' </summary>
     Private DetalleIngresoAux As SDetalleIngreso
     ''' <summary>
-    ''' Holds the current source row while the internal-movement loop writes the header and line
-    ''' for it.
+    ''' Holds the current source row while the internal-movement loop writes the line for it, and
+    ''' the header for the first row.
     ''' </summary>
     Private DocumentoIngresoTransaccionConjunto As SDocumentoIngresoTransaccionConjunto
     Private InterfazMovimientoInterno As Boolean
@@ -235,10 +235,10 @@ Public Class InterfazDocumentoIngresoExportacion_Class
     End Sub
 
     ''' <summary>
-    ''' Exports each source row as an internal movement. For every row it writes a
-    ''' DoctoMovtoInternoExportacion header and a MovimientoInternoExportacion line. The header
-    ''' is written once per row, with the same document ID. BanderaInventarioCiclico selects the
-    ''' cycle-count query instead of the regular one.
+    ''' Exports each source row as an internal movement. It writes one
+    ''' DoctoMovtoInternoExportacion header, from the first row, and a MovimientoInternoExportacion
+    ''' line for every row. BanderaInventarioCiclico selects the cycle-count query instead of the
+    ''' regular one.
     ''' </summary>
     Private Sub _DatosDocumentoIngresoTransaccionConjunto( _
         ByVal _IDDocumentoIngreso As String)
@@ -290,7 +290,9 @@ Public Class InterfazDocumentoIngresoExportacion_Class
                     DocumentoIngresoTransaccionConjunto.LoteProveedor = IIf(dtDocumentoIngreso.Rows(i).IsNull("LoteProveedor"), Nothing, dtDocumentoIngreso.Rows(i).Item("LoteProveedor"))
                     DocumentoIngresoTransaccionConjunto.LoteFabricante = IIf(dtDocumentoIngreso.Rows(i).IsNull("LoteFabricante"), Nothing, dtDocumentoIngreso.Rows(i).Item("LoteFabricante"))
 
-                    _RegistraDoctoMovtoInternoExportacion(DocumentoIngreso)
+                    If i = 0 Then
+                        _RegistraDoctoMovtoInternoExportacion(DocumentoIngreso)
+                    End If
 
                     If _Err Then
 
@@ -396,7 +398,9 @@ Public Class InterfazDocumentoIngresoExportacion_Class
                     DocumentoIngresoTransaccionConjunto.LoteProveedor = IIf(dtDocumentoIngreso.Rows(i).IsNull("LoteProveedor"), Nothing, dtDocumentoIngreso.Rows(i).Item("LoteProveedor"))
                     DocumentoIngresoTransaccionConjunto.LoteFabricante = IIf(dtDocumentoIngreso.Rows(i).IsNull("LoteFabricante"), Nothing, dtDocumentoIngreso.Rows(i).Item("LoteFabricante"))
 
-                    _RegistraDoctoMovtoInternoExportacion(DocumentoIngreso)
+                    If i = 0 Then
+                        _RegistraDoctoMovtoInternoExportacion(DocumentoIngreso)
+                    End If
 
                     If _Err Then
 
@@ -871,10 +875,10 @@ Public Class InterfazDocumentoIngresoExportacion_Class
                     DocumentoIngresoExportacion.IDDocumentoIngreso = dtDocumentoIngreso.Rows(i).Item("IDDocumentoIngreso")
                     DocumentoIngresoExportacion.IDBodega = dtDocumentoIngreso.Rows(i).Item("IDBodega")
                     DocumentoIngresoExportacion.IDCompania = dtDocumentoIngreso.Rows(i).Item("IDCompania")
-                    ' The type exported here is read from the breakdown row, not from
-                    ' DocumentoIngreso, so a replacement made by
-                    ' _ValidaSeInterfazaConOtroTipoIngreso does not show in this column.
-                    DocumentoIngresoExportacion.IDTipoIngreso = dtDocumentoIngreso.Rows(i).Item("IDTipoIngreso")
+                    ' The type exported here is read from DocumentoIngreso, not from the
+                    ' breakdown row, so a replacement made by
+                    ' _ValidaSeInterfazaConOtroTipoIngreso shows in this column.
+                    DocumentoIngresoExportacion.IDTipoIngreso = DocumentoIngreso.IDTipoIngreso
                     DocumentoIngresoExportacion.IDEstadoIngreso = dtDocumentoIngreso.Rows(i).Item("IDEstadoIngreso")
                     DocumentoIngresoExportacion.IDProcedencia = dtDocumentoIngreso.Rows(i).Item("IDProcedencia")
                     DocumentoIngresoExportacion.IDOrigen = dtDocumentoIngreso.Rows(i).Item("IDOrigen")
@@ -1416,7 +1420,7 @@ Public Class InterfazDocumentoIngresoExportacion_Class
                 _Err = True
                 _ErrorStr = ex.Message
 
-                _RegistraBitacora(TipoIntercambio.DocumentoSalidaExportacion, _ErrorStr)
+                _RegistraBitacora(TipoIntercambio.DocumentoIngresoExportacion, _ErrorStr)
 
             End Try
 
@@ -1715,8 +1719,7 @@ Public Class InterfazDocumentoIngresoExportacion_Class
     End Sub
 
     ''' <summary>
-    ''' Types listed in NoInterfazI are rejected with an error. Any other type clears _Err, even
-    ''' one set earlier in this method.
+    ''' Types listed in NoInterfazI are rejected with an error. Any other type clears _Err.
     ''' </summary>
     Private Sub _ValidaSeInterfazaTipoIngreso( _
         ByVal DocumentoIngreso As DocumentoIngreso_Class)
@@ -1739,19 +1742,24 @@ Public Class InterfazDocumentoIngresoExportacion_Class
 
         Finally
 
-            ' This block runs even when reading the setting failed.
-            iPosicion = strNoInterfazI.IndexOf("," & DocumentoIngreso.IDTipoIngreso & ",")
-            If iPosicion = -1 Then
+            ' This block runs even when reading the setting failed, so the check on _Err keeps
+            ' a failed read from going on to the match.
+            If Not _Err Then
 
-                _Err = False
-                _ErrorStr = Nothing
+                iPosicion = strNoInterfazI.IndexOf("," & DocumentoIngreso.IDTipoIngreso & ",")
+                If iPosicion = -1 Then
 
-            Else
+                    _Err = False
+                    _ErrorStr = Nothing
 
-                _Err = True
-                _ErrorStr = "El documento de ingreso " & DocumentoIngreso.IDDocumentoIngreso & " tiene un tipo de ingreso que no se interfaza"
+                Else
 
-                _RegistraBitacora(TipoIntercambio.DocumentoIngresoExportacion, "...... " & _ErrorStr)
+                    _Err = True
+                    _ErrorStr = "El documento de ingreso " & DocumentoIngreso.IDDocumentoIngreso & " tiene un tipo de ingreso que no se interfaza"
+
+                    _RegistraBitacora(TipoIntercambio.DocumentoIngresoExportacion, "...... " & _ErrorStr)
+
+                End If
 
             End If
 
