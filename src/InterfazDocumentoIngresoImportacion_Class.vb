@@ -498,11 +498,11 @@ Public Class InterfazDocumentoIngresoImportacion_Class
         DetalleIngreso.CantidadPedida = DetalleIngresoImportacion.CantidadPedida
         DetalleIngreso.CantidadRecibida = DetalleIngresoImportacion.CantidadRecibida
         DetalleIngreso.CantidadAduana = DetalleIngresoImportacion.CantidadAduana
-        DetalleIngreso.Precio = DetalleIngreso.Precio
+        DetalleIngreso.Precio = DetalleIngresoImportacion.Precio
         DetalleIngreso.Costo = DetalleIngresoImportacion.Costo
-        DetalleIngreso.Importe = DetalleIngreso.Importe
-        DetalleIngreso.IVA = DetalleIngreso.IVA
-        DetalleIngreso.IEPS = DetalleIngreso.IEPS
+        DetalleIngreso.Importe = DetalleIngresoImportacion.Importe
+        DetalleIngreso.IVA = DetalleIngresoImportacion.IVA
+        DetalleIngreso.IEPS = DetalleIngresoImportacion.IEPS
         DetalleIngreso.Observacion = DetalleIngresoImportacion.Observacion
         DetalleIngreso.Nota1 = DetalleIngresoImportacion.Nota1
         DetalleIngreso.Nota2 = DetalleIngresoImportacion.Nota2
