@@ -429,6 +429,7 @@ Public Class InterfazDocumentoSalidaExportacion_Class
                     DetalleSalida.IDProcedencia = IIf(DtDetalleSalida.Rows(Renglon).IsNull("IDProcedencia"), Nothing, DtDetalleSalida.Rows(Renglon)("IDProcedencia"))
                     DetalleSalida.IDEmbarque = IIf(DtDetalleSalida.Rows(Renglon).IsNull("IDEmbarque"), Nothing, DtDetalleSalida.Rows(Renglon)("IDEmbarque"))
                     DetalleSalida.IDDetalleEmbarque = IIf(DtDetalleSalida.Rows(Renglon).IsNull("IDDetalleEmbarque"), Nothing, DtDetalleSalida.Rows(Renglon)("IDDetalleEmbarque"))
+                    DetalleSalida.DocumentoAlternativo = IIf(DtDetalleSalida.Rows(Renglon).IsNull("DocumentoAlternativo"), Nothing, DtDetalleSalida.Rows(Renglon)("DocumentoAlternativo"))
                     DetalleSalida.CantidadImportada = IIf(DtDetalleSalida.Rows(Renglon).IsNull("CantidadImportada"), Nothing, DtDetalleSalida.Rows(Renglon)("CantidadImportada"))
                     DetalleSalida.CantidadRequerida = DtDetalleSalida.Rows(Renglon)("CantidadRequerida")
                     DetalleSalida.CantidadAsignada = IIf(DtDetalleSalida.Rows(Renglon).IsNull("CantidadAsignada"), Nothing, DtDetalleSalida.Rows(Renglon)("CantidadAsignada"))
@@ -601,11 +602,11 @@ Public Class InterfazDocumentoSalidaExportacion_Class
             End If
             'Si en la configuracion del interfaz existe coomo SI se aplica factor de conversion
             If AplicaFC = "SI" Then
-                _ConversionUnidadMedida(DetalleSalida.IDCompania, DetalleSalida.IDProducto, False, TipoIntercambio.DocumentoSalidaExportacion, DetalleSalidaExportacion.CantidadCargada)
+                If Not _Err Then _ConversionUnidadMedida(DetalleSalida.IDCompania, DetalleSalida.IDProducto, False, TipoIntercambio.DocumentoSalidaExportacion, DetalleSalidaExportacion.CantidadCargada)
             Else
                 _Err = False
             End If
-            If Not DetalleSalidaExportacion.Err Then
+            If Not _Err Then
                 DetalleSalidaExportacion.Agrega()
                 If Not DetalleSalidaExportacion.Err Then
                     _Err = False
