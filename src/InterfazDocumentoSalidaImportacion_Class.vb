@@ -1187,7 +1187,7 @@ Public Class InterfazDocumentoSalidaImportacion_Class
         Else
             _Err = DetalleSalidaImportacion.Err
             _ErrorStr = DetalleSalidaImportacion.ErrorStr
-            _RegistraBitacora(TipoIntercambio.DocumentoIngresoImportacion, "...... " & _ErrorStr)
+            _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... " & _ErrorStr)
         End If
 
         DetalleSalidaImportacion = Nothing
