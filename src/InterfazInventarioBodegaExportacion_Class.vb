@@ -108,7 +108,7 @@ Public Class InterfazInventarioBodegaExportacion_Class
         If Not _Err Then
             'Procesa...
             _Procesa(_TransaccionDB)
-            If _Err Then
+            If Not _Err Then
                 _RegistraBitacora(TipoIntercambio.InventarioBodegaExportacion, "---> Exportado")
             End If
         Else
