@@ -331,6 +331,7 @@ Public Class InterfazInventarioCiclicoImportacion_Class
             ' The registrations all share this one transaction on "strConnSQL", so they commit or
             ' roll back together.
             _TransaccionDB = General_Module.TipoTransaccionDB("strConnSQL")
+            Dim TransaccionInterfazAbierta As Boolean = False
             ' Locations are registered first, then location-product, then the Sis table. Each call
             ' runs only if the previous one left _Err False.
             _RegistraUbicacionInventario()
@@ -342,6 +343,7 @@ Public Class InterfazInventarioCiclicoImportacion_Class
                         ' The interface connection is opened only after all three registrations
                         ' succeed, so an earlier failure has only _TransaccionDB to roll back.
                         _TransaccionDB1 = General_Module.TipoTransaccionDB("strConnInterfaz")
+                        TransaccionInterfazAbierta = True
                         _ModificaInventarioCiclicoImportacion()
                     End If
                 End If
@@ -358,9 +360,12 @@ Public Class InterfazInventarioCiclicoImportacion_Class
                     _Rollback(_TransaccionDB1)
                 End If
             Else
-                ' This branch is reached before or during the registrations. _TransaccionDB1 has
-                ' not been opened unless all three registrations succeeded.
+                ' This branch is reached when a registration or the interface update failed.
+                ' _TransaccionDB1 is open only if all three registrations succeeded.
                 _Rollback(_TransaccionDB)
+                If TransaccionInterfazAbierta Then
+                    _Rollback(_TransaccionDB1)
+                End If
             End If
 
             ' Both references are cleared after processing or rollback, so every run opens new
