@@ -101,13 +101,14 @@ Public Class InterfazMFG_Class
                         ' and imported 100, w = 20. With imported 0 it equals the customs
                         ' quantity, and it is negative when more was imported than declared.
                         w = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadAduana - _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadImportada
-                        ' All three branches send CantidadAduana for this first line and set ventr
-                        ' True. They differ only in vrmks: Nothing when nothing was imported or
+                        ' The first branch sends the imported quantity when something was imported
+                        ' and CantidadAduana otherwise. The other two send CantidadAduana. All three
+                        ' set ventr True. They differ in vrmks: Nothing when nothing was imported or
                         ' customs exceeds imported, left unset when the two are equal, and the
                         ' line's observation when imported exceeds customs. VB Or evaluates both
                         ' sides.
                         If _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadImportada = 0 Or _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadAduana > _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadImportada Then
-                            detalle(k).vcantidad = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadAduana
+                            detalle(k).vcantidad = IIf(_DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadImportada = 0, _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadAduana, _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadImportada)
                             detalle(k).vrmks = vbNullString
                             detalle(k).ventr = True
                         ElseIf _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadAduana = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(0).CantidadImportada Then
@@ -150,13 +151,14 @@ Public Class InterfazMFG_Class
                             If k1 > 0 Then
                                 ' A line folds into the previous entry only when it has the same
                                 ' product, quality status, supplier lot and manufacturer lot as
-                                ' the line just before it, and a non-zero imported quantity. Only
+                                ' the line just before it, a non-zero imported quantity, and the
+                                ' last entry is a received one (ventr True). Only
                                 ' adjacent lines are compared, so equal keys merge only when the
                                 ' input is ordered with them next to each other. VB And evaluates
                                 ' every operand.
-                                If _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).IDProducto = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).IDProducto And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).IDEstadoCalidad = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).IDEstadoCalidad And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).LoteProveedor = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).LoteProveedor And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).LoteFabricante = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).LoteFabricante And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).IDEstadoCalidad = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).IDEstadoCalidad And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).CantidadImportada > 0 Then
-                                    ' detalle(k) is the entry appended last. When the previous
-                                    ' line was split, that is its difference entry (ventr False).
+                                If _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).IDProducto = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).IDProducto And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).IDEstadoCalidad = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).IDEstadoCalidad And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).LoteProveedor = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).LoteProveedor And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).LoteFabricante = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).LoteFabricante And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).IDEstadoCalidad = _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1 - 1).IDEstadoCalidad And _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).CantidadImportada > 0 And detalle(k).ventr Then
+                                    ' detalle(k) is the entry appended last, a received entry
+                                    ' (ventr True).
                                     detalle(k).vcantidad += _DocumentoIngresoExportacion(j).DetalleIngresoExportacion(k1).CantidadAduana
                                 Else
                                     ' A different key, or a line with nothing imported, always
@@ -805,6 +807,7 @@ Public Class InterfazMFG_Class
                 If salidaPrevio.result = "success" Or salidaPrevio.result = "warning" Then
                     _DBLocal.EjecutaQuery("update logServicios set descripcionfin='" & salidaPrevio.result & "', fechafin=getdate() where id=" & _IDLogServicio.ToString)
                     _docIngreso.CambiaEstadoInterfaz(_DocumentoIngresoExportacion)
+                    DevolucionFactura = True
                 Else
                     _DBLocal.EjecutaQuery("update logServicios set descripcionfin='" & Replace(salidaPrevio.dsExceptions(0).tt_msg_desc, "'", "''") & "', fechafin=getdate() where id=" & _IDLogServicio.ToString)
                     _Err = True
@@ -892,6 +895,7 @@ Public Class InterfazMFG_Class
                         objWorkOrderReceiptType(j).closeWo = True
                         objWorkOrderReceiptType(j).yn1 = True
                         objWorkOrderReceiptType(j).yn2 = True
+                        j = j + 1
                     Next
                 Next
                 ' Only the first receipt is written as an XML copy, named after its work order
@@ -984,6 +988,7 @@ Public Class InterfazMFG_Class
                     Next
                     cabecera(j).Detalle = detalle.ToArray
                     detalle = Nothing
+                    j = j + 1
                 Next
                 ' Only the first header is written as an XML copy, named after its folio.
                 GenerateXMLUpdateTraspasoType(cabecera(0), "UpdateTraslado_" & cabecera(0).wsFolio)
@@ -1082,6 +1087,7 @@ Public Class InterfazMFG_Class
                     Next
                     cabecera(j).DetallePedido = detalle.ToArray
                     detalle = Nothing
+                    j = j + 1
                 Next
                 ' Only the first order is written as an XML copy, named after its cotiza.
                 GenerateXMLSurtidoPedidoType(cabecera(0), "SurtidoPedidoType_" & cabecera(0).cotiza)
@@ -1187,6 +1193,7 @@ Public Class InterfazMFG_Class
                     Next
                     objWorkOrderComponentType(j).itemDetail = objDetalle.ToArray
                     objDetalle = Nothing
+                    j = j + 1
                 Next
                 objSchema.dsSessionContext = propertiesOP
                 objSchema.dsWorkOrderComponent = objWorkOrderComponentType.ToArray
@@ -1442,6 +1449,8 @@ Public Class InterfazMFG_Class
         Dim ReferenceParametersOP As New ReferenceParametersType
         Dim propertiesOP(0) As TtContext
         Dim i As Integer
+        Dim j As Integer = 0
+        Dim k As Integer
         Dim _movInterno As New DocumentoIngresoExport_Class()
         Dim _StrConexionTemp As String
         Dim _MsgStr As String
@@ -1463,32 +1472,35 @@ Public Class InterfazMFG_Class
                 s01.ReferenceParameters = ReferenceParametersOP
 
                 For i = 0 To _DocumentoIngresoExport.Count - 1
-                    objReceiveInventoryType.Add(New InventoryReceiptType())
-                    objReceiveInventoryType(i).ordernbr = 1
-                    objReceiveInventoryType(i).site = _DocumentoIngresoExport(i).IDBodega
-                    objReceiveInventoryType(i).ptPart = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).IDProducto
-                    objReceiveInventoryType(i).lotserialQty = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).CantidadAduana
-                    objReceiveInventoryType(i).location = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).IDEstadoCalidad
-                    objReceiveInventoryType(i).lotserial = ObtieneLote(_DocumentoIngresoExport(i).DetalleIngresoExportacion(i).LoteProveedor)
-                    objReceiveInventoryType(i).lotref = ObtieneMarca(_DocumentoIngresoExport(i).DetalleIngresoExportacion(i).LoteProveedor)
-                    objReceiveInventoryType(i).orderline = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).IDDetalleIngreso
-                    ' The reason and the account come from the document header, not from the line.
-                    objReceiveInventoryType(i).rmks = _DocumentoIngresoExport(i).IDMotivoAjuste
-                    objReceiveInventoryType(i).effDate = _DocumentoIngresoExport(i).FechaHora
-                    objReceiveInventoryType(i).crAcct = _DocumentoIngresoExport(i).CuentaContable
-                    objReceiptDetailType = New List(Of ReceiptDetailType)
-                    objReceiptDetailType.Add(New ReceiptDetailType())
-                    objReceiptDetailType(0).ordernum = 1
+                    For k = 0 To _DocumentoIngresoExport(i).DetalleIngresoExportacion.Count - 1
+                        objReceiveInventoryType.Add(New InventoryReceiptType())
+                        objReceiveInventoryType(j).ordernbr = 1
+                        objReceiveInventoryType(j).site = _DocumentoIngresoExport(i).IDBodega
+                        objReceiveInventoryType(j).ptPart = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).IDProducto
+                        objReceiveInventoryType(j).lotserialQty = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).CantidadAduana
+                        objReceiveInventoryType(j).location = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).IDEstadoCalidad
+                        objReceiveInventoryType(j).lotserial = ObtieneLote(_DocumentoIngresoExport(i).DetalleIngresoExportacion(k).LoteProveedor)
+                        objReceiveInventoryType(j).lotref = ObtieneMarca(_DocumentoIngresoExport(i).DetalleIngresoExportacion(k).LoteProveedor)
+                        objReceiveInventoryType(j).orderline = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).IDDetalleIngreso
+                        ' The reason and the account come from the document header, not from the line.
+                        objReceiveInventoryType(j).rmks = _DocumentoIngresoExport(i).IDMotivoAjuste
+                        objReceiveInventoryType(j).effDate = _DocumentoIngresoExport(i).FechaHora
+                        objReceiveInventoryType(j).crAcct = _DocumentoIngresoExport(i).CuentaContable
+                        objReceiptDetailType = New List(Of ReceiptDetailType)
+                        objReceiptDetailType.Add(New ReceiptDetailType())
+                        objReceiptDetailType(0).ordernum = 1
 
-                    objReceiptDetailType(0).line = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).IDDetalleIngreso
-                    objReceiptDetailType(0).lotserialQty = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).CantidadAduana
+                        objReceiptDetailType(0).line = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).IDDetalleIngreso
+                        objReceiptDetailType(0).lotserialQty = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).CantidadAduana
 
-                    objReceiptDetailType(0).location = _DocumentoIngresoExport(i).DetalleIngresoExportacion(i).IDEstadoCalidad
-                    objReceiptDetailType(0).lotserial = ObtieneLote(_DocumentoIngresoExport(i).DetalleIngresoExportacion(i).LoteProveedor)
-                    objReceiptDetailType(0).lotref = ObtieneMarca(_DocumentoIngresoExport(i).DetalleIngresoExportacion(i).LoteProveedor)
+                        objReceiptDetailType(0).location = _DocumentoIngresoExport(i).DetalleIngresoExportacion(k).IDEstadoCalidad
+                        objReceiptDetailType(0).lotserial = ObtieneLote(_DocumentoIngresoExport(i).DetalleIngresoExportacion(k).LoteProveedor)
+                        objReceiptDetailType(0).lotref = ObtieneMarca(_DocumentoIngresoExport(i).DetalleIngresoExportacion(k).LoteProveedor)
 
-                    objReceiveInventoryType(i).receiptDetail = objReceiptDetailType.ToArray
-                    objReceiptDetailType = Nothing
+                        objReceiveInventoryType(j).receiptDetail = objReceiptDetailType.ToArray
+                        objReceiptDetailType = Nothing
+                        j = j + 1
+                    Next
                 Next
                 objSchema.dsSessionContext = propertiesOP
                 objSchema.dsInventoryReceipt = objReceiveInventoryType.ToArray
