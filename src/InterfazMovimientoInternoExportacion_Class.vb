@@ -415,9 +415,11 @@ Public Class InterfazMovimientoInternoExportacion_Class
                             ' all of them with the same message.
                             lDoctoReferencia = CLng(_DocumentoReferencia)
                             _BDHost = _ValorConfiguracionInterfaz("BDHost", TipoIntercambio.MovimientoInternoExportacion)
-                            ' The Boolean result is not checked. A return value other than 1 is
-                            ' only logged and leaves _Err unchanged.
-                            _SPMovimientoInternoExportacion(lDoctoReferencia, _BDHost)
+                            ' A return value other than 1 is logged and sets _Err.
+                            If Not _SPMovimientoInternoExportacion(lDoctoReferencia, _BDHost) Then
+                                _Err = True
+                                _ErrorStr = "...... Error al ejecutar el sp: " & _BDHost & ".dbo.t_Interfaz_4U_MovimientosInternos del documento " & lDoctoReferencia
+                            End If
                         Catch ex2
                             nombresp = _BDHost & ".dbo.t_Interfaz_4U_MovimientosInternos"
                             _Err = True
