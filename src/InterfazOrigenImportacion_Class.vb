@@ -105,11 +105,11 @@ Public Class InterfazOrigenImportacion_Class
         Dim _IDZona As Integer = 0
 
         Try
-            _ValorConfiguracion = _ValorConfiguracionInterfaz("IDTipoOrigen", TipoIntercambio.DocumentoIngresoExportacion)
+            _ValorConfiguracion = _ValorConfiguracionInterfaz("IDTipoOrigen", TipoIntercambio.CatalogoOrigenImportacion)
             If _ValorConfiguracion <> Nothing Then _IDTipoOrigen = CInt(_ValorConfiguracion)
-            _ValorConfiguracion = _ValorConfiguracionInterfaz("IDPrioridadOrigen", TipoIntercambio.DocumentoIngresoExportacion)
+            _ValorConfiguracion = _ValorConfiguracionInterfaz("IDPrioridadOrigen", TipoIntercambio.CatalogoOrigenImportacion)
             If _ValorConfiguracion <> Nothing Then _IDPrioridad = CInt(_ValorConfiguracion)
-            _ValorConfiguracion = _ValorConfiguracionInterfaz("IDZonaOrigen", TipoIntercambio.DocumentoIngresoExportacion)
+            _ValorConfiguracion = _ValorConfiguracionInterfaz("IDZonaOrigen", TipoIntercambio.CatalogoOrigenImportacion)
             If _ValorConfiguracion <> Nothing Then _IDZona = CInt(_ValorConfiguracion)
             _Err = False
             _ErrorStr = Nothing
