@@ -218,7 +218,7 @@ Public Class InterfazPasilloSurtidoImportacion_Class
             _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "...... " & _ErrorStr)
             Exit Sub
         Finally
-            If InStr("," & CStr(PasilloSurtidoImportacion.IDBodega) & ",", BodegaPermitidaPS) = 0 Then
+            If InStr(BodegaPermitidaPS, "," & CStr(PasilloSurtidoImportacion.IDBodega) & ",") > 0 Then
                 _Err = False
                 _ErrorStr = Nothing
             Else
@@ -278,7 +278,7 @@ Public Class InterfazPasilloSurtidoImportacion_Class
                 If _ExistePasilloSurtido(PasilloSurtidoImportacion) Then
                     _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "---> Pasillo surtido existente")
                     _ModificaPasilloSurtido(PasilloSurtidoImportacion)
-                Else
+                ElseIf Not _Err Then
                     _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "---> Pasillo surtido nuevo")
                     _RegistraPasilloSurtidoImportacion(PasilloSurtidoImportacion)
                 End If
