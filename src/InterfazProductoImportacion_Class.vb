@@ -117,10 +117,10 @@ Public Class InterfazProductoImportacion_Class
             If ProductoImportacion.IDRotacionABC = -1 Then
                 Producto.IDRotacionABC = _Producto.IDRotacionABC
             End If
-            ' Unlike the other IDs, a missing IDUnidadCubicacion is not taken from the stored
-            ' product. It is reset to Caja on every change.
+            ' Like the other IDs, a missing IDUnidadCubicacion is taken from the stored
+            ' product.
             If ProductoImportacion.IDUnidadCubicacion = -1 Then
-                Producto.IDUnidadCubicacion = UnidadCubicacion.Caja
+                Producto.IDUnidadCubicacion = _Producto.IDUnidadCubicacion
             End If
             If ProductoImportacion.EAN13 = Nothing Then
                 Producto.EAN13 = _Producto.EAN13
@@ -311,7 +311,7 @@ Public Class InterfazProductoImportacion_Class
                         Producto.IDRotacionABC = _IDRotacionABC
                     End If
                 End If
-                ' As on change, a missing IDUnidadCubicacion becomes Caja. This needs no
+                ' On add, a missing IDUnidadCubicacion becomes Caja. This needs no
                 ' configuration.
                 If ProductoImportacion.IDUnidadCubicacion = -1 Then
                     Producto.IDUnidadCubicacion = UnidadCubicacion.Caja
@@ -757,7 +757,10 @@ Public Class InterfazProductoImportacion_Class
         _DBConfiguracionProductoIngreso.AplicaPreVerificacion = _AplicaPreVerificacion
         _DBBodegaCompania.IDCompania = ProductoImportacion.IDCompania
         _ds = _DBBodegaCompania.SeleccionaBusca(False)
-        If Not _Err Then
+        If _DBBodegaCompania.Err Then
+            _Err = _DBBodegaCompania.Err
+            _ErrorStr = _DBBodegaCompania.ErrorStr
+        Else
             _dt = _ds.Tables(0)
             If _dt.Rows.Count > 0 Then
                 For _i = 0 To _dt.Rows.Count - 1
@@ -915,6 +918,11 @@ Public Class InterfazProductoImportacion_Class
                             If Not _Err Then
                                 _VerificaLoteProveedor = _
                                 _ValorConfiguracionInterfaz("VerificaLoteProveedor", TipoIntercambio.CatalogoProductoImportacion)
+                                If Not _Err Then
+                                    ' Read apart from the chain: a file without this key leaves it empty.
+                                    _VerificaLoteInterno = _
+                                    Persistencia_Class._LeerConfiguracion(System.Configuration.ConfigurationSettings.AppSettings.GetValues("InterfazConfig").GetValue(0), "VerificaLoteInterno")
+                                End If
                                 If Not _Err Then
                                     _VerificaArmado = _
                                     _ValorConfiguracionInterfaz("VerificaArmado", TipoIntercambio.CatalogoProductoImportacion)
@@ -1686,9 +1694,9 @@ Public Class InterfazProductoImportacion_Class
                         _DBProductoImportacion.ProductoActivo = IIf(_DatosProductoDT.Rows(_Row).IsNull("ProductoActivo"), "SI", _DatosProductoDT.Rows(_Row)("ProductoActivo"))
                         _ValidaProductoImportacion(_DBProductoImportacion)
                         _Row += 1
-                        ' The limit is tested after the increment with >, so ValorMaximoProceso =
-                        ' 100 lets 101 rows through before stopping.
-                        If _Row > _ValorMaximo Then
+                        ' The limit is tested after the increment with >=, so ValorMaximoProceso =
+                        ' 100 lets 100 rows through before stopping.
+                        If _Row >= _ValorMaximo Then
                             _Err = True
                             _ErrorStr = "Se llego al maximo numero de registros a procesar que son " & _ValorMaximo.ToString & ". Ejecute de nuevo la interfaz"
                             _RegistraBitacora(TipoIntercambio.CatalogoProductoImportacion, "...... " & _ErrorStr)
