@@ -143,12 +143,12 @@ Public Class Interfaz_Class
                            "Values   ('" & _NumeroSecuencia & "', " & _
                                     "    " & _IDBodega & ", " & _
                                     "    " & _IDCompania & ", " & _
-                                    "    " & _IDEntidadFinanciera & ", " & _
                                     "    " & _IDTipoIngreso & ", " & _
                                     "    " & _IDEstadoIngreso & ", " & _
-                                    "   '" & _IDBodegaDestino & "', " & _
                                     "    " & _IDProcedencia & ", " & _
                                     "    " & _IDOrigen & " , " & _
+                                    "    " & _IDEntidadFinanciera & ", " & _
+                                    "   '" & _IDBodegaDestino & "', " & _
                                     "   '" & _Referencia & "', " & _
                                     "    " & _FechaDocumento & ", " & _
                                     "    " & _FechaInicio & ", " & _
@@ -271,6 +271,8 @@ Public Class Interfaz_Class
             End Try
 
         Else
+            _TransaccionDB.rollback()
+            _TransaccionDB.Dispose()
             _generaIngreso = False
         End If
 
@@ -571,7 +573,7 @@ Public Class Interfaz_Class
                 _cmdText = _cmdText & _IDOrigen.ToString & ", "
 
                 _cmdText = _cmdText & "'" & _IDDestino.ToString & "', "
-                _cmdText = _cmdText & "'" & _IDProducto.ToString & "', "
+                _cmdText = _cmdText & _IDProducto.ToString & ", "
 
                 _cmdText = _cmdText & _IDPrioridad.ToString & ", "
                 _cmdText = _cmdText & _IDTipoBackOrder.ToString & ", "
@@ -681,6 +683,7 @@ Public Class Interfaz_Class
                         End If
                     Catch ex As Exception
                         _RegistraBitacora(TipoIntercambio.DocumentoSalidaExportacion, "...... Error: " & ex.Message.ToString)
+                        Throw
                     End Try
                 Next
 
@@ -768,20 +771,26 @@ Public Class Interfaz_Class
                             _TransaccionDB.cmd.ExecuteNonQuery()
                         Catch ex As Exception
                             _RegistraBitacora(TipoIntercambio.DocumentoSalidaExportacion, "...... Err:" & ex.Message.ToString)
+                            Throw
                         End Try
                     Next
 
                 Catch ex As Exception
                     _RegistraBitacora(TipoIntercambio.DocumentoSalidaExportacion, "...... Error: " & ex.Message.ToString)
+                    Throw
                 End Try
 
                 If _IDProyecto = "SERVICIAL" Then
                     If _IDTipoSalida = 99 Then
                         If _IDBodega = 10002 Then
-                            _generaIngreso(_IDDocumentoSalida, _IDCompania, 10003)
+                            If Not _generaIngreso(_IDDocumentoSalida, _IDCompania, 10003) Then
+                                Throw New Exception("Error al generar el documento de ingreso")
+                            End If
                         End If
                         If _IDBodega = 10003 Then
-                            _generaIngreso(_IDDocumentoSalida, _IDCompania, 10002)
+                            If Not _generaIngreso(_IDDocumentoSalida, _IDCompania, 10002) Then
+                                Throw New Exception("Error al generar el documento de ingreso")
+                            End If
                         End If
                     End If
                 End If
@@ -1266,9 +1275,9 @@ Public Class Interfaz_Class
                     _FechaCaducidad = FormateaFecha(_dr("FechaCaducidad"))
                 End If
 
-                _Observacion = IIf(_dr.IsNull("Observacion") = True, "Null", "'" & _dr("Observacion") & "'")
-                _Nota1 = IIf(_dr.IsNull("Nota1") = True, "Null", "'" & _dr("Nota1") & "'")
-                _Nota2 = IIf(_dr.IsNull("Nota2") = True, "Null", "'" & _dr("Nota2") & "'")
+                _Observacion = IIf(_dr.IsNull("Observacion") = True, "Null", "'" & _dr("Observacion").ToString.Replace("'", "''") & "'")
+                _Nota1 = IIf(_dr.IsNull("Nota1") = True, "Null", "'" & _dr("Nota1").ToString.Replace("'", "''") & "'")
+                _Nota2 = IIf(_dr.IsNull("Nota2") = True, "Null", "'" & _dr("Nota2").ToString.Replace("'", "''") & "'")
 
                 If _existeDoctoSalida(_IDDocumentoSalida, _TransaccionDB) Then
                     '= Si el documento de salida ya existe no lo duplica
@@ -1381,7 +1390,9 @@ Public Class Interfaz_Class
                                           _IDProducto & "(" & _
                                           _CantidadImportada & "/" & _
                                           _CantidadRequerida & ")")
-                        _cancelacionDePartidas(_TransaccionDB, _IDDocumentoSalida, _IDDetalleSalida)
+                        If Not _cancelacionDePartidas(_TransaccionDB, _IDDocumentoSalida, _IDDetalleSalida) Then
+                            Throw New Exception("Error al desasignar las partidas del detalle")
+                        End If
                     End If
 
                     _cmdText = "Insert Into DetalleSalida " & _
@@ -1639,7 +1650,7 @@ Public Class Interfaz_Class
             _IDDocumentoIngreso = _dr("IDDocumentoIngreso")
             _IDTipoIngreso = _dr("IDTipoIngreso")
             'Identifica Ingresos que no se interfazarán............
-            If InStr("," & _IDTipoIngreso & ",", _Flujo0) > 0 Then
+            If InStr(_Flujo0, "," & _IDTipoIngreso & ",") > 0 Then
                 Exit Function
             Else
                 Dim _Flujo2 As Object = Split(_IngToInMov, ",")
@@ -1653,7 +1664,7 @@ Public Class Interfaz_Class
                         Exit Function
                     End If
                 Next
-                If InStr("," & _IDTipoIngreso & ",", _IngToXtoI1) > 0 Then
+                If InStr(_IngToXtoI1, "," & _IDTipoIngreso & ",") > 0 Then
                     _IDTipoIngreso = 1
                 End If
 
@@ -1684,7 +1695,9 @@ Public Class Interfaz_Class
                 _DocumentoReferencia = IIf(_dr.IsNull("DocumentoReferencia") = True, "'" & _IDDocumentoIngreso.ToString & "'", "'" & _dr("DocumentoReferencia") & "'")
                 _DocumentoAlternativo = IIf(_dr.IsNull("DocumentoAlternativo") = True, "NULL", "'" & _dr("DocumentoAlternativo") & "'")
 
-                _IDTipoIngreso = _dr("IDTipoIngreso")
+                If InStr(_IngToXtoI1, "," & _dr("IDTipoIngreso") & ",") = 0 Then
+                    _IDTipoIngreso = _dr("IDTipoIngreso")
+                End If
                 _IDOrigen = _dr("IDOrigen").ToString()
                 _IDDestino = IIf(_dr.IsNull("IDDestino") = True, "Null", _dr("IDDestino"))
 
