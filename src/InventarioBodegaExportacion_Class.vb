@@ -380,6 +380,9 @@ Public Class InventarioBodegaExportacion_Class
             dstResultado = lgcComando.SeleccionaDB(strSelect, "InventarioBodegaExportacion")
         End If
 
+        _Err = CBool(lgcComando.Err)
+        _ErrorStr = CStr(lgcComando.ErrorStr)
+
         ' The count is read only when the query succeeded. A null count leaves 0.
         If Not lgcComando.err Then
             dttTmp = dstResultado.Tables(0)
