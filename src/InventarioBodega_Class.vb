@@ -529,7 +529,7 @@ Public Class InventarioBodega_Class
         If IDProducto <> Nothing Then strSQL += "   And C.IDProducto='" & SqlTexto(IDProducto) & "' "
         If IDEstadoCalidad <> Nothing Then strSQL += "   And C.IDEstadoCalidad='" & SqlTexto(IDEstadoCalidad) & "'"
         strSQL += " GROUP BY C.IDBodega, C.IDCompania, C.IDProducto, P.Nombre, C.IDEstadoCalidad, E.Nombre,IsNull(C.LoteProveedor,'')"
-        strSQL += " ORDER BY C.LoteProveedor"
+        strSQL += " ORDER BY IsNull(C.LoteProveedor,'')"
 
         Return (strSQL)
     End Function
@@ -721,7 +721,7 @@ Public Class InventarioBodega_Class
         End If
         strSQL = strSQL & " GROUP BY IB.IDBodega, B.Nombre, IB.IDCompania, IB.IDProducto, P.Nombre, IB.IDEstadoCalidad, EC.Nombre"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            strSQL = strSQL & " ORDER BY B.IDBodega, B.Nombre, P.IDCompania, P.IDProducto, IB.IDEstadoCalidad"
+            strSQL = strSQL & " ORDER BY IDBodega, NombreB, IDCompania, IDProducto, IDEstadoCalidad"
         Else
             strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
         End If
@@ -914,7 +914,7 @@ Public Class InventarioBodega_Class
         End If
         strSQL = strSQL & " GROUP BY v.IDBodega, B.Nombre, v.IDCompania, v.IDProducto, NombreP, IDEstadoCalidad, NombreEC"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            strSQL = strSQL & " ORDER BY B.IDBodega, B.Nombre, P.IDCompania, P.IDProducto, IDEstadoCalidad"
+            strSQL = strSQL & " ORDER BY IDBodega, NombreB, IDCompania, IDProducto, IDEstadoCalidad"
         Else
             strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
         End If
@@ -1110,7 +1110,7 @@ Public Class InventarioBodega_Class
         End If
         strSQL = strSQL & " GROUP BY C.IDBodega, B.Nombre, C.IDCompania, C.IDProducto, P.Nombre, C.IDEstadoCalidad, EC.Nombre"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            strSQL = strSQL & " ORDER BY B.IDBodega, B.Nombre, P.IDCompania, P.IDProducto, C.IDEstadoCalidad"
+            strSQL = strSQL & " ORDER BY IDBodega, NombreB, IDCompania, IDProducto, IDEstadoCalidad"
         Else
             strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
         End If
