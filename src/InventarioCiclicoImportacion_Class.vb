@@ -215,8 +215,11 @@ Public Class InventarioCiclicoImportacion_Class
 
         strcad = _CreaCadenaEliminacion(TipoEliminacion)
 
-        ' Deletion always runs without Comando, even when a transaction command has been set.
-        objDB.EjecutaDB(strCad)
+        If _EsTransaccion = True Then
+            objDB.EjecutaDB(strCad, Comando)
+        Else
+            objDB.EjecutaDB(strCad)
+        End If
 
         _Err = objDB.Err
         _ErrorStr = objDB.ErrorStr
