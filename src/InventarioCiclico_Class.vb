@@ -197,7 +197,7 @@ Public Class InventarioCiclico_Class
                     ._CajasXConjunto = 0
                 End If
             Else
-                ._UnidadesXCaja = Nothing
+                ._CajasXConjunto = Nothing
             End If
 
             If Not IsNothing(_unidadesCaja) Then
@@ -413,24 +413,40 @@ Public Class InventarioCiclico_Class
                 If .IDEstadoInventario = 2 Then
                     .IDEstadoInventario = 6
                     .Modifica()
-                    With ClsUsInv
-                        .IDBodega = _IDBodega
-                        .IDUbicacion = _IDUbicacion
-                        .IDUsuario = _IDUsuario
-                        .Agrega()
-                    End With
+                    If .Err Then
+                        _Err = True
+                        _ErrorStr = .ErrorStr
+                    Else
+                        With ClsUsInv
+                            .IDBodega = _IDBodega
+                            .IDUbicacion = _IDUbicacion
+                            .IDUsuario = _IDUsuario
+                            .Agrega()
+                            If .Err Then
+                                _Err = True
+                                _ErrorStr = .ErrorStr
+                            End If
+                        End With
+                    End If
                 Else
                     _Err = True
                     Select Case .IDEstadoInventario
                         ' A count already in progress. The error raised above is cleared and the
-                        ' user is added as another counter.
+                        ' user is added as another counter, unless already one (a user resuming).
                         Case 6
                             _Err = False
                             With ClsUsInv
                                 .IDBodega = _IDBodega
                                 .IDUbicacion = _IDUbicacion
                                 .IDUsuario = _IDUsuario
-                                .Agrega()
+                                .SeleccionaProceso()
+                                If .Err Then
+                                    .Agrega()
+                                    If .Err Then
+                                        _Err = True
+                                        _ErrorStr = .ErrorStr
+                                    End If
+                                End If
                             End With
                         Case 10
                             _ErrorStr = "La ubicación se encuentra Inventariada. Lista para ajuste"
