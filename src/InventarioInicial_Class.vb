@@ -767,6 +767,7 @@ Public Class InventarioInicial_Class
                 Cantidad = dt.Rows(0).Item("Cantidad")
                 FechaReanalisis = IIf(dt.Rows(0).IsNull("FechaReanalisis"), Nothing, dt.Rows(0).Item("FechaReanalisis"))
                 FechaCaducidad = dt.Rows(0).Item("FechaCaducidad")
+                FechaFabricacion = IIf(dt.Rows(0).IsNull("FechaFabricacion"), Nothing, dt.Rows(0).Item("FechaFabricacion"))
             Else
                 _Err = True
                 _ErrorStr = "Falta información en la entidad InventarioInicial para el IDConjunto " & IDConjunto
@@ -875,6 +876,7 @@ Public Class InventarioInicial_Class
         Cantidad = Nothing
         FechaReanalisis = Nothing
         FechaCaducidad = Nothing
+        FechaFabricacion = Nothing
 
         _Err = Nothing
         _ErrorStr = Nothing
