@@ -534,10 +534,12 @@ Partial Public Class Inventario_Class
 
                 lNumCantidad = _CuentaConjuntos()
 
-                If lNumCantidad >= oUbicacion.Capacidad Then
-                    _ModificaUbicacion(oUbicacion, 2)
-                Else
-                    _ModificaUbicacion(oUbicacion, 1)
+                If Not _Err Then
+                    If lNumCantidad >= oUbicacion.Capacidad Then
+                        _ModificaUbicacion(oUbicacion, 2)
+                    Else
+                        _ModificaUbicacion(oUbicacion, 1)
+                    End If
                 End If
             End If
         Else
