@@ -368,11 +368,11 @@ Partial Public Class Inventario_Class
 
             ' Only a location in state 12 gets its stock copied to both history tables; any other
             ' state keeps only the initialization snapshot taken above.
-            If oUbicacionInventario.IDEstadoInventario = 12 Then
+            If Not _Err AndAlso oUbicacionInventario.IDEstadoInventario = 12 Then
                 _HistUbicacionProductoInv()
                 ' The Sis history copy is attempted only when the first copy succeeded.
                 If Not _Err Then _HistUbicacionProductoInvSis()
-            Else
+            ElseIf Not _Err Then
                 _Err = False
                 _ErrorStr = Nothing
             End If
@@ -664,9 +664,9 @@ Partial Public Class Inventario_Class
                     dCantidad = dRestoConjunto
                     dRestoConjunto = 0
                 Else
-                    ' Fix drops the fractional part of the per-set capacity: 2.5 units per box
-                    ' times 3 boxes is 7.5, stored as 7.
-                    dCantidad = Fix(dCantidadXConjunto)
+                    ' A full set holds the whole per-set capacity: 2.5 units per box
+                    ' times 3 boxes is 7.5, stored as 7.5.
+                    dCantidad = dCantidadXConjunto
                 End If
 
                 ArregloCantidadConjunto(iIndice) = dCantidad
