@@ -381,7 +381,7 @@ Partial Public Class Inventario_Class
 
                 ' A new lot is created only for a remainder left after every lot was filled. When
                 ' the query finds no lots at all, this point is not reached and no lot is created.
-                If dCantidadAjuste > 0 Then
+                If dCantidadAjuste > 0 And Not _Err Then
                     Call _CreaConjuntoPorAjusteAMas(dCantidadAjuste, dtFechaCaducidad)
                 End If
 
@@ -486,7 +486,7 @@ Partial Public Class Inventario_Class
                 Next
 
 
-                If dCantidadAjuste > 0 Then
+                If dCantidadAjuste > 0 And Not _Err Then
                     Call _CreaConjuntoPorAjusteAMas(dCantidadAjuste, dtFechaCaducidad)
                 End If
 
@@ -588,7 +588,7 @@ Partial Public Class Inventario_Class
                 Next
 
 
-                If dCantidadAjuste > 0 Then
+                If dCantidadAjuste > 0 And Not _Err Then
                     Call _CreaConjuntoPorAjusteAMas(dCantidadAjuste, dtFechaCaducidad)
                 End If
 
@@ -689,7 +689,7 @@ Partial Public Class Inventario_Class
                 Next
 
 
-                If dCantidadAjuste > 0 Then
+                If dCantidadAjuste > 0 And Not _Err Then
                     Call _CreaConjuntoPorAjusteAMas(dCantidadAjuste, dtFechaCaducidad)
                 End If
 
