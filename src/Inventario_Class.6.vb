@@ -117,6 +117,7 @@ Partial Public Class Inventario_Class
                         Me._Err = oConjunto.Err
                         Me._ErrorStr = oConjunto.ErrorStr
                     End If
+                    If Me._Err Then Exit For
                     IDX += 1
                 Next
             Else
@@ -182,6 +183,7 @@ Partial Public Class Inventario_Class
                         Me._Err = oConjunto.Err
                         Me._ErrorStr = oConjunto.ErrorStr
                     End If
+                    If Me._Err Then Exit For
                     IDX += 1
                 Next
             Else
@@ -529,7 +531,7 @@ Partial Public Class Inventario_Class
             indice = CInt(Fix(inferior + superior) / 2)
             If String.Compare(Me.IDProducto, ArregloUbicacionProductoInventarioSis(indice).IDProducto) = 0 Then
                 If cajaConjunto = ArregloUbicacionProductoInventarioSis(indice).cajasConjunto Then
-                    If unidadCaja = ArregloUbicacionProductoInventarioSis(indice).unidadesCaja And cajaConjunto Then
+                    If unidadCaja = ArregloUbicacionProductoInventarioSis(indice).unidadesCaja Then
                         boolEncontrado = True
                     ElseIf unidadCaja > ArregloUbicacionProductoInventarioSis(indice).unidadesCaja Then
                         inferior = indice + 1
@@ -641,7 +643,7 @@ Partial Public Class Inventario_Class
                 Else
                     ' Products whose config asks for no lot and no expiry date use the overloads
                     ' that do not take lots.
-                    If Not IsNothing(Me.IDArmado) Then
+                    If oConfig.SolicitaArmado = "SI" Then
                         If oConfig.SolicitaLoteProveedor <> "SI" And oConfig.SolicitaLoteFabricante <> "SI" And oConfig.SolicitaFechaCaducidad <> "SI" Then
                             Me._AjustaConjuntoCierreInventarioCiclico(dCantidad, dCantidadSis, dtFechaCaducidad, cajasConjunto, unidadesCaja)
                         Else
@@ -657,7 +659,7 @@ Partial Public Class Inventario_Class
                 End If
                 ' Expiry is checked even when the quantities already matched, and always after the
                 ' quantity adjustment.
-                If Not IsNothing(Me.IDArmado) Then
+                If oConfig.SolicitaArmado = "SI" Then
                     Me._AjustaFechaCaducidadCierreInventarioCiclico(dtFechaCaducidad, dtFechaCaducidadSis, cajasConjunto, unidadesCaja)
                 Else
                     Me._AjustaFechaCaducidadCierreInventarioCiclico(dtFechaCaducidad, dtFechaCaducidadSis)
