@@ -305,7 +305,6 @@ Partial Public Class Inventario_Class
         If _Err = False Then
             ' Si es propia continua en otro caso regresa y no hace nada
             If bEsPropia = True AndAlso FinTransaccion = "NO" Then
-                TransaccionDB = TipoTransaccionDB("strConnSQL")
                 ' Busca datos de la ubicacion en inventario
                 Call _DatosListaUbicacionProductoInventario(ArregloUbicacionProductoInventario)
 
