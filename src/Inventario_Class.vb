@@ -338,7 +338,7 @@ Partial Public Class Inventario_Class
             Case 11
                 _ErrorStr &= "en proceso de ajuste"
             Case 12
-                _ErrorStr = "ajustada"
+                _ErrorStr &= "ajustada"
         End Select
     End Sub
     Private Function _ValidaUbicacion(ByVal _IDUsuario As String, _
@@ -505,7 +505,7 @@ Partial Public Class Inventario_Class
             Case 11
                 _ErrorStr &= "en proceso de ajuste"
             Case 12
-                _ErrorStr = "ajustada"
+                _ErrorStr &= "ajustada"
         End Select
     End Sub
     Private Function _ValidaCadenaFecha(ByVal _Fecha As String) As Boolean
@@ -549,9 +549,9 @@ Partial Public Class Inventario_Class
     ByVal _IDCompania As Long, _
     ByVal _EtiquetaConjunto As String) As Boolean
         Dim _Secuencia As New Secuencia_Class(Secuencia_Class.Entidad.SecuenciaConjunto)
-        Dim _Prefijo As String
-        Dim _Fecha As String
-        Dim _Consecutivo As Integer
+        Dim _Prefijo As String = ""
+        Dim _Fecha As String = ""
+        Dim _Consecutivo As String = ""
 
         Dim _Valida As Boolean = False
         _Secuencia.IDBodega = _IDBodega
@@ -560,8 +560,10 @@ Partial Public Class Inventario_Class
         If Not _Secuencia.Err Then
             ' A label is 15 characters in both layouts: 1 + 8 + 6 with a one-character prefix, or
             ' 2 + 8 + 5 otherwise. Any configured prefix that is not one character long is read as
-            ' two characters. A shorter label makes Substring throw.
-            If _Secuencia.Prefijo.Length = 1 Then
+            ' two characters. A shorter label is rejected as a bad format.
+            If _EtiquetaConjunto.Length < 15 Then
+                _Valida = False
+            ElseIf _Secuencia.Prefijo.Length = 1 Then
                 _Prefijo = _EtiquetaConjunto.Substring(0, 1)
                 _Fecha = _EtiquetaConjunto.Substring(1, 8)
                 _Consecutivo = _EtiquetaConjunto.Substring(9, 6)
