@@ -126,7 +126,7 @@ Public Class KardexAjuste_Class
         ' Doubling single quotes keeps the product ID inside its SQL string literal.
         sSQL &= Replace(IDProducto, "'", "''") & "',"
         sSQL &= IDTipoTransaccion.ToString & ","
-        sSQL &= Cantidad.ToString & ")"
+        sSQL &= Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
         If _EsTransaccion Then
             cDB.EjecutaDB(sSQL, Comando)
         Else
@@ -163,7 +163,7 @@ Public Class KardexAjuste_Class
         ' Only Cantidad changes. The key columns identify the row, so moving a record to another
         ' key takes Elimina followed by Agrega.
         Dim sSQL = "UPDATE KardexAjuste"
-        sSQL &= " SET Cantidad = " & Cantidad.ToString
+        sSQL &= " SET Cantidad = " & Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)
         sSQL &= " WHERE IDBodega = " & IDBodega.ToString
         sSQL &= " AND IDCompania = " & IDCompania.ToString
         sSQL &= " AND FechaInicial = " & FormateaFechaHora(FechaInicial)
