@@ -265,7 +265,7 @@ Public Class KardexIngreso_Class
         strSQL &= Replace(IDProducto, "'", "''") & "',"
         strSQL &= IDTipoIngreso.ToString & ","
         strSQL &= IDTipoTransaccion.ToString & ","
-        strSQL &= Cantidad.ToString & ")"
+        strSQL &= Cantidad.ToString(CultureInfo.InvariantCulture) & ")"
 
         If _EsTransaccion Then
             db.EjecutaDB(strSQL, Comando)
@@ -323,7 +323,7 @@ Public Class KardexIngreso_Class
         ' Only Cantidad can change. The key fields sit in the WHERE clause, so changing one of
         ' them means Elimina followed by Agrega.
         strSQL = "UPDATE KardexIngreso"
-        strSQL &= " SET Cantidad = " & Cantidad.ToString
+        strSQL &= " SET Cantidad = " & Cantidad.ToString(CultureInfo.InvariantCulture)
         strSQL &= " WHERE IDBodega = " & IDBodega.ToString
         strSQL &= " AND IDCompania = " & IDCompania.ToString
         strSQL &= " AND FechaInicial = " & FormateaFechaHora(FechaInicial)
