@@ -199,7 +199,7 @@ Public Class KardexSalida_Class
         strSQL += Replace(IDProducto, "'", "''") + "',"
         strSQL += IDTipoSalida.ToString + ","
         strSQL += IDTipoTransaccion.ToString + ","
-        strSQL += Cantidad.ToString + ")"
+        strSQL += Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture) + ")"
 
         If _EsTransaccion Then
             DB.EjecutaDB(strSQL, Comando)
@@ -249,7 +249,7 @@ Public Class KardexSalida_Class
         Dim strSQL As String
 
         strSQL = "UPDATE KardexSalida"
-        strSQL += " SET Cantidad = " + Cantidad.ToString
+        strSQL += " SET Cantidad = " + Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture)
         strSQL += " WHERE IDBodega = " + IDBodega.ToString
         strSQL += " AND IDCompania = " + IDCompania.ToString
         strSQL += " AND FechaInicial = " + FormateaFechaHora(FechaInicial)
