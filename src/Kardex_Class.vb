@@ -265,11 +265,11 @@ Public Class Kardex_Class
         sSQL &= FormateaFechaHora(Me.FechaInicial) & ","
         sSQL &= FormateaFechaHora(Me.FechaFinal) & ",'"
         sSQL &= _TextoSQL(Me.IDProducto) & "',"
-        sSQL &= Me.InventarioInicial.ToString & ","
-        sSQL &= Me.InventarioFinal.ToString & ","
-        sSQL &= Me.InventarioAsignado.ToString & ","
-        sSQL &= Me.InventarioDisponible.ToString & ","
-        sSQL &= Me.InventarioPendienteAsignar.ToString & ")"
+        sSQL &= Me.InventarioInicial.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= Me.InventarioFinal.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= Me.InventarioAsignado.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= Me.InventarioDisponible.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= Me.InventarioPendienteAsignar.ToString("R", CultureInfo.InvariantCulture) & ")"
 
         'Ejecuta el comando SQL
         If Me._EsTransaccion Then
@@ -327,11 +327,11 @@ Public Class Kardex_Class
 
         'Define el Query SQL para Modificar
         sSQL = "UPDATE Kardex"
-        sSQL &= " SET InventarioInicial = " & Me.InventarioInicial.ToString & ","
-        sSQL &= " InventarioFinal = " & Me.InventarioFinal.ToString & ","
-        sSQL &= " InventarioAsignado = " & Me.InventarioAsignado.ToString & ","
-        sSQL &= " InventarioDisponible = " & Me.InventarioDisponible.ToString & ","
-        sSQL &= " InventarioPendienteAsignar = " & Me.InventarioPendienteAsignar.ToString
+        sSQL &= " SET InventarioInicial = " & Me.InventarioInicial.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= " InventarioFinal = " & Me.InventarioFinal.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= " InventarioAsignado = " & Me.InventarioAsignado.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= " InventarioDisponible = " & Me.InventarioDisponible.ToString("R", CultureInfo.InvariantCulture) & ","
+        sSQL &= " InventarioPendienteAsignar = " & Me.InventarioPendienteAsignar.ToString("R", CultureInfo.InvariantCulture)
         sSQL &= " WHERE IDBodega = " & Me.IDBodega.ToString
         sSQL &= " AND IDCompania = " & Me.IDCompania.ToString
         sSQL &= " AND FechaInicial = " & FormateaFechaHora(Me.FechaInicial)
