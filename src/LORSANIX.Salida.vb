@@ -457,6 +457,7 @@ Partial Public Class Salida_Class
 
             Me._SurtidoTareas()
         End If
+        Return Not Me._Err
     End Function
 
     ''' <summary>
