@@ -52,17 +52,18 @@ Public Class ImportTMS
             DetEmbarque.CargaCamion = "NO"
             DetEmbarque.AplicaSurtidoConsolidado = ConfiguracionDocumentoEmbarque_Class.readValorDefault(Embarque.IDBodega, Embarque.IDCompania, 1, "DetalleEmbarque", "AplicaSurtidoConsolidado")
             DetEmbarque.CierraEmbarqueAutomatico = ConfiguracionDocumentoEmbarque_Class.readValorDefault(Embarque.IDBodega, Embarque.IDCompania, 1, "DetalleEmbarque", "CierraEmbarqueAutomatico")
-            DetEmbarque.MultipleAnden = ConfiguracionDocumentoEmbarque_Class.readValorDefault(Embarque.IDBodega, Embarque.IDCompania, 1, "DetalleEmbarque", "CierraEmbarqueAutomatico")
-            DetEmbarque.LiberaTareasSecuencias = ConfiguracionDocumentoEmbarque_Class.readValorDefault(Embarque.IDBodega, Embarque.IDCompania, 1, "DetalleEmbarque", "MultipleAnden")
+            DetEmbarque.MultipleAnden = ConfiguracionDocumentoEmbarque_Class.readValorDefault(Embarque.IDBodega, Embarque.IDCompania, 1, "DetalleEmbarque", "MultipleAnden")
+            DetEmbarque.LiberaTareasSecuencias = ConfiguracionDocumentoEmbarque_Class.readValorDefault(Embarque.IDBodega, Embarque.IDCompania, 1, "DetalleEmbarque", "LiberaTareasSecuencias")
             DetEmbarque.Agrega()
 
 
             If Not DetEmbarque.Err Then
                 'Modifica Ordenes de Salida para Embarque
                 For i = 0 To _ListaDocumentoSalida.Count - 1
-                    ' Each call commits or rolls back TransaccionDB itself, and Retorno keeps only
-                    ' the last order's result.
-                    Retorno = IncorporaEmbarque(_ListaDocumentoSalida(i).IDDocumentoSalida, TransaccionDB, Embarque.IDEmbarque, 1, Embarque.IDBodega, Embarque.IDCompania)
+                    ' Each call commits or rolls back TransaccionDB itself, and Retorno keeps the
+                    ' first order's error, or "1" when every order is linked.
+                    Dim ResultadoOrden As String = IncorporaEmbarque(_ListaDocumentoSalida(i).IDDocumentoSalida, TransaccionDB, Embarque.IDEmbarque, 1, Embarque.IDBodega, Embarque.IDCompania)
+                    If Retorno = "" OrElse Retorno = "1" Then Retorno = ResultadoOrden
                 Next
             Else
                 Retorno = DetEmbarque.ErrorStr
