@@ -251,7 +251,7 @@ Public Class LadoCajon_Class
 
             ' Crea SQL
             Dim sSQL As String = "SELECT  L.IDBodega, B.Nombre AS NombreBodega, L.IDAreaCajon,"
-            sSQL = sSQL & " A.Nombre AS NombreAreaCajon, L.IDPasilloCajon, P.Nombre AS NombrePasilloCajo, L.IDLadoCajon"
+            sSQL = sSQL & " A.Nombre AS NombreAreaCajon, L.IDPasilloCajon, P.Nombre AS NombrePasilloCajon, L.IDLadoCajon"
             If bAlias Then
                 sSQL = sSQL & " AS Identificador"
             End If
