@@ -390,6 +390,7 @@ Public Class Lado_Class
     ''' </summary>
     Private Function _ClausulaOrden() As String
         Dim Partes As New System.Collections.Generic.List(Of String)
+        Dim UltimaDireccion As String = ""
         For Each Parte As String In Convert.ToString(CampoOrdena).Split(","c)
             ' Only the first two tokens of a part are read, and tokens past the second are
             ' ignored. Blank parts such as ",," are skipped.
@@ -400,14 +401,16 @@ Public Class Lado_Class
                 Nombres(i) = "[" & Nombres(i).Trim("["c, "]"c).Replace("]", "]]") & "]"
             Next
             Dim Columna As String = String.Join(".", Nombres)
+            UltimaDireccion = ""
             If Tokens.Length > 1 Then
-                Columna = Columna & _DireccionOrden(Tokens(1))
+                UltimaDireccion = _DireccionOrden(Tokens(1))
+                Columna = Columna & UltimaDireccion
             End If
             Partes.Add(Columna)
         Next
         ' TipoOrdena is appended after the whole list, so in SQL it applies only to the last
-        ' column.
-        Return " ORDER BY " & String.Join(", ", Partes.ToArray()) & _DireccionOrden(Convert.ToString(TipoOrdena))
+        ' column, and only when that column has no direction of its own.
+        Return " ORDER BY " & String.Join(", ", Partes.ToArray()) & If(UltimaDireccion = "", _DireccionOrden(Convert.ToString(TipoOrdena)), "")
     End Function
 
     ''' <summary>
