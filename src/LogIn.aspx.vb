@@ -198,7 +198,7 @@ Partial Class prs_LogIn
                                 lblErrorRa.Text = "Error de credenciales."
                             Else
                                 ' The session row is written before the redirect.
-                                InsertaSesion(txtUsrRa.Text)
+                                InsertaSesion(_Usr)
                                 FormsAuthentication.RedirectFromLoginPage(_Usr, False)
                                 Session("Rol") = _ds.Tables(0).Rows(0).Item("IDRol")
                                 Session("RolDesc") = _ds.Tables(0).Rows(0).Item("NombreRol")
