@@ -406,8 +406,8 @@ Public Class Lote_Class
     ''' </summary>
     Private Function _CadenaOrden() As String
         Dim Columnas() As String = {"IDBodega", "IDCompania", "IDLote", "IDProducto", "LoteFabricante", "LoteProveedor", "FechaReanalisis", "FechaCaducidad", "FechaIngreso"}
-        ' TipoOrdena is appended after the last column, so in SQL it applies only to that
-        ' column.
+        ' TipoOrdena is appended after the last column unless that column has its own
+        ' direction, so in SQL it applies only to that column.
         Dim Direccion As String = Convert.ToString(TipoOrdena).Trim
         Dim Lista As String = String.Empty
 
@@ -425,6 +425,8 @@ Public Class Lote_Class
             Lista &= String.Join(" ", Partes)
         Next
 
+        Dim Ultima As String = Lista.Substring(Lista.LastIndexOf(","c) + 1).Trim
+        If Ultima.Contains(" ") Then Direccion = String.Empty
         Return " ORDER BY " & Lista & " " & Direccion
     End Function
 
