@@ -123,6 +123,8 @@ Public Class mon_MonitoreoConjunto
                 ' With no saved settings, the positions and header texts of the currently visible
                 ' columns are collected as comma-separated lists. Both lists follow the same
                 ' column order, so entry n in one matches entry n in the other.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     If DGDatos.Columns.Item(i).Visible = True Then
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
@@ -581,8 +583,10 @@ Public Class mon_MonitoreoConjunto
 
         If bRegresa Then
             If bRegresa2 Then
-                dFechaInicial = ConvierteFecha(txtFechaInicial.Text.Trim)
-                dFechaFinal = ConvierteFecha(txtFechaFinal.Text.Trim)
+                If txtFechaInicial.Text <> Nothing AndAlso txtFechaFinal.Text <> Nothing Then
+                    dFechaInicial = ConvierteFecha(txtFechaInicial.Text.Trim)
+                    dFechaFinal = ConvierteFecha(txtFechaFinal.Text.Trim)
+                End If
                 ' An equal start and end date is accepted and covers that single day.
                 If Not (dFechaInicial > dFechaFinal) Then
                     If _CampoOrdena = Nothing Then
