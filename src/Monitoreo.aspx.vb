@@ -50,6 +50,8 @@ Partial Class mon_MonitoreoConjuntoTarea
                 Next
             Else
                 'Cuando no existe un registro en la base de datos
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For fila = 0 To DGDatos.Columns.Count - 1
                     ' With no saved view, the indexes and header texts of the columns visible by
                     ' default are collected into txtPosiciones and txtNombreColumnas, with "," as
