@@ -271,12 +271,9 @@ Public Class MovimientoInternoExport_Class
 
         cDBNet.CambiaCadenaConexionInterfaz()
         _Selecciona = cDBNet.ObtienConsulta(StrSQL)
-        ' _Err is only ever set here, never cleared. Once an instance has failed, later Selecciona
-        ' calls on it return Nothing.
-        If cDBNet.Err Then
-            _Err = cDBNet.Err
-            _ErrorStr = cDBNet.ErrorStr
-        End If
+        ' The error state is copied every time, so it also clears an earlier error.
+        _Err = cDBNet.Err
+        _ErrorStr = cDBNet.ErrorStr
 
     End Function
 
@@ -293,7 +290,7 @@ Public Class MovimientoInternoExport_Class
         StrSQL = StrSQL & " WHERE IDEstadoInterfaz = 1 AND IDTipoTransaccion NOT IN (15)"
 
         If IDDocumentoMovimientoInterno <> Nothing Then
-            StrSQL = StrSQL & " AND IDDocumentoSalida = '" & IDDocumentoMovimientoInterno.Replace("'", "''") & "'"
+            StrSQL = StrSQL & " AND IDDocumentoMovimientoInterno = '" & IDDocumentoMovimientoInterno.Replace("'", "''") & "'"
         End If
         If IDBodega <> Nothing Then
             StrSQL = StrSQL & " AND IDBodega = '" & IDBodega.ToString.Replace("'", "''") & "'"
@@ -307,7 +304,7 @@ Public Class MovimientoInternoExport_Class
 
         cDBNet.CambiaCadenaConexionInterfaz()
         _SeleccionaTipoTransaccionPendientes = cDBNet.ObtienConsulta(StrSQL)
-        ' Unlike _Selecciona, this copies the error state every time, so it also clears an earlier
+        ' Like _Selecciona, this copies the error state every time, so it also clears an earlier
         ' error.
         _Err = cDBNet.Err
         _ErrorStr = cDBNet.ErrorStr
@@ -500,6 +497,8 @@ Public Class MovimientoInternoExport_Class
 
         cDBNet.CambiaCadenaConexionInterfaz()
         cDBNet.EjecutaQuery(StrSQL)
+        _Err = cDBNet.Err
+        _ErrorStr = cDBNet.ErrorStr
         cDBNet = Nothing
     End Sub
 
