@@ -312,7 +312,7 @@ Public Class MovimientoInternoExportacion_Class
       sSQL = sSQL & IIf((Me.IDMotivoControlCalidad = 0), "NULL", Me.IDMotivoControlCalidad.ToString) + ",'"
       sSQL = sSQL & _FormateaTexto(Me.IDEstadoCalidad) & "',"
       sSQL = sSQL & Me.IDTipoTransaccion.ToString & ","
-      sSQL = sSQL & Me.Cantidad.ToString & ","
+      sSQL = sSQL & Me.Cantidad.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
       ' The value list does not follow the property names. FechaHoraT goes into the FechaHora
       ' column, and the FechaHora property goes into the DateTime column two lines below. DateTime
       ' is the column every filter in this class compares against.
@@ -378,9 +378,12 @@ Public Class MovimientoInternoExportacion_Class
 
       sSQL = _CreaCadenaEliminacion(TipoEliminacion)
 
-      ' This call never receives Comando, so deletions run on their own connection even after the
-      ' object has been given a transaction command.
-      MiBaseDeDatos.EjecutaDB(sSQL)
+      ' Once the object has been given a transaction command, deletions run through it.
+      If _EsTransaccion Then
+         MiBaseDeDatos.EjecutaDB(sSQL, Me.Comando)
+      Else
+         MiBaseDeDatos.EjecutaDB(sSQL)
+      End If
 
       ' Error
       _Err = MiBaseDeDatos.Err
@@ -528,8 +531,9 @@ Public Class MovimientoInternoExportacion_Class
          ds = MiBaseDeDatos.SeleccionaDB(sSQL, "DetalleIngresoExportacion")
       End If
 
-      ' On success _Err and _ErrorStr keep their previous values, unlike the other operations,
-      ' which always copy them. A failed query returns 0.
+      ' _Err and _ErrorStr are always copied, as in the other operations. A failed query returns 0.
+      _Err = MiBaseDeDatos.Err
+      _ErrorStr = MiBaseDeDatos.ErrorStr
       If Not MiBaseDeDatos.err Then
 
          dt = ds.Tables(0)
