@@ -216,6 +216,11 @@ Public Class NoAccesoTipoEquipo_Class
             Next
         End If
 
+        ' A direction written on the last field cannot be followed by TipoOrdena as well.
+        If valido AndAlso direccion <> "" AndAlso Regex.IsMatch(campos, "\s(ASC|DESC)\s*$", RegexOptions.IgnoreCase) Then
+            valido = False
+        End If
+
         ' Callers test for Nothing and stop before touching the database, so _Err and _ErrorStr
         ' set here are what the caller sees.
         If Not valido Then
