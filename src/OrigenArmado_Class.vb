@@ -99,7 +99,7 @@ Public Class OrigenArmado_Class
         strSQL = "SELECT IDArmado, IDOrigen"
         strSQL = strSQL & " FROM Armado"
 
-        strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
+        strSQL = strSQL & _OrdenSQL()
 
         rs = o_tdb.SeleccionaDB(strSQL, "Armado")
 
@@ -144,7 +144,7 @@ Public Class OrigenArmado_Class
                 strSQL = strSQL & " WHERE IDOrigen LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
 
-        strSQL = strSQL & " ORDER BY " & CampoOrdena & " " & TipoOrdena
+        strSQL = strSQL & _OrdenSQL()
 
         rs = o_tdb.SeleccionaDB(strSQL, "Armado")
 
@@ -162,6 +162,22 @@ Public Class OrigenArmado_Class
                 Return "IDOrigen"
         End Select
     End Function 'ComboSeleccion
+
+    Private Function _OrdenSQL() As String
+        Dim campo As String = "IDArmado"
+        Dim tipo As String = ""
+        Select Case UCase(Trim(CampoOrdena & ""))
+            Case "IDORIGEN"
+                campo = "IDOrigen"
+        End Select
+        Select Case UCase(Trim(TipoOrdena & ""))
+            Case "ASC"
+                tipo = "ASC"
+            Case "DESC"
+                tipo = "DESC"
+        End Select
+        Return " ORDER BY " & campo & " " & tipo
+    End Function 'OrdenSQL
 
 #Region "Públicas"
     Public Sub Agrega()
