@@ -512,6 +512,8 @@ Public Class OrigenTipoContenedor_Class
 
         'Procesamiento del DataSet devuelto para obtener un valor numérico y quitarle el overhead 
         'producido por el uso de los datasets para recuperar información.
+        _Err = db.Err
+        _ErrorStr = db.ErrorStr
         If Not (db.err) Then
 
             DatosTabla = DatosCuenta.Tables(0)
