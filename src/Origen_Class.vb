@@ -190,7 +190,7 @@ Public Class Origen_Class
         strSQL = strSQL & " FROM Origen AS O INNER JOIN"
         strSQL = strSQL & " TipoOrigen AS T ON O.IDTipoOrigen = T.IDTipoOrigen INNER JOIN"
         strSQL = strSQL & " Prioridad AS P ON O.IDPrioridad = P.IDPrioridad INNER JOIN"
-        strSQL = strSQL & " Zona AS Z ON O.IDZona = Z.IDZona INNER JOIN"
+        strSQL = strSQL & " Zona AS Z ON O.IDZona = Z.IDZona LEFT OUTER JOIN"
         strSQL = strSQL & " Compania AS C ON O.IDCompania = C.IDCompania"
         strSQL = strSQL & " WHERE IDOrigen = '" & _SQLTexto(_IDOrigen) & "'"
         EOT = db.SeleccionaDB(strSQL, "Origen")
@@ -272,7 +272,7 @@ Public Class Origen_Class
                 Nota1 = IIf(dt.Rows(0).IsNull("Nota1"), Nothing, dt.Rows(0)("Nota1"))
                 Nota2 = IIf(dt.Rows(0).IsNull("Nota2"), Nothing, dt.Rows(0)("Nota2"))
                 IDCompania = IIf(dt.Rows(0).IsNull("IDCompania"), Nothing, dt.Rows(0)("IDCompania"))
-                _NombreCompania = dt.Rows(0)("NombreCompania")
+                _NombreCompania = IIf(dt.Rows(0).IsNull("NombreCompania"), Nothing, dt.Rows(0)("NombreCompania"))
             Else
                 _Err = True
                 _ErrorStr = "Falta información en la entidad Origen para el IdOrigen " & _IDOrigen
