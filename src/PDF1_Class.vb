@@ -169,7 +169,7 @@ Public Class PDF1_Class
         strsql=strsql & iif(CopiasCartaX = 0, "NULL", CopiasCartaX.ToString) & ","
         strsql=strsql & iif(CopiasCartaY = 0, "NULL", CopiasCartaY.ToString) & ","
         strsql=strsql & iif(IDBodega = 0, "NULL", IDBodega.ToString) & ","
-        strsql=strsql & iif(IDCompania = Nothing, "NULL", IDCompania.ToString) & ","
+        strsql=strsql & iif(_IDCompania = 0, "NULL", IDCompania.ToString) & ","
         strsql=strsql & iif(LineasDetalle = 0, "NULL", LineasDetalle.ToString) & ","
         ' In VB a String equals Nothing when it is Nothing or empty, so both cases store NULL.
         ' Doubling quotes keeps the text inside the literal: Tom's becomes 'Tom''s'.
@@ -215,7 +215,7 @@ Public Class PDF1_Class
         strsql=strsql & " CopiasCartaX = " & iif(CopiasCartaX = 0, "NULL", CopiasCartaX.ToString) & ","
         strsql=strsql & " CopiasCartaY = " & iif(CopiasCartaY = 0, "NULL", CopiasCartaY.ToString) & ","
         strsql=strsql & " IDBodega = " & iif(IDBodega = 0, "NULL", IDBodega.ToString) & ","
-        strsql=strsql & " IDCompania = " & iif(IDCompania = Nothing, "NULL", IDCompania.ToString) & ","
+        strsql=strsql & " IDCompania = " & iif(_IDCompania = 0, "NULL", IDCompania.ToString) & ","
         strsql=strsql & " LineasDetalle = " & iif(LineasDetalle = 0, "NULL", LineasDetalle.ToString) & ","
         strsql=strsql & " Consulta = " & iif(Consulta = Nothing, "NULL", "'" & Replace(Consulta, "'", "''") & "'") & ","
         strsql=strsql & " Campos = " & iif(Campos = Nothing, "NULL", "'" & Replace(Campos, "'", "''") & "'")
@@ -315,7 +315,7 @@ Public Class PDF1_Class
             if Tabla.Rows.count >0 then
                 IDPDF= Tabla.Rows(0).item("IDPDF")
                 Nombre=Tabla.Rows(0).item("Nombre")
-                IDTipoPDF=Tabla.Rows(0).item("IDTipoPDF")
+                IDTipoPDF=iif(Tabla.Rows(0).IsNull("IDTipoPDF"), Nothing,Tabla.Rows(0).item("IDTipoPDF"))
                 ' NULL columns become Nothing, which is 0 for the Integer properties. This mirrors
                 ' the write side, where 0 is written as NULL.
                 NombreTipoPDF=iif(Tabla.Rows(0).IsNull("NombreTipoPDF"), Nothing,Tabla.Rows(0).item("NombreTipoPDF"))
@@ -441,7 +441,6 @@ Public Class PDF1_Class
                     ComboBox.Items(i).Value = arrFila(i).ToString
                 next
             End if
-            ComboBox.Items.Clear
         End if
 
         if not rsDatos is Nothing then
