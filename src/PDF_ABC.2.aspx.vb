@@ -72,7 +72,7 @@ Partial Class PDF_ABC
         '*************************************************************************************************************************************************************************************
         ''From
         '*************************************************************************************************************************************************************************************
-        From.Text += " DocumentoIngreso DI "
+        From.Text = "FROM DocumentoIngreso DI "
         ' Each name join is added only when its name column is ticked, because the ID columns come
         ' straight from DI. A Left Join keeps documents with no matching row, and the name is then
         ' null.
@@ -111,6 +111,9 @@ Partial Class PDF_ABC
             ' Current and historical rows are combined with UNION ALL, which keeps duplicate rows.
             ' Both tables are read with Select *, so they need matching column lists for the union
             ' to run. Only transaction type 2 rows are taken.
+            If Not From.Text.Contains(" DetI ") Then
+                From.Text += " Left Join DetalleIngreso DetI on DI.IDDocumentoIngreso=DetI.IDDocumentoIngreso and DI.IDCompania=DetI.IDCompania "
+            End If
             From.Text += " Left Join (Select * from Transconjunto  where idTipoTransaccion=2"
             From.Text += "  union all"
             ' The join condition uses DetI, so this block has to be appended after the detail
