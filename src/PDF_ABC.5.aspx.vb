@@ -22,14 +22,14 @@ Partial Public Class PDF_ABC
         lblCampos.Text = IIf(chkIDDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.IDDocumentoSalida", " DS.IDDocumentoSalida"), Nothing)
         lblCampos.Text += IIf(chkIDBodegaDs.Checked, IIf(lblCampos.Text <> Nothing, ", DS.IDBodega", " DS.IDBodega"), Nothing)
         ' Lookup names are aliased, for example NombreBodega, because every lookup table has a
-        ' Nombre column. The prefixes B, C, T, O, P, EC and TC must match the join aliases below.
+        ' Nombre column. The prefixes B, C, T, D, P, EC and TC must match the join aliases below.
         lblCampos.Text += IIf(chkNomBodegaDS.Checked, IIf(lblCampos.Text <> Nothing, ",B.Nombre as NombreBodega", " B.Nombre as NombreBodega"), Nothing)
         lblCampos.Text += IIf(chkIDCompDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.IDCompania", " DS.IDCompania"), Nothing)
         lblCampos.Text += IIf(chkNomCompaniaDs.Checked, IIf(lblCampos.Text <> Nothing, ", C.Nombre as NombreCompania", " C.Nombre as NombreCompania"), Nothing)
-        lblCampos.Text += IIf(chkTipoSalidaDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.IDTipoIngreso", " DS.IDTipoIngreso"), Nothing)
+        lblCampos.Text += IIf(chkTipoSalidaDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.IDTipoSalida", " DS.IDTipoSalida"), Nothing)
         lblCampos.Text += IIf(chkNombreSalDS.Checked, IIf(lblCampos.Text <> Nothing, ", T.Nombre as NombreTipoIngreso", " T.Nombre as NombreTipoIngreso"), Nothing)
         lblCampos.Text += IIf(chkIDDestDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.IDDestino", " DS.IDDestino"), Nothing)
-        lblCampos.Text += IIf(chkNomDest.Checked, IIf(lblCampos.Text <> Nothing, ", O.Nombre as NombreOrigen", " O.Nombre as NombreOrigen"), Nothing)
+        lblCampos.Text += IIf(chkNomDest.Checked, IIf(lblCampos.Text <> Nothing, ", D.Nombre as NombreOrigen", " D.Nombre as NombreOrigen"), Nothing)
 
         lblCampos.Text += IIf(chkDocAltDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.DocumentoAlternativo", " DS.DocumentoAlternativo"), Nothing)
         lblCampos.Text += IIf(chkDocRefDS.Checked, IIf(lblCampos.Text <> Nothing, ", DS.DocumentoReferencia", " DS.DocumentoReferencia"), Nothing)
@@ -43,8 +43,8 @@ Partial Public Class PDF_ABC
         lblCampos.Text += IIf(chkDetDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.IDDetalleSalida", " DetS.IDDetalleSalida"), Nothing)
         lblCampos.Text += IIf(chkIDProductoDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.IDProducto", " DetS.IDProducto"), Nothing)
         lblCampos.Text += IIf(chkNomProductoDS.Checked, IIf(lblCampos.Text <> Nothing, ", P.Nombre as NombreProducto", " P.Nombre as NombreProducto"), Nothing)
-        lblCampos.Text += IIf(chkLoteDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.TipoLote", " DetS.TipoLote"), Nothing)
-        lblCampos.Text += IIf(chkTipoLoteDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.Lote", " DetS.Lote"), Nothing)
+        lblCampos.Text += IIf(chkLoteDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.Lote", " DetS.Lote"), Nothing)
+        lblCampos.Text += IIf(chkTipoLoteDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.TipoLote", " DetS.TipoLote"), Nothing)
         lblCampos.Text += IIf(chkCantReqDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.CantidadRequerida", " DetS.CantidadRequerida"), Nothing)
         lblCampos.Text += IIf(chkCantSurtDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.CantidadSurtida", " DetS.CantidadSurtida"), Nothing)
         lblCampos.Text += IIf(chkObsDetDS.Checked, IIf(lblCampos.Text <> Nothing, ", DetS.Observacion as ObservacionDet", " DetS.Observacion as ObservacionDet"), Nothing)
@@ -84,12 +84,13 @@ Partial Public Class PDF_ABC
             From.Text += " Left Join TipoSalida T on DS.IDTipoSalida=T.IDTipoSalida"
         End If
         If chkNomDest.Checked = True Then
-            From.Text += " Left Join Origen O on DS.IDOrigen=O.IDOrigen"
+            From.Text += " Left Join Destino D on DS.IDDestino=D.IDDestino"
         End If
 
-        ' The detail table is joined if any detail field is checked. The join uses both the
+        ' The detail table is joined if any detail or transaction-set field is checked. The join uses both the
         ' document ID and the company.
-        If chkDetDS.Checked = True Or chkIDProductoDS.Checked = True Or chkNomProductoDS.Checked = True Or chkTipoLoteDS.Checked = True Or chkLoteDS.Checked = True Or chkCantReqDS.Checked = True Or chkCantSurtDS.Checked = True Or chkObsDetDS.Checked = True Or chkNota1DetDS.Checked = True Or chkNota2DetDS.Checked = True Or chkIDEdoCalDS.Checked = True Or chkNombreEdoCalDS.Checked = True Or chkIDEmbarqueDS.Checked = True Then
+        If chkDetDS.Checked = True Or chkIDProductoDS.Checked = True Or chkNomProductoDS.Checked = True Or chkTipoLoteDS.Checked = True Or chkLoteDS.Checked = True Or chkCantReqDS.Checked = True Or chkCantSurtDS.Checked = True Or chkObsDetDS.Checked = True Or chkNota1DetDS.Checked = True Or chkNota2DetDS.Checked = True Or chkIDEdoCalDS.Checked = True Or chkNombreEdoCalDS.Checked = True Or chkIDEmbarqueDS.Checked = True _
+            Or chkConjuntoDS.Checked = True Or chkFechaHoraDS.Checked = True Or chkUsuarioDS.Checked = True Or chkEdoCalDS.Checked = True Or chkIDProdDS.Checked = True Or chkLIntDS.Checked = True Or chkLFabDSTC.Checked = True Or chkLProvDSTC.Checked = True Or chkCantidadDS.Checked = True Or chkObsTCDS.Checked = True Or chkNota1TCDS.Checked = True Or chkNota2TCDS.Checked = True Or chkPedimentoDS.Checked = True Or chkFechaPedimentoDS.Checked = True Then
             From.Text += " Left Join DetalleSalida DetS on DS.IDDocumentoSalida=DetS.IDDocumentoSalida and DS.IDCompania=DetS.IDCompania "
         End If
         ' Products are matched by company as well as by ID. This checkbox is also in the detail
