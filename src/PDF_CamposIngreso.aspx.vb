@@ -153,9 +153,10 @@ Public Class PDF_CamposIngreso
         lblCampos.Text += IIf(chkFechaPedimento.Checked, IIf(lblCampos.Text <> Nothing, ", TC.FechaPedimento", " TC.FechaPedimento"), Nothing)
 
 
-        ' [From] is appended to rather than reassigned, so any text the label already holds stays
+        ' [From] is rebuilt from the text it held before the first build, so that text stays
         ' in front of the table name.
-        [From].Text &= " DocumentoIngreso DI "
+        If ViewState("FromBase") Is Nothing Then ViewState("FromBase") = [From].Text
+        [From].Text = CStr(ViewState("FromBase")) & " DocumentoIngreso DI "
 
         If chknombodega.Checked Then
             ' There is no leading space here; it relies on the trailing space after
@@ -175,8 +176,8 @@ Public Class PDF_CamposIngreso
 
 
         ' Detail lines are joined on both document id and company. The join is added once if any
-        ' of the listed detail-line columns is ticked.
-        If chkIDDetDI.Checked Or chkIDProducto.Checked Or chkLFab.Checked Or chkLProv.Checked Or chkCantPedida.Checked Or chkCantRec.Checked Or chkObsDet.Checked Or chkNota1Det.Checked Or chkNota2Det.Checked Or chkIDEdoCal.Checked Then
+        ' of the listed detail-line, product name, quality-state name or TC columns is ticked.
+        If chkIDDetDI.Checked Or chkIDProducto.Checked Or chkLFab.Checked Or chkLProv.Checked Or chkCantPedida.Checked Or chkCantRec.Checked Or chkObsDet.Checked Or chkNota1Det.Checked Or chkNota2Det.Checked Or chkIDEdoCal.Checked Or chkNombreProd.Checked Or chkNombreEdoCal.Checked Or chkConjunto.Checked Or chkFechaHora.Checked Or chkIDUsuario.Checked Or chkIDEstadoCalidadTC.Checked Or chkIDProductoTC.Checked Or chkLoteInternoTC.Checked Or chkLoteFabricanteTC.Checked Or chkLoteProveedorTC.Checked Or chkCantidadTC.Checked Or chkObservacionTC.Checked Or chkNota1TC.Checked Or chkNota2TC.Checked Or chkPedimento.Checked Or chkFechaPedimento.Checked Then
             [From].Text &= " Left Join DetalleIngreso DetI on DI.IDDocumentoIngreso=DetI.IDDocumentoIngreso and DI.IDCompania=DetI.IDCompania "
         End If
         ' This join goes through the DetI alias, so it has to stay after the DetalleIngreso join
@@ -282,7 +283,7 @@ Public Class PDF_CamposIngreso
         Agrupa += IIf(chkidcompania.Checked, IIf(Agrupa <> Nothing, ", IDCompania", " IDCompania"), Nothing)
         Agrupa += IIf(chknombrecompania.Checked, IIf(Agrupa <> Nothing, ", NombreCompania ", " NombreCompania"), Nothing)
         Agrupa += IIf(chkidtipoingreso.Checked, IIf(Agrupa <> Nothing, ", IDTipoIngreso", " IDTipoIngreso"), Nothing)
-        Agrupa += IIf(chkidtipoingreso.Checked, IIf(Agrupa <> Nothing, ", NombreTipoIngreso ", " NombreTipoIngreso "), Nothing)
+        Agrupa += IIf(chkNombretipoingreso.Checked, IIf(Agrupa <> Nothing, ", NombreTipoIngreso ", " NombreTipoIngreso "), Nothing)
         Agrupa += IIf(chkOrigen.Checked, IIf(Agrupa <> Nothing, ", IDOrigen ", " IDOrigen"), Nothing)
         Agrupa += IIf(chkNombreOrigen.Checked, IIf(Agrupa <> Nothing, ", NombreOrigen ", " NombreOrigen "), Nothing)
         Agrupa += IIf(chkDoctoAlt.Checked, IIf(Agrupa <> Nothing, ", DocumentoAlternativo", " DocumentoAlternativo"), Nothing)
@@ -321,7 +322,7 @@ Public Class PDF_CamposIngreso
         Agrupa += IIf(chkNota1TC.Checked, IIf(Agrupa <> Nothing, ",Nota1TC", " Nota1TC"), Nothing)
         Agrupa += IIf(chkNota2TC.Checked, IIf(Agrupa <> Nothing, ",  Nota2TC ", "  Nota2TC"), Nothing)
         Agrupa += IIf(chkPedimento.Checked, IIf(Agrupa <> Nothing, ",Pedimento", "Pedimento"), Nothing)
-        Agrupa += IIf(chkFechaPedimento.Checked, IIf(lblCampos.Text <> Nothing, ", FechaPedimento", " FechaPedimento"), Nothing)
+        Agrupa += IIf(chkFechaPedimento.Checked, IIf(Agrupa <> Nothing, ", FechaPedimento", " FechaPedimento"), Nothing)
 
         Return Agrupa
 
