@@ -49,8 +49,12 @@ Partial Public Class PasilloCajon_ABC
         ' All three query values equal to "0" means a new aisle; any other combination is handled
         ' as an edit of the record the query string names.
         If Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDAreaCajon") = "0" And Request.QueryString.Get("IDPasilloCajon") = "0" Then          ' Se esta agregando un pasillo al area de cajones
-            ' In add mode the keys come from the form fields, so CLng raises an exception if a
-            ' field is empty or not numeric.
+            ' In add mode the keys come from the form fields, so they are checked as numeric
+            ' before CLng converts them.
+            If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDAreaCajon.Text) Then
+                Common_Class.DisplayError(Me, "Capture la bodega y el área de cajones")
+                Exit Sub
+            End If
             objPasilloCajon.IDBodega = CLng(txtIDBodega.Text)
             objPasilloCajon.IDAreaCajon = CLng(txtIDAreaCajon.Text)
             objPasilloCajon.IDPasilloCajon = Trim(txtIDPasilloCajon.Text)
@@ -142,9 +146,9 @@ Partial Public Class PasilloCajon_ABC
         If Not objSeg.Valida(User.Identity.Name, CInt(Session("Rol")), LORSANIX.CategoriaAcceso.catalogos, LORSANIX.Aplicacion.LORSANIX, LORSANIX.Pagina.Pasillo_Cajon_ABC) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Edit mode here needs all three values to differ from "0", so editing checks write
-            ' permission and adding checks add permission.
-            If Request.QueryString.Get("IDBodega") <> "0" And Request.QueryString.Get("IDAreaCajon") <> "0" And Request.QueryString.Get("IDPasilloCajon") <> "0" Then
+            ' Any values other than all three equal to "0" mean edit mode here, so editing checks
+            ' write permission and adding checks add permission.
+            If Not (Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDAreaCajon") = "0" And Request.QueryString.Get("IDPasilloCajon") = "0") Then
                 cmdAceptar.Visible = objSeg.Valida(User.Identity.Name, CInt(Session("Rol")), LORSANIX.CategoriaAcceso.catalogos, LORSANIX.Aplicacion.LORSANIX, LORSANIX.Pagina.Pasillo_Cajon_ABC, Accion.Escritura)
             Else
                 cmdAceptar.Visible = objSeg.Valida(User.Identity.Name, CInt(Session("Rol")), LORSANIX.CategoriaAcceso.catalogos, LORSANIX.Aplicacion.LORSANIX, LORSANIX.Pagina.Pasillo_Cajon_ABC, Accion.agregar)
