@@ -82,7 +82,7 @@ Public Class PasilloSurtido_ABC
             Else
                 ' The delete is blocked only when the product generates piece movements and this
                 ' location's replenishment type is Pieza. Any other type is deleted freely.
-                If txtIDTipoReposicion.Text = CInt(TipoReposicion.Pieza) Then
+                If txtIDTipoReposicionAnt.Text = CInt(TipoReposicion.Pieza) Then
                     DisplayError(Me, "No se puede eliminar la ubicacion de pasillo de surtido porque se generan movimiento de piezas de este producto", False)
                     Return False
                 Else
@@ -228,7 +228,7 @@ Public Class PasilloSurtido_ABC
             ElseIf txtIDTipoReposicion.Text <> CInt(TipoReposicion.Pieza) Then
                 ' txtIDTipoReposicionAnt holds the type loaded by AsignaControles, so the piece
                 ' count check runs only when the user actually changed the type away from Pieza.
-                If txtIDTipoReposicion.Text = txtIDTipoReposicionAnt.Text Then
+                If txtIDTipoReposicionAnt.Text <> CInt(TipoReposicion.Pieza) Then
                     Return True
                 Else
                     Return ValidaTipoReposicion()
