@@ -639,7 +639,7 @@ Public Class PasilloSurtido_Class : Inherits EntidadGenerica_Class
             Case "PosX"
                 strSQL = strSQL & " AND U.PosX = '" & _CadenaSQL(CStr(ValorBusca)) & "'"
 
-            Case "Posy"
+            Case "PosY", "Posy"
                 strSQL = strSQL & " AND U.Posy = '" & _CadenaSQL(CStr(ValorBusca)) & "'"
 
             Case "IDCompania"
