@@ -60,8 +60,13 @@ Partial Public Class PeriodoCita_ABC
 
         If Page.Request.QueryString.Get("IDPeriodoCita") = "0" Then
             ' In add mode the ID comes from the text box, so a user can change the proposed value.
-            ' A non-numeric value makes CType throw.
-            objeto.IDPeriodoCita = CType(txtID.Text, Integer)
+            ' A non-numeric value is rejected with a message.
+            Dim idNuevo As Integer
+            If Not Integer.TryParse(txtID.Text.Trim, idNuevo) Then
+                DisplayError(Me, "El ID debe ser un número entero", False)
+                Exit Sub
+            End If
+            objeto.IDPeriodoCita = idNuevo
             objeto.Agrega()
         Else
             objeto.IDPeriodoCita = CType(Page.Request.QueryString.Get("IDPeriodoCita"), Integer)
