@@ -379,7 +379,7 @@ Public Class PeriodoCita_Class
         Else
             Select Case Seleccion
                 Case TipoBusquedaAlias.IDPeriodoCita
-                    Return "IDPeriodoCita"
+                    Return "PeriodoCita"
                 Case TipoBusquedaAlias.Nombre
                     Return "Nombre"
             End Select
