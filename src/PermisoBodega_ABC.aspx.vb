@@ -33,12 +33,27 @@ Public Class PermisoBodega_ABC
     Private Sub Procesa(ByVal TransaccionDB)
         TransaccionDB.commit()
         If TransaccionDB.Err = False Then
+            Me.EliminaUsuarioImpresora()
             Common_Class.DisplayMsg(Me, "Elimina", "Información eliminada", False)
             Response.Redirect("/LORSANIX/Catalogos/PermisoBodega.aspx")
         Else
             Common_Class.DisplayError(Me, TransaccionDB.ErrorStr, False)
             Me.Rollback(TransaccionDB)
         End If
+    End Sub
+
+    Private Sub EliminaUsuarioImpresora()
+        Dim UsuarioImpresoraWhs As New UsuarioImpresora_Class
+
+        With UsuarioImpresoraWhs
+            .IDUsuario = Trim(Me.Page.Request.QueryString.Get("IDUsuario"))
+            .IDBodega = Trim(Me.Page.Request.QueryString.Get("IDBodega"))
+            .SeleccionaProceso(UsuarioImpresora_Class.OpcionConsulta.SeleccionaXUsuarioBodega)
+            If Not .Err Then
+                .Elimina()
+            End If
+        End With
+        UsuarioImpresoraWhs = Nothing
     End Sub
 
     Private Sub EliminaUsuarioBodegaCompania(ByVal TransaccionDB)
@@ -184,6 +199,9 @@ Public Class PermisoBodega_ABC
 
             .IDImpresora = Me.ddlIDImpresora.SelectedValue
             .Agrega()
+            If .Err = True Then
+                Common_Class.DisplayError(Me, .ErrorStr, False)
+            End If
 
         End With
         UsuarioImpresoraWhs = Nothing
@@ -308,7 +326,6 @@ Public Class PermisoBodega_ABC
 
     Private Sub cmdBorrar_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBorrar.ServerClick
         Me.Elimina()
-        Me.UsuarioImpresora()
     End Sub
 
     Protected Sub txtIDBodega_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtIDBodega.TextChanged
