@@ -180,7 +180,7 @@ Public Class PermisoBodega_Class
 
         ' If either the sort field or the sort direction is missing, the default order is used.
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
-            SQL &= " ORDER BY IDUsuario, IDBodega"
+            SQL &= " ORDER BY PB.IDUsuario,PB.IDBodega"
         Else
             SQL &= " ORDER BY " & _SQLOrden(CStr(CampoOrdena), CStr(TipoOrdena))
         End If
