@@ -394,6 +394,8 @@ Public Class PermisoNave_Class
             rs = cn.SeleccionaDB(QRYString, "PermisoNave")
         End If
 
+        _Err = cn.Err
+        _ErrorStr = cn.ErrorStr
         If Not cn.err Then
             dt = rs.Tables(0)
 
