@@ -143,7 +143,8 @@ Public Class Permiso_Class : Inherits EntidadGenerica_Class
     ''' the search returns nothing instead of failing.
     ''' </summary>
     Private Function _ValorNumero(ByVal Valor As String) As String
-        If IsNumeric(Valor) Then Return Valor
+        Dim Numero As Decimal
+        If Decimal.TryParse(Valor, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, Numero) Then Return Numero.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Return "NULL"
     End Function
 
@@ -195,6 +196,7 @@ Public Class Permiso_Class : Inherits EntidadGenerica_Class
         ' _ErrorStr.
         _Err = objDB.Err
         _ErrorStr = objDB.ErrorStr
+        Return Not _Err
     End Function
 
     ''' <summary>
@@ -220,6 +222,7 @@ Public Class Permiso_Class : Inherits EntidadGenerica_Class
 
         _Err = objDB.Err
         _ErrorStr = objDB.ErrorStr
+        Return Not _Err
     End Function
 
     Private Function _Selecciona() As DataSet
