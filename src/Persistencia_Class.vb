@@ -47,7 +47,7 @@ Public Class Persistencia_Class
                     ' The key must be the first attribute, and the second attribute is written
                     ' whatever its name. The first matching entry wins; later duplicates are
                     ' ignored.
-                    If ndeNodo.ChildNodes(intRegistro).Attributes(0).NodeType = XmlNodeType.Attribute Then
+                    If ndeNodo.ChildNodes(intRegistro).Attributes.Count > 0 AndAlso ndeNodo.ChildNodes(intRegistro).Attributes(0).NodeType = XmlNodeType.Attribute Then
                         If ndeNodo.ChildNodes(intRegistro).Attributes(0).LocalName = "key" Then
                             If ndeNodo.ChildNodes(intRegistro).Attributes(0).Value = Elemento Then
                                 ndeNodo.ChildNodes(intRegistro).Attributes(1).Value = Valor
@@ -94,7 +94,7 @@ Public Class Persistencia_Class
             blnErr = False
             Do While Not (blnErr) And (intRegistro) < ndeNodo.ChildNodes.Count
                 If ndeNodo.ChildNodes(intRegistro).NodeType = XmlNodeType.Element Then
-                    If ndeNodo.ChildNodes(intRegistro).Attributes(0).NodeType = XmlNodeType.Attribute Then
+                    If ndeNodo.ChildNodes(intRegistro).Attributes.Count > 0 AndAlso ndeNodo.ChildNodes(intRegistro).Attributes(0).NodeType = XmlNodeType.Attribute Then
                         If ndeNodo.ChildNodes(intRegistro).Attributes(0).LocalName = "key" Then
                             If ndeNodo.ChildNodes(intRegistro).Attributes(0).Value = Elemento Then
                                 strValor = ndeNodo.ChildNodes(intRegistro).Attributes(1).Value
