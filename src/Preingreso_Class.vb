@@ -79,6 +79,8 @@ Public Class Preingreso_Class
         Dim _dsResultado As DataSet
 
         Dim _nCuantos As Integer
+        _Err = False
+        _ErrorStr = ""
         _vConn = TipoDB("strConnSQL")
 
         ' Folios are numbered per company. ISNULL makes a company with no rows start its run at
@@ -98,16 +100,17 @@ Public Class Preingreso_Class
                     ' The inserts run as one T-SQL batch inside a transaction, so the run of
                     ' folios is saved completely or not at all.
                     cSQL = "  BEGIN TRANSACTION BEGIN TRY "
+                    cSQL += "DECLARE @Base BIGINT SELECT @Base = ISNULL(MAX(Folio),0) FROM Preingreso WITH (UPDLOCK, HOLDLOCK) WHERE IDCompania=" & IDCompania & vbCrLf
                     ' If the count is zero or less, no rows are inserted, but FolioInicial is
                     ' still the maximum plus one.
                     For _nCuantos = 1 To _nEtiquetas
                         _Folio += 1
                         cSQL += "INSERT INTO Preingreso(IDDocumentoIngreso,IDDetalleIngreso,IDCompania,Folio)"
                         ' Single quotes are doubled so the ID stays a valid string literal.
-                        cSQL += "VALUES('" + Replace(IDDocumentoIngreso, "'", "''") + "'," + IDDetalleIngreso.ToString + "," & IDCompania & "," + _Folio.ToString + ")" + vbCrLf
+                        cSQL += "VALUES('" + Replace(IDDocumentoIngreso, "'", "''") + "'," + IDDetalleIngreso.ToString + "," & IDCompania & ",@Base+" + (_Folio - _FolioInicial + 1).ToString + ")" + vbCrLf
                     Next
 
-                    cSQL += "      SELECT 'EXITO'As Mensaje"
+                    cSQL += "      SELECT 'EXITO'As Mensaje, @Base As Base"
                     cSQL += "		COMMIT"
                     cSQL += "	END TRY"
 
@@ -123,6 +126,10 @@ Public Class Preingreso_Class
                         If _dsResultado.Tables(0).Rows(0)("Mensaje") <> "EXITO" Then
                             _Err = True
                             _ErrorStr = _dsResultado.Tables(0).Rows(0)("Mensaje")
+                        Else
+                            Dim _nBase As Long = CLng(_dsResultado.Tables(0).Rows(0)("Base"))
+                            _Folio += _nBase - (_FolioInicial - 1)
+                            _FolioInicial = _nBase + 1
                         End If
                     Else
                         _Err = _vConn.Err
