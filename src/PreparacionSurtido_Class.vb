@@ -559,6 +559,7 @@ Public Class PreparacionSurtido_Class
         Dim Bandera As Boolean = True
         ' One transaction covers the delete of the old schedule and every product's new tasks.
         TransaccionDB = TipoTransaccionDB("strConnSQL")
+        Try
         ' The old tasks are cleared before new ones are built, so a second run does not pile up
         ' duplicate tasks.
         _EliminaProgramacionAnterior(TransaccionDB)
@@ -615,6 +616,11 @@ Public Class PreparacionSurtido_Class
         Else
             TransaccionDB.rollback()
         End If
+        Catch ex As Exception
+            _Err = True
+            _ErrorStr = ex.Message
+            TransaccionDB.rollback()
+        End Try
         If Not Ds Is Nothing Then
             Ds.Dispose()
             Ds = Nothing
