@@ -90,7 +90,7 @@ Public Class Prioridad_Class
         ' Single quotes are doubled so the name stays inside the SQL literal, e.g. O'Neil is sent
         ' as O''Neil.
         Query = Query & "'" & Replace(Nombre, "'", "''") & "',"
-        Query = Query & Porcentaje.ToString & ")"
+        Query = Query & Porcentaje.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
         ' With a command set, the statement runs on the caller's command rather than on a separate
         ' one.
@@ -113,7 +113,7 @@ Public Class Prioridad_Class
         DB = LORSANIX.General_Module.TipoDB("strConnSQL")
         Query = " UPDATE Prioridad SET"
         Query = Query & " Nombre = '" & Replace(Nombre, "'", "''") & "',"
-        Query = Query & " Porcentaje = " & Porcentaje.ToString
+        Query = Query & " Porcentaje = " & Porcentaje.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Query = Query & " WHERE IDPrioridad = " & IDPrioridad.ToString
 
         If _EsTransaccion Then
