@@ -256,6 +256,7 @@ Partial Public Class prod_ProductividadUsuarioTransaccion
 
     Private Sub refreshGrid()
         Dim sTipo As String = ddlTipo.SelectedValue
+        ViewState.Remove("CampoOrdena")
     
         Select Case sTipo
             Case "General"
@@ -345,13 +346,22 @@ Partial Public Class prod_ProductividadUsuarioTransaccion
     End Sub
 
     Private Sub DGDatos_SortCommand1(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
+        ViewState("SortPrevio") = lblSort.Text
+        ViewState("CampoOrdena") = e.SortExpression
         refreshGrid(e.SortExpression)
     End Sub
 
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
 
-        refreshGrid()
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            Dim sCampoOrdena As String = CStr(ViewState("CampoOrdena"))
+            lblSort.Text = CStr(ViewState("SortPrevio"))
+            refreshGrid(sCampoOrdena)
+            ViewState("CampoOrdena") = sCampoOrdena
+        Else
+            refreshGrid()
+        End If
     End Sub
 
     Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound
