@@ -282,7 +282,11 @@ Public Class ProductoSustituto_ABC
 
             ' Equal dates are accepted, so an entry can be valid for a single day.
             If FechaIni <= FechaFin Then
-               Call Actualiza()
+               If IsNumeric(txtPrioridad.Text) And IsNumeric(txtFactorSustitucionA.Text) And IsNumeric(txtFactorSustitucionB.Text) Then
+                  Call Actualiza()
+               Else
+                  Common_Class.DisplayError(Me, "La prioridad y los factores de sustitución deben ser numéricos")
+               End If
             Else
                Common_Class.DisplayError(Me, "La fecha de inicio debe ser menor o igual a la fecha fin")
             End If
