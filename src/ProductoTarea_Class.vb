@@ -109,7 +109,7 @@ Public Class ProductoTarea_Class
         ' the automatic-transfer query.
         Sql &= IIf(IDUbicacionActual = 0, "NULL", IDUbicacionActual.ToString) & ","
         Sql &= IIf(IDUbicacionFinal = 0, "NULL", IDUbicacionFinal.ToString) & ","
-        Sql &= IIf(CantidadTransito = 0, "NULL", CantidadTransito) & ","
+        Sql &= IIf(CantidadTransito = 0, "NULL", CantidadTransito.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         Sql &= IIf(Lote = 0, "NULL", "'" & Lote.ToString & "'") & ","
         Sql &= IIf(IDEstadoTarea = 0, "NULL", IDEstadoTarea) & ","
         Sql &= IIf(IDConjunto = Nothing, "NULL", "'" & SqlTexto(IDConjunto) & "'") & ")"
@@ -164,11 +164,13 @@ Public Class ProductoTarea_Class
             Sql &= "   IDEstadoTarea=" & IIf(IDEstadoTarea = 0, "NULL", IDEstadoTarea) & ","
         End If
         If Lote <> 0 Then
-            Sql &= "   Lote=" & IIf(Lote = 0, "NULL", "'" & Lote.ToString & "'")
+            Sql &= "   Lote=" & IIf(Lote = 0, "NULL", "'" & Lote.ToString & "'") & ","
         End If
         If IDConjunto <> Nothing Then
             Sql &= "   IDConjunto=" & IIf(IDConjunto = Nothing, "NULL", "'" & SqlTexto(IDConjunto.ToString) & "'")
         End If
+
+        Sql = Sql.TrimEnd(","c)
 
         ' The row is found by warehouse, product and both locations, all taken from the current
         ' properties. A location that was set to 0 is compared against 0 here.
