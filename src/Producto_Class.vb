@@ -765,7 +765,7 @@ Public Class Producto_Class
         Dim dbNew As New DBNew_Class
         cSQL = "select count(*) from Conjunto C" & vbCrLf
         cSQL = cSQL & " inner join Ubicacion U on C.IDBodega = U.IDBodega and U.IDUbicacion = C.IDUbicacion" & vbCrLf
-        cSQL = cSQL & " inner join ConfiguracionCompania CC on C.IDCompania = C.IDCompania" & vbCrLf
+        cSQL = cSQL & " inner join ConfiguracionCompania CC on CC.IDCompania = C.IDCompania" & vbCrLf
         cSQL = cSQL & " where C.IDProducto = '" + EscapaSQL(IDProducto) + "' and C.IDEstadoCalidad = 'A' and U.IDUsoUbicacion = 1 and C.IDConjunto not in" & vbCrLf
         cSQL = cSQL & " (select IDConjunto From ConjuntoTarea where IDTipoTarea not in(5))" & vbCrLf
         Return dbNew.ObtienePrimerDato(cSQL)
@@ -777,7 +777,7 @@ Public Class Producto_Class
         Dim dbNew As New DBNew_Class
         cSQL = "select count(*) from Conjunto C" & vbCrLf
         cSQL = cSQL & " inner join Ubicacion U on C.IDBodega = U.IDBodega and U.IDUbicacion = C.IDUbicacion" & vbCrLf
-        cSQL = cSQL & " inner join ConfiguracionCompania CC on C.IDCompania = C.IDCompania" & vbCrLf
+        cSQL = cSQL & " inner join ConfiguracionCompania CC on CC.IDCompania = C.IDCompania" & vbCrLf
         cSQL = cSQL & " where C.IDProducto = '" + EscapaSQL(IDProducto) + "' and C.IDEstadoCalidad = 'A' and U.IDUsoUbicacion in (1,2) and C.IDConjunto not in" & vbCrLf
         cSQL = cSQL & " (select IDConjunto From ConjuntoTarea where IDTipoTarea not in(5))" & vbCrLf
         Return dbNew.ObtienePrimerDato(cSQL)
@@ -803,22 +803,22 @@ Public Class Producto_Class
         cSQL = cSQL & IIf(IDDivisionProducto = 0, "NULL", IDDivisionProducto.ToString) & ","
         cSQL = cSQL & IIf(IDGrupoProducto = 0, "NULL", IDGrupoProducto.ToString) & ","
         cSQL = cSQL & IIf(IDFamiliaProducto = 0, "NULL", IDFamiliaProducto.ToString) & ","
-        cSQL = cSQL & IDLineaVenta.ToString & "," & IDUnidadProducto.ToString & ","
+        cSQL = cSQL & IDLineaVenta.ToString & "," & ValorNumericoSQL(IDUnidadProducto) & ","
         cSQL = cSQL & IDDefinicionAlmacenaje.ToString & "," & IDCaducidad.ToString & ","
         cSQL = cSQL & IIf(IDRotacionABC = 0, "NULL", IDRotacionABC.ToString) & ","
         cSQL = cSQL & IDUnidadCubicacion.ToString & ",'" & EscapaSQL(Nombre) & "',"
-        cSQL = cSQL & IIf(Peso = 0, "NULL", Peso.ToString) & ","
-        cSQL = cSQL & IIf(Largo = 0, "NULL", Largo.ToString) & ","
-        cSQL = cSQL & IIf(Ancho = 0, "NULL", Ancho.ToString) & ","
-        cSQL = cSQL & IIf(Alto = 0, "NULL", Alto.ToString) & ","
-        cSQL = cSQL & IIf(Volumen = 0, "NULL", Volumen.ToString) & ","
-        cSQL = cSQL & IIf(CostoUnitario = 0, "NULL", CostoUnitario.ToString) & ","
-        cSQL = cSQL & IIf(CostoAlmacen = 0, "NULL", CostoAlmacen.ToString) & ","
-        cSQL = cSQL & IIf(PesoPieza = 0, "NULL", PesoPieza.ToString) & ","
-        cSQL = cSQL & IIf(LargoPieza = 0, "NULL", LargoPieza.ToString) & ","
-        cSQL = cSQL & IIf(AnchoPieza = 0, "NULL", AnchoPieza.ToString) & ","
-        cSQL = cSQL & IIf(AltoPieza = 0, "NULL", AltoPieza.ToString) & ","
-        cSQL = cSQL & IIf(VolumenPieza = 0, "NULL", VolumenPieza.ToString) & ","
+        cSQL = cSQL & IIf(Peso = 0, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(Largo = 0, "NULL", Largo.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(Ancho = 0, "NULL", Ancho.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(Alto = 0, "NULL", Alto.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(Volumen = 0, "NULL", Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(CostoUnitario = 0, "NULL", CostoUnitario.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(CostoAlmacen = 0, "NULL", CostoAlmacen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(PesoPieza = 0, "NULL", PesoPieza.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(LargoPieza = 0, "NULL", LargoPieza.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(AnchoPieza = 0, "NULL", AnchoPieza.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(AltoPieza = 0, "NULL", AltoPieza.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        cSQL = cSQL & IIf(VolumenPieza = 0, "NULL", VolumenPieza.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         cSQL = cSQL & IIf(EAN13 = Nothing, "NULL", "'" & EscapaSQL(EAN13) & "'") & ","
         cSQL = cSQL & IIf(UPC128 = Nothing, "NULL", "'" & EscapaSQL(UPC128) & "'") & ","
         cSQL = cSQL & IIf(DUN14 = Nothing, "NULL", "'" & EscapaSQL(DUN14) & "'") & ",'"
@@ -842,6 +842,8 @@ Public Class Producto_Class
             db.EjecutaDB(cSQL)
         End If
         If db.err = False Then
+            _Err = False
+            _ErrorStr = Nothing
             If Common_Class.ObtieneSubProyecto(_IDCompania) = "LORMETIX" Then
                 Dim stRes As String = _GeneraDocumentoPRO("A")
                 If stRes <> "1" Then
@@ -892,7 +894,7 @@ Public Class Producto_Class
         cSQL = cSQL & " IDGrupoProducto    = " & IIf(IDGrupoProducto = 0, "NULL", IDGrupoProducto.ToString) & ","
         cSQL = cSQL & " IDFamiliaProducto  = " & IIf(IDFamiliaProducto = 0, "NULL", IDFamiliaProducto.ToString) & ","
         cSQL = cSQL & " IDLineaVenta       = " & IDLineaVenta.ToString & ","
-        cSQL = cSQL & " IDUnidadProducto   = " & IDUnidadProducto & ","
+        cSQL = cSQL & " IDUnidadProducto   = " & ValorNumericoSQL(IDUnidadProducto) & ","
         cSQL = cSQL & " IDDefinicionAlmacenaje = " & IDDefinicionAlmacenaje.ToString & ","
         cSQL = cSQL & " IDCaducidad        = " & IDCaducidad.ToString & ","
         cSQL = cSQL & " IDRotacionABC      = " & IIf(IDRotacionABC = 0, "NULL", IDRotacionABC.ToString) & ","
@@ -938,6 +940,8 @@ Public Class Producto_Class
             db.EjecutaDB(cSQL)
         End If
         If db.err = False Then
+            _Err = False
+            _ErrorStr = Nothing
             If Common_Class.ObtieneSubProyecto(_IDCompania) = "LORMETIX" Then
                 Dim stRes As String = _GeneraDocumentoPRO("M")
                 If stRes <> "1" Then
@@ -1151,14 +1155,14 @@ Public Class Producto_Class
         cSQL = cSQL & "		INNER JOIN Producto P(NOLOCK)ON P.IDProducto=RS.IDProducto "
         cSQL = cSQL & "		INNER JOIN Compania Cia (NOLOCK)ON  P.IDCompania = Cia.IDCompania"
         cSQL = cSQL & "		INNER JOIN TipoProducto TP (NOLOCK)ON P.IDTipoProducto = TP.IDTipoProducto"
-        cSQL = cSQL & "		INNER JOIN  DivisionProducto DP (NOLOCK)ON P.IDDivisionProducto =DP.IDDivisionProducto"
-        cSQL = cSQL & "		INNER JOIN GrupoProducto GP (NOLOCK)ON P.IDGrupoProducto =GP.IDGrupoProducto"
-        cSQL = cSQL & "		INNER JOIN FamiliaProducto FP (NOLOCK)ON P.IDFamiliaProducto =FP.IDFamiliaProducto"
+        cSQL = cSQL & "		LEFT JOIN  DivisionProducto DP (NOLOCK)ON P.IDDivisionProducto =DP.IDDivisionProducto"
+        cSQL = cSQL & "		LEFT JOIN GrupoProducto GP (NOLOCK)ON P.IDGrupoProducto =GP.IDGrupoProducto"
+        cSQL = cSQL & "		LEFT JOIN FamiliaProducto FP (NOLOCK)ON P.IDFamiliaProducto =FP.IDFamiliaProducto"
         cSQL = cSQL & "		INNER JOIN LineaVenta LV (NOLOCK)ON P.IDLineaVenta = LV.IDLineaVenta"
         cSQL = cSQL & "		INNER JOIN UnidadProducto UP (NOLOCK)ON  P.IDUnidadProducto = UP.IDUnidadProducto"
         cSQL = cSQL & "		INNER JOIN DefinicionAlmacenaje DA (NOLOCK)ON P.IDDefinicionAlmacenaje = DA.IDDefinicionAlmacenaje"
         cSQL = cSQL & "		INNER JOIN Caducidad C (NOLOCK)ON P.IDCaducidad = C.IDCaducidad"
-        cSQL = cSQL & "		INNER JOIN RotacionABC R (NOLOCK)ON P.IDRotacionABC =R.IDRotacionABC"
+        cSQL = cSQL & "		LEFT JOIN RotacionABC R (NOLOCK)ON P.IDRotacionABC =R.IDRotacionABC"
         cSQL = cSQL & "		INNER JOIN UnidadCubicacion UC (NOLOCK)ON P.IDUnidadCubicacion = UC.IDUnidadCubicacion"
         cSQL = cSQL & "      WHERE (RS.EtiquetaMaestra= '" & EscapaSQL(Etiqueta) & "' OR RS.EtiquetaEmpaque ='" & EscapaSQL(Etiqueta) & "')"
         If IDCompania <> 0 Then
@@ -1609,6 +1613,12 @@ Public Class Producto_Class
         Observacion = Nothing
         Nota1 = Nothing
         Nota2 = Nothing
+        Especie = Nothing
+        Variedad = Nothing
+        Calibre = Nothing
+        Categoria = Nothing
+        Origen = Nothing
+        ProductoActivo = Nothing
         _Err = False
         _ErrorStr = Nothing
     End Sub
@@ -1902,6 +1912,14 @@ Public Class Producto_Class
             'Si por ID no se encontró se prueba con EAN 13
             If Not _EsValido Then
                 IDProducto = Nothing
+                DUN14 = Nothing
+                UPC128 = Nothing
+                IDTipoProducto = Nothing
+                IDDivisionProducto = Nothing
+                IDGrupoProducto = Nothing
+                IDFamiliaProducto = Nothing
+                IDLineaVenta = Nothing
+                IDDefinicionAlmacenaje = Nothing
                 EAN13 = _CodigoProducto
                 dtsDatos = _SeleccionaBuscaGeneral()
                 If Not Err Then
@@ -1946,7 +1964,7 @@ Public Class Producto_Class
             If _EsValido = False Then
                 _Armado.DUN14 = _CodigoProducto
                 dtsDatos = _Armado.SeleccionaBuscaGeneral
-                If Not Err Then
+                If Not _Armado.Err Then
                     dtDatos = dtsDatos.Tables(0)
                     If dtDatos.Rows.Count > 0 Then
                         IDCompania = dtDatos.Rows(0)("IDCompania")
