@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Add, change, view and delete page for one storage-rule range. The mode comes from the query
-''' string: thirteen key values, all "0" to add, all non-"0" to change or view, and Detalle=SI for
+''' string: thirteen key values, all "0" to add, any other mix to change or view, and Detalle=SI for
 ''' view only.
 ''' </summary>
 Public Class RangoDefinicionAlmacenaje_ABC
@@ -123,9 +123,8 @@ Public Class RangoDefinicionAlmacenaje_ABC
         ' locked, and the key is read again from the query string, not from the text boxes.
         Rango.Prioridad = CInt(txtPrioridad.Text)
         ' Add mode needs every one of the thirteen keys to equal "0". Any other mix, including a
-        ' missing key (read as an empty string, not "0"), goes to Modifica. Page_Load and
-        ' ValidaPermisos instead test that every key is not "0", so a mixed query string is add
-        ' mode there but Modifica here.
+        ' missing key (read as an empty string, not "0"), goes to Modifica, as in Page_Load and
+        ' ValidaPermisos, so an existing range with a zero side or position is changed, not added.
         If _
           CStr(Page.Request.QueryString.Get("IDBodega")) = "0" And _
           CStr(Page.Request.QueryString.Get("IDCompania")) = "0" And _
@@ -319,19 +318,19 @@ Public Class RangoDefinicionAlmacenaje_ABC
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
             If _
-              CStr(Page.Request.QueryString.Get("IDBodega")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDCompania")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDDefinicionAlmacenaje")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDEstadoCalidad")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDNave")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDArea")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDSector")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDPasillo")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDLado")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosXi")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosXf")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosYi")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosYf")) <> "0" Then
+              Not (CStr(Page.Request.QueryString.Get("IDBodega")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDCompania")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDDefinicionAlmacenaje")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDEstadoCalidad")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDNave")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDArea")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDSector")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDPasillo")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDLado")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosXi")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosXf")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosYi")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosYf")) = "0") Then
                 ' Modify mode checks Valida with last argument 4. Add mode uses 2, and the delete
                 ' button uses 3. Button visibility is recomputed on every request from these
                 ' results.
@@ -353,19 +352,19 @@ Public Class RangoDefinicionAlmacenaje_ABC
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name
             If _
-              CStr(Page.Request.QueryString.Get("IDBodega")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDCompania")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDDefinicionAlmacenaje")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDEstadoCalidad")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDNave")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDArea")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDSector")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDPasillo")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("IDLado")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosXi")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosXf")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosYi")) <> "0" And _
-              CStr(Page.Request.QueryString.Get("PosYf")) <> "0" Then
+              Not (CStr(Page.Request.QueryString.Get("IDBodega")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDCompania")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDDefinicionAlmacenaje")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDEstadoCalidad")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDNave")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDArea")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDSector")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDPasillo")) = "0" And _
+              CStr(Page.Request.QueryString.Get("IDLado")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosXi")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosXf")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosYi")) = "0" And _
+              CStr(Page.Request.QueryString.Get("PosYf")) = "0") Then
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
                 refreshCampos()
