@@ -324,7 +324,7 @@ Public Class RangoDefinicionAlmacenaje_Class
     Private Function _Ordenamiento() As String
         Dim campo As String = CampoOrdena
         Dim tipo As String = TipoOrdena
-        If campo Is Nothing Then campo = ""
+        If String.IsNullOrEmpty(campo) Then campo = "1"
         If tipo Is Nothing Then tipo = ""
         For Each c As Char In campo
             If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c OrElse c = "."c OrElse c = ","c) Then
