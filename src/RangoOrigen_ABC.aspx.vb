@@ -2,7 +2,7 @@ Imports System.Web.UI.WebControls
 
 ''' <summary>
 ''' Page for adding, editing, viewing and deleting one origin range rule. The query string decides
-''' the mode: every key equal to "0" means add, every key different from "0" means edit, and
+''' the mode: every key equal to "0" means add, any other combination means edit, and
 ''' Detalle=SI on an edit link means view only.
 ''' </summary>
 Public Class RangoOrigen_ABC
@@ -356,9 +356,9 @@ Public Class RangoOrigen_ABC
         If _Seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 97) = False Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Edit mode, where every key is not "0", checks permission 4. Any other combination
-            ' checks permission 2.
-            If Not Request.QueryString.Get("IDBodega") = "0" And Not Request.QueryString.Get("IDCompania") = "0" And Not Request.QueryString.Get("IDOrigen") = "0" And Not Request.QueryString.Get("IDEstadoCalidad") = "0" And Not Request.QueryString.Get("IDNave") = "0" And Not Request.QueryString.Get("IDArea") = "0" And Not Request.QueryString.Get("IDSector") = "0" And Not Request.QueryString.Get("IDPasillo") = "0" And Not Request.QueryString.Get("IDLado") = "0" And Not Request.QueryString.Get("PosXi") = "0" And Not Request.QueryString.Get("PosXf") = "0" And Not Request.QueryString.Get("PosYi") = "0" And Not Request.QueryString.Get("PosYf") = "0" Then
+            ' Edit mode, where not every key is "0", checks permission 4. Add mode, where every
+            ' key is "0", checks permission 2.
+            If Not (Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDOrigen") = "0" And Request.QueryString.Get("IDEstadoCalidad") = "0" And Request.QueryString.Get("IDNave") = "0" And Request.QueryString.Get("IDArea") = "0" And Request.QueryString.Get("IDSector") = "0" And Request.QueryString.Get("IDPasillo") = "0" And Request.QueryString.Get("IDLado") = "0" And Request.QueryString.Get("PosXi") = "0" And Request.QueryString.Get("PosXf") = "0" And Request.QueryString.Get("PosYi") = "0" And Request.QueryString.Get("PosYf") = "0") Then
                 cmdAceptar.Visible = _Seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 97, 4)
             Else
                 cmdAceptar.Visible = _Seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 97, 2)
@@ -384,7 +384,7 @@ Public Class RangoOrigen_ABC
 
             ' The form is set up only on first load. On postback the values typed by the user are
             ' kept.
-            If Not Request.QueryString.Get("IDBodega") = "0" And Not Request.QueryString.Get("IDCompania") = "0" And Not Request.QueryString.Get("IDOrigen") = "0" And Not Request.QueryString.Get("IDEstadoCalidad") = "0" And Not Request.QueryString.Get("IDNave") = "0" And Not Request.QueryString.Get("IDArea") = "0" And Not Request.QueryString.Get("IDSector") = "0" And Not Request.QueryString.Get("IDPasillo") = "0" And Not Request.QueryString.Get("IDLado") = "0" And Not Request.QueryString.Get("PosXi") = "0" And Not Request.QueryString.Get("PosXf") = "0" And Not Request.QueryString.Get("PosYi") = "0" And Not Request.QueryString.Get("PosYf") = "0" Then
+            If Not (Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDOrigen") = "0" And Request.QueryString.Get("IDEstadoCalidad") = "0" And Request.QueryString.Get("IDNave") = "0" And Request.QueryString.Get("IDArea") = "0" And Request.QueryString.Get("IDSector") = "0" And Request.QueryString.Get("IDPasillo") = "0" And Request.QueryString.Get("IDLado") = "0" And Request.QueryString.Get("PosXi") = "0" And Request.QueryString.Get("PosXf") = "0" And Request.QueryString.Get("PosYi") = "0" And Request.QueryString.Get("PosYf") = "0") Then
 
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
