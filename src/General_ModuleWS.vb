@@ -121,6 +121,7 @@ Module General_ModuleWS
             While Not ok And i < xNodo.ChildNodes.Count
                 With xNodo.ChildNodes(i)
                     If .NodeType = XmlNodeType.Element AndAlso
+                     .Attributes.Count > 0 AndAlso
                      .Attributes(0).NodeType = XmlNodeType.Attribute AndAlso
                      .Attributes(0).LocalName = "key" AndAlso
                      .Attributes(0).Value = Elemento Then
