@@ -132,6 +132,7 @@ Public Class Interfaz
                             Err = "3 : " & miListaDocumentoSalida(i).DetalleSalidaImportacion(j).ErrorStr
 
                             miListaDocumentoSalida(i).Elimina()
+                            Exit For
                         End If
                     Next
                     If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
@@ -285,6 +286,7 @@ Public Class Interfaz
 
         Dim i As Integer
         Dim Err As String = Nothing
+        Dim ErrFallo As String = Nothing
 
         For i = 0 To miListaOrigen.Count - 1
             miListaOrigen(i).IDCompania = General_ModuleWS.ReferenciaValor(1, "IDCompania", miListaOrigen(i).IDCompania, General_ModuleWS.OpcionReferencia.VALORWMS)
@@ -297,8 +299,10 @@ Public Class Interfaz
             ElseIf miListaOrigen(i).IDTipoAfectacion = "X" Then
                 Err = miListaOrigen(i).Elimina()
             End If
+            If Err <> "1" AndAlso Err <> "0" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
         Next
 
+        If ErrFallo IsNot Nothing Then Err = ErrFallo
         Return Err
 
     End Function
@@ -312,6 +316,7 @@ Public Class Interfaz
 
         Dim i As Integer
         Dim Err As String = Nothing
+        Dim ErrFallo As String = Nothing
 
         For i = 0 To miListaDestino.Count - 1
             miListaDestino(i).IDCompania = General_ModuleWS.ReferenciaValor(1, "IDCompania", miListaDestino(i).IDCompania, General_ModuleWS.OpcionReferencia.VALORWMS)
@@ -324,8 +329,10 @@ Public Class Interfaz
             ElseIf miListaDestino(i).IDTipoAfectacion = "X" Then
                 Err = miListaDestino(i).Elimina()
             End If
+            If Err <> "1" AndAlso Err <> "0" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
         Next
 
+        If ErrFallo IsNot Nothing Then Err = ErrFallo
         Return Err
 
     End Function
