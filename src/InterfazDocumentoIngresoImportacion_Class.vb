@@ -1285,9 +1285,9 @@ Public Class InterfazDocumentoIngresoImportacion_Class
                         _ValidaDocumentoIngresoImportacion(DocumentoIngresoImportacion)
                         _i = _i + 1
                         ' The count is checked after the document is processed. With
-                        ' ValorMaximoProceso = 100 the loop handles 101 documents before it stops.
+                        ' ValorMaximoProceso = 100 the loop handles 100 documents before it stops.
                         ' Stopping leaves _Err True, and the run ends in that state.
-                        If _i > _ValorMaximoProceso Then
+                        If _i >= _ValorMaximoProceso Then
                             _Err = True
                             _ErrorStr = "Se llego al maximo numero de registros a procesar que son " & _ValorMaximoProceso.ToString & ". Ejecute de nuevo la interfaz"
                             _RegistraBitacora(InterfazComun_Class.TipoIntercambio.DocumentoIngresoImportacion, "...... " & _ErrorStr)
