@@ -1075,9 +1075,9 @@ Public Class InterfazDocumentoSalidaImportacion_Class
                         i += 1
 
                         ' The counter is checked after the document has been processed. With
-                        ' ValorMaximoProceso = 100 the loop stops after the 101st document. The
+                        ' ValorMaximoProceso = 100 the loop stops after the 100th document. The
                         ' stop sets _Err, and the rest wait for the next run.
-                        If i > _ValorMaximoProceso Then
+                        If i >= _ValorMaximoProceso Then
                             _Err = True
                             _ErrorStr = "Se llego al maximo numero de registros a procesar que son " & _ValorMaximoProceso.ToString & ". Ejecute de nuevo la interfaz"
                             _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... " & _ErrorStr)
