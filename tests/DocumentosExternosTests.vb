@@ -163,6 +163,36 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
+    ' WS-01: in a list of two inbound documents sent with the host's company and warehouse codes,
+    ' both documents are stored with the program's codes, not only the first.
+    <Fact>
+    Public Sub InterfazImportaVariosDocumentosConLosCodigosDelHost()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Interfaz As New DBNew_Class
+        Interfaz.TipoDB = "strConnInterfaz"
+        Dim Limpia As String = "Delete From DocumentoIngreso Where IDDocumentoIngreso In ('J2WS01', 'J2WS02'); Delete From DetalleIngreso Where IDDocumentoIngreso In ('J2WS01', 'J2WS02')"
+        Dim LimpiaInterfaz As String = "Delete From VALORREFERENCIA Where VALORINTERFAZ In ('J2EMP', 'J2BOD'); Delete From BitacoraWebService Where Mensaje Like 'J2WS0%'"
+        Dim Documento As Func(Of String, String) = Function(Clave) "<DocumentoIngresoImport_Class><IDDocumentoIngreso>" & Clave & "</IDDocumentoIngreso><IDBodega>J2BOD</IDBodega>" &
+            "<IDCompania>J2EMP</IDCompania><IDTipoIngreso>1</IDTipoIngreso><IDEstadoIngreso>1</IDEstadoIngreso><IDProcedencia>1</IDProcedencia><IDOrigen>B7ORI</IDOrigen><IDCondicionIngreso>1</IDCondicionIngreso>" &
+            "<DetalleIngresoImportacion><DetalleIngresoImport_Class><IDDocumentoIngreso>" & Clave & "</IDDocumentoIngreso><IDDetalleIngreso>1</IDDetalleIngreso>" &
+            "<IDProducto>J2P01</IDProducto><IDEstadoIngreso>1</IDEstadoIngreso><CantidadImportada>10</CantidadImportada><CantidadPedida>10</CantidadPedida>" &
+            "<IDEstadoCalidad>A</IDEstadoCalidad></DetalleIngresoImport_Class></DetalleIngresoImportacion></DocumentoIngresoImport_Class>"
+        DB.EjecutaQuery(Limpia)
+        Interfaz.EjecutaQuery(LimpiaInterfaz)
+        Try
+            Interfaz.EjecutaQuery("Insert Into VALORREFERENCIA (VALORINTERFAZ, VALORWMS, IDCompania, CAMPO) Values ('J2EMP', '1', 1, 'IDCompania'), ('J2BOD', '1', 1, 'IDBodega')")
+            Dim Respuesta As String = ServicioPrueba.Llama("WebServices/Interfaz.asmx", "AgregaDocumentoIngresoImportacion",
+                "<miListaDocumentoIngreso>" & Documento("J2WS01") & Documento("J2WS02") & "</miListaDocumentoIngreso>")
+            Assert.Contains("<AgregaDocumentoIngresoImportacionResult>1</AgregaDocumentoIngresoImportacionResult>", Respuesta)
+            Assert.Equal("1 1", DB.ObtienePrimerDato("Select Concat(IDBodega, ' ', IDCompania) From DocumentoIngreso Where IDDocumentoIngreso = 'J2WS01'"))
+            Assert.Equal("1 1", DB.ObtienePrimerDato("Select Concat(IDBodega, ' ', IDCompania) From DocumentoIngreso Where IDDocumentoIngreso = 'J2WS02'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            Interfaz.EjecutaQuery(LimpiaInterfaz)
+        End Try
+    End Sub
+
     ' WS-02 Interfaz.asmx AgregaOrigenImportacion: the host's company code is translated through the
     ' interface database's VALORREFERENCIA and the supplier is added to that company's catalogue.
     <Fact>
