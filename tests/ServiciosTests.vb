@@ -64,6 +64,34 @@ Public Class ServiciosTests
         End Try
     End Sub
 
+    ' WS-01: in a list of two outbound documents whose first has a line sent twice, the first is
+    ' removed without leaving its later lines and the answer reports its failure, not the second's
+    ' success.
+    <Fact>
+    Public Sub DocumentoDeSalidaConLineaFallidaSeReportaYNoDejaLineas()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From DocumentoSalida Where IDDocumentoSalida Like 'J2DS%'; Delete From DetalleSalida Where IDDocumentoSalida Like 'J2DS%'"
+        DB.EjecutaQuery(Limpia)
+        Dim Linea As Func(Of String, Integer, String) = Function(Clave, Numero) "<DetalleSalidaImport_Class><IDDocumentoSalida>" & Clave & "</IDDocumentoSalida>" &
+            "<IDDetalleSalida>" & Numero & "</IDDetalleSalida><IDProducto>J2P01</IDProducto><IDEstadoCalidad>A</IDEstadoCalidad><CantidadRequerida>5</CantidadRequerida></DetalleSalidaImport_Class>"
+        Dim Documento As Func(Of String, String, String) = Function(Clave, Lineas) "<DocumentoSalidaImport_Class><IDDocumentoSalida>" & Clave & "</IDDocumentoSalida>" &
+            "<IDBodega>1</IDBodega><IDCompania>1</IDCompania><IDTipoSalida>1</IDTipoSalida><IDDestino>J2DES01</IDDestino><FechaDocumento>2024-03-05T00:00:00</FechaDocumento>" &
+            "<FechaInicio>2024-03-05T00:00:00</FechaInicio><DetalleSalidaImportacion>" & Lineas & "</DetalleSalidaImportacion></DocumentoSalidaImport_Class>"
+        Try
+            Dim Respuesta As String = Resultado("AgregaDocumentoSalidaImportacion", ServicioPrueba.Llama(Interfaz, "AgregaDocumentoSalidaImportacion",
+                "<miListaDocumentoSalida>" & Documento("J2DS01", Linea("J2DS01", 1) & Linea("J2DS01", 1) & Linea("J2DS01", 2)) & Documento("J2DS02", Linea("J2DS02", 1)) & "</miListaDocumentoSalida>"))
+            Assert.StartsWith("3 : ", Respuesta)
+            Assert.Equal("0 0", DB.ObtienePrimerDato("Select Concat((Select Count(*) From DocumentoSalida Where IDDocumentoSalida = 'J2DS01'), ' ', (Select Count(*) From DetalleSalida Where IDDocumentoSalida = 'J2DS01'))"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleSalida Where IDDocumentoSalida = 'J2DS02'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            Dim Bitacora As New DBNew_Class
+            Bitacora.TipoDB = "strConnInterfaz"
+            Bitacora.EjecutaQuery("Delete From BitacoraWebService Where Mensaje Like '%J2DS0%'")
+        End Try
+    End Sub
+
     ' WS-01 Interfaz.asmx RegresaIDDocumentoSalida: the next outbound document number of the warehouse's
     ' sequence (prefix, today's date, number) on the day the sequence started; on a later day the
     ' sequence starts again from its first value.
