@@ -116,6 +116,24 @@ Public Class ServiciosTests
         End Try
     End Sub
 
+    ' WS-01: a sequence started on the same day of the month a year ago starts again from its first
+    ' value today.
+    <Fact>
+    Public Sub SecuenciaDeSalidaDeOtroMesConElMismoDiaEmpiezaDeNuevo()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From SecuenciaDocumentoSalida Where IDBodega = 2600; " & DatosMovimiento.BorraBodega(2600, "J2", Nothing)
+        DB.EjecutaQuery(Limpia)
+        Try
+            DB.EjecutaQuery(DatosMovimiento.Bodega(2600, "J2", Nothing) &
+                " Insert Into SecuenciaDocumentoSalida (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
+                " Values (2600, 1, 2600, 41, '" & Today.AddYears(-1).ToString("yyyy-MM-dd") & "', 'W', 7)")
+            Assert.Equal("W" & Today.ToString("yyyyMMdd") & "000007", Resultado("RegresaIDDocumentoSalida", ServicioPrueba.Llama(Interfaz, "RegresaIDDocumentoSalida", "<IDBodega>2600</IDBodega><IDCompania>1</IDCompania>")))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' A catalogue row sent by Metodo (Envio(Afectacion, Nombre) gives the request), read back by Tabla
     ' ("Producto Where ...") and removed by Limpia: added (A), changed (C) and removed (X).
     Private Shared Sub AgregaCambiaYElimina(ByVal Metodo As String, ByVal Envio As Func(Of String, String, String), ByVal Tabla As String, ByVal Limpia As String)
