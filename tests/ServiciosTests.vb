@@ -195,6 +195,26 @@ Public Class ServiciosTests
         RepetidoOInexistente("AgregaProductoImportacion", AddressOf Producto, TablaProducto, "Delete From " & TablaProducto, "W1P02")
     End Sub
 
+    ' WS-02: in a list of two products whose first is a change to a product the company lacks, the
+    ' answer reports that refusal, not the second product's success.
+    <Fact>
+    Public Sub ProductosImportadosReportanLaPrimeraFalla()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Producto Where IDCompania = 1 And IDProducto In ('J2P01', 'J2P02')"
+        Dim Uno As Func(Of String, String, String) = Function(Clave, Afectacion) "<ProductoImportacion_ClassWS><IDCompania>1</IDCompania><IDProducto>" & Clave & "</IDProducto><IDTipoProducto>1</IDTipoProducto>" &
+            "<IDLineaVenta>1</IDLineaVenta><IDDefinicionAlmacenaje>1</IDDefinicionAlmacenaje><IDCaducidad>1</IDCaducidad><IDUnidadCubicacion>1</IDUnidadCubicacion>" &
+            "<Nombre>Producto J2</Nombre><SeEmpaca>NO</SeEmpaca><Etiqueta>NO</Etiqueta><IDTipoAfectacion>" & Afectacion & "</IDTipoAfectacion></ProductoImportacion_ClassWS>"
+        DB.EjecutaQuery(Limpia)
+        Try
+            Assert.Equal("2 : No Existe", Resultado("AgregaProductoImportacion", ServicioPrueba.Llama(Interfaz, "AgregaProductoImportacion",
+                "<miListaProducto>" & Uno("J2P01", "C") & Uno("J2P02", "A") & "</miListaProducto>")))
+            Assert.Equal("0 1", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Producto Where IDCompania = 1 And IDProducto = 'J2P01'), ' ', (Select Count(*) From Producto Where IDCompania = 1 And IDProducto = 'J2P02'))"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' The customer destination W1DES02 of company 1 as the host sends it, with the change asked.
     Private Shared Function Destino(ByVal Afectacion As String, ByVal Nombre As String) As String
         Return "<miListaDestino><DestinoImportacion_ClassWS><IDCompania>1</IDCompania><IDDestino>W1DES02</IDDestino><IDTipoDestino>1</IDTipoDestino>" &
