@@ -291,9 +291,9 @@ Public Class OrigenImportacion_ClassWS
             'IDTipoOrigen
             Query = Query & IIf(IDTipoOrigen = 0, modIDTipoOrigen.ToString, IDTipoOrigen.ToString) & ","
             'IDPrioridad
-            Query = Query & IIf(IDPrioridad = 0, modIDPrioridadDestino.ToString, IDPrioridad.ToString) & ","
+            Query = Query & IIf(IDPrioridad = 0, modIDPrioridadOrigen.ToString, IDPrioridad.ToString) & ","
             'IDZona
-            Query = Query & IIf(IDZona = 0, modIDZonaDestino.ToString, IDZona.ToString) & ","
+            Query = Query & IIf(IDZona = 0, modIDZonaOrigen.ToString, IDZona.ToString) & ","
 
             ' Nombre and RazonSocial are always quoted, so an empty or missing value is stored as
             ' '' and not NULL.
