@@ -1355,9 +1355,9 @@ Public Class Interfaz_Class
                     _CantidadImportada = IIf(drDetalleSalida.IsNull("CantidadImportada") = True, "Null", drDetalleSalida("CantidadImportada"))
                     _CantidadRequerida = IIf(drDetalleSalida.IsNull("CantidadRequerida") = True, "Null", drDetalleSalida("CantidadRequerida"))
                     _Cantidad = "Null"
-                    _Observacion = IIf(drDetalleSalida.IsNull("Observacion") = True, "Null", "'" & drDetalleSalida("Observacion") & "'")
-                    _Nota1 = IIf(drDetalleSalida.IsNull("Nota1") = True, "Null", "'" & drDetalleSalida("Nota1") & "'")
-                    _Nota2 = IIf(drDetalleSalida.IsNull("Nota2") = True, "Null", "'" & drDetalleSalida("Nota2") & "'")
+                    _Observacion = IIf(drDetalleSalida.IsNull("Observacion") = True, "Null", "'" & drDetalleSalida("Observacion").ToString.Replace("'", "''") & "'")
+                    _Nota1 = IIf(drDetalleSalida.IsNull("Nota1") = True, "Null", "'" & drDetalleSalida("Nota1").ToString.Replace("'", "''") & "'")
+                    _Nota2 = IIf(drDetalleSalida.IsNull("Nota2") = True, "Null", "'" & drDetalleSalida("Nota2").ToString.Replace("'", "''") & "'")
 
                     If Not _BuscaDetalle Then
                         If Persistencia_Class._LeerConfiguracion(_IDProyecto, "PedBuscaDetalle") = "True" Then
