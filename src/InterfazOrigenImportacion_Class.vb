@@ -426,9 +426,9 @@ Public Class InterfazOrigenImportacion_Class
                         _ValidaOrigenImportacion(_OrigenImportacion)
                         _Indice = _Indice + 1
                         ' The counter is checked after the row is processed. With
-                        ' ValorMaximoProceso = 100, rows 0 to 100 are handled (101 rows) before
+                        ' ValorMaximoProceso = 100, rows 0 to 99 are handled (100 rows) before
                         ' the loop stops. Unprocessed rows stay in Inicio for the next run.
-                        If _Indice > _ValorMaximoProceso Then
+                        If _Indice >= _ValorMaximoProceso Then
                             _Err = True
                             _ErrorStr = "Se llego al maximo numero de registros a procesar que son " + _ValorMaximoProceso.ToString + ". Ejecute de nuevo la interfaz"
                             _RegistraBitacora(TipoIntercambio.CatalogoOrigenImportacion, "...... " + _ErrorStr)
