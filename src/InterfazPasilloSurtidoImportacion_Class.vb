@@ -353,9 +353,9 @@ Public Class InterfazPasilloSurtidoImportacion_Class
                         _ValidaPasilloSurtidoImportacion(PasilloSurtidoImportacion)
                         i = i + 1
                         ' The limit is checked after the row is processed, so with a limit of
-                        ' 100 the loop stops once 101 rows have been handled. Rows left over
+                        ' 100 the loop stops once 100 rows have been handled. Rows left over
                         ' stay for the next run.
-                        If i > ValorMaximoProceso Then
+                        If i >= ValorMaximoProceso Then
                             _Err = True
                             _ErrorStr = "Se llego al maximo numero de registros a procesar que son " & ValorMaximoProceso.ToString() & ". Ejecute de nuevo la interfaz"
                             _RegistraBitacora(TipoIntercambio.PasilloSurtidoImportacion, "...... " & _ErrorStr)
