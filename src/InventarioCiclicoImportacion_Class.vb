@@ -394,6 +394,9 @@ Public Class InventarioCiclicoImportacion_Class
             ods = objDB.SeleccionaDB(strSQL, "InventarioCiclicoImportacion")
         End If
 
+        _Err = objDB.Err
+        _ErrorStr = objDB.ErrorStr
+
         ' On failure the count stays 0, and the error is copied into _Err and _ErrorStr.
         If Not objDB.err Then
             odt = ods.Tables(0)
