@@ -2617,6 +2617,9 @@ Public Class InventarioBodega_Class
             dts = strConnSQL.SeleccionaDB(strSQL, "InventarioBodega")
         End If
 
+        _Err = strConnSQL.Err
+        _ErrorStr = strConnSQL.ErrorStr
+
         If Not strConnSQL.err Then
             dtb = dts.Tables(0)
             If dtb.Rows.Count() > 0 Then
