@@ -257,6 +257,25 @@ Public Class ServiciosTests
         End Try
     End Sub
 
+    ' WS-02: removing one product (X) leaves the company's other products in place.
+    <Fact>
+    Public Sub ProductoImportadoEliminaSoloElSuyo()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From Producto Where IDProducto In ('J3P2801', 'J3P2802')"
+        DB.EjecutaQuery(Limpia & "; Insert Into Producto (IDCompania, IDProducto, Nombre)" &
+            " Values (1, 'J3P2801', 'J3 uno'), (1, 'J3P2802', 'J3 dos')")
+        Try
+            Assert.Equal("0", Resultado("AgregaProductoImportacion", ServicioPrueba.Llama(Interfaz, "AgregaProductoImportacion",
+                "<miListaProducto><ProductoImportacion_ClassWS><IDCompania>1</IDCompania><IDProducto>J3P2801</IDProducto>" &
+                "<IDTipoAfectacion>X</IDTipoAfectacion></ProductoImportacion_ClassWS></miListaProducto>")))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Producto Where IDProducto = 'J3P2801'"))
+            Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Producto Where IDProducto = 'J3P2802'"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' Calls IngresoWMS.asmx VerificacionAutomaticaPorConjunto for the pallet as user W1ADMIN.
     Private Shared Function Verifica(ByVal IDConjunto As String) As String
         Return ServicioPrueba.Llama("WebServices/IngresoWMS.asmx", "VerificacionAutomaticaPorConjunto", "<_IDConjunto>" & IDConjunto & "</_IDConjunto><_IDUsuario>W1ADMIN</_IDUsuario>")
