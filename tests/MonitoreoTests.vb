@@ -136,6 +136,21 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-06: in the history of warehouse 3900, a period given only by its start date lists the
+    ' pallet created after it (J5T2).
+    <Fact>
+    Public Sub HistoricoConSoloFechaInicial()
+        If EnOtroDominio() Then Return
+        Dim J5 As String = Transaccion("HistTransConjunto", "J5T2", "2024-01-10 09:00:00", 1, 4).Replace("T9", "J5").Replace(B.ToString(), "3900")
+        DatosMovimiento.ConTarima(3900, "J5", "J5USR", J5, "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
+            N.Llena(N.Nombre("txtIDBodega"), "3900").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            N.Llena(N.Nombre("txtFechaInicial"), "01/01/2024").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("J5T2 J5P1", N.Texto)
+        End Sub)
+    End Sub
+
     ' Pallet T9T1's pending task of type IDTipoTarea (state 4, to be done by a user) in its location.
     Private Shared Function Tarea(ByVal IDTipoTarea As Integer) As String
         Return " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, IDUsuario) Values ('T9T1', " & IDTipoTarea & ", " & B & ", " & B & ", 4, '" & Usuario & "');"
