@@ -151,6 +151,23 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-06: for a user with no saved column view, applying the filter to the history of warehouse
+    ' 3900 again leaves the column list that Configuración sends with each column once.
+    <Fact>
+    Public Sub FiltroRepetidoNoRepiteLasColumnas()
+        If EnOtroDominio() Then Return
+        Dim J5 As String = Transaccion("HistTransConjunto", "J5T2", "2024-01-10 09:00:00", 1, 4).Replace("T9", "J5").Replace(B.ToString(), "3900")
+        DatosMovimiento.ConTarima(3900, "J5", "J5USR", J5, "", Sub(DB, N)
+            N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
+            N.Llena(N.Nombre("txtIDBodega"), "3900").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
+            Dim Posiciones As String = N.Valor("txtPosiciones")
+            Assert.NotEqual("", Posiciones)
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Equal(Posiciones, N.Valor("txtPosiciones"))
+        End Sub)
+    End Sub
+
     ' Pallet T9T1's pending task of type IDTipoTarea (state 4, to be done by a user) in its location.
     Private Shared Function Tarea(ByVal IDTipoTarea As Integer) As String
         Return " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, IDUsuario) Values ('T9T1', " & IDTipoTarea & ", " & B & ", " & B & ", 4, '" & Usuario & "');"
