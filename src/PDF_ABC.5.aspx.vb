@@ -73,7 +73,7 @@ Partial Public Class PDF_ABC
 
         ' All joins are Left Joins, so the header row is kept even when a lookup or detail row is
         ' missing.
-        From.Text += " DocumentoSalida DS "
+        From.Text = "FROM DocumentoSalida DS "
         If chkNomBodegaDS.Checked = True Then
             From.Text += "Left Join Bodega B on DS.IDBodega=B.IDBodega"
         End If
