@@ -132,9 +132,9 @@ Partial Public Class PDF_CamposSalida
         lblCampos.Text += IIf(chkPedimentoDS.Checked, IIf(lblCampos.Text <> Nothing, ", TC.Pedimento", " TC.Pedimento"), Nothing)
         lblCampos.Text += IIf(chkFechaPedimentoDS.Checked, IIf(lblCampos.Text <> Nothing, ", TC.FechaPedimento", " TC.FechaPedimento"), Nothing)
 
-        ' The table list is added to the label's current text rather than replacing it. The
+        ' The table list replaces the label's text, so a second build starts again from FROM. The
         ' trailing space keeps the next JOIN apart from the alias.
-        From.Text += " DocumentoSalida DS "
+        From.Text = "FROM DocumentoSalida DS "
         If chkNomBodegaDS.Checked Then
             ' The name columns come through LEFT JOINs, so a document with no matching warehouse,
             ' company, type or origin row still appears, with NULL names.
@@ -150,10 +150,11 @@ Partial Public Class PDF_CamposSalida
         If chkNomDest.Checked Then
             From.Text += " Left Join Origen O on DS.IDOrigen=O.IDOrigen"
         End If
-        ' The line table is joined when any line-item column is ticked. This includes the product
-        ' name and quality-state name, whose joins below refer to DetS. It is joined on both
-        ' document and company.
-        If chkDetDS.Checked Or chkIDProductoDS.Checked Or chkNomProductoDS.Checked Or chkTipoLoteDS.Checked Or chkLoteDS.Checked Or chkCantReqDS.Checked Or chkCantSurtDS.Checked Or chkObsDetDS.Checked Or chkNota1DetDS.Checked Or chkNota2DetDS.Checked Or chkIDEdoCalDS.Checked Or chkNombreEdoCalDS.Checked Then
+        ' The line table is joined when any line-item or transaction-set column is ticked. This
+        ' includes the product name and quality-state name, whose joins below refer to DetS, and the
+        ' TC columns, whose ON clause does too. It is joined on both document and company.
+        If chkDetDS.Checked Or chkIDProductoDS.Checked Or chkNomProductoDS.Checked Or chkTipoLoteDS.Checked Or chkLoteDS.Checked Or chkCantReqDS.Checked Or chkCantSurtDS.Checked Or chkObsDetDS.Checked Or chkNota1DetDS.Checked Or chkNota2DetDS.Checked Or chkIDEdoCalDS.Checked Or chkNombreEdoCalDS.Checked Or chkIDEmbarqueDS.Checked _
+            Or chkConjuntoDS.Checked Or chkFechaHoraDS.Checked Or chkUsuarioDS.Checked Or chkEdoCalDS.Checked Or chkIDProdDS.Checked Or chkLIntDS.Checked Or chkLFabDSTC.Checked Or chkLProvDSTC.Checked Or chkCantidadDS.Checked Or chkObsTCDS.Checked Or chkNota1TCDS.Checked Or chkNota2TCDS.Checked Or chkPedimentoDS.Checked Or chkFechaPedimentoDS.Checked Then
             From.Text += " Left Join DetalleSalida DetS on DS.IDDocumentoSalida=DetS.IDDocumentoSalida and DS.IDCompania=DetS.IDCompania "
         End If
         If chkNomProductoDS.Checked Then
@@ -164,8 +165,8 @@ Partial Public Class PDF_CamposSalida
         If chkNombreEdoCalDS.Checked Then
             From.Text += " Left Join EstadoCalidad EC on DetS.IDEstadoCalidad=EC.IDEstadoCalidad"
         End If
-        ' The ON clause below uses DetS columns, so this join depends on the DetalleSalida join
-        ' above being present in the same text.
+        ' The ON clause below uses DetS columns; the DetalleSalida join above is added for these
+        ' boxes too.
         If chkConjuntoDS.Checked Or chkFechaHoraDS.Checked Or chkUsuarioDS.Checked Or chkEdoCalDS.Checked Or chkIDProdDS.Checked Or chkLIntDS.Checked Or chkLFabDSTC.Checked Or chkLProvDSTC.Checked Or chkCantidadDS.Checked Or chkObsTCDS.Checked Or chkNota1TCDS.Checked Or chkNota2TCDS.Checked Or chkPedimentoDS.Checked Or chkFechaPedimentoDS.Checked Then
             ' Both the current and the history transaction tables are read with UNION ALL, so rows
             ' from each are kept, duplicates included. Both sides use SELECT *, so the two tables
@@ -304,7 +305,7 @@ Partial Public Class PDF_CamposSalida
         Newwhere += IIf(chkNota1TCDS.Checked, IIf(Newwhere <> Nothing, ", Nota1 ", " Nota1 "), Nothing)
         Newwhere += IIf(chkNota2TCDS.Checked, IIf(Newwhere <> Nothing, ",  Nota2 ", "  Nota2 "), Nothing)
         Newwhere += IIf(chkPedimentoDS.Checked, IIf(Newwhere <> Nothing, ", Pedimento", " Pedimento"), Nothing)
-        Newwhere += IIf(chkFechaPedimentoDS.Checked, IIf(lblCampos.Text <> Nothing, ", FechaPedimento", " FechaPedimento"), Nothing)
+        Newwhere += IIf(chkFechaPedimentoDS.Checked, IIf(Newwhere <> Nothing, ", FechaPedimento", " FechaPedimento"), Nothing)
         Return Newwhere
     End Function
 End Class
