@@ -137,7 +137,7 @@ Partial Public Class PDF_CamposSalida
         From.Text = "FROM DocumentoSalida DS "
         If chkNomBodegaDS.Checked Then
             ' The name columns come through LEFT JOINs, so a document with no matching warehouse,
-            ' company, type or origin row still appears, with NULL names.
+            ' company, type or destination row still appears, with NULL names.
             From.Text += "Left Join Bodega B on DS.IDBodega=B.IDBodega"
         End If
         If chkNomCompaniaDs.Checked Then
@@ -148,7 +148,7 @@ Partial Public Class PDF_CamposSalida
             From.Text += " Left Join TipoSalida T on DS.IDTipoSalida=T.IDTipoSalida"
         End If
         If chkNomDest.Checked Then
-            From.Text += " Left Join Origen O on DS.IDOrigen=O.IDOrigen"
+            From.Text += " Left Join Destino O on DS.IDDestino=O.IDDestino"
         End If
         ' The line table is joined when any line-item or transaction-set column is ticked. This
         ' includes the product name and quality-state name, whose joins below refer to DetS, and the
