@@ -43,9 +43,7 @@ Partial Public Class PDF_ABC
         cadena += IIf(Me.chkidcompania.Checked = True, IIf(cadena <> Nothing, ", IDCompania", " IDCompania"), Nothing)
         cadena += IIf(Me.chknombrecompania.Checked = True, IIf(cadena <> Nothing, ", NombreCompania ", " NombreCompania"), Nothing)
         cadena += IIf(Me.chkidtipoingreso.Checked = True, IIf(cadena <> Nothing, ", IDTipoIngreso", " IDTipoIngreso"), Nothing)
-        ' There is no box of its own for the type name. Ticking chkidtipoingreso adds both
-        ' IDTipoIngreso and NombreTipoIngreso.
-        cadena += IIf(Me.chkidtipoingreso.Checked = True, IIf(cadena <> Nothing, ", NombreTipoIngreso ", " NombreTipoIngreso "), Nothing)
+        cadena += IIf(Me.chkNombretipoingreso.Checked = True, IIf(cadena <> Nothing, ", NombreTipoIngreso ", " NombreTipoIngreso "), Nothing)
         cadena += IIf(Me.chkOrigen.Checked = True, IIf(cadena <> Nothing, ", IDOrigen ", " IDOrigen"), Nothing)
         cadena += IIf(Me.chkNombreOrigen.Checked = True, IIf(cadena <> Nothing, ", NombreOrigen ", " NombreOrigen "), Nothing)
 
