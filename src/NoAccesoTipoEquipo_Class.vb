@@ -625,6 +625,8 @@ Public Class NoAccesoTipoEquipo_Class
         End If
 
         ' On failure _Err and _ErrorStr take the database error and the count stays 0.
+        _Err = bd.Err
+        _ErrorStr = bd.ErrorStr
         If Not bd.err Then
             dtbDatos = dtsDatos.Tables(0)
             If dtbDatos.Rows.Count > 0 Then
