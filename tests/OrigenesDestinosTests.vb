@@ -240,6 +240,23 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
+    ' PAR-01: an origin added through Origen_ABC with company 0 (saved without a company) opens again
+    ' in its edit page with its data.
+    <Fact>
+    Public Sub OrigenSinCompaniaSeAbre()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J6USR", "Delete From Origen Where IDOrigen = 'J6O01'; Delete From Zona Where IDZona = 4000",
+            "Insert Into Zona (IDZona, Nombre) Values (4000, 'Zona J6')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J6USR").Abre("/LORSANIX/Catalogos/Origen_ABC.aspx?IDOrigen=0")
+                LlenaYAcepta(N, New String() {"txtIDOrigen", "J6O01", "txtIDTipoOrigen", "1", "txtIDPrioridad", "1", "txtIDZona", "4000", "txtIDCompania", "0", "txtNombre", "Origen J6", "txtRazonSocial", "Origen J6 SA"})
+                Assert.Contains("Información agregada", N.Html)
+                N.Abre("/LORSANIX/Catalogos/Origen_ABC.aspx?IDOrigen=J6O01")
+                Assert.Equal("", Aviso(N))
+                Assert.Equal("Origen J6|4000", N.Valor("txtNombre") & "|" & N.Valor("txtIDZona"))
+            End Sub)
+    End Sub
+
     ' PAR-01: an origin added with the key of one that exists is refused with the program's message
     ' (the page stays open) and the existing origin keeps its data.
     <Fact>
