@@ -453,4 +453,22 @@ Public Class ConfiguracionReglasTests
                     "txtIDPDF", "8903", "txtNombre", "R9 PDF Otra", "txtIDTipoPDF", "2", "txtLineasDetalle", "1")
     End Sub
 
+    ' CFG-36: la consulta de una plantilla nueva armada dos veces, y después la de salida, trae cada
+    ' tabla una sola vez.
+    <Fact>
+    Public Sub PlantillaPDFArmadaOtraVezNoRepiteTablas()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J6USR", "", "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J6USR").Abre("/LORSANIX/Catalogos/PDF_ABC.aspx?IDPDF=0")
+                N.Llena(N.Nombre("chkIDDI"), "on").Llena(N.Nombre("chknombodega"), "on").Clic(N.Nombre("cmdArmar"))
+                N.Llena(N.Nombre("chkIDDI"), "on").Llena(N.Nombre("chknombodega"), "on").Clic(N.Nombre("cmdArmar"))
+                Assert.Equal("SELECT DI.IDDocumentoIngreso,B.Nombre as NombreBodega FROM DocumentoIngreso DI Left Join Bodega B on DI.IDBodega=B.IDBodega WHERE DI.IDDocumentoIngreso='#Documento#' GROUP BY DI.IDDocumentoIngreso,B.Nombre",
+                    ConsultaArmada(N))
+                N.Llena(N.Nombre("ddlDocumento"), "1").Evento(N.Nombre("ddlDocumento"))
+                N.Llena(N.Nombre("chkIDDS"), "on").Clic(N.Nombre("cmdArmarDS"))
+                Assert.Equal("SELECT DS.IDDocumentoSalida FROM DocumentoSalida DS WHERE DS.IDDocumentoSalida='#Documento#' GROUP BY DS.IDDocumentoSalida", ConsultaArmada(N))
+            End Sub)
+    End Sub
+
 End Class
