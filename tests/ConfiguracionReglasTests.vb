@@ -471,4 +471,18 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' CFG-36: las líneas de una plantilla ofrecen en su lista de campos los campos que la plantilla guarda.
+    <Fact>
+    Public Sub LineasPDFOfrecenLosCamposDeLaPlantilla()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J6USR", "Delete From PDF Where IDPDF = 4001; Delete From DetallePDF Where IDPDF = 4001",
+            "Insert Into PDF (IDPDF, IDTipoPDF, Nombre, LineasDetalle, Campos) Values (4001, 2, 'J6 PDF', 5, 'IDDocumentoIngreso,NombreBodega')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J6USR").Abre("/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=4001&IDTipoPDF=2")
+                Dim Lista As String = Regex.Match(N.Html, "<select[^>]*id=""ddlCampos""[\s\S]*?</select>").Value
+                Assert.Contains(">IDDocumentoIngreso</option>", Lista)
+                Assert.Contains(">NombreBodega</option>", Lista)
+            End Sub)
+    End Sub
+
 End Class
