@@ -441,10 +441,11 @@ Public Class PasilloSurtido_ABC
         If Not RALDAROPrms.Valida(User.Identity.Name, Session.Item("Rol"), 1, 5, 99) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Modify mode requires all four keys to be different from "0". The extra argument
-            ' chosen here is 4 for modify and 2 for add, and 3 is used for the delete button.
-            If Not Request.QueryString.Get("IDBodega") = "0" And Not Request.QueryString.Get("IDUbicacion") = "0" _
-              And Not Request.QueryString.Get("IDCompania") = "0" And Not Request.QueryString.Get("IDProducto") = "0" Then
+            ' Any values other than all four equal to "0" mean modify mode, as in Actualiza. The
+            ' extra argument chosen here is 4 for modify and 2 for add, and 3 is used for the
+            ' delete button.
+            If Not (Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDUbicacion") = "0" _
+              And Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDProducto") = "0") Then
                 cmdAceptar.Visible = RALDAROPrms.Valida(User.Identity.Name, Session.Item("Rol"), 1, 5, 99, 4)
             Else
                 cmdAceptar.Visible = RALDAROPrms.Valida(User.Identity.Name, Session.Item("Rol"), 1, 5, 99, 2)
