@@ -414,6 +414,8 @@ Public Class PermisoBodega_Class
         Else
             oDS = ObjData.SeleccionaDB(osql, "PermisoBodega")
         End If
+        _Err = ObjData.Err
+        _ErrorStr = ObjData.ErrorStr
         If Not ObjData.err Then
             oDT = oDS.Tables(0)
             ' A null count becomes Nothing, which converts to 0 in nCuenta.
