@@ -1092,6 +1092,8 @@ Public Class PasilloSurtido_Class : Inherits EntidadGenerica_Class
         End If
 
         ' Valida si existio algun problema en la lectura de datos
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
         If Not DB.err Then
             DT = DS.Tables(0)
             If DT.Rows.Count > 0 Then
