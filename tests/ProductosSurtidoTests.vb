@@ -297,6 +297,33 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
+    ' Warehouse 4800 with the fixed-picking locations 4801 (replenished by piece, type 3) and 4802
+    ' (by set, type 1) of product J7P01, which makes piece movements.
+    Private Const PiezasJ7 As String = "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (4800, 'Bodega J7', 'Bodega J7');" &
+        " Insert Into Producto (IDCompania, IDProducto, Nombre) Values (1, 'J7P01', 'Producto J7');" &
+        " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+        " Values (4800, 4801, 4800, 1, 1, 'P1', 1, 1, 4800, 4800, 2, 2, 1, 1, 1, 100, 'J7-4801'), (4800, 4802, 4800, 1, 1, 'P1', 1, 1, 4800, 4800, 2, 2, 1, 1, 2, 100, 'J7-4802');" &
+        " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido)" &
+        " Values (4800, 4801, 1, 'J7P01', 3, 1, 2, 1, 'SI'), (4800, 4802, 1, 'J7P01', 1, 1, 2, 2, 'SI');"
+    Private Const LimpiaPiezasJ7 As String = "Delete From PasilloSurtido Where IDBodega = 4800; Delete From Ubicacion Where IDBodega = 4800; Delete From Bodega Where IDBodega = 4800;" &
+        " Delete From CriterioSurtido Where IDProducto Like 'J7%'; Delete From Producto Where IDProducto Like 'J7%'"
+
+    ' PRD-17: the piece location is not deleted either when its type box was changed on the page
+    ' before Borrar.
+    <Fact>
+    Public Sub PasilloDePiezasNoSeBorraConOtroTipoEnPantalla()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J7USR", LimpiaPiezasJ7, PiezasJ7 & CriterioSurtidoR3("J7P01", "SI"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J7USR")
+                N.Abre("/LORSANIX/Catalogos/PasilloSurtido_ABC.aspx?IDBodega=4800&IDUbicacion=4801&IDCompania=1&IDProducto=J7P01")
+                N.Llena(N.Nombre("txtIDTipoReposicion"), "2").Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("No se puede eliminar la ubicacion de pasillo de surtido", N.Html)
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDTipoReposicion From PasilloSurtido Where IDBodega = 4800 And IDUbicacion = 4801"))
+            End Sub)
+    End Sub
+
 #End Region
 
 #Region "PRD-18 Etiquetas de producto"
