@@ -324,6 +324,22 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
+    ' PRD-17: for a product that makes piece movements, a location not replenished by piece changes
+    ' to another type that is not by piece either.
+    <Fact>
+    Public Sub PasilloQueNoEsDePiezasCambiaDeTipo()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J7USR", LimpiaPiezasJ7, PiezasJ7 & CriterioSurtidoR3("J7P01", "SI"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J7USR")
+                N.Abre("/LORSANIX/Catalogos/PasilloSurtido_ABC.aspx?IDBodega=4800&IDUbicacion=4802&IDCompania=1&IDProducto=J7P01")
+                N.Llena(N.Nombre("txtIDTipoReposicion"), "2").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("No se puede modificar", N.Html)
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDTipoReposicion From PasilloSurtido Where IDBodega = 4800 And IDUbicacion = 4802"))
+            End Sub)
+    End Sub
+
 #End Region
 
 #Region "PRD-18 Etiquetas de producto"
