@@ -363,4 +363,23 @@ Public Class SeguridadTests
         End Try
     End Sub
 
+    ' SEC-04: deleting a user's warehouse permission takes the user's printer of that warehouse with it.
+    <Fact>
+    Public Sub PermisoDeBodegaBorradoQuitaLaImpresora()
+        If EnOtroDominio() Then Return
+        Const LimpiaJ7 As String = "Delete From UsuarioImpresora Where IDUsuario = 'J7P01'; Delete From Impresora Where IDImpresora = 4800;" &
+            " Delete From PermisoBodega Where IDUsuario = 'J7P01'; Delete From Usuario Where IDUsuario = 'J7P01'"
+        DatosPrueba.Corre("J7USR", LimpiaJ7, "Insert Into Impresora (IDBodega, IDImpresora, Nombre) Values (1, 4800, 'Impresora J7');" &
+            " Insert Into PermisoBodega (IDUsuario, IDBodega) Values ('J7P01', 1); Insert Into UsuarioImpresora (IDBodega, IDUsuario, IDImpresora) Values (1, 'J7P01', 4800)",
+            Sub(DB)
+                UsuarioDePrueba(DB, "J7P01", "Usuario J7", IDTipo:=1)
+                Dim N As Navegador = Navegador.Firmado("J7USR")
+                N.Abre("/LORSANIX/Catalogos/PermisoBodega_ABC.aspx?IDUsuario=J7P01&IDBodega=1")
+                N.Clic(N.Nombre("cmdBorrar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Catalogos/PermisoBodega.aspx", N.Pagina)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UsuarioImpresora Where IDUsuario = 'J7P01'"))
+            End Sub)
+    End Sub
+
 End Class
