@@ -417,6 +417,21 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
+    ' CAT-21: a yard aisle added with its area left empty is refused with a message and not stored.
+    <Fact>
+    Public Sub PasilloDeCajonSinAreaPideLaBodegaYElArea()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J7USR", "Delete From PasilloCajon Where IDPasilloCajon = 'J7A'", "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J7USR")
+                N.Abre("/LORSANIX/Catalogos/PasilloCajon_ABC.aspx?IDBodega=0&IDAreaCajon=0&IDPasilloCajon=0")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDPasilloCajon"), "J7A").Llena(N.Nombre("txtNombre"), "J7 Pasillo").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Capture la bodega y el área de cajones", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From PasilloCajon Where IDPasilloCajon = 'J7A'"))
+            End Sub)
+    End Sub
+
     ' CAT-20: yard bays from the menu: add two on the test aisle side (state and lock start as
     ' free and unlocked), find them by aisle, sort by bay both ways, open one's detail read-only,
     ' lock it from the edit page and delete it.
