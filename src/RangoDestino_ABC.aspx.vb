@@ -311,19 +311,19 @@ Public Class RangoDestino_ABC
                                Catalogos.RangoDestino) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            If Request.QueryString.Get("IDBodega") <> "0" And _
-            (Request.QueryString.Get("IDCompania") <> "0") And _
-            (Request.QueryString.Get("IDDestino") <> "0") And _
-            (Request.QueryString.Get("IDEstadoCalidad") <> "0") And _
-            (Request.QueryString.Get("IDNave") <> "0") And _
-            (Request.QueryString.Get("IDArea") <> "0") And _
-            (Request.QueryString.Get("IDSector") <> "0") And _
-            (Request.QueryString.Get("IDPasillo") <> "0") And _
-            (Request.QueryString.Get("IDLado") <> "0") And _
-            (Request.QueryString.Get("PosXi") <> "0") And _
-            (Request.QueryString.Get("PosXf") <> "0") And _
-            (Request.QueryString.Get("PosYi") <> "0") And _
-            (Request.QueryString.Get("PosYf") <> "0") Then
+            If Not (Request.QueryString.Get("IDBodega") = "0" And _
+            (Request.QueryString.Get("IDCompania") = "0") And _
+            (Request.QueryString.Get("IDDestino") = "0") And _
+            (Request.QueryString.Get("IDEstadoCalidad") = "0") And _
+            (Request.QueryString.Get("IDNave") = "0") And _
+            (Request.QueryString.Get("IDArea") = "0") And _
+            (Request.QueryString.Get("IDSector") = "0") And _
+            (Request.QueryString.Get("IDPasillo") = "0") And _
+            (Request.QueryString.Get("IDLado") = "0") And _
+            (Request.QueryString.Get("PosXi") = "0") And _
+            (Request.QueryString.Get("PosXf") = "0") And _
+            (Request.QueryString.Get("PosYi") = "0") And _
+            (Request.QueryString.Get("PosYf") = "0")) Then
                 cmdAceptar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), Sistemas.LORSANIX, SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Modificar)
             Else
                 cmdAceptar.Visible = Seguridad.Valida(User.Identity.Name, Session("Rol"), Sistemas.LORSANIX, SubSistemas.Catalogos, Catalogos.RangoDestino, Acciones.Agregar)
@@ -338,19 +338,19 @@ Public Class RangoDestino_ABC
         ValidaPermisos()
         If Not IsPostBack Then
             lblUsuario.Text = User.Identity.Name
-            If Request.QueryString.Get("IDBodega") <> "0" And _
-            (Request.QueryString.Get("IDCompania") <> "0") And _
-            (Request.QueryString.Get("IDDestino") <> "0") And _
-            (Request.QueryString.Get("IDEstadoCalidad") <> "0") And _
-            (Request.QueryString.Get("IDNave") <> "0") And _
-            (Request.QueryString.Get("IDArea") <> "0") And _
-            (Request.QueryString.Get("IDSector") <> "0") And _
-            (Request.QueryString.Get("IDPasillo") <> "0") And _
-            (Request.QueryString.Get("IDLado") <> "0") And _
-            (Request.QueryString.Get("PosXi") <> "0") And _
-            (Request.QueryString.Get("PosXf") <> "0") And _
-            (Request.QueryString.Get("PosYi") <> "0") And _
-            (Request.QueryString.Get("PosYf") <> "0") Then
+            If Not (Request.QueryString.Get("IDBodega") = "0" And _
+            (Request.QueryString.Get("IDCompania") = "0") And _
+            (Request.QueryString.Get("IDDestino") = "0") And _
+            (Request.QueryString.Get("IDEstadoCalidad") = "0") And _
+            (Request.QueryString.Get("IDNave") = "0") And _
+            (Request.QueryString.Get("IDArea") = "0") And _
+            (Request.QueryString.Get("IDSector") = "0") And _
+            (Request.QueryString.Get("IDPasillo") = "0") And _
+            (Request.QueryString.Get("IDLado") = "0") And _
+            (Request.QueryString.Get("PosXi") = "0") And _
+            (Request.QueryString.Get("PosXf") = "0") And _
+            (Request.QueryString.Get("PosYi") = "0") And _
+            (Request.QueryString.Get("PosYf") = "0")) Then
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
                 refreshCampos()
