@@ -158,7 +158,7 @@ Public Class ProductoTarea_Class
             Sql &= "   IDUbicacionFinal=" & IIf(IDUbicacionFinal = 0, "NULL", IDUbicacionFinal.ToString) & ","
         End If
         If CantidadTransito <> 0 Then
-            Sql &= "   CantidadTransito=" & IIf(CantidadTransito = 0, "NULL", CantidadTransito) & ","
+            Sql &= "   CantidadTransito=" & IIf(CantidadTransito = 0, "NULL", CantidadTransito.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         End If
         If IDEstadoTarea <> 0 Then
             Sql &= "   IDEstadoTarea=" & IIf(IDEstadoTarea = 0, "NULL", IDEstadoTarea) & ","
