@@ -422,8 +422,9 @@ Public Class PreparacionEmpaque_Class
 			Do While Not _CubicaVolumenEmpaqueExistente And Not _Err
 				VolumenPieza = CantidadXEmpacar * DatosProducto.Volumen
 				VolumenTotal = VolumenActual + VolumenPieza
-				If VolumenTolerancia <= VolumenTotal Then
+				If VolumenTolerancia >= VolumenTotal Then
 					_CubicaVolumenEmpaqueExistente = _ValidaVolumenCubicacionConDescuento(DatosProducto, DatosCriterioXEmpacar, VolumenTotal, CantidadXEmpacar, DatosEmpaque, CantidadXCubicar)
+					If Not _CubicaVolumenEmpaqueExistente Then Exit Do
 				ElseIf CantidadXEmpacar > 1 Then
 					CantidadXEmpacar = CantidadXEmpacar - 1
 					_CubicaVolumenEmpaqueExistente = False
@@ -433,10 +434,9 @@ Public Class PreparacionEmpaque_Class
 				End If
 			Loop
 			If _CubicaVolumenEmpaqueExistente Then
-				CantidadXCubicar = CantidadXCubicar - CantidadXEmpacar
 				_Err = False
 				_ErrorStr = Nothing
-			Else
+			ElseIf _Err Then
 				_Err = True
 				_ErrorStr = "No hay empaque que pueda contener la pieza de la compania y producto " & DatosProducto.IDCompania.ToString() & "," & DatosProducto.IDProducto
 			End If
@@ -512,8 +512,9 @@ Public Class PreparacionEmpaque_Class
 			Do While Not _CubicaPesoEmpaqueExistente And Not _Err
 				PesoPieza = CantidadXEmpacar * DatosProducto.Peso
 				PesoTotal = PesoActual + PesoPieza
-				If PesoTolerancia <= PesoTotal Then
+				If PesoTolerancia >= PesoTotal Then
 					_CubicaPesoEmpaqueExistente = _ValidaPesoCubicacionConDescuento(DatosProducto, DatosCriterioXEmpacar, PesoTotal, CantidadXEmpacar, DatosEmpaque, CantidadXCubicar)
+					If Not _CubicaPesoEmpaqueExistente Then Exit Do
 				ElseIf CantidadXEmpacar > 1 Then
 					CantidadXEmpacar = CantidadXEmpacar - 1
 					_CubicaPesoEmpaqueExistente = False
@@ -549,9 +550,9 @@ Public Class PreparacionEmpaque_Class
 			_CubicaVolumenEmpaqueNuevo = True
 			Select Case DatosProducto.IDTipoMovimiento
 				Case TipoMovimiento.TarimaCompleta
-					CantidadXCubicar = DatosProducto.Cantidad - DatosProducto.CajaXConjunto
+					CantidadXCubicar = CantidadXCubicar - DatosProducto.CajaXConjunto
 				Case TipoMovimiento.CajaCompleta
-					CantidadXCubicar = DatosProducto.Cantidad - DatosProducto.UnidadXCaja
+					CantidadXCubicar = CantidadXCubicar - DatosProducto.UnidadXCaja
 				Case TipoMovimiento.Pieza
 					CantidadXCubicar = 0
 			End Select
@@ -563,7 +564,7 @@ Public Class PreparacionEmpaque_Class
 			Do While Not _CubicaVolumenEmpaqueNuevo And Not _Err
 				VolumenPieza = CantidadXEmpacar * DatosProducto.Volumen
 				VolumenTotal = VolumenActual + VolumenPieza
-				If VolumenTolerancia <= VolumenTotal Then
+				If VolumenTolerancia >= VolumenTotal Then
 					DatosEmpaque.Volumen = VolumenTotal
 					DatosEmpaque.CantidadXEmpacar = CantidadXEmpacar
 					_CubicaVolumenEmpaqueNuevo = True
@@ -605,9 +606,9 @@ Public Class PreparacionEmpaque_Class
 			_CubicaPesoEmpaqueNuevo = True
 			Select Case DatosProducto.IDTipoMovimiento
 				Case TipoMovimiento.TarimaCompleta
-					CantidadXCubicar = DatosProducto.Cantidad - DatosProducto.CajaXConjunto
+					CantidadXCubicar = CantidadXCubicar - DatosProducto.CajaXConjunto
 				Case TipoMovimiento.CajaCompleta
-					CantidadXCubicar = DatosProducto.Cantidad - DatosProducto.UnidadXCaja
+					CantidadXCubicar = CantidadXCubicar - DatosProducto.UnidadXCaja
 				Case TipoMovimiento.Pieza
 					CantidadXCubicar = 0
 			End Select
@@ -619,7 +620,7 @@ Public Class PreparacionEmpaque_Class
 			Do While Not _CubicaPesoEmpaqueNuevo And Not _Err
 				PesoPieza = CantidadXEmpacar * DatosProducto.Peso
 				PesoTotal = PesoActual + PesoPieza
-				If PesoTolerancia <= PesoTotal Then
+				If PesoTolerancia >= PesoTotal Then
 					DatosEmpaque.Peso = PesoTotal
 					DatosEmpaque.CantidadXEmpacar = CantidadXEmpacar
 					_CubicaPesoEmpaqueNuevo = True
@@ -695,6 +696,7 @@ Public Class PreparacionEmpaque_Class
 		_DetalleTareaEmpaque.IDEmbarque = _DetalleEmbarque.IDEmbarque
 		_DetalleTareaEmpaque.IDDetalleEmbarque = _DetalleEmbarque.IDDetalleEmbarque
 		_DetalleTareaEmpaque.CantidadXEmpacar = 0
+		_DetalleTareaEmpaque.Agrega()
 		If Not _DetalleTareaEmpaque.Err Then
 			_Err = False
 			_ErrorStr = Nothing
@@ -728,9 +730,9 @@ Public Class PreparacionEmpaque_Class
 	''' and volume.
 	''' </summary>
 	Private Sub _AgregaEmpaque(ByVal DatosProducto As EProducto)
+		_Empaque.Reinicia()
 		_Empaque.IDEmpaque = _SecuenciaEmpaque(DatosProducto)
 		If Not _Err Then
-			_Empaque.Reinicia()
 			_Empaque.IDTipoEmpaque = _DatosTipoEmpaque.IDTipoEmpaque
 			_Empaque.IDEstadoEmpaque = EstadoEmpaque.EnProceso
 			_Empaque.Nombre = _DatosTipoEmpaque.Nombre
@@ -785,6 +787,7 @@ Public Class PreparacionEmpaque_Class
 		DatosEmpaque.Inicializa()
 		DatosEmpaque.IDTarea = sIDTarea
 		DatosEmpaque.IDEmpaque = sIDEmpaque
+		DatosEmpaque.IDCompania = _Embarque.IDCompania
 		DatosEmpaque.IDProducto = sIDProducto
 		DatosEmpaque.Lote = sLote
 		DatosEmpaque.IDEstadoCalidad = sIDEstadoCalidad
@@ -829,7 +832,14 @@ Public Class PreparacionEmpaque_Class
 					If bRc Then
 						' The task detail row is written before the package totals. Both writes
 						' take their values from the same DatosEmpaque.
-						_ModificaDetalleTareaEmpaque(DatosEmpaque)
+						If DatosEmpaque.IDTarea <> DatosProducto.IDTarea Then
+							DatosEmpaque.IDTarea = DatosProducto.IDTarea
+							_Empaque.IDEmpaque = DatosEmpaque.IDEmpaque
+							_AgregaDetalleTareaEmpaque(DatosProducto)
+						End If
+						If Not _Err Then
+							_ModificaDetalleTareaEmpaque(DatosEmpaque)
+						End If
 						If Not _Err Then
 							_ModificaEmpaque(DatosEmpaque)
 						End If
