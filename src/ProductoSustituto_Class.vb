@@ -22,8 +22,8 @@ Public Class ProductoSustituto_Class
             Return _Comando
         End Get
         Set(ByVal Value As Object)
-            ' Nothing in this class sets _EsTransaccion back to False, so once a command is
-            ' assigned the object stays bound to it.
+            ' Once a command is assigned the object stays bound to it until a ProcesaBloque
+            ' block ends or is rolled back.
             _Comando = Value
             _EsTransaccion = True
         End Set
@@ -616,7 +616,7 @@ Public Class ProductoSustituto_Class
 
         If FinTransaccion = "NO" Then    ' no es final de transaccion
             ' Assigning Comando also sets _EsTransaccion, so every later call on this object
-            ' runs on that command, even outside ProcesaBloque.
+            ' runs on that command until the block ends or is rolled back.
             Comando = TransaccionDB.cmd 'preparamos comando para transaccion multiple
             Select Case bTipoOperacion
                 Case TipoOperacion.Agrega
@@ -630,11 +630,13 @@ Public Class ProductoSustituto_Class
         End If
         If FinTransaccion = "SI" Then
             _Procesa()
+            _EsTransaccion = False
         Else
             ' A failed middle step rolls the whole transaction back at once, so the caller
             ' must not send the closing "SI" call after it.
             If _Err Then
                 _Rollback()
+                _EsTransaccion = False
             End If
         End If
     End Sub
