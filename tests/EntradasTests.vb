@@ -66,6 +66,25 @@ Public Class EntradasTests
             Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 1"))
         End Sub)
     End Sub
+    ' ENT-01: a document of total receipt (condition 1) with two lines is received line by line: once
+    ' line 1 is received whole and the document is partly received, line 2 is received too.
+    <Fact>
+    Public Sub IngresoTotalRecibeLaSegundaLinea()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J1USR", DatosPrueba.LimpiaRecepcionEnAnden("J1", 2500), DatosPrueba.RecepcionEnAnden("J1", 2500) &
+            " Update ConfiguracionIngreso Set IDNivelImpresion = 1 Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 2500;" &
+            " Insert Into RecepcionDoctoIngreso (IDRecepcionTransporte, IDDocumentoIngreso) Values ('J1RT1', 'J1DI2');" &
+            " Insert Into DocumentoIngreso (IDDocumentoIngreso, IDBodega, IDCompania, IDTipoIngreso, IDEstadoIngreso, IDProcedencia, IDOrigen, IDCondicionIngreso) Values ('J1DI2', 1, 1, 2500, 1, 2, 'J1PROV', 1);" &
+            " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida, IDEstadoIngreso) Values ('J1DI2', 1, 'J1P1', 1, 10, 0, 1), ('J1DI2', 2, 'J1P1', 1, 10, 0, 1)",
+            Sub(DB)
+                For Linea As Integer = 1 To 2
+                    Dim Ingreso As New Ingreso_Class
+                    Ingreso.CreaIngresoDetalle("J1DI2", Linea, 1, "J1USR", 1, "A", -1, 2500, Nothing, Nothing, Nothing, 0, Nothing, Nothing, Nothing, Nothing, Nothing, 10, 1, 1, Nothing, Nothing, 1, 10)
+                    Assert.False(Ingreso.Err, Ingreso.ErrorStr)
+                Next
+                Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'J1DI2'"))
+            End Sub)
+    End Sub
     ' ENT-01: the receiving page refuses what the receipt type's configuration does not allow, and
     ' makes no pallet: more than its maximum quantity a reception, and no expiry date where it is asked.
     <Fact>
