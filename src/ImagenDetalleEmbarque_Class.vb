@@ -70,7 +70,7 @@ Public Class ImagenDetalleEmbarque_Class
         strSQL = "UPDATE ImagenEmbarque"
         strSQL = strSQL & " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL = strSQL & " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & " FechaHora            = '" & FechaHora.ToString & "',"
+        strSQL = strSQL & " FechaHora            = '" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
         strSQL = strSQL & " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL = strSQL & " WHERE IDDetalleEmbarque     = " & IDDetalleEmbarque.ToString
         strSQL = strSQL & " AND IDEmbarque       = '" & Replace(IDEmbarque, "'", "''") & "'"
