@@ -83,7 +83,7 @@ Public Class ImagenProducto_Class
         strSQL = "UPDATE ImagenProducto"
         strSQL = strSQL & " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL = strSQL & " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & " FechaHora            = '" & FechaHora.ToString & "',"
+        strSQL = strSQL & " FechaHora            = '" & FechaHora.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
         strSQL = strSQL & " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL = strSQL & " WHERE IDCompania     = " & IDCompania.ToString
         strSQL = strSQL & " AND IDProducto       = '" & Replace(IDProducto, "'", "''") & "'"
