@@ -17,9 +17,8 @@ Public Class ImagenUsuario_Class
         strSQL = "INSERT INTO ImagenUsuario(IDUsuario, IDImagen, IDServidor,"
         strSQL &= " IDDirectorioArchivo, FechaHora, Observacion)"
         ' Single quotes are doubled so text values stay inside their quoted literals. FechaHora is
-        ' written with ToString in the current culture's format, so the database must read that
-        ' text as a date.
-        strSQL &= " VALUES ('" & Replace(IDUsuario, "'", "''") & "'," & IDImagen.ToString & "," & IDServidor.ToString & "," & IDDirectorioArchivo.ToString & ",'" & FechaHora.ToString & "','" & Replace(Observacion, "'", "''") & "')"
+        ' written as 'yyyyMMdd HH:mm:ss', whatever the current culture.
+        strSQL &= " VALUES ('" & Replace(IDUsuario, "'", "''") & "'," & IDImagen.ToString & "," & IDServidor.ToString & "," & IDDirectorioArchivo.ToString & ",'" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Observacion, "'", "''") & "')"
         dDB.EjecutaDB(strSQL, True)
 
         _Err = dDB.Err
@@ -52,7 +51,7 @@ Public Class ImagenUsuario_Class
         strSQL = "UPDATE ImagenUsuario"
         strSQL &= " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL &= " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL &= " FechaHora            = '" & FechaHora.ToString & "',"
+        strSQL &= " FechaHora            = '" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
         strSQL &= " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL &= " WHERE IDUsuario      = '" & Replace(IDUsuario, "'", "''") & "'"
         strSQL &= " AND IDImagen = " & IDImagen.ToString
