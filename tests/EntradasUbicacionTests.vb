@@ -196,6 +196,31 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
+    ' ENT-09 ent_IngresoUbicacionRecepcionPartida: 5 units of J1P1 entered into location 2501 in boxes
+    ' of 2.5, one box a pallet, make two full pallets of 2.5 each, so the stock holds all 5.
+    <Fact>
+    Public Sub IngresoUbicacionConCajaFraccionariaGuardaTodaLaCantidad()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J1USR", LimpiaRecepcion("J1", "25"), Recepcion("J1", "25") & ";" & Criterio("J1") &
+            " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 2501, 2500, 1, 1, 'P1', 1, 1, 2500, 2500, 1, 2, 1, 2, 1, 100, 'RACK-J1');" &
+            " Insert Into VariablesPC (IDUsuario, NombreVariable, Valor) Values ('J1USR', 'IDProducto', 'J1P1')",
+            Sub(DB)
+                Try
+                    Dim N As Navegador = Navegador.Firmado("J1USR")
+                    N.Abre("/LORSANIX/Entradas/ent_IngresoUbicacionRecepcionPartida.aspx?IDBodega=1&IDCompania=1&IDUbicacion=2501&IDTipoIngreso=2500&IDOrigen=J1PROV&Cantidad=5&IDDestino=&IDClaseMotivoAjuste=&IDMotivoAjuste=")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Llena(N.Nombre("txtCajaXConjunto"), "1").Llena(N.Nombre("txtUnidadXCaja"), "2.5").Clic(N.Nombre("cmdAceptar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDBodega = 1 And IDUbicacion = 2501 And IDProducto = 'J1P1'"))
+                    Assert.Equal("5", DB.ObtienePrimerDato("Select Sum(Inventario) From InventarioBodega Where IDBodega = 1 And IDCompania = 1 And IDProducto = 'J1P1'"))
+                Finally
+                    EtiquetaEnCola("J1USRIngreso25000.txt")
+                    DB.EjecutaQuery("Delete From VariablesPC Where IDUsuario = 'J1USR'")
+                End Try
+            End Sub)
+    End Sub
+
     ' ENT-09 ent_IngresoUbicacion: a quantity that is not a number, and (with the receipt type asking
     ' for an adjustment reason) an entry with no reason, open no entry window.
     <Fact>
