@@ -352,6 +352,40 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
+    ' INV-02: location 2900 (its pallet of 6 moved out) counted with 10 pieces of J4P1, whose build is
+    ' 3 boxes of 2.5: closing the product as the adjust pop-up closes it (pallet creation) makes pallets
+    ' of 2.5 and 7.5, and the warehouse stock of J4P1 goes from 6 to 16: no piece lost to a full pallet
+    ' rounded down.
+    <Fact>
+    Public Sub CierreInventarioCiclicoCreaTarimasConCajasFraccionadas()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Quita As String = DatosMovimiento.BorraInventario(2900, "J4") & DatosMovimiento.BorraTarima(2900, "J4", "J4USR")
+        DB.EjecutaQuery(Quita)
+        Try
+            DB.EjecutaQuery(DatosMovimiento.Tarima(2900, "J4", "J4USR") & DatosMovimiento.Inventario(2900, "J4") & DatosMovimiento.SecuenciasInventario(2900, "J4", 2900, "J4C") & ";" &
+                DatosPrueba.ConfiguracionIngreso(1, 1, 1, 1, "NO", 2900) & "; Update Armado Set CajaXConjunto = 3, UnidadXCaja = 2.5 Where IDArmado = 2900;" &
+                " Update Conjunto Set IDUbicacion = 2901 Where IDConjunto = 'J4T1'")
+            Dim Transaccion As Object = Nothing
+            Dim Inventario As New Inventario_Class
+            Inventario.IniciaInventarioCiclico(2900, 2900, "SI", "NO", Transaccion)
+            Assert.False(Inventario.Err, Inventario.ErrorStr)
+            Inventario.IniciaInventarioCiclico(2900, 2900, "NO", "SI", Transaccion)
+            Assert.False(Inventario.Err, Inventario.ErrorStr)
+            Dim Conteo As New InventarioCiclico_Class
+            Conteo.PreparaInventarioUbicacion(2900, 2900, "J4USR")
+            Conteo.RegistraProducto(2900, 2900, 1, "J4P1", 10, Nothing, "0", "0")
+            Conteo.CierraConteoUbicacion(2900, 2900, "J4USR")
+            Assert.Equal(Nothing, Conteo.ErrorStr)
+            Inventario = New Inventario_Class
+            Inventario.CierraInventarioCiclicoPorUbicacionProducto(2900, 1, "J4USR", 1, 1, "J4O", 2900, "J4P1", 1, "A", 2900, "", "", "", 0, Nothing, Nothing, 10, "", 1, 4, "", "", Nothing)
+            Assert.False(Inventario.Err, Inventario.ErrorStr)
+            Assert.Equal("16", DB.ObtienePrimerDato("Select Inventario From InventarioBodega Where IDBodega = 2900 And IDProducto = 'J4P1'"))
+        Finally
+            DB.EjecutaQuery(Quita)
+        End Try
+    End Sub
+
     ' INV-02: the second version of the close page (opened by its address: nothing links it) closes
     ' location 6600 counted with 4 pieces: pallet S9T1 goes from 6 to 4 pieces.
     <Fact>
