@@ -383,6 +383,24 @@ Public Class RadioInventarioTests
               End Sub, 3700)
     End Sub
 
+    ' RF-35: a label of 15 characters with the pallet prefix and a date but letters where the number
+    ' goes (a misread scan) is refused as not a pallet label, instead of breaking the count.
+    <Fact>
+    Public Sub InventarioRechazaEtiquetaConConsecutivoNoNumerico()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim Quita As String = DatosMovimiento.BorraInventario(2901, "J4") & DatosMovimiento.BorraBodega(2901, "J4", Nothing)
+        DB.EjecutaQuery(Quita)
+        Try
+            DB.EjecutaQuery(DatosMovimiento.Bodega(2901, "J4", Nothing) & DatosMovimiento.SecuenciasInventario(2901, "J4", 2901, "J4"))
+            Dim Inventario As New Inventario_Class
+            Assert.False(Inventario.ValidaEtiqueta("J4RF", 2901, 1, "J420240101ABCDE", 1))
+            Assert.Equal("El formato de la etiqueta no corresponde a una  secuencia de conjunto", Inventario.ErrorStr)
+        Finally
+            DB.EjecutaQuery(Quita)
+        End Try
+    End Sub
+
     ' RF-35: with the warehouse counting more than once, all four counts are offered; a location ready
     ' for its first count is refused to the second (accepted: back to the location; Cancelar: back to
     ' the counts). Closing the location (Cerrar Ubicación, confirmed
