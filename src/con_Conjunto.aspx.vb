@@ -52,6 +52,8 @@ Public Class con_Conjunto
                 ' With no saved layout, the visible column indexes and headers are joined with
                 ' commas for the configuration dialog. For example, if columns 0 and 2 are
                 ' visible, txtPosiciones becomes "0,2".
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     If DGDatos.Columns(i).Visible Then
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
