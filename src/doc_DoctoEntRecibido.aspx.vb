@@ -214,6 +214,8 @@ Partial Public Class doc_DoctoEntRecibido
             Else
                 ' With no saved configuration, every column index and header is listed in these
                 ' text boxes, in grid order.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(i).HeaderText.Trim, ",")
