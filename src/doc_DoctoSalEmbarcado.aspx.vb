@@ -171,6 +171,8 @@ Public Class doc_DoctoSalEmbarcado
             Else
                 ' When the user has no saved layout, every column index and header text is passed
                 ' on with a comma separator. Both lists follow the grid's column order.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For intPos = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(intPos), ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(intPos).HeaderText.Trim, ",")
