@@ -60,6 +60,8 @@ Public Class emb_ListaSurtido
                     i = i + 1
                 Next
             Else
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CType(i, String), ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, CType(DGDatos.Columns(i).HeaderText.Trim, String), ",")
