@@ -96,6 +96,8 @@ Public Class emb_SurtidoPorAnden
                 ' With no saved layout, every column index and header is passed to ConcatenaCadena
                 ' with a comma separator. For example, a three-column grid yields positions 0, 1
                 ' and 2.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, i, ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(i).HeaderText.Trim, ",")
