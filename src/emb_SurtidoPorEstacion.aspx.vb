@@ -58,6 +58,8 @@ Public Class emb_SurtidoPorEstacion
                 Else
                     ' With no saved layout, the column positions and header texts are gathered,
                     ' presumably for the configuration screen.
+                    txtPosiciones.Text = Nothing
+                    txtNombreColumnas.Text = Nothing
                     For i = 0 To DGDatos.Columns.Count - 1
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
                         txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(i).HeaderText.Trim, ",")
