@@ -58,6 +58,8 @@ Public Class ent_ReporteAcuseReciboXDocto
                 Next
             Else
                 '	No se hay ningun registro con esa vista
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(i).HeaderText.Trim, ",")
