@@ -189,6 +189,8 @@ Public Class inv_InventarioCiclicoHist
                 Next
             Else
                 'No existe reporte configurado, entonces se carga la tabla de parametros para configurar el nuevo reporte
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For liInt = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(liInt), ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(liInt).HeaderText.Trim, ",")
