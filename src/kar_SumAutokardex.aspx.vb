@@ -56,7 +56,9 @@ Partial Public Class kar_SumAutoKardex
                 Next
             Else
                 ' With no saved layout, this lists every column's index and header, comma
-                ' separated. It appends to whatever the boxes already hold.
+                ' separated.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
                     txtNombreColumnas.Text = ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(i).HeaderText.Trim, ",")
