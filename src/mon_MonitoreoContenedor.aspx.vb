@@ -108,6 +108,8 @@ Public Class mon_MonitoreoContenedor
                     n += 1
                 Next
             Else
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For n = 0 To DGDatos.Columns.Count - 1
                     If DGDatos.Columns(n).Visible = True Then
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(n), ",")
