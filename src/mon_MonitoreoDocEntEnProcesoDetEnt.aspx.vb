@@ -80,6 +80,8 @@ Public Class mon_MonitoreoDocEntEnProcesoDetEnt
 
             Else
                 'Si no hay registro crea uno con las opciones por default
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For _conta = 0 To DGDatos.Columns.Count - 1
                     If DGDatos.Columns(_conta).Visible = True Then
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(_conta), ",")
