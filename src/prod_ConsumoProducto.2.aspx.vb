@@ -223,6 +223,8 @@ Public Class prod_ConsumoProductoEstadistico
             Else
                 ' With no saved configuration, the visible column indexes and headers are
                 ' collected as comma-separated lists in txtPosiciones and txtNombreColumnas.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For I = 0 To Me.DGDatos.Columns.Count - 1
                     If Me.DGDatos.Columns(I).Visible Then
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, I, ",")
