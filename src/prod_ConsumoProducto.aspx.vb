@@ -138,9 +138,11 @@ Partial Class prod_ConsumoProducto
                     i = i + 1
                 Next
             Else
-                ' With no saved layout, the visible column positions and header texts are appended
-                ' to txtPosiciones and txtNombreColumnas as comma lists. This seeds the column
+                ' With no saved layout, the visible column positions and header texts are listed
+                ' in txtPosiciones and txtNombreColumnas as comma lists. This seeds the column
                 ' configuration.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For i = 0 To DGDatos.Columns.Count - 1
                     If DGDatos.Columns(i).Visible = True Then
                         txtPosiciones.Text = ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
