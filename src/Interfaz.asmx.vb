@@ -82,13 +82,15 @@ Public Class Interfaz
                                             General_ModuleWS.ErrorInterfaz(1, miListaDocumentoIngreso(i).DetalleIngresoImportacion(j).DistribucionIngresoImportacion(k).ErrorStr & ErrorPrueba, False)
                                             Err = "3 : " & miListaDocumentoIngreso(i).DetalleIngresoImportacion(j).DistribucionIngresoImportacion(k).ErrorStr
                                             miListaDocumentoIngreso(i).Elimina()
+                                            Exit For
                                         End If
                                     Next
                                 End If
                             End If
+                            If Err <> "1" Then Exit For
                         Next
-                        If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
                     End If
+                    If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
                 Next
             End If
         Catch ex As Exception
@@ -135,8 +137,8 @@ Public Class Interfaz
                             Exit For
                         End If
                     Next
-                    If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
                 End If
+                If Err <> "1" AndAlso ErrFallo Is Nothing Then ErrFallo = Err
             Next
 
         Catch ex As Exception
