@@ -93,8 +93,8 @@ Public Class ServiciosTests
     End Sub
 
     ' WS-01 Interfaz.asmx RegresaIDDocumentoSalida: the next outbound document number of the warehouse's
-    ' sequence (prefix, today's date, number) on the day the sequence started; on a later day the
-    ' sequence starts again from its first value.
+    ' sequence (prefix, today's date, number) on the day the sequence started; on a later day, also
+    ' the same day of the month a year later, the sequence starts again from its first value.
     <Fact>
     Public Sub InterfazRegresaElSiguienteDocumentoDeSalida()
         If EnOtroDominio() Then Return
@@ -111,24 +111,8 @@ Public Class ServiciosTests
             DB.EjecutaQuery("Update SecuenciaDocumentoSalida Set FechaInicioSecuencia = '" & Today.AddDays(-1).ToString("yyyy-MM-dd") & "' Where IDBodega = 2100")
             Assert.Equal("W" & Today.ToString("yyyyMMdd") & "000007", Resultado("RegresaIDDocumentoSalida", ServicioPrueba.Llama(Interfaz, "RegresaIDDocumentoSalida", Cuerpo)))
             Assert.Equal("7 " & Today.ToString("yyyy-MM-dd"), DB.ObtienePrimerDato("Select Concat(Secuencia, ' ', Date(FechaInicioSecuencia)) From SecuenciaDocumentoSalida Where IDBodega = 2100"))
-        Finally
-            DB.EjecutaQuery(Limpia)
-        End Try
-    End Sub
-
-    ' WS-01: a sequence started on the same day of the month a year ago starts again from its first
-    ' value today.
-    <Fact>
-    Public Sub SecuenciaDeSalidaDeOtroMesConElMismoDiaEmpiezaDeNuevo()
-        If EnOtroDominio() Then Return
-        Dim DB As New DBNew_Class
-        Dim Limpia As String = "Delete From SecuenciaDocumentoSalida Where IDBodega = 2600; " & DatosMovimiento.BorraBodega(2600, "J2", Nothing)
-        DB.EjecutaQuery(Limpia)
-        Try
-            DB.EjecutaQuery(DatosMovimiento.Bodega(2600, "J2", Nothing) &
-                " Insert Into SecuenciaDocumentoSalida (IDBodega, IDCompania, IDPeriodoSecuencia, Secuencia, FechaInicioSecuencia, Prefijo, ValorInicial)" &
-                " Values (2600, 1, 2600, 41, '" & Today.AddYears(-1).ToString("yyyy-MM-dd") & "', 'W', 7)")
-            Assert.Equal("W" & Today.ToString("yyyyMMdd") & "000007", Resultado("RegresaIDDocumentoSalida", ServicioPrueba.Llama(Interfaz, "RegresaIDDocumentoSalida", "<IDBodega>2600</IDBodega><IDCompania>1</IDCompania>")))
+            DB.EjecutaQuery("Update SecuenciaDocumentoSalida Set FechaInicioSecuencia = '" & Today.AddYears(-1).ToString("yyyy-MM-dd") & "' Where IDBodega = 2100")
+            Assert.Equal("W" & Today.ToString("yyyyMMdd") & "000007", Resultado("RegresaIDDocumentoSalida", ServicioPrueba.Llama(Interfaz, "RegresaIDDocumentoSalida", Cuerpo)))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
