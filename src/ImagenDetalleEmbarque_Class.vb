@@ -40,7 +40,7 @@ Public Class ImagenDetalleEmbarque_Class
         strSQL = strSQL & " VALUES ('" & Replace(IDEmbarque, "'", "''") & "'," & IDDetalleEmbarque.ToString & ","
         strSQL = strSQL & IDImagen.ToString & "," & IDServidor.ToString & ","
         strSQL = strSQL & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & "'" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','"
+        strSQL = strSQL & FormateaFechaHora(FechaHora) & ",'"
         strSQL = strSQL & Replace(Observacion, "'", "''") & "')"
 
         objBD.EjecutaDB(strSQL)
@@ -70,7 +70,7 @@ Public Class ImagenDetalleEmbarque_Class
         strSQL = "UPDATE ImagenEmbarque"
         strSQL = strSQL & " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL = strSQL & " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & " FechaHora            = '" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
+        strSQL = strSQL & " FechaHora            = " & FormateaFechaHora(FechaHora) & ","
         strSQL = strSQL & " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL = strSQL & " WHERE IDDetalleEmbarque     = " & IDDetalleEmbarque.ToString
         strSQL = strSQL & " AND IDEmbarque       = '" & Replace(IDEmbarque, "'", "''") & "'"
