@@ -49,7 +49,7 @@ Public Class ImagenProducto_Class
         strSQL = strSQL & " VALUES (" & IDCompania.ToString & ",'" & Replace(IDProducto, "'", "''") & "',"
         strSQL = strSQL & IDImagen.ToString & "," & IDServidor.ToString & ","
         strSQL = strSQL & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & "'" & FechaHora.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Observacion, "'", "''") & "')"
+        strSQL = strSQL & FormateaFechaHora(FechaHora) & ",'" & Replace(Observacion, "'", "''") & "')"
 
         o_tdb.EjecutaDB(strSQL)
 
@@ -83,7 +83,7 @@ Public Class ImagenProducto_Class
         strSQL = "UPDATE ImagenProducto"
         strSQL = strSQL & " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL = strSQL & " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL = strSQL & " FechaHora            = '" & FechaHora.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
+        strSQL = strSQL & " FechaHora            = " & FormateaFechaHora(FechaHora) & ","
         strSQL = strSQL & " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL = strSQL & " WHERE IDCompania     = " & IDCompania.ToString
         strSQL = strSQL & " AND IDProducto       = '" & Replace(IDProducto, "'", "''") & "'"
