@@ -43,7 +43,7 @@ Public Class ImagenRecepcionTransporte_Class
         strSQL += IDImagen.ToString & ","
         strSQL += IDServidor.ToString & ","
         strSQL += IDDirectorioArchivo.ToString & ","
-        strSQL += "'" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Observacion, "'", "''") & "')"
+        strSQL += FormateaFechaHora(FechaHora) & ",'" & Replace(Observacion, "'", "''") & "')"
         strSQL = db.EjecutaDB(strSQL)
         ' The result is reported through _Err and _ErrorStr, copied from db after the
         ' statement runs.
@@ -77,7 +77,7 @@ Public Class ImagenRecepcionTransporte_Class
         strSQL = "UPDATE ImagenRecepcionTransporte"
         strSQL += " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL += " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL += " FechaHora            = '" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
+        strSQL += " FechaHora            = " & FormateaFechaHora(FechaHora) & ","
         strSQL += " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL += " WHERE IDRecepcionTransporte      = '" & Replace(IDRecepcionTransporte, "'", "''") & "'"
         strSQL += " AND IDImagen = " & IDImagen.ToString
