@@ -18,7 +18,7 @@ Public Class ImagenUsuario_Class
         strSQL &= " IDDirectorioArchivo, FechaHora, Observacion)"
         ' Single quotes are doubled so text values stay inside their quoted literals. FechaHora is
         ' written as 'yyyyMMdd HH:mm:ss', whatever the current culture.
-        strSQL &= " VALUES ('" & Replace(IDUsuario, "'", "''") & "'," & IDImagen.ToString & "," & IDServidor.ToString & "," & IDDirectorioArchivo.ToString & ",'" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "','" & Replace(Observacion, "'", "''") & "')"
+        strSQL &= " VALUES ('" & Replace(IDUsuario, "'", "''") & "'," & IDImagen.ToString & "," & IDServidor.ToString & "," & IDDirectorioArchivo.ToString & "," & FormateaFechaHora(FechaHora) & ",'" & Replace(Observacion, "'", "''") & "')"
         dDB.EjecutaDB(strSQL, True)
 
         _Err = dDB.Err
@@ -51,7 +51,7 @@ Public Class ImagenUsuario_Class
         strSQL = "UPDATE ImagenUsuario"
         strSQL &= " SET IDServidor       = " & IDServidor.ToString & ","
         strSQL &= " IDDirectorioArchivo  = " & IDDirectorioArchivo.ToString & ","
-        strSQL &= " FechaHora            = '" & FechaHora.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "',"
+        strSQL &= " FechaHora            = " & FormateaFechaHora(FechaHora) & ","
         strSQL &= " Observacion          = '" & Replace(Observacion, "'", "''") & "'"
         strSQL &= " WHERE IDUsuario      = '" & Replace(IDUsuario, "'", "''") & "'"
         strSQL &= " AND IDImagen = " & IDImagen.ToString
