@@ -69,10 +69,7 @@ Public Class IngresoTransaccion_ABC
         Try
             oIngresoTransaccion.IDTipoIngreso = CType(txtIDTipoIngreso.Text, Integer)
             oIngresoTransaccion.IDTipoTransaccion = CType(txtIDTipoTransaccion.Text, Integer)
-        Catch ex As InvalidCastException
-            Common_Class.DisplayError(Me, "Los identificadores deben ser números enteros", False)
-            Exit Sub
-        Catch ex As OverflowException
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             Common_Class.DisplayError(Me, "Los identificadores deben ser números enteros", False)
             Exit Sub
         End Try
