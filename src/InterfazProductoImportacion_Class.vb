@@ -922,8 +922,6 @@ Public Class InterfazProductoImportacion_Class
                                     ' Read apart from the chain: a file without this key leaves it empty.
                                     _VerificaLoteInterno = _
                                     Persistencia_Class._LeerConfiguracion(System.Configuration.ConfigurationSettings.AppSettings.GetValues("InterfazConfig").GetValue(0), "VerificaLoteInterno")
-                                End If
-                                If Not _Err Then
                                     _VerificaArmado = _
                                     _ValorConfiguracionInterfaz("VerificaArmado", TipoIntercambio.CatalogoProductoImportacion)
                                     If Not _Err Then
