@@ -22,8 +22,6 @@ Public Class Interfaz
         Dim ErrFallo As String = Nothing
 
         Try
-            i = 0
-
             For i = 0 To miListaDocumentoIngreso.Count - 1
                 miListaDocumentoIngreso(i).IDCompania = General_ModuleWS.ReferenciaValor(1, "IDCompania", miListaDocumentoIngreso(i).IDCompania, General_ModuleWS.OpcionReferencia.VALORWMS)
                 miListaDocumentoIngreso(i).IDBodega = General_ModuleWS.ReferenciaValor(1, "IDBodega", miListaDocumentoIngreso(i).IDBodega, General_ModuleWS.OpcionReferencia.VALORWMS)
