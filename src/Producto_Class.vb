@@ -849,9 +849,6 @@ Public Class Producto_Class
                 If stRes <> "1" Then
                     _Err = True
                     _ErrorStr = stRes
-                Else
-                    _Err = False
-                    _ErrorStr = Nothing
                 End If
             End If
         Else
@@ -947,9 +944,6 @@ Public Class Producto_Class
                 If stRes <> "1" Then
                     _Err = True
                     _ErrorStr = stRes
-                Else
-                    _Err = False
-                    _ErrorStr = Nothing
                 End If
             End If
         Else
