@@ -437,7 +437,6 @@ Public Class PreparacionEmpaque_Class
 				_Err = False
 				_ErrorStr = Nothing
 			ElseIf _Err Then
-				_Err = True
 				_ErrorStr = "No hay empaque que pueda contener la pieza de la compania y producto " & DatosProducto.IDCompania.ToString() & "," & DatosProducto.IDProducto
 			End If
 		End If
