@@ -107,7 +107,7 @@ Public Class Preingreso_Class
                         _Folio += 1
                         cSQL += "INSERT INTO Preingreso(IDDocumentoIngreso,IDDetalleIngreso,IDCompania,Folio)"
                         ' Single quotes are doubled so the ID stays a valid string literal.
-                        cSQL += "VALUES('" + Replace(IDDocumentoIngreso, "'", "''") + "'," + IDDetalleIngreso.ToString + "," & IDCompania & ",@Base+" + (_Folio - _FolioInicial + 1).ToString + ")" + vbCrLf
+                        cSQL += "VALUES('" + Replace(IDDocumentoIngreso, "'", "''") + "'," + IDDetalleIngreso.ToString + "," & IDCompania & ",@Base+" + _nCuantos.ToString + ")" + vbCrLf
                     Next
 
                     cSQL += "      SELECT 'EXITO'As Mensaje, @Base As Base"
