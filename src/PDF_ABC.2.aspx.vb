@@ -89,10 +89,12 @@ Partial Class PDF_ABC
             From.Text += " Left Join Origen O on DI.IDOrigen=O.IDOrigen"
         End If
 
-        ' This condition must include NombreProd and NombreEdoCal. The P and EC joins below
-        ' reference DetI, so the detail join has to exist and come first.
+        ' This condition must include NombreProd, NombreEdoCal and the TC boxes. The P and EC
+        ' joins and the TC join below reference DetI, so the detail join has to exist and come first.
         If chkIDDetDI.Checked Or chkIDProducto.Checked Or chkLFab.Checked Or chkLProv.Checked Or chkCantPedida.Checked Or chkCantRec.Checked Or chkObsDet.Checked Or chkNota1Det.Checked Or chkNota2Det.Checked Or chkIDEdoCal.Checked Or _
-            chkNombreProd.Checked Or chkNombreEdoCal.Checked Then
+            chkNombreProd.Checked Or chkNombreEdoCal.Checked Or _
+            chkConjunto.Checked Or chkFechaHora.Checked Or chkIDUsuario.Checked Or chkIDEstadoCalidadTC.Checked Or chkIDProductoTC.Checked Or chkLoteInternoTC.Checked Or chkLoteFabricanteTC.Checked Or chkLoteProveedorTC.Checked Or chkCantidadTC.Checked Or chkObservacionTC.Checked Or _
+            chkNota1TC.Checked Or chkNota2TC.Checked Or chkPedimento.Checked Or chkFechaPedimento.Checked Then
             ' Detail lines match on both document and company, not on the document ID alone.
             From.Text += " Left Join DetalleIngreso DetI on DI.IDDocumentoIngreso=DetI.IDDocumentoIngreso and DI.IDCompania=DetI.IDCompania "
         End If
@@ -111,9 +113,6 @@ Partial Class PDF_ABC
             ' Current and historical rows are combined with UNION ALL, which keeps duplicate rows.
             ' Both tables are read with Select *, so they need matching column lists for the union
             ' to run. Only transaction type 2 rows are taken.
-            If Not From.Text.Contains(" DetI ") Then
-                From.Text += " Left Join DetalleIngreso DetI on DI.IDDocumentoIngreso=DetI.IDDocumentoIngreso and DI.IDCompania=DetI.IDCompania "
-            End If
             From.Text += " Left Join (Select * from Transconjunto  where idTipoTransaccion=2"
             From.Text += "  union all"
             ' The join condition uses DetI, so this block has to be appended after the detail
