@@ -355,10 +355,8 @@ Partial Public Class prod_ProductividadUsuarioTransaccion
         Me.DGDatos.CurrentPageIndex = e.NewPageIndex
 
         If ViewState("CampoOrdena") IsNot Nothing Then
-            Dim sCampoOrdena As String = CStr(ViewState("CampoOrdena"))
             lblSort.Text = CStr(ViewState("SortPrevio"))
-            refreshGrid(sCampoOrdena)
-            ViewState("CampoOrdena") = sCampoOrdena
+            refreshGrid(CStr(ViewState("CampoOrdena")))
         Else
             refreshGrid()
         End If
