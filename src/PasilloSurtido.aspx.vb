@@ -24,7 +24,7 @@ Public Class PasilloSurtido
         Dim ds As DataSet
         With RH
             ' lblSort gets the full default list, which no single header expression matches, so
-            ' the first click on any header always sorts ascending.
+            ' the first click on any header sorts ascending while no column sort was chosen.
             .CampoOrdena = "PS.IDBodega, PS.IDUbicacion, PS.IDCompania, PS.IDProducto"
             If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
