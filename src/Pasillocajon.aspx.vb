@@ -25,7 +25,7 @@ Public Class PasilloCajon
         'Lableamos el Campo de Ordenamiento 
         oCls.CampoOrdena = "P.IDBodega, P.IDAreaCajon, IDPasilloCajon"
         ' lblSort holds the full default order, which no single column's sort expression equals,
-        ' so the first column click always sorts ascending.
+        ' so the first column click sorts ascending while no column sort was chosen.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oCls.CampoOrdena
         oCls.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
