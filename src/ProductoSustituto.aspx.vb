@@ -29,7 +29,7 @@ Public Class ProductoSustituto
         Dim GralDB As New ProductoSustituto_Class
         GralDB.CampoOrdena = "PS.IDDestino, PS.IDCompania, PS.IDProductoBase, PS.IDProductoSustituto"
         ' This combined string never equals a single header's sort expression, so the next header
-        ' click always sorts ascending.
+        ' click sorts ascending while no column sort was chosen.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = GralDB.CampoOrdena
         GralDB.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
