@@ -39,7 +39,7 @@ Public Class RangoTipoContenedor
         ' Inicia que campo se usaria para el ordenamiento
         obRangoTipoContenedor.CampoOrdena = "RTC.IDBodega, RTC.IDCompania, RTC.IDTipoContenedor"
         ' lblSort gets the whole default list, which matches no column's SortExpression, so the
-        ' next header click always sorts ascending.
+        ' next header click sorts ascending while no column sort was chosen.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obRangoTipoContenedor.CampoOrdena
         obRangoTipoContenedor.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
