@@ -36,7 +36,7 @@ Public Class Sector
         objs.CampoOrdena = "S.IDBodega, S.IDNave, S.IDArea, IDSector"
 
         ' The label holds the full key list, which never equals a single column name, so the first
-        ' column click after this always sorts ascending.
+        ' column click after this sorts ascending while no column sort was chosen.
         If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objs.CampoOrdena
         objs.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
