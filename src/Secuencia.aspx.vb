@@ -77,8 +77,8 @@ Partial Class Secuencia
 
         ' Clase() is evaluated once here, so every setting below goes to the same instance.
         With Clase()
-            ' This default never equals a grid SortExpression, so the first column click always
-            ' sorts ascending.
+            ' This default never equals a grid SortExpression, so the first column click sorts
+            ' ascending while no column sort was chosen.
             .CampoOrdena = "S.IDBodega, S.IDCompania"
             If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
             .TipoOrdena = "ASC"
