@@ -344,17 +344,14 @@ Public Class DoctoMovtoInternoExportacion_Class
         Else
             Ds = Db.SeleccionaDB(SQL, "DocumentoIngresoExportacion")
         End If
+        _Err = Db.Err
+        _ErrorStr = Db.ErrorStr
         If Not Db.err Then
-            _Err = Db.Err
-            _ErrorStr = Db.ErrorStr
             Dt = Ds.Tables(0)
             If Dt.Rows.Count > 0 Then
                 ' A NULL count becomes Nothing, which converts to 0 in the Integer.
                 nRegistros = IIf(Dt.Rows(0).IsNull("nRegistros"), Nothing, Dt.Rows(0).Item("nRegistros"))
             End If
-        Else
-            _Err = Db.Err
-            _ErrorStr = Db.ErrorStr
         End If
 
         'LIMPIA VARIABLES
