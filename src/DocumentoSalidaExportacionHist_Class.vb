@@ -273,9 +273,9 @@ Public Class DocumentoSalidaExportacionHist_Class
         Else
             Dataset = objDB.SeleccionaDB(strSQL, "DocumentoSalidaExportacionHist")
         End If
+        _Err = objDB.Err
+        _ErrorStr = objDB.ErrorStr
         If Not objDB.err Then
-            _Err = objDB.Err
-            _ErrorStr = objDB.ErrorStr
             Tabla = Dataset.Tables(0)
             With Tabla
                 If .Rows.Count > 0 Then
@@ -283,9 +283,6 @@ Public Class DocumentoSalidaExportacionHist_Class
                     nRegistros = IIf(.Rows(0).IsNull("nRegistros"), Nothing, .Rows(0)("nRegistros"))
                 End If
             End With
-        Else
-            _Err = objDB.Err
-            _ErrorStr = objDB.ErrorStr
         End If
         If Not Dataset Is Nothing Then
             Dataset.Dispose()
