@@ -597,18 +597,15 @@ Public Class DocumentoSalidaExportacion_Class
             oDs = nConn.SeleccionaDB(strSQL, "DocumentoSalidaExportacion")
         End If
 
+        ' _Err and _ErrorStr are copied after every count, whether it succeeds or fails.
+        _Err = nConn.Err
+        _ErrorStr = nConn.ErrorStr
         If Not nConn.err Then
-            _Err = nConn.Err
-            _ErrorStr = nConn.ErrorStr
             oDt = oDs.Tables(0)
             If oDt.Rows.Count > 0 Then
                 ' A NULL count becomes Nothing, which reads as 0 once stored in an Integer.
                 vReg = IIf(oDt.Rows(0).IsNull("nRegistros"), Nothing, oDt.Rows(0).Item("nRegistros"))
             End If
-        Else
-            ' _Err and _ErrorStr are copied here when the count fails.
-            _Err = nConn.Err
-            _ErrorStr = nConn.ErrorStr
         End If
 
         If Not (oDs Is Nothing) Then
