@@ -491,17 +491,14 @@ Public Class DocumentoIngresoExportacion_Class
             oDataSet = cConn.SeleccionaDB(cSQL, "DocumentoIngresoExportacion")
         End If
 
+        _Err = cConn.Err
+        _ErrorStr = cConn.ErrorStr
         If Not cConn.err Then
-            _Err = cConn.Err
-            _ErrorStr = cConn.ErrorStr
             oDataTable = oDataSet.Tables(0)
             If oDataTable.Rows.Count > 0 Then
                 ' A null count becomes 0 through the Integer conversion.
                 nRegistros = IIf(oDataTable.Rows(0).IsNull("nRegistros"), Nothing, oDataTable.Rows(0).Item("nRegistros"))
             End If
-        Else
-            _Err = cConn.Err
-            _ErrorStr = cConn.ErrorStr
         End If
 
         ' The DataSet is disposed here because only the count is returned to the caller.
