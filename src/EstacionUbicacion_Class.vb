@@ -695,9 +695,9 @@ Public Class EstacionUbicacion_Class
         End If
 
         ' The outcome is copied on success and on failure, as in the other methods.
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
         If Not DB.err Then
-            _Err = DB.Err
-            _ErrorStr = DB.ErrorStr
             dtb = dts.Tables(0)
 
             If dtb.Rows.Count > 0 Then
@@ -706,10 +706,6 @@ Public Class EstacionUbicacion_Class
                 nRegs = IIf(dtb.Rows(0).IsNull("nRegistros"), Nothing, dtb.Rows(0).Item("nRegistros"))
 
             End If
-        Else
-            _Err = DB.Err
-            _ErrorStr = DB.ErrorStr
-
         End If
 
         '--------------------------------------------------------
