@@ -272,16 +272,18 @@ Public Class EtiquetaEmpaque_Class
     ''' label.
     ''' </summary>
     Private Function _ConsultaPorIDEmbarqueExcluyendoEmpaques() As String
+        Dim Lista As String = _ListaEtiquetas()
+        Dim Excluye As String = If(Lista.Trim = "", "", " AND A.EtiquetaMaestra NOT IN (" & Lista & ")")
         Return "SELECT A.EtiquetaMaestra, A.IDBodega, B.Nombre AS NombreBodega, A.IDEmbarque, SUM(A.CantidadSurtida) AS CantidadSurtida" & _
         " FROM RegistroSurtido AS A WITH (NOLOCK) LEFT OUTER JOIN Bodega AS B WITH (NOLOCK) ON A.IDBodega = B.IDBodega" & _
         " WHERE A.IDEmbarque = '" & Replace(IDEmbarque, "'", "''") & "'" & _
-        If(_ListaEtiquetas().Trim = "", "", " AND A.EtiquetaMaestra NOT IN (" & _ListaEtiquetas() & ")") & _
+        Excluye & _
         " GROUP BY A.EtiquetaMaestra, A.IDBodega, B.Nombre, A.IDEmbarque" & _
         " UNION" & _
         " SELECT A.EtiquetaMaestra AS EtiquetaEmpaque, A.IDBodega, B.Nombre AS NombreBodega, A.IDEmbarque, SUM(A.CantidadSurtida) AS CantidadSurtida" & _
         " FROM HistRegistroSurtido AS A WITH (NOLOCK) LEFT OUTER JOIN Bodega AS B WITH (NOLOCK) ON A.IDBodega = B.IDBodega" & _
         " WHERE A.IDEmbarque = '" & Replace(IDEmbarque, "'", "''") & "'" & _
-        If(_ListaEtiquetas().Trim = "", "", " AND A.EtiquetaMaestra NOT IN (" & _ListaEtiquetas() & ")") & _
+        Excluye & _
         " GROUP BY A.EtiquetaMaestra, A.IDBodega, B.Nombre, A.IDEmbarque"
     End Function
 
