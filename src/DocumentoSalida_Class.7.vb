@@ -99,16 +99,14 @@ Partial Public Class DocumentoSalida_Class
         cad &= " WHERE DS.IDDocumentoSalida IN (SELECT DISTINCT DS.IDDocumentoSalida FROM DetalleSalida AS DS CROSS JOIN DetalleEmbarque AS DE"
         cad &= " WHERE (DS.IDEmbarque = DE.IDEmbarque"
         cad &= " AND DS.IDDetalleEmbarque = DE.IDDetalleEmbarque"
-        ' The shipment filters are repeated in the OR branch. Lines with no shipment satisfy it
-        ' only when IDEmbarque and IDDetalleEmbarque add no filter.
+        ' The shipment filters sit inside the first branch. The OR branch for lines with no
+        ' shipment is added only when IDEmbarque and IDDetalleEmbarque add no filter.
         If Me.IDEmbarque <> Nothing Then cad &= " AND DS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "'"
         If Me.IDDetalleEmbarque <> 0 Then cad &= " AND DS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
         cad &= " AND DE.IDEstadoEmbarque < 7)"
+        If Me.IDEmbarque = Nothing AndAlso Me.IDDetalleEmbarque = 0 Then cad &= " OR (DS.IDEmbarque IS NULL AND DS.IDDetalleEmbarque IS NULL AND DS.IDMotivoCancelacion IS NULL)"
         ' This closes the subquery, so from here DS again means DocumentoSalida.
-        cad &= " OR (DS.IDEmbarque IS NULL AND DS.IDDetalleEmbarque IS NULL AND DS.IDMotivoCancelacion IS NULL"
-        If Me.IDEmbarque <> Nothing Then cad &= " AND DS.IDEmbarque = '" & Replace(Me.IDEmbarque, "'", "''") & "'"
-        If Me.IDDetalleEmbarque <> 0 Then cad &= " AND DS.IDDetalleEmbarque = " & Me.IDDetalleEmbarque.ToString
-        cad &= ") )"
+        cad &= " )"
         If Me.IDBodega <> 0 Then cad &= " AND DS.IDBodega = " & Me.IDBodega.ToString
         If Me.IDCompania <> 0 Then cad &= " AND DS.IDCompania = " & Me.IDCompania.ToString
         If Me.IDEquipo <> 0 Then cad &= " AND EDS.IDEquipo = " & Me.IDEquipo.ToString
