@@ -166,7 +166,7 @@ Partial Class doc_DoctoEntradaXDevolucion
 
         ' With no warehouse, or a non-numeric one, the description is cleared and the grid is left
         ' as it is.
-        If txtBodegaID.Text <> Nothing AndAlso IsNumeric(txtBodegaID.Text) Then
+        If IsNumeric(txtBodegaID.Text) Then
             txtBodegaDesc.Text = Bodega_Class.readIndex(CType(txtBodegaID.Text, Long))
             If _CampoOrdena = Nothing Then
                 refreshGrid()
