@@ -322,9 +322,8 @@ Public Class DocumentoIngresoImport_Class
         For cont = 0 To lista.Count - 1
             narchivo = "SELECT IDDocumentoIngreso FROM DocumentoIngreso where IDDocumentoIngreso='" & SqlTexto(lista(cont).IDDocumentoIngreso) & "'"
             DataW.ObtienePrimerUltimoDato(narchivo)
-            If DataW.PrimerValorConsulta = Nothing Then
-                ' A missing document adds nothing and keeps the IDs already collected.
-            Else
+            ' A missing document adds nothing and keeps the IDs already collected.
+            If DataW.PrimerValorConsulta <> Nothing Then
                 If ValidaDocumentoIngreso = "" Then ValidaDocumentoIngreso = " El Documento ya existe "
 
                 ValidaDocumentoIngreso = ValidaDocumentoIngreso & lista(cont).IDDocumentoIngreso & ","
