@@ -91,7 +91,7 @@ Partial Public Class DetalleSalida_Class
                         " 	LEFT JOIN EstadoEmpaque EE ON DS.IDEstadoEmpaque = EE.IDEstadoEmpaque " & _
                         " 	LEFT JOIN EstadoCarga EC ON DS.IDEstadoCarga = EC.IDEstadoCarga " & _
                         " 	LEFT JOIN Procedencia P ON DS.IDProcedencia = P.IDProcedencia " & _
-                        " WHERE  DS.IDDocumentoSalida = '" & Strings.Replace(IDDocumentoSalida, "'", "''") & "'" & _
+                        " WHERE  DS.IDDocumentoSalida = '" & TextoSQL(IDDocumentoSalida) & "'" & _
                         " 	AND ((DS.IDEmbarque is null and DS.IDDetalleEmbarque is null) " & _
                         " 		   OR(DS.IDEmbarque IS NOT NULL AND DS.IDDetalleEmbarque IS NOT NULL " & _
                         " 		        AND IDEmbarque + STR(IDDetalleEmbarque) IN ( SELECT IDEmbarque + STR(IDDetalleEmbarque) FROM DetalleEmbarque WHERE IDEstadoEmbarque = 2 " & _
@@ -237,7 +237,7 @@ Partial Public Class DetalleSalida_Class
         cadena += " DesgloseDetalleTareaSurtido AS DDTS ON DetS.IDDocumentoSalida = DDTS.IDDocumentoSalida AND DetS.IDDetalleSalida = DDTS.IDDetalleSalida AND "
         cadena += " DetS.IDSubDetalleSalida = DDTS.IDSubDetalleSalida"
 
-        cadena += " WHERE DetS.IDDocumentoSalida = '" + Strings.Replace(IDDocumentoSalida, "'", "''") + "'"
+        cadena += " WHERE DetS.IDDocumentoSalida = '" + TextoSQL(IDDocumentoSalida) + "'"
         cadena += " AND DetS.IDDetalleSalida = " + IDDetalleSalida.ToString
         cadena += " AND DetS.IDSubDetalleSalida = " + IDSubDetalleSalida.ToString
 
@@ -332,7 +332,7 @@ Partial Public Class DetalleSalida_Class
         cadena = cadena & " EstadoEmbarque AS EE ON DetE.IDEstadoEmbarque = EE.IDEstadoEmbarque"
 
 
-        cadena = cadena & " WHERE DetS.IDDocumentoSalida  = '" + Strings.Replace(IDDocumentoSalida, "'", "''") + "'"
+        cadena = cadena & " WHERE DetS.IDDocumentoSalida  = '" + TextoSQL(IDDocumentoSalida) + "'"
 
         cadena = cadena & " UNION ALL "
 
@@ -344,7 +344,7 @@ Partial Public Class DetalleSalida_Class
         cadena = cadena & " Producto AS P ON DetS.IDCompania = P.IDCompania AND DetS.IDProducto = P.IDProducto INNER JOIN"
         cadena = cadena & " Procedencia AS Proce ON DetS.IDProcedencia = Proce.IDProcedencia"
 
-        cadena = cadena & " WHERE DetS.IDDocumentoSalida  = '" + Strings.Replace(IDDocumentoSalida, "'", "''") + "'"
+        cadena = cadena & " WHERE DetS.IDDocumentoSalida  = '" + TextoSQL(IDDocumentoSalida) + "'"
 
         cadena = cadena & " AND DetS.IDEmbarque IS NULL"
         cadena = cadena & " AND DetS.IDDetalleEmbarque IS NULL"
@@ -378,7 +378,7 @@ Partial Public Class DetalleSalida_Class
         cadena = cadena & " AND CantidadAsignada IS NOT NULL"
         cadena = cadena & " AND CantidadAsignada > 0"
         cadena = cadena & " AND IDMotivoCancelacion IS NULL"
-        cadena = cadena + " AND DetS.IDDocumentoSalida  = '" + Strings.Replace(IDDocumentoSalida, "'", "''") + "'"
+        cadena = cadena + " AND DetS.IDDocumentoSalida  = '" + TextoSQL(IDDocumentoSalida) + "'"
 
         cadena = cadena & " UNION ALL "
 
@@ -396,7 +396,7 @@ Partial Public Class DetalleSalida_Class
         cadena = cadena & " AND CantidadAsignada IS NOT NULL"
         cadena = cadena & " AND CantidadAsignada > 0"
         cadena = cadena & " AND IDMotivoCancelacion IS NULL"
-        cadena = cadena + " AND DetS.IDDocumentoSalida = '" + Strings.Replace(IDDocumentoSalida, "'", "''") + "'"
+        cadena = cadena + " AND DetS.IDDocumentoSalida = '" + TextoSQL(IDDocumentoSalida) + "'"
 
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cadena = cadena & " ORDER BY DetS.IDDocumentoSalida, DetS.IDDetalleSalida, DetS.IDSubdetalleSalida"
