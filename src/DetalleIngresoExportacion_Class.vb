@@ -509,16 +509,13 @@ Public Class DetalleIngresoExportacion_Class
             CuentaDataSet = DB.SeleccionaDB(sSQL, "DetalleIngresoExportacion")
         End If
 
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
         If Not DB.err Then
-            _Err = DB.Err
-            _ErrorStr = DB.ErrorStr
             CuentaDataTable = CuentaDataSet.Tables(0)
             If CuentaDataTable.Rows.Count > 0 Then
                 nRegistros = IIf(CuentaDataTable.Rows(0).IsNull("nRegistros"), Nothing, CuentaDataTable.Rows(0).Item("nRegistros"))
             End If
-        Else
-            _Err = DB.Err
-            _ErrorStr = DB.ErrorStr
         End If
         If CuentaDataSet IsNot Nothing Then
             CuentaDataSet.Dispose()
