@@ -411,17 +411,14 @@ Public Class DetalleIngresoImportacion_Class
         Else
             objDatos = objConn.SeleccionaDB(strSQL, "DetalleIngresoImportacion")
         End If
+        _Err = objConn.Err
+        _ErrorStr = objConn.ErrorStr
         If Not objConn.err Then
-            _Err = objConn.Err
-            _ErrorStr = objConn.ErrorStr
             objTabla = objDatos.Tables(0)
             If objTabla.Rows.Count > 0 Then
                 ' A NULL count gives Nothing, which becomes 0 in the Integer.
                 nRegistros = IIf((objTabla.Rows(0).IsNull("nRegistros")), Nothing, objTabla.Rows(0)("nRegistros"))
             End If
-        Else
-            _Err = objConn.Err
-            _ErrorStr = objConn.ErrorStr
         End If
         If objDatos IsNot Nothing Then
             objDatos.Dispose()
