@@ -476,17 +476,14 @@ Public Class DetalleIngresoRecibido_Class
             dtsEntidad = objDB.SeleccionaDB(strSQL, "DetalleIngresoRecibido")
         End If
         ' _Err and _ErrorStr are copied from the database object on both success and failure.
+        _Err = objDB.Err
+        _ErrorStr = objDB.ErrorStr
         If Not objDB.err Then
-            _Err = objDB.Err
-            _ErrorStr = objDB.ErrorStr
             dtbEntidad = dtsEntidad.Tables(0)
             If dtbEntidad.Rows.Count > 0 Then
                 ' A NULL count becomes Nothing, which converts to 0 in the Integer.
                 nRegistros = IIf(dtbEntidad.Rows(0).IsNull("nRegistros"), Nothing, dtbEntidad.Rows(0)("nRegistros"))
             End If
-        Else
-            _Err = objDB.Err
-            _ErrorStr = objDB.ErrorStr
         End If
 
         If Not dtsEntidad Is Nothing Then
