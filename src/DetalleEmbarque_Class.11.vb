@@ -188,17 +188,7 @@ Partial Public Class DetalleEmbarque_Class
 
     Private Function _CuentaEstadoEmbarqueEstadoSurtido() As String
 
-        Dim STR_Qry As String
-
-        STR_Qry = " SELECT Count(*) AS nRegistros"
-        STR_Qry = STR_Qry & " FROM DetalleEmbarque DE,Embarque E"
-        STR_Qry = STR_Qry & " WHERE DE.IDEmbarque = E.IDEmbarque"
-        STR_Qry = STR_Qry & " AND E.IDBodega = " & IDBodega.ToString
-        STR_Qry = STR_Qry & " AND E.IDCompania = " & IDCompania.ToString
-        STR_Qry = STR_Qry & " AND DE.IDEstadoEmbarque = " & IDEstadoEmbarque.ToString
-        STR_Qry = STR_Qry & " AND DE.IDEstadoSurtido = " & IDEstadoSurtido.ToString
-
-        _CuentaEstadoEmbarqueEstadoSurtido = STR_Qry
+        _CuentaEstadoEmbarqueEstadoSurtido = _CuentaEstadoEmbarque() & " AND DE.IDEstadoSurtido = " & IDEstadoSurtido.ToString
 
     End Function
 
