@@ -11,6 +11,8 @@ command -v mariadbd >/dev/null || need="$need mariadb-server"
 if [ -n "$need" ]; then apt-get update -q && apt-get install -y -q $need || exit 1; fi
 mkdir -p /tmp/lorsanix/config /tmp/lorsanix/etiquetas /tmp/lorsanix/packinglist /tmp/lorsanix/easywms /tmp/lorsanix/basculas /tmp/lorsanix/adjuntos /tmp/lorsanix/temp /tmp/lorsanix/tarifas /tmp/lorsanix/xml ../src/PDF
 cp ../src/InterfazConfig.xml /tmp/lorsanix/config/InterfazConfig.xml
+# A run starts from the data of db/: with no database running, the data an earlier run left is removed.
+(echo > /dev/tcp/127.0.0.1/1433) 2>/dev/null || (echo > /dev/tcp/127.0.0.1/3306) 2>/dev/null || rm -rf /tmp/lorsanix-mariadb
 bash ../stubs/SqlServer/start.sh || exit 1
 bash ../stubs/start-outside.sh || exit 1
 dotnet build -nologo -v q LORSANIX.Tests.vbproj || exit 1
