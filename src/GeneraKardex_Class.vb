@@ -544,6 +544,17 @@ Public Class GeneraKardex_Class
 
 	End Function
 
+	' Moves the entry just appended at iUltimo back until Arreglo is in the order of Llave again,
+	' which the binary searches of the _BuscaEnKardex functions rely on.
+	Private Shared Sub _MueveAOrden(Of T)(ByVal Arreglo As T(), ByVal iUltimo As Integer, ByVal Llave As Func(Of T, String))
+		Do While iUltimo > 0 AndAlso String.Compare(Llave(Arreglo(iUltimo - 1)), Llave(Arreglo(iUltimo))) > 0
+			Dim Temporal As T = Arreglo(iUltimo - 1)
+			Arreglo(iUltimo - 1) = Arreglo(iUltimo)
+			Arreglo(iUltimo) = Temporal
+			iUltimo = iUltimo - 1
+		Loop
+	End Sub
+
     Private Function _BuscaEnCreaKardexSalida(ByVal sIDProducto As String, ByVal iIDTipoSalida As Integer, ByVal iIDTipoTransaccion As Integer, ByVal dCantidad As Double) As Boolean
 
         Dim iLimpieza As Integer
@@ -605,13 +616,7 @@ Public Class GeneraKardex_Class
 
 				_ArregloKardexSalida(iUBound).Asigna(sIDProducto, iIDTipoSalida, iIDTipoTransaccion, dCantidad, sTipo)
 
-				Dim iInserta As Integer = CInt(iUBound)
-				Do While iInserta > 0 AndAlso String.Compare(_ArregloKardexSalida(iInserta - 1).IDProductoTipoSalidaTipoTransaccion, _ArregloKardexSalida(iInserta).IDProductoTipoSalidaTipoTransaccion) > 0
-					Dim KardexSalidaTemporal As KardexSalida = _ArregloKardexSalida(iInserta - 1)
-					_ArregloKardexSalida(iInserta - 1) = _ArregloKardexSalida(iInserta)
-					_ArregloKardexSalida(iInserta) = KardexSalidaTemporal
-					iInserta = iInserta - 1
-				Loop
+				_MueveAOrden(_ArregloKardexSalida, CInt(iUBound), Function(K) K.IDProductoTipoSalidaTipoTransaccion)
 
 				_BuscaEnCreaKardexSalida = True
 			End If
@@ -712,13 +717,7 @@ Public Class GeneraKardex_Class
 
 				_ArregloKardexAjuste(iUBound).Asigna(sIDProducto, iIDTipoTransaccion, dCantidad, sTipo)
 
-				Dim iInserta As Integer = CInt(iUBound)
-				Do While iInserta > 0 AndAlso String.Compare(_ArregloKardexAjuste(iInserta - 1).IDProductoTipoTransaccion, _ArregloKardexAjuste(iInserta).IDProductoTipoTransaccion) > 0
-					Dim KardexAjusteTemporal As KardexAjuste = _ArregloKardexAjuste(iInserta - 1)
-					_ArregloKardexAjuste(iInserta - 1) = _ArregloKardexAjuste(iInserta)
-					_ArregloKardexAjuste(iInserta) = KardexAjusteTemporal
-					iInserta = iInserta - 1
-				Loop
+				_MueveAOrden(_ArregloKardexAjuste, CInt(iUBound), Function(K) K.IDProductoTipoTransaccion)
 
 				_BuscaEnCreaKardexAjuste = True
 
@@ -826,13 +825,7 @@ Public Class GeneraKardex_Class
 
 				_ArregloKardexIngreso(iUBound).Asigna(sIDProducto, iIDTipoIngreso, iIDTipoTransaccion, dCantidad, sTipo)
 
-				Dim iInserta As Integer = CInt(iUBound)
-				Do While iInserta > 0 AndAlso String.Compare(_ArregloKardexIngreso(iInserta - 1).IDProductoTipoIngresoTipoTransaccion, _ArregloKardexIngreso(iInserta).IDProductoTipoIngresoTipoTransaccion) > 0
-					Dim KardexIngresoTemporal As KardexIngreso = _ArregloKardexIngreso(iInserta - 1)
-					_ArregloKardexIngreso(iInserta - 1) = _ArregloKardexIngreso(iInserta)
-					_ArregloKardexIngreso(iInserta) = KardexIngresoTemporal
-					iInserta = iInserta - 1
-				Loop
+				_MueveAOrden(_ArregloKardexIngreso, CInt(iUBound), Function(K) K.IDProductoTipoIngresoTipoTransaccion)
 
 				_BuscaEnCreaKardexIngreso = True
 			End If
