@@ -248,7 +248,7 @@ Public Class RangoTipoContenedor_ABC
         If Not Permiso.Valida(User.Identity.Name, CInt(Session.Item("Rol")), 1, 5, 211) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            If Request.QueryString.Get("IDBodega") <> "0" And Request.QueryString.Get("IDCompania") <> "0" And Request.QueryString.Get("IDTipoContenedor") <> "0" And Request.QueryString.Get("IDNave") <> "0" And Request.QueryString.Get("IDArea") <> "0" And Request.QueryString.Get("IDSector") <> "0" And Request.QueryString.Get("IDPasillo") <> "0" And Request.QueryString.Get("IDLado") <> "0" And Request.QueryString.Get("PosXi") <> "0" And Request.QueryString.Get("PosXf") <> "0" And Request.QueryString.Get("PosYi") <> "0" And Request.QueryString.Get("PosYf") <> "0" Then
+            If Not (Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDTipoContenedor") = "0" And Request.QueryString.Get("IDNave") = "0" And Request.QueryString.Get("IDArea") = "0" And Request.QueryString.Get("IDSector") = "0" And Request.QueryString.Get("IDPasillo") = "0" And Request.QueryString.Get("IDLado") = "0" And Request.QueryString.Get("PosXi") = "0" And Request.QueryString.Get("PosXf") = "0" And Request.QueryString.Get("PosYi") = "0" And Request.QueryString.Get("PosYf") = "0") Then
                 cmdAceptar.Visible = Permiso.Valida(User.Identity.Name, CInt(Session.Item("Rol")), 1, 5, 211, 4)
             Else
                 cmdAceptar.Visible = Permiso.Valida(User.Identity.Name, CInt(Session.Item("Rol")), 1, 5, 211, 2)
@@ -266,7 +266,7 @@ Public Class RangoTipoContenedor_ABC
 
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name
-            If Request.QueryString.Get("IDBodega") <> "0" And Request.QueryString.Get("IDCompania") <> "0" And Request.QueryString.Get("IDTipoContenedor") <> "0" And Request.QueryString.Get("IDNave") <> "0" And Request.QueryString.Get("IDArea") <> "0" And Request.QueryString.Get("IDSector") <> "0" And Request.QueryString.Get("IDPasillo") <> "0" And Request.QueryString.Get("IDLado") <> "0" And Request.QueryString.Get("PosXi") <> "0" And Request.QueryString.Get("PosXf") <> "0" And Request.QueryString.Get("PosYi") <> "0" And Request.QueryString.Get("PosYf") <> "0" Then
+            If Not (Request.QueryString.Get("IDBodega") = "0" And Request.QueryString.Get("IDCompania") = "0" And Request.QueryString.Get("IDTipoContenedor") = "0" And Request.QueryString.Get("IDNave") = "0" And Request.QueryString.Get("IDArea") = "0" And Request.QueryString.Get("IDSector") = "0" And Request.QueryString.Get("IDPasillo") = "0" And Request.QueryString.Get("IDLado") = "0" And Request.QueryString.Get("PosXi") = "0" And Request.QueryString.Get("PosXf") = "0" And Request.QueryString.Get("PosYi") = "0" And Request.QueryString.Get("PosYf") = "0") Then
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
                 refreshCampos()

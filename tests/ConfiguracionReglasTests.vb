@@ -84,6 +84,24 @@ Public Class ConfiguracionReglasTests
             "Select Prioridad From RangoTipoContenedor Where IDBodega = 8900 And IDTipoContenedor = 8920", "", "IDTipoContenedor=8920", "8920", "R9 TC 20")
     End Sub
 
+    ' CFG-31: un rango que empieza en la posición 0 se abre por su liga en modo de cambio, con su
+    ' prioridad, y el cambio de prioridad se guarda.
+    <Fact>
+    Public Sub RangoTipoContenedorEnPosicionCeroSeCambia()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaRangosTipoContenedorR9, BodegaR9 & " Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (8920, 'R9 TC 20');" &
+            " Insert Into RangoTipoContenedor (IDBodega, IDCompania, IDTipoContenedor, IDNave, IDArea, IDSector, IDPasillo, IDLado, PosXI, PosXF, PosYI, PosYF, Prioridad)" &
+            " Values (8900, 1, 8920, 8900, 1, 1, 'R9P', 1, 0, 5, 1, 3, 4);",
+            Sub(DB)
+                Dim N As Navegador = DesdeElMenu(UsuarioR9, "Rangos de ubicación por tipo de contenedor", "RangoTipoContenedor", Menu)
+                Busca(N, "IDTipoContenedor", "8920")
+                SigueLiga(N, "RangoTipoContenedor_ABC.aspx?IDBodega=8900&amp;IDCompania=1&amp;IDTipoContenedor=8920&amp;IDNave=8900&amp;IDArea=1&amp;IDSector=1&amp;IDPasillo=R9P&amp;IDLado=1&amp;PosXi=0&amp;PosXf=5&amp;PosYi=1&amp;PosYf=3")
+                Assert.Equal("4", N.Valor("txtPrioridad"))
+                LlenaYAcepta(N, {"txtPrioridad", "9"})
+                Assert.Equal("9", DB.ObtienePrimerDato("Select Prioridad From RangoTipoContenedor Where IDBodega = 8900 And IDTipoContenedor = 8920"))
+            End Sub)
+    End Sub
+
     ' Desde el menú de sistema, la lista Lista de rangos de la bodega 8900 (Alta sus once rangos)
     ' busca la bodega, ordena por Columna (nombres Prefijo 01 a 11) en ambos sentidos y pagina de
     ' diez; se agrega por su _ABC (AltaUrl) el rango de Campos con prioridad 7, que Consulta lee como
