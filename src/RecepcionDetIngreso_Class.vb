@@ -372,6 +372,8 @@ Public Class RecepcionDetIngreso_Class
                 _ComboSeleccion = "IDRecepcionTransporte"
             Case TipoBusqueda.IDDocumentoIngreso
                 _ComboSeleccion = "IDDocumentoIngreso"
+            Case TipoBusqueda.IDDetalleIngreso
+                _ComboSeleccion = "IDDetalleIngreso"
         End Select
     End Function
     Private Sub _Reinicia()
@@ -481,12 +483,15 @@ Public Class RecepcionDetIngreso_Class
         _Err = dbLocal.Err
         _ErrorStr = dbLocal.ErrorStr
     End Sub
-    Private Sub _EliminaDesglose()
+    Private Sub _EliminaDesglose(ByVal TipoEliminacion As TipoElimina)
         Dim dbLocal = TipoDB("strConnSQL")
         Dim sSQL As String
 
         sSQL = "DELETE FROM DesgloseIngresoFactura"
         sSQL &= " WHERE IDRecepcionTransporte = '" & Replace(IDRecepcionTransporte, "'", "''") & "'"
+        If TipoEliminacion = TipoElimina.PorDoctoRecepcion Then
+            sSQL &= " AND IDDocumentoIngreso = '" & Replace(IDDocumentoIngreso, "'", "''") & "'"
+        End If
 
         If _EsTransaccion Then
             dbLocal.EjecutaDB(sSQL, Comando)
@@ -507,7 +512,7 @@ Public Class RecepcionDetIngreso_Class
         _Elimina()
     End Sub
     Public Sub Elimina(ByVal TipoEliminacion As TipoElimina)
-        _EliminaDesglose()
+        _EliminaDesglose(TipoEliminacion)
         _Elimina(TipoEliminacion)
     End Sub
     Public Sub Modifica()
