@@ -394,7 +394,7 @@ Partial Public Class RegistroSurtido_Class
 
     Cadena = " SELECT  RS.IDCompania, RS.IDProducto, P.Nombre AS NombreProducto, SUM(RS.CantidadSurtida) AS CantidadSurtida, SUM(ISNULL(RS.CantidadCargada, 0)) "
     Cadena = Cadena & " AS CantidadCargada"
-    Cadena = Cadena & " FROM RegistroSurtido AS RS INNER JOIN Producto AS P ON RS.IDProducto = P.IDProducto"
+    Cadena = Cadena & " FROM RegistroSurtido AS RS INNER JOIN Producto AS P ON RS.IDCompania = P.IDCompania AND RS.IDProducto = P.IDProducto"
     Cadena = Cadena & " WHERE RS.IDCompania = RS.IDCompania"
     Cadena = Cadena & " AND RS.EtiquetaMaestra = '" & Replace(Me.EtiquetaMaestra, "'", "''") & "'"
     Cadena = Cadena & " AND RS.IDEstadoRegistroSurtido = 5"
