@@ -66,8 +66,12 @@ Partial Public Class RegistroSurtido_Class
                 _CreaCadenaConsulta &= " FROM RegistroSurtido AS RS WITH (NOLOCK) INNER JOIN"
                 _CreaCadenaConsulta &= " DetalleSalida AS DS WITH (NOLOCK) ON RS.IDDocumentoSalida = DS.IDDocumentoSalida AND RS.IDDetalleSalida = DS.IDDetalleSalida AND "
                 _CreaCadenaConsulta &= " RS.IDSubDetalleSalida = DS.IDSubDetalleSalida"
-                _CreaCadenaConsulta &= " WHERE RS.IDEstadoRegistroSurtido = 5"
-                _CreaCadenaConsulta &= " AND RS.IDUsuario IS NULL "
+                _CreaCadenaConsulta &= " WHERE ((RS.IDEstadoRegistroSurtido = 5"
+                _CreaCadenaConsulta &= " AND RS.IDUsuario IS NULL) "
+                If IDUsuario <> Nothing Then
+                    _CreaCadenaConsulta &= " OR (RS.IDEstadoRegistroSurtido=6" & " AND RS.IDUsuario='" & Replace(IDUsuario.ToString, "'", "''") & "')"
+                End If
+                _CreaCadenaConsulta &= ")"
                 _CreaCadenaConsulta &= " AND RS.EtiquetaMaestra IS NOT NULL "
 
                 If IDBodega <> 0 Then
@@ -92,10 +96,6 @@ Partial Public Class RegistroSurtido_Class
 
                 If SecuenciaCarga <> 0 Then
                     _CreaCadenaConsulta = _CreaCadenaConsulta & " AND DS.SecuenciaCarga = " & SecuenciaCarga.ToString
-                End If
-
-                If IDUsuario <> Nothing Then
-                    _CreaCadenaConsulta &= " OR RS.IDEstadoRegistroSurtido=6" & " AND RS.IDUsuario='" & Replace(IDUsuario.ToString, "'", "''") & "'"
                 End If
 
             Case TipoConsulta.EnProcesoOCargadaConEtiqueta
