@@ -76,7 +76,7 @@ Partial Public Class RegistroSurtido_Class
     Private Function _BuscaProductosEmpaque(ByVal EtiquetasMaestras As String, ByVal TipoAgrupacion As String, ByVal IDDestino As String, ByVal IDProducto As String) As String
         Dim strSQL As String
 
-        strSQL = "select IDProducto,Producto,IDTC,TipoContenedor,sum(CantidadSurtida) Surtida,sum(CantidadEmpacada) Empacada,round((sum(CantidadEmpacada) * 100 / sum(CantidadSurtida)),2) 'Porcentaje' from (" & vbCrLf
+        strSQL = "select IDProducto,Producto,IDTC,TipoContenedor,sum(CantidadSurtida) Surtida,sum(CantidadEmpacada) Empacada,round((sum(CantidadEmpacada) * 100 / NULLIF(sum(CantidadSurtida),0)),2) 'Porcentaje' from (" & vbCrLf
         strSQL += " SELECT RS.IDproducto,P.Nombre Producto,C.IDTipoContenedor IDTC,TC.Nombre TipoContenedor,RS.CantidadSurtida,0 CantidadEmpacada" & vbCrLf
         strSQL += " FROM RegistroSurtido AS RS(NOLOCK)" & vbCrLf
         strSQL += "  INNER JOIN Producto AS P(NOLOCK)ON RS.IDCompania=P.IDCompania AND RS.IDProducto=P.IDProducto" & vbCrLf
