@@ -474,8 +474,8 @@ Partial Public Class RegistroSurtido_Class
         cSelect += " WHERE IDEstadoRegistroSurtido in (2,3)"
         cSelect += " AND IDBodega = " & IDBodega.ToString
         cSelect += " AND IDCompania = " & IDCompania.ToString
-        cSelect += " AND EtiquetaMaestra IN (" & ListaEtiquetaMaestra & ")"
-        cSelect += " OR EtiquetaEmpaque in (" & ListaEtiquetaMaestra & ")"
+        cSelect += " AND (EtiquetaMaestra IN (" & ListaEtiquetaMaestra & ")"
+        cSelect += " OR EtiquetaEmpaque in (" & ListaEtiquetaMaestra & "))"
 
         dstDocSal = objDatos.SeleccionaDB(cSelect, "RegistroSurtido")
 
