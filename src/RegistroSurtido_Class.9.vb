@@ -28,7 +28,8 @@ Partial Public Class RegistroSurtido_Class
             Str &= " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
             oData.EjecutaQuery(Str)
         Catch ex As Exception
-
+            _Err = True
+            _ErrorStr = ex.Message
         End Try
     End Sub
 
