@@ -8,8 +8,8 @@ Partial Public Class RegistroSurtido_Class
     Private _Comando As Object
     Private _EsTransaccion As Boolean = False
     ''' <summary>
-    ''' Counts failed insert attempts. _Agrega never resets it, so a second insert through the same
-    ''' instance gets only the attempts the first one left.
+    ''' Counts failed insert attempts. _Agrega resets it once an insert succeeds or runs out of
+    ''' attempts, so each insert through the same instance gets the full number of attempts.
     ''' </summary>
     Private _Intento As Integer
 
@@ -471,24 +471,24 @@ Partial Public Class RegistroSurtido_Class
                                 IIf(IDDetalleEmbarque = 0, "NULL", IDDetalleEmbarque.ToString) & "," & _
                                 IIf(IDBodega = 0, "NULL", IDBodega.ToString) & "," & _
                                 IIf(IDUbicacionActual = 0, "NULL", IDUbicacionActual.ToString) & "," & _
-                                IIf(CantidadSurtida = 0, "NULL", CantidadSurtida.ToString) & "," & _
+                                IIf(CantidadSurtida = 0, "NULL", CantidadSurtida.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
                                 IIf(IDEstadoRegistroSurtido = 0, "NULL", IDEstadoRegistroSurtido.ToString) & "," & _
                                 IIf(EtiquetaMaestra = Nothing, "NULL", "'" & _EscapaTexto(EtiquetaMaestra) & "'") & "," & _
                                 IIf(EtiquetaEmpaque = Nothing, "NULL", "'" & _EscapaTexto(EtiquetaEmpaque) & "'") & "," & _
-                                IIf(Peso = 0, "NULL", Peso.ToString) & "," & _
-                                IIf(Volumen = 0, "NULL", Volumen.ToString) & "," & _
+                                IIf(Peso = 0, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                                IIf(Volumen = 0, "NULL", Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
                                 IIf(IDEstadoCalidad = Nothing, "NULL", "'" & _EscapaTexto(IDEstadoCalidad) & "'") & "," & _
                                 IIf(IDTipoContenedor = 0, "NULL", IDTipoContenedor.ToString) & "," & _
                                 IIf(IDTipoLote = Nothing, "NULL", "'" & _EscapaTexto(IDTipoLote) & "'") & "," & _
                                 IIf(Lote = Nothing, "NULL", "'" & _EscapaTexto(Lote) & "'") & "," & _
-                                IIf(UnidadXCaja = 0, "NULL", UnidadXCaja.ToString) & "," & _
+                                IIf(UnidadXCaja = 0, "NULL", UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
                                 IIf(CajaXConjunto = 0, "NULL", CajaXConjunto.ToString) & "," & _
                                 IIf(AsignaExistencias = Nothing, "NULL", "'" & _EscapaTexto(AsignaExistencias) & "'") & "," & _
                                 IIf(SurtidoInterno = Nothing, "NULL", "'" & _EscapaTexto(SurtidoInterno) & "'") & "," & _
                                 IIf(IDUbicacionDestino = 0, "NULL", IDUbicacionDestino.ToString) & "," & _
                                 IIf(IDAnden = 0, "NULL", IDAnden.ToString) & "," & _
-                                IIf(CantidadCargada = 0, "NULL", CantidadCargada.ToString) & "," & _
-                                IIf(CantidadFaltante = 0, "NULL", CantidadFaltante.ToString) & "," & _
+                                IIf(CantidadCargada = 0, "NULL", CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
+                                IIf(CantidadFaltante = 0, "NULL", CantidadFaltante.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," & _
                                 IIf(IDConjunto = Nothing, "NULL", "'" & _EscapaTexto(IDConjunto) & "'") & "," & _
                                 IIf(NumeroPaquete = 0, "NULL", NumeroPaquete.ToString) & ")"
 
@@ -528,17 +528,21 @@ Partial Public Class RegistroSurtido_Class
                     ' The retry recurses rather than loops, so the 60-attempt cap also bounds the
                     ' call depth.
                     _Agrega()
+                Else
+                    _Intento = 0
                 End If
             Else
                 ' Marks the insert as failed after the last allowed attempt. Callers must check
                 ' _Err, because no exception reaches them.
                 _Err = True
                 _ErrorStr = "No se logro insertar en RegistroSurtido.  " & _ErrorStr
+                _Intento = 0
 
             End If
         Catch ex As Exception
             ' An exception counts as a failed attempt and retries the same way as a reported
             ' error, with the time shifted one second and the cap of 60 still applying.
+            _ErrorStr = ex.Message
             _Intento += 1
             FechaHoraSurtido = DateAdd(DateInterval.Second, 1, FechaHoraSurtido)
             _Agrega()
