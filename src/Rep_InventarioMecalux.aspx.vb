@@ -465,7 +465,8 @@ Partial Class Rep_InventarioMecalux
                 Return cadenaDatos
             End If
         Catch ex As Exception
-            Response.Write(ex.Message)
+            Common_Class.DisplayError(Me, ex.Message, False)
+            Return "''"
         End Try
     End Function
 
