@@ -57,17 +57,17 @@ Public Class Rep_InventarioSugerido
         ' 75; it goes negative when stock exceeds movement.
         _cadena += "  	GROUP BY CJ.IDProducto ) InventarioEasy,Sum(Det.CantidadSurtida)-SUM(C.Cantidad) Sugerido"
         _cadena += "  FROM Producto P (NOLOCK) "
-        _cadena += " 	INNER JOIN Conjunto C (NOLOCK) ON P.IDProducto =C.IDProducto AND C.IDCompania =P.IDCompania "
-        _cadena += "  	AND C.IDConjunto NOT IN("
+        _cadena += " 	INNER JOIN (SELECT C.IDProducto, C.IDCompania, SUM(C.Cantidad) Cantidad FROM Conjunto C (NOLOCK) "
+        _cadena += "  	WHERE C.IDConjunto NOT IN("
         _cadena += "  				SELECT IDConjunto FROM ConjuntoTarea "
         ' Sets tied to a task of type 1, 8 or 13 are left out of general stock.
         _cadena += "  				WHERE IDTipoTarea IN(1,8,13)) "
-        _cadena += "  	AND C.IDUbicacion NOT IN(100000,100001,100002)"
-        _cadena += "   INNER JOIN DocumentoSalida Doc (NOLOCK)ON   Doc.IDCompania =c.IDCompania"
-        _cadena += "  INNER JOIN DetalleSalida Det (NOLOCK) ON  Doc.IDDocumentoSalida=Det.IDDocumentoSalida AND"
-        _cadena += "        DET.IDProducto = c.IDProducto"
+        _cadena += "  	AND C.IDUbicacion NOT IN(100000,100001,100002) GROUP BY C.IDProducto, C.IDCompania) C ON P.IDProducto =C.IDProducto AND C.IDCompania =P.IDCompania "
+        _cadena += "   INNER JOIN (SELECT Det.IDProducto, Doc.IDCompania, SUM(Det.CantidadSurtida) CantidadSurtida FROM DocumentoSalida Doc (NOLOCK)"
+        _cadena += "  INNER JOIN DetalleSalida Det (NOLOCK) ON  Doc.IDDocumentoSalida=Det.IDDocumentoSalida"
         'la propiedad personalizada indica el número de días
-        _cadena += " 	AND Doc.FechaDocumento >= GETDATE()- " & CLng(Val(cmbTipoPromedio.SelectedValue))
+        _cadena += " 	WHERE Doc.FechaDocumento >= GETDATE()- " & CLng(Val(cmbTipoPromedio.SelectedValue))
+        _cadena += " 	GROUP BY Det.IDProducto, Doc.IDCompania) Det ON Det.IDProducto = C.IDProducto AND Det.IDCompania = C.IDCompania"
         _cadena += " GROUP BY P.IDProducto ,P.Nombre)Inventario  WHERE 1=1"
 
 
@@ -130,14 +130,40 @@ Public Class Rep_InventarioSugerido
         _err = False
         _errorStr = Nothing
 
+        ' The header is added only with a warehouse, some row checked and a quantity in every
+        ' checked row.
+        Dim _existeSeleccion As Boolean = False
+        For Each _item As DataGridItem In DGDatos.Items
+            If CType(_item.Cells(7).Controls(1), CheckBox).Checked Then
+                _existeSeleccion = True
+                If Not IsNumeric(CType(_item.Cells(6).Controls(1), TextBox).Text) Then
+                    _err = True
+                    _errorStr = "Falta la cantidad del producto " & _item.Cells(0).Text
+                End If
+            End If
+        Next
+        If Not _existeSeleccion Then
+            _err = True
+            _errorStr = "No hay productos seleccionados.."
+        ElseIf txtIDBodega.Text = Nothing Then
+            _err = True
+            _errorStr = "Falta la bodega"
+        End If
+
         'invoca asignación
-        AsignaPropiedades(_DocumentoSalida)
+        If _err = False Then
+            AsignaPropiedades(_DocumentoSalida)
+        End If
 
         'Invoca metodo de agrega..
-        _DocumentoSalida.Agrega()
+        If _err = False Then
+            _DocumentoSalida.Agrega()
+        End If
 
         ' Details are added only after the header has been added without error.
-        If _DocumentoSalida.Err = False Then
+        If _err Then
+            Common_Class.DisplayError(Me, _errorStr, False)
+        ElseIf _DocumentoSalida.Err = False Then
             'Agrega Detalles de salida
             AgregaDetalles(_DetalleSalida)
             If _err = False Then
@@ -216,11 +242,10 @@ Public Class Rep_InventarioSugerido
                 'Para primer renglón el id detallesalida pasar 1 y el SubId 1
                 _DetalleSalida.IDDetalleSalida = _r + 1
                 _DetalleSalida.IDSubDetalleSalida = 1
-                _DetalleSalida.IDCompania = 1
+                _DetalleSalida.IDCompania = CLng(txtIDCompania.Text)
                 _DetalleSalida.IDProducto = DGDatos.Items(_r).Cells(0).Text
 
-                ' CDbl throws on an empty or non-numeric quantity, after earlier checked rows have
-                ' already been saved.
+                ' GeneraSALIDA has checked that the quantity is a number.
                 _DetalleSalida.CantidadRequerida = CDbl(_txtBox.Text)
                 _DetalleSalida.IDEstadoCalidad = "A"
 
@@ -274,8 +299,7 @@ Public Class Rep_InventarioSugerido
                 End If
             End If
         Else
-            ' Reached when no box is checked; the document header has already been added by
-            ' GeneraSALIDA.
+            ' Not reached from GeneraSALIDA, which adds no header when no box is checked.
             _err = True
             _errorStr = "No hay productos seleccionados.."
 

@@ -298,4 +298,18 @@ Public Class ExistenciasTests
             Assert.DoesNotContain("T2P1", N.Texto)
         End Sub)
     End Sub
+
+    ' INV-10 Rep_InventarioSugerido: a second pallet in general stock (T2T4, 4 pieces) adds to the
+    ' stock without counting the shipped pieces once per pallet: 20 shipped, 10 on hand, suggested 10.
+    <Fact>
+    Public Sub InventarioSugeridoConDosTarimas()
+        If EnOtroDominio() Then Return
+        ConTarima(Desplazamiento(3) & " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, LoteInterno)" &
+            " Values ('T2T4', 1, 'T2P1', 5200, 5200, 'A', 1, 'PZA', 4, 'T2L1');", SinDesplazamiento, Sub(DB, N)
+            N.Abre("/LORSANIX/WebServices/Proyectos/Rep_InventarioSugerido.aspx")
+            N.Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("T2P1 Producto T2 20 10 8 10", N.Texto)
+        End Sub)
+    End Sub
 End Class
