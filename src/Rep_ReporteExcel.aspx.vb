@@ -21,10 +21,10 @@ Public Class Rep_ReporteExcel
         Dim strSQL As String
 
         strSQL = "select * from usuario(nolock)"
-        strDocExcel = "Prueba.xls"
+        strDocExcel = "Prueba_" & Guid.NewGuid().ToString("N") & ".xls"
         dt = CL_DBNew.ObtienConsulta(strSQL).Tables(0)
 
-        btnOK = CL_ExportExcel.GridAExcel(dt, StrRuta & "Prueba.xls")
+        btnOK = CL_ExportExcel.GridAExcel(dt, StrRuta & strDocExcel)
 
         dt.Dispose()
         CL_DBNew.Dispose()
