@@ -187,8 +187,8 @@ Partial Public Class ReportePDF_Class
         ' rs.idproducto has to stay in this group by because the CantidadContenedor subquery uses
         ' it outside an aggregate. Removing it makes the query fail.
         sSQL += " ISNULL(P.Especie,''),ISNULL(P.Variedad,''), isnull(rs.idtipocontenedor,1),ISNULL(tcnt.nombre,''),dds.CantidadSurtida ,rs.etiquetamaestra,ds.observacion,rs.idproducto  "
-        ' The sort needs no ISNULL here, because the where clause only admits container type 1.
-        sSQL += " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), rs.idtipocontenedor asc"
+        ' The sort uses the grouped ISNULL form. The where clause only admits container type 1.
+        sSQL += " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), isnull(rs.idtipocontenedor,1) asc"
 
         ObtieneDatosListaEmpaqueNacionalDifDestinos = db.ObtienConsulta(sSQL)
 
@@ -247,9 +247,9 @@ Partial Public Class ReportePDF_Class
         sSQL += " de.coloniapoblacion,de.delegacionmunicipio,  de.estadofederativo,"
         sSQL += " de.pais,  de.codigopostal,de.lada,de.telefono1,de.fax,  "
         sSQL += " ISNULL(P.Especie,''),ISNULL(P.Variedad,''), isnull(rs.idtipocontenedor,1),ISNULL(tcnt.nombre,''),dds.CantidadSurtida ,rs.etiquetamaestra,ds.observacion,rs.idproducto  "
-        ' The sort needs no ISNULL here, because NULL container types never pass the "<> 1"
+        ' The sort uses the grouped ISNULL form. NULL container types never pass the "<> 1"
         ' filter.
-        sSQL += " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), rs.idtipocontenedor asc"
+        sSQL += " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), isnull(rs.idtipocontenedor,1) asc"
 
         ObtieneDatosListaEmpaqueImportadoDifDestinos = db.ObtienConsulta(sSQL)
 
