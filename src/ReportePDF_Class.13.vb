@@ -208,9 +208,8 @@ Public Class Reporte_Class
         sSql = sSql & " Descripcion = '" & Replace(Descripcion, "'", "''") & "',"
         sSql = sSql & " Sql = '" & Replace(SQL, "'", "''") & "' "
 
-        ' Only IDReporte is used as the filter here. Every row with that ID, in any warehouse or
-        ' company, is rewritten, including its IDBodega and IDCompania.
-        sSql = sSql & " WHERE IDReporte = '" & Replace(IDReporte, "'", "''") & "'"
+        ' The update is limited to the full key of report, warehouse and company.
+        sSql = sSql & " WHERE IDReporte = '" & Replace(IDReporte, "'", "''") & "' and IDBodega = " & IDBodega.ToString & " and IDCompania = " & IDCompania.ToString
         ' Ejecuta instruccion SQL
         objDB.EjecutaDB(sSql)
         ' Validando que no existan errores
