@@ -145,10 +145,9 @@ Partial Public Class ReportePDF_Class
                     '*  Aumentamos la variable en cada iteración
                     '*********************************************
                     an_Totalcant += CInt(T_Recepcion.Rows(ap_Indice).Item("Nota2"))
-                    ' CInt rounds each Cantidad to the nearest whole number (half to even) before
-                    ' adding, while the row prints the full Double. For example, rows of 1.5 and
-                    ' 2.5 print as 1.5 and 2.5, but the total shows 4.
-                    an_Totalpeso += CInt(T_Recepcion.Rows(ap_Indice).Item("Cantidad"))
+                    ' Each Cantidad is added as the full Double, the same value the row prints.
+                    ' For example, rows of 1.5 and 2.5 print as 1.5 and 2.5, and the total shows 4.
+                    an_Totalpeso += CDbl(T_Recepcion.Rows(ap_Indice).Item("Cantidad"))
                     ap_Indice += 1
                     ' There is no page break. With rows starting 240 points from the top and 10
                     ' apart, plus about 100 more points for totals and observations, roughly 45
@@ -213,6 +212,10 @@ Partial Public Class ReportePDF_Class
             ' original message is kept inside the new exception text.
             If File.Exists(ArchivoPDF) Then
                 If O_Doc.IsOpen Then
+                    Try
+                        O_PdfContent.EndText()
+                    Catch
+                    End Try
                     O_Doc.Close()
                 End If
                 File.Delete(ArchivoPDF)
@@ -327,9 +330,9 @@ Partial Public Class ReportePDF_Class
                     O_PdfContent.ShowTextAligned(0, T_Recepcion.Rows(ap_Indice).Item("Temperatura"), 30, PageSize.LETTER.Height - an_TopDetalle, 0)
                     O_PdfContent.ShowTextAligned(0, T_Recepcion.Rows(ap_Indice).Item("IDProducto"), 70, PageSize.LETTER.Height - an_TopDetalle, 0)
                     O_PdfContent.ShowTextAligned(0, T_Recepcion.Rows(ap_Indice).Item("NombreProducto"), 170, PageSize.LETTER.Height - an_TopDetalle, 0)
-                    ' With the "###,###" format a zero prints as an empty string, and 1234567
+                    ' With the "###,###.##" format a zero prints as an empty string, and 1234567
                     ' prints as "1,234,567" using the current culture's group separator.
-                    O_PdfContent.ShowTextAligned(2, CInt(T_Recepcion.Rows(ap_Indice).Item("Cantidad").ToString).ToString("###,###"), 460, PageSize.LETTER.Height - an_TopDetalle, 0)
+                    O_PdfContent.ShowTextAligned(2, CDbl(T_Recepcion.Rows(ap_Indice).Item("Cantidad")).ToString("###,###.##"), 460, PageSize.LETTER.Height - an_TopDetalle, 0)
                     O_PdfContent.ShowTextAligned(2, T_Recepcion.Rows(ap_Indice).Item("IDUnidadMedidaIngreso"), 480, PageSize.LETTER.Height - an_TopDetalle, 0)
                     ' Here CANTIDAD shows Cantidad, PESO shows Nota2 and TOTAL shows
                     ' CantidadAduana. The totals sum Cantidad and CantidadAduana.
@@ -398,6 +401,10 @@ Partial Public Class ReportePDF_Class
             ' file.
             If File.Exists(ArchivoPDF) Then
                 If O_Doc.IsOpen Then
+                    Try
+                        O_PdfContent.EndText()
+                    Catch
+                    End Try
                     O_Doc.Close()
                 End If
                 File.Delete(ArchivoPDF)
