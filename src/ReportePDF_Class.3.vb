@@ -34,6 +34,7 @@ Partial Public Class ReportePDF_Class
         ' below the column titles at 140 and grows by 10 per detail row.
         Dim intRenglon As Integer = 160
         Dim intPosDoc As Double = 0
+        Dim blnTextoAbierto As Boolean = False
         Dim dtDatos As DataTable
         Dim i As Integer = 0
 
@@ -60,6 +61,7 @@ Partial Public Class ReportePDF_Class
                     ' Every ShowTextAligned call has to fall between BeginText and the
                     ' matching EndText.
                     pdfContent.BeginText()
+                    blnTextoAbierto = True
 
                     '----------------------------------------------------------------------------
                     'Escribiendo nombre de la bodega
@@ -140,23 +142,24 @@ Partial Public Class ReportePDF_Class
                     ' The remarks are split into seven 100-character lines, so only the first
                     ' 700 characters are printed. Mid returns an empty string for a start past
                     ' the end, so shorter remarks just leave blank lines.
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 1, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 1, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
                     intRenglon = intRenglon + 10
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 101, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 101, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
                     intRenglon = intRenglon + 10
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 201, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 201, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
                     intRenglon = intRenglon + 10
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 301, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 301, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
                     intRenglon = intRenglon + 10
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 401, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 401, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
                     intRenglon = intRenglon + 10
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 501, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 501, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
                     intRenglon = intRenglon + 10
-                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion"), 601, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
+                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dtDatos.Rows(i)("Observacion").ToString(), 601, 100)), 30, PageSize.LETTER.Height - intRenglon, 0)
 
                     pdfContent.SetColorFill(BaseColor.GRAY)
                     ' The text block must be ended before the document is closed.
                     pdfContent.EndText()
+                    blnTextoAbierto = False
 
                     'Flush the byte buffer into the file
                     objWriter.Flush()
@@ -169,6 +172,7 @@ Partial Public Class ReportePDF_Class
                 ' Closing the document first releases the file, which was opened with
                 ' FileShare.None, so the half-written PDF can then be deleted.
                 If objDocument.IsOpen Then
+                    If blnTextoAbierto Then pdfContent.EndText()
                     objDocument.Close()
                 End If
                 System.IO.File.Delete(ArchivoPDF)
@@ -220,6 +224,7 @@ Partial Public Class ReportePDF_Class
         ' page header. When it equals Rows.Count it marks the last row, which triggers the
         ' totals and signatures.
         Dim rCont As Integer = 0
+        Dim blnTextoAbierto As Boolean = False
 
         dsEmbarque = ObtieneDatosAcuseSalidaEtiqueta(IDEmbarque)
 
@@ -253,6 +258,7 @@ Partial Public Class ReportePDF_Class
                         objDocument.NewPage()
 
                         pdfContent.BeginText()
+                        blnTextoAbierto = True
 
                         '----------------------------------------------------------------------------
                         'Escribiendo nombre de la bodega
@@ -373,6 +379,7 @@ Partial Public Class ReportePDF_Class
                                 NumeroHoja = NumeroHoja + 1
                                 'Cerrar hoja y cambiar a la otra
                                 pdfContent.EndText()
+                                blnTextoAbierto = False
 
                                 objWriter.Flush()
                                 ' The text block is ended and the writer flushed before
@@ -380,6 +387,7 @@ Partial Public Class ReportePDF_Class
                                 objDocument.NewPage()
 
                                 pdfContent.BeginText()
+                                blnTextoAbierto = True
 
                                 pdfFont = iTextSharp.text.FontFactory.GetFont("Helvetica-Bold", 12, iTextSharp.text.Font.NORMAL).BaseFont()
                                 pdfContent.SetColorFill(BaseColor.BLACK)
@@ -431,6 +439,22 @@ Partial Public Class ReportePDF_Class
                                 intRenglon = intRenglon + 10
                                 pdfContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "___________________________________________________________________________________________________________", (30), PageSize.LETTER.Height - intRenglon, 0)
 
+                                ' When the last subtotal reaches the area of the totals, the
+                                ' totals go on a new page.
+                                If intRenglon + 10 > 650 Then
+                                    NumeroHoja = NumeroHoja + 1
+                                    pdfContent.EndText()
+                                    blnTextoAbierto = False
+                                    objWriter.Flush()
+                                    objDocument.NewPage()
+                                    pdfContent.BeginText()
+                                    blnTextoAbierto = True
+                                    pdfContent.SetColorFill(BaseColor.BLACK)
+                                    pdfContent.SetFontAndSize(pdfFont, 11)
+                                    pdfContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, "Hoja: " & NumeroHoja, 80, PageSize.LETTER.Height - 60, 0)
+                                    pdfContent.SetFontAndSize(pdfFont, 9)
+                                End If
+
                                 ' The totals and signature lines go at fixed distances from
                                 ' the top (650, 660 and 720 to 730 points), whatever the
                                 ' position of the last detail row.
@@ -466,6 +490,7 @@ Partial Public Class ReportePDF_Class
                         ' This closes the text block left open by the last page, whether that
                         ' is the first page or one started by a page break.
                         pdfContent.EndText()
+                        blnTextoAbierto = False
                         'Flush the byte buffer into the file
                         objWriter.Flush()
                         objDocument.Close()
@@ -480,6 +505,7 @@ Partial Public Class ReportePDF_Class
                 ' PDF is left under ArchivoPDF.
                 If File.Exists(ArchivoPDF) Then
                     If objDocument.IsOpen Then
+                        If blnTextoAbierto Then pdfContent.EndText()
                         objDocument.Close()
                     End If
                     System.IO.File.Delete(ArchivoPDF)
