@@ -65,6 +65,13 @@ Partial Public Class ReportePDF_Class
                 mContenidoPDF.SetFontAndSize(mFuentePDF, 7)
                 'Escribe el detalle de productos que se surte
                 For Each mDataRow As DataRow In mListaCSV.Rows
+                    If verticalCaracter > PageSize.LETTER.Height - 20 Then
+                        mContenidoPDF.EndText()
+                        mDocumento.NewPage()
+                        mContenidoPDF.BeginText()
+                        mContenidoPDF.SetFontAndSize(mFuentePDF, 7)
+                        verticalCaracter = 20
+                    End If
                     mContenidoPDF.ShowTextAligned(PdfContentByte.ALIGN_LEFT, mListaCSV.Rows(Rowlen).Item("Temperatura"), 30, PageSize.LETTER.Height - verticalCaracter, 0)
                     mContenidoPDF.ShowTextAligned(PdfContentByte.ALIGN_LEFT, mListaCSV.Rows(Rowlen).Item("IDProducto"), 70, PageSize.LETTER.Height - verticalCaracter, 0)
                     mContenidoPDF.ShowTextAligned(PdfContentByte.ALIGN_LEFT, If(mListaCSV.Rows(Rowlen).Item("NombreProducto").ToString.Length > 51, mListaCSV.Rows(Rowlen).Item("NombreProducto").ToString.Substring(0, 51), mListaCSV.Rows(Rowlen).Item("NombreProducto")), 160, PageSize.LETTER.Height - verticalCaracter, 0)
@@ -80,6 +87,12 @@ Partial Public Class ReportePDF_Class
                 Next mDataRow
                 Rowlen -= 1
                 verticalCaracter += 10
+                If verticalCaracter + 80 > PageSize.LETTER.Height - 20 Then
+                    mContenidoPDF.EndText()
+                    mDocumento.NewPage()
+                    mContenidoPDF.BeginText()
+                    verticalCaracter = 20
+                End If
                 mFuentePDF = FontFactory.GetFont("Helvetica-Bold", 12, iTextSharp.text.Font.NORMAL).BaseFont
                 mContenidoPDF.SetColorFill(BaseColor.BLACK)
                 mContenidoPDF.SetFontAndSize(mFuentePDF, 9)
