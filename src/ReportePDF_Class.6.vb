@@ -174,6 +174,7 @@ Partial Public Class ReportePDF_Class
         Catch ex As Exception
             _Err = True
             _ErrorStr = ex.Message
+            CierraDocumento(Doc, cb)
         Finally
             cb = Nothing
             PDFWriter = Nothing
@@ -339,7 +340,7 @@ Partial Public Class ReportePDF_Class
             ' The document is closed first so the writer releases the file and the partial PDF can
             ' be deleted.
             If File.Exists(ArchivoPDF) Then
-                If Doc.IsOpen Then Doc.Close()
+                CierraDocumento(Doc, cb)
                 'ELIMINANDO EL ARCHIVO 
                 File.Delete(ArchivoPDF)
             End If
@@ -356,6 +357,24 @@ Partial Public Class ReportePDF_Class
             Doc = Nothing
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Closes a document left open by an error, ending any open text block first. Errors while
+    ''' closing are ignored so that the original error is kept.
+    ''' </summary>
+    Private Shared Sub CierraDocumento(ByVal Doc As Document, ByVal cb As PdfContentByte)
+        If Doc Is Nothing OrElse Not Doc.IsOpen Then Exit Sub
+        If cb IsNot Nothing Then
+            Try
+                cb.EndText()
+            Catch
+            End Try
+        End If
+        Try
+            Doc.Close()
+        Catch
+        End Try
     End Sub
 
 #End Region
