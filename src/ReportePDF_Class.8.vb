@@ -124,8 +124,8 @@ Partial Public Class ReportePDF_Class
         ' rs.idproducto is grouped here only because the CantidadContenedor subquery refers to it.
         ' Removing it makes SQL Server reject the query.
         sql &= " ISNULL(P.Especie,''),ISNULL(P.Variedad,''), isnull(rs.idtipocontenedor,1),ISNULL(tcnt.nombre,''),dds.CantidadSurtida ,rs.etiquetamaestra,ds.observacion,rs.idproducto  "
-        ' rs.idtipocontenedor needs no ISNULL here because the WHERE clause leaves only type 1.
-        sql &= " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), rs.idtipocontenedor asc"
+        ' The container type is sorted in the ISNULL form that the GROUP BY holds.
+        sql &= " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), isnull(rs.idtipocontenedor,1) asc"
         ObtieneDatosListaEmpaqueNacional = db.ObtienConsulta(sql)
         db.Dispose()
     End Function
@@ -175,9 +175,9 @@ Partial Public Class ReportePDF_Class
         sql &= " de.coloniapoblacion,de.delegacionmunicipio,  de.estadofederativo,"
         sql &= " de.pais,  de.codigopostal,de.lada,de.telefono1,de.fax,  "
         sql &= " ISNULL(P.Especie,''),ISNULL(P.Variedad,''), isnull(rs.idtipocontenedor,1),ISNULL(tcnt.nombre,''),dds.CantidadSurtida ,rs.etiquetamaestra,ds.observacion,rs.idproducto  "
-        ' The WHERE clause has already removed NULL container types, so sorting on the raw column
-        ' orders the same as sorting on the ISNULL form.
-        sql &= " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), rs.idtipocontenedor asc"
+        ' The WHERE clause has already removed NULL container types, so sorting on the ISNULL form
+        ' orders the same as sorting on the raw column.
+        sql &= " order by ee.EtiquetaEmpaque,ISNULL(P.Especie,''), isnull(rs.idtipocontenedor,1) asc"
         ObtieneDatosListaEmpaqueImportado = db.ObtienConsulta(sql)
         db.Dispose()
     End Function
@@ -230,7 +230,9 @@ Partial Public Class ReportePDF_Class
 
         ' COUNT over an empty set returns 0, so a shipment ID with no matching rows gives 0 rather
         ' than an error.
-        Return CInt(db.ObtienePrimerDato(strSQL))
+        Dim resultado As Integer = CInt(db.ObtienePrimerDato(strSQL))
+        db.Dispose()
+        Return resultado
     End Function
 
 End Class
