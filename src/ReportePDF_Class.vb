@@ -94,7 +94,7 @@ Partial Public Class ReportePDF_Class
         Query += "		UP.IDUnidadMedidaIngreso,"
         ' This multiplies by Nota2 where the general query divides, and it keeps two decimals.
         ' One line of 10 with Nota2 '2.5' gives 25. A zero factor counts as 1.
-        Query += "		SUM(DeI.CantidadAduana)*case (SUM(CAST(ISNULL(DeI.Nota2,'1')AS NUMERIC(18,2))))when 0 then 1 else SUM(CAST(ISNULL(DeI.Nota2,'1')AS NUMERIC(18,2)))end as CantidadAduana,"
+        Query += "		SUM(DeI.CantidadAduana)*case (CAST(ISNULL(DeI.Nota2,'1')AS NUMERIC(18,2)))when 0 then 1 else CAST(ISNULL(DeI.Nota2,'1')AS NUMERIC(18,2))end as CantidadAduana,"
         ' NUMERIC(8) rounds to whole units and fails for totals of nine or more integer
         ' digits.
         Query += "		CAST(SUM(DeI.CantidadAduana)AS NUMERIC(8))Cantidad,"
@@ -253,7 +253,7 @@ Partial Public Class ReportePDF_Class
         Query += " GROUP BY C.RazonSocial,D.RazonSocial,ISNULL(D.CalleNumero,''),ISNULL(D.DelegacionMunicipio,'')," & vbCrLf
         Query += "	    DetS.IDEmbarque,Cast(ISNULL(DS.Nota3,'0')As Varchar(8)),CONVERT(nvarchar(30), e.FechaSurtido, 106)," & vbCrLf
         Query += "	    DS.IDDocumentoSalida,P.IDProducto,P.Nombre,UP.IDUnidadMedidaIngreso,CAST(ISNULL(DI.Nota2,'1')AS Numeric(8,2))," & vbCrLf
-        Query += "	    ISNULL(DS.Observacion,''),ISNULL(DS.Nota1,''),ISNULL(DS.Nota2,''),ISNULL(HTC.IDDocumentoIngreso,'S/N'),P.IDProducto,P.Nombre" & vbCrLf
+        Query += "	    ISNULL(DS.Observacion,''),ISNULL(DS.Nota1,''),ISNULL(DS.Nota2,''),ISNULL(HTC.IDDocumentoIngreso,'S/N'),P.IDProducto,P.Nombre,HTC.IDDocumentoIngreso" & vbCrLf
         Query += " ORDER BY  UP.IDUnidadMedidaingreso, HTC.IDDocumentoIngreso,P.IDProducto,P.Nombre" & vbCrLf
         ObtieneDatosAcuseSalidaSYVELIN = OBJ.ObtienConsulta(Query)
         OBJ.Dispose()

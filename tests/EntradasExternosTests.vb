@@ -138,6 +138,40 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
+    ' ENT-06 ent_ReporteAcuseReciboXRecepcion (PDF, SYVELIN layout): two alike lines of 10 units with
+    ' factor 2 print as one row whose TOTAL is 20 x 2 = 40, the factor taken once.
+    <Fact>
+    Public Sub ReimpresionAcuseReciboSyvelinAplicaUnaVezElFactor()
+        If EnOtroDominio() Then Return
+        Dim Carpeta As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Web.HttpRuntime.AppDomainAppPath
+        Dim DB As DBNew_Class = CreaRecepcion()
+        Dim Pdf As String = Path.GetFullPath(ConfigurationSettings.AppSettings("strRutaPDF") & "C7RT1.pdf")
+        File.Delete(Pdf)
+        Try
+            DB.EjecutaQuery("Update DetalleIngreso Set CantidadAduana = 10, Nota2 = '2' Where IDDocumentoIngreso = 'C7DI1';" &
+                " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, IDProducto, CantidadPedida, CantidadRecibida, IDEstadoIngreso, IDEstadoCalidad, CajaXConjunto, UnidadXCaja, CantidadAduana, Nota2)" &
+                " Values ('C7DI1', 2, 1, 'C7P1', 10, 10, 1, 'A', 1, 10, 10, '2');" &
+                " Insert Into HistRecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('C7RT1', 'C7DI1', 1, 10, 10, 10);" &
+                " Insert Into HistRecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('C7RT1', 'C7DI1', 2, 10, 10, 10);" &
+                " Insert Into HistTransRecepcionTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDRecepcionTransporte, IDBodega, IDCompania, Nota1, Observacion) Values ('2024-03-05 10:00:00', 'C7ADMIN', 40, 'C7RT1', 1, 1, '4', 'Sin danos')")
+            Dim N As Navegador = Navegador.Firmado("C7ADMIN")
+            N.Abre("/LORSANIX/Entradas/ent_ReporteAcuseReciboXRecepcion.aspx?IDRecepcion=C7RT1&Tipo=1&PDF=true&TipoReporte=SYVELIN")
+            Assert.Equal("PDF/C7RT1.pdf", N.Pagina)
+            ' This layout does not close the file stream it writes through; its finalizer releases it.
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
+            Dim Lector As New iTextSharp.text.pdf.PdfReader(Pdf)
+            Dim Contenido As String = Encoding.Default.GetString(Lector.GetPageContent(1))
+            Lector.Close()
+            Assert.Contains("(40 LBS)", Contenido)
+        Finally
+            DB.EjecutaQuery(LimpiaRecepcion)
+            File.Delete(Pdf)
+            Environment.CurrentDirectory = Carpeta
+        End Try
+    End Sub
+
     ' ENT-04 ent_PreingresoDoctoIngreso (H12): pre-receiving 2 units of a line of a document at a dock
     ' takes 2 folios and prints one pallet label per folio (receipt type 1, as the page asks for it).
     <Fact>
