@@ -200,15 +200,15 @@ Public Class RequerimientoProducto_Class
         Cadena = "INSERT INTO RequerimientoProducto(IDCompania, IDProducto, CantidadPromedio,"
         Cadena = Cadena & " CantidadInventarioMinimo, CantidadMinima, CantidadMaxima, CantidadDisponible,"
         Cadena = Cadena & " CantidadPorRecibir, CantidadPorOrdenar, EsProductoSustituto, IDProductoBase)"
-        Cadena = Cadena & " VALUES(" & IDCompania.ToString & ",'" & IDProducto & "',"
-        Cadena = Cadena & CantidadPromedio.ToString & ","
-        Cadena = Cadena & CantidadInventarioMinimo.ToString & ","
-        Cadena = Cadena & CantidadMinima.ToString & ","
-        Cadena = Cadena & CantidadMaxima.ToString & ","
-        Cadena = Cadena & CantidadDisponible.ToString & ","
-        Cadena = Cadena & CantidadPorRecibir.ToString & ","
-        Cadena = Cadena & CantidadPorOrdenar.ToString & ",'" & EsProductoSustituto & "',"
-        Cadena = Cadena & IIf(IDProductoBase = Nothing, "NULL", "'" & IDProductoBase & "'") & ")"
+        Cadena = Cadena & " VALUES(" & IDCompania.ToString & ",'" & Replace(IDProducto, "'", "''") & "',"
+        Cadena = Cadena & CantidadPromedio.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & CantidadInventarioMinimo.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & CantidadMinima.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & CantidadMaxima.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & CantidadDisponible.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & CantidadPorRecibir.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & CantidadPorOrdenar.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & EsProductoSustituto & "',"
+        Cadena = Cadena & IIf(IDProductoBase = Nothing, "NULL", "'" & Replace(IDProductoBase, "'", "''") & "'") & ")"
 
         If _EsTransaccion = True Then
             Base.EjecutaDB(Cadena, Comando)
@@ -230,7 +230,7 @@ Public Class RequerimientoProducto_Class
 
         Cadena = "DELETE FROM RequerimientoProducto"
         Cadena = Cadena & " WHERE IDCompania = " & IDCompania.ToString
-        Cadena = Cadena & " AND IDProducto = '" & IDProducto & "'"
+        Cadena = Cadena & " AND IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
 
         If _EsTransaccion = True Then
             Base.EjecutaDB(Cadena, Comando)
@@ -284,17 +284,17 @@ Public Class RequerimientoProducto_Class
         Base = TipoDB("strConnSQL")
 
         Cadena = "UPDATE RequerimientoProducto"
-        Cadena = Cadena & " SET CantidadPromedio         = " & CantidadPromedio.ToString & ","
-        Cadena = Cadena & " CantidadInventarioMinimo = " & CantidadInventarioMinimo.ToString & ","
-        Cadena = Cadena & " CantidadMinima           = " & CantidadMinima.ToString & ","
-        Cadena = Cadena & " CantidadMaxima           = " & CantidadMaxima.ToString & ","
-        Cadena = Cadena & " CantidadDisponible       = " & CantidadDisponible.ToString & ","
-        Cadena = Cadena & " CantidadPorRecibir       = " & CantidadPorRecibir.ToString & ","
-        Cadena = Cadena & " CantidadPorOrdenar       = " & CantidadPorOrdenar.ToString & ","
+        Cadena = Cadena & " SET CantidadPromedio         = " & CantidadPromedio.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & " CantidadInventarioMinimo = " & CantidadInventarioMinimo.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & " CantidadMinima           = " & CantidadMinima.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & " CantidadMaxima           = " & CantidadMaxima.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & " CantidadDisponible       = " & CantidadDisponible.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & " CantidadPorRecibir       = " & CantidadPorRecibir.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        Cadena = Cadena & " CantidadPorOrdenar       = " & CantidadPorOrdenar.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Cadena = Cadena & " EsProductoSustituto      = '" & EsProductoSustituto & "',"
-        Cadena = Cadena & " IDProductoBase           = " & IIf(IDProductoBase = Nothing, "NULL", "'" & IDProductoBase & "'")
+        Cadena = Cadena & " IDProductoBase           = " & IIf(IDProductoBase = Nothing, "NULL", "'" & Replace(IDProductoBase, "'", "''") & "'")
         Cadena = Cadena & " WHERE IDCompania = " & IDCompania.ToString
-        Cadena = Cadena & " AND IDProducto = '" & IDProducto & "'"
+        Cadena = Cadena & " AND IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
 
         If _EsTransaccion = True Then
             Base.EjecutaDB(Cadena, Comando)
@@ -425,7 +425,7 @@ Public Class RequerimientoProducto_Class
         Cadena = Cadena & " Producto AS P ON RP.IDCompania = P.IDCompania AND RP.IDProducto = P.IDProducto LEFT OUTER JOIN"
         Cadena = Cadena & " Producto AS PB ON RP.IDCompania = PB.IDCompania AND RP.IDProductoBase = PB.IDProducto"
         Cadena = Cadena & " WHERE RP.IDCompania = " & IDCompania.ToString
-        Cadena = Cadena & " AND RP.IDProducto = '" & IDProducto & "'"
+        Cadena = Cadena & " AND RP.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
 
         If _EsTransaccion = True Then
             _SeleccionaLlave = Base.SeleccionaDB(Cadena, "RequerimientoProducto", Comando)
@@ -462,27 +462,27 @@ Public Class RequerimientoProducto_Class
         Select Case CampoBusca
 
             Case "IDCompania"
-                Cadena = Cadena & " AND RP.IDCompania = " & ValorBusca
+                Cadena = Cadena & " AND RP.IDCompania = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "Compania"
-                Cadena = Cadena & " AND Cia.Nombre LIKE '" & ValorBusca & "%'"
+                Cadena = Cadena & " AND Cia.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDProducto"
-                Cadena = Cadena & " AND RP.IDProducto LIKE '" & ValorBusca & "%'"
+                Cadena = Cadena & " AND RP.IDProducto LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "Nombre"
-                Cadena = Cadena & " AND P.Nombre LIKE '" & ValorBusca & "%'"
+                Cadena = Cadena & " AND P.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "CantidadPromedio"
-                Cadena = Cadena & " AND RP.CantidadPromedio = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadPromedio = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "CantidadInventarioMinimo"
-                Cadena = Cadena & " AND RP.CantidadInventarioMinimo = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadInventarioMinimo = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "CantidadMinima"
-                Cadena = Cadena & " AND RP.CantidadMinima = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadMinima = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "CantidadMaxima"
-                Cadena = Cadena & " AND RP.CantidadMaxima = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadMaxima = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "CantidadDisponible"
-                Cadena = Cadena & " AND RP.CantidadDisponible = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadDisponible = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "CantidadPorRecibir"
-                Cadena = Cadena & " AND RP.CantidadPorRecibir = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadPorRecibir = '" & Replace(ValorBusca, "'", "''") & "'"
             Case "CantidadPorOrdenar"
-                Cadena = Cadena & " AND RP.CantidadPorOrdenar = " & ValorBusca
+                Cadena = Cadena & " AND RP.CantidadPorOrdenar = '" & Replace(ValorBusca, "'", "''") & "'"
 
         End Select
 
@@ -614,7 +614,7 @@ Public Class RequerimientoProducto_Class
         End If
 
         If IDProducto <> Nothing Then
-            Cadena = Cadena & " AND RP.IDProducto LIKE '" & IDProducto & "%'"
+            Cadena = Cadena & " AND RP.IDProducto LIKE '" & Replace(IDProducto, "'", "''") & "%'"
         End If
 
         If CantidadPromedio <> Nothing Then
@@ -646,11 +646,11 @@ Public Class RequerimientoProducto_Class
         End If
 
         If EsProductoSustituto <> Nothing Then
-            Cadena = Cadena & " AND RP.EsProductoSustituto = " & EsProductoSustituto
+            Cadena = Cadena & " AND RP.EsProductoSustituto = '" & Replace(EsProductoSustituto, "'", "''") & "'"
         End If
 
         If IDProductoBase <> Nothing Then
-            Cadena = Cadena & " AND RP.IDProductoBase LIKE '" & IDProductoBase & "%'"
+            Cadena = Cadena & " AND RP.IDProductoBase LIKE '" & Replace(IDProductoBase, "'", "''") & "%'"
         End If
 
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing Then
