@@ -399,10 +399,14 @@ Public Class Resurtido_Class
                         _TransaccionDB.Commit()
                     Else
                         _TransaccionDB.RollBack()
+                        _Err = _DetalleTareaResurtido.Err
+                        _ErrorStr = _DetalleTareaResurtido.ErrorStr
 
                     End If
                 Else
                     _TransaccionDB.RollBack()
+                    _Err = _Tarea.Err
+                    _ErrorStr = _Tarea.ErrorStr
                 End If
             Else
                 _Err = _DetalleTareaResurtido.Err
@@ -512,9 +516,13 @@ Public Class Resurtido_Class
                         _TransaccionDB.Commit()
                     Else
                         _TransaccionDB.RollBack()
+                        _Err = _Tarea.Err
+                        _ErrorStr = _Tarea.ErrorStr
                     End If
                 Else
                     _TransaccionDB.RollBack()
+                    _Err = _DetalleTareaResurtido.Err
+                    _ErrorStr = _DetalleTareaResurtido.ErrorStr
                 End If
 
             Else
@@ -844,6 +852,7 @@ Public Class Resurtido_Class
                             _Tarea.IDCompania = _DataRow("IDCompania")
                             ' The same Tarea instance is reused for every pair. Its Comando is
                             ' replaced on each call.
+                            _Err = False
                             _EliminaTareasNoPrioritarias(_Tarea)
                         Next
                     End If
@@ -1284,7 +1293,7 @@ Public Class Resurtido_Class
             _DetalleTareaResurtido.Comando = _TransaccionDB.cmd
             ' The loop stops at the first error, and the caller rolls back the shared transaction,
             ' undoing every row already registered.
-            Do While _CantidadAAsignar > 0 And _i < _Registros And Not Err
+            Do While _CantidadTraspaso > 0 And _i < _Registros And Not Err
                 _Registro = _DataTable.Rows(_i)
                 ' Each conjunto gives the smaller of what is still owed and its own Cantidad.
                 ' Example: 30 owed over rows of 20 and 15 takes 20 and then 10.
@@ -2103,10 +2112,14 @@ Public Class Resurtido_Class
                         _TransaccionDB.Commit()
                     Else
                         _TransaccionDB.RollBack()
+                        _Err = _DetalleTareaResurtido.Err
+                        _ErrorStr = _DetalleTareaResurtido.ErrorStr
 
                     End If
                 Else
                     _TransaccionDB.RollBack()
+                    _Err = _Tarea.Err
+                    _ErrorStr = _Tarea.ErrorStr
                 End If
             Else
                 _Err = _DetalleTareaResurtido.Err
@@ -2749,7 +2762,7 @@ Public Class Resurtido_Class
                     ' existing task.
                     _DetalleTareaResurtido.IDTipoReposicion = _PasilloSurtido.IDTipoReposicion
 
-                    If Not _DetalleTareaResurtido.Err Then
+                    If _DetalleTareaResurtido.Err Then
 
                         If idProductoX = 1 Then 'Si hay unidades de acarreo para resurtir la nueva tarea
                             ' A new priority task has no user and takes MinimaPrioridad as its
@@ -2762,10 +2775,7 @@ Public Class Resurtido_Class
                                 _IDTarea = Nothing
                             End If
 
-                        Else 'No hay unidades de acarreo para resurtir, se elimina la tarea
-                            ' An existing task with nothing left in the warehouse to move is
-                            ' deleted.
-                            _EliminaTarea(_DetalleTareaResurtido.IDTarea)
+                        Else
                             _ErrorStr = "El producto requiere resurtido en la ubicación pero no hay existencias en la bodega para reabastecer"
 
                         End If
@@ -2774,7 +2784,10 @@ Public Class Resurtido_Class
                             ' An existing task only gets its priority raised. Its quantity is not
                             ' updated.
                             _ModificaPrioridad(_DetalleTareaResurtido, _Tarea.MinimaPrioridad)
-                        Else
+                        Else 'No hay unidades de acarreo para resurtir, se elimina la tarea
+                            ' An existing task with nothing left in the warehouse to move is
+                            ' deleted.
+                            _EliminaTarea(_DetalleTareaResurtido.IDTarea)
                             _ErrorStr = "El producto requiere resurtido en la ubicación pero no hay existencias en la bodega para reabastecer"
                         End If
                     End If

@@ -302,6 +302,20 @@ Public Class RadioEmpaqueTests
         Return N
     End Function
 
+    ' ra_Surtido (Resurtido_Class.SolicitaResurtidoConPrioridad): the picking aisle 3511 below its
+    ' minimum, with stock in the warehouse and no task yet, gets a new replenishment task.
+    <Fact>
+    Public Sub ResurtidoConPrioridadCreaLaTarea()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido,
+            Sub(DB)
+                Dim Tarea As String = Nothing
+                Dim Reabasto As New Resurtido_Class
+                Assert.True(Reabasto.SolicitaResurtidoConPrioridad(Nothing, 3510, 3511, 1, "V5P1", Tarea), Reabasto.ErrorStr)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaResurtido Where IDBodega = 3510 And IDUbicacionDestino = 3511 And IDTarea = '" & Tarea & "'"))
+            End Sub, Modelo)
+    End Sub
+
     ' RF-25 ra_ResurtidoManual: from Resurtido, the picking-aisle location is given: its product needs
     ' refilling, so a replenishment task takes a box of the storage pallet; the user confirms the origin
     ' location, takes the box from the pallet, confirms the destination and the replenishment: a new
