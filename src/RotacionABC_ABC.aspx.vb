@@ -41,10 +41,20 @@ Partial Public Class RotacionABC_ABC
         Dim Rotacion As New RotacionABC_Class
 
         Rotacion.Nombre = BuscaEliminaCadena("'", txtNombre.Text.Trim())
-        ' Empty or non-numeric text raises an exception here, before anything is saved.
-        Rotacion.ConteoXCiclo = CInt(CLng(txtConteoXCiclo.Text))
-        Rotacion.Dispersion = CInt(CLng(txtDispersion.Text))
-        Rotacion.Trabajo = CDbl(txtTrabajo.Text)
+        ' Empty or non-numeric text is reported here, before anything is saved.
+        Try
+            Rotacion.ConteoXCiclo = CInt(CLng(txtConteoXCiclo.Text))
+            Rotacion.Dispersion = CInt(CLng(txtDispersion.Text))
+            Rotacion.Trabajo = CDbl(txtTrabajo.Text)
+        Catch ex As InvalidCastException
+            Common_Class.DisplayError(Me, "Capture valores numéricos válidos")
+            Rotacion = Nothing
+            Exit Sub
+        Catch ex As OverflowException
+            Common_Class.DisplayError(Me, "Capture valores numéricos válidos")
+            Rotacion = Nothing
+            Exit Sub
+        End Try
         Rotacion.Nmonico = BuscaEliminaCadena("'", txtNmonico.Text.Trim())
 
 

@@ -90,6 +90,18 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
+    ' PRD-15: a class whose work field is left empty is refused with a message on the form (no
+    ' server error); nothing is stored.
+    <Fact>
+    Public Sub RotacionABCSinTrabajoNoSeAgrega()
+        If EnOtroDominio() Then Return
+        ConDatos(LimpiaRotacionR3, "",
+            Sub(DB)
+                RepetidoNoSeAgrega(DB, "RotacionABC_ABC.aspx?IDRotacionABC=0", "Select Count(*) From RotacionABC Where IDRotacionABC = 8330", "0",
+                    "txtID", "8330", "txtNombre", "R3 Sin Trabajo", "txtConteoXCiclo", "1", "txtDispersion", "1", "txtTrabajo", "", "txtNmonico", "R3S")
+            End Sub)
+    End Sub
+
 #End Region
 
 #Region "PRD-16 Rotación por sector"
