@@ -105,7 +105,7 @@ Public Class RotacionABC_Class
         'Establecimiento de la sentencia SQL
         SentenciaSQL = "INSERT INTO RotacionABC(IDRotacionABC, Nombre, ConteoXCiclo, Dispersion, Trabajo, Nmonico)"
         SentenciaSQL += " VALUES (" & IDRotacionABC.ToString & ",'" & Replace(Nombre, "'", "''") & "'," & ConteoXCiclo.ToString & ","
-        SentenciaSQL += "" & Dispersion.ToString & "," & Trabajo.ToString & ","
+        SentenciaSQL += "" & Dispersion.ToString & "," & Trabajo.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         ' In VB an empty string compares equal to Nothing, so both "" and Nothing are stored as
         ' NULL.
         SentenciaSQL += IIf(Nmonico = Nothing, "NULL", "'" & Replace(Nmonico, "'", "''") & "'") + ")"
@@ -151,7 +151,7 @@ Public Class RotacionABC_Class
         SentenciaSQL += " SET Nombre = '" & Replace(Nombre, "'", "''") & "',"
         SentenciaSQL += " ConteoXCiclo =" & ConteoXCiclo.ToString & ","
         SentenciaSQL += " Dispersion =" & Dispersion.ToString & ","
-        SentenciaSQL += " Trabajo =" & Trabajo.ToString & ","
+        SentenciaSQL += " Trabajo =" & Trabajo.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         SentenciaSQL += " Nmonico =" & IIf(Nmonico = Nothing, "NULL", "'" & Replace(Nmonico, "'", "''") & "'")
         SentenciaSQL += " WHERE IDRotacionABC = " & IDRotacionABC.ToString
 
@@ -472,8 +472,10 @@ Public Class RotacionABC_Class
         Dim dataSet As DataSet = objDB.SeleccionaDB(strSQL, "RotacionABC")
         Dim dataTable As DataTable = Nothing
 
-        ' _Err and _ErrorStr are written only on failure, so a flag left over from an earlier call
-        ' stays set after a successful count.
+        ' _Err and _ErrorStr are written on every call, so a flag left over from an earlier call
+        ' is cleared after a successful count.
+        _Err = objDB.Err
+        _ErrorStr = objDB.ErrorStr
         If Not objDB.err Then
             dataTable = dataSet.Tables(0)
             If dataTable.Rows.Count > 0 Then
