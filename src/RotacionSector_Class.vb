@@ -439,8 +439,10 @@ Public Class RotacionSector_Class
 
         Datos = objDB.SeleccionaDB(strSQL, "RotacionSector")
 
-        ' _Err and _ErrorStr are copied only on failure; on success they keep whatever they held
-        ' before the call.
+        ' _Err and _ErrorStr are copied from the query on every call, so an earlier error does
+        ' not carry over.
+        _Err = objDB.Err
+        _ErrorStr = objDB.ErrorStr
         If Not objDB.err Then
             tblTabla = Datos.Tables(0)
             If tblTabla.Rows.Count > 0 Then
