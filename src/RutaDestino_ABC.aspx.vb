@@ -184,7 +184,7 @@ Public Class RutaDestino_ABC
         Else
             ' Existing links need right 4 to show Aceptar, new links need right 2, and Borrar
             ' always needs right 3.
-            If (Request.QueryString.Get("IDRuta") <> "0" And Request.QueryString.Get("IDDestino") <> "0") Then
+            If Not (Request.QueryString.Get("IDRuta") = "0" And Request.QueryString.Get("IDDestino") = "0") Then
                 cmdAceptar.Visible = oSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, _modulo, 4)
             Else
                 cmdAceptar.Visible = oSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, _modulo, 2)
@@ -206,7 +206,7 @@ Public Class RutaDestino_ABC
 
             lblUsuario.Text = User.Identity.Name
 
-            If (Request.QueryString.Get("IDRuta") <> "0" And Request.QueryString.Get("IDDestino") <> "0") Then
+            If Not (Request.QueryString.Get("IDRuta") = "0" And Request.QueryString.Get("IDDestino") = "0") Then
                 'Actualización
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
