@@ -224,7 +224,7 @@ Public Class RutaDestino_Class : Inherits EntidadGenerica_Class
         If Decimal.TryParse(Valor, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, dValor) Then
             Return dValor.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
-        Return String.Empty
+        Return "NULL"
     End Function
     Private Sub _SeleccionaProceso()
         Dim dtsADO As DataSet = _SeleccionaLlave()
