@@ -143,8 +143,9 @@ Public Class SalidaSeleccion_Class
 
     ''' <summary>
     ''' Adds the whole container's quantity to the destination stock row. The row is keyed from
-    ''' _Conjunto plus the given quality state, because _Conjunto still carries the source state
-    ''' at this point. A row is created with Asignado 0 when none matches the key.
+    ''' _Conjunto plus the given quality state and the lot in _Lote, because _Conjunto still
+    ''' carries the source state and lot at this point. A row is created with Asignado 0 when
+    ''' none matches the key.
     ''' </summary>
     Private Sub _SumaInventarioBodega(ByVal sIDEstadoCalidad As String)
         Dim InventarioBodega As InventarioBodega_Class
@@ -169,7 +170,7 @@ Public Class SalidaSeleccion_Class
         ' When lots do not apply, or the lot type is not LoteInterno, the stock row is keyed
         ' by the literal lot "GENERICO".
         If Me._CriterioSurtido.AplicaLote = "SI" And Me._CriterioSurtido.IDTipoLote = "LoteInterno" Then
-            InventarioBodega.LoteInterno = Me._Conjunto.LoteInterno
+            InventarioBodega.LoteInterno = Me._Lote
         Else
             InventarioBodega.LoteInterno = "GENERICO"
         End If
@@ -464,8 +465,8 @@ Public Class SalidaSeleccion_Class
 
             If Not InventarioBodega.Err Then
                 InventarioBodegaDT = InventarioBodegaDS.Tables(0)
-                ' If the rows run out before dCantidad reaches zero, the loop ends without an
-                ' error.
+                ' If the rows run out before dCantidad reaches zero, an error is set after the
+                ' loop.
                 If InventarioBodegaDT.Rows.Count > 0 Then
                     iTot = InventarioBodegaDT.Rows.Count
                     iCont = 0
@@ -499,6 +500,10 @@ Public Class SalidaSeleccion_Class
                         dCantidad -= dCantidadBodega
                         iCont += 1
                     Loop
+                    If dCantidad > 0 And Not Me._Err Then
+                        Me._Err = True
+                        Me._ErrorStr = " No hay inventario disponible suficiente en inventario bodega para registrar la salida"
+                    End If
                 Else
                     Me._Err = True
                     Me._ErrorStr = " No hay registros en inventario bodega para el producto para registrar la salida"
