@@ -58,10 +58,18 @@ Public Class SalidaTransaccion_ABC
     Private Sub Actualiza()
         Dim SalidaTransaccion As New SalidaTransaccion_Class
 
-        ' Text that is not a whole number within Integer range throws here, before Agrega is
+        ' Text that is not a whole number within Integer range is reported here, before Agrega is
         ' called.
-        SalidaTransaccion.IDTipoSalida = CType(txtIDTipoSalida.Text, Integer)
-        SalidaTransaccion.IDTipoTransaccion = CType(txtIDTipoTransaccion.Text, Integer)
+        Try
+            SalidaTransaccion.IDTipoSalida = CType(txtIDTipoSalida.Text, Integer)
+            SalidaTransaccion.IDTipoTransaccion = CType(txtIDTipoTransaccion.Text, Integer)
+        Catch ex As InvalidCastException
+            Common_Class.DisplayError(Me, "Captura un ID numérico válido", False)
+            Exit Sub
+        Catch ex As OverflowException
+            Common_Class.DisplayError(Me, "Captura un ID numérico válido", False)
+            Exit Sub
+        End Try
 
         SalidaTransaccion.Agrega()
 
