@@ -65,9 +65,9 @@ Partial Public Class Salida_Class
         DetalleEmbarque.IDDetalleEmbarque = Me.DetalleEmbarque.IDDetalleEmbarque
         DetalleEmbarque.SeleccionaProceso()
         If Not DetalleEmbarque.Err Then
-            ' This check reads the state already held in the field, before the loaded values
-            ' overwrite it below. Only state 4 is rejected.
-            If Me.DetalleEmbarque.IDEstadoEmbarque = 4 Then
+            ' This check reads the state just loaded, before the loaded values are copied into
+            ' the field below. Only state 4 is rejected.
+            If DetalleEmbarque.IDEstadoEmbarque = 4 Then
                 _Err = True
                 _ErrorStr = "El embarque " & Me.DetalleEmbarque.IDEmbarque & " ya se encuentra surtiendo"
             Else
@@ -285,7 +285,13 @@ Partial Public Class Salida_Class
                 If Not ConfigSistema.Err Then
                     ' Si cambio el semaforo a 0 debe de ejecutar
                     EjecutaProcesador()
+                    Dim ErrProcesador As Boolean = _Err
+                    Dim ErrorStrProcesador As String = _ErrorStr
                     CambioSemaforo(Salida_Class.Semaforo.Siga)
+                    If ErrProcesador Then
+                        _Err = True
+                        _ErrorStr = ErrorStrProcesador
+                    End If
                     ProcesadorEjecutado = True
                     Exit Do
                 End If
