@@ -63,7 +63,7 @@ Partial Public Class Salida_Class : Inherits ErrorGenerica_Class
         'si no tiene ningun problema con el conjunto procede a realizar la validación de cantidades
         If Validado = True Then
 
-            If _DatosSurtir.CantidadTomada <> Nothing Then
+            If Not IsNothing(_DatosSurtir.CantidadTomada) Then
                 'Verifica que se encuentre disponible para surtirse
                 If IsNumeric(_DatosSurtir.CantidadTomada) = True Then
                     If _DatosSurtir.CantidadTomada = 0 Then
@@ -909,7 +909,7 @@ Sale:       If Not TablaDatos Is Nothing Then
             'Predetermina valores a DetalleEmbarque (Clase Principal)
             DetalleEmbarque.IDBodega = DetalleEmbarqueConsulta.IDBodega
             DetalleEmbarque.IDAnden = DetalleEmbarqueConsulta.IDAnden
-            DetalleEmbarque.IDUnidadTransporte = DetalleEmbarqueConsulta.IDUnidadTransporte
+            If DetalleEmbarque.IDUnidadTransporte = Nothing Then DetalleEmbarque.IDUnidadTransporte = DetalleEmbarqueConsulta.IDUnidadTransporte
 
             'Modifica el Detalle Embarque
             _ModificaDetalleEmbarqueCE(DetalleEmbarqueConsulta)
