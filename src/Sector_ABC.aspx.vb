@@ -163,7 +163,7 @@ Public Class Sector_ABC
         Else
             ' The same four-key test as Page_Load picks which permission controls the accept
             ' button. Delete visibility is checked separately whatever the mode.
-            If Me.Page.Request.QueryString.Get("IDBodega") <> "0" And Me.Page.Request.QueryString.Get("IDNave") <> "0" And Me.Page.Request.QueryString.Get("IDArea") <> "0" And Me.Page.Request.QueryString.Get("IDSector") <> "0" Then
+            If Not (Me.Page.Request.QueryString.Get("IDBodega") = "0" And Me.Page.Request.QueryString.Get("IDNave") = "0" And Me.Page.Request.QueryString.Get("IDArea") = "0" And Me.Page.Request.QueryString.Get("IDSector") = "0") Then
                 cmdAceptar.Visible = objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 91, 4)
             Else
                 cmdAceptar.Visible = objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 91, 2)
@@ -186,9 +186,9 @@ Public Class Sector_ABC
         If Me.Page.IsPostBack = False Then
             lblUsuario.Text = User.Identity.Name
 
-            ' Edit mode needs all four keys in the query string to differ from "0". Add mode is
-            ' the case where all four equal "0".
-            If Me.Page.Request.QueryString.Get("IDBodega") <> "0" And Me.Page.Request.QueryString.Get("IDNave") <> "0" And Me.Page.Request.QueryString.Get("IDArea") <> "0" And Me.Page.Request.QueryString.Get("IDSector") <> "0" Then
+            ' Add mode is the case where all four keys in the query string equal "0". Any other
+            ' combination is edit mode, as in Actualiza.
+            If Not (Me.Page.Request.QueryString.Get("IDBodega") = "0" And Me.Page.Request.QueryString.Get("IDNave") = "0" And Me.Page.Request.QueryString.Get("IDArea") = "0" And Me.Page.Request.QueryString.Get("IDSector") = "0") Then
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
                 refreshCampos()
