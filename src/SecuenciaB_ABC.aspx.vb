@@ -269,9 +269,9 @@ Partial Class SecuenciaB_ABC
         If Not objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, vIDModulo, vIDSubMenu) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Edit permission is used only when both IDBodega and IDCompania differ from "0".
+            ' Edit permission is used when IDBodega differs from "0".
             ' Page_Load decides edit mode from IDBodega alone.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDCompania") <> "0" Then
+            If Page.Request.QueryString.Get("IDBodega") <> "0" Then
                 cmdAceptar.Visible = objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, vIDModulo, vIDSubMenu, 4)
             Else
                 cmdAceptar.Visible = objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, vIDModulo, vIDSubMenu, 2)
