@@ -504,9 +504,9 @@ Partial Public Class SecuenciaB_Class
     Private Sub _SecuenciaDiario()
         Dim dFechaHoy As Date = Date.Today
         If dFechaHoy >= _FechaInicioSecuencia Then
-            ' Only the day number is compared with the start date. A different day restarts at
+            ' The whole date is compared with the start date. A different day restarts at
             ' ValorInicial.
-            If Day(dFechaHoy) = Day(_FechaInicioSecuencia) Then
+            If dFechaHoy = _FechaInicioSecuencia.Date Then
                 _IncrementaSecuencia()
             Else
                 _ReiniciaSecuencia()
@@ -564,8 +564,8 @@ Partial Public Class SecuenciaB_Class
         dFechaHoy = Date.Today
         If dFechaHoy >= _FechaInicioSecuencia Then
             Dim Mes As Integer = Month(dFechaHoy)
-            ' Only the month number is compared with the start date.
-            If Mes = Month(_FechaInicioSecuencia) Then
+            ' The month and year are compared with the start date.
+            If Mes = Month(_FechaInicioSecuencia) And Year(dFechaHoy) = Year(_FechaInicioSecuencia) Then
                 _IncrementaSecuencia()
             Else
                 _ReiniciaSecuencia()
