@@ -408,10 +408,14 @@ Public Class Secuencia_ABC
         ' Runs only on postbacks, before any permission check.
         If Page.IsPostBack = True Then oSeguridad.EliminaCookie(Page)
 
+        ' On postback the entity kept in the label is the one the click handlers act on.
+        Dim sEntidad As String = Page.Request.QueryString.Get("Entidad")
+        If Page.IsPostBack = True Then sEntidad = lblNombreTabla.Text
+
         ' An unlisted Entidad leaves role and menu at 0. SecuenciaMovimientoInterno and
         ' SecuenciaBitacora share menu 200, and SecuenciaTarea and SecuenciaMovtoIntAlternativo
         ' share 65, so rights on those menus cover both sequences.
-        Select Case Page.Request.QueryString.Get("Entidad")
+        Select Case sEntidad
             Case "SecuenciaCitaTransporte"
                 iRolUsuario = 5 'Administrador de Sistema
                 iMenu = 60
@@ -467,7 +471,7 @@ Public Class Secuencia_ABC
         Else
             ' The last argument picks the right checked: 4 when editing an existing record, 2 when
             ' adding, 3 for deleting. Without it the call only gates entry to the page.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDCompania") <> "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDCompania") = "0") Then
                 cmdAceptar.Visible = oSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, iRolUsuario, iMenu, 4)
             Else
                 cmdAceptar.Visible = oSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, iRolUsuario, iMenu, 2)
@@ -491,15 +495,15 @@ Public Class Secuencia_ABC
             lblUsuario.Text = User.Identity.Name
             txtNombreTabla.Text = Page.Request.QueryString.Get("Entidad")
             ' The entity is read from the query string only on the first load; the label keeps it
-            ' in view state for Clase, ObtieneTitulo and the redirects on postback, while
-            ' ValidaPermisos rereads the query string on every request.
+            ' in view state for Clase, ObtieneTitulo, ValidaPermisos and the redirects on
+            ' postback.
             lblNombreTabla.Text = txtNombreTabla.Text
             'Obtiene el nombre del Catálogo
             Call IniciaCamposGrid()
 
-            ' Edit mode needs both IDs to be other than "0"; the record is loaded and its keys
-            ' locked.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDCompania") <> "0" Then
+            ' Any IDs other than both "0" mean edit mode, as in Actualiza; the record is loaded
+            ' and its keys locked.
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDCompania") = "0") Then
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
                 Call refreshCampos()
