@@ -149,6 +149,9 @@ Public Class Seguridad_Class
                     Else
                         _Ok = True
                     End If
+                Else
+                    _Err = True
+                    _ErrorStr = Proceso.ErrorStr
                 End If
             Else
                 _Err = True
