@@ -170,7 +170,9 @@ Public Class Sesion_Class
             Me._IP = ip
             Me._IDRol = idRol
             Me._IDUsuario = Tok
+            Me._err = False
             Me.IniciaSesion()
+            If Me._err Then Return "Demo"
             Return CStr(Me.RegresaIDSesion)
         End If
     End Function
@@ -184,6 +186,7 @@ Public Class Sesion_Class
             Dim Multicuenta As String = db.ObtienePrimerDato(query)
 
             query = "select max(idSesion) from sesion"
+            If Not String.IsNullOrEmpty(Me._IDUsuario) Then query = query & " where IDUsuario = '" & Replace(Me._IDUsuario, "'", "''") & "'"
             If Multicuenta = "SI" Then
 
                 IDSesion = db.ObtienePrimerDatoExterna(query)
