@@ -30,14 +30,15 @@ Public Class sld_CargaEmbarque
         Dim cont As Long
         Dim SQLQuery As String
         Dim rows As Long
+        Dim IDBodegaGrid As String = CStr(ViewState("IDBodegaGrid"))
         rows = Me.DGDatos.Items.Count
         For cont = 0 To rows - 1
 
             datos1 = Me.DGDatos.Items(cont).Cells(7).Controls(1) '1 es un Textbox
-            If (IsNumeric(datos1.Text) Or datos1.Text = Nothing) AndAlso IsNumeric(Me.txtIDBodega.Text) Then
+            If (IsNumeric(datos1.Text) Or datos1.Text = Nothing) AndAlso IsNumeric(IDBodegaGrid) Then
 
-                SQLQuery = "  UPDATE CargaEmbarque SET Prioridad=" & IIf(datos1.Text = Nothing, "NULL", datos1.Text)
-                SQLQuery += " WHERE IDEstadoCarga=1 AND IDBodega = " & Me.txtIDBodega.Text
+                SQLQuery = "  UPDATE CargaEmbarque SET Prioridad=" & If(datos1.Text = Nothing, "NULL", CDbl(datos1.Text).ToString(System.Globalization.CultureInfo.InvariantCulture))
+                SQLQuery += " WHERE IDEstadoCarga=1 AND IDBodega = " & IDBodegaGrid
                 SQLQuery += "    AND EtiquetaMaestra='" & Me.DGDatos.Items(cont).Cells(0).Text.Replace("'", "''") & "'"
                 dbC.EjecutaQuery(SQLQuery)
 
@@ -110,6 +111,7 @@ Public Class sld_CargaEmbarque
                 Me.DGDatos.DataSource = Dt
 
                 Me.DGDatos.DataBind()
+                ViewState("IDBodegaGrid") = Me.txtIDBodega.Text.Replace("'", "").Trim
 
                 If Me.DGDatos.Items.Count > 0 Then
                     RecorreGrid()
