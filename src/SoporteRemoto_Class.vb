@@ -76,7 +76,7 @@ Public Class SoporteRemoto_Class
     Private Sub _Escribe(ByVal ConjuntoDatos As DataSet)
         Dim path As String = "C:\SoporteSurtido.xml"
 
-        Dim archivo As New FileStream(path, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+        Dim archivo As New FileStream(path, FileMode.Create, FileAccess.ReadWrite)
         ' Encoding.Unicode writes the XML as UTF-16. Closing the writer also closes the
         ' FileStream underneath it.
         Dim EscritorXml As New XmlTextWriter(archivo, Encoding.Unicode)
