@@ -25,7 +25,7 @@ Public Class SubModulo_Class
 #Region "Propiedades"
     ''' <summary>
     ''' Search options for ComboSeleccion. Each value is the member's position, so IDEstadoSeguridad
-    ''' is 10.
+    ''' is 6.
     ''' </summary>
     Private Enum TipoBusqueda
         IDSistema
@@ -34,12 +34,12 @@ Public Class SubModulo_Class
         Modulo
         IDSubModulo
         Nombre
+        IDEstadoSeguridad
+        EstadoSeguridad
         IDSistemaPadre
         IDModuloPadre
         IDSubModuloPadre
         SubModuloPadre
-        IDEstadoSeguridad
-        EstadoSeguridad
     End Enum
 
     Property IDSistema() As Integer
@@ -160,9 +160,9 @@ Public Class SubModulo_Class
         strSQL &= " VALUES (" & IDSistema.ToString() & ","
         strSQL &= IDModulo.ToString() & ","
         strSQL &= IDSubModulo.ToString() & ","
-        strSQL &= IDSistemaPadre.ToString() & ","
-        strSQL &= IDModuloPadre.ToString() & ","
-        strSQL &= IDSubModuloPadre.ToString() & ","
+        strSQL &= IIf(IDSistemaPadre = Nothing, "NULL", IDSistemaPadre.ToString()) & ","
+        strSQL &= IIf(IDModuloPadre = Nothing, "NULL", IDModuloPadre.ToString()) & ","
+        strSQL &= IIf(IDSubModuloPadre = Nothing, "NULL", IDSubModuloPadre.ToString()) & ","
         strSQL &= IDEstadoSeguridad.ToString() & ",'"
         ' Quotes are doubled so the text stays inside its literal, for example it's becomes it''s.
         strSQL &= Replace(Nombre, "'", "''") & "',"
@@ -198,9 +198,9 @@ Public Class SubModulo_Class
         ' The three key columns appear only in the WHERE clause, so an update never moves a row to
         ' another key.
         strSQL = "UPDATE SubModulo"
-        strSQL &= " SET IDSistemaPadre = " & IDSistemaPadre.ToString() & ","
-        strSQL &= " IDModuloPadre = " & IDModuloPadre.ToString() & ","
-        strSQL &= " IDSubModuloPadre = " & IDSubModuloPadre.ToString() & ","
+        strSQL &= " SET IDSistemaPadre = " & IIf(IDSistemaPadre = Nothing, "NULL", IDSistemaPadre.ToString()) & ","
+        strSQL &= " IDModuloPadre = " & IIf(IDModuloPadre = Nothing, "NULL", IDModuloPadre.ToString()) & ","
+        strSQL &= " IDSubModuloPadre = " & IIf(IDSubModuloPadre = Nothing, "NULL", IDSubModuloPadre.ToString()) & ","
         strSQL &= " IDEstadoSeguridad = " & IDEstadoSeguridad.ToString() & ","
         strSQL &= " Nombre = '" & Replace(Nombre, "'", "''") & "',"
         strSQL += " Descripcion = " + IIf(Descripcion = Nothing, "NULL", "'" & Replace(Descripcion, "'", "''") & "'")
@@ -385,6 +385,7 @@ Public Class SubModulo_Class
                 Me.IDSubModuloPadre = IIf(objDT.Rows(0).IsNull("IDSubModuloPadre"), Nothing, objDT.Rows(0)("IDSubModuloPadre"))
                 ' A NULL Descripcion loads as Nothing, so a later Modifica writes NULL back.
                 Me.Descripcion = IIf(objDT.Rows(0).IsNull("Descripcion"), Nothing, objDT.Rows(0)("Descripcion"))
+                Me._NombreSubModuloPadre = IIf(objDT.Rows(0).IsNull("NombreSubModulo"), Nothing, objDT.Rows(0)("NombreSubModulo"))
             Else
                 ' A missing row is reported as an error that names the key, so callers only need
                 ' to check Err.

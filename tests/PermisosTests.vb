@@ -325,6 +325,27 @@ Public Class PermisosTests
         End Try
     End Sub
 
+    ' SEC-07: the child list of 5.7200 searched by security state 2 shows only the inactive child.
+    <Fact>
+    Public Sub HijosSeBuscanPorEstadoDeSeguridad()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            DB.EjecutaQuery("Insert Into SubModulo (IDSistema, IDModulo, IDSubModulo, Nombre, IDSistemaPadre, IDModuloPadre, IDSubModuloPadre, IDEstadoSeguridad, Descripcion) Values" &
+                            " (1, 5, 7202, 'Submodulo Q2 inactivo', 1, 5, 7200, 2, 'Submodulo Q2 inactivo')")
+            N.Abre("/LORSANIX/Catalogos/SubModuloHijo.aspx?IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Submodulo Q2 hijo", N.Texto)
+            N.Busca("IDEstadoSeguridad", "2")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Submodulo Q2 inactivo", N.Texto)
+            Assert.DoesNotContain("Submodulo Q2 hijo", N.Texto)
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' SEC-07: the processes page keeps only a local return address; one on another site is
     ' dropped and Regresar keeps only the child list's keys.
     <Fact>
