@@ -436,6 +436,23 @@ Public Class SurteContenedor_Class
             If ConjuntoTarea.Err Then
                 _Err = ConjuntoTarea.Err
                 _ErrorStr = ConjuntoTarea.ErrorStr
+            Else
+                Conjunto.Comando = _TransaccionDB.cmd
+                Conjunto.IDConjunto = _Conjunto.IDConjunto
+                If (IDUbicacionDestino <> 0) Then
+                    Conjunto.IDUbicacion = IDUbicacionDestino
+                Else
+                    Conjunto.IDUbicacion = _Conjunto.IDUbicacion
+                End If
+                Conjunto.Modifica(Conjunto_Class.TipoModificacion.Ubicacion)
+                If Not Conjunto.Err Then
+                    Conjunto.EtiquetaMaestra = _EtiquetaSurtido
+                    Conjunto.Modifica(Conjunto_Class.TipoModificacion.EtiquetaMaestra)
+                End If
+                If Conjunto.Err Then
+                    _Err = Conjunto.Err
+                    _ErrorStr = Conjunto.ErrorStr
+                End If
             End If
         End If
 
@@ -689,8 +706,8 @@ Public Class SurteContenedor_Class
 
                 _DetalleSalida.Comando = _TransaccionDB.Cmd
                 _DetalleSalida.IDDocumentoSalida = _DocumentoSalida.IDDocumentoSalida
-                ' The generated document always has a single line, 1/1. It is recorded as both
-                ' required and picked for the full CantidadSurtir from the start.
+                ' The generated document always has a single line, 1/1. It is recorded as required
+                ' for the full CantidadSurtir and as picked for no more than the pallet holds.
                 _DetalleSalida.IDDetalleSalida = 1
                 _DetalleSalida.IDSubDetalleSalida = 1
                 _DetalleSalida.IDCompania = IDCompania
@@ -701,8 +718,13 @@ Public Class SurteContenedor_Class
                 _DetalleSalida.IDEmbarque = _DetalleEmbarque.IDEmbarque
                 _DetalleSalida.IDDetalleEmbarque = _DetalleEmbarque.IDDetalleEmbarque
                 _DetalleSalida.SecuenciaCarga = 1
+                Dim ConjuntoSurtir As New Conjunto_Class
+                ConjuntoSurtir.Comando = _TransaccionDB.Cmd
+                ConjuntoSurtir.IDConjunto = IDConjunto
+                ConjuntoSurtir.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaLlave)
                 _DetalleSalida.CantidadRequerida = CantidadSurtir
-                _DetalleSalida.CantidadSurtida = CantidadSurtir
+                _DetalleSalida.CantidadSurtida = System.Math.Min(CantidadSurtir, ConjuntoSurtir.Cantidad)
+                ConjuntoSurtir = Nothing
                 _DetalleSalida.Agrega()
 
                 If (_DetalleSalida.Err) Then

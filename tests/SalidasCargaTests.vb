@@ -177,6 +177,37 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
+    ' SAL-12: a pallet already reserved for picking (a task row of type 5) picked whole in units
+    ' goes to dock 1 under the new master label, as one with no task row does.
+    <Fact>
+    Public Sub SurtidoDeContenedorConTareaPrevia()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraPatio, Patio,
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('T6T1', 5, 5650, 5650, 4, 0)")
+                Dim N As Navegador = EligeContenedor("1")
+                N.Acepta("txtIDTipoSalida", "5650", "txtIDDestino", "T6DC", "txtDoctoReferencia", "T6REF", "txtIDAnden", "1")
+                Assert.True(N.Pagina = "Salidas/sld_SurtidoContenedor.aspx", DatosSalida.Aviso(N))
+                Dim Etiqueta As String = DB.ObtienePrimerDato("Select EtiquetaMaestra From EtiquetaMaestra Where IDBodega = 5650")
+                Assert.Equal("5651|" & Etiqueta & "|8|9", DB.ObtienePrimerDato("Select Concat(C.IDUbicacion, '|', C.EtiquetaMaestra, '|', T.IDTipoTarea, '|', T.IDEstadoTarea) From Conjunto C Join ConjuntoTarea T On T.IDConjunto = C.IDConjunto Where C.IDConjunto = 'T6T1'"))
+            End Sub)
+    End Sub
+
+    ' SAL-12: asking for 8 from the pallet of 6 picks the whole pallet: the outbound line keeps the 8
+    ' required and records the 6 picked, as the pick record does.
+    <Fact>
+    Public Sub SurtidoDeContenedorMayorQueElPallet()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraPatio, Patio,
+            Sub(DB)
+                Dim N As Navegador = EligeContenedor("1")
+                N.Acepta("txtCantidad", "8", "txtIDTipoSalida", "5650", "txtIDDestino", "T6DC", "txtDoctoReferencia", "T6REF", "txtIDAnden", "1")
+                Assert.True(N.Pagina = "Salidas/sld_SurtidoContenedor.aspx", DatosSalida.Aviso(N))
+                Assert.Equal("8|6|6", DB.ObtienePrimerDato("Select Concat(D.CantidadRequerida, '|', D.CantidadSurtida, '|', R.CantidadSurtida) From DetalleSalida D Join RegistroSurtido R On R.IDDocumentoSalida = D.IDDocumentoSalida" &
+                    " Join DocumentoSalida DS On DS.IDDocumentoSalida = D.IDDocumentoSalida Where DS.IDBodega = 5650"))
+            End Sub)
+    End Sub
+
     ' SAL-12: a dock that does not exist, or one that is occupied, stops the pick on its page with
     ' nothing made; moving the container into storage goes to sld_SurtidoContenedorIA, a page the
     ' sources lack (not written).
