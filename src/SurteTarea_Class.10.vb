@@ -666,14 +666,19 @@ Partial Public Class SurteTarea_Class
         _DetalleTareaSurtido.Comando = TransaccionDB.cmd
         _DetalleTareaSurtido.Modifica()
         If _DetalleTareaSurtido.Err = False Then
+            _Tarea.Comando = TransaccionDB.cmd
             _Tarea.IDEstadoTarea = Tarea_Class.EstadoTarea.Capturada
             _Tarea.Modifica()
             If _Tarea.Err = False Then
                 Procesa(TransaccionDB)
             Else
+                _Err = True
+                _ErrorStr = _Tarea.ErrorStr
                 Rollback(TransaccionDB)
             End If
         Else
+            _Err = True
+            _ErrorStr = _DetalleTareaSurtido.ErrorStr
             Rollback(TransaccionDB)
         End If
     End Sub
