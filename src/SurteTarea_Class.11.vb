@@ -368,6 +368,7 @@ Partial Public Class SurteTarea_Class
             ' The location and ordering filters are reset because the aisle searches left their
             ' own values in the shared conditions.
             _Conjunto.CondicionesBusqueda.LstUsosLocalidad = " NOT IN (2,3)"
+            _Conjunto.CondicionesBusqueda.ApartadaCompleta = "NO"
             _Conjunto.CondicionesBusqueda.LstOrderBy = "C.Cantidad - CT.CantidadTransito ASC"
             _Conjunto.CondicionesBusqueda.EnBloqueo = Nothing
             If _Conjunto.SeleccionaSurtir(Conjunto_Class.OpcionConsultaSurtir.SurtirGeneralRestosApartadas, _TablaDatos, _Registro) = 1 Then
