@@ -487,6 +487,8 @@ Partial Public Class SurteTarea_Class
                                     Else
                                         Call Rollback(_TransaccionDB)
                                     End If
+                                Else
+                                    Call Rollback(_TransaccionDB)
                                 End If
                             End If
                         Next
@@ -808,6 +810,8 @@ Partial Public Class SurteTarea_Class
                         Else
                             Call Rollback(_TransaccionDB)
                         End If
+                    Else
+                        Call Rollback(_TransaccionDB)
                     End If
                 Else
                     _Err = _RegistroSurtido.Err
