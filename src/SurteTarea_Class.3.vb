@@ -215,7 +215,10 @@ Partial Public Class SurteTarea_Class
             End If
         Catch ex As Exception
             _Err = True
-            _ErrorStr = ex.Message + " " + _ConjuntoTarea.IDConjunto
+            _ErrorStr = ex.Message
+            If Not _ConjuntoTarea Is Nothing Then
+                _ErrorStr = ex.Message + " " + _ConjuntoTarea.IDConjunto
+            End If
         Finally
             OconjTarea = Nothing
         End Try
