@@ -333,6 +333,9 @@ Partial Public Class SurteTarea_Class
                 intIndex += 1
             Loop
 
+        Else
+            _Err = True
+            _ErrorStr = oDesgloseDetTareaSurtido.ErrorStr
         End If
 
         If Not (dtsTareasSurtido Is Nothing) Then
