@@ -271,8 +271,7 @@ Partial Public Class SurteTarea_Class
                 While _CantidadDocumento > 0 And oCursor < oRegistros And Not Err
                     oClave = Dr.Rows(oCursor)
                     ' Assigned rows are capped by Asignado; rows from the available query are
-                    ' capped by Inventario alone, without subtracting what is already
-                    ' assigned.
+                    ' capped by Inventario minus what is already assigned.
                     If oAsignado = "SI" Then
                         If _CantidadDocumento > oClave("Asignado") Then
                             oCantidadAsignar = CDbl(oClave("Asignado"))
@@ -280,8 +279,8 @@ Partial Public Class SurteTarea_Class
                             oCantidadAsignar = _CantidadDocumento
                         End If
                     Else
-                        If _CantidadDocumento > oClave("Inventario") Then
-                            oCantidadAsignar = CDbl(oClave("Inventario"))
+                        If _CantidadDocumento > oClave("Inventario") - oClave("Asignado") Then
+                            oCantidadAsignar = CDbl(oClave("Inventario")) - CDbl(oClave("Asignado"))
                         Else
                             oCantidadAsignar = _CantidadDocumento
                         End If
