@@ -304,7 +304,7 @@ Partial Public Class SurteTarea_Class
                 _Ubicacion.Modifica()
                 If _Ubicacion.Err Then
                     _Err = _Ubicacion.Err
-                    _ErrorStr = _Ubicacion.Err
+                    _ErrorStr = _Ubicacion.ErrorStr
                 End If
             End If
         Else
@@ -313,7 +313,7 @@ Partial Public Class SurteTarea_Class
                 _Ubicacion.Modifica()
                 If _Ubicacion.Err Then
                     _Err = _Ubicacion.Err
-                    _ErrorStr = _Ubicacion.Err
+                    _ErrorStr = _Ubicacion.ErrorStr
                 End If
             End If
         End If
