@@ -94,7 +94,9 @@ Partial Public Class SurteTarea_Class
                     Procesa(_TransaccionDB)
                     ' The location is released only after the commit, so a rolled-back pick never
                     ' frees it.
-                    General_Module.LiberaUbicacion(_DetalleTareaSurtido.IDBodega, _DetalleTareaSurtido.IDUbicacionOrigen)
+                    If Not Err Then
+                        General_Module.LiberaUbicacion(_DetalleTareaSurtido.IDBodega, _DetalleTareaSurtido.IDUbicacionOrigen)
+                    End If
                 Else
                     Rollback(_TransaccionDB)
                 End If
@@ -521,6 +523,11 @@ Partial Public Class SurteTarea_Class
 
         ' This path always opens its own transaction and ignores _oTransaccionDB.
         _TransaccionDB = TipoTransaccionDB("strConnSQL")
+        If _TransaccionDB.err Then
+            _Err = True
+            _ErrorStr = _TransaccionDB.ErrorStr
+            Exit Sub
+        End If
         _ValidaCantidadesYAsigna(_DetalleTareaSurtido, _TransaccionDB)
         If Not Err Then
             ' Locations with IDUsoUbicacion 2 are picked set by set. Any other use takes the whole
