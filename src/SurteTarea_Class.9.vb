@@ -575,6 +575,7 @@ Partial Public Class SurteTarea_Class
                 Else
                     _Err = True
                     _ErrorStr = Tarea.ErrorStr
+                    Rollback(DBTRansX)
                 End If
             Else
                 _Err = True
