@@ -392,6 +392,8 @@ Partial Public Class SurteTarea_Class
             End If
 
         Catch ex As Exception
+            _Err = True
+            _ErrorStr = _ErrorStr & ex.Message
             Try
                 TransaccionDB.rollback()
                 If TransaccionDB.Err = True Then
