@@ -518,7 +518,7 @@ Public Class SurtidoConsolidado_Class
                     If CantidadRequerida > Registro("CantidadSurtida") Then
                         CantidaATomar = Registro("CantidadSurtida")
                     Else
-                        CantidaATomar = Registro("CantidadSurtida")
+                        CantidaATomar = CantidadRequerida
                     End If
                     'Validamos si nos es necesario fragmentar el registro o si nos lleva a todo
                     If CantidaATomar < Registro("CantidadSurtida") Then
@@ -1281,7 +1281,7 @@ Public Class SurtidoConsolidado_Class
                                 Ok = (_DatosSurtir.Lote = COnjunto.LoteInterno)
                             Case "LOTEPROVEEDOR"
                                 Ok = (_DatosSurtir.Lote = COnjunto.LoteProveedor)
-                            Case "LOTEFAFRICANTE"
+                            Case "LOTEFABRICANTE"
                                 Ok = (_DatosSurtir.Lote = COnjunto.LoteFabricante)
                         End Select
                         If Not Ok Then
