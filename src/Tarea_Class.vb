@@ -715,7 +715,7 @@ Public Class Tarea_Class : Inherits EntidadGenerica_Class
                     Case "SQL"
                         Cadena = Cadena & " OR ((IDEmbarque + str(IDDetalleEmbarque)) IN (SELECT (IDEmbarque + str(IDDetalleEmbarque))"
                     Case "ORA"
-                        Cadena = Cadena & " OR ((IDEmbarque,IDDetalleEmbarque) IN (SELECT (IDEmbarque,IDDetalleEmbarque)"
+                        Cadena = Cadena & " OR ((IDEmbarque,IDDetalleEmbarque) IN (SELECT IDEmbarque,IDDetalleEmbarque"
                     Case "DB2"
                         Cadena = Cadena & " OR ((IDEmbarque CONCAT CHAR(IDDetalleEmbarque)) IN (SELECT (IDEmbarque CONCAT CHAR(IDDetalleEmbarque))"
                 End Select
