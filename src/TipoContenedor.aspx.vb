@@ -35,7 +35,7 @@ Partial Public Class TipoContenedor
             If ddlBusqueda.SelectedValue = "IDTipoContenedor" Then
                 ' Non-numeric text for the identifier sets no filter, so the query runs with no
                 ' identifier filter.
-                If IsNumeric(txtBusqueda.Text) Then
+                If IsNumeric(txtBusqueda.Text) AndAlso CDbl(txtBusqueda.Text.Trim()) >= Integer.MinValue AndAlso CDbl(txtBusqueda.Text.Trim()) <= Integer.MaxValue Then
                     Obj.IDTipoContenedor = CInt(txtBusqueda.Text.Trim())
                 End If
             ElseIf ddlBusqueda.SelectedValue = "Nombre" Then
@@ -80,13 +80,21 @@ Partial Public Class TipoContenedor
         Dim Obj As New TipoContenedor_Class
         Dim Ds As DataSet
         Dim MiError As Boolean
-        If Trim(txtBusqueda.Text) = Nothing Then
-            Ds = Obj.Selecciona()
+        If Trim(txtBusqueda.Text) <> Nothing Then
+            If ddlBusqueda.SelectedValue = "IDTipoContenedor" Then
+                If IsNumeric(txtBusqueda.Text) AndAlso CDbl(txtBusqueda.Text.Trim()) >= Integer.MinValue AndAlso CDbl(txtBusqueda.Text.Trim()) <= Integer.MaxValue Then
+                    Obj.IDTipoContenedor = CInt(txtBusqueda.Text.Trim())
+                End If
+            ElseIf ddlBusqueda.SelectedValue = "Nombre" Then
+                Obj.Nombre = txtBusqueda.Text.Trim().Replace("'", "")
+            End If
         End If
+        Ds = Obj.Selecciona()
         If Obj.Err Then
             Call DisplayError(Me, Obj.ErrorStr, MiError)
         Else
-            DGDatos.DataSource = Ds
+            Ds.Tables(0).DefaultView.Sort = _CampoOrdena
+            DGDatos.DataSource = Ds.Tables(0).DefaultView
             Try
                 Try
                     chkPaginacion.Enabled = True

@@ -194,6 +194,21 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
+    ' CAT-31: container types searched by name and then sorted by name keep the rows found, in the
+    ' name's order.
+    <Fact>
+    Public Sub TiposDeContenedorBuscadosSeOrdenan()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaTiposQ9, "Insert Into TipoContenedor (IDTipoContenedor, Nombre) Values (7900, 'Tipo Q9 B'), (7901, 'Tipo Q9 A')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Tipos de contenedor")
+                Assert.Equal("", N.Busca("Nombre", "Tipo Q9").ErrorServidor)
+                Assert.Equal("", N.LigaDelGrid("Nombre").ErrorServidor)
+                Assert.Contains("Registros: 2", N.Texto)
+                Assert.True(N.Html.IndexOf("Tipo Q9 A") < N.Html.IndexOf("Tipo Q9 B"))
+            End Sub)
+    End Sub
+
     Private Const LimpiaDefinicionesQ9 As String = "Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje Between 7900 And 7999;" &
         " Delete From ClaseDefinicionAlmacenaje Where IDClaseDefinicionAlmacenaje Between 7900 And 7999"
 
