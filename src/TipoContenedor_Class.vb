@@ -164,8 +164,8 @@ Public Class TipoContenedor_Class
             " VALUES (" &
             IDTipoContenedor.ToString & "," &
             "'" & Replace(Nombre, "'", "''") & "'," &
-            IIf(UnidadPorCaja = 0, "NULL", UnidadPorCaja.ToString) & "," &
-            IIf(CajaXContenedor = 0, "NULL", CajaXContenedor.ToString) & "," &
+            IIf(UnidadPorCaja = 0, "NULL", UnidadPorCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," &
+            IIf(CajaXContenedor = 0, "NULL", CajaXContenedor.ToString(System.Globalization.CultureInfo.InvariantCulture)) & "," &
             IIf(IDUbicacionInicial = 0, "NULL", IDUbicacionInicial.ToString) & "," &
             IIf(IDUbicacionFinal = 0, "NULL", IDUbicacionFinal.ToString) & "," &
             IIf(IDMotivoAjuste = 0, "NULL", IDMotivoAjuste.ToString) & "," &
@@ -205,8 +205,8 @@ Public Class TipoContenedor_Class
         SQL = "UPDATE TipoContenedor SET "
         ' Doubling quotes keeps a name such as O'Brien as one literal: 'O''Brien'.
         SQL = SQL & " Nombre = '" & Replace(Nombre, "'", "''") & "',"
-        SQL = SQL & " UnidadPorCaja = " & IIf(UnidadPorCaja = 0, "NULL", UnidadPorCaja.ToString) & ","
-        SQL = SQL & " CajaXContenedor = " & IIf(CajaXContenedor = 0, "NULL", CajaXContenedor.ToString) & ","
+        SQL = SQL & " UnidadPorCaja = " & IIf(UnidadPorCaja = 0, "NULL", UnidadPorCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        SQL = SQL & " CajaXContenedor = " & IIf(CajaXContenedor = 0, "NULL", CajaXContenedor.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         SQL = SQL & " IDUbicacionInicial = " & IIf(IDUbicacionInicial = 0, "NULL", IDUbicacionInicial.ToString) & ","
         SQL = SQL & " IDUbicacionFinal = " & IIf(IDUbicacionFinal = 0, "NULL", IDUbicacionFinal.ToString) & ","
         SQL = SQL & " IDMotivoAjuste = " & IIf(IDMotivoAjuste = 0, "NULL", IDMotivoAjuste.ToString) & ","
@@ -240,7 +240,7 @@ Public Class TipoContenedor_Class
                  & ",CajaXContenedor,IDUbicacionInicial ,IDUbicacionFinal," _
                  & " IDMotivoAjuste,IDClaseMotivoAjuste,IDTipoIngreso,IDOrigen,IDProducto,IDEstadoCalidad " _
                  & " FROM Tipocontenedor" _
-                 & " WHERE UnidadPorCaja=" & UnidadPorCaja
+                 & " WHERE UnidadPorCaja=" & UnidadPorCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
         Return Cadena
     End Function
@@ -302,6 +302,8 @@ Public Class TipoContenedor_Class
         ' An empty result sets the error and returns Nothing instead of an empty DataSet, so
         ' callers must check for Nothing.
         If ds.Tables(0).Rows.Count > 0 Then
+            _Err = False
+            _ErrorStr = ""
             _Selecciona = ds
         Else
             _Err = True
@@ -326,6 +328,8 @@ Public Class TipoContenedor_Class
         ds = DB.ObtienConsulta(SQL)
 
         If ds.Tables(0).Rows.Count > 0 Then
+            _Err = False
+            _ErrorStr = ""
             _Selecciona = ds
         Else
             _Err = True
@@ -349,6 +353,8 @@ Public Class TipoContenedor_Class
         ds = DB.ObtienConsulta(SQL)
 
         If ds.Tables(0).Rows.Count > 0 Then
+            _Err = False
+            _ErrorStr = ""
             IDTipoContenedor = ds.Tables(0).Rows(0)("IDTipoContenedor")
             Nombre = ds.Tables(0).Rows(0)("Nombre")
             ' A NULL column becomes Nothing. For numeric properties that is 0, which Agrega and
