@@ -176,14 +176,14 @@ Public Class TipoEmpaque_Class
         ' and not generated here.
         strSQL = strSQL + IDTipoEmpaque.ToString + ",'"
         strSQL = strSQL + Replace(Nombre, "'", "''") + "',"
-        strSQL = strSQL + Tolerancia.ToString + ","
-        strSQL = strSQL + Peso.ToString + ","
+        strSQL = strSQL + Tolerancia.ToString(Globalization.CultureInfo.InvariantCulture) + ","
+        strSQL = strSQL + Peso.ToString(Globalization.CultureInfo.InvariantCulture) + ","
         ' A zero Largo, Ancho or Alto is stored as NULL. _SeleccionaProceso reads NULL back as 0,
         ' so zero and NULL round-trip as the same value.
-        strSQL = strSQL + IIf(Largo = 0, "NULL", Largo.ToString) + ","
-        strSQL = strSQL + IIf(Ancho = 0, "NULL", Ancho.ToString) + ","
-        strSQL = strSQL + IIf(Alto = 0, "NULL", Alto.ToString) + ","
-        strSQL = strSQL + Volumen.ToString + ")"
+        strSQL = strSQL + IIf(Largo = 0, "NULL", Largo.ToString(Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + IIf(Ancho = 0, "NULL", Ancho.ToString(Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + IIf(Alto = 0, "NULL", Alto.ToString(Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + Volumen.ToString(Globalization.CultureInfo.InvariantCulture) + ")"
         If _EsTransaccion Then
             cnn.EjecutaDB(strSQL, Comando)
         Else
@@ -222,12 +222,12 @@ Public Class TipoEmpaque_Class
 
         strSQL = "UPDATE TipoEmpaque SET "
         strSQL = strSQL + " Nombre     = '" + Replace(Nombre, "'", "''") + "',"
-        strSQL = strSQL + " Tolerancia = " + Tolerancia.ToString + ","
-        strSQL = strSQL + " Peso       = " + Peso.ToString + ","
-        strSQL = strSQL + " Largo      = " + IIf(Largo = 0, "NULL", Largo.ToString) + ","
-        strSQL = strSQL + " Ancho      = " + IIf(Ancho = 0, "NULL", Ancho.ToString) + ","
-        strSQL = strSQL + " Alto       = " + IIf(Alto = 0, "NULL", Alto.ToString) + ","
-        strSQL = strSQL + " Volumen    = " + Volumen.ToString
+        strSQL = strSQL + " Tolerancia = " + Tolerancia.ToString(Globalization.CultureInfo.InvariantCulture) + ","
+        strSQL = strSQL + " Peso       = " + Peso.ToString(Globalization.CultureInfo.InvariantCulture) + ","
+        strSQL = strSQL + " Largo      = " + IIf(Largo = 0, "NULL", Largo.ToString(Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + " Ancho      = " + IIf(Ancho = 0, "NULL", Ancho.ToString(Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + " Alto       = " + IIf(Alto = 0, "NULL", Alto.ToString(Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + " Volumen    = " + Volumen.ToString(Globalization.CultureInfo.InvariantCulture)
         strSQL = strSQL + " WHERE IDTipoEmpaque = " + IDTipoEmpaque.ToString
         If _EsTransaccion Then
             cnn.EjecutaDB(strSQL, Comando)
