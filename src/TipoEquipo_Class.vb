@@ -149,8 +149,8 @@ Public Class TipoEquipo_Class
         ' For numeric properties, Nothing compares equal to 0, so a value of 0 is stored as NULL
         ' rather than 0. A string that is Nothing or empty is also written as NULL.
         strSQL = strSQL & IIf(MaximoTarimas = Nothing, "NULL", MaximoTarimas.ToString) & ","
-        strSQL = strSQL & IIf(MaximoPeso = Nothing, "NULL", MaximoPeso.ToString) & ","
-        strSQL = strSQL & IIf(MaximoVolumen = Nothing, "NULL", MaximoVolumen.ToString) & ","
+        strSQL = strSQL & IIf(MaximoPeso = Nothing, "NULL", MaximoPeso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strSQL = strSQL & IIf(MaximoVolumen = Nothing, "NULL", MaximoVolumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         strSQL = strSQL & IIf(SurtePaquetes = Nothing, "NULL", "'" & Replace(SurtePaquetes, "'", "''") & "'") & ","
         strSQL = strSQL & IIf(PaquetesPorViaje = Nothing, "NULL", PaquetesPorViaje.ToString) & ")"
 
@@ -205,8 +205,8 @@ Public Class TipoEquipo_Class
         strSQL = strSQL & " IDTipoCapacidadEquipo = " & IDTipoCapacidadEquipo.ToString & ","
         strSQL = strSQL & " Nombre = " & IIf(Nombre = Nothing, "NULL", "'" & Replace(Nombre, "'", "''") & "'") & ","
         strSQL = strSQL & " MaximoTarimas = " & IIf(MaximoTarimas = Nothing, "NULL", MaximoTarimas.ToString) & ","
-        strSQL = strSQL & " MaximoPeso = " & IIf(MaximoPeso = Nothing, "NULL", MaximoPeso.ToString) & ","
-        strSQL = strSQL & " MaximoVolumen = " & IIf(MaximoVolumen = Nothing, "NULL", MaximoVolumen.ToString) & ","
+        strSQL = strSQL & " MaximoPeso = " & IIf(MaximoPeso = Nothing, "NULL", MaximoPeso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
+        strSQL = strSQL & " MaximoVolumen = " & IIf(MaximoVolumen = Nothing, "NULL", MaximoVolumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
         strSQL = strSQL & " SurtePaquetes = " & IIf(SurtePaquetes = Nothing, "NULL", "'" & Replace(SurtePaquetes, "'", "''") & "'") & ","
         strSQL = strSQL & " PaquetesPorViaje = " & IIf(PaquetesPorViaje = Nothing, "NULL", PaquetesPorViaje.ToString)
         strSQL = strSQL & " WHERE IDTipoEquipo = " & IDTipoEquipo.ToString
@@ -320,7 +320,7 @@ Public Class TipoEquipo_Class
                 strSQL = strSQL & " AND TE.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDTipoCapacidadEquipo"
                 strSQL = strSQL & " AND TE.IDTipoCapacidadEquipo= " & Str(Val(ValorBusca))
-            Case "NombreTipoCapacidadEquipo"
+            Case "NombreTipoCapacidadEquipo", "TipoCapacidadEquipo"
                 strSQL = strSQL & " AND TCE.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "MaximoTarimas"
                 strSQL = strSQL & " AND MaximoTarimas= " & Str(Val(ValorBusca))
@@ -411,7 +411,7 @@ Public Class TipoEquipo_Class
             If Tbl.Rows.Count > 0 Then
                 IDTipoEquipo = Tbl.Rows(0)("IDTipoEquipo")
                 IDTipoCapacidadEquipo = Tbl.Rows(0)("IDTipoCapacidadEquipo")
-                Nombre = Tbl.Rows(0)("Nombre")
+                Nombre = IIf(Tbl.Rows(0).IsNull("Nombre"), Nothing, Tbl.Rows(0)("Nombre"))
                 ' Each NULL column is read back as Nothing, so it arrives as 0 or an empty value.
                 ' A later Modifica writes it back as NULL.
                 MaximoTarimas = IIf(Tbl.Rows(0).IsNull("MaximoTarimas"), Nothing, Tbl.Rows(0)("MaximoTarimas"))

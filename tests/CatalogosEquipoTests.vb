@@ -225,6 +225,45 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
+    ' CAT-24: the list searched by capacity type shows only the types of that capacity.
+    <Fact>
+    Public Sub TipoEquipoSeBuscaPorCapacidad()
+        If EnOtroDominio() Then Return
+        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo In (7898, 7899)"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8');" &
+                    " Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7898, 'Otra Q8');" &
+                    " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7850, 7899, 'Q8Uno', 'NO');" &
+                    " Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7851, 7898, 'Q8Dos', 'NO')")
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "TipoEquipo")
+                N.Busca("TipoCapacidadEquipo", "Capacidad Q8")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains(" Q8Uno ", N.Texto)
+                Assert.DoesNotContain(" Q8Dos ", N.Texto)
+            End Sub)
+    End Sub
+
+    ' CAT-24: a type saved with its name left empty opens again on TipoEquipo_ABC.
+    <Fact>
+    Public Sub TipoEquipoSinNombreSeAbre()
+        If EnOtroDominio() Then Return
+        Dim Limpia As String = "Delete From TipoEquipo Where IDTipoEquipo Between 7800 And 7899; Delete From TipoCapacidadEquipo Where IDTipoCapacidadEquipo = 7899"
+        DatosPrueba.Corre(Usuario, Limpia, "",
+            Sub(DB)
+                DB.EjecutaQuery("Insert Into TipoCapacidadEquipo (IDTipoCapacidadEquipo, Nombre) Values (7899, 'Capacidad Q8')")
+                Dim N As Navegador = Firmado()
+                N.Abre("/LORSANIX/Catalogos/TipoEquipo_ABC.aspx?IDTipoEquipo=0")
+                N.Llena(N.Nombre("txtID"), "7852").Llena(N.Nombre("ddlTipoCapacidadEquipo"), "7899")
+                Agrega(N)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From TipoEquipo Where IDTipoEquipo = 7852 And Nombre Is Null"))
+
+                N.Abre("/LORSANIX/Catalogos/TipoEquipo_ABC.aspx?IDTipoEquipo=7852")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("7852", N.Valor("txtID"))
+            End Sub)
+    End Sub
+
     ' CAT-23: equipment from the equipment menu: listed, searched by name, sorted and paged; a lift
     ' truck added on Equipo_ABC with its type, state and dates, edited from its row and deleted.
     <Fact>
