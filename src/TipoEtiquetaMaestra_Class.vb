@@ -129,12 +129,12 @@ Public Class TipoEtiquetaMaestra_Class
         strSQL &= Replace(Nombre, "'", "''") & "',"
         ' A zero value is written as NULL, so zero is never stored. A value that rounds to zero at
         ' nDECIMALES also becomes NULL.
-        strSQL += IIf(Tolerancia = 0, "NULL", Tolerancia.ToString) + ","
-        strSQL += IIf(Peso = 0, "NULL", Peso.ToString) + ","
-        strSQL += IIf(Largo = 0, "NULL", Largo.ToString) + ","
-        strSQL += IIf(Ancho = 0, "NULL", Ancho.ToString) + ","
-        strSQL += IIf(Alto = 0, "NULL", Alto.ToString) + ","
-        strSQL += IIf(Volumen = 0, "NULL", Volumen.ToString) + ")"
+        strSQL += IIf(Tolerancia = 0, "NULL", Tolerancia.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Peso = 0, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Largo = 0, "NULL", Largo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Ancho = 0, "NULL", Ancho.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Alto = 0, "NULL", Alto.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Volumen = 0, "NULL", Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ")"
 
         If _EsTransaccion Then
             oData.EjecutaDB(strSQL, Comando)
@@ -192,12 +192,12 @@ Public Class TipoEtiquetaMaestra_Class
         strSQL = "UPDATE TipoEtiquetaMaestra SET"
         strSQL &= " Nombre             = '" & Replace(Nombre, "'", "''") & "',"
         ' Zero becomes NULL, the same rule as in the insert.
-        strSQL += " Tolerancia         = " + IIf(Tolerancia = 0, "NULL", Tolerancia.ToString) + ","
-        strSQL += " Peso               = " + IIf(Peso = 0, "NULL", Peso.ToString) + ","
-        strSQL += " Largo              = " + IIf(Largo = 0, "NULL", Largo.ToString) + ","
-        strSQL += " Ancho              = " + IIf(Ancho = 0, "NULL", Ancho.ToString) + ","
-        strSQL += " Alto               = " + IIf(Alto = 0, "NULL", Alto.ToString) + ","
-        strSQL += " Volumen            = " + IIf(Volumen = 0, "NULL", Volumen.ToString)
+        strSQL += " Tolerancia         = " + IIf(Tolerancia = 0, "NULL", Tolerancia.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Peso               = " + IIf(Peso = 0, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Largo              = " + IIf(Largo = 0, "NULL", Largo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Ancho              = " + IIf(Ancho = 0, "NULL", Ancho.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Alto               = " + IIf(Alto = 0, "NULL", Alto.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Volumen            = " + IIf(Volumen = 0, "NULL", Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture))
         strSQL &= " WHERE IDTipoEtiquetaMaestra = '" & IDTipoEtiquetaMaestra.ToString & "'"
 
         If _EsTransaccion Then
