@@ -188,10 +188,10 @@ Public Class TipoSalida_Class
         strSQL = strSQL & " ,Nombre"
         strSQL = strSQL & ", Fraccionar"
         strSQL = strSQL & " FROM TipoSalida "
-        ' These keys match the values ComboSeleccion returns without the alias. Any other
+        ' These keys match the values ComboSeleccion returns, with or without the alias. Any other
         ' CampoBusca adds no WHERE, so every row comes back.
         Select Case CampoBusca
-            Case "TipoSalida"
+            Case "TipoSalida", "IDTipoSalida"
                 ' Val reads the leading digits and gives 0 for non-numeric text. For example
                 ' "12abc" becomes " 12", because Str pads positive numbers with a space, and "abc"
                 ' becomes " 0".
