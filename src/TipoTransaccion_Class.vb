@@ -468,6 +468,7 @@ Public Class TipoTransaccion_Class
     End Function
 
     Public Function SeleccionaBusca(ByVal ClaseTipoTransaccion As Integer) As DataSet
+        IDClaseTipoTransaccion = ClaseTipoTransaccion
         Return _SeleccionaBusca()
     End Function
 
