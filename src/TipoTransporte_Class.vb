@@ -128,12 +128,12 @@ Public Class TipoTransporte_Class
         strSQL += " Nombre, Peso, Largo, Ancho, Alto, Volumen, CostoMaximoCarga)"
         strSQL += " VALUES(" & IDTipoTransporte.ToString & "," & IDClaseTipoTransporte.ToString & ",'"
         strSQL += Replace(Me.Nombre, "'", "''") & "',"
-        strSQL += IIf(Me.Peso = 0, "NULL", Me.Peso.ToString) + ","
-        strSQL += IIf(Me.Largo = 0, "NULL", Me.Largo.ToString) + ","
-        strSQL += IIf(Me.Ancho = 0, "NULL", Me.Ancho.ToString) + ","
-        strSQL += IIf(Me.Alto = 0, "NULL", Me.Alto.ToString) + ","
-        strSQL += IIf(Me.Volumen = 0, "NULL", Me.Volumen.ToString) + ","
-        strSQL += IIf(Me.CostoMaximoCarga = 0, "NULL", Me.CostoMaximoCarga.ToString) + ")"
+        strSQL += IIf(Me.Peso = 0, "NULL", Me.Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Me.Largo = 0, "NULL", Me.Largo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Me.Ancho = 0, "NULL", Me.Ancho.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Me.Alto = 0, "NULL", Me.Alto.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Me.Volumen = 0, "NULL", Me.Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += IIf(Me.CostoMaximoCarga = 0, "NULL", Me.CostoMaximoCarga.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ")"
 
         ' Ejecuta el SQL
         If _EsTransaccion Then
@@ -174,12 +174,12 @@ Public Class TipoTransporte_Class
         strSQL = "UPDATE TipoTransporte"
         strSQL += " SET IDClaseTipoTransporte = " & IDClaseTipoTransporte.ToString & ","
         strSQL += " Nombre             = '" & Replace(Me.Nombre, "'", "''") & "',"
-        strSQL += " Peso               = " + IIf(Me.Peso = 0, "NULL", Me.Peso.ToString) + ","
-        strSQL += " Largo              = " + IIf(Me.Largo = 0, "NULL", Me.Largo.ToString) + ","
-        strSQL += " Ancho              = " + IIf(Me.Ancho = 0, "NULL", Me.Ancho.ToString) + ","
-        strSQL += " Alto               = " + IIf(Me.Alto = 0, "NULL", Me.Alto.ToString) + ","
-        strSQL += " Volumen            = " + IIf(Me.Volumen = 0, "NULL", Me.Volumen.ToString) + ","
-        strSQL += " CostoMaximoCarga   = " + IIf(Me.CostoMaximoCarga = 0, "NULL", Me.CostoMaximoCarga.ToString)
+        strSQL += " Peso               = " + IIf(Me.Peso = 0, "NULL", Me.Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Largo              = " + IIf(Me.Largo = 0, "NULL", Me.Largo.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Ancho              = " + IIf(Me.Ancho = 0, "NULL", Me.Ancho.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Alto               = " + IIf(Me.Alto = 0, "NULL", Me.Alto.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " Volumen            = " + IIf(Me.Volumen = 0, "NULL", Me.Volumen.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL += " CostoMaximoCarga   = " + IIf(Me.CostoMaximoCarga = 0, "NULL", Me.CostoMaximoCarga.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         strSQL += " WHERE IDTipoTransporte = " & IDTipoTransporte.ToString
 
@@ -543,6 +543,12 @@ Public Class TipoTransporte_Class
         Dim DS As DataSet = Nothing, DT As DataTable = Nothing
 
         Dim Contador As Integer = 0
+        Dim lIDOriginal As Integer = _IDTipoTransporte
+        Dim strNombreOriginal As String = _Nombre
+        Dim dPesoOriginal As Double = _Peso
+        Dim dVolumenOriginal As Double = _Volumen
+        Dim strCampoOrdenaOriginal As String = Me.CampoOrdena
+        Dim strTipoOrdenaOriginal As String = Me.TipoOrdena
         Try
             'Crear el archivo
             txtEscritura = New System.Xml.XmlTextWriter(strRutaArchivoTarifas & strNombreArchivoTarifas, System.Text.Encoding.UTF8)
@@ -571,6 +577,12 @@ Public Class TipoTransporte_Class
             If Not txtEscritura Is Nothing Then
                 txtEscritura.Close()
             End If
+            _IDTipoTransporte = lIDOriginal
+            _Nombre = strNombreOriginal
+            _Peso = dPesoOriginal
+            _Volumen = dVolumenOriginal
+            Me.CampoOrdena = strCampoOrdenaOriginal
+            Me.TipoOrdena = strTipoOrdenaOriginal
             'Libera memoria
             If Not DS Is Nothing Then
                 DS.Dispose()
