@@ -287,6 +287,7 @@ Partial Public Class TransConjunto_Class
 
     Private Function _CadenaAgrega() As String
         Sleep(11)
+        FechaHora = Now
         Dim Cadena As String
 
         Cadena = "INSERT INTO TransConjunto(IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega,"
@@ -296,7 +297,7 @@ Partial Public Class TransConjunto_Class
         Cadena = Cadena & " CajaXConjunto, UnidadXCaja, Cantidad, FechaReanalisis, FechaCaducidad, Observacion, Nota1, Nota2, Precio)"
 
         Cadena = Cadena & " VALUES('" & IDConjunto & "',"
-        Cadena = Cadena & FormateaFechaHora(Now) & ",'"
+        Cadena = Cadena & FormateaFechaHora(FechaHora) & ",'"
         Cadena = Cadena & IDUsuario & "',"
         Cadena = Cadena & IDTipoTransaccion.ToString & ","
         Cadena = Cadena & IDBodega.ToString & ","
@@ -321,9 +322,9 @@ Partial Public Class TransConjunto_Class
         Cadena = Cadena & IIf(ConjuntoOrigen = Nothing, "NULL", "'" & ConjuntoOrigen & "'") & ","
         Cadena = Cadena & IIf(EtiquetaMaestra = Nothing, "NULL", "'" & EtiquetaMaestra & "'") & ","
         Cadena = Cadena & Posicion.ToString & ",'"
-        Cadena = Cadena & LoteInterno & "',"
-        Cadena = Cadena & IIf(LoteFabricante = Nothing, "NULL", "'" & LoteFabricante & "'") & ","
-        Cadena = Cadena & IIf(LoteProveedor = Nothing, "NULL", "'" & LoteProveedor & "'") & ","
+        Cadena = Cadena & Replace(LoteInterno, "'", "''") & "',"
+        Cadena = Cadena & IIf(LoteFabricante = Nothing, "NULL", "'" & Replace(LoteFabricante, "'", "''") & "'") & ","
+        Cadena = Cadena & IIf(LoteProveedor = Nothing, "NULL", "'" & Replace(LoteProveedor, "'", "''") & "'") & ","
         Cadena = Cadena & IIf(FacturaOriginal = Nothing, "NULL", "'" & FacturaOriginal & "'") & ","
         Cadena = Cadena & IIf(IDRecepcionTransporte = Nothing, "NULL", "'" & IDRecepcionTransporte & "'") & ","
         Cadena = Cadena & CajaXConjunto.ToString & ","
@@ -333,9 +334,9 @@ Partial Public Class TransConjunto_Class
         Cadena = Cadena & IIf(FechaReanalisis = Nothing, "NULL", FormateaFecha(FechaReanalisis)) & ","
         Cadena = Cadena & FormateaFecha(FechaCaducidad) & ","
 
-        Cadena = Cadena & IIf(Observacion = Nothing, "NULL", "'" & Observacion & "'") & ","
-        Cadena = Cadena & IIf(Nota1 = Nothing, "NULL", "'" & Nota1 & "'") & ","
-        Cadena = Cadena & IIf(Nota2 = Nothing, "NULL", "'" & Nota2 & "'") & ","
+        Cadena = Cadena & IIf(Observacion = Nothing, "NULL", "'" & Replace(Observacion, "'", "''") & "'") & ","
+        Cadena = Cadena & IIf(Nota1 = Nothing, "NULL", "'" & Replace(Nota1, "'", "''") & "'") & ","
+        Cadena = Cadena & IIf(Nota2 = Nothing, "NULL", "'" & Replace(Nota2, "'", "''") & "'") & ","
         Cadena = Cadena & IIf(Precio = 0, "NULL", "'" & Precio.ToString & "'") & ")"
 
         Return Cadena
@@ -373,6 +374,8 @@ Partial Public Class TransConjunto_Class
             End If
 
         Catch exc As Exception
+            _Err = True
+            _ErrorStr = exc.Message
             _Intento += 1
             Sleep(10)
             FechaHora = Now
@@ -458,9 +461,9 @@ Partial Public Class TransConjunto_Class
         Dim bd As Object
         bd = TipoDB("strConnSQL")
         Dim Cadena As String
-        Cadena = "UPDATE Transconjunto set IdDocumentoSalida = '" & IDDocumentoSalida & "',"
-        Cadena = Cadena & " IDDestino = '" & IDDestino & "'"
-        Cadena = Cadena & " WHERE IdConjunto = '" & IDConjunto & "'"
+        Cadena = "UPDATE Transconjunto set IdDocumentoSalida = '" & Replace(IDDocumentoSalida, "'", "''") & "',"
+        Cadena = Cadena & " IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
+        Cadena = Cadena & " WHERE IdConjunto = '" & Replace(IDConjunto, "'", "''") & "'"
 
         If _EsTransaccion Then
             bd.EjecutaDB(Cadena, Comando)
