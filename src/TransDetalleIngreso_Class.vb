@@ -200,6 +200,8 @@ Inherits DetalleIngresoGenerica_Class
             End If
 
         Catch ex As Exception
+            Me._Err = True
+            Me._ErrorStr = ex.Message
             _Intento += 1
             Me.FechaHora = Now()
             _Agrega()
@@ -597,11 +599,11 @@ Inherits DetalleIngresoGenerica_Class
       End If
 
       If Me.IDProducto <> Nothing Then
-        strSQL = strSQL & " AND IDProducto = '" & Replace(Me.IDProducto, "'", "''") & "'"
+        strSQL = strSQL & " AND TDI.IDProducto = '" & Replace(Me.IDProducto, "'", "''") & "'"
       End If
 
       If Me.IDEstadoIngreso Then
-        strSQL = strSQL & " AND IDEstadoIngreso = " & Me.IDEstadoIngreso.ToString
+        strSQL = strSQL & " AND TDI.IDEstadoIngreso = " & Me.IDEstadoIngreso.ToString
       End If
 
       If Not _OrdenValido() Then
@@ -770,8 +772,10 @@ Inherits DetalleIngresoGenerica_Class
             dts = Conexion.SeleccionaDB(strSql, "TransDetalleIngreso")
         End If
 
-        ' _Err/_ErrorStr are assigned only on failure, so on success they keep whatever the
-        ' previous call left.
+        ' _Err/_ErrorStr are assigned from the connection on every call, so they reflect this
+        ' query.
+        _Err = Conexion.Err
+        _ErrorStr = Conexion.ErrorStr
         If Not (Conexion.err) Then
             drw = dts.Tables(0)
 
@@ -826,6 +830,8 @@ Inherits DetalleIngresoGenerica_Class
             dts = Conexion.SeleccionaDB(strSql, "TransDetalleIngreso")
         End If
 
+        _Err = Conexion.Err
+        _ErrorStr = Conexion.ErrorStr
         If Not (Conexion.err) Then
             drw = dts.Tables(0)
 
