@@ -417,7 +417,10 @@ Public Class TraspasoContenedor_Class
                         oConjuntoTarea.IDEstadoTarea = EstadoTarea.EnProcesoUsuario
                         oConjuntoTarea.Modifica()
                     End If
-                    If oConjuntoTarea.IDTipoTarea = TipoTarea.Surtido_ApartadoXSurtido Then
+                    If oConjuntoTarea.Err = True Then
+                        _Err = oConjuntoTarea.Err
+                        _ErrorStr = oConjuntoTarea.ErrorStr
+                    ElseIf oConjuntoTarea.IDTipoTarea = TipoTarea.Surtido_ApartadoXSurtido Then
                         _ModificaConjuntoTarea(oConjuntoTarea, EstadoTarea.EnProcesoUsuario, IDUsuario)
                     ElseIf oConjuntoTarea.IDTipoTarea = TipoTarea.Traspaso Then
                         If oConjuntoTarea.IDEstadoTarea = EstadoTarea.EnProcesoUsuario Then
@@ -476,7 +479,7 @@ Public Class TraspasoContenedor_Class
         Fila.IDProducto = _Conjunto.IDProducto
 
         dProductos = Fila.CuentaPorCondicion(Fila_Class.OpcionCuenta.CuentaPorLlave)
-        If _Err = False Then
+        If Fila.Err = False Then
             If dProductos > 0 Then
                 Fila.SeleccionaProceso()
                 If Fila.Err = False Then
