@@ -1458,10 +1458,18 @@ Public Class UbicaComunManual_Class
                 End If
             ElseIf _CapacidadUbicacion = "PIEZA" Then
                 _CuentaConjuntoPorUbicacionEnDestino = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaXUbicCantidadReal, Conjunto_Class.TipoCuenta.CuentaPallet)
+                If Conjunto.Err Then
+                    _Err = Conjunto.Err
+                    _ErrorStr = Conjunto.ErrorStr
+                End If
             ElseIf _CapacidadUbicacion = "VOLUMEN" Then
 
                 'REQ-073.
                 _CuentaConjuntoPorUbicacionEnDestino = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CadenaCuentaXUbicVolumenReal, Conjunto_Class.TipoCuenta.CuentaPallet)
+                If Conjunto.Err Then
+                    _Err = Conjunto.Err
+                    _ErrorStr = Conjunto.ErrorStr
+                End If
 
             End If
 
