@@ -1789,7 +1789,7 @@ Salir:
         Me._IDContenedor = _IDConjunto
         Me._IDRol = _IDRol
 
-        Dim oConjunto = New Conjunto_Class
+        Dim oConjunto = _Conjunto
         With oConjunto
             .IDConjunto = _IDConjunto
             .IDCompania = IDCompania
@@ -2048,9 +2048,9 @@ Salir:
             Else
                 AsignaUbicacionContenedor()
             End If
-            ' Commit or rollback happens only when the pallet data were read.
-            _Procesa()
         End If
+        ' Commit or rollback always happens here, also when the pallet data could not be read.
+        _Procesa()
         ' _Conjunto is created only in New, so this instance cannot run another placement after
         ' this.
         _Conjunto = Nothing
