@@ -861,11 +861,11 @@ Public Class UbicacionInventario_Class
 
             Case OpcionConsulta.InventarioConteo2
                 '1.2 Crea la cadena del Select para obtener las ubicaciones que actualmente se encuentran en segundo conteo
-                sRegresa = _InventarioConteo(1)
+                sRegresa = _InventarioConteo(1) & " AND UI.IDUsuario2 IS NULL"
                 ' Each branch keeps the user columns up to its own round and returns NULL for
                 ' the rest, so all branches have the same columns. UNION merges rows only when
-                ' every column matches. A location whose later user columns are NULL collapses
-                ' to one row, while one with IDUsuario2 set comes out once per branch.
+                ' every column matches, so each earlier branch keeps only locations whose later
+                ' user columns are NULL, and every location comes out once.
                 sRegresa = sRegresa & " UNION "
                 sRegresa = sRegresa & _InventarioConteo(2)
                 ' ORDER BY is added once, after the last branch, because a UNION can be sorted
@@ -875,20 +875,20 @@ Public Class UbicacionInventario_Class
 
             Case OpcionConsulta.InventarioConteo3
                 '1.3 Crea la cadena del Select para obtener las ubicaciones que actualmente se encuentran en tercer conteo
-                sRegresa = _InventarioConteo(1)
+                sRegresa = _InventarioConteo(1) & " AND UI.IDUsuario2 IS NULL AND UI.IDUsuario3 IS NULL"
                 sRegresa = sRegresa & " UNION "
-                sRegresa = sRegresa & _InventarioConteo(2)
+                sRegresa = sRegresa & _InventarioConteo(2) & " AND UI.IDUsuario3 IS NULL"
                 sRegresa = sRegresa & " UNION "
                 sRegresa = sRegresa & _InventarioConteo(3)
                 sRegresa = sRegresa & _CadenaOrden("U.IDBodega, U.IDUbicacion")
 
             Case OpcionConsulta.InventarioConteo4
                 '1.2 Crea la cadena del Select para obtener las ubicaciones que actualmente se encuentran en cuarto conteo
-                sRegresa = _InventarioConteo(1)
+                sRegresa = _InventarioConteo(1) & " AND UI.IDUsuario2 IS NULL AND UI.IDUsuario3 IS NULL AND UI.IDUsuario4 IS NULL"
                 sRegresa = sRegresa & " UNION "
-                sRegresa = sRegresa & _InventarioConteo(2)
+                sRegresa = sRegresa & _InventarioConteo(2) & " AND UI.IDUsuario3 IS NULL AND UI.IDUsuario4 IS NULL"
                 sRegresa = sRegresa & " UNION "
-                sRegresa = sRegresa & _InventarioConteo(3)
+                sRegresa = sRegresa & _InventarioConteo(3) & " AND UI.IDUsuario4 IS NULL"
                 sRegresa = sRegresa & " UNION "
                 sRegresa = sRegresa & _InventarioConteo(4)
                 sRegresa = sRegresa & _CadenaOrden("U.IDBodega, U.IDUbicacion")
@@ -1293,7 +1293,9 @@ Public Class UbicacionInventario_Class
         Dim dtTemp As DataTable
 
         ' On failure the method returns 0 and copies the error. On success _Err and _ErrorStr
-        ' keep whatever values they already had.
+        ' are reset from the command status.
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
         If Not DB.err Then
 
             dtTemp = dsTemp.Tables(0)
