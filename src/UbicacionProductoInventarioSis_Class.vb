@@ -689,7 +689,7 @@ Public Class UbicacionProductoInventarioSis_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             sSQL = sSQL & " ORDER BY IDBodega, IDUbicacion, IDCompania, IDProducto"
         Else
-            sSQL &= " ORDER BY IDEstadoInventario " & TipoOrdena
+            sSQL &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
         End If
         Return sSQL
     End Function
@@ -1044,6 +1044,13 @@ Public Class UbicacionProductoInventarioSis_Class
         IDEstadoInventario = Nothing
         Cantidad = Nothing
         FechaCaducidad = Nothing
+        LoteProveedor = Nothing
+        LoteFabricante = Nothing
+        IDTipoProducto = Nothing
+        IDDivisionProducto = Nothing
+        IDGrupoProducto = Nothing
+        IDFamiliaProducto = Nothing
+        IDLineaVenta = Nothing
         _Err = False
         _ErrorStr = Nothing
     End Sub
