@@ -397,7 +397,7 @@ Public Class UbicacionProductoInventario_Class
             strsql = strsql & " AND IDProducto = '" & ComillasSQL(MyClass.IDProducto) & "'"
         End If
 
-        strsql = strsql & " GROUP BY IDBodega, IDUbicacion, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja"
+        strsql = strsql & " GROUP BY IDBodega, IDUbicacion, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, LoteProveedor, LoteFabricante"
         If _EsTransaccion Then
             Call db.EjecutaDB(strsql, Comando)
         Else
@@ -479,12 +479,19 @@ Public Class UbicacionProductoInventario_Class
             strsql = strsql & ", UnidadXCaja=" & IIf(IsNothing(UnidadesXCaja), "NULL", _
                 "'" & ComillasSQL(UnidadesXCaja) & "'") & ""
         End If
-        ' Lots, expiry date and pack sizes are not part of the WHERE clause. Every row of the
-        ' product at the location, across all lots, gets the same status, quantity and expiry.
+        ' Expiry date and pack sizes are not part of the WHERE clause, and lots narrow it only
+        ' when set. With lots unset, every row of the product at the location gets the same
+        ' status, quantity and expiry.
         strsql = strsql & " WHERE IDBodega = " & IDBodega.ToString
         strsql = strsql & " AND IDUbicacion = " & IDUbicacion.ToString
         strsql = strsql & " AND IDCompania = " & IDCompania.ToString
         strsql = strsql & " AND IDProducto = '" & ComillasSQL(IDProducto) & "'"
+        If LoteProveedor <> vbNullString Then
+            strsql = strsql & " AND LoteProveedor = '" & ComillasSQL(LoteProveedor) & "'"
+        End If
+        If LoteFabricante <> vbNullString Then
+            strsql = strsql & " AND LoteFabricante = '" & ComillasSQL(LoteFabricante) & "'"
+        End If
         If _EsTransaccion Then
             Call db.EjecutaDB(strsql, Comando)
         Else
@@ -798,7 +805,9 @@ Public Class UbicacionProductoInventario_Class
             (TipoOrdena = vbNullString) Or _
             Not OrdenValido() Then
             strsql = strsql & _
-                " ORDER BY UPI.IDBodega, UPI.IDUbicacion, UPI.IDCompania, UPI.IDProducto"
+                IIf(OpcionConsulta = UbicacionProductoInventario_Class.OpcionConsulta.PorUbicacionEstadoInventarioAgrupadoProducto, _
+                " ORDER BY UPI.IDCompania, UPI.IDProducto", _
+                " ORDER BY UPI.IDBodega, UPI.IDUbicacion, UPI.IDCompania, UPI.IDProducto")
         Else
             strsql = strsql & " ORDER BY " & CampoOrdena & " " & _
                 TipoOrdena
@@ -985,7 +994,7 @@ Public Class UbicacionProductoInventario_Class
                 ' A search value that is not an integer, including Nothing, adds "1 = 0" and
                 ' returns an empty set rather than failing.
                 If Integer.TryParse(Convert.ToString(ValorBusca), nEstado) Then
-                    strsql = strsql & " AND IDEstadoInventario = " & nEstado.ToString
+                    strsql = strsql & " AND UPI.IDEstadoInventario = " & nEstado.ToString
                 Else
                     strsql = strsql & " AND 1 = 0"
                 End If
