@@ -85,6 +85,10 @@ Public Class Ubicacion_ABCBloque
         SinBloqueo = 1
     End Enum
 
+    ' Coordinates of the position being processed, used by the lookup in Ubicacion().
+    Private mPosX As Integer
+    Private mPosY As Integer
+
     Private Sub Inicializa()
         '
         ' Inicializa los controles de la forma.
@@ -180,6 +184,7 @@ Public Class Ubicacion_ABCBloque
     Private Function Ubicacion() As Long
         Dim _Ubicacion As New Ubicacion_Class
 
+        AsignaPropiedades(_Ubicacion, mPosX, mPosY)
         _Ubicacion.IDBodega = CType(txtIDBodega.Text, Long)
         _Ubicacion.SeleccionaProceso(Ubicacion_Class.OpcionConsulta.PorCoordenadas)
 
@@ -233,6 +238,8 @@ Public Class Ubicacion_ABCBloque
             ' Reached only when Fin is "NO". On the closing call the object keeps its defaults and
             ' only ProcesaBloque runs.
             AsignaPropiedades(_Ubicacion, _PosX, _PosY)
+            mPosX = _PosX
+            mPosY = _PosY
 
             ' 2. Para la operacion Agrega obtiene el nuevo codigo de la ubicacion
             Select Case bTipoOperacion
@@ -324,6 +331,7 @@ Public Class Ubicacion_ABCBloque
             i = PosXi
             j = j + 1
             PosYi = PosYi + 1
+            If Not Err Then Exit While
         End While
 
         ' The closing call with Fin "SI" runs only if the last call succeeded. If the block is

@@ -692,7 +692,6 @@ Public Class Ubicacion_Class
         cSQL = cSQL & " TipoUbicacion AS TU ON U.IDTipoUbicacion = TU.IDTipoUbicacion INNER JOIN"
         cSQL = cSQL & " EstadoUbicacion AS EU ON U.IDEstadoUbicacion = EU.IDEstadoUbicacion"
         cSQL = cSQL & " WHERE U.IDBodega = " & IDBodega.ToString
-        cSQL = cSQL & " AND IDUbicacion = " & IDUbicacion.ToString
         cSQL = cSQL & " AND U.IDNave = " & IDNave.ToString
         cSQL = cSQL & " AND U.IDArea = " & IDArea.ToString
         cSQL = cSQL & " AND U.IDSector = " & IDSector.ToString

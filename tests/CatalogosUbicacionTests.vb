@@ -210,6 +210,26 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
+    ' CAT-16: a block opened from one of its locations changes every position of the range: the
+    ' capacity typed reaches both locations at X 1 and 2 of side 2.
+    <Fact>
+    Public Sub UbicacionesPorBloqueCambio()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Limpia(LimpiaTrazo)
+        Try
+            DB.EjecutaQuery(Trazo & "; " & Ubicacion(7701, 2, 1, 1) & "; " & Ubicacion(7702, 2, 2, 1))
+            Dim N As Navegador = Firmado()
+            N.Abre("/LORSANIX/Catalogos/Ubicacion_ABCBloque.aspx?IDBodega=1&IDUbicacion=7701")
+            N.Llena(N.Nombre("txtPosXi"), "1").Llena(N.Nombre("txtPosXf"), "2").Llena(N.Nombre("txtPosYi"), "1").Llena(N.Nombre("txtPosYf"), "1")
+            N.Llena(N.Nombre("txtCapacidad"), "5").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Equal("5 5", DB.ObtienePrimerDato("Select Concat(Min(Capacidad), ' ', Max(Capacidad)) From Ubicacion Where IDBodega = 1 And IDUbicacion In (7701, 7702)"))
+        Finally
+            Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
     ' CAT-16: a location key already used in the warehouse is refused (the first one keeps its
     ' coordinates); a location added with its key left blank takes the warehouse's next number.
     <Fact>
