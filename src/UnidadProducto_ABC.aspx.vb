@@ -48,16 +48,27 @@ Public Class UnidadProducto_ABC
 
         obj.IDUnidadMedidaIngreso = Trim(ddlUnidadMedidaIngreso.SelectedValue)
         obj.IDUnidadMedidaSalida = Trim(ddlUnidadMedidaSalida.SelectedValue)
-        ' An empty or non-numeric factor makes this conversion throw, and nothing is saved.
-        obj.FactorIngresoAlmacen = CType(txtFactorIngresoAlmacen.Text, Double)
-        obj.FactorSalidaAlmacen = CType(txtFactorSalidaAlmacen.Text, Double)
+        ' An empty or non-numeric factor shows an error, and nothing is saved.
+        Dim dFactorIngreso As Double
+        Dim dFactorSalida As Double
+        If Not Double.TryParse(txtFactorIngresoAlmacen.Text, dFactorIngreso) OrElse Not Double.TryParse(txtFactorSalidaAlmacen.Text, dFactorSalida) Then
+            DisplayError(Me, "Factor inválido", False)
+            Exit Sub
+        End If
+        obj.FactorIngresoAlmacen = dFactorIngreso
+        obj.FactorSalidaAlmacen = dFactorSalida
 
         ' A query-string value of exactly "0" means a new record; any other value edits the record
         ' with that identifier.
         If Page.Request.QueryString.Get("IDUnidadProducto") = "0" Then
             ' New records take their identifier from the text box, so the user may change the
             ' proposed value before saving.
-            obj.IDUnidadProducto = CInt(txtID.Text)
+            Dim iID As Integer
+            If Not Integer.TryParse(txtID.Text, iID) Then
+                DisplayError(Me, "Identificador inválido", False)
+                Exit Sub
+            End If
+            obj.IDUnidadProducto = iID
             obj.Agrega()
         Else
             obj.IDUnidadProducto = CInt(Page.Request.QueryString.Get("IDUnidadProducto"))
