@@ -123,10 +123,10 @@ Inherits EntidadGenerica_Class
         ' Doubling apostrophes keeps a quote inside the value from ending the SQL string literal.
         strSQL = strSQL & ",'" & Replace(Me.IDUnidadMedidaIngreso, "'", "''")
         strSQL = strSQL & "','" & Replace(Me.IDUnidadMedidaSalida, "'", "''")
-        ' CStr formats with the current culture, so the decimal separator written into the SQL
-        ' follows that culture.
-        strSQL = strSQL & "'," & CStr(Me.FactorIngresoAlmacen)
-        strSQL = strSQL & "," & CStr(Me.FactorSalidaAlmacen) & ")"
+        ' Invariant formatting keeps "." as the decimal separator written into the SQL,
+        ' whatever the current culture.
+        strSQL = strSQL & "'," & Me.FactorIngresoAlmacen.ToString(System.Globalization.CultureInfo.InvariantCulture)
+        strSQL = strSQL & "," & Me.FactorSalidaAlmacen.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
         If _EsTransaccion Then
             oConn.EjecutaDB(strSQL, Comando)
@@ -164,8 +164,8 @@ Inherits EntidadGenerica_Class
         strSQL = "UPDATE UnidadProducto"
         strSQL = strSQL & " SET IDUnidadMedidaIngreso = '" & Replace(Me.IDUnidadMedidaIngreso, "'", "''") & "',"
         strSQL = strSQL & " IDUnidadMedidaSalida = '" & Replace(Me.IDUnidadMedidaSalida, "'", "''") & "',"
-        strSQL = strSQL & " FactorIngresoAlmacen = " & CStr(Me.FactorIngresoAlmacen) & ","
-        strSQL = strSQL & " FactorSalidaAlmacen = " & CStr(Me.FactorSalidaAlmacen)
+        strSQL = strSQL & " FactorIngresoAlmacen = " & Me.FactorIngresoAlmacen.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL = strSQL & " FactorSalidaAlmacen = " & Me.FactorSalidaAlmacen.ToString(System.Globalization.CultureInfo.InvariantCulture)
         strSQL = strSQL & " WHERE IDUnidadProducto = " & CStr(Me.IDUnidadProducto)
 
         If _EsTransaccion Then
@@ -365,9 +365,9 @@ Inherits EntidadGenerica_Class
         Select Case Seleccion
             Case 0 : aOpciones = "IDUnidadProducto"
             Case 1 : aOpciones = "IDUnidadMedidaIngreso"
-            Case 2 : aOpciones = "NombreIngreso"
+            Case 2 : aOpciones = "UnidadMedidaIngreso"
             Case 3 : aOpciones = "IDUnidadMedidaSalida"
-            Case 4 : aOpciones = "NombreSalida"
+            Case 4 : aOpciones = "UnidadMedidaSalida"
             Case 5 : aOpciones = "FactorIngresoAlmacen"
             Case 6 : aOpciones = "FactorSalidaAlmacen"
         End Select
@@ -471,8 +471,9 @@ Inherits EntidadGenerica_Class
         strSQL = _CreaCuentaCondicion(OpcionCuenta)
         dsResult = oConn.SeleccionaDB(strSQL, "UnidadProducto")
 
-        ' _Err and _ErrorStr are written only on failure. After a successful count, they keep
-        ' whatever an earlier call left.
+        ' _Err and _ErrorStr always take the outcome of this count.
+        _Err = oConn.Err
+        _ErrorStr = oConn.ErrorStr
         If Not oConn.err Then
             dtResult = dsResult.Tables(0)
             If dtResult.Rows.Count > 0 Then
