@@ -95,7 +95,7 @@ Public Class UnidadTransporte_ABC
 
     Private Sub AsignaPropiedades(ByVal _UnidadTransporte As UnidadTransporte_Class)
         ' These four IDs must hold whole numbers; CInt raises on empty or non-numeric text, which
-        ' is what Inicializa leaves.
+        ' is what Inicializa leaves, and Actualiza reports it.
         _UnidadTransporte.IDTipoTransporte = CInt(txtIDTipoTransporte.Text)
         _UnidadTransporte.IDEstadoUnidadTransporte = CInt(Me.txtIDEstadoUnidadTransporte.Text)
         _UnidadTransporte.IDLineaTransporte = CInt(txtIDLineaTransporte.Text)
@@ -114,7 +114,15 @@ Public Class UnidadTransporte_ABC
     ''' </summary>
     Private Sub Actualiza()
         Dim myUnidadTransporte As New UnidadTransporte_Class
-        AsignaPropiedades(myUnidadTransporte)
+        Try
+            AsignaPropiedades(myUnidadTransporte)
+        Catch ex As InvalidCastException
+            Common_Class.DisplayError(Me, "Capture claves numéricas válidas de tipo, estado, línea y clase")
+            Exit Sub
+        Catch ex As OverflowException
+            Common_Class.DisplayError(Me, "Capture claves numéricas válidas de tipo, estado, línea y clase")
+            Exit Sub
+        End Try
         ' A query-string ID of "0" means a new record, which takes its number from the text box.
         ' Any other value edits that record, and the box is ignored.
         If Page.Request.QueryString.Get("IDUnidadTransporte") = "0" Then

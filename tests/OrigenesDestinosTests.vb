@@ -240,6 +240,22 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
+    ' PAR-09: saving a new transport unit with its type, state, line and class boxes empty (as the
+    ' page leaves them after an add) asks for them; no unit is added.
+    <Fact>
+    Public Sub UnidadTransporteSinClavesLasPide()
+        If EnOtroDominio() Then Return
+        ConDatos("",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR4)
+                N.Abre("/LORSANIX/Catalogos/UnidadTransporte_ABC.aspx?IDUnidadTransporte=0")
+                N.Llena(N.Nombre("txtIDUnidadTransporte"), "8431").Llena(N.Nombre("txtNombre"), "Unidad R4 Vacia").Clic(N.Nombre("cmdAceptar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("Capture claves num", N.Html)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UnidadTransporte Where IDUnidadTransporte = 8431"))
+            End Sub)
+    End Sub
+
     ' PAR-01: an origin added through Origen_ABC with company 0 (saved without a company) opens again
     ' in its edit page with its data.
     <Fact>
