@@ -450,8 +450,8 @@ Public Class UnidadTransporte_Class
 		Dim cnnDB As Object = TipoDB("strConnSQL")
 		Dim strSQL As String
 		strSQL = _CreaCadenaConsultaBusca(OpcionConsulta)
-		' Only IDUnidadTransporte and UnidadTransporte add a filter here. Any other value returns
-		' the full free-unit list for the type.
+		' Only IDUnidadTransporte, Nombre and UnidadTransporte add a filter here. Any other value
+		' returns the full free-unit list for the type.
 		Select Case CampoBusca
 			Case "IDUnidadTransporte"
 				strSQL = strSQL & " AND UT.IDUnidadTransporte = " & Val(ValorBusca)
@@ -527,10 +527,13 @@ Public Class UnidadTransporte_Class
 	Private Function _Maximo() As Long
 		Dim cnnDB As Object = TipoDB("strConnSQL")
 		Dim strSQL As String
-		' This query never passes Comando, so it runs apart from the shared transaction even after
-		' Comando is set.
+		' Once Comando is set, this query runs inside the shared transaction through Comando.
 		strSQL = "SELECT Max(IDUnidadTransporte) FROM UnidadTransporte"
-		_Maximo = Val(CStr(cnnDB.CampoDB(strSQL)))
+		If _EsTransaccion Then
+			_Maximo = Val(CStr(cnnDB.CampoDB(strSQL, Comando)))
+		Else
+			_Maximo = Val(CStr(cnnDB.CampoDB(strSQL)))
+		End If
 		_Err = cnnDB.Err
 		_ErrorStr = cnnDB.ErrorStr
 	End Function
