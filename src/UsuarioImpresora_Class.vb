@@ -327,7 +327,7 @@ Public Class UsuarioImpresora_Class
         Select Case CampoBusca
             Case TipoBusqueda.IDUsuario.ToString
                 strSQL = strSQL & " AND UI.IDUsuario LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
-            Case TipoBusqueda.Usuario.ToString
+            Case TipoBusqueda.Usuario.ToString, "Estacion"
                 strSQL = strSQL & " AND U.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case TipoBusqueda.IDBodega.ToString
                 strSQL = strSQL & " AND UI.IDBodega = " & Val(ValorBusca).ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -396,6 +396,8 @@ Public Class UsuarioImpresora_Class
                         _ErrorStr = "Falta información en la entidad UsuarioImpresora para el IDBodega " & IDBodega.ToString & " IDUsuario " & IDUsuario & " IDImpresora " & IDImpresora.ToString
                     Case OpcionConsulta.SeleccionaXUsuario
                         _ErrorStr = "Falta información en la entidad UsuarioImpresora para IDUsuario " & IDUsuario.ToString
+                    Case OpcionConsulta.SeleccionaXUsuarioBodega
+                        _ErrorStr = "Falta información en la entidad UsuarioImpresora para el IDBodega " & IDBodega.ToString & " IDUsuario " & IDUsuario
                 End Select
             End If
         End If
@@ -472,6 +474,7 @@ Public Class UsuarioImpresora_Class
                 strSQL = "SELECT Count(*) AS nRegistros"
                 strSQL = strSQL & " FROM UsuarioImpresora"
                 strSQL = strSQL & " WHERE IDUsuario = '" & Replace(IDUsuario, "'", "''") & "'"
+                strSQL = strSQL & " AND IDBodega = " & IDBodega.ToString
                 strSQL = strSQL & " AND IDImpresora = " & IDImpresora.ToString
             Case OpcionCuenta.CuentaPorUsuario    'Cuenta por usuario
                 strSQL = "SELECT Count(*) AS nRegistros"
@@ -550,6 +553,7 @@ Public Class UsuarioImpresora_Class
     End Function
 
     Public Function Selecciona(ByVal OpcionConsulta As OpcionConsulta) As DataSet
+        If OpcionConsulta = OpcionConsulta.SeleccionaLlave Then Return _SeleccionaLlave()
         Return _Selecciona(OpcionConsulta)
     End Function
 
