@@ -691,7 +691,7 @@ Public Class UsuarioInventario_Class
     Public Sub ComboBusqueda(ByRef ddlBusqueda As Object)
         ' Rutina para llenar un combo de acuerdo con la
         ' selección
-        _ComboBusqueda("IDBodega, Bodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDUsoUbicacion, Uso, IDTipoUbicacion, Tipo, IDEstadoUbicacion, Estado, PosX, PosY, Capacidad", ddlBusqueda)
+        _ComboBusqueda("IDBodega, IDUbicacion, IDUsuario", ddlBusqueda)
     End Sub
 
     Public Function ComboSeleccion(ByVal Seleccion As Integer) As String
