@@ -99,7 +99,11 @@ Public Class UsuarioRol_Class
         strSQL += " FROM UsuarioRol AS UR INNER JOIN"
         strSQL += " Usuario AS U ON UR.IDUsuario = U.IDUsuario INNER JOIN"
         strSQL += " Rol AS R ON UR.IDRol = R.IDRol"
-        strSQL += " ORDER BY " & _CadenaOrdena()
+        If CampoOrdena = Nothing Then
+            strSQL += " ORDER BY UR.IDUsuario, UR.IDRol"
+        Else
+            strSQL += " ORDER BY " & _CadenaOrdena()
+        End If
 
         rsDatos = ConexDB.SeleccionaDB(strSQL, "UsuarioRol")
 
@@ -174,7 +178,11 @@ Public Class UsuarioRol_Class
                 strSQL += " AND R.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
 
-        strSQL += " ORDER BY " & _CadenaOrdena()
+        If CampoOrdena = Nothing Then
+            strSQL += " ORDER BY UR.IDUsuario, UR.IDRol"
+        Else
+            strSQL += " ORDER BY " & _CadenaOrdena()
+        End If
 
         rsDatos = ConexDB.SeleccionaDB(strSQL, "UsuarioRol")
 
@@ -360,9 +368,11 @@ Public Class UsuarioRol_Class
 
         rsDatos = ConexDB.SeleccionaDB(strSQL, "UsuarioRol")
 
-        ' _Err and _ErrorStr are written only on failure, so after a successful count they
-        ' keep whatever earlier calls left.
+        ' _Err and _ErrorStr are copied from the connection after both a successful and a
+        ' failed count.
         If Not ConexDB.err Then
+            _Err = CBool(ConexDB.Err)
+            _ErrorStr = CStr(ConexDB.ErrorStr)
             tblTabla = rsDatos.Tables(0)
             If tblTabla.Rows.Count > 0 Then
                 ' A null count becomes Nothing, which CInt turns into 0.
