@@ -361,7 +361,6 @@ Public Class Usuario_Class
         Else
             rs = cn.SeleccionaDB(strSQL, "Usuario")
         End If
-        rs = cn.SeleccionaDB(strSQL, "Usuario")
         _Err = cn.Err
         _ErrorStr = cn.ErrorStr
         Return (rs)
@@ -402,7 +401,6 @@ Public Class Usuario_Class
             rs = cn.SeleccionaDB(strSQL, "Usuario")
         End If
 
-        rs = cn.SeleccionaDB(strSQL, "Usuario")
         _Err = cn.Err
         _ErrorStr = cn.ErrorStr
         Return (rs)
