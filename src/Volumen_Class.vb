@@ -68,8 +68,8 @@ Public Class Volumen_Class
         Dim DB As Object, strSQL As String
         DB = TipoDB("strConnSQL")
         strSQL = "INSERT INTO Volumen(IDVolumen, LadoFrontal, Altura, Profundidad, Volumen)"
-        strSQL += " VALUES (" & IDVolumen.ToString & "," & LadoFrontal.ToString & ","
-        strSQL += Altura.ToString & "," & Profundidad.ToString & "," & Volumen.ToString & ")"
+        strSQL += " VALUES (" & IDVolumen.ToString & "," & LadoFrontal.ToString(Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL += Altura.ToString(Globalization.CultureInfo.InvariantCulture) & "," & Profundidad.ToString(Globalization.CultureInfo.InvariantCulture) & "," & Volumen.ToString(Globalization.CultureInfo.InvariantCulture) & ")"
         DB.EjecutaDB(strSQL)
         ' Every data method overwrites _Err and _ErrorStr, so they reflect only the last call.
         _Err = DB.Err
@@ -94,10 +94,10 @@ Public Class Volumen_Class
         Dim DB As Object, strSQL As String
         DB = TipoDB("strConnSQL")
         strSQL = "UPDATE Volumen"
-        strSQL += " SET LadoFrontal = " & LadoFrontal.ToString & ","
-        strSQL += " Altura = " & Altura.ToString & ","
-        strSQL += " Profundidad = " & Profundidad.ToString & ","
-        strSQL += " Volumen = " & Volumen.ToString
+        strSQL += " SET LadoFrontal = " & LadoFrontal.ToString(Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL += " Altura = " & Altura.ToString(Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL += " Profundidad = " & Profundidad.ToString(Globalization.CultureInfo.InvariantCulture) & ","
+        strSQL += " Volumen = " & Volumen.ToString(Globalization.CultureInfo.InvariantCulture)
         strSQL += " WHERE IDVolumen = " & IDVolumen.ToString
         DB.EjecutaDB(strSQL)
         _Err = DB.Err
