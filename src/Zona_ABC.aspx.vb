@@ -76,8 +76,13 @@ Public Class Zona_ABC
         ' being edited, and it is what gets saved, not the text box.
         If Me.Request.QueryString.Get("IDZona") = "0" Then
             ' In add mode the ID comes from the text box, which holds the proposed ID but can be
-            ' edited. A non-numeric value throws here.
-            o.IDZona = CType(Me.txtID.Text, Integer)
+            ' edited. A non-numeric value is reported to the user.
+            Dim idNuevo As Integer
+            If Not Integer.TryParse(Me.txtID.Text, idNuevo) Then
+                Common_Class.DisplayError(Me, "El ID debe ser numérico", False)
+                Exit Sub
+            End If
+            o.IDZona = idNuevo
             o.Agrega()
         Else
             o.IDZona = CType(Me.Request.QueryString.Get("IDZona"), Integer)

@@ -152,6 +152,25 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
+    ' CAT-15: a zone key typed as letters is refused with a message; no zone is added.
+    <Fact>
+    Public Sub ZonaConLlaveNoNumericaPideUnNumero()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Const Zonas As String = "Delete From Zona Where Nombre = 'Q7 Letras'"
+        Limpia(Zonas)
+        Try
+            Dim N As Navegador = Firmado()
+            N.Abre("/LORSANIX/Catalogos/Zona_ABC.aspx?IDZona=0")
+            N.Llena(N.Nombre("txtID"), "Q7").Llena(N.Nombre("txtNombre"), "Q7 Letras").Llena(N.Nombre("txtNmonico"), "Q7").Clic(N.Nombre("cmdAceptar"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("El ID debe ser num", N.Html)
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Zona Where Nombre = 'Q7 Letras'"))
+        Finally
+            Limpia(Zonas)
+        End Try
+    End Sub
+
     ' CAT-16: storage locations from the menu: add one through Ubicacion_ABC (its name is built from
     ' its coordinates), find it, sort, open its detail read-only, edit it and delete it.
     <Fact>
