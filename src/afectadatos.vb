@@ -11,19 +11,22 @@ Public Class afectadatos
     Public Shared Sub afectar(ByVal ds As String, ByRef com As String)
         Dim conexion As New SqlConnection(ds)
         conexion.Open()
-        Dim commando As New SqlCommand
-        commando.Connection = conexion
-        commando.CommandText = com
-        commando.ExecuteReader()
-        conexion.Close()
+        Try
+            Dim commando As New SqlCommand
+            commando.Connection = conexion
+            commando.CommandText = com
+            commando.ExecuteReader()
+        Finally
+            conexion.Close()
+        End Try
     End Sub
     Public Shared Sub Seleccionar(ByVal ds As String, ByRef com As String, ByRef control As Object)
         Dim conexion As New SqlConnection(ds)
         conexion.Open()
         Dim commando As New SqlCommand(com, conexion)
         ' ExecuteScalar yields the first column of the first row. Because control is ByRef, the
-        ' caller's variable is replaced with that value as a String.
-        control = commando.ExecuteScalar.ToString
+        ' caller's variable is replaced with that value as a String (empty when there are no rows).
+        control = Convert.ToString(commando.ExecuteScalar)
         conexion.Close()
     End Sub
     Public Shared Sub carga(ByVal dss As String, ByRef consulta As String, ByRef tabla As String, ByRef campo As String, ByRef control As Object)
