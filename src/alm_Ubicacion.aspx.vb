@@ -43,7 +43,7 @@ Public Class alm_Ubicacion
 
 
         ' A blank field leaves that filter unset. Non-numeric text makes CLng or CInt throw, and
-        ' nothing here catches it.
+        ' cmdAplicaFiltro_ServerClick reports it.
         If Trim(Me.txtIDBodega.Text) <> Nothing Then pLotificacion.IDBodega = CLng(Me.txtIDBodega.Text)
         If Me.txtIDNave.Text <> Nothing Then pLotificacion.IDNave = CInt(Me.txtIDNave.Text)
         If Me.txtIDArea.Text <> Nothing Then pLotificacion.IDArea = CInt(Me.txtIDArea.Text)
@@ -92,7 +92,7 @@ Public Class alm_Ubicacion
         ' Building, area, sector and aisle filters only make sense inside a warehouse, so without
         ' one the lookups are skipped.
         If (Me.txtIDNave.Text <> Nothing Or Me.txtIDArea.Text <> Nothing) Or (Me.txtIDSector.Text <> Nothing Or Me.txtIDPasillo.Text <> Nothing) Then
-            If Me.txtIDBodega.Text <> Nothing Then
+            If Trim(Me.txtIDBodega.Text) <> Nothing Then
 
                 'NAVE:
                 If Me.txtIDNave.Text <> Nothing Then
@@ -189,7 +189,17 @@ Public Class alm_Ubicacion
     End Sub
 
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
-        AplicaFiltro()
+        Try
+            AplicaFiltro()
+        Catch ex As InvalidCastException
+            Me.DGDatos.DataSource = Nothing
+            Me.DGDatos.DataBind()
+            Common_Class.DisplayError(Me, "Los filtros de ID deben ser numéricos")
+        Catch ex As OverflowException
+            Me.DGDatos.DataSource = Nothing
+            Me.DGDatos.DataBind()
+            Common_Class.DisplayError(Me, "Los filtros de ID deben ser numéricos")
+        End Try
     End Sub
 
     Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound

@@ -323,6 +323,23 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
+    ' CAT-17: a location filter typed as letters stops the search with its message and an empty list.
+    <Fact>
+    Public Sub ConsultaDeUbicacionesConFiltroNoNumerico()
+        If EnOtroDominio() Then Return
+        Limpia(LimpiaTrazo)
+        Try
+            Dim N As Navegador = Firmado()
+            N.Abre("/LORSANIX/Catalogos/alm_Ubicacion.aspx")
+            N.Llena(N.Nombre("txtIDEstadoUbicacion"), "Q7").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Los filtros de ID deben ser num", N.Html)
+            Assert.DoesNotContain("Registros:", N.Texto)
+        Finally
+            Limpia(LimpiaTrazo)
+        End Try
+    End Sub
+
     ' The label of the test's locations: use and type 2 in warehouse 1 print label 7700 (name and
     ' number); the two test locations are set to that use and type.
     Private Const EtiquetaUbicacion As String = "Update Ubicacion Set IDUsoUbicacion = 2, IDTipoUbicacion = 2 Where IDBodega = 1 And IDNave = 7700;" &
