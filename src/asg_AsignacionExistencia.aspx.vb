@@ -31,7 +31,12 @@ Public Class asg_AsignacionExistencia
             Case "IDDocumentoSalida"
                 _DocumentoSalida.IDDocumentoSalida = CType(txtBusqueda.Text.Trim, String)
             Case "IDTipoSalida"
-                _DocumentoSalida.IDTipoSalida = CType(txtBusqueda.Text.Trim, Integer)
+                Dim intTipoSalida As Integer
+                If Integer.TryParse(txtBusqueda.Text.Trim, intTipoSalida) Then
+                    _DocumentoSalida.IDTipoSalida = intTipoSalida
+                Else
+                    Common_Class.DisplayError(Me, "IDTipoSalida debe ser un número entero", False)
+                End If
             Case "IDDestino"
                 _DocumentoSalida.IDDestino = CType(txtBusqueda.Text.Trim, String)
             Case Else
