@@ -33,7 +33,7 @@ Public Class asg_AsignacionLote
     'Descripción: Filtra el recordset según la entrada del usuario
     Private Sub filtra(ByRef _DocumentoSalida As DocumentoSalida_Class)
         ' Only one criterion is applied, picked by the dropdown text. An unlisted option clears
-        ' the search box instead. A non-numeric value for IDTipoSalida makes CInt throw.
+        ' the search box instead, as does a non-numeric value for IDTipoSalida.
         If txtBusqueda.Text <> Nothing Then
             Select Case ddlBusqueda.SelectedItem.Text
                 ' Both spellings are matched because LlenaCombo adds "DocumenReferencia".
@@ -42,7 +42,12 @@ Public Class asg_AsignacionLote
                 Case "IDDocumentoSalida"
                     _DocumentoSalida.IDDocumentoSalida = txtBusqueda.Text.Trim()
                 Case "IDTipoSalida"
-                    _DocumentoSalida.IDTipoSalida = CInt(txtBusqueda.Text.Trim())
+                    Dim idTipo As Integer
+                    If Integer.TryParse(txtBusqueda.Text.Trim(), idTipo) Then
+                        _DocumentoSalida.IDTipoSalida = idTipo
+                    Else
+                        txtBusqueda.Text = Nothing
+                    End If
                 Case "IDDestino"
                     _DocumentoSalida.IDDestino = txtBusqueda.Text.Trim()
                 Case Else
@@ -206,10 +211,12 @@ Public Class asg_AsignacionLote
         ' Shows the name of the entered warehouse, then lists its documents.
         If txtIDBodega.Text <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
+            refreshGrid()
         Else
             txtNombreBodega.Text = Nothing
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
         End If
-        refreshGrid()
     End Sub
 
     Private Sub cmdAsigna_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAsigna.ServerClick
