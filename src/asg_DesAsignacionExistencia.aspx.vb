@@ -51,7 +51,10 @@ Public Class asg_DesAsignacionExistencia
                 _DocumentoSalida.IDDocumentoSalida = Me.txtBusqueda.Text.Trim
             Case "IDTipoSalida"
                 ' This criterion needs numeric search text.
-                _DocumentoSalida.IDTipoSalida = CInt(Me.txtBusqueda.Text.Trim)
+                Dim lintIDTipoSalida As Integer
+                If Integer.TryParse(Me.txtBusqueda.Text.Trim, lintIDTipoSalida) Then
+                    _DocumentoSalida.IDTipoSalida = lintIDTipoSalida
+                End If
             Case "IDDestino"
                 _DocumentoSalida.IDDestino = Me.txtBusqueda.Text.Trim
             Case Else
@@ -65,7 +68,12 @@ Public Class asg_DesAsignacionExistencia
         Dim dtsDatos As DataSet
 
         _DocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
-        ' Requires a numeric warehouse ID in txtIDBodega.
+        ' Requires a numeric warehouse ID in txtIDBodega. With none, the grid is left empty.
+        If Me.txtIDBodega.Text = Nothing Then
+            Me.DGDatos.DataSource = Nothing
+            Me.DGDatos.DataBind()
+            Exit Sub
+        End If
         _DocumentoSalida.IDBodega = CLng(Me.txtIDBodega.Text)
         _DocumentoSalida.IDCompania = CLng(Session("Cia"))
         _DocumentoSalida.IDUsuario = User.Identity.Name
@@ -112,7 +120,7 @@ Public Class asg_DesAsignacionExistencia
 
         ' Clicking the column already in lblSort flips its direction. Any other column starts
         ' ascending.
-        If InStr(Me.lblSort.Text, _Sort) > 0 Then
+        If InStr(Me.lblSort.Text, _Sort & " ") = 1 Then
             If InStr(Me.lblSort.Text, " ASC") > 0 Then
                 lstrSort = _Sort & " DESC"
             Else
