@@ -563,7 +563,7 @@ Partial Public Class Salida_Class
             Embarque.IDCompania = lIDCompania
             Embarque.IDTipoEmbarque = iIDTipoEmbarque
             If sFechaSurtido = Nothing Then Embarque.FechaSurtido = dateNull Else Embarque.FechaSurtido = ConvierteFecha(sFechaSurtido)
-            If sFechaEntrega = Nothing Then Embarque.FechaSurtido = dateNull Else Embarque.FechaSurtido = ConvierteFecha(sFechaEntrega)
+            If sFechaEntrega = Nothing Then Embarque.FechaEntrega = dateNull Else Embarque.FechaEntrega = ConvierteFecha(sFechaEntrega)
             Embarque.Observacion = sObservacion
             Embarque.Nota1 = sNota1
             Embarque.Nota2 = sNota2
@@ -624,7 +624,7 @@ Partial Public Class Salida_Class
             Embarque.IDCompania = lIDCompania
             Embarque.IDTipoEmbarque = iIDTipoEmbarque
             If sFechaSurtido = Nothing Then Embarque.FechaSurtido = dateNull Else Embarque.FechaSurtido = ConvierteFecha(sFechaSurtido)
-            If sFechaEntrega = Nothing Then Embarque.FechaSurtido = dateNull Else Embarque.FechaSurtido = ConvierteFecha(sFechaEntrega)
+            If sFechaEntrega = Nothing Then Embarque.FechaEntrega = dateNull Else Embarque.FechaEntrega = ConvierteFecha(sFechaEntrega)
             Embarque.Observacion = sObservacion
             Embarque.Nota1 = sNota1
             Embarque.Nota2 = sNota2
@@ -688,7 +688,7 @@ Partial Public Class Salida_Class
             Embarque.IDCompania = lIDCompania
             Embarque.IDTipoEmbarque = iIDTipoEmbarque
             If sFechaSurtido = Nothing Then Embarque.FechaSurtido = dateNull Else Embarque.FechaSurtido = ConvierteFecha(sFechaSurtido)
-            If sFechaEntrega = Nothing Then Embarque.FechaSurtido = dateNull Else Embarque.FechaSurtido = ConvierteFecha(sFechaEntrega)
+            If sFechaEntrega = Nothing Then Embarque.FechaEntrega = dateNull Else Embarque.FechaEntrega = ConvierteFecha(sFechaEntrega)
             Embarque.Observacion = sObservacion
             Embarque.Nota1 = sNota1
             Embarque.Nota2 = sNota2
