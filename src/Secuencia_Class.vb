@@ -648,8 +648,8 @@ Public Class Secuencia_Class
         End If
     End Sub
     ''' <summary>
-    ''' Compares only the day number of today and of the start date. A match increments and any
-    ''' other value restarts.
+    ''' Compares today with the start date. The same date increments and any other date
+    ''' restarts.
     ''' </summary>
     Private Sub _SecuenciaDiario()
         Dim dFechaHoy As Date
@@ -660,7 +660,7 @@ Public Class Secuencia_Class
             nFechaHoy = Day(dFechaHoy)
             nFechaInicioSecuencia = Day(_FechaInicioSecuencia)
 
-            If nFechaHoy = nFechaInicioSecuencia Then
+            If dFechaHoy = _FechaInicioSecuencia.Date Then
                 _IncrementaSecuencia()
             Else
                 _ReiniciaSecuencia()
@@ -672,7 +672,7 @@ Public Class Secuencia_Class
         End If
     End Sub
     ''' <summary>
-    ''' Compares only the month number of today and of the start date.
+    ''' Compares the month and year of today and of the start date.
     ''' </summary>
     Private Sub _SecuenciaMensual()
         Dim dFechaHoy As Date
@@ -683,7 +683,7 @@ Public Class Secuencia_Class
             nFechaHoy = Month(dFechaHoy)
             nFechaInicioSecuencia = Month(_FechaInicioSecuencia)
 
-            If nFechaHoy = nFechaInicioSecuencia Then
+            If nFechaHoy = nFechaInicioSecuencia And Year(dFechaHoy) = Year(_FechaInicioSecuencia) Then
                 _IncrementaSecuencia()
             Else
                 _ReiniciaSecuencia()
