@@ -160,8 +160,8 @@ Public Class Nave_ABC
         If Not myUser.Valida(User.Identity.Name, Session("Rol"), 1, 5, 89) Then 'Valida acceso a la forma
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Both keys must differ from "0" for edit mode, matching the check in Page_Load.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDNave") <> "0" Then
+            ' Any keys other than both "0" mean edit mode, matching Actualiza and Page_Load.
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0") Then
                 'Usuario en el modo modifica
                 cmdAceptar.Visible = myUser.Valida(User.Identity.Name, Session("Rol"), 1, 5, 89, 4)
             Else
@@ -191,7 +191,7 @@ Public Class Nave_ABC
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name
 
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDNave") <> "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0") Then
                 'Usuario en el modo modifica
                 cmdAceptar.Value = "Modificar"
                 InhabilitaModifica()
