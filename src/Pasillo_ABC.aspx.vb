@@ -218,7 +218,7 @@ Public Class Pasillo_ABC
             ' The buttons are recomputed on every request, postbacks included, and Load runs
             ' before the ServerClick handlers. The last argument to Valida is 4 in edit mode, 2 in
             ' new mode and 3 for delete.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDNave") <> "0" And Page.Request.QueryString.Get("IDArea") <> "0" And Page.Request.QueryString.Get("IDSector") <> "0" And Page.Request.QueryString.Get("IDPasillo") <> "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0" And Page.Request.QueryString.Get("IDArea") = "0" And Page.Request.QueryString.Get("IDSector") = "0" And Page.Request.QueryString.Get("IDPasillo") = "0") Then
                 cmdAceptar.Visible = cnSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 92, 4)
             Else
                 cmdAceptar.Visible = cnSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 92, 2)
@@ -239,7 +239,7 @@ Public Class Pasillo_ABC
             lblUsuario.Text = User.Identity.Name
 
             'Si existe la variable Pasillo, entonces se trata de una modificación 
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDNave") <> "0" And Page.Request.QueryString.Get("IDArea") <> "0" And Page.Request.QueryString.Get("IDSector") <> "0" And Page.Request.QueryString.Get("IDPasillo") <> "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0" And Page.Request.QueryString.Get("IDArea") = "0" And Page.Request.QueryString.Get("IDSector") = "0" And Page.Request.QueryString.Get("IDPasillo") = "0") Then
                 cmdAceptar.Value = "Modificar"
 
                 InhabilitaModifica()
