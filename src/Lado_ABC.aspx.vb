@@ -186,10 +186,8 @@ Public Class Lado_ABC
         If Not objSeg.Valida(User.Identity.Name, Session("Rol"), 1, 5, 93) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Edit mode needs all six keys to differ from "0". Because "And" is used, every key is
-            ' checked, and a missing key also counts as differing, since VB compares Nothing as an
-            ' empty string.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDNave") <> "0" And Page.Request.QueryString.Get("IDArea") <> "0" And Page.Request.QueryString.Get("IDSector") <> "0" And Page.Request.QueryString.Get("IDPasillo") <> "0" And Page.Request.QueryString.Get("IDLado") <> "0" Then
+            ' Add mode needs all six keys to be "0", as in Actualiza; any other keys mean edit mode.
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0" And Page.Request.QueryString.Get("IDArea") = "0" And Page.Request.QueryString.Get("IDSector") = "0" And Page.Request.QueryString.Get("IDPasillo") = "0" And Page.Request.QueryString.Get("IDLado") = "0") Then
                 ' Accept is gated by the edit action in edit mode and by the add action otherwise.
                 ' The same page triple is reused with a sixth action code per button.
                 cmdAceptar.Visible = (objSeg.Valida(User.Identity.Name, Session("Rol"), 1, 5, 93, 4)) 'Editar
@@ -210,7 +208,7 @@ Public Class Lado_ABC
             lblUsuario.Text = User.Identity.Name
             ' This repeats the edit-mode test used in ValidaPermisos. Both must stay identical, or
             ' the button label and the permission shown will disagree.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDNave") <> "0" And Page.Request.QueryString.Get("IDArea") <> "0" And Page.Request.QueryString.Get("IDSector") <> "0" And Page.Request.QueryString.Get("IDPasillo") <> "0" And Page.Request.QueryString.Get("IDLado") <> "0" Then
+            If Not (Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDNave") = "0" And Page.Request.QueryString.Get("IDArea") = "0" And Page.Request.QueryString.Get("IDSector") = "0" And Page.Request.QueryString.Get("IDPasillo") = "0" And Page.Request.QueryString.Get("IDLado") = "0") Then
                 cmdAceptar.Value = "Modificar"
                 Call InhabilitaModifica()
                 Call refreshCampos()
