@@ -889,7 +889,7 @@ Public Class Ubicacion_Class
                 cSQL = cSQL & "     END + '- > Ubicacion: ' +   convert(varchar(50), U.IDUbicacion ) + ' ;Pasillo: '  +   convert(varchar(50), IDPasillo ) + ';Inventario:'  +   convert(varchar(50),  0)   'General'"
                 cSQL = cSQL & "    FROM Ubicacion U "
                 cSQL = cSQL & "    INNER JOIN PasilloSurtido PS ON PS.IDBodega=U.IDBodega AND PS.IDUbicacion=U.IDUbicacion"
-                cSQL = cSQL & "    INNER JOIN Sector S ON  U.IDSector=S.IDSector   AND U.IDNave=S.IDNave   AND U.IDArea=S.IDArea "
+                cSQL = cSQL & "    INNER JOIN Sector S ON  U.IDSector=S.IDSector   AND U.IDNave=S.IDNave   AND U.IDArea=S.IDArea  And U.IDBodega=S.IDBodega "
                 cSQL = cSQL & "    inner JOIN Producto P ON P.IDProducto=ps.IDProducto"
                 cSQL = cSQL & " WHERE U.IDBodega = " & IDBodega.ToString
                 cSQL = cSQL & " AND PS.IDCompania = " & IDCompania.ToString
@@ -1003,43 +1003,43 @@ Public Class Ubicacion_Class
         cSQL = cSQL & " WHERE 1=1"
         Select Case CampoBusca
             Case TipoBusqueda.IDBodega.ToString
-                cSQL = cSQL & " AND U.IDBodega = " & ValorBusca
+                cSQL = cSQL & " AND U.IDBodega = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.Bodega.ToString
                 cSQL = cSQL & " AND B.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
             Case TipoBusqueda.IDUbicacion.ToString
-                cSQL = cSQL & " AND U.IDUbicacion = " & ValorBusca
+                cSQL = cSQL & " AND U.IDUbicacion = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.IDNave.ToString
-                cSQL = cSQL & " AND U.IDNave = " & ValorBusca
+                cSQL = cSQL & " AND U.IDNave = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.IDArea.ToString
-                cSQL = cSQL & " AND U.IDArea = " & ValorBusca
+                cSQL = cSQL & " AND U.IDArea = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.IDSector.ToString
-                cSQL = cSQL & " AND U.IDSector = " & ValorBusca
+                cSQL = cSQL & " AND U.IDSector = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.IDPasillo.ToString
                 cSQL = cSQL & " AND U.IDPasillo LIKE '" & _Comillas(ValorBusca) & "%'"
             Case TipoBusqueda.IDLado.ToString
-                cSQL = cSQL & " AND U.IDLado = " & ValorBusca
+                cSQL = cSQL & " AND U.IDLado = '" & _Comillas(ValorBusca) & "'"
             Case "IDBloqueo"
-                cSQL = cSQL & " AND U.IDBloqueo = " & ValorBusca
+                cSQL = cSQL & " AND U.IDBloqueo = '" & _Comillas(ValorBusca) & "'"
             Case "Bloqueo"
                 cSQL = cSQL & " AND BQ.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
             Case TipoBusqueda.IDUsoUbicacion.ToString
-                cSQL = cSQL & " AND U.IDUsoUbicacion = " & ValorBusca
+                cSQL = cSQL & " AND U.IDUsoUbicacion = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.Uso.ToString
                 cSQL = cSQL & " AND UU.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
             Case TipoBusqueda.IDTipoUbicacion.ToString
-                cSQL = cSQL & " AND U.IDTipoUbicacion = " & ValorBusca
+                cSQL = cSQL & " AND U.IDTipoUbicacion = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.Tipo.ToString
                 cSQL = cSQL & " AND TU.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
             Case TipoBusqueda.IDEstadoUbicacion.ToString
-                cSQL = cSQL & " AND U.IDEstadoUbicacion = " & ValorBusca
+                cSQL = cSQL & " AND U.IDEstadoUbicacion = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.Estado.ToString
                 cSQL = cSQL & " AND EU.Nombre LIKE '" & _Comillas(ValorBusca) & "%'"
             Case TipoBusqueda.Capacidad.ToString
-                cSQL = cSQL & " AND Capacidad = " & ValorBusca
+                cSQL = cSQL & " AND Capacidad = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.PosX.ToString
-                cSQL = cSQL & " AND PosX = " & ValorBusca
+                cSQL = cSQL & " AND PosX = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.PosY.ToString
-                cSQL = cSQL & " AND Posy = " & ValorBusca
+                cSQL = cSQL & " AND Posy = '" & _Comillas(ValorBusca) & "'"
             Case TipoBusqueda.NombreUbicacion.ToString
                 cSQL = cSQL & " AND U.NombreUbicacion = '" & _Comillas(ValorBusca) & "'"
         End Select
@@ -1350,6 +1350,13 @@ Public Class Ubicacion_Class
         IDGrupoUbicacion = Nothing
         IDUsoUbicacion = Nothing
         IDTipoUbicacion = Nothing
+        IDEstadoUbicacion = Nothing
+        IDCompania = Nothing
+        IDProducto = Nothing
+        PosXI = Nothing
+        PosYI = Nothing
+        PosXF = Nothing
+        PosYF = Nothing
         PosX = Nothing
         PosY = Nothing
         Capacidad = Nothing
