@@ -850,8 +850,12 @@ Public Class UbicaComun_Class
                     End If
                 Case "PIEZA"
                     dConjunto = ConjuntoEnDestino.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaXUbicCantidadReal, Conjunto_Class.TipoCuenta.CuentaPallet)
+                    _Err = ConjuntoEnDestino.Err
+                    _ErrorStr = ConjuntoEnDestino.ErrorStr
                 Case "VOLUMEN"
                     dConjunto = ConjuntoEnDestino.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CadenaCuentaXUbicVolumenReal, Conjunto_Class.TipoCuenta.CuentaPallet)
+                    _Err = ConjuntoEnDestino.Err
+                    _ErrorStr = ConjuntoEnDestino.ErrorStr
             End Select
         Else
             _Err = ConfiguracionBodegaCompania.Err
