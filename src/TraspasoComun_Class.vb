@@ -1519,9 +1519,11 @@ Public Class TraspasoComun_Class
             Else
                 If _CapacidadUbicacion = "PIEZA" Then
                     _CuentaConjuntoPorUbicacionEnDestino = ClassConjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaXUbicCantidadReal, Conjunto_Class.TipoCuenta.CuentaPallet)
+                    _Err = ClassConjunto.Err : _ErrorStr = ClassConjunto.ErrorStr
                 Else
                     If _CapacidadUbicacion = "VOLUMEN" Then
                         _CuentaConjuntoPorUbicacionEnDestino = ClassConjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CadenaCuentaXUbicVolumenReal, Conjunto_Class.TipoCuenta.CuentaPallet)
+                        _Err = ClassConjunto.Err : _ErrorStr = ClassConjunto.ErrorStr
                     End If
                 End If
             End If
