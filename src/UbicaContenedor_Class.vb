@@ -607,7 +607,7 @@ Public Class UbicaContenedor_Class
         If _Err = False Then
             If iNumeroConjuntos = 0 Then
                 iNumeroConjuntosTarea = _CuentaConjuntoTareaPorUbicacionEnDestino()
-                If iNumeroConjuntosTarea = 0 Then
+                If _Err = False AndAlso iNumeroConjuntosTarea = 0 Then
                     _ModificaEstadoUbicacion(EstadoUbicacion.Ocupado)
                     If _Err = False Then
                         _IDUbicacion = _Ubicacion.IDUbicacion
@@ -929,8 +929,7 @@ Public Class UbicaContenedor_Class
 
     ''' <summary>
     ''' Finds a location for the container by walking its configured uses in the order returned;
-    ''' only AlmacenGeneral is searched. _IDUbicacion starts from the operator's stored
-    ''' "IDUbicacion" value.
+    ''' only AlmacenGeneral is searched. _IDUbicacion starts at 0.
     ''' </summary>
     Private Sub _DatosConfiguracionContenedorUbica()
         Dim oConfiguracionContenedorUbica As New ConfiguracionContenedorUbica_Class
@@ -939,7 +938,7 @@ Public Class UbicaContenedor_Class
         Dim dtConfiguracionContenedorUbica As DataTable
         Dim i As Integer = 0
 
-        _IDUbicacion = oVariables.ObtieneValor(IDUsuario, "IDUbicacion")
+        _IDUbicacion = Nothing
 
         oConfiguracionContenedorUbica.IDBodega = _Contenedor.IDBodega
         oConfiguracionContenedorUbica.IDCompania = _Contenedor.IDCompania
