@@ -761,7 +761,7 @@ Public Class UbicaManualContenedor_Class
             If iNumeroConjuntos = 0 Then
 
                 iNumeroConjuntos = _CuentaConjuntoTareaPorUbicacionEnDestino()
-                If iNumeroConjuntos = 0 Then
+                If _Err = False AndAlso iNumeroConjuntos = 0 Then
 
                     _ModificaEstadoUbicacion(EstadoUbicacion.Ocupado)
                     If _Err = False Then
@@ -1238,7 +1238,7 @@ Public Class UbicaManualContenedor_Class
             End If
 
         End If
-        _Contenedor = Nothing
+        _Contenedor = New Contenedor_Class
 
     End Sub
 
