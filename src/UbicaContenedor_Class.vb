@@ -1015,9 +1015,7 @@ Public Class UbicaContenedor_Class
                 _DatosConjuntoEnContenedor(Tipo.UbicacionContenedor)
             End If
         End If
-        ' After this, IDContenedor and every Comando read go through a Nothing _Contenedor. An
-        ' instance therefore cannot run another operation after AsignaUbicacion; use a new one.
-        _Contenedor = Nothing
+        _Contenedor = New Contenedor_Class
     End Sub
 
     ''' <summary>
