@@ -1131,6 +1131,7 @@ Public Class UbicaManual_Class
    ''' location's state, block and capacity are not checked here.
    ''' </summary>
    Public Sub _AsignacionUbicacionDefault(IDUbicacionDefault As String)
+      _IDUbicacion = IDUbicacionDefault
       _Conjunto.IDUbicacion = IDUbicacionDefault
       _Conjunto.IDContenedor = _Conjunto.IDConjunto
       _Conjunto.Modifica()
@@ -1197,6 +1198,10 @@ Public Class UbicaManual_Class
                End If
                iRows = iRows + 1
             Next
+            If _Err = False AndAlso _IDUbicacion = 0 Then
+               _Err = True
+               _ErrorStr = "No se asigno la ubicacion con la configuracion de ubicacion"
+            End If
          Else
             ' Having no configuration row is an error, not a silent skip.
             _Err = True
@@ -1359,10 +1364,10 @@ Public Class UbicaManual_Class
       _Conjunto.Comando = Me.TransaccionDB.cmd
       _DatosConjunto()
       Dim IDUbicacionDefault As Integer
-      ' When a default location is configured, the pallet goes there directly and the state, block
-      ' and capacity checks below are skipped. Without one, the chosen location is validated and
+      ' When a default location is configured for a pallet, it goes there directly and the state,
+      ' block and capacity checks below are skipped. Without one, the chosen location is validated and
       ' the transaction is closed by _Procesa.
-      If ValidaUbicacionDefault(IDUbicacionDefault, _IDDocumentoIngreso) = False Then
+      If _Err = True OrElse Me.Contenedor = True OrElse ValidaUbicacionDefault(IDUbicacionDefault, _IDDocumentoIngreso) = False Then
          If _Err = False Then
             If Me.Contenedor = False Then
                _DatosDocumentoIngreso()
@@ -1373,9 +1378,12 @@ Public Class UbicaManual_Class
                      If _Err = False Then
                         ' The mixing and capacity checks are repeated with the criterion loaded
                         ' for this product, and the placement is written only if they pass. A
-                        ' False result with no error still reaches _Procesa, which commits.
+                        ' False result with no error is reported as an error, so _Procesa rolls back.
                         If _CapacidadValida() = True Then
                            _AsignacionUbicacion()
+                        ElseIf _Err = False Then
+                           _Err = True
+                           _ErrorStr = "La ubicacion destino no permite mezclar el pallet o no tiene capacidad"
                         End If
                      End If
                   End If
@@ -1383,15 +1391,15 @@ Public Class UbicaManual_Class
             Else
                AsignaUbicacionContenedor()
             End If
-            _Procesa()
          End If
+         _Procesa()
          ' _Conjunto is released here, so an instance serves one placement. Create a new instance
          ' for the next one.
          _Conjunto = Nothing
          Exit Sub
       Else
          _AsignacionUbicacionDefault(IDUbicacionDefault)
-
+         _Procesa()
       End If
    End Sub
 
