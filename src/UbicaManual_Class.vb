@@ -21,12 +21,12 @@ Public Class UbicaManual_Class
       If _Err = False Then
          If dConjuntoPorUbicacion = 0 Then
             dConjuntoPorUbicacion = _CuentaConjuntoTareaPorUbicacionEnDestino()
-            If dConjuntoPorUbicacion = 0 Then
+            If _Err = False AndAlso dConjuntoPorUbicacion = 0 Then
                _ModificaEstadoUbicacion(2)
                If _Err = False Then
                   _IDUbicacion = _Ubicacion.IDUbicacion
                End If
-            Else
+            ElseIf _Err = False Then
                _Err = True
                _ErrorStr = "Ya se tiene un pallet asignado a esta ubicacion con movimiento por confirmar"
             End If
