@@ -16,7 +16,7 @@ Public Class Ubica_Class
         If Not _Err Then
             If dConjunto = 0 Then
                 dConjunto = _CuentaConjuntoTareaPorUbicacionEnDestino()
-                If dConjunto = 0 Then
+                If _Err = False AndAlso dConjunto = 0 Then
                     ' The location state is changed inside the caller's transaction. A later error
                     ' rolls this change back together with the pallet update.
                     _ModificaEstadoUbicacion(UbicaComun_Class.EstadoUbicacion.Ocupado)
