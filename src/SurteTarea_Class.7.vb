@@ -698,17 +698,19 @@ Partial Public Class SurteTarea_Class
             If oTransaccionDB Is Nothing Then
                 If Not Err Then
                     Procesa(TransaccionDB)
+                    If Not Err Then
 
-                    ' This reads the session, so it needs a current HTTP request with session
-                    ' state.
-                    Dim cSubProyecto As String = Common_Class.ObtieneSubProyecto(HttpContext.Current.Session("Cia"))
-                    If cSubProyecto = "GALVAREL" Then
-                        SorterGalvarel(_DetalleTareaSurtido, DatosSurtido.CantidadTomada)
-                    End If
-                    Call LiberaUbicacion(_DetalleTareaSurtido.IDBodega, _DetalleTareaSurtido.IDUbicacionOrigen)
+                        ' This reads the session, so it needs a current HTTP request with session
+                        ' state.
+                        Dim cSubProyecto As String = Common_Class.ObtieneSubProyecto(HttpContext.Current.Session("Cia"))
+                        If cSubProyecto = "GALVAREL" Then
+                            SorterGalvarel(_DetalleTareaSurtido, DatosSurtido.CantidadTomada)
+                        End If
+                        Call LiberaUbicacion(_DetalleTareaSurtido.IDBodega, _DetalleTareaSurtido.IDUbicacionOrigen)
 
-                    If _RegistraTareaResurtido Then
-                        _RegistraTareaResurtidoProducto(_DetalleTareaSurtido)
+                        If _RegistraTareaResurtido Then
+                            _RegistraTareaResurtidoProducto(_DetalleTareaSurtido)
+                        End If
                     End If
                 Else
                     Rollback(TransaccionDB)
