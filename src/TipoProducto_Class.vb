@@ -401,6 +401,8 @@ Public Class TipoProducto_Class
         oDS = oBD.SeleccionaDB(strSQL, "TipoProducto")
 
         If Not oBD.err Then
+            _Err = oBD.err
+            _ErrorStr = oBD.errorstr
             oDT = oDS.Tables(0)
 
             If oDT.Rows.Count > 0 Then
@@ -409,7 +411,7 @@ Public Class TipoProducto_Class
                 nRegistro = IIf(oDT.Rows(0).IsNull("nRegistros"), Nothing, oDT.Rows(0).Item("nRegistros"))
             End If
         Else
-            ' Err and ErrorStr are assigned only when the query fails.
+            ' Err and ErrorStr are copied from the database object on both paths.
             _Err = oBD.err
             _ErrorStr = oBD.errorstr
         End If
