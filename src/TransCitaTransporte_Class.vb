@@ -76,7 +76,7 @@ Public Class TransCitaTransporte_Class
     Private Function _Ordenamiento(ByVal OrdenPredeterminado As String) As String
         Dim Campos() As String = {"IDCitaTransporte", "FechaHora", "IDUsuario", "IDTipoTransaccion", "IDBodega", "IDCompania", _
                                   "IDTipoRecepcion", "IDEstadoCita", "IDTipoTransporte", "IDUnidadTransporte", "IDAnden", _
-                                  "IDOrigen", "IDestino", "IDPeriodoCita", "FechaHoraInicio", "FechaHoraFin", "FechaHoraEntrada", _
+                                  "IDOrigen", "IDDestino", "IDPeriodoCita", "FechaHoraInicio", "FechaHoraFin", "FechaHoraEntrada", _
                                   "NombreOperador", "PlacaTractor", "PlacaRemolque1", "PlacaRemolque2", _
                                   "NoEcoTractor", "NoEcoRemolque1", "NoEcoRemolque2", "Observacion", "Nota1", "Nota2"}
         Dim Campo As String = Trim(CStr(CampoOrdena))
@@ -238,7 +238,7 @@ Public Class TransCitaTransporte_Class
 
         CadenaSQL = "SELECT IDCitaTransporte, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania,"
         CadenaSQL &= " IDTipoRecepcion, IDEstadoCita, IDTipoTransporte, IDUnidadTransporte, IDAnden,"
-        CadenaSQL &= " IDOrigen, IDestino, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada,"
+        CadenaSQL &= " IDOrigen, IDDestino, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada,"
         CadenaSQL &= " NombreOperador, PlacaTractor, PlacaRemolque1, PlacaRemolque2,"
         CadenaSQL &= " NoEcoTractor, NoEcoRemolque1, NoEcoRemolque2, Observacion, Nota1, Nota2"
         CadenaSQL &= " FROM TransCitaTransporte"
@@ -264,7 +264,7 @@ Public Class TransCitaTransporte_Class
 
         CadenaSQL = "SELECT IDCitaTransporte, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania,"
         CadenaSQL &= " IDTipoRecepcion, IDEstadoCita, IDTipoTransporte, IDUnidadTransporte, IDAnden,"
-        CadenaSQL &= " IDOrigen, IDestino, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada,"
+        CadenaSQL &= " IDOrigen, IDDestino, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada,"
         CadenaSQL &= " NombreOperador, PlacaTractor, PlacaRemolque1, PlacaRemolque2,"
         CadenaSQL &= " NoEcoTractor, NoEcoRemolque1, NoEcoRemolque2, Observacion, Nota1, Nota2"
         CadenaSQL &= " FROM TransCitaTransporte"
@@ -292,7 +292,7 @@ Public Class TransCitaTransporte_Class
 
         CadenaSQL = "SELECT IDCitaTransporte, FechaHora, IDUsuario, IDTipoTransaccion, IDBodega, IDCompania,"
         CadenaSQL &= " IDTipoRecepcion, IDEstadoCita, IDTipoTransporte, IDUnidadTransporte, IDAnden,"
-        CadenaSQL &= " IDOrigen, IDestino, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada,"
+        CadenaSQL &= " IDOrigen, IDDestino, IDPeriodoCita, FechaHoraInicio, FechaHoraFin, FechaHoraEntrada,"
         CadenaSQL &= " NombreOperador, PlacaTractor, PlacaRemolque1, PlacaRemolque2,"
         CadenaSQL &= " NoEcoTractor, NoEcoRemolque1, NoEcoRemolque2, Observacion, Nota1, Nota2"
         CadenaSQL &= " FROM TransCitaTransporte"
