@@ -417,7 +417,7 @@ Public Class TransRecepcionTransporte_Class
         'Crea cadena SQL
         '------------------------
         strSQL = "SELECT TR.IDRecepcionTransporte, TR.FechaHora, TR.IDUsuario, U.Nombre AS NombreUsuario, TR.IDTipoTransaccion, TTr.Nombre AS NombreTipoTransaccion, "
-        strSQL &= " TR.IDBodega, B.Nombre AS NombreBodega, TR.IDCompania, C.Nombre AS NombreCompania, TRe.IDTipoRecepcion, TR.NombreOperador AS NombreTipoRecepcion, "
+        strSQL &= " TR.IDBodega, B.Nombre AS NombreBodega, TR.IDCompania, C.Nombre AS NombreCompania, TRe.IDTipoRecepcion, TRe.Nombre AS NombreTipoRecepcion, "
         strSQL &= " TR.IDSubtipoRecepcion, STRec.Nombre AS NombreSubtipoRecepcion, TR.IDEstadoRecepcion, ER.Nombre AS NombreEstadoRecepcion, TR.IDEstadoOperacion, "
         strSQL &= " EO.Nombre AS NombreEstadoOperacion, TR.IDTipoTransporte, TT.Nombre AS NombreTipoTransporte, TR.IDUnidadTransporte, "
         strSQL &= " UT.Nombre AS NombreUnidadTransporte, TR.IDCitaTransporte, TR.IDAnden, A.Nombre AS NombreAnden, TR.IDAreaCajon, AC.Nombre AS NombreAreaCajon, "
@@ -470,7 +470,7 @@ Public Class TransRecepcionTransporte_Class
                 strSQL &= " AND TR.IDTipoRecepcion =" & Val(ValorBusca).ToString
 
             Case "TipoRecepcion"
-                strSQL &= " AND TR.NombreOperador LIKE '" & _EscapaComillas(ValorBusca) & "%'"
+                strSQL &= " AND TRe.Nombre LIKE '" & _EscapaComillas(ValorBusca) & "%'"
 
             Case "IDCitaTransporte"
                 strSQL &= " AND TR.IDCitaTransporte LIKE '" & _EscapaComillas(ValorBusca) & "%'"
@@ -651,7 +651,7 @@ Public Class TransRecepcionTransporte_Class
                 NombreCampo = "IDCitaTransporte"
 
             Case TipoBusqueda.PlacasTractor
-                NombreCampo = "PlacasTractor"
+                NombreCampo = "PlacaTractor"
 
             Case TipoBusqueda.NoEcoTractor
                 NombreCampo = "NoEcoTractor"
@@ -765,7 +765,7 @@ Public Class TransRecepcionTransporte_Class
     ''' turns a chosen position back into a field name.
     ''' </summary>
     Public Overloads Sub ComboBusqueda(ByRef ddlBusqueda As Object)
-        _ComboBusqueda("IDRecepcionTransporte, IDTipoRecepcion, TipoRecepcion, PlacasTractor, NoEcoTractor, IDCitaTransporte", ddlBusqueda)
+        _ComboBusqueda("IDRecepcionTransporte, IDTipoRecepcion, TipoRecepcion, IDCitaTransporte, PlacasTractor, NoEcoTractor", ddlBusqueda)
     End Sub
     Public Shadows Function ComboSeleccion(ByVal Seleccion As Integer) As String
         Return _ComboSeleccion(Seleccion)
