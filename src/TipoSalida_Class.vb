@@ -352,7 +352,8 @@ Public Class TipoSalida_Class
         strSQL = strSQL & _CreaCuentaCondicion(OpcionCuenta)
         GetDatos = DB.SeleccionaDB(strSQL, "TipoSalida")
 
-        ' _Err and _ErrorStr are written only on failure.
+        _Err = DB.Err
+        _ErrorStr = DB.ErrorStr
         If Not DB.err Then
             dtCuenta = GetDatos.Tables(0)
 
@@ -362,9 +363,6 @@ Public Class TipoSalida_Class
                 Cuenta = IIf(dtCuenta.Rows(0).IsNull("nRegistros"), Nothing, _
                             dtCuenta.Rows(0)("nRegistros"))
             End If
-        Else
-            _Err = DB.Err
-            _ErrorStr = DB.ErrorStr
         End If
 
         If Not GetDatos Is Nothing Then
