@@ -192,6 +192,8 @@ Partial Public Class TransConjunto_Class
         Else
             Ds = X.SeleccionaDB(CadSQLCuenta, "TransConjunto")
         End If
+        _Err = X.Err
+        _ErrorStr = X.ErrorStr
         If Not X.err Then
             'Pasa de DATASET a DATATABLE
             dt = Ds.Tables(0)
@@ -199,9 +201,6 @@ Partial Public Class TransConjunto_Class
                 ' A NULL count becomes Nothing, which an Integer stores as 0.
                 Cuenta = IIf(dt.Rows(0).IsNull("nRegistros"), Nothing, dt.Rows(0).Item("nRegistros"))
             End If
-        Else
-            _Err = X.Err
-            _ErrorStr = X.ErrorStr
         End If
         ' The Integer count is widened to Double on return.
         _CuentaPorCondicion = Cuenta
