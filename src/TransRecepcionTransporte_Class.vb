@@ -131,7 +131,7 @@ Public Class TransRecepcionTransporte_Class
         strSQL &= IIf(IDCajon = Nothing, "NULL", IDCajon.ToString) & ","
 
         strSQL &= IIf(NombreOperador = Nothing, "NULL", "'" & _EscapaComillas(NombreOperador) & "'") & ","
-        strSQL &= IIf(Peso = Nothing, "NULL", Peso.ToString) & ","
+        strSQL &= IIf(Peso = Nothing, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
 
         strSQL &= IIf(PlacaTractor = Nothing, "NULL", "'" & _EscapaComillas(PlacaTractor) & "'") & ","
         strSQL &= IIf(PlacaRemolque1 = Nothing, "NULL", "'" & _EscapaComillas(PlacaRemolque1) & "'") & ","
