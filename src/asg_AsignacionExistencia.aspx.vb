@@ -172,10 +172,12 @@ Public Class asg_AsignacionExistencia
     Private Sub cmdAceptar_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAceptar.ServerClick
         If txtIDBodega.Text <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
+            refreshGrid()
         Else
             txtNombreBodega.Text = Nothing
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
         End If
-        refreshGrid()
     End Sub
 
     Private Sub cmdAsigna_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAsigna.ServerClick
