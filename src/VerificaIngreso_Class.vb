@@ -222,7 +222,7 @@ Public Class VerificaIngreso_Class
                 _Rollback()
             End If
         End If
-        _Conjunto = Nothing
+        _Conjunto = New Conjunto_Class
     End Sub
 
 
