@@ -128,7 +128,7 @@ Public Class sld_RegistraFaltanteCargaCamionDet
         Dim o As New RegistroSurtido_Class
         With o
             .CampoOrdena = "RS.IDProducto"
-            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = .CampoOrdena
+            If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDProducto"
             .TipoOrdena = "ASC"
             If ViewState("CampoOrdena") IsNot Nothing Then
                 .CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -169,7 +169,7 @@ Public Class sld_RegistraFaltanteCargaCamionDet
         txtIDDetalleEmbarque.Text = Page.Request.QueryString.Get("IDDetalleEmbarque")
         txtEtiquetaMaestra.Text = Page.Request.QueryString.Get("EtiquetaMaestra")
 
-        If txtIDBodega.Text <> Nothing Or txtIDAnden.Text <> Nothing Or txtIDEmbarque.Text <> Nothing And txtIDDetalleEmbarque.Text <> Nothing And txtEtiquetaMaestra.Text <> Nothing Then
+        If (txtIDBodega.Text <> Nothing Or txtIDAnden.Text <> Nothing Or txtIDEmbarque.Text <> Nothing) And txtIDDetalleEmbarque.Text <> Nothing And txtEtiquetaMaestra.Text <> Nothing Then
             AplicaFiltro()
         End If
     End Sub
