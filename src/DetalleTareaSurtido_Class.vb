@@ -880,7 +880,7 @@ Public Class DetalleTareaSurtido_Class
                     Case "SQL"
                         strSQL = strSQL & " OR ((IDEmbarque + str(IDDetalleEmbarque)) IN (SELECT (IDEmbarque + str(IDDetalleEmbarque))"
                     Case "ORA"
-                        strSQL = strSQL & " OR ((IDEmbarque,IDDetalleEmbarque) IN (SELECT (IDEmbarque,IDDetalleEmbarque)"
+                        strSQL = strSQL & " OR ((IDEmbarque,IDDetalleEmbarque) IN (SELECT IDEmbarque,IDDetalleEmbarque"
                     Case "DB2"
                         strSQL = strSQL & " OR ((IDEmbarque CONCAT CHAR(IDDetalleEmbarque)) IN (SELECT (IDEmbarque CONCAT CHAR(IDDetalleEmbarque))"
                 End Select
@@ -1348,7 +1348,7 @@ Public Class DetalleTareaSurtido_Class
                     Case "SQL"
                         strSQL = strSQL & " OR ((IDEmbarque + str(IDDetalleEmbarque)) IN (SELECT (IDEmbarque + str(IDDetalleEmbarque))"
                     Case "ORA"
-                        strSQL = strSQL & " OR ((IDEmbarque,IDDetalleEmbarque) IN (SELECT (IDEmbarque,IDDetalleEmbarque)"
+                        strSQL = strSQL & " OR ((IDEmbarque,IDDetalleEmbarque) IN (SELECT IDEmbarque,IDDetalleEmbarque"
                     Case "DB2"
                         strSQL = strSQL & " OR ((IDEmbarque CONCAT CHAR(IDDetalleEmbarque)) IN (SELECT (IDEmbarque CONCAT CHAR(IDDetalleEmbarque))"
                 End Select
