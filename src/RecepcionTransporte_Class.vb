@@ -414,7 +414,7 @@ Public Class RecepcionTransporte_Class
     Private Function _CreaCadenaSeleccionaAndenXTipoRecepcion() As String
         Dim strSQL As String = ""
 
-        strSQL = "SELECT  R.IDAnden AS IDA, A.Nombre AS Anden, A.IDTipoAnden AS IDT, TA.Nombre AS TipoAnden, A.IDUsoAnden AS IDU, TA.Nombre AS UsoAnden"
+        strSQL = "SELECT  R.IDAnden AS IDA, A.Nombre AS Anden, A.IDTipoAnden AS IDT, TA.Nombre AS TipoAnden, A.IDUsoAnden AS IDU, UA.Nombre AS UsoAnden"
         strSQL &= " FROM RecepcionTransporte AS R INNER JOIN"
         strSQL &= " Anden AS A ON R.IDBodega = A.IDBodega AND R.IDAnden = A.IDAnden INNER JOIN"
         strSQL &= " TipoAnden AS TA ON A.IDTipoAnden = TA.IDTipoAnden INNER JOIN"
@@ -1000,6 +1000,8 @@ Public Class RecepcionTransporte_Class
                         _ErrorStr = "Falta información en la entidad RecepcionTransporte para la PlacaRemolque1 " & PlacaRemolque1
                     Case RecepcionTransporte_Class.OpcionConsulta.SeleccionaXPlacaRemolque2
                         _ErrorStr = "Falta información en la entidad RecepcionTransporte para la PlacaRemolque2 " & PlacaRemolque2
+                    Case RecepcionTransporte_Class.OpcionConsulta.SeleccionaXCita
+                        _ErrorStr = "Falta información en la entidad RecepcionTransporte para el IDCitaTransporte " & IDCitaTransporte
                 End Select
             End If
         End If
@@ -1335,9 +1337,9 @@ Public Class RecepcionTransporte_Class
             dtsTemporal = DB.SeleccionaDB(strSQL, "RecepcionTransporte")
         End If
 
-        ' On success _Err and _ErrorStr keep whatever they held, unlike the other methods, which
-        ' always copy them from DB. A failure left by an earlier call on this instance is still
-        ' set after a successful count, and CuentaPorPlacas reads it.
+        ' _Err and _ErrorStr are copied from DB, as in the other methods.
+        Me._Err = DB.Err
+        Me._ErrorStr = DB.ErrorStr
         If Not DB.err Then
             tblTemporal = dtsTemporal.Tables(0)
             If tblTemporal.Rows.Count > 0 Then
@@ -1345,9 +1347,6 @@ Public Class RecepcionTransporte_Class
                 ' comes back, the count stays 0.
                 nRegistros = IIf(tblTemporal.Rows(0).IsNull("nRegistros"), Nothing, tblTemporal.Rows(0).Item("nRegistros"))
             End If
-        Else
-            Me._Err = DB.Err
-            Me._ErrorStr = DB.ErrorStr
         End If
 
         ' The DataSet is disposed after the count has been copied out.
