@@ -14,7 +14,7 @@ Partial Public Class RegistroSurtido_Class
 
         Qy &= " SELECT R.IDProducto, P.Nombre Producto, ISNULL(R.CantidadCargada, 0) CantidadCargada, ISNULL(R.CantidadFaltante, 0) CantidadFaltante, ISNULL(R.CantidadSurtida, 0) CantidadSurtida, R.IDDocumentoSalida, D.IDDestino, D.Nombre Destino, R.IDEmbarque, ers.Nombre EstadoRegistroSurtido, ERS.IDEstadoRegistroSurtido"
         Qy &= " FROM RegistroSurtido AS R"
-        Qy &= " LEFT JOIN Producto AS P ON R.IDProducto = P.IDProducto"
+        Qy &= " LEFT JOIN Producto AS P ON R.IDCompania = P.IDCompania AND R.IDProducto = P.IDProducto"
         Qy &= " LEFT JOIN DocumentoSalida AS DS ON DS.IDDocumentoSalida = R.IDDocumentoSalida"
         Qy &= " LEFT JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         Qy &= " LEFT JOIN EstadoRegistroSurtido AS ERS On ERS.IDEstadoRegistroSurtido = R.IDEstadoRegistroSurtido"
@@ -22,7 +22,7 @@ Partial Public Class RegistroSurtido_Class
         Qy &= " UNION"
         Qy &= " SELECT R.IDProducto, P.Nombre Producto, ISNULL(R.CantidadCargada, 0) CantidadCargada, ISNULL(R.CantidadFaltante, 0) CantidadFaltante, ISNULL(R.CantidadSurtida, 0) CantidadSurtida, R.IDDocumentoSalida, D.IDDestino, D.Nombre Destino, R.IDEmbarque, ers.Nombre EstadoRegistroSurtido, ERS.IDEstadoRegistroSurtido"
         Qy &= " FROM HistRegistroSurtido AS R"
-        Qy &= " LEFT JOIN Producto AS P ON R.IDProducto = P.IDProducto"
+        Qy &= " LEFT JOIN Producto AS P ON R.IDCompania = P.IDCompania AND R.IDProducto = P.IDProducto"
         Qy &= " LEFT JOIN DocumentoSalida AS DS ON DS.IDDocumentoSalida = R.IDDocumentoSalida"
         Qy &= " LEFT JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         Qy &= " LEFT JOIN EstadoRegistroSurtido AS ERS On ERS.IDEstadoRegistroSurtido = R.IDEstadoRegistroSurtido"
