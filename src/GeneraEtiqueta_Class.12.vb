@@ -515,7 +515,7 @@ Partial Public Class GeneraEtiqueta_Class
                 Destino = dsl.Tables(0).Rows(0)("Nombre").ToString()
 
                 ListaDeProductos = "SELECT RS.IDProducto,P.Nombre,RS.IDAnden,SUM(RS.CantidadSurtida) CantidadSurtida FROM RegistroSurtido RS" & vbCrLf
-                ListaDeProductos = ListaDeProductos & " INNER JOIN Producto P on RS.IDProducto = P.IDProducto" & vbCrLf
+                ListaDeProductos = ListaDeProductos & " INNER JOIN Producto P on RS.IDCompania = P.IDCompania AND RS.IDProducto = P.IDProducto" & vbCrLf
                 ListaDeProductos = ListaDeProductos & " WHERE RS.EtiquetaMaestra = '" & Replace(EtiquetaMaestra, "'", "''") & "'" & vbCrLf
                 ListaDeProductos = ListaDeProductos & " GROUP BY RS.IDProducto,P.Nombre,RS.IDAnden" & vbCrLf
 
