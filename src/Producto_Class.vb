@@ -1146,7 +1146,7 @@ Public Class Producto_Class
         cSQL = cSQL & "         PesoPieza, LargoPieza, AnchoPieza, AltoPieza, VolumenPieza, EAN13, UPC128, DUN14,"
         cSQL = cSQL & "         SeEmpaca, Etiqueta, Leyenda, P.Observacion, P.Nota1, P.Nota2, P.Especie, P.Variedad, P.Calibre, P.Categoria, P.Origen"
         cSQL = cSQL & "      FROM RegistroSurtido RS(NOLOCK)"
-        cSQL = cSQL & "		INNER JOIN Producto P(NOLOCK)ON P.IDProducto=RS.IDProducto "
+        cSQL = cSQL & "		INNER JOIN Producto P(NOLOCK)ON P.IDCompania=RS.IDCompania AND P.IDProducto=RS.IDProducto "
         cSQL = cSQL & "		INNER JOIN Compania Cia (NOLOCK)ON  P.IDCompania = Cia.IDCompania"
         cSQL = cSQL & "		INNER JOIN TipoProducto TP (NOLOCK)ON P.IDTipoProducto = TP.IDTipoProducto"
         cSQL = cSQL & "		LEFT JOIN  DivisionProducto DP (NOLOCK)ON P.IDDivisionProducto =DP.IDDivisionProducto"
