@@ -19,24 +19,24 @@ Partial Public Class RegistroSurtido_Class
         strSQL = strSQL + " IDDetalleEmbarque = " + IIf(IDDetalleEmbarque = Nothing, "NULL", IDDetalleEmbarque.ToString) + ","
         strSQL = strSQL + " IDBodega = " + IIf(IDBodega = Nothing, "NULL", IDBodega.ToString) + ","
         strSQL = strSQL + " IDUbicacionActual = " + IIf(IDUbicacionActual = Nothing, "NULL", IDUbicacionActual.ToString) + ","
-        strSQL = strSQL + " CantidadSurtida = " + IIf(CantidadSurtida = Nothing, "NULL", CantidadSurtida.ToString) + ","
+        strSQL = strSQL + " CantidadSurtida = " + IIf(CantidadSurtida = Nothing, "NULL", CantidadSurtida.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL = strSQL + " IDEstadoRegistroSurtido = " + IIf(IDEstadoRegistroSurtido = Nothing, "NULL", IDEstadoRegistroSurtido.ToString) + ","
         strSQL = strSQL + " EtiquetaMaestra = " + IIf(EtiquetaMaestra = Nothing, "NULL", "'" + Replace(EtiquetaMaestra, "'", "''") + "'") + ","
         strSQL = strSQL + " EtiquetaEmpaque = "
         If EtiquetaEmpaque = Nothing Then strSQL = strSQL + "NULL," Else strSQL = strSQL + "'" + Replace(EtiquetaEmpaque.ToString, "'", "''") + "',"
-        strSQL = strSQL + " Peso = " + IIf(Peso = Nothing, "NULL", Peso.ToString) + ","
+        strSQL = strSQL + " Peso = " + IIf(Peso = Nothing, "NULL", Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL = strSQL + " IDEstadoCalidad = " + IIf(IDEstadoCalidad = Nothing, "NULL", "'" + Replace(IDEstadoCalidad, "'", "''") + "'") + ","
         strSQL = strSQL + " IDTipoContenedor = " + IIf(IDTipoContenedor = Nothing, "NULL", IDTipoContenedor.ToString) + ","
         strSQL = strSQL + " IDTipoLote = " + IIf(IDTipoLote = Nothing, "NULL", "'" + Replace(IDTipoLote, "'", "''") + "'") + ","
         strSQL = strSQL + " Lote = " + IIf(Lote = Nothing, "NULL", "'" + Replace(Lote, "'", "''") + "'") + ","
-        strSQL = strSQL + " UnidadXCaja = " + IIf(UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString) + ","
+        strSQL = strSQL + " UnidadXCaja = " + IIf(UnidadXCaja = Nothing, "NULL", UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL = strSQL + " CajaXConjunto = " + IIf(CajaXConjunto = Nothing, "NULL", CajaXConjunto.ToString) + ","
         strSQL = strSQL + " AsignaExistencias = " + IIf(AsignaExistencias = Nothing, "NULL", "'" + Replace(AsignaExistencias, "'", "''") + "'") + ","
         strSQL = strSQL + " SurtidoInterno = " + IIf(SurtidoInterno = Nothing, "NULL", "'" + Replace(SurtidoInterno, "'", "''") + "'") + ","
         strSQL = strSQL + " IDUbicacionDestino = " + IIf(IDUbicacionDestino = Nothing, "NULL", IDUbicacionDestino.ToString) + ","
         strSQL = strSQL + " IDAnden = " + IIf(IDAnden = Nothing, "NULL", IDAnden.ToString) + ","
-        strSQL = strSQL + " CantidadCargada = " + IIf(CantidadCargada = Nothing, "NULL", CantidadCargada.ToString) + ","
-        strSQL = strSQL + " CantidadFaltante = " + IIf(CantidadFaltante = Nothing, "NULL", CantidadFaltante.ToString) + ","
+        strSQL = strSQL + " CantidadCargada = " + IIf(CantidadCargada = Nothing, "NULL", CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
+        strSQL = strSQL + " CantidadFaltante = " + IIf(CantidadFaltante = Nothing, "NULL", CantidadFaltante.ToString(System.Globalization.CultureInfo.InvariantCulture)) + ","
         strSQL = strSQL + " IDConjunto = " + IIf(IDConjunto = Nothing, "NULL", "'" + Replace(IDConjunto, "'", "''") + "'") + ","
         strSQL = strSQL + " NumeroPaquete = " + IIf(NumeroPaquete = Nothing, "NULL", NumeroPaquete.ToString)
         strSQL = strSQL + " WHERE IDDocumentoSalida = '" + Replace(IDDocumentoSalida, "'", "''") + "'"
@@ -114,7 +114,7 @@ Partial Public Class RegistroSurtido_Class
             strSQL = strSQL + " AND Lote IS NULL"
         End If
         If UnidadXCaja <> Nothing Then
-            strSQL = strSQL + " AND UnidadXCaja = " + UnidadXCaja.ToString
+            strSQL = strSQL + " AND UnidadXCaja = " + UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             strSQL = strSQL + " AND UnidadXCaja IS NULL"
         End If
@@ -200,7 +200,7 @@ Partial Public Class RegistroSurtido_Class
             strSQL = strSQL + " AND Lote IS NULL"
         End If
         If UnidadXCaja <> Nothing Then
-            strSQL = strSQL + " AND UnidadXCaja = " + UnidadXCaja.ToString
+            strSQL = strSQL + " AND UnidadXCaja = " + UnidadXCaja.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Else
             strSQL = strSQL + " AND UnidadXCaja IS NULL"
         End If
