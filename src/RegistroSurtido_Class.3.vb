@@ -81,7 +81,7 @@ Partial Public Class RegistroSurtido_Class
             Case TipoModificacion.CantidadCargada
                 ' 2007.11.30: Evita condiciones de concurrencia
                 CadSql = CadSql.Replace("RegistroSurtido", "RegistroSurtido with(rowlock)")
-                CadSql &= " CantidadCargada = " & General_Module.FtoCampoCantidad("CantidadCargada") & " + " & Me.CantidadCargada.ToString
+                CadSql &= " CantidadCargada = " & General_Module.FtoCampoCantidad("CantidadCargada") & " + " & Me.CantidadCargada.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 ' The four columns below together select a single pick record; leaving
                 ' FechaHoraSurtido out would update every pick of the same detail line.
                 CadSql &= " WHERE IDDocumentoSalida = '" & _TextoSQL(Me.IDDocumentoSalida) & "'"
@@ -105,7 +105,7 @@ Partial Public Class RegistroSurtido_Class
                 CadSql &= " AND IDEstadoRegistroSurtido = 6"
                 CadSql &= " AND IDUsuario = '" & _TextoSQL(Me.IDUsuario) & "'"
             Case TipoModificacion.RegistraFaltante
-                CadSql &= " CantidadFaltante = " & Me.CantidadFaltante.ToString
+                CadSql &= " CantidadFaltante = " & Me.CantidadFaltante.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 CadSql &= " WHERE IDDocumentoSalida = '" & _TextoSQL(Me.IDDocumentoSalida) & "'"
                 CadSql &= "   AND IDDetalleSalida = " & Me.IDDetalleSalida.ToString
                 CadSql &= "   AND IDSubDetalleSalida = " & Me.IDSubDetalleSalida.ToString
@@ -137,7 +137,7 @@ Partial Public Class RegistroSurtido_Class
                 CadSql &= " IDEquipo = NULL,"      'Libera al Equipo
                 CadSql &= " IDEstadoRegistroSurtido = " & Me.IDEstadoRegistroSurtido.ToString
                 If Peso <> 0 Then 'Oct 25
-                    CadSql &= " ,Peso = " & Peso.ToString
+                    CadSql &= " ,Peso = " & Peso.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 CadSql &= " WHERE EtiquetaMaestra = '" & _TextoSQL(Me.EtiquetaMaestra) & "'"
                 If Me.IDCompania <> 0 Then  'Oct 8
