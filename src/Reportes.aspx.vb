@@ -264,9 +264,9 @@ Partial Public Class PDF_CamposSalida
         Newwhere += IIf(chkIDCompDS.Checked, IIf(Newwhere <> Nothing, ", IDCompania", " IDCompania"), Nothing)
         Newwhere += IIf(chkNomCompaniaDs.Checked, IIf(Newwhere <> Nothing, ", NombreCompania ", " NombreCompania"), Nothing)
         Newwhere += IIf(chkTipoSalidaDS.Checked, IIf(Newwhere <> Nothing, ", IDTipoSalida", " IDTipoSalida"), Nothing)
-        Newwhere += IIf(chkNombreSalDS.Checked, IIf(Newwhere <> Nothing, ", NombreTipoSalida ", " NombreTipoSalida "), Nothing)
+        Newwhere += IIf(chkNombreSalDS.Checked, IIf(Newwhere <> Nothing, ", NombreTipoIngreso ", " NombreTipoIngreso "), Nothing)
         Newwhere += IIf(chkIDDestDS.Checked, IIf(Newwhere <> Nothing, ", IDDestino ", " IDDestino"), Nothing)
-        Newwhere += IIf(chkNomDest.Checked, IIf(Newwhere <> Nothing, ", NombreDestino ", " NombreDestino "), Nothing)
+        Newwhere += IIf(chkNomDest.Checked, IIf(Newwhere <> Nothing, ", NombreOrigen ", " NombreOrigen "), Nothing)
         Newwhere += IIf(chkDocAltDS.Checked, IIf(Newwhere <> Nothing, ", DocumentoAlternativo", " DocumentoAlternativo"), Nothing)
         Newwhere += IIf(chkDocRefDS.Checked, IIf(Newwhere <> Nothing, ", DocumentoReferencia", " DocumentoReferencia"), Nothing)
         Newwhere += IIf(chkFechaDocDS.Checked, IIf(Newwhere <> Nothing, ", FechaDocumento", " FechaDocumento"), Nothing)
@@ -277,7 +277,7 @@ Partial Public Class PDF_CamposSalida
 
         '     Detalle de Salida
 
-        Newwhere += IIf(chkDetDS.Checked, IIf(Newwhere <> Nothing, ", IDDetalleSalida", " IDDetalleIngreso"), Nothing)
+        Newwhere += IIf(chkDetDS.Checked, IIf(Newwhere <> Nothing, ", IDDetalleSalida", " IDDetalleSalida"), Nothing)
         Newwhere += IIf(chkIDProductoDS.Checked, IIf(Newwhere <> Nothing, ", IDProducto", " IDProducto"), Nothing)
         Newwhere += IIf(chkNomProductoDS.Checked, IIf(Newwhere <> Nothing, ", NombreProducto  ", " NombreProducto  "), Nothing)
         Newwhere += IIf(chkTipoLoteDS.Checked, IIf(Newwhere <> Nothing, ", TipoLote", " TipoLote"), Nothing)
