@@ -123,7 +123,7 @@ Partial Public Class ReportePDF_Class
             End If
         Catch ex As Exception
             If File.Exists(ArchivoPDF) Then
-                If mDocumento.IsOpen Then mDocumento.Close()
+                CierraDocumento(mDocumento, mContenidoPDF)
                 File.Delete(ArchivoPDF)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")
@@ -346,7 +346,7 @@ Partial Public Class ReportePDF_Class
             End If
         Catch ex As Exception
             If File.Exists(ArchivoPDF) Then
-                If mDocumento.IsOpen Then mDocumento.Close()
+                CierraDocumento(mDocumento, mContenidoPDF)
                 File.Delete(ArchivoPDF)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")
