@@ -165,9 +165,7 @@ Partial Public Class ReportePDF_Class
             ' this path is also removed when the failure happens before writing starts, as in
             ' ObtieneDatosAcuseSalida.
             If File.Exists(ArchivoPDF) Then
-                If oDocumento.IsOpen Then
-                    oDocumento.Close()
-                End If
+                CierraDocumento(oDocumento, oContent)
                 If oArchivo IsNot Nothing Then oArchivo.Close()
 
                 File.Delete(ArchivoPDF)
@@ -362,6 +360,7 @@ Partial Public Class ReportePDF_Class
             ' _Err and _ErrorStr.
             _Err = True
             _ErrorStr = ex.Message
+            CierraDocumento(oDocumento, oContent)
         Finally
             oContent = Nothing
             oPDFWriter = Nothing
