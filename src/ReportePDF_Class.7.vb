@@ -142,9 +142,7 @@ Partial Public Class ReportePDF_Class
             ' The document is closed first so the file lock is released before the partial file is
             ' deleted. The error is then rethrown with the original message only.
             If File.Exists(strNombreArchivo) Then
-                If elDocumento.IsOpen Then
-                    elDocumento.Close()
-                End If
+                CierraDocumento(elDocumento, elContenedor)
 
                 File.Delete(strNombreArchivo)
             End If
