@@ -81,9 +81,7 @@ Partial Public Class ReportePDF_Class
 
         Catch ex As Exception
             If File.Exists(ArchivoPDF) Then
-                If oDocumento.IsOpen Then
-                    oDocumento.Close()
-                End If
+                CierraDocumento(oDocumento, oContent)
                 If oArchivo IsNot Nothing Then oArchivo.Dispose()
                 File.Delete(ArchivoPDF)
             End If
