@@ -362,7 +362,13 @@ Public Class Cita_Class
             ' The document is closed before the delete so the file handle is released. The caller
             ' then gets a new Exception carrying only the inner message, rather than _Err.
             If (File.Exists(strFileName)) Then
-                If (document.IsOpen) Then document.Close()
+                If (document.IsOpen) Then
+                    Try
+                        canvas.EndText()
+                    Catch
+                    End Try
+                    document.Close()
+                End If
                 File.Delete(strFileName)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")
@@ -481,7 +487,13 @@ Public Class Cita_Class
             End If
         Catch ex As Exception
             If (File.Exists(strFileName)) Then
-                If (document.IsOpen) Then document.Close()
+                If (document.IsOpen) Then
+                    Try
+                        canvas.EndText()
+                    Catch
+                    End Try
+                    document.Close()
+                End If
                 File.Delete(strFileName)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")
