@@ -362,13 +362,7 @@ Public Class Cita_Class
             ' The document is closed before the delete so the file handle is released. The caller
             ' then gets a new Exception carrying only the inner message, rather than _Err.
             If (File.Exists(strFileName)) Then
-                If (document.IsOpen) Then
-                    Try
-                        canvas.EndText()
-                    Catch
-                    End Try
-                    document.Close()
-                End If
+                ReportePDF_Class.CierraDocumento(document, canvas)
                 File.Delete(strFileName)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")
@@ -487,13 +481,7 @@ Public Class Cita_Class
             End If
         Catch ex As Exception
             If (File.Exists(strFileName)) Then
-                If (document.IsOpen) Then
-                    Try
-                        canvas.EndText()
-                    Catch
-                    End Try
-                    document.Close()
-                End If
+                ReportePDF_Class.CierraDocumento(document, canvas)
                 File.Delete(strFileName)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")

@@ -211,13 +211,7 @@ Partial Public Class ReportePDF_Class
             ' The document is closed before deleting so the locked stream is released first. The
             ' original message is kept inside the new exception text.
             If File.Exists(ArchivoPDF) Then
-                If O_Doc.IsOpen Then
-                    Try
-                        O_PdfContent.EndText()
-                    Catch
-                    End Try
-                    O_Doc.Close()
-                End If
+                CierraDocumento(O_Doc, O_PdfContent)
                 File.Delete(ArchivoPDF)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")
@@ -400,13 +394,7 @@ Partial Public Class ReportePDF_Class
             ' Closing the document before deleting releases the FileShare.None lock on the output
             ' file.
             If File.Exists(ArchivoPDF) Then
-                If O_Doc.IsOpen Then
-                    Try
-                        O_PdfContent.EndText()
-                    Catch
-                    End Try
-                    O_Doc.Close()
-                End If
+                CierraDocumento(O_Doc, O_PdfContent)
                 File.Delete(ArchivoPDF)
             End If
             Throw New Exception("Error al generar archivo PDF (" & ex.Message & ")")

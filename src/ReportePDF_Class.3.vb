@@ -34,7 +34,6 @@ Partial Public Class ReportePDF_Class
         ' below the column titles at 140 and grows by 10 per detail row.
         Dim intRenglon As Integer = 160
         Dim intPosDoc As Double = 0
-        Dim blnTextoAbierto As Boolean = False
         Dim dtDatos As DataTable
         Dim i As Integer = 0
 
@@ -61,7 +60,6 @@ Partial Public Class ReportePDF_Class
                     ' Every ShowTextAligned call has to fall between BeginText and the
                     ' matching EndText.
                     pdfContent.BeginText()
-                    blnTextoAbierto = True
 
                     '----------------------------------------------------------------------------
                     'Escribiendo nombre de la bodega
@@ -159,7 +157,6 @@ Partial Public Class ReportePDF_Class
                     pdfContent.SetColorFill(BaseColor.GRAY)
                     ' The text block must be ended before the document is closed.
                     pdfContent.EndText()
-                    blnTextoAbierto = False
 
                     'Flush the byte buffer into the file
                     objWriter.Flush()
@@ -171,10 +168,7 @@ Partial Public Class ReportePDF_Class
             If File.Exists(ArchivoPDF) Then
                 ' Closing the document first releases the file, which was opened with
                 ' FileShare.None, so the half-written PDF can then be deleted.
-                If objDocument.IsOpen Then
-                    If blnTextoAbierto Then pdfContent.EndText()
-                    objDocument.Close()
-                End If
+                CierraDocumento(objDocument, pdfContent)
                 System.IO.File.Delete(ArchivoPDF)
             End If
             ' Callers get only the original message in this text. The original exception is
@@ -224,7 +218,6 @@ Partial Public Class ReportePDF_Class
         ' page header. When it equals Rows.Count it marks the last row, which triggers the
         ' totals and signatures.
         Dim rCont As Integer = 0
-        Dim blnTextoAbierto As Boolean = False
 
         dsEmbarque = ObtieneDatosAcuseSalidaEtiqueta(IDEmbarque)
 
@@ -258,7 +251,6 @@ Partial Public Class ReportePDF_Class
                         objDocument.NewPage()
 
                         pdfContent.BeginText()
-                        blnTextoAbierto = True
 
                         '----------------------------------------------------------------------------
                         'Escribiendo nombre de la bodega
@@ -379,7 +371,6 @@ Partial Public Class ReportePDF_Class
                                 NumeroHoja = NumeroHoja + 1
                                 'Cerrar hoja y cambiar a la otra
                                 pdfContent.EndText()
-                                blnTextoAbierto = False
 
                                 objWriter.Flush()
                                 ' The text block is ended and the writer flushed before
@@ -387,7 +378,6 @@ Partial Public Class ReportePDF_Class
                                 objDocument.NewPage()
 
                                 pdfContent.BeginText()
-                                blnTextoAbierto = True
 
                                 pdfFont = iTextSharp.text.FontFactory.GetFont("Helvetica-Bold", 12, iTextSharp.text.Font.NORMAL).BaseFont()
                                 pdfContent.SetColorFill(BaseColor.BLACK)
@@ -444,11 +434,9 @@ Partial Public Class ReportePDF_Class
                                 If intRenglon + 10 > 650 Then
                                     NumeroHoja = NumeroHoja + 1
                                     pdfContent.EndText()
-                                    blnTextoAbierto = False
                                     objWriter.Flush()
                                     objDocument.NewPage()
                                     pdfContent.BeginText()
-                                    blnTextoAbierto = True
                                     pdfContent.SetColorFill(BaseColor.BLACK)
                                     pdfContent.SetFontAndSize(pdfFont, 11)
                                     pdfContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, "Hoja: " & NumeroHoja, 80, PageSize.LETTER.Height - 60, 0)
@@ -490,7 +478,6 @@ Partial Public Class ReportePDF_Class
                         ' This closes the text block left open by the last page, whether that
                         ' is the first page or one started by a page break.
                         pdfContent.EndText()
-                        blnTextoAbierto = False
                         'Flush the byte buffer into the file
                         objWriter.Flush()
                         objDocument.Close()
@@ -504,10 +491,7 @@ Partial Public Class ReportePDF_Class
                 ' On failure, the partial file is closed and deleted so that no half-written
                 ' PDF is left under ArchivoPDF.
                 If File.Exists(ArchivoPDF) Then
-                    If objDocument.IsOpen Then
-                        If blnTextoAbierto Then pdfContent.EndText()
-                        objDocument.Close()
-                    End If
+                    CierraDocumento(objDocument, pdfContent)
                     System.IO.File.Delete(ArchivoPDF)
                 End If
                 Throw New Exception("Error al generar archivo PDF (" & Exp.Message & ")")

@@ -363,7 +363,7 @@ Partial Public Class ReportePDF_Class
     ''' Closes a document left open by an error, ending any open text block first. Errors while
     ''' closing are ignored so that the original error is kept.
     ''' </summary>
-    Private Shared Sub CierraDocumento(ByVal Doc As Document, ByVal cb As PdfContentByte)
+    Friend Shared Sub CierraDocumento(ByVal Doc As Document, ByVal cb As PdfContentByte)
         If Doc Is Nothing OrElse Not Doc.IsOpen Then Exit Sub
         If cb IsNot Nothing Then
             Try
