@@ -8,8 +8,8 @@ Partial Public Class RegistroSurtido_Class
     Private _Comando As Object
     Private _EsTransaccion As Boolean = False
     ''' <summary>
-    ''' Counts failed insert attempts. _Agrega resets it once an insert succeeds or runs out of
-    ''' attempts, so each insert through the same instance gets the full number of attempts.
+    ''' Counts failed insert attempts. Agrega sets it to 1 before each insert, so each insert
+    ''' through the same instance gets the full number of attempts.
     ''' </summary>
     Private _Intento As Integer
 
@@ -528,15 +528,12 @@ Partial Public Class RegistroSurtido_Class
                     ' The retry recurses rather than loops, so the 60-attempt cap also bounds the
                     ' call depth.
                     _Agrega()
-                Else
-                    _Intento = 0
                 End If
             Else
                 ' Marks the insert as failed after the last allowed attempt. Callers must check
                 ' _Err, because no exception reaches them.
                 _Err = True
                 _ErrorStr = "No se logro insertar en RegistroSurtido.  " & _ErrorStr
-                _Intento = 0
 
             End If
         Catch ex As Exception

@@ -802,6 +802,7 @@ Public Class Resurtido_Class
         _DetalleTareaResurtido.IDBodega = Tarea.IDBodega
         _DetalleTareaResurtido.IDCompania = Tarea.IDCompania
         _DetalleTareaResurtido.Comando = _TransaccionDB.Cmd
+        _Err = False
 
         ' Detail rows go first, then any Tarea left without a detail. Both happen in one
         ' transaction per bodega and compania.
@@ -852,7 +853,6 @@ Public Class Resurtido_Class
                             _Tarea.IDCompania = _DataRow("IDCompania")
                             ' The same Tarea instance is reused for every pair. Its Comando is
                             ' replaced on each call.
-                            _Err = False
                             _EliminaTareasNoPrioritarias(_Tarea)
                         Next
                     End If

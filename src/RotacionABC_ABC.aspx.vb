@@ -46,13 +46,8 @@ Partial Public Class RotacionABC_ABC
             Rotacion.ConteoXCiclo = CInt(CLng(txtConteoXCiclo.Text))
             Rotacion.Dispersion = CInt(CLng(txtDispersion.Text))
             Rotacion.Trabajo = CDbl(txtTrabajo.Text)
-        Catch ex As InvalidCastException
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             Common_Class.DisplayError(Me, "Capture valores numéricos válidos")
-            Rotacion = Nothing
-            Exit Sub
-        Catch ex As OverflowException
-            Common_Class.DisplayError(Me, "Capture valores numéricos válidos")
-            Rotacion = Nothing
             Exit Sub
         End Try
         Rotacion.Nmonico = BuscaEliminaCadena("'", txtNmonico.Text.Trim())

@@ -482,9 +482,6 @@ Public Class RotacionABC_Class
                 ' For an Integer, Nothing becomes 0, so a NULL count is returned as 0.
                 nRegistros = IIf(dataTable.Rows(0).IsNull("nRegistros"), Nothing, dataTable.Rows(0)("nRegistros"))
             End If
-        Else
-            _Err = objDB.Err
-            _ErrorStr = objDB.ErrorStr
         End If
         If dataSet IsNot Nothing Then
             dataSet.Dispose()

@@ -449,9 +449,6 @@ Public Class RotacionSector_Class
                 ' A NULL count becomes 0, since Nothing converts to 0 for an Integer.
                 Contador = IIf(tblTabla.Rows(0).IsNull("nRegistros"), Nothing, tblTabla.Rows(0)("nRegistros"))
             End If
-        Else
-            _Err = objDB.Err
-            _ErrorStr = objDB.ErrorStr
         End If
         If Not Datos Is Nothing Then
             Datos.Dispose()

@@ -63,10 +63,7 @@ Public Class SalidaTransaccion_ABC
         Try
             SalidaTransaccion.IDTipoSalida = CType(txtIDTipoSalida.Text, Integer)
             SalidaTransaccion.IDTipoTransaccion = CType(txtIDTipoTransaccion.Text, Integer)
-        Catch ex As InvalidCastException
-            Common_Class.DisplayError(Me, "Captura un ID numérico válido", False)
-            Exit Sub
-        Catch ex As OverflowException
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             Common_Class.DisplayError(Me, "Captura un ID numérico válido", False)
             Exit Sub
         End Try

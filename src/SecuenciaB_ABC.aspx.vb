@@ -269,8 +269,8 @@ Partial Class SecuenciaB_ABC
         If Not objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, vIDModulo, vIDSubMenu) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' Edit permission is used when IDBodega differs from "0".
-            ' Page_Load decides edit mode from IDBodega alone.
+            ' Edit permission is used when IDBodega differs from "0", as Page_Load and Actualiza read
+            ' edit mode.
             If Page.Request.QueryString.Get("IDBodega") <> "0" Then
                 cmdAceptar.Visible = objSeguridad.Valida(User.Identity.Name, Session("Rol"), 1, vIDModulo, vIDSubMenu, 4)
             Else

@@ -653,13 +653,9 @@ Public Class Secuencia_Class
     ''' </summary>
     Private Sub _SecuenciaDiario()
         Dim dFechaHoy As Date
-        Dim nFechaHoy, nFechaInicioSecuencia As Integer
         dFechaHoy = Today
 
         If dFechaHoy >= _FechaInicioSecuencia Then
-            nFechaHoy = Day(dFechaHoy)
-            nFechaInicioSecuencia = Day(_FechaInicioSecuencia)
-
             If dFechaHoy = _FechaInicioSecuencia.Date Then
                 _IncrementaSecuencia()
             Else

@@ -400,9 +400,10 @@ Public Class TipoProducto_Class
 
         oDS = oBD.SeleccionaDB(strSQL, "TipoProducto")
 
+        ' Err and ErrorStr are copied from the database object on both paths.
+        _Err = oBD.err
+        _ErrorStr = oBD.errorstr
         If Not oBD.err Then
-            _Err = oBD.err
-            _ErrorStr = oBD.errorstr
             oDT = oDS.Tables(0)
 
             If oDT.Rows.Count > 0 Then
@@ -410,10 +411,6 @@ Public Class TipoProducto_Class
                 ' to Double on return.
                 nRegistro = IIf(oDT.Rows(0).IsNull("nRegistros"), Nothing, oDT.Rows(0).Item("nRegistros"))
             End If
-        Else
-            ' Err and ErrorStr are copied from the database object on both paths.
-            _Err = oBD.err
-            _ErrorStr = oBD.errorstr
         End If
 
         If Not oDS Is Nothing Then

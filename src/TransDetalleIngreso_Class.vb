@@ -782,9 +782,6 @@ Inherits DetalleIngresoGenerica_Class
             If drw.Rows.Count > 0 Then
                 dtResultado = IIf(drw.Rows(0).IsNull("dtFechaMinima"), Nothing, drw.Rows(0).Item("dtFechaMinima"))
             End If
-        Else
-            _Err = Conexion.Err
-            _ErrorStr = Conexion.ErrorStr
         End If
 
         If Not (dts Is Nothing) Then
@@ -838,9 +835,6 @@ Inherits DetalleIngresoGenerica_Class
             If drw.Rows.Count > 0 Then
                 dtResultado = IIf(drw.Rows(0).IsNull("dtFechaMaxima"), Nothing, drw.Rows(0).Item("dtFechaMaxima"))
             End If
-        Else
-            _Err = Conexion.Err
-            _ErrorStr = Conexion.ErrorStr
         End If
 
         If Not (dts Is Nothing) Then

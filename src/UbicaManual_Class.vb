@@ -1365,8 +1365,8 @@ Public Class UbicaManual_Class
       _DatosConjunto()
       Dim IDUbicacionDefault As Integer
       ' When a default location is configured for a pallet, it goes there directly and the state,
-      ' block and capacity checks below are skipped. Without one, the chosen location is validated and
-      ' the transaction is closed by _Procesa.
+      ' block and capacity checks below are skipped. Without one, the chosen location is validated.
+      ' Either way the transaction is closed by _Procesa.
       If _Err = True OrElse Me.Contenedor = True OrElse ValidaUbicacionDefault(IDUbicacionDefault, _IDDocumentoIngreso) = False Then
          If _Err = False Then
             If Me.Contenedor = False Then

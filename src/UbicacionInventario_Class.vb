@@ -1303,9 +1303,6 @@ Public Class UbicacionInventario_Class
                 'Regresa el valor de la cuenta
                 nCuantos = IIf(dtTemp.Rows(0).IsNull("nRegistros"), Nothing, dtTemp.Rows(0).Item("nRegistros"))
             End If
-        Else
-            _Err = DB.Err
-            _ErrorStr = DB.ErrorStr
         End If
 
         'Libera los objetos

@@ -479,9 +479,6 @@ Inherits EntidadGenerica_Class
             If dtResult.Rows.Count > 0 Then
                 nResult = IIf(dtResult.Rows(0).IsNull("nRegistros"), Nothing, dtResult.Rows(0)("nRegistros"))
             End If
-        Else
-            _Err = oConn.Err
-            _ErrorStr = oConn.ErrorStr
         End If
 
         If Not dsResult Is Nothing Then

@@ -116,10 +116,7 @@ Public Class UnidadTransporte_ABC
         Dim myUnidadTransporte As New UnidadTransporte_Class
         Try
             AsignaPropiedades(myUnidadTransporte)
-        Catch ex As InvalidCastException
-            Common_Class.DisplayError(Me, "Capture claves numéricas válidas de tipo, estado, línea y clase")
-            Exit Sub
-        Catch ex As OverflowException
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             Common_Class.DisplayError(Me, "Capture claves numéricas válidas de tipo, estado, línea y clase")
             Exit Sub
         End Try

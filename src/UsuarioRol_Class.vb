@@ -99,11 +99,7 @@ Public Class UsuarioRol_Class
         strSQL += " FROM UsuarioRol AS UR INNER JOIN"
         strSQL += " Usuario AS U ON UR.IDUsuario = U.IDUsuario INNER JOIN"
         strSQL += " Rol AS R ON UR.IDRol = R.IDRol"
-        If CampoOrdena = Nothing Then
-            strSQL += " ORDER BY UR.IDUsuario, UR.IDRol"
-        Else
-            strSQL += " ORDER BY " & _CadenaOrdena()
-        End If
+        strSQL += " ORDER BY " & _CadenaOrdena()
 
         rsDatos = ConexDB.SeleccionaDB(strSQL, "UsuarioRol")
 
@@ -178,11 +174,7 @@ Public Class UsuarioRol_Class
                 strSQL += " AND R.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
 
-        If CampoOrdena = Nothing Then
-            strSQL += " ORDER BY UR.IDUsuario, UR.IDRol"
-        Else
-            strSQL += " ORDER BY " & _CadenaOrdena()
-        End If
+        strSQL += " ORDER BY " & _CadenaOrdena()
 
         rsDatos = ConexDB.SeleccionaDB(strSQL, "UsuarioRol")
 
@@ -237,8 +229,10 @@ Public Class UsuarioRol_Class
     ''' <summary>
     ''' Builds the ORDER BY list from CampoOrdena and TipoOrdena. Each comma-separated field and
     ''' each dot-separated part is bracket-quoted, so "UR.IDUsuario" becomes "[UR].[IDUsuario]".
+    ''' Without CampoOrdena the order is by user and role.
     ''' </summary>
     Private Function _CadenaOrdena() As String
+        If CampoOrdena = Nothing Then Return "UR.IDUsuario, UR.IDRol"
         Dim aCampos() As String = Convert.ToString(CampoOrdena).Split(","c)
         Dim strTipo As String = UCase(Trim(Convert.ToString(TipoOrdena)))
 
@@ -370,17 +364,14 @@ Public Class UsuarioRol_Class
 
         ' _Err and _ErrorStr are copied from the connection after both a successful and a
         ' failed count.
+        _Err = CBool(ConexDB.Err)
+        _ErrorStr = CStr(ConexDB.ErrorStr)
         If Not ConexDB.err Then
-            _Err = CBool(ConexDB.Err)
-            _ErrorStr = CStr(ConexDB.ErrorStr)
             tblTabla = rsDatos.Tables(0)
             If tblTabla.Rows.Count > 0 Then
                 ' A null count becomes Nothing, which CInt turns into 0.
                 nRegistros = CInt(IIf(tblTabla.Rows(0).IsNull("nRegistros"), Nothing, tblTabla.Rows(0).Item("nRegistros")))
             End If
-        Else
-            _Err = CBool(ConexDB.Err)
-            _ErrorStr = CStr(ConexDB.ErrorStr)
         End If
 
         If Not rsDatos Is Nothing Then

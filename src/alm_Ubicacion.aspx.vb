@@ -191,11 +191,7 @@ Public Class alm_Ubicacion
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
         Try
             AplicaFiltro()
-        Catch ex As InvalidCastException
-            Me.DGDatos.DataSource = Nothing
-            Me.DGDatos.DataBind()
-            Common_Class.DisplayError(Me, "Los filtros de ID deben ser numéricos")
-        Catch ex As OverflowException
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
             Me.DGDatos.DataSource = Nothing
             Me.DGDatos.DataBind()
             Common_Class.DisplayError(Me, "Los filtros de ID deben ser numéricos")
