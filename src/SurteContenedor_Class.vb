@@ -397,63 +397,43 @@ Public Class SurteContenedor_Class
             End If
             ConjuntoTarea.IDEstadoTarea = 9
             ConjuntoTarea.Agrega()
-
-            If Not ConjuntoTarea.Err Then
-
-                Conjunto.Comando = _TransaccionDB.cmd
-                Conjunto.IDConjunto = _Conjunto.IDConjunto
-                If (IDUbicacionDestino <> 0) Then
-                    Conjunto.IDUbicacion = IDUbicacionDestino
-                Else
-                    Conjunto.IDUbicacion = _Conjunto.IDUbicacion
-                End If
-
-                Conjunto.Modifica(Conjunto_Class.TipoModificacion.Ubicacion)
-
-                If Not Conjunto.Err Then
-                    Conjunto.EtiquetaMaestra = _EtiquetaSurtido
-                    Conjunto.Modifica(Conjunto_Class.TipoModificacion.EtiquetaMaestra)
-
-                    If Conjunto.Err Then
-                        _Err = Conjunto.Err
-                        _ErrorStr = Conjunto.ErrorStr
-                    End If
-                Else
-                    _Err = Conjunto.Err
-                    _ErrorStr = Conjunto.ErrorStr
-                End If
-
-            Else
-                _Err = ConjuntoTarea.Err
-                _ErrorStr = ConjuntoTarea.ErrorStr
-            End If
         Else
 
             ConjuntoTarea.IDTipoTarea = 8
             ConjuntoTarea.IDEstadoTarea = 9
             ConjuntoTarea.Modifica()
+        End If
 
-            If ConjuntoTarea.Err Then
-                _Err = ConjuntoTarea.Err
-                _ErrorStr = ConjuntoTarea.ErrorStr
+        ' Whether the task row was inserted or updated, the pallet then takes its location and the
+        ' pick label.
+        If Not ConjuntoTarea.Err Then
+
+            Conjunto.Comando = _TransaccionDB.cmd
+            Conjunto.IDConjunto = _Conjunto.IDConjunto
+            If (IDUbicacionDestino <> 0) Then
+                Conjunto.IDUbicacion = IDUbicacionDestino
             Else
-                Conjunto.Comando = _TransaccionDB.cmd
-                Conjunto.IDConjunto = _Conjunto.IDConjunto
-                If (IDUbicacionDestino <> 0) Then
-                    Conjunto.IDUbicacion = IDUbicacionDestino
-                Else
-                    Conjunto.IDUbicacion = _Conjunto.IDUbicacion
-                End If
-                Conjunto.Modifica(Conjunto_Class.TipoModificacion.Ubicacion)
-                If Not Conjunto.Err Then
-                    Conjunto.EtiquetaMaestra = _EtiquetaSurtido
-                    Conjunto.Modifica(Conjunto_Class.TipoModificacion.EtiquetaMaestra)
-                End If
+                Conjunto.IDUbicacion = _Conjunto.IDUbicacion
+            End If
+
+            Conjunto.Modifica(Conjunto_Class.TipoModificacion.Ubicacion)
+
+            If Not Conjunto.Err Then
+                Conjunto.EtiquetaMaestra = _EtiquetaSurtido
+                Conjunto.Modifica(Conjunto_Class.TipoModificacion.EtiquetaMaestra)
+
                 If Conjunto.Err Then
                     _Err = Conjunto.Err
                     _ErrorStr = Conjunto.ErrorStr
                 End If
+            Else
+                _Err = Conjunto.Err
+                _ErrorStr = Conjunto.ErrorStr
             End If
+
+        Else
+            _Err = ConjuntoTarea.Err
+            _ErrorStr = ConjuntoTarea.ErrorStr
         End If
 
         ConjuntoTarea = Nothing
