@@ -85,10 +85,6 @@ Public Class Ubicacion_ABCBloque
         SinBloqueo = 1
     End Enum
 
-    ' Coordinates of the position being processed, used by the lookup in Ubicacion().
-    Private mPosX As Integer
-    Private mPosY As Integer
-
     Private Sub Inicializa()
         '
         ' Inicializa los controles de la forma.
@@ -181,10 +177,10 @@ Public Class Ubicacion_ABCBloque
     ''' Looks up the id by coordinates in the warehouse typed in txtIDBodega. On error it shows the
     ''' message and returns 0, the default value of Long.
     ''' </summary>
-    Private Function Ubicacion() As Long
+    Private Function Ubicacion(ByVal _PosX As Integer, ByVal _PosY As Integer) As Long
         Dim _Ubicacion As New Ubicacion_Class
 
-        AsignaPropiedades(_Ubicacion, mPosX, mPosY)
+        AsignaPropiedades(_Ubicacion, _PosX, _PosY)
         _Ubicacion.IDBodega = CType(txtIDBodega.Text, Long)
         _Ubicacion.SeleccionaProceso(Ubicacion_Class.OpcionConsulta.PorCoordenadas)
 
@@ -238,8 +234,6 @@ Public Class Ubicacion_ABCBloque
             ' Reached only when Fin is "NO". On the closing call the object keeps its defaults and
             ' only ProcesaBloque runs.
             AsignaPropiedades(_Ubicacion, _PosX, _PosY)
-            mPosX = _PosX
-            mPosY = _PosY
 
             ' 2. Para la operacion Agrega obtiene el nuevo codigo de la ubicacion
             Select Case bTipoOperacion
@@ -262,12 +256,12 @@ Public Class Ubicacion_ABCBloque
                         ' For changes and deletes the warehouse comes from the query string, not
                         ' from the text box.
                         _Ubicacion.IDBodega = CType(Me.Page.Request.QueryString.Get("IDBodega"), Long)
-                        _Ubicacion.IDUbicacion = Ubicacion()
+                        _Ubicacion.IDUbicacion = Ubicacion(_PosX, _PosY)
                     End If
                 Case TipoOperacion.Elimina
                     If _FinTransaccion = "NO" Then
                         _Ubicacion.IDBodega = CType(Me.Page.Request.QueryString.Get("IDBodega"), Long)
-                        _Ubicacion.IDUbicacion = Ubicacion()
+                        _Ubicacion.IDUbicacion = Ubicacion(_PosX, _PosY)
                     End If
                 Case Else
 
