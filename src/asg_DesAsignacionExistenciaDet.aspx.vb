@@ -138,7 +138,7 @@ Public Class asg_DesAsignacionExistenciaDet
 
     End Sub
 
-    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs)
+    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
         ordenaGrid(e.SortExpression)
     End Sub
 #End Region
