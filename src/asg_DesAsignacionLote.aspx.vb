@@ -31,8 +31,12 @@ Public Class asg_DesAsignacionLote
                 Case "IDDocumentoSalida"
                     _DocumentoSalida.IDDocumentoSalida = txtBusqueda.Text.Trim
                 Case "IDTipoSalida"
-                    ' IDTipoSalida requires numeric input, or CInt throws.
-                    _DocumentoSalida.IDTipoSalida = CInt(txtBusqueda.Text.Trim)
+                    ' IDTipoSalida requires numeric input; other text clears the box.
+                    If IsNumeric(txtBusqueda.Text.Trim) Then
+                        _DocumentoSalida.IDTipoSalida = CInt(txtBusqueda.Text.Trim)
+                    Else
+                        txtBusqueda.Text = Nothing
+                    End If
                 Case "IDDestino"
                     _DocumentoSalida.IDDestino = txtBusqueda.Text.Trim
                 Case Else
@@ -46,7 +50,12 @@ Public Class asg_DesAsignacionLote
         Dim _Tabla As DataSet
         'Filtra
         _DocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
-        ' A numeric warehouse id must be entered first, or CLng throws.
+        ' Without a numeric warehouse id the grid is shown empty.
+        If Not IsNumeric(txtIDBodega.Text) Then
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+            Exit Sub
+        End If
         _DocumentoSalida.IDBodega = CLng(txtIDBodega.Text)
         _DocumentoSalida.IDCompania = CLng(Session("Cia"))
         _DocumentoSalida.IDUsuario = User.Identity.Name()
