@@ -175,6 +175,7 @@ Partial Class bit_BitacoraWebService
     End Function
 
     Protected Sub BtnAplicaFiltro_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAplicaFiltro.Click
+        DGDatos.CurrentPageIndex = 0
         VerificaFiltro()
     End Sub
 
