@@ -166,6 +166,7 @@ Public Class cit_CitaTransporte
         Dim c As New Cita_Class
         Dim resultado As Boolean = False
 
+        If Me.txtIDBodega.Text = Nothing Then Return True
         c.RevisaCita(CType(Me.txtIDBodega.Text, Long), Me.lblUsuario.Text)
         If c.Err Then
             Common_Class.DisplayError(Me, c.ErrorStr, False)
@@ -223,9 +224,9 @@ Public Class cit_CitaTransporte
             InicializaPaginacion()
         End If
 
-        ' Every postback re-applies the filter here, before control event handlers run, so sort,
-        ' paging and filter handlers bind the grid a second time.
-        If IsPostBack Then
+        ' The first request loads the company and applies the filter here; postbacks leave binding
+        ' to the sort, paging and filter handlers.
+        If Not IsPostBack Then
             Inicializa()
         End If
     End Sub
