@@ -331,6 +331,7 @@ Public Class cit_CitaTransporte_ABC
         Else
             _Err = CitaDoctoIngreso.Err
             _ErrorStr = CitaDoctoIngreso.ErrorStr
+            Common_Class.DisplayError(Me, _ErrorStr, False)
         End If
         CitaDoctoIngreso = Nothing
     End Sub
@@ -667,81 +668,81 @@ Public Class cit_CitaTransporte_ABC
 
         Select Case _ConfiguracionDocumentoCita.Campo
             Case "IDTipoTransporte"
-                txtIDTipoTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtIDTipoTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtIDTipoTransporte.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtIDTipoTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtIDTipoTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "IDUnidadTransporte"
-                txtIDUnidadTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtIDUnidadTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtIDUnidadTransporte.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtIDUnidadTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtIDUnidadTransporte.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "IDOrigen"
-                txtIDOrigen.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtIDOrigen.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtIDOrigen.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtIDOrigen.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtIDOrigen.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "IDDestino"
-                txtIDDestino.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtIDDestino.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtIDDestino.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtIDDestino.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtIDDestino.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "PlacaTractor"
-                txtPlacaTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtPlacaTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtPlacaTractor.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtPlacaTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtPlacaTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "PlacaRemolque1"
-                txtPlacaRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtPlacaRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtPlacaRemolque1.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtPlacaRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtPlacaRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "PlacaRemolque2"
-                txtPlacaRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtPlacaRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtPlacaRemolque2.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtPlacaRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtPlacaRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "NoEcoTractor"
-                txtNoEcoTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtNoEcoTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtNoEcoTractor.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtNoEcoTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtNoEcoTractor.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "NoEcoRemolque1"
-                txtNoEcoRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtNoEcoRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtNoEcoRemolque1.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtNoEcoRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtNoEcoRemolque1.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "NoEcoRemolque2"
-                txtNoEcoRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtNoEcoRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtNoEcoRemolque2.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtNoEcoRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtNoEcoRemolque2.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "NombreOperador"
-                txtNombreOperador.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita)
+                txtNombreOperador.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 If txtNombreOperador.Text <> "NULL" Then
                     Exit Sub
                 Else
-                    txtNombreOperador.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita)
+                    txtNombreOperador.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = "NULL", Nothing, _ConfiguracionDocumentoCita.ValorDefault)
                 End If
             Case "Observacion"
                 txtObs.Text = IIf(_ConfiguracionDocumentoCita.ValorDefault = Nothing, Nothing, _ConfiguracionDocumentoCita.ValorDefault)

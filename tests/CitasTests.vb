@@ -16,7 +16,7 @@ Public Class CitasTests
     Private Const Limpia As String = "Delete From Bodega Where IDBodega = 9700; Delete From BodegaCompania Where IDBodega = 9700;" &
         " Delete From ConfiguracionBodegaCompania Where IDBodega = 9700;" &
         " Delete From ConfiguracionCita Where IDBodega = 9700; Delete From SecuenciaCitaTransporte Where IDBodega = 9700;" &
-        " Delete From PeriodoCita Where IDPeriodoCita = 9700; Delete From Origen Where IDOrigen = 'S2ORI';" &
+        " Delete From PeriodoCita Where IDPeriodoCita In (9700, 9701); Delete From ConfiguracionDocumentoCita Where IDBodega = 9700; Delete From Origen Where IDOrigen = 'S2ORI';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 9700; Delete From DocumentoIngreso Where IDBodega = 9700;" &
         " Delete From CitaDoctoIngreso Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
         " Delete From TransCitaTransporte Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
@@ -167,6 +167,25 @@ Public Class CitasTests
             N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
             SinError(N)
             Assert.Contains("Para esta bodega/compania no aplica modulo de citas", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' CIT-01: a field's default value from the appointment's field configuration is put in its box on
+    ' a new appointment; Aplica filtro on the list with no warehouse lists nothing, with no error.
+    <Fact>
+    Public Sub ValorPorOmisionYListaSinBodega()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            DB.EjecutaQuery("Insert Into ConfiguracionDocumentoCita (IDBodega, IDCompania, IDTipoRecepcion, Entidad, Campo, Visible, Editable, Modificable, ValorDefault, Obligatorio)" &
+                " Values (9700, '1', 1, 'Cita', 'PlacaTractor', 'SI', 'SI', 'SI', 'S2-DEF', 'NO')")
+            Assert.Equal("S2-DEF", NuevaCita().Valor("txtPlacaTractor"))
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.DesdeMenu("men_IndexTransporte", "Citas de transporte").Clic(N.Nombre("cmdAplicaFiltro"))
+            SinError(N)
         Finally
             Borra(DB)
         End Try
