@@ -90,6 +90,7 @@ Public Class cit_DocumentoIngresoCita
         ViewState("TipoOrdena") = DocumentoIngreso.TipoOrdena
         DocumentoIngreso.IDBodega = CLng(ddlBodega.SelectedValue)
         DocumentoIngreso.IDCompania = CLng(Session("Cia"))
+        DocumentoIngreso.IDOrigen = Request.QueryString.Get("IDOrigen")
 
         If Trim(txtBusqueda.Text) = Nothing Then
             Tabla = DocumentoIngreso.Selecciona(DocumentoIngreso_Class.OpcionConsulta.SeleccionaPendientesSinAndenConModCita)
@@ -256,8 +257,8 @@ Public Class cit_DocumentoIngresoCita
         RecepcionTransp_Class.IDCitaTransporte = txtIDCitaTransporte.Text.Trim
         CuentaRegs = CLng(RecepcionTransp_Class.CuentaPorCondicion(RecepcionTransporte_Class.OpcionCuenta.CuentaPorCita))
 
-        If RecDoctoIngreso.Err Then
-            Common_Class.DisplayError(Me, RecDoctoIngreso.ErrorStr, False)
+        If RecepcionTransp_Class.Err Then
+            Common_Class.DisplayError(Me, RecepcionTransp_Class.ErrorStr, False)
         ElseIf CuentaRegs > 0 Then
             RecepcionTransp_Class.SeleccionaProceso(RecepcionTransporte_Class.OpcionConsulta.SeleccionaXCita)
             If RecepcionTransp_Class.Err Then
