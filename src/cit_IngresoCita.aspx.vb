@@ -173,6 +173,7 @@ Public Class cit_IngresoCita
 
         Dim c = New Cita_Class
         Dim s = False
+        If txtIDBodega.Text = Nothing Then Return True
         c.RevisaCita(CLng(txtIDBodega.Text), lblUsuario.Text)
         If c.Err Then
             Common_Class.DisplayError(Me, c.ErrorStr, False)
