@@ -354,6 +354,7 @@ Public Class cit_MonitoreoCita
 
     Private Sub DGDatos1_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos1.PageIndexChanged
         Me.DGDatos1.CurrentPageIndex = e.NewPageIndex
+        AplicaFiltro()
     End Sub
 
     Private Sub DGDatos1_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos1.ItemDataBound
@@ -388,6 +389,7 @@ Public Class cit_MonitoreoCita
 
     Private Sub DGDatos2_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos2.PageIndexChanged
         Me.DGDatos2.CurrentPageIndex = e.NewPageIndex
+        Grid2()
     End Sub
 
     Private Sub DGDatos2_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos2.ItemDataBound
@@ -421,6 +423,7 @@ Public Class cit_MonitoreoCita
 
     Private Sub DGDatos3_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos3.PageIndexChanged
         Me.DGDatos3.CurrentPageIndex = e.NewPageIndex
+        Grid3()
     End Sub
 
     Private Sub DGDatos3_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos3.ItemDataBound
