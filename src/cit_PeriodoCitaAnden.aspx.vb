@@ -146,11 +146,11 @@ Public Class cit_PeriodoCitaAnden
         Dim Seg As Integer
 
         Hora = txtHora.Text
-        Hr = CType(ObtieneSubCadena(Hora, ":"), Integer)
-        Min = CType(ObtieneSubCadena(Hora, ":"), Integer)
-        Seg = CType(ObtieneSubCadena(Hora, ":"), Integer)
 
         Try
+            Hr = CType(ObtieneSubCadena(Hora, ":"), Integer)
+            Min = CType(ObtieneSubCadena(Hora, ":"), Integer)
+            Seg = CType(ObtieneSubCadena(Hora, ":"), Integer)
             Fecha = ConvierteFecha(txtFechaCita.Text)
 
             Try
@@ -190,7 +190,7 @@ Public Class cit_PeriodoCitaAnden
         _PeriodoCita.Dia = txtDia.Text
         _PeriodoCita.Fecha = txtFechaCita.Text
         'Si es del dia actual se obtiene la hora (horas minutos y segundos) actual del sistema 
-        If txtDia.Text = Dia Then
+        If ConvierteFecha(txtFechaCita.Text).Date = Date.Today Then
             _PeriodoCita.Hora = Hora
         End If
 
@@ -287,8 +287,8 @@ Public Class cit_PeriodoCitaAnden
         txtNombreTipoRecepcion.Text = EntidadC_Class.readIndex(CType(txtIDTipoRecepcion.Text, Integer), EntidadC_Class.Entidad.TipoRecepcion)
 
         txtFechaCita.Text = Page.Request.QueryString.Get("FechaCita")
-        ' txtDia holds the weekday name of the chosen date. Grid1 compares it with today's name
-        ' and passes it to the available-slot query.
+        ' txtDia holds the weekday name of the chosen date. Grid1 passes it to the available-slot
+        ' query.
         txtDia.Text = Common_Class.DiaDeSemana(DatePart(DateInterval.Weekday, ConvierteFecha(txtFechaCita.Text), Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1))
 
         txtIDTipoTransporte.Text = Page.Request.QueryString.Get("IDTipoTransporte")

@@ -191,6 +191,23 @@ Public Class CitasTests
         End Try
     End Sub
 
+    ' CIT-01: a period of today's weekday earlier than now is offered for the same weekday next week.
+    <Fact>
+    Public Sub HorarioTempranoSeOfreceLaSemanaSiguiente()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            DB.EjecutaQuery("Insert Into PeriodoCita (IDPeriodoCita, Nombre, Dia, Hora) Values (9701, 'Periodo S2 temprano', '" & Common_Class.DiaDeSemana(Weekday(Date.Today)) & "', '00:00:00')")
+            Dim N As Navegador = NuevaCita()
+            N.Llena(N.Nombre("txtFechaCita"), Date.Today.AddDays(7).ToString("dd/MM/yyyy")).Clic(N.Nombre("cmdAnden"))
+            SinError(N)
+            Assert.Contains("Periodo S2 temprano", N.Html)
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
     ' The supplier's Descarga appointment at 10:00 on its day with its inbound document, made by
     ' Cita_Class (at dock IDAnden when given).
     Private Function CreaCita(Optional ByVal IDAnden As Integer = 0) As String
