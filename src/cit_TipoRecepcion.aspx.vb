@@ -158,7 +158,7 @@ Public Class cit_TipoRecepcion
     ''' <summary>
     ''' While there is search text, paging is off, so every match shows on one page.
     ''' </summary>
-    Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBusqueda.TextChanged
         If Trim(txtBusqueda.Text) = Nothing Then
             DGDatos.AllowPaging = True
         Else
