@@ -157,7 +157,7 @@ Partial Public Class comm_Armado
 		refreshGrid()
 	End Sub
 
-    Private Sub txtBusqueda_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtBusqueda_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBusqueda.TextChanged
         If Trim(Me.txtBusqueda.Text) = Nothing Then
             Me.DGDatos.AllowPaging = True
         Else
