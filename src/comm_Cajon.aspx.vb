@@ -239,11 +239,11 @@ Public Class comm_Cajon
         End If
     End Sub
 
-    Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
         Me.refreshGrid()
     End Sub
 
-    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs)
+    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
         Me.refreshGrid(e.SortExpression)
     End Sub
 
@@ -259,23 +259,23 @@ Public Class comm_Cajon
         ' A new warehouse invalidates every dependent list, so they are reloaded from top to
         ' bottom before the grid.
         Me.LlenaComboAreaCajon()
+        If Me.ddlAreaCajon.SelectedValue <> vbNullString Then Me.LlenaComboPasilloCajon() Else Me.ddlPasilloCajon.Items.Clear()
+        If Me.ddlPasilloCajon.SelectedValue <> vbNullString Then Me.LlenaComboLadoCajon() Else Me.ddlLadoCajon.Items.Clear()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlAreaCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlAreaCajon.SelectedIndexChanged
         Me.LlenaComboPasilloCajon()
+        If Me.ddlPasilloCajon.SelectedValue <> vbNullString Then Me.LlenaComboLadoCajon() Else Me.ddlLadoCajon.Items.Clear()
+        Me.refreshGrid()
+    End Sub
+
+    Private Sub ddlPasilloCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlPasilloCajon.SelectedIndexChanged
         Me.LlenaComboLadoCajon()
         Me.refreshGrid()
     End Sub
 
-    Private Sub ddlAreaCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        Me.LlenaComboPasilloCajon()
-        Me.LlenaComboLadoCajon()
-        Me.refreshGrid()
-    End Sub
-
-    Private Sub ddlPasilloCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        Me.LlenaComboLadoCajon()
-        Me.refreshGrid()
-    End Sub
-
-    Private Sub ddlLadoCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ddlLadoCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlLadoCajon.SelectedIndexChanged
         Me.refreshGrid()
     End Sub
 End Class
