@@ -53,7 +53,15 @@ Public Class comm_EstadoCalidad
         If _EstadoCalidad.Err Then 'Checa que no haya error
             Common_Class.DisplayError(Me, _EstadoCalidad.ErrorStr, False)
         Else
-            DGDatos.DataSource = _Estados
+            'La lista viene ascendente: el primer clic ordena descendente y el siguiente ascendente
+            If _CampoOrdena = lblSort.Text Then
+                lblSort.Text = Nothing
+                _Estados.Tables(0).DefaultView.Sort = _CampoOrdena
+            Else
+                lblSort.Text = _CampoOrdena
+                _Estados.Tables(0).DefaultView.Sort = _CampoOrdena & " DESC"
+            End If
+            DGDatos.DataSource = _Estados.Tables(0).DefaultView
             Try
                 DGDatos.DataBind()
             Catch ex As Exception
