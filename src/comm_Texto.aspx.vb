@@ -38,7 +38,7 @@ Partial Public Class comm_Texto
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Me.IsPostBack Then
-            Me.lblCampo.Text = Request.QueryString.Get("campoID")
+            Me.lblCampo.Text = HttpUtility.HtmlEncode(Request.QueryString.Get("campoID"))
             ObtieneTitulo()
             txtCampo.Text = Request.QueryString.Get("campoDesc")
         End If
