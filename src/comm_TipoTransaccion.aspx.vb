@@ -90,7 +90,7 @@ Partial Public Class comm_TipoTransaccion
         End If
         ViewState("CampoOrdena") = Clase.CampoOrdena
         ViewState("TipoOrdena") = Clase.TipoOrdena
-        Clase.IDClaseTipoTransaccion = CInt(Request.QueryString.Get("ClaseTipoTransaccionID"))
+        Clase.ListaClaseTipoTransaccion = Trim(Request.QueryString.Get("ListaClaseTipoTransaccion"))
 
         If Trim(Me.txtBusqueda.Text) = Nothing Then
             Ds = Clase.SeleccionaBuscaGeneral()
