@@ -251,40 +251,41 @@ Public Class comm_UbicacionDatos
     ''' level is filled only when its parent has a value.
     ''' </summary>
     Private Sub Inicializa()
+        ' Each address preset is matched right after its list is filled, before the lists below
+        ' it. IDPasillo is only trimmed because aisle keys are text.
         LlenaComboBodega()
-        LlenaComboNave()
+        If Me.Page.Request.QueryString.Get("IDBodega") <> Nothing Then
+            Me.ddlBodega.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlBodega, CStr(CLng(Me.Page.Request.QueryString.Get("IDBodega"))))
+        End If
+        If Me.ddlBodega.SelectedValue <> Nothing Then
+            LlenaComboNave()
+            If Me.Page.Request.QueryString.Get("IDNave") <> Nothing Then
+                Me.ddlNave.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlNave, CStr(CLng(Me.Page.Request.QueryString.Get("IDNave"))))
+            End If
+        End If
         If Me.ddlNave.SelectedValue <> Nothing Then
             LlenaComboArea()
+            If Me.Page.Request.QueryString.Get("IDArea") <> Nothing Then
+                Me.ddlArea.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlArea, CStr(CLng(Me.Page.Request.QueryString.Get("IDArea"))))
+            End If
         End If
         If Me.ddlArea.SelectedValue <> Nothing Then
             LlenaComboSector()
+            If Me.Page.Request.QueryString.Get("IDSector") <> Nothing Then
+                Me.ddlSector.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlSector, CStr(CLng(Me.Page.Request.QueryString.Get("IDSector"))))
+            End If
         End If
         If Me.ddlSector.SelectedValue <> Nothing Then
             LlenaComboPasillo()
+            If Me.Page.Request.QueryString.Get("IDPasillo") <> Nothing Then
+                Me.ddlPasillo.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlPasillo, Trim(Me.Page.Request.QueryString.Get("IDPasillo")))
+            End If
         End If
         If Me.ddlPasillo.SelectedValue <> Nothing Then
             LlenaComboLado()
-        End If
-
-        ' Address presets are matched after every list is filled. IDPasillo is only trimmed
-        ' because aisle keys are text.
-        If Me.Page.Request.QueryString.Get("IDBodega") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlBodega, CStr(CLng(Me.Page.Request.QueryString.Get("IDBodega"))))
-        End If
-        If Me.Page.Request.QueryString.Get("IDNave") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlNave, CStr(CLng(Me.Page.Request.QueryString.Get("IDNave"))))
-        End If
-        If Me.Page.Request.QueryString.Get("IDArea") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlArea, CStr(CLng(Me.Page.Request.QueryString.Get("IDArea"))))
-        End If
-        If Me.Page.Request.QueryString.Get("IDSector") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlSector, CStr(CLng(Me.Page.Request.QueryString.Get("IDSector"))))
-        End If
-        If Me.Page.Request.QueryString.Get("IDPasillo") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlPasillo, Trim(Me.Page.Request.QueryString.Get("IDPasillo")))
-        End If
-        If Me.Page.Request.QueryString.Get("IDLado") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlLado, CStr(CLng(Me.Page.Request.QueryString.Get("IDLado"))))
+            If Me.Page.Request.QueryString.Get("IDLado") <> Nothing Then
+                Me.ddlLado.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlLado, CStr(CLng(Me.Page.Request.QueryString.Get("IDLado"))))
+            End If
         End If
     End Sub
 
@@ -301,7 +302,7 @@ Public Class comm_UbicacionDatos
         Me.refreshGrid()
     End Sub
 
-    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As DataGridSortCommandEventArgs)
+    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
         Me.refreshGrid(e.SortExpression)
     End Sub
 
@@ -316,31 +317,71 @@ Public Class comm_UbicacionDatos
         ' Every level below the changed one is refilled top-down, since each filler reads the
         ' dropdowns above it. The grid is rebound last.
         LlenaComboNave()
-        LlenaComboArea()
-        LlenaComboSector()
-        LlenaComboPasillo()
-        LlenaComboLado()
+        If Me.ddlNave.SelectedValue <> Nothing Then
+            LlenaComboArea()
+        Else
+            Me.ddlArea.Items.Clear()
+        End If
+        If Me.ddlArea.SelectedValue <> Nothing Then
+            LlenaComboSector()
+        Else
+            Me.ddlSector.Items.Clear()
+        End If
+        If Me.ddlSector.SelectedValue <> Nothing Then
+            LlenaComboPasillo()
+        Else
+            Me.ddlPasillo.Items.Clear()
+        End If
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            LlenaComboLado()
+        Else
+            Me.ddlLado.Items.Clear()
+        End If
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlNave_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlNave.SelectedIndexChanged
         LlenaComboArea()
-        LlenaComboSector()
-        LlenaComboPasillo()
-        LlenaComboLado()
+        If Me.ddlArea.SelectedValue <> Nothing Then
+            LlenaComboSector()
+        Else
+            Me.ddlSector.Items.Clear()
+        End If
+        If Me.ddlSector.SelectedValue <> Nothing Then
+            LlenaComboPasillo()
+        Else
+            Me.ddlPasillo.Items.Clear()
+        End If
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            LlenaComboLado()
+        Else
+            Me.ddlLado.Items.Clear()
+        End If
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlArea_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlArea.SelectedIndexChanged
         LlenaComboSector()
-        LlenaComboPasillo()
-        LlenaComboLado()
+        If Me.ddlSector.SelectedValue <> Nothing Then
+            LlenaComboPasillo()
+        Else
+            Me.ddlPasillo.Items.Clear()
+        End If
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            LlenaComboLado()
+        Else
+            Me.ddlLado.Items.Clear()
+        End If
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlSector_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlSector.SelectedIndexChanged
         LlenaComboPasillo()
-        LlenaComboLado()
+        If Me.ddlPasillo.SelectedValue <> Nothing Then
+            LlenaComboLado()
+        Else
+            Me.ddlLado.Items.Clear()
+        End If
         Me.refreshGrid()
     End Sub
 

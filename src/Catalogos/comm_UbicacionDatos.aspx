@@ -14,9 +14,9 @@
     Pasillo <asp:DropDownList id="ddlPasillo" runat="server" AutoPostBack="True" />
     Lado <asp:DropDownList id="ddlLado" runat="server" AutoPostBack="True" />
     <asp:Label id="lblSort" runat="server" Visible="False" />
-    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowPaging="True">
+    <asp:DataGrid id="DGDatos" runat="server" AutoGenerateColumns="False" AllowSorting="True" AllowPaging="True">
         <Columns>
-            <asp:TemplateColumn HeaderText="IDUbicacion">
+            <asp:TemplateColumn HeaderText="IDUbicacion" SortExpression="IDUbicacion">
                 <ItemTemplate><a href="#" onclick='return Selecciona(<%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("IDUbicacion").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("IDNave").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("IDArea").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("IDSector").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("IDPasillo").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("IDLado").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("PosX").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("PosY").ToString(), true) %>, <%# System.Web.HttpUtility.JavaScriptStringEncode(Eval("Capacidad").ToString(), true) %>)'><%# Eval("IDUbicacion") %></a></ItemTemplate>
             </asp:TemplateColumn>
             <asp:BoundColumn DataField="NombreUbicacion" HeaderText="NombreUbicacion" />
