@@ -126,6 +126,14 @@ Public Class comm_VistaReporte
         _Modifica = False
         _NoRenglones = DGDatos.Items.Count
         For _Renglon = 0 To _NoRenglones - 1
+            _Chk = CType(DGDatos.Items(_Renglon).Cells(DGDatos.Columns.Count - 1).Controls(1), CheckBox)
+            If _Chk.Checked Then _Seleccionado = True
+        Next
+        If Not _Seleccionado Then
+            Common_Class.DisplayMsg(Me, "Configuración de Reporte", "Seleccionar al menos una columna", False)
+            Exit Sub
+        End If
+        For _Renglon = 0 To _NoRenglones - 1
             _Posicion = CInt(DGDatos.Items(_Renglon).Cells(0).Text)
             _NombreColumna = DGDatos.Items(_Renglon).Cells(1).Text
             _Chk = CType(DGDatos.Items(_Renglon).Cells(DGDatos.Columns.Count - 1).Controls(1), CheckBox)

@@ -153,7 +153,7 @@ Public Class VentanasAyudaTests
 
     ' COM-06: the transport-unit and reception sub-type look-ups opened without their type stop with
     ' the error page; a user search that matches nothing leaves the grid empty; the report view with
-    ' every box cleared asks for at least one column (the columns are already stored hidden then).
+    ' every box cleared asks for at least one column and leaves the columns stored visible.
     <Fact>
     Public Sub TiposSinLlaveSinCoincidenciasYVistaSinColumnas()
         If EnOtroDominio() Then Return
@@ -178,7 +178,7 @@ Public Class VentanasAyudaTests
             Next
             N.Clic(N.Nombre("cmdAplicaFiltro"))
             Assert.Contains("Seleccionar al menos una columna", N.Html)
-            Assert.Equal("2", DB.ObtienePrimerDato("Select Count(*) From VistaReporte Where IDUsuario = 'Q4VISTA' And Visible = 'NO'"))
+            Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From VistaReporte Where IDUsuario = 'Q4VISTA' And Visible = 'NO'"))
         Finally
             DB.EjecutaQuery(Limpia)
         End Try
