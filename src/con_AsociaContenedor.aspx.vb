@@ -174,7 +174,9 @@ Public Class con_AsociaContenedor
             txtNombreProducto.Text = Nothing
         End If
 
-        refreshGrid()
+        If txtIDBodega.Text <> Nothing Then
+            refreshGrid()
+        End If
 
     End Sub
 

@@ -132,6 +132,21 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
+    ' MOV-08: the filter applied with no warehouse lists no pallet on either page.
+    <Fact>
+    Public Sub FiltroSinBodegaNoListaTarimas()
+        If EnOtroDominio() Then Return
+        Corre("",
+            Sub(DB)
+                For Each Liga As String In {"Asociar pallets a contenedor", "Desasociar pallets de contenedor"}
+                    Dim N As Navegador = DesdeMenu(Liga)
+                    N.Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.DoesNotContain("S8T1", N.Texto)
+                Next
+            End Sub)
+    End Sub
+
     ' Selects the first container of warehouse 6500 in the transfer list and moves it to Destino.
     Private Shared Function Traspasa(ByVal Destino As String) As Navegador
         Dim N As Navegador = Filtra(DesdeMenu("Traspaso de contenedor")).LigaDelGrid("Seleccionar")
