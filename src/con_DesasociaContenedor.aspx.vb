@@ -143,7 +143,9 @@ Partial Public Class con_DesasociaContenedor
             txtNombreProducto.Text = Nothing
         End If
 
-        refreshGrid()
+        If txtIDBodega.Text <> Nothing Then
+            refreshGrid()
+        End If
     End Sub
 
     ''' <summary>
