@@ -78,12 +78,19 @@ Partial Public Class con_ReimpresionContenedor
         ViewState("CampoOrdena") = objData.CampoOrdena
         ViewState("TipoOrdena") = objData.TipoOrdena
 
-        ' Sorting applies only the container and company filters; the warehouse and lot boxes are
-        ' not passed here.
+        ' Sorting applies the same container, warehouse, company and lot filters as the filtered view.
         If txtIDContenedor.Text <> Nothing Then objData.IDContenedor = Trim(txtIDContenedor.Text)
+        If txtIDBodega.Text <> Nothing Then objData.IDBodega = Trim(txtIDBodega.Text)
         objData.IDCompania = Session("Cia")
 
-        Dim objDataSet As DataSet = objData.SeleccionaBuscaGeneral()
+        Dim objDataSet As DataSet
+        If txtLoteFabricante.Text <> Nothing Or txtLoteProveedor.Text <> Nothing Then
+            If txtLoteFabricante.Text <> Nothing Then objData.LoteFabricante = Trim(txtLoteFabricante.Text)
+            If txtLoteProveedor.Text <> Nothing Then objData.LoteProveedor = Trim(txtLoteProveedor.Text)
+            objDataSet = objData.Selecciona(Contenedor_Class.OpcionConsulta.SeleccionaBuscaPorLote)
+        Else
+            objDataSet = objData.SeleccionaBuscaGeneral()
+        End If
         If objData.Err Then
             Common_Class.DisplayError(Me, objData.ErrorStr, False)
         Else
@@ -123,11 +130,15 @@ Partial Public Class con_ReimpresionContenedor
 
     Private Function Imprimir(ByVal _IDContenedor As String, ByVal _IDTipoContenedor As Integer, ByRef _CadenaEtiqueta As String, ByRef _Extension As String) As Boolean
         Dim objData As New GeneraEtiqueta_Class
-        ' These implicit conversions throw when the warehouse, company or label count box is empty
+        ' These implicit conversions throw when the warehouse or company box is empty
         ' or not numeric.
         Dim _IDBodega As Long = txtIDBodega.Text
         Dim _IDCompania As Long = txtIDCompania.Text
         Dim _IDUsuario As String = lblUsuario.Text.Trim()
+        If Not IsNumeric(txtNumeroEtiquetas.Text) Then
+            Common_Class.DisplayMsg(Me, "Impresion de contenedores", "Capturar un número de etiquetas válido", False)
+            Return False
+        End If
         Dim _NumeroEtiquetas As Long = txtNumeroEtiquetas.Text
 
         objData.Contenedor(_IDBodega, _IDCompania, _IDTipoContenedor, _IDContenedor, _IDUsuario, Fix(_NumeroEtiquetas), _CadenaEtiqueta, _Extension)

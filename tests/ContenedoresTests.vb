@@ -235,6 +235,17 @@ Public Class ContenedoresTests
         End Try
     End Sub
 
+    ' MOV-11: with no label count the page asks for one.
+    <Fact>
+    Public Sub ReimpresionSinNumeroDeEtiquetasPideUno()
+        If EnOtroDominio() Then Return
+        Corre("",
+            Sub(DB)
+                Dim N As Navegador = Filtra(DesdeMenu("Reimpresión de etiquetas de contenedor"))
+                Marca(N.Llena(N.Nombre("txtNumeroEtiquetas"), ""), "S8C1", "cmdImprimir", "Capturar un número de etiquetas válido")
+            End Sub)
+    End Sub
+
     ' Location 6501 as the picking location of S8P1 (minimum 5, reorder 10), tasks numbered 'S8R' + n.
     Private Const PasilloSurtido As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 6500 And IDUbicacion = 6501;" &
         " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (6500, 6501, 1, 'S8P1', 2, 5, 10, 1, 'SI');" &
