@@ -250,6 +250,10 @@ Public Class con_TraspasoContenedor
         _Usuario = User.Identity.Name
         ' Warehouse and destination text are converted to Long implicitly, so they must hold
         ' numbers.
+        If Not IsNumeric(txtIDBodega.Text) OrElse Not IsNumeric(txtIDUbicacionDestino.Text) Then
+            Common_Class.DisplayError(Me, "La bodega y la ubicacion destino deben ser numericas", False)
+            Exit Sub
+        End If
         _IDBodega = txtIDBodega.Text
         _IDUbicacion = txtIDUbicacionDestino.Text
         _IDRol = Session("Rol")

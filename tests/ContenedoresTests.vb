@@ -179,6 +179,17 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
+    ' MOV-09: with no destination the page asks for a number and the container is not moved.
+    <Fact>
+    Public Sub TraspasoSinDestinoPideUnNumero()
+        If EnOtroDominio() Then Return
+        Corre(" Update Conjunto Set IDContenedor = 'S8C1' Where IDConjunto = 'S8T1';",
+            Sub(DB)
+                Muestra(Traspasa(""), "La bodega y la ubicacion destino deben ser numericas")
+                Assert.Equal("6500", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'S8T1'"))
+            End Sub)
+    End Sub
+
     ' Pallet S8T1 waiting for put-away (task type 2), as a receipt leaves it.
     Private Const PorUbicar As String = " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEquipo, IDEstadoTarea, CantidadTransito, IDUsuario)" &
         " Values ('S8T1', 2, 6500, 6500, 0, 0, 1, 0, NULL);"
