@@ -64,6 +64,13 @@ Partial Public Class ConfiguracionContenedor_ABC
         Dim objConfiguracionContenedor As New ConfiguracionContenedor_Class
         '
         '
+        Dim IDEtiquetaValida As Integer
+        If Not Integer.TryParse(Trim(txtIDEtiqueta.Text), IDEtiquetaValida) Then
+            DisplayError(Me, "La etiqueta no es válida")
+            objConfiguracionContenedor = Nothing
+            Exit Sub
+        End If
+        '
         AsignaPropiedades(objConfiguracionContenedor)
         '
         If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDCompania") = "0" And Page.Request.QueryString.Get("IDTipoContenedor") = "0" Then

@@ -268,6 +268,15 @@ Public Class ConfiguracionOperacionTests
             "Select IDEtiqueta From ConfiguracionContenedor Where IDBodega = 8702", "1")
     End Sub
 
+    ' CFG-17: a setting with its label left empty is refused and not added.
+    <Fact>
+    Public Sub ContenedorSinEtiquetaNoSeAgrega()
+        If EnOtroDominio() Then Return
+        AltaDuplicadaRechazada("", "ConfiguracionContenedor_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoContenedor=0",
+            {"txtIDBodega", "8702", "txtIDTipoContenedor", "1", "txtIDEtiqueta", ""},
+            "Select Count(*) From ConfiguracionContenedor Where IDBodega = 8702", "0")
+    End Sub
+
     ' CFG-19: from the menu, the inbound document field settings list (ConfiguracionDoctoIngreso.aspx,
     ' written here) searches the warehouses "Bodega R7", sorts by warehouse both ways and pages by
     ' ten; a field setting (note 2 of the document, with its default value) is added, edited and
