@@ -33,7 +33,7 @@ Partial Class cvg_TestForm
                                                                               "      AND IDCompania = 1 " + _
                                                                             "   GROUP BY IDBodega,IDCompania,IDProducto,NombreProducto,IDEstadoCalidad,NombreEstadoCalidad " + _
                                                                             "   HAVING sum(CantidadAsignado) - sum(CantidadDetalleSalida) <> 0 " + _
-                                                                           ") B on A.IDBodega = B.IDBodega and                                                                          A.IDCompania = B.IDCompania and                                                                          A.IDProducto = B.IDProducto "
+                                                                           ") B on A.IDBodega = B.IDBodega and                                                                          A.IDCompania = B.IDCompania and                                                                          A.IDProducto = B.IDProducto and A.IDEstadoCalidad = B.IDEstadoCalidad "
             sql.cmd.CommandText = strSQL
             Dim ctaReg As Double
             ctaReg = sql.cmd.ExecuteNonQuery
@@ -54,6 +54,7 @@ Partial Class cvg_TestForm
         Dim sql As DBSQLTransaccion_Class
         Dim i As Double
 
+        If Not IsNumeric(TextBox3.Text) Then Exit Sub
         For Each rioDTCliente As DataRow In dtCld.Rows
             Try
                 sql = New DBSQLTransaccion_Class
@@ -679,6 +680,12 @@ Partial Class cvg_TestForm
             res = sql.cmd.ExecuteNonQuery
 
 
+            sql.cmd.CommandText = "Update InventarioBodega set idproducto = @Nuevo " + _
+                                  "where IDProducto = @Producto and IDEstadoCalidad = 'A' and not exists (" + _
+                                  "Select 1 From InventarioBodega N where N.IDBodega = InventarioBodega.IDBodega and " + _
+                                  "N.IDCompania = InventarioBodega.IDCompania and N.IDProducto = @Nuevo and N.IDEstadoCalidad = 'A')"
+            res = sql.cmd.ExecuteNonQuery
+
             sql.cmd.CommandText = "Select Count(*) From InventarioBodega where idproducto = @Nuevo and IDEstadoCalidad = 'Q'"
             If CDbl(sql.cmd.ExecuteScalar) = 0 Then
                 sql.cmd.CommandText = "Update" + Chr(9) + "InventarioBodega " + Chr(9) + "set idproducto = @Nuevo " + _
@@ -702,6 +709,12 @@ Partial Class cvg_TestForm
             End If
             res = sql.cmd.ExecuteNonQuery
 
+
+            sql.cmd.CommandText = "Update InventarioBodega set idproducto = @Nuevo " + _
+                                  "where IDProducto = @Producto and IDEstadoCalidad = 'Q' and not exists (" + _
+                                  "Select 1 From InventarioBodega N where N.IDBodega = InventarioBodega.IDBodega and " + _
+                                  "N.IDCompania = InventarioBodega.IDCompania and N.IDProducto = @Nuevo and N.IDEstadoCalidad = 'Q')"
+            res = sql.cmd.ExecuteNonQuery
 
             sql.cmd.CommandText = "Delete from InventarioBodega where idproducto = @Producto"
             res = sql.cmd.ExecuteNonQuery
@@ -982,7 +995,7 @@ Partial Class cvg_TestForm
         Dim Prog As String = "C:\Winapp\InterfazOBVETOR\bin\InterfazVeltatecMelrario.exe"
         Dim IdCompania As Integer = 1
         Dim Param As String = "Prueba"
-        Shell(Prog & CStr(IdCompania) & Param, AppWinStyle.NormalFocus, True, -1)
+        Shell(Prog & " " & CStr(IdCompania) & Param, AppWinStyle.NormalFocus, False, -1)
     End Sub
 
     Private Sub cmdMataMemoria_Click(sender As Object, e As EventArgs) Handles cmdMataMemoria.Click
