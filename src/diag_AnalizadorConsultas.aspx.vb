@@ -48,7 +48,10 @@ Public Class diag_AnalizadorConsultas
     Private Sub refreshGrid()
 
         With New SentenciaSQL_Class
-            lblSort.Text = .CampoOrdena
+            If Not ViewState("CampoOrdena") Is Nothing Then
+                .CampoOrdena = CStr(ViewState("CampoOrdena"))
+                .TipoOrdena = CStr(ViewState("TipoOrdena"))
+            End If
 
             .SentenciaSql = txtSentenciaSQL.Text.Trim
             Dim ds As DataSet = .Selecciona
@@ -81,6 +84,8 @@ Public Class diag_AnalizadorConsultas
                 lblSort.Text = _CampoOrdena
                 .TipoOrdena = "ASC"
             End If
+            ViewState("CampoOrdena") = _CampoOrdena
+            ViewState("TipoOrdena") = .TipoOrdena
 
             .SentenciaSql = txtSentenciaSQL.Text.Trim
             Dim ds As DataSet = .Selecciona
@@ -134,6 +139,8 @@ Public Class diag_AnalizadorConsultas
         Else
             If Session("Ejecuta") = "SI" Then
                 If rblTipoAnalisis.SelectedValue = TipoAnalisis.Consulta Then
+                    ViewState("CampoOrdena") = Nothing
+                    lblSort.Text = Nothing
                     refreshGrid()
 
                 Else
@@ -167,7 +174,7 @@ Public Class diag_AnalizadorConsultas
             Select Case .Item.ItemType
                 Case ListItemType.Footer
                     .Item.Cells(0).Text = "Registros:"
-                    .Item.Cells(1).Text = DGDatos.Items.Count.ToString
+                    .Item.Cells(1).Text = CType(DGDatos.DataSource, DataSet).Tables(0).Rows.Count.ToString
             End Select
         End With
     End Sub

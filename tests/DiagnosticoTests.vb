@@ -27,7 +27,7 @@ Public Class DiagnosticoTests
     End Function
 
     ' DIA-01: with the day's generated password, a statement adds 12 rows, a query shows them
-    ' sorted and in pages of 10.
+    ' sorted and in pages of 10, the last sort kept.
     <Fact>
     Public Sub AnalizadorEjecutaYConsultaConElPasswordDelDia()
         If EnOtroDominio() Then Return
@@ -47,11 +47,11 @@ Public Class DiagnosticoTests
                 Assert.Contains("U4 proceso 12", N.Texto)
                 N.Ordena("Nombre", "U4 proceso 01", "U4 proceso 12")
                 N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
-                Assert.Contains("U4 proceso 10", N.Texto)
-                Assert.DoesNotContain("U4 proceso 11", N.Texto)
+                Assert.Contains("U4 proceso 03", N.Texto)
+                Assert.DoesNotContain("U4 proceso 02", N.Texto)
                 N.LigaDelGrid("2")
-                Assert.Contains("U4 proceso 11", N.Texto)
-                Assert.DoesNotContain("U4 proceso 10", N.Texto)
+                Assert.Contains("U4 proceso 02", N.Texto)
+                Assert.DoesNotContain("U4 proceso 03", N.Texto)
             End Sub)
     End Sub
 
