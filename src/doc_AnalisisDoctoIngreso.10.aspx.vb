@@ -441,8 +441,8 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
                 ' The customs-to-ordered percentage is (customs / ordered) * 100, rounded to 2
                 ' places. For example, 45 customs against 60 ordered gives 75. It shows 0 when
-                ' either cell holds "&nbsp;".
-                If e.Item.Cells(11).Text <> "&nbsp;" Then
+                ' the ordered total is zero or either cell holds "&nbsp;".
+                If e.Item.Cells(11).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(11).Text) <> 0 Then
                     If e.Item.Cells(13).Text <> "&nbsp;" Then
                         e.Item.Cells(17).Text = Math.Round((e.Item.Cells(13).Text / e.Item.Cells(11).Text) * 100, 2)
                     Else
