@@ -80,7 +80,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
                     e.Item.Cells(7).Text = Math.Round(CDbl(txtTotalPendientes.Text), nDECIMALES)
                     e.Item.Cells(8).Text = Math.Round(CDbl(txtTotalRecibidosParcial.Text), nDECIMALES)
                     e.Item.Cells(9).Text = Math.Round(CDbl(txtTotalRecibidos.Text), nDECIMALES)
-                    If e.Item.Cells(6).Text <> "&nbsp;" Then
+                    If e.Item.Cells(6).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(6).Text) <> 0 Then
                         If e.Item.Cells(8).Text <> "&nbsp;" And e.Item.Cells(9).Text <> "&nbsp;" Then
                             ' Completion percentage is (partially received + received) / documents
                             ' × 100. It is read back from the rounded footer text just written,
@@ -426,7 +426,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
                 e.Item.Cells(14).Text = Math.Round(CDbl(txtTotalCantidadPorSurtir.Text), nDECIMALES)
                 e.Item.Cells(15).Text = Math.Round(CDbl(txtTotalPesoS.Text), nDECIMALES)
                 e.Item.Cells(16).Text = Math.Round(CDbl(txtTotalVolumenS.Text), nDECIMALES)
-                If e.Item.Cells(10).Text <> "&nbsp;" Then
+                If e.Item.Cells(10).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(10).Text) <> 0 Then
                     If e.Item.Cells(12).Text <> "&nbsp;" Then
                         ' Completion percentage is picked quantity / requested quantity × 100,
                         ' taken from the rounded footer text of cells 12 and 10. Example: 150
