@@ -232,9 +232,10 @@ Partial Public Class doc_AnalisisDoctoIngreso
                 e.Item.Cells(12).Text = Math.Round(CDbl(txtTotalVolumenI.Text), nDECIMALES)
 
                 ' The percentage is computed from the already rounded footer text, not from the
-                ' raw sums. If either cell holds "&nbsp;", 0 is shown instead.
+                ' raw sums. If either cell holds "&nbsp;", or the first total is zero, 0 is shown
+                ' instead.
                 If e.Item.Cells(9).Text <> "&nbsp;" Then
-                    If e.Item.Cells(10).Text <> "&nbsp;" Then
+                    If e.Item.Cells(10).Text <> "&nbsp;" AndAlso CType(e.Item.Cells(9).Text, Double) <> 0 Then
                         ' The second quantity is divided by the first, times 100, rounded to 2
                         ' places. For example, 150 over 200 shows 75.
                         e.Item.Cells(13).Text = Math.Round((CType(e.Item.Cells(10).Text, Double) / CType(e.Item.Cells(9).Text, Double)) * 100, 2)
