@@ -306,9 +306,9 @@ Partial Class doc_AnalisisDoctoIngreso
     '=======================================  Agrupado  Producto  =================================
     '==============================================================================================
     Private Function AgrupadoProducto6(ByVal HistTransConjunto As HistTransConjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
-        ' Keyed on the product in cell 7. The company is read again from txtIDCompania without the
-        ' empty check that CuentaConjuntos6 uses, so this grouping needs a numeric company code in
-        ' that box, and CLng throws otherwise.
+        ' Keyed on the product in cell 7. The company is read again from txtIDCompania with the
+        ' same empty check that CuentaConjuntos6 uses. CLng throws on non-numeric text in that
+        ' box.
         Dim rCantidad As Double
         Dim Errr As Boolean = True '' Verdadero
 
@@ -316,7 +316,7 @@ Partial Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(7).Text <> "&nbsp;" Then
 
             'Recupera Datos
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
+            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
             ' Cell 7 holds the product key for the three groupings that involve product.
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
@@ -361,9 +361,9 @@ Partial Class doc_AnalisisDoctoIngreso
 
             'Recupera Datos
             HistTransConjunto.IDOrigen = e.Item.Cells(3).Text
-            ' Same rule as the product grouping: an empty or non-numeric company box makes CLng
+            ' Same rule as the product grouping: a non-numeric company box makes CLng
             ' throw.
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
+            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
             ' Origin comes from cell 3 and product from cell 7. Both must be present.
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
@@ -408,9 +408,9 @@ Partial Class doc_AnalisisDoctoIngreso
 
             'Recupera Datos
             HistTransConjunto.IDDestino = e.Item.Cells(5).Text
-            ' Same rule as the product grouping: an empty or non-numeric company box makes CLng
+            ' Same rule as the product grouping: a non-numeric company box makes CLng
             ' throw.
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
+            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
             ' Destination comes from cell 5 and product from cell 7. Both must be present.
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
