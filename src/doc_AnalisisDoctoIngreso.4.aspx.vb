@@ -390,7 +390,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
     ''' <summary>
     ''' Same flow keyed by the product id in cell 7. The company id is set again here from
-    ''' txtIDCompania with no empty check, so CLng throws if that box is empty or not numeric.
+    ''' txtIDCompania only when that box has text, so CLng throws if it is not numeric.
     ''' </summary>
     Private Function AgrupadoProducto5(ByVal HistTransConjunto As HistTransConjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
         Dim ExitProc As Boolean = True
@@ -403,7 +403,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
         If e.Item.Cells(7).Text <> "&nbsp;" Then
 
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
             lCuentaPalletDevWMS = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
@@ -475,7 +475,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(3).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
 
             HistTransConjunto.IDOrigen = e.Item.Cells(3).Text
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
             lCuentaPalletDevWMS = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoOrigenProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
@@ -547,7 +547,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(5).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
 
             HistTransConjunto.IDDestino = e.Item.Cells(5).Text
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
             lCuentaPalletDevWMS = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoDestinoProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
