@@ -35,7 +35,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
         ' 10 minus cell 12, so 100 requested and 60 in cell 12 give 40. When cell 10 is blank,
         ' cell 14 is 0.
         If e.Item.Cells(10).Text <> "&nbsp;" Then
-            e.Item.Cells(14).Text = CType(Math.Round(CType(e.Item.Cells(10).Text, Double), nDECIMALES) - Math.Round(CDbl(e.Item.Cells(12).Text), nDECIMALES), String)
+            e.Item.Cells(14).Text = CType(Math.Round(CType(e.Item.Cells(10).Text, Double), nDECIMALES) - If(e.Item.Cells(12).Text <> "&nbsp;", Math.Round(CDbl(e.Item.Cells(12).Text), nDECIMALES), 0.0), String)
         Else
             e.Item.Cells(14).Text = 0
         End If
