@@ -93,10 +93,11 @@ Partial Public Class doc_AnalisisDoctoIngreso
         Item = e.Item
 
         If Item.Cells(7).Text <> "&nbsp;" Then
-            ' The company is set again from the text box on every row. CLng raises an error if the
-            ' box is empty or not numeric, even though CuentaConjuntos2H only sets it when the box
-            ' has text.
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            ' The company is set again from the text box on every row, only when the box has text,
+            ' as in CuentaConjuntos2H. CLng raises an error if the text is not numeric.
+            If txtIDCompania.Text <> Nothing Then
+                HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            End If
             HistTransConjunto.IDProducto = Item.Cells(7).Text
 
             CuentaConjuntosAgrupadoProducto = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
@@ -161,7 +162,9 @@ Partial Public Class doc_AnalisisDoctoIngreso
         ' And evaluates both sides. Neither side has side effects, so the result matches AndAlso.
         If Item.Cells(3).Text <> "&nbsp;" And Item.Cells(7).Text <> "&nbsp;" Then
             HistTransConjunto.IDOrigen = Item.Cells(3).Text
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then
+                HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            End If
             HistTransConjunto.IDProducto = Item.Cells(7).Text
 
             CuentaConjuntosAgrupadoProducto = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoOrigenProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
@@ -223,7 +226,9 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
         If Item.Cells(5).Text <> "&nbsp;" And Item.Cells(7).Text <> "&nbsp;" Then
             HistTransConjunto.IDDestino = Item.Cells(5).Text
-            HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then
+                HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
+            End If
             HistTransConjunto.IDProducto = Item.Cells(7).Text
 
             CuentaConjuntosAgrupadoProducto = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoDestinoProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
