@@ -79,10 +79,10 @@ Partial Class doc_AnalisisDoctoIngreso
         Dim bSinCalcular As Boolean = True
 
         If e.Item.Cells(7).Text <> "&nbsp;" Then
-            ' CLng throws on empty or non-numeric text, so txtIDCompania must hold a number
-            ' whenever a product cell is filled. CuentaConjuntos2 skips that assignment when the
-            ' box is empty, but this line does not.
-            Conjunto.IDCompania = CLng(txtIDCompania.Text)
+            ' CLng throws on non-numeric text, so txtIDCompania must hold a number whenever it is
+            ' not empty. Like CuentaConjuntos2, this line skips that assignment when the box is
+            ' empty.
+            If txtIDCompania.Text <> Nothing Then Conjunto.IDCompania = CLng(txtIDCompania.Text)
             Conjunto.IDProducto = e.Item.Cells(7).Text
             'Obtiene el total de Pallet
             dSinEntrada = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoProducto _
@@ -140,7 +140,7 @@ Partial Class doc_AnalisisDoctoIngreso
         ''Revisa que tenga origen y producto
         If e.Item.Cells(3).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
             Conjunto.IDOrigen = e.Item.Cells(3).Text
-            Conjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then Conjunto.IDCompania = CLng(txtIDCompania.Text)
             Conjunto.IDProducto = e.Item.Cells(7).Text
             'Obtiene el total de Pallet
             dSinEntrada = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoOrigenProducto _
@@ -199,7 +199,7 @@ Partial Class doc_AnalisisDoctoIngreso
         ''Revisa que tenga destino y producto
         If e.Item.Cells(5).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
             Conjunto.IDDestino = e.Item.Cells(5).Text
-            Conjunto.IDCompania = CLng(txtIDCompania.Text)
+            If txtIDCompania.Text <> Nothing Then Conjunto.IDCompania = CLng(txtIDCompania.Text)
             Conjunto.IDProducto = e.Item.Cells(7).Text
             'Obtiene el total de Pallet
             dSinEntrada = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoDestinoProducto _
