@@ -411,6 +411,8 @@ Public Class doc_CancelaDoctosEntrada
         '--------------------
     End Sub
 
+    Private BErrorInterfaz As Boolean = False
+
     Private Sub Interfaz(ByVal _IDDocumentoIngreso As String)
         Dim I As Integer = 0
         Dim objInterfaz As New Interfaz_Class
@@ -421,7 +423,7 @@ Public Class doc_CancelaDoctosEntrada
             ' Only the three busy, deadlock and timeout texts are retried, matched without regard
             ' to case. That allows up to six calls in all, two seconds apart, blocking the request
             ' for up to about ten seconds. Any other error ends the loop at once. An error left
-            ' after the last try is not shown to the user.
+            ' after the last try is shown to the user.
             Do Until I = 5
                 'Si el error se debio a un bloqueo de la tabla entonces vuelve a llamar al metodo de insercion despues de 2 segundos, maximo 5 intentos
                 If InStr(objInterfaz.ErrorStr, "El sistema se encuentra ocupado. Intente nuevamente.", CompareMethod.Text) > 0 _
@@ -438,6 +440,10 @@ Public Class doc_CancelaDoctosEntrada
 
                 I = I + 1
             Loop
+        End If
+        If objInterfaz.Err = True Then
+            BErrorInterfaz = True
+            Common_Class.DisplayError(Me, objInterfaz.ErrorStr, False)
         End If
         objInterfaz = Nothing
     End Sub
@@ -553,7 +559,9 @@ Public Class doc_CancelaDoctosEntrada
                     ' Reloads the grid so cancelled documents drop out of the pending lists.
                     AplicaFiltro()
 
-                    Common_Class.DisplayMsg(Me, "Cancela Documentos de Entrada", "Cancelacion de documentos de entrada completado con exito", False)
+                    If BErrorInterfaz = False Then
+                        Common_Class.DisplayMsg(Me, "Cancela Documentos de Entrada", "Cancelacion de documentos de entrada completado con exito", False)
+                    End If
                 End If
             End If
         Else
