@@ -56,21 +56,24 @@ Partial Public Class doc_DoctoEntradaXDevolucionDet
     End Sub
 
     ''' <summary>
-    ''' Commits the transaction opened by CreaDocumentoIngreso. A commit exception is shown here.
-    ''' The result depends on the transaction object's Err flag: when it is set, the transaction is
-    ''' rolled back and its ErrorStr is shown.
+    ''' Commits the transaction opened by CreaDocumentoIngreso. A commit exception is shown here,
+    ''' the transaction is rolled back and False is returned. When the transaction object's Err flag
+    ''' is set, the transaction is also rolled back and its ErrorStr is shown.
     ''' </summary>
     Private Function Procesa(ByVal TransaccionDB) As Boolean
         Dim bOK = False
+        Dim bFalloCommit As Boolean = False
         Try
             TransaccionDB.commit()
         Catch ex As Exception
+            bFalloCommit = True
+            Rollback(TransaccionDB)
             Common_Class.DisplayError(Me, ex.Message)
         Finally
             If TransaccionDB.Err Then
                 Rollback(TransaccionDB)
                 Common_Class.DisplayError(Me, TransaccionDB.ErrorStr)
-            Else
+            ElseIf Not bFalloCommit Then
                 bOK = True
             End If
         End Try
