@@ -230,7 +230,9 @@ Public Class doc_DoctosEntrada
         Dim Variable_Class As New VariablesPC_Class
 
         Me.txtBodegaID.Text = Variable_Class.ObtieneValor(Me.lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString + ".IDBodega")
-        Me.txtBodegaID.Text = 1
+        If Me.txtBodegaID.Text = Nothing Then
+            Me.txtBodegaID.Text = 1
+        End If
 
         Variable_Class = Nothing
     End Sub
