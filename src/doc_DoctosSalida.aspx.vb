@@ -204,7 +204,9 @@ Partial Public Class doc_DoctosSalida
 
         txtBodegaID.Text = VariablesPC.ObtieneValor(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString & ".IDBodega")
 
-        txtBodegaID.Text = 1
+        If txtBodegaID.Text = vbNullString Then
+            txtBodegaID.Text = 1
+        End If
         VariablesPC = Nothing
 
     End Sub
