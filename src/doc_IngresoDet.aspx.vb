@@ -12,6 +12,8 @@ Partial Class doc_IngresoDet
 
     Private designerPlaceholderDeclaration As System.Object
 
+    Private bErrAgrega As Boolean = False
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
@@ -319,8 +321,10 @@ Partial Class doc_IngresoDet
         If DGDatos.SelectedIndex = -1 Then
             cDetalleIngreso.Agrega()
 
-            resetCampos()
-            MaxDetalle()
+            If Not cDetalleIngreso.Err Then
+                resetCampos()
+                MaxDetalle()
+            End If
         Else
             If cDetalleIngreso.IDEstadoIngreso = 3 Then
                 cDetalleIngreso.IDEstadoIngreso = 2
@@ -329,6 +333,7 @@ Partial Class doc_IngresoDet
         End If
 
         If cDetalleIngreso.Err Then
+            bErrAgrega = True
             Common_Class.DisplayError(Me, cDetalleIngreso.ErrorStr, False)
         Else
             ModificaEstadoIngresoDocumentoIngreso(cDetalleIngreso)
@@ -350,9 +355,14 @@ Partial Class doc_IngresoDet
 
         cDocumentoIngreso.SeleccionaProceso(DocumentoIngreso_Class.OpcionConsulta.SeleccionaLlave)
 
-        If cDocumentoIngreso.IDEstadoIngreso = 3 Then
+        If cDocumentoIngreso.Err Then
+            Common_Class.DisplayError(Me, cDocumentoIngreso.ErrorStr, False)
+        ElseIf cDocumentoIngreso.IDEstadoIngreso = 3 Then
             cDocumentoIngreso.IDEstadoIngreso = 2
             cDocumentoIngreso.Modifica()
+            If cDocumentoIngreso.Err Then
+                Common_Class.DisplayError(Me, cDocumentoIngreso.ErrorStr, False)
+            End If
         End If
 
         cDocumentoIngreso = Nothing
@@ -795,7 +805,7 @@ Partial Class doc_IngresoDet
         Dim bFechaDetalleCaducidad As Boolean = True
         Dim bFechaDetalleFabricacion As Boolean = True
 
-        If IsNumeric(txtCantidadPedida.Text) Then
+        If IsNumeric(txtCantidadPedida.Text) AndAlso IsNumeric(txtDetalleIngreso.Text) AndAlso (txtCajaXConjunto.Text = Nothing OrElse IsNumeric(txtCajaXConjunto.Text)) AndAlso (txtUnidadXCaja.Text = Nothing OrElse IsNumeric(txtUnidadXCaja.Text)) Then
             If txtFechaFactura.Text <> Nothing Then bFechaDocto = ValidaFecha(txtFechaFactura.Text.Trim)
             If txtFechaCaducidad.Text <> Nothing Then bFechaDetalleCaducidad = ValidaFecha(txtFechaCaducidad.Text.Trim)
             If txtFechaFabricacion.Text <> Nothing Then bFechaDetalleFabricacion = ValidaFecha(txtFechaFabricacion.Text.Trim)
@@ -805,7 +815,7 @@ Partial Class doc_IngresoDet
                     If bFechaDetalleFabricacion Then
                         Agrega()
 
-                        cmdNuevo_ServerClick(sender, e)
+                        If Not bErrAgrega Then cmdNuevo_ServerClick(sender, e)
                     Else
                         Common_Class.DisplayError(Me, "El formato de la fecha de fabricacion es incorrecto", False)
                     End If
@@ -816,7 +826,7 @@ Partial Class doc_IngresoDet
                 Common_Class.DisplayError(Me, "El formato de la fecha de la factura es incorrecto", False)
             End If
         Else
-            Common_Class.DisplayError(Me, "La cantidad debe ser numérica.", False)
+            Common_Class.DisplayError(Me, IIf(IsNumeric(txtCantidadPedida.Text), "El detalle, las cajas por conjunto y las unidades por caja deben ser numéricos.", "La cantidad debe ser numérica."), False)
         End If
     End Sub
 
