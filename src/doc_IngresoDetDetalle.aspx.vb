@@ -143,7 +143,7 @@ Public Class doc_IngresoDetDetalle
             ' Url. With Url=lista.aspx and IDDocumentoIngreso=A1 it starts
             ' "lista.aspx?IDDocumentoIngreso=A1&FechaInicio=". A missing value concatenates as an
             ' empty string.
-            txtUrl.Text = Page.Request.QueryString.Get("Url") + "?IDDocumentoIngreso=" + Trim(txtDocto.Text) + "&FechaInicio=" + Page.Request.QueryString.Get("FechaInicio") + "&FechaFin=" + Page.Request.QueryString.Get("FechaFin") + "&Opcion=" + Page.Request.QueryString.Get("Opcion") + "&Url=" + Page.Request.QueryString.Get("UrlOrigen")
+            txtUrl.Text = Page.Request.QueryString.Get("Url") + "?IDDocumentoIngreso=" + Server.UrlEncode(Trim(txtDocto.Text)) + "&FechaInicio=" + Server.UrlEncode(Page.Request.QueryString.Get("FechaInicio")) + "&FechaFin=" + Server.UrlEncode(Page.Request.QueryString.Get("FechaFin")) + "&Opcion=" + Server.UrlEncode(Page.Request.QueryString.Get("Opcion")) + "&Url=" + Server.UrlEncode(Page.Request.QueryString.Get("UrlOrigen"))
 
             refreshCampos()
             ' Length limits depend on the company in Session("Cia").
