@@ -298,8 +298,12 @@ Public Class doc_IngresoDistribucion
 
         If (Me.DGDatos.SelectedIndex = -1) Then
             _DistribucionIngreso.Agrega()
-            resetCampos()
         Else
+            Dim _Seguridad As New Seguridad_Class
+            If (Not _Seguridad.Valida(User.Identity.Name, Session.Item("Rol"), 1, 2, 13, 9)) Then
+                Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
+            End If
+            _Seguridad = Nothing
             _DistribucionIngreso.Modifica()
         End If
 
@@ -308,6 +312,8 @@ Public Class doc_IngresoDistribucion
         Else
             If (Me.DGDatos.SelectedIndex <> -1) Then
                 DisplayMsg(Me, "Modifica", "Información modificada")
+            Else
+                resetCampos()
             End If
             refreshGrid()
         End If
