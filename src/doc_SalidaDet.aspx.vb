@@ -533,8 +533,6 @@ Partial Class doc_SalidaDet
 
             If DGDatos.SelectedIndex = -1 Then
                 oDetalleSalida.Agrega()
-                resetCampos()
-                MaxDetalle()
             Else
                 oDetalleSalida.Modifica()
             End If
@@ -544,10 +542,13 @@ Partial Class doc_SalidaDet
             Else
                 If DGDatos.SelectedIndex <> -1 Then
                     Common_Class.DisplayMsg(Me, "Modifica", "Información modificada", False)
+                    cmdBorrar.Disabled = False
+                    cmdInventarioDisponible.Disabled = True
+                Else
+                    resetCampos()
+                    MaxDetalle()
                 End If
                 refreshGrid()
-                cmdBorrar.Disabled = False
-                cmdInventarioDisponible.Disabled = True
             End If
         End If
 
@@ -841,8 +842,8 @@ Partial Class doc_SalidaDet
     End Sub
 
     Private Sub cmdNuevo_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNuevo.ServerClick
-        IniciaCamposGrid(TipoInicia.Agrega)
         resetCampos()
+        IniciaCamposGrid(TipoInicia.Agrega)
     End Sub
 
     Private Sub DGDatos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDatos.SelectedIndexChanged
