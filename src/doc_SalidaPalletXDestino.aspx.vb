@@ -399,10 +399,9 @@ Public Class doc_SalidaPalletXDestino
     Private Sub OrdenaGrid(ByVal _Sort As String)
         Dim s As String
 
-        ' InStr is a substring match, so a sort key contained in the current one toggles the
-        ' direction instead of restarting at ASC. For example, "ID" is found inside "IDContenedor
-        ' ASC".
-        If InStr(lblSort.Text, _Sort) > 0 Then
+        ' Only a sort key equal to the current sort column toggles the direction. Any other key
+        ' restarts at ASC.
+        If Mid(lblSort.Text, 1, InStr(lblSort.Text, " ") - 1) = _Sort Then
             If InStr(lblSort.Text, " ASC") > 0 Then
                 s = _Sort & " DESC"
             Else
@@ -430,14 +429,15 @@ Public Class doc_SalidaPalletXDestino
         End Try
     End Sub
     ''' <summary>
-    ''' Commits the late-bound transaction. Success depends only on TransaccionDB.Err after the
-    ''' commit. An exception from commit is displayed, but Ok becomes True unless Err is set.
+    ''' Commits the late-bound transaction. Success requires the commit to complete and
+    ''' TransaccionDB.Err to stay unset. An exception from commit is displayed and gives False.
     ''' </summary>
     Private Function Procesa(ByVal TransaccionDB) As Boolean
         Dim Ok As Boolean = False
 
         Try
             TransaccionDB.commit()
+            Ok = True
         Catch ex As Exception
             DisplayError(Me, ex.Message, False)
         Finally
@@ -445,8 +445,7 @@ Public Class doc_SalidaPalletXDestino
             If TransaccionDB.Err Then
                 DisplayError(Me, TransaccionDB.ErrorStr, False)
                 Rollback(TransaccionDB)
-            Else
-                Ok = True
+                Ok = False
             End If
         End Try
 
@@ -486,8 +485,7 @@ Public Class doc_SalidaPalletXDestino
         Dim Ok As Boolean = False
 
         Ok = ObtieneAnden(IDAnden)
-        ' With IDAnden 0 the release is skipped, but Ok is still True from ObtieneAnden, so the
-        ' caller commits the shipment unreleased.
+        ' With IDAnden 0 no dock is free, so the release is skipped and False is returned.
         If Ok AndAlso IDAnden <> 0 Then
             DetalleEmbarque1.LiberaEmbarque(_IDEmbarque, _IDDetalleEmbarque, Bodega, IDAnden, _InicioTransaccion, _FinTransaccion, _TransaccionDB, 0, 0)
             If DetalleEmbarque1.Err Then
@@ -499,6 +497,8 @@ Public Class doc_SalidaPalletXDestino
                 _FinTransaccion = "SI"
                 Ok = True
             End If
+        ElseIf Ok Then
+            Ok = False
         End If
         DetalleEmbarque1 = Nothing
 
@@ -594,11 +594,12 @@ Public Class doc_SalidaPalletXDestino
             Ok = DetalleEmbarque(_IDEmbarque, _IDDetalleEmbarque, _IDTipoEmbarque, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
 
             If Ok Then
-                ' Every document is assigned to the same shipment and detail. The loop does not
-                ' stop on a failure, and Ok holds only the last assignment's result.
+                ' Every document is assigned to the same shipment and detail. The loop stops at
+                ' the first failed assignment.
                 For Each id In _IDDocumentoSalida
                     id = _IDDocumentoSalida.Item(c)
                     Ok = AsignaEmbarque(_IDEmbarque, _IDDetalleEmbarque, id, _AsignaExistencias, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
+                    If Not Ok Then Exit For
                     c = c + 1
                 Next
 
@@ -676,10 +677,10 @@ Public Class doc_SalidaPalletXDestino
 
 
         ' The outbound document and its lines were already committed by the caller, so a failure
-        ' here rolls back only the assignment and shipment steps. Procesa's result is not assigned
-        ' to Ok.
+        ' here rolls back only the assignment and shipment steps. Procesa runs only when a step
+        ' opened the transaction, and its result is assigned to Ok.
         If Ok Then
-            Procesa(_TransaccionDB)
+            If Not _TransaccionDB Is Nothing Then Ok = Procesa(_TransaccionDB)
         Else
             Rollback(_TransaccionDB)
         End If
@@ -695,24 +696,27 @@ Public Class doc_SalidaPalletXDestino
         Dim Identificador As String = Nothing
 
         If _AsignaExistencias = "SI" Then
-            Ok = AsignaExistencias(Identificador, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
+            Ok = True
+            For Each Identificador In _IDDocumentoSalida
+                Ok = AsignaExistencias(Identificador, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
+                If Not Ok Then Exit For
+            Next
         Else
             Ok = True
         End If
 
         If Ok AndAlso _ArmadoEmbaque = "SI" Then
             Ok = ArmadoEmbarque(_IDTipoEmbarque, IDDetalleEmbarque, _IDDocumentoSalida, _AsignaExistencias, _InicioTransaccion, _FinTransaccion, _TransaccionDB, _IDEmbarque)
-        End If
-
-        ' Unlike the single-document overload, release is attempted even when ArmadoEmbaque is not
-        ' "SI", using whatever IDEmbarque holds.
-        If Ok AndAlso _LiberacionEmbarque = "SI" Then
-            Ok = LiberacionEmbarque(_IDEmbarque, IDDetalleEmbarque, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
+            ' As in the single-document overload, release needs the IDEmbarque produced by
+            ' ArmadoEmbarque, so it is only attempted after the shipment is built.
+            If Ok AndAlso _LiberacionEmbarque = "SI" Then
+                Ok = LiberacionEmbarque(_IDEmbarque, IDDetalleEmbarque, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
+            End If
         End If
 
 
         If Ok Then
-            Procesa(_TransaccionDB)
+            If Not _TransaccionDB Is Nothing Then Ok = Procesa(_TransaccionDB)
         Else
             Rollback(_TransaccionDB)
         End If
@@ -921,14 +925,22 @@ Public Class doc_SalidaPalletXDestino
         Dim Ok As Boolean = False
         Dim String1 As String = Nothing
         Dim String2 As String = Nothing
+        Dim PrimeraFila As Long = 0
         Dim ListaDocumentosSalida As New List(Of String)
         Dim listaDocumento As New List(Of TMS.Documento_Class)
         Dim configCompania As New ConfiguracionCompania_Class
 
         '--------------------------------------------Inicio Documentos Parciales----------------------
         String1 = DGDatos.Items(0).Cells(2).Text
+        For i = 0 To j - 1
+            If CType(DGDatos.Items(i).Cells(DGDatos.Columns.Count - 3).Controls(1), CheckBox).Checked Then
+                String1 = DGDatos.Items(i).Cells(2).Text
+                PrimeraFila = i
+                Exit For
+            End If
+        Next
 
-        ' The first header takes Cells(2) of grid row 0, even when that row is not checked.
+        ' The first header takes Cells(2) of the first checked grid row.
         DocumentoSalida1.CreaDocumentoSalidas(Bodega, Compania, TipoSalida, IDDestinoSalida, TipoBackorderID, IDDocumentoSalida, _InicioTransaccion, _FinTransaccion, _TransaccionDB, String1, Nothing, Nothing, Nothing, ClienteDestino)
         ListaDocumentosSalida.Add(IDDocumentoSalida)
         '--------------------------------------------Fin Documentos----------------------------------
@@ -943,7 +955,7 @@ Public Class doc_SalidaPalletXDestino
                     ' Each row is compared with the grid row just above it, whether or not that
                     ' row is checked. Rows with the same Cells(2) value must be adjacent to share
                     ' a document. A, A, B gives two documents; A, B, A gives three.
-                    If i <> 0 Then
+                    If i <> PrimeraFila Then
                         String1 = DGDatos.Items(i).Cells(2).Text
                         String2 = DGDatos.Items(i - 1).Cells(2).Text
 
@@ -987,12 +999,15 @@ Public Class doc_SalidaPalletXDestino
                         configCompania.SeleccionaProceso()
 
                         If Not configCompania.Err AndAlso configCompania.VinculadoTMS = "SI" Then
-                            ' IDDocumentoSalida holds the last document created in the loop, so
-                            ' only that one is exported to TMS.
-                            Ok = ExportaDocumentoSalida(IDDocumentoSalida, listaDocumento)
-                            If Ok AndAlso CreaEmbarque(listaDocumento, IDDocumentoSalida) <> "1" Then
-                                Ok = False
-                            End If
+                            ' Every document created in the loop is exported to TMS, stopping
+                            ' at the first failure.
+                            For Each IDDocumentoTMS As String In ListaDocumentosSalida
+                                Ok = ExportaDocumentoSalida(IDDocumentoTMS, listaDocumento)
+                                If Ok AndAlso CreaEmbarque(listaDocumento, IDDocumentoTMS) <> "1" Then
+                                    Ok = False
+                                End If
+                                If Not Ok Then Exit For
+                            Next
                         End If
                     End If
                     AplicaFiltro()

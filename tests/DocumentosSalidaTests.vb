@@ -330,6 +330,26 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
+    ' DOC-08 doc_SalidaPalletXDestinoRemision, doc_SalidaPalletXDestino: with output type 6108 set to
+    ' build no shipment, the ticked pallet still becomes its outbound document (T1DS03 of T1C03's 7
+    ' units, T1DS01 of T1C01's 12) and the page shows no server error.
+    <Fact>
+    Public Sub SalidaDePalletSinArmadoDeEmbarque()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(UsuarioCruce, LimpiaRemision, DatosRemision() & "; Update ConfiguracionSurtido Set ArmadoEmbarque = 'NO' Where IDTipoSalida = 6108",
+            Sub(DB)
+                Dim N As Navegador = SalidaDePallet(Remision, "T1C03", "on", "6108", "T1DS03")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("S4P 7", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida) From DetalleSalida Where IDDocumentoSalida = 'T1DS03'"))
+                N = Navegador.Firmado(UsuarioCruce).Abre("/LORSANIX/Documentos/doc_SalidaPalletXDestino.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDContenedor"), "T1C01").Clic(N.Nombre("cmdAceptar"))
+                N.Llena(N.Nombre("Checkbox2"), "on").Llena(N.Nombre("txtIDTipoSalida"), "6108").Llena(N.Nombre("txtIDDestinoSalida"), "S4D")
+                N.Llena(N.Nombre("txtClienteDestinoID"), "S4CD").Llena(N.Nombre("txtIDDocumentoSalida"), "T1DS01").Clic(N.Nombre("cmdGeneraSalida"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Equal("S4P 12", DB.ObtienePrimerDato("Select Concat(IDProducto, ' ', CantidadRequerida) From DetalleSalida Where IDDocumentoSalida = 'T1DS01'"))
+            End Sub)
+    End Sub
+
     ' DOC-08 doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
     ' the ticked container becomes outbound document S4DS08 for destination S4D with a line of its 12
     ' units, on a shipment.
