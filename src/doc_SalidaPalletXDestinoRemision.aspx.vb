@@ -286,6 +286,7 @@ Partial Public Class doc_SalidaPalletXDestinoRemision
                                       ContratoPadre, ContratoEscalera)
                 If Salida.Err Then
                     Common_Class.DisplayError(Me, Salida.ErrorStr)
+                    LiberacionEmbarque = False
                 Else
                     ' After a release the flags become "NO" and "SI". PorCrearEmbarque still calls
                     ' Procesa afterwards.
@@ -500,7 +501,9 @@ Partial Public Class doc_SalidaPalletXDestinoRemision
                 End If
             End If
             If PorCrearEmbarque Then
-                Me.Procesa(TransaccionDB)
+                If Not TransaccionDB Is Nothing Then
+                    PorCrearEmbarque = Me.Procesa(TransaccionDB)
+                End If
             Else
                 Me.Rollback(TransaccionDB)
             End If
