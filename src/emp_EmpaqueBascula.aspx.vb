@@ -29,9 +29,8 @@ Public Class emp_EmpaqueBascula
             InicializaForma()
         End If
 
-        ' This runs on postbacks too, so a saved per-user scale is selected again before any click
-        ' handler reads ddlBascula.
-        Bascula()
+        ' The saved per-user scale is selected when the scale list is loaded; postbacks keep the
+        ' selection held in view state.
     End Sub
 
     Private Sub Bascula()
@@ -116,10 +115,9 @@ Public Class emp_EmpaqueBascula
                     End If
                 Next
 
-                ' The reversal log rows are committed in their own transaction before the unpack
-                ' batch runs, so the two commits are independent.
+                ' The reversal log rows are committed only after the unpack batch succeeds, and
+                ' rolled back when it fails.
                 If resQuery_transconjunto = True Then
-                    myTransDB.Commit()
                     ' The shipment and packed quantity are read before the unpack batch below,
                     ' because that batch moves EtiquetaMaestra back and a query by this label
                     ' would then find no lines.
@@ -153,6 +151,7 @@ Public Class emp_EmpaqueBascula
 
 
                     If resQuery_desempaque = "EXITO" Then
+                        myTransDB.Commit()
 
                         ' An error while writing the packing history is swallowed, so the success
                         ' message still appears once the lines have been unpacked.
@@ -164,6 +163,7 @@ Public Class emp_EmpaqueBascula
 
                         DisplayMsg(Me, "Empaque", "Exito en deshacer la etiqueta de empaque " + txtEtiquetaEmpaque.Text.Trim())
                     Else
+                        myTransDB.Rollback()
                         DisplayError(Me, "No se pudo deshacer la etiqueta de empaque " + txtEtiquetaEmpaque.Text.Trim() + System.Environment.NewLine + " Error: " + resQuery_desempaque)
                     End If
                 Else
@@ -498,10 +498,14 @@ Public Class emp_EmpaqueBascula
             If myDetalleEtiquetaEmpaque.Rows.Count > 0 Then
                 Dim totalLineas As Integer = myDetalleEtiquetaEmpaque.Rows.Count
                 _linasEtiqueta = LineasPorEtiqueta()
+                If _linasEtiqueta <= 0 Then
+                    DisplayError(Me, "La etiqueta seleccionada no tiene líneas de detalle configuradas.")
+                    Exit Sub
+                End If
 
                 ' Each label holds a fixed number of lines: 23 lines at 10 per label gives
                 ' Math.Ceiling(2.3) = 3 labels, read with skip 0, 10 and 20. A LineasDetalle of 0
-                ' makes the quotient infinite, and the conversion to Integer then throws.
+                ' is reported above and nothing is printed.
                 Dim totalEtiquetas As Integer = Math.Ceiling(totalLineas / _linasEtiqueta)
 
                 For i As Integer = 1 To totalEtiquetas
@@ -513,7 +517,7 @@ Public Class emp_EmpaqueBascula
                 Next
                 If Not myGenEtiq.Err Then
                     myGenEtiq.ImprimeEtiquetaEmpaqueDetalle(ZPLCode, User.Identity.Name, txtEtiquetaEmpaque.Text.Trim())
-                    DisplayError(Me, "Impresión de etiqueta detalle realizado correctamente.")
+                    DisplayMsg(Me, "Impresion etiqueta detalle", "Impresión de etiqueta detalle realizado correctamente.")
                 Else
                     DisplayError(Me, myGenEtiq.ErrorStr)
                 End If
@@ -625,6 +629,7 @@ Public Class emp_EmpaqueBascula
             myBascula.CargaComboDB(ddlBascula)
 
             If Not myBascula.Err Then
+                Bascula()
                 txtIDBodega.Enabled = False
                 txtEtiquetaEmpaque.Enabled = True
 
