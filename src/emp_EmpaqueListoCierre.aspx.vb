@@ -277,6 +277,9 @@ Public Class emp_EmpaqueListoCierre
             If grabado = True Then
                 refreshGrid()
                 Call Common_Class.DisplayMsg(Me, "Empaque Listo Cierre", "Exito en el proceso de Empaque Listo Cierre")
+            Else
+                Call Common_Class.DisplayError(Me, _ErrorStr)
+                refreshGrid()
             End If
         Else
             Call Common_Class.DisplayMsg(Me, "Empaque Listo Cierre", "Debe seleccionar al menos un documento de salida")
