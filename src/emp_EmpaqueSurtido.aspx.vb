@@ -130,7 +130,10 @@ Public Class emp_EmpaqueSurtido
                         ' keeps the rest. For example, with 10 picked and 4 typed, a new record of
                         ' 4 goes under the packing label and the original drops to 6. When they
                         ' are equal, the whole record is moved instead.
-                        If CDbl(DGDatos.Items(ContadorCheckBox).Cells(10).Text) <> CDbl(txtCantidadTmp.Text) Then
+                        If CDbl(txtCantidadTmp.Text) > CDbl(DGDatos.Items(ContadorCheckBox).Cells(10).Text) Then
+                            If OMsg = Nothing Then OMsg = ""
+                            OMsg &= "La cantidad a empacar es mayor a la cantidad surtida. "
+                        ElseIf CDbl(DGDatos.Items(ContadorCheckBox).Cells(10).Text) <> CDbl(txtCantidadTmp.Text) Then
                             registroSurtidoEmpaque.Copia(registroSurtidoEmpaque_2)
                             registroSurtidoEmpaque.EtiquetaEmpaque = registroSurtidoEmpaque_2.EtiquetaMaestra
                             registroSurtidoEmpaque.EtiquetaMaestra = txtEtiquetaEmpaque.Text
@@ -226,7 +229,7 @@ Public Class emp_EmpaqueSurtido
     ''' <summary>
     ''' Checks, in order, that the selected document matches the first grid row, that the label
     ''' exists for the warehouse, and, if the label is already a master label, that it may be
-    ''' reused. The grid must have at least one row.
+    ''' reused. With an empty grid, the document check fails.
     ''' </summary>
     Private Function RevisaEtiquetaEmpaque() As Boolean
         Dim Otmp As New DBNew_Class
@@ -235,7 +238,7 @@ Public Class emp_EmpaqueSurtido
         OSQL = "  SELECT EtiquetaEmpaque FROM EtiquetaEmpaque(NOLOCK)"
         OSQL &= " WHERE IDBodega = " & Val(txtIDBodega.Text)
         OSQL &= " AND EtiquetaEmpaque='" & txtEtiquetaEmpaque.Text.Replace("'", "''") & "'"
-        If ddlIDDocumentoSalida.SelectedValue = DGDatos.Items(0).Cells(0).Text Then
+        If DGDatos.Items.Count > 0 AndAlso ddlIDDocumentoSalida.SelectedValue = DGDatos.Items(0).Cells(0).Text Then
             If txtEtiquetaEmpaque.Text.Trim = Otmp.ObtienePrimerDato(OSQL).Trim Then
                 OSQL = "  SELECT IDDocumentoSalida+'|'+Cast(IDEstadoRegistroSurtido As VarChar(4)) FROM RegistroSurtido(NOLOCK)"
                 OSQL &= " WHERE EtiquetaMaestra='" & txtEtiquetaEmpaque.Text.Trim.Replace("'", "''") & "'"

@@ -210,6 +210,25 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
+    ' EMP-03: packing more than was picked is refused; the picked line keeps its 6 and nothing goes
+    ' into the box.
+    <Fact>
+    Public Sub EmpaqueSurtidoRechazaCantidadMayorALaSurtida()
+        If EnOtroDominio() Then Return
+        ConCajas({{4133, 2, "NULL"}},
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Empaque/emp_EmpaqueSurtido.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtEtiquetaMaestra"), "T8EE4133").Clic(N.Nombre("cmdAplicaFiltro"))
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "T8EE4134").Llena(N.Nombre("txtCantidad"), "9").Llena(N.Nombre("Checkbox2"), "on").Clic(N.Nombre("cmdEmpaque"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("6", DB.ObtienePrimerDato("Select CantidadSurtida From RegistroSurtido Where EtiquetaMaestra = 'T8EE4133'"))
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RegistroSurtido Where EtiquetaMaestra = 'T8EE4134'"))
+            End Sub,
+            "Insert Into EtiquetaEmpaque (EtiquetaEmpaque, IDBodega, IDEmbarque, Peso, CantidadEmpaque) Values ('T8EE4134', 1, 'T8EMB4133', NULL, 1)",
+            "Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'T8EE4134'; Delete From TransConjunto Where IDConjunto = 'T8EE4133'")
+    End Sub
+
     ' EMP-05 emp_ImpresionEmpaqueDetalle: from the menu, packed box T8EE4151 (no line left in picking)
     ' shows its lines and prints its detail label (template 4151, the box and its products) to the spool
     ' under the chosen printer T8ZEBRA.
