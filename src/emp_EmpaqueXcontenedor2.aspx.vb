@@ -748,7 +748,7 @@ Public Class emp_EmpaqueXcontenedor2
 
                 If CInt(lista(1)) = 3 Then
                     If CStr(Me.ddlIDDocumentoSalida.SelectedValue) <> strResultado Then
-                        _strMsg = "La etiqueta de empaque " & Me.txtEtiquetaMaestra.Text.Trim & " ya se encuentra en el documento de salida " & strResultado.Trim
+                        _strMsg = "La etiqueta de empaque " & CStr(Me.txtEtiquetaEmpaque.Text).Trim & " ya se encuentra en el documento de salida " & strResultado.Trim
                     End If
                 Else
                     _strMsg = "La etiqueta de empaque se encuentra cerrada"
@@ -1588,7 +1588,7 @@ Public Class emp_EmpaqueXcontenedor2
                                     strUsuario = CStr(objArregloDatos(1)).ToString
                                     Dim strFecha = CStr(objArregloDatos(2)).ToString
                                     strValor = CStr(objArregloDatos(3)).ToString
-                                    If Not IsNumeric(Val(strValor)) Then
+                                    If Not IsNumeric(strValor) Then
                                         Call Common_Class.DisplayMsg(Me, "Empaque", "Peso no valido.")
                                         _intFlag = False
                                     Else
@@ -2415,7 +2415,7 @@ Public Class emp_EmpaqueXcontenedor2
         pSql &= " and rs.iddocumentosalida = ds.iddocumentosalida" & vbCrLf
         pSql &= " inner join Destino d on ds.idcompania = d.IDCompania and d.iddestino = ds.iddestino" & vbCrLf
         pSql &= " inner join Producto P on P.IDProducto = rs.IDProducto and P.IDCompania = rs.IDCompania"
-        pSql &= " where 1=1 and (rs.idproducto = '" & TextoSql(IDProducto) & "' or P.EAN13 = '" & TextoSql(IDProducto) & "' or P.DUN14 = '" & TextoSql(IDProducto) & "' or P.UPC128 = '" & TextoSql(IDProducto) & "') and rs.etiquetamaestra in (" & _EtiquetaMaestra & ")" & vbCrLf
+        pSql &= " where rs.IDEstadoRegistroSurtido = 2 and (rs.idproducto = '" & TextoSql(IDProducto) & "' or P.EAN13 = '" & TextoSql(IDProducto) & "' or P.DUN14 = '" & TextoSql(IDProducto) & "' or P.UPC128 = '" & TextoSql(IDProducto) & "') and rs.etiquetamaestra in (" & _EtiquetaMaestra & ")" & vbCrLf
         ' In Observacion grouping dpDestinos holds the document's Observacion text, not a
         ' destination id, so the filter column depends on TipoAgrupacion. Every query here that
         ' uses dpDestinos.SelectedValue follows the same rule.
@@ -2432,7 +2432,7 @@ Public Class emp_EmpaqueXcontenedor2
             ' request larger than what is left fails without packing anything.
             If _Contador >= Cantidad Then
                 pSql = "  SELECT RS.*,CS.CONFIRMAPRODUCTOEMPAQUE FROM REGISTROSURTIDO RS(NOLOCK)" & vbCrLf
-                pSql &= "     INNER JOIN DOCUMENTOSALIDA DS(NOLOCK)ON DS.IDDOCUMENTOSALIDA=RS.IDDOCUMENTOSALIDA AND RS.IDCOMPANIA=RS.IDCOMPANIA" & vbCrLf
+                pSql &= "     INNER JOIN DOCUMENTOSALIDA DS(NOLOCK)ON DS.IDDOCUMENTOSALIDA=RS.IDDOCUMENTOSALIDA AND DS.IDCOMPANIA=RS.IDCOMPANIA" & vbCrLf
                 pSql &= "     INNER JOIN CONFIGURACIONSURTIDO CS(NOLOCK)ON CS.IDBODEGA=DS.IDBODEGA AND CS.IDCOMPANIA=DS.IDCOMPANIA AND CS.IDTIPOSALIDA=DS.IDTIPOSALIDA" & vbCrLf
                 pSql &= " WHERE RS.ETIQUETAMAESTRA IN (" & _EtiquetaMaestra & ")" & vbCrLf
                 ' Only state 2 rows are candidates. Rows already placed in a box carry state 3.
@@ -2586,6 +2586,9 @@ Public Class emp_EmpaqueXcontenedor2
                             End If
 
                             _ts = _ts & _regSurtido.ErrorStr
+                        Else
+                            _ts = _ts & _regSurtido.ErrorStr
+                            Exit For
                         End If
 
                         ' Only whole-row moves reach this line. The split path leaves the loop
@@ -2823,10 +2826,10 @@ Public Class emp_EmpaqueXcontenedor2
                 _conteoRegistros = DS.Tables(0).Rows.Count - 1
 
                 ' Each page holds 17 content rows (indexes 0 to 16). Above 17 rows the page count
-                ' is Floor(rows / 17) + 1: 40 rows give 3 pages of 17, 17 and 6. Up to 17 rows fit
+                ' is Ceiling(rows / 17): 40 rows give 3 pages of 17, 17 and 6. Up to 17 rows fit
                 ' on one page.
                 If DS.Tables(0).Rows.Count > 17 Then
-                    _ultimoRegistro = CInt(Math.Floor(DS.Tables(0).Rows.Count / 17))
+                    _ultimoRegistro = CInt(Math.Ceiling(DS.Tables(0).Rows.Count / 17)) - 1
                     _numeroRegistros = 16
                 Else
                     _numeroRegistros = DS.Tables(0).Rows.Count - 1
@@ -3012,6 +3015,7 @@ Public Class emp_EmpaqueXcontenedor2
                         Case "/LORSANIX/Empaque/emp_EmpaqueXcontenedor2.aspx.EtiquetaMaestraLista"
                             'Llenar ListaBox con la Etiquetamaestra
 
+                            Me.ListBox1.Items.Clear()
                             _arreglos = Split(row!valor.ToString, ",")
                             _contador = UBound(_arreglos)
 
