@@ -57,6 +57,7 @@ Public Class emp_ImpresionEmpXContenedor
         Dim Var As New VariablesPC_Class
         Dim myBD As New DBNew_Class
 
+        DGDatos.CurrentPageIndex = 0
         refreshGrid()
     End Sub
 
@@ -81,18 +82,16 @@ Public Class emp_ImpresionEmpXContenedor
         objDB = TipoDB("strConnSQL")
         strSQL = "  select IDEmbarque,IDBodega,IDCompania,IDTipoEmbarque,FechaSurtido,FechaEntrega,"
         strSQL = strSQL & "  CASE "
-        ' Output documents are grouped with their invoice, and a null invoice is turned into a
-        ' placeholder so it can be compared. The shipment is marked 'Facturado 100%' only when no
-        ' such row is left without an invoice. A shipment with no output documents also counts
-        ' zero and gets the mark.
-        strSQL = strSQL & "  WHEN (select count(isnull(FacturaCliente,'XXXSinFactura'))  from ("
-        strSQL = strSQL & "  select x.IDDocumentosalida, dets.facturacliente from (select iddocumentosalida from documentosalida where documentoalternativo in ("
-        strSQL = strSQL & " select iddocumentosalida from detallesalida where idembarque = IDEmbarque)  group by iddocumentosalida"
+        ' The lines of the shipment's output documents, and of the documents that name one of them
+        ' as DocumentoAlternativo, are counted when a null invoice turns into the placeholder. The
+        ' shipment is marked 'Facturado 100%' only when no line is left without an invoice. A
+        ' shipment with no output documents also counts zero and gets the mark.
+        strSQL = strSQL & "  WHEN (select count(isnull(FacturaCliente,'XXXSinFactura'))  from DetalleSalida DetS where DetS.iddocumentosalida in ("
+        strSQL = strSQL & "  select iddocumentosalida from documentosalida where documentoalternativo in ("
+        strSQL = strSQL & " select iddocumentosalida from detallesalida where idembarque = embarque.IDEmbarque)"
         strSQL = strSQL & " union all"
-        strSQL = strSQL & " select iddocumentosalida from detallesalida where idembarque = IDEmbarque group by iddocumentosalida)X"
-        strSQL = strSQL & " inner join DetalleSalida DetS on Dets.iddocumentosalida = x.iddocumentosalida"
-        strSQL = strSQL & " group by X.iddocumentosalida, dets.facturacliente)Y"
-        strSQL = strSQL & " Where isnull(FacturaCliente,'XXXSinFactura') = 'XXXSinFactura')=0"
+        strSQL = strSQL & " select iddocumentosalida from detallesalida where idembarque = embarque.IDEmbarque)"
+        strSQL = strSQL & " and isnull(FacturaCliente,'XXXSinFactura') = 'XXXSinFactura')=0"
         strSQL = strSQL & " THEN 'Facturado 100%'"
         strSQL = strSQL & " ELSE ''"
         strSQL = strSQL & " END as Pendiente "
