@@ -117,7 +117,7 @@ Public Class emp_ReimprimirEtiquetaEmpaqueXContenedor
                 If CType(DGDatos.Items(RowID).Cells(DGDatos.Columns.Count - 1).Controls(1), System.Web.UI.WebControls.CheckBox).Checked Then
                     seleccionarOK = True
                     EtiquetaEmpaque = DGDatos.Items(RowID).Cells(1).Text
-                    generarEtiquetaEmpaque(EtiquetaEmpaque)
+                    If Not generarEtiquetaEmpaque(EtiquetaEmpaque) Then reimprimirOK = False
                     If _Err Then
                         reimprimirOK = False
                         Exit For
@@ -134,6 +134,8 @@ Public Class emp_ReimprimirEtiquetaEmpaqueXContenedor
                     ' Rebinding reloads the grid and clears the ticks.
                     refreshGrid()
                     Common_Class.DisplayMsg(Me, "Reimpresión de Etiqueta Empaque", "Exito en el proceso de Reimpresion de Etiqueta Empaque", False)
+                Else
+                    Common_Class.DisplayMsg(Me, "Reimpresión de Etiqueta Empaque", "No se pudo generar la etiqueta de algún empaque", False)
                 End If
 
 
@@ -173,10 +175,9 @@ Public Class emp_ReimprimirEtiquetaEmpaqueXContenedor
 
             Dim slqcheca As String
 
-            ' The state is read for the shipment typed in the filter box, matched exactly, not for
-            ' the box being printed.
-            slqcheca = "select IDEstadoEmbarque from detalleembarque where idembarque  = '" & Replace(txtEtiquetaEmpaque.Text, "'", "''") & "'"
-            If CInt(DBNewCompania.ObtienePrimerDato(slqcheca)) = 7 Then
+            ' The state is read for the shipment of the box being printed.
+            slqcheca = "select top 1 de.IDEstadoEmbarque from detalleembarque de where de.idembarque in (select r.IDEmbarque from (select * from RegistroSurtido union select * from histRegistroSurtido) r where r.EtiquetaMaestra = '" & Replace(EtiquetaEmpaque, "'", "''") & "')"
+            If Val(DBNewCompania.ObtienePrimerDato(slqcheca)) = 7 Then
                 DESG_FICHAS = True
             End If
 
@@ -204,19 +205,20 @@ Public Class emp_ReimprimirEtiquetaEmpaqueXContenedor
             sqlEnCa &= vbCrLf & "d.codigopostal 'DestinoCodigoPostal',d.lada 'DestinoLada',d.telefono1 'DestinoTelefono1',d.fax 'DestinoFax',"
 
             sqlEnCa &= vbCrLf & "P.EAN13, P.Especie 'Autor',P.Variedad 'Titulo',sum(rs.CantidadSurtida) CantidadSurtida,"
-            sqlEnCa &= vbCrLf & "count(distinct rs.iddocumentosalida) 'MultipleDocto',count(distinct d.CalleNumero) 'MultipleDest',rs.IDTipocontenedor,ds.DocumentoAlternativo,ds.IDTipoSalida"
+            sqlEnCa &= vbCrLf & "(select count(distinct r2.iddocumentosalida) from (select * from RegistroSurtido union select * from histRegistroSurtido) r2 where r2.EtiquetaMaestra = ee.etiquetaempaque) 'MultipleDocto',"
+            sqlEnCa &= vbCrLf & "(select count(distinct d2.CalleNumero) from destinatarioempaque d2 where d2.iddocumentosalida in (select r2.iddocumentosalida from (select * from RegistroSurtido union select * from histRegistroSurtido) r2 where r2.EtiquetaMaestra = ee.etiquetaempaque)) 'MultipleDest',rs.IDTipocontenedor,ds.DocumentoAlternativo,ds.IDTipoSalida"
             sqlEnCa &= vbCrLf & " from etiquetaempaque ee"
             ' UNION drops identical rows, so a record present in both the live and history tables
             ' counts once.
             sqlEnCa &= vbCrLf & " inner join (select * from RegistroSurtido union select * from histRegistroSurtido) rs on ee.EtiquetaEmpaque = rs.EtiquetaMaestra"
 
-            sqlEnCa &= vbCrLf & " inner join DocumentoSalida ds on rs.idbodega = ds.idbodega and rs.idcompania = ds.idcompania and rs.IDDocumentoSalida = ds.iddocumentosalida"
+            sqlEnCa &= vbCrLf & " inner join DocumentoSalida ds on rs.idbodega = ds.idbodega and rs.idcompania = ds.idcompania and ds.iddocumentosalida = (select min(r2.iddocumentosalida) from (select * from RegistroSurtido union select * from histRegistroSurtido) r2 where r2.EtiquetaMaestra = ee.EtiquetaEmpaque)"
             sqlEnCa &= vbCrLf & " inner join bodega b on b.idbodega = ds.idbodega "
             sqlEnCa &= vbCrLf & " inner join compania c on c.idcompania = ds.idcompania"
             sqlEnCa &= vbCrLf & " inner join destino dn on ds.iddestino = dn.iddestino"
-            ' Left join: with no destinatarioempaque row the address columns are null and
-            ' MultipleDest counts 0.
-            sqlEnCa &= vbCrLf & " left join destinatarioempaque d on ds.iddocumentosalida = d.iddocumentosalida"
+            ' Left join: one destinatarioempaque address of the header document; with none the
+            ' address columns are null. MultipleDest counts 0 when the box's documents have none.
+            sqlEnCa &= vbCrLf & " left join destinatarioempaque d on ds.iddocumentosalida = d.iddocumentosalida and d.CalleNumero = (select min(d0.CalleNumero) from destinatarioempaque d0 where d0.iddocumentosalida = ds.iddocumentosalida)"
             sqlEnCa &= vbCrLf & " inner join zona z on dn.idzona = z.idzona"
             sqlEnCa &= vbCrLf & " inner join producto p on rs.idcompania = p.idcompania and rs.idproducto = p.idproducto"
             sqlEnCa &= vbCrLf & " where ee.etiquetaempaque = '" & Replace(EtiquetaEmpaque, "'", "''") & "'"
@@ -413,7 +415,7 @@ Public Class emp_ReimprimirEtiquetaEmpaqueXContenedor
                         ' prints the full list.
                         If Not IDTipoContenedor = 1 And IDTipoSalida = 4 And DESG_FICHAS = False Then
 
-                            detcontenido = detcontenido & "^^FT310,600^A0N,51,50^FH\^FD" & CInt(dse.Tables(0).Rows(0).Item("NumeroCaja").ToString) & "^FS" & vbCrLf
+                            detcontenido = detcontenido & "^FT310,600^A0N,51,50^FH\^FD" & CInt(dse.Tables(0).Rows(0).Item("NumeroCaja").ToString) & "^FS" & vbCrLf
                             detcontenido = detcontenido & "^FT295,550^A0N,45,45^FH\^FDCAJA^FS" & vbCrLf
                             detcontenido = detcontenido & "^FT160,956^A0N,34,40^FH\^FD" & dse.Tables(0).Rows(0).Item("etiquetaempaque").ToString & "^FS" & vbCrLf
                             detcontenido = detcontenido & "^FT516,957^A0N,37,36^FH\^FDREFERENCIA^FS" & vbCrLf
@@ -522,8 +524,8 @@ Public Class emp_ReimprimirEtiquetaEmpaqueXContenedor
         ' Only records in state 7 are listed, and only for boxes that already have a weight.
         Comm &= " where IDEstadoRegistroSurtido in (7) " & vbCrLf
         Comm &= " and" & vbTab & vbTab & "EtiquetaMaestra in(select EtiquetaEmpaque from EtiquetaEmpaque where Peso is not null) " & vbCrLf
-        ' Warehouse and company are fixed to 1 here, not read from txtIDBodega or txtIDCompania.
-        Comm &= vbTab & vbTab & "and R.IDBodega=1 and R.IDCompania=1" & vbCrLf
+        ' Warehouse and company are read from txtIDBodega and txtIDCompania.
+        Comm &= vbTab & vbTab & "and R.IDBodega=" & Val(Trim(txtIDBodega.Text)) & " and R.IDCompania=" & Val(Trim(txtIDCompania.Text)) & vbCrLf
         ' Prefix match on the shipment id; an empty filter lists every shipment.
         Comm &= vbTab & vbTab & "and R.idembarque like '" & Replace(txtEtiquetaEmpaque.Text, "'", "''") & "%'" & vbCrLf
 
