@@ -5,8 +5,8 @@ Imports Microsoft.VisualBasic
 Public Class ent_AcuseRecibo
     Inherits System.Web.UI.Page
     ''' <summary>
-    ''' Set by Recepcion and read by Grid within the same request; a new page instance starts with
-    ''' them empty.
+    ''' Set by Recepcion and read by Grid, and set by Interfaz and read by ExcepcionesAcuseRecibo,
+    ''' within the same request; a new page instance starts with them empty.
     ''' </summary>
     Private _Err As Boolean, _ErrorStr As String
 
@@ -51,6 +51,7 @@ Public Class ent_AcuseRecibo
         Dim o_Interfaz As New Interfaz_Class
         Dim oRecepcionDoctoIngreso As New RecepcionDoctoIngreso_Class
         Dim i As Integer = 0
+        _Err = False
         ' Relies on txtIDRecepcion already holding the reception loaded by Grid.
         oRecepcionDoctoIngreso.IDRecepcionTransporte = txtIDRecepcion.Text.Trim
         Dim ds As DataSet = oRecepcionDoctoIngreso.Selecciona(RecepcionDoctoIngreso_Class.OpcionConsulta.SeleccionaXRecepcionTerminadaDoctoIngreso)
@@ -65,7 +66,7 @@ Public Class ent_AcuseRecibo
                 For i = i To 4
                     ' Only these three messages count as transient, matched case-insensitively.
                     ' Any other error text ends the retries for that document, and the loop goes
-                    ' on without showing it.
+                    ' on to the next document.
                     If InStr(o_Interfaz.ErrorStr, "El sistema se encuentra ocupado. Intente nuevamente.", CompareMethod.Text) > 0 Or InStr(o_Interfaz.ErrorStr, "was deadlocked on lock resources", CompareMethod.Text) > 0 Or InStr(o_Interfaz.ErrorStr, "The timeout period elapsed", CompareMethod.Text) > 0 Then
                         ' Waits two seconds before each retry, so a fully used budget adds about
                         ' ten seconds to the request.
@@ -78,6 +79,10 @@ Public Class ent_AcuseRecibo
                         Exit For
                     End If
                 Next
+                If o_Interfaz.Err Then
+                    _Err = True
+                    _ErrorStr = o_Interfaz.ErrorStr
+                End If
             End If
         Next
         o_Interfaz = Nothing
@@ -176,7 +181,9 @@ Public Class ent_AcuseRecibo
                     ' callee has already shown the error, and the grid is not refreshed.
                     If Me.VerificaLiberacionAnden() Then
                         Me.Interfaz()
-                        If (Me.txtAplicaModuloPatios.Text = "NO") Then
+                        If _Err Then
+                            Common_Class.DisplayError(Me, _ErrorStr, False)
+                        ElseIf (Me.txtAplicaModuloPatios.Text = "NO") Then
                             Common_Class.DisplayMsg(Me, "Acuse de recibo", "Exito en la liberación del andén", False)
                         Else
                             Common_Class.DisplayMsg(Me, "Acuse de recibo", "Exito en el cambio a estado pendiente por liberar el andén", False)
