@@ -12,11 +12,11 @@ Partial Class ent_AcuseReciboObservaciones
         StrSQL &= " , Observacion='" & Replace(txtObservacion.Text, "'", "''") & "'"
 
         If IsNumeric(txtTemperaturaIngreso.Text) Then
-            StrSQL &= " , TemperaturaIngreso=" & txtTemperaturaIngreso.Text
+            StrSQL &= " , TemperaturaIngreso=" & CDbl(txtTemperaturaIngreso.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
 
         If IsNumeric(txtTemperaturaSalida.Text) Then
-            StrSQL &= " , TemperaturaSalida=" & txtTemperaturaSalida.Text
+            StrSQL &= " , TemperaturaSalida=" & CDbl(txtTemperaturaSalida.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
 
         StrSQL &= " WHERE IDRecepcionTransporte='" & Replace(Page.Request.QueryString.Get("IDRecepcionTransporte").ToString, "'", "''") & "';"
@@ -67,8 +67,10 @@ Partial Class ent_AcuseReciboObservaciones
 
         Dim StrRes As String = ModificaRecepcionTransporte()
 
-        If IsNumeric(StrRes) Then
+        If IsNumeric(StrRes) AndAlso CDbl(StrRes) > 0 Then
             Common_Class.DisplayMsg(Me, "Observaciones", "Informacion agregada.", False)
+        ElseIf IsNumeric(StrRes) Then
+            Common_Class.DisplayMsg(Me, "Error", "No se encontro el registro a modificar.", False)
         Else
             Common_Class.DisplayMsg(Me, "Error", StrRes, False)
         End If
