@@ -56,7 +56,7 @@ Public Class ent_AsignacionUbicacion
 
         '-------------------------------- Area de filtros
         _Conjunto.IDBodega = CInt(CLng(txtIDBodega.Text))
-        _Conjunto.IDCompania = CInt(CLng(txtIDCompania.Text))
+        If txtIDCompania.Text <> "" Then _Conjunto.IDCompania = CInt(CLng(txtIDCompania.Text))
         If txtIDConjunto.Text <> "" Then
             _Conjunto.IDConjunto = Trim(txtIDConjunto.Text)
         End If
@@ -65,6 +65,10 @@ Public Class ent_AsignacionUbicacion
         End If
         If txtIDProducto.Text <> "" Then _Conjunto.IDProducto = txtIDProducto.Text.Trim
         ' The container type and location filters must be numeric when they are filled in.
+        If (txtIDTipoContenedor.Text <> "" AndAlso Not IsNumeric(txtIDTipoContenedor.Text)) OrElse (txtIDUbicacion.Text <> "" AndAlso Not IsNumeric(txtIDUbicacion.Text)) Then
+            DisplayError(Me, "El tipo de contenedor y la ubicacion deben ser numericos")
+            Exit Sub
+        End If
         If txtIDTipoContenedor.Text <> "" Then _Conjunto.IDTipoContenedor = CInt(txtIDTipoContenedor.Text)
         If txtIDDestino.Text <> "" Then _Conjunto.IDDestino = txtIDDestino.Text.Trim
         If txtLoteInterno.Text <> "" Then
@@ -162,7 +166,7 @@ Public Class ent_AsignacionUbicacion
             Else
                 txtNombreCompania.Text = Nothing
             End If
-            If txtIDProducto.Text <> "" Then
+            If txtIDProducto.Text <> "" AndAlso txtIDCompania.Text <> "" Then
                 txtNombreProducto.Text = Producto_Class.readIndex(CLng(txtIDCompania.Text), txtIDProducto.Text.Trim)
             Else
                 txtNombreProducto.Text = Nothing
