@@ -702,6 +702,7 @@ Public Class ent_CreaIngresoDet
                     ConfiguracionDocumentoIngreso.Campo = dtConfiguracionDocumentoIngreso.Rows(row).Item("Campo")
                     ConfiguracionDocumentoIngreso.Visible = dtConfiguracionDocumentoIngreso.Rows(row).Item("Visible")
                     ConfiguracionDocumentoIngreso.Editable = dtConfiguracionDocumentoIngreso.Rows(row).Item("Editable")
+                    ConfiguracionDocumentoIngreso.Modificable = dtConfiguracionDocumentoIngreso.Rows(row).Item("Modificable")
                     ConfiguracionDocumentoIngreso.ValorDefault = IIf(dtConfiguracionDocumentoIngreso.Rows(row).IsNull("ValorDefault"), Nothing, dtConfiguracionDocumentoIngreso.Rows(row).Item("ValorDefault"))
 
                     If ConfiguracionDocumentoIngreso.Visible = "SI" Then
