@@ -101,9 +101,14 @@ Public Class ent_CreaIngresoDetEnAnden
     Private Sub Recepcion()
         Dim oRecepcion As New RecepcionTransporte_Class
         Dim lCount As Long
+        If Not IsNumeric(txtIDBodega.Text) Then
+            _Err = True
+            _ErrorStr = "El identificador de bodega no es valido"
+            Exit Sub
+        End If
         With oRecepcion
-            ' CDbl throws on an empty or non-numeric warehouse id. This path is reached from the
-            ' filter button without checking for that.
+            ' CDbl throws on an empty or non-numeric warehouse id, so those are rejected above
+            ' with a message.
             .IDBodega = CDbl(txtIDBodega.Text)
             .IDAnden = txtIDAnden.Text
             ' Counting first means a dock with no documents reports its own message instead of
