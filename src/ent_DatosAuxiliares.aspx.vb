@@ -78,6 +78,9 @@ Public Class ent_DatosAuxiliares
                         Exit For
                     End If
                 Next
+                If InterfazCls.Err Then
+                    DisplayError(Me, InterfazCls.ErrorStr)
+                End If
             End If
         Next
 
@@ -416,6 +419,7 @@ Public Class ent_DatosAuxiliares
                 For Each dr As DataRow In dtbTmp.Rows
                     ' Cont walks the same rows as the For Each. It only advances at the end of an
                     ' iteration.
+                    intIDDetalleIngreso = CInt(dtbTmp.Rows(Cont).Item("IDDetalleIngreso"))
                     dblCantidadRecibida = IIf(dtbTmp.Rows(Cont).IsNull("CantidadRecibida"), 0, dtbTmp.Rows(Cont).Item("CantidadRecibida"))
                     If CDbl(IIf(dtbTmp.Rows(Cont).IsNull("CantidadAduana"), 0, dtbTmp.Rows(Cont).Item("CantidadAduana"))) < dblCantidadRecibida Then
                         blnEstado = ModificaEstadoDetalleIngreso(_IDDocumentoIngreso, intIDDetalleIngreso)
@@ -818,7 +822,7 @@ Public Class ent_DatosAuxiliares
     ''' </summary>
     Private Sub Inicializa()
         txtIDBodega.Text = Me.Page.Request.QueryString("IDBodega")
-        lblIdDocumentoIngreso.Text = Me.Page.Request.QueryString("IDDocumentoIngreso")
+        lblIdDocumentoIngreso.Text = Server.HtmlEncode(Me.Page.Request.QueryString("IDDocumentoIngreso"))
         txtNombreBodega.Text = Bodega_Class.readIndex(CInt(txtIDBodega.Text))
 
         txtIDCompania.Text = CStr(Session("Cia"))
@@ -1017,10 +1021,9 @@ Public Class ent_DatosAuxiliares
                                     ' equal to Nothing.
                                     strQuery &= IIf(strFactura = Nothing, " and FacturaOriginal is null", " and FacturaOriginal = '" & SqlTexto(strFactura) & "'")
 
-                                    ' CInt rounds to the nearest whole number, with halves going
-                                    ' to the even number, so a fractional quantity such as 2.5 is
-                                    ' read here as 2. The same happens at the second CInt below.
-                                    consignado = CInt(DBCls.ObtienePrimerDato(strQuery))
+                                    ' CDec keeps fractional quantities such as 2.5 as they are
+                                    ' stored. The remainder below is read the same way with CDbl.
+                                    consignado = CDec(DBCls.ObtienePrimerDato(strQuery))
 
                                     actualizaDesgloseFactura(CInt(txtIDCompania.Text.Trim), txtIDRecepcion.Text.Trim, IDDocumentoIngreso, IDDetalleIngreso, dblCantidadAduana, strFactura, strLote, Importe, IVA, IEPS, Nota1)
                                     strQuery = "select count(*) from DesgloseIngresoFactura "
@@ -1030,7 +1033,7 @@ Public Class ent_DatosAuxiliares
                                         strQuery = "select isnull(CantidadAduana,0) CantidadAduana from DesgloseIngresoFactura "
                                         strQuery &= " where FacturaOriginal is null and IDRecepciontransporte = '" & SqlTexto(txtIDRecepcion.Text.Trim) & "'"
                                         strQuery &= " and IDDocumentoIngreso = '" & SqlTexto(IDDocumentoIngreso) & "' and IDDetalleIngreso = '" & SqlTexto(IDDetalleIngreso) & "'"
-                                        dblCantidadAduana = CInt(DBCls.ObtienePrimerDato(strQuery))
+                                        dblCantidadAduana = CDbl(DBCls.ObtienePrimerDato(strQuery))
                                         ' consignado is the quantity the edited row held before
                                         ' this save, and valPorRec is the quantity just given to
                                         ' it, so the difference moves onto the row without an
