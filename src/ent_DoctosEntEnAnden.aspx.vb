@@ -332,6 +332,7 @@ Public Class ent_DoctosEntEnAnden
             Me.txtNombreAnden.Text = Anden_Class.readIndex(Me.txtIDBodega.Text, Me.txtIDAnden.Text)
             Me.txtIDRecepcion.Text = Nothing
             Me.txtIDTipoTransporte.Text = Nothing
+            Me.txtAplicaModuloPatios.Text = Nothing
             If _NumeroRegistros > 0 Then
                 Me.refreshGrid1()
             Else
@@ -704,6 +705,8 @@ Public Class ent_DoctosEntEnAnden
         Dim _IDRecepcionTransporte As String
         Dim _AplicaModuloPatiosDelDocumento As String
         Dim _sMensaje As String
+        Dim _DocumentoAsociado As String
+        Dim _PorNotificar As New System.Collections.ArrayList
 
         _Tope = Me.DGDatos.Items.Count()
         _IDRecepcionTransporte = Me.txtIDRecepcion.Text.Trim
@@ -741,9 +744,10 @@ Public Class ent_DoctosEntEnAnden
                         If AsociaDocumento(_Documento, _IDRecepcionTransporte, _ChecknoComienzaDescarga, _FinTransaccion, _TransaccionDB) Then
                             _ChecknoComienzaDescarga = "NO"
                             _FinTransaccion = "NO"
-                            ' The supplier e-mail goes out right after each document is linked,
-                            ' before the closing call below runs.
-                            MandarNotificacion(_Documento, Me.txtIDBodega.Text.Trim)
+                            ' The supplier e-mail for each linked document goes out only after
+                            ' the closing call below succeeds.
+                            _DocumentoAsociado = _Documento
+                            _PorNotificar.Add(_Documento)
                         Else
                             _Ok = False
                             Exit For
@@ -752,21 +756,25 @@ Public Class ent_DoctosEntEnAnden
                 End If
             Next
             If _Algunodescheckeado Then
-                ' The closing call repeats the last checked document with FinTransaccion "SI". It
-                ' runs only when that document passed validation and no association failed.
-                If _ExisteDoctoValido Then
+                ' The closing call repeats the last linked document with FinTransaccion "SI". It
+                ' runs only when at least one document was linked and no association failed.
+                If _ChecknoComienzaDescarga = "NO" Then
                     If _Ok Then
                         _ChecknoComienzaDescarga = "NO"
                         _FinTransaccion = "SI"
-                        If Not AsociaDocumento(_Documento, _IDRecepcionTransporte, _ChecknoComienzaDescarga, _FinTransaccion, _TransaccionDB) Then _Ok = False
+                        If Not AsociaDocumento(_DocumentoAsociado, _IDRecepcionTransporte, _ChecknoComienzaDescarga, _FinTransaccion, _TransaccionDB) Then _Ok = False
 
                         If _Ok Then
+                            For Each _Documento In _PorNotificar
+                                MandarNotificacion(_Documento, Me.txtIDBodega.Text.Trim)
+                            Next
                             ' Reinicia reloads both grids, so linked documents move from the
                             ' pending list to the dock list.
                             Me.Reinicia()
                         End If
                     End If
-                Else
+                End If
+                If Not _ExisteDoctoValido Then
                     Common_Class.DisplayMsg(Me, "Asociación de documento", _sMensaje, False)
                 End If
             Else
