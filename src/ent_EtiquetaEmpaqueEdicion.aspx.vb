@@ -31,7 +31,7 @@ Public Class ent_EtiquetaEmpaqueEdicion
         Dim txt As TextBox
         For I As Long = 0 To Me.DGDatos.Items.Count - 1
             txt = CType(Me.DGDatos.Items(I).Cells(7).Controls(1), TextBox)
-            txt.Text = CInt(Me.DGDatos.Items(I).Cells(6).Text())
+            txt.Text = Me.DGDatos.Items(I).Cells(6).Text()
             If txt.Text = "&nbsp;" Then
                 txt.Text = ""
             End If
@@ -60,6 +60,9 @@ Public Class ent_EtiquetaEmpaqueEdicion
                 Me.DGDatos.DataSource = ds
                 Me.DGDatos.DataBind()
                 RecorreGrid()
+            Else
+                Me.DGDatos.DataSource = ds
+                Me.DGDatos.DataBind()
             End If
 
 
@@ -227,7 +230,7 @@ Public Class ent_EtiquetaEmpaqueEdicion
                 txt = CType(DGDatos.Items(i).Cells(7).Controls(1), TextBox)
 
                 If txt.Text = "&nbsp;" Then txt.Text = ""
-                If txt.Text = Nothing Then
+                If txt.Text = Nothing OrElse Not IsNumeric(txt.Text.Trim) Then
                     registroLlenos = False
                     Exit For
                 End If
@@ -237,10 +240,11 @@ Public Class ent_EtiquetaEmpaqueEdicion
             If registroLlenos Then
                 For i = 0 To registros - 1
                     txt = CType(DGDatos.Items(i).Cells(7).Controls(1), TextBox)
-                    anterior = CInt(DGDatos.Items(i).Cells(6).Text())
+                    anterior = 0
+                    If DGDatos.Items(i).Cells(6).Text() <> "&nbsp;" Then anterior = CInt(DGDatos.Items(i).Cells(6).Text())
                     NoEmpaque = DGDatos.Items(i).Cells(4).Text()
 
-                    If CInt(txt.Text.Trim) <> anterior Then
+                    If DGDatos.Items(i).Cells(6).Text() = "&nbsp;" OrElse CInt(txt.Text.Trim) <> anterior Then
                         huboCambios = True
                         'Actualizamos etiqueta de empaque del DocSalEmpaque
                         Q = "Update EtiquetaEmpaque Set" & vbCrLf

@@ -328,6 +328,23 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
+    ' ENT-12: a label with no box number yet loads with an empty box (listed first), and the box
+    ' typed for it is saved.
+    <Fact>
+    Public Sub EtiquetaEmpaqueSinCajaSeCaptura()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaques, Empaques & "; Update EtiquetaEmpaque Set CantidadEmpaque = Null Where EtiquetaEmpaque = 'S6EMP2'",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Entradas/ent_EtiquetaEmpaqueEdicion.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDEmbarque"), "S6EMB1").Clic(N.Nombre("cmdCargaGrid"))
+                Assert.Equal("", N.Valor("txtCaja"))
+                N.Llena(N.Nombre("txtCaja"), "4").Clic(N.Nombre("cmdGuardar"))
+                Assert.Contains("Proceso terminado correctamente. 1 cajas fueron actualizadas.", N.Html)
+                Assert.Equal("1 4", DB.ObtienePrimerDato("Select Concat((Select CantidadEmpaque From EtiquetaEmpaque Where EtiquetaEmpaque = 'S6EMP1'), ' ', (Select CantidadEmpaque From EtiquetaEmpaque Where EtiquetaEmpaque = 'S6EMP2'))"))
+            End Sub)
+    End Sub
+
     ' The received pallet S6CJ1 at dock 6300 waiting for a location (task 2), with rack 6301 free.
     Private Shared ReadOnly PorUbicar As String = Rack &
         "; Update Conjunto Set IDUbicacion = 6300, IDRecepcionTransporte = 'S6RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'S6CJ1';" &
