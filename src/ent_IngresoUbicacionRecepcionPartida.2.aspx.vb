@@ -192,7 +192,7 @@ Public Class ent_IngresoUbicacionRecepcionPartida
         Else
             Dim dblUnidadXCaja As Double = CDbl(txtUnidadXCaja.Text)
 
-            If CInt(dblCantidad Mod dblUnidadXCaja) = 0 Then
+            If dblUnidadXCaja <> 0 AndAlso CDec(dblCantidad) Mod CDec(dblUnidadXCaja) = 0 Then
                 ControlaIngreso()
             Else
                 Common_Class.DisplayError(Me, "La cantidad a ingresar debe ser un multiplo de unidad x caja que es " + CStr(dblUnidadXCaja), False)
@@ -666,7 +666,7 @@ Public Class ent_IngresoUbicacionRecepcionPartida
                     If flagFechaFactura = True Then
                         If txtValidaMes.Text = "SI" AndAlso txtEsSupervisor.Text = "NO" Then
                             intMesFactura = DatePart(DateInterval.Month, CDate(txtFechaFactura.Text.Trim))
-                            If intMesActual = intMesFactura Then
+                            If intMesActual = intMesFactura AndAlso DatePart(DateInterval.Year, dtmFechaActual) = DatePart(DateInterval.Year, CDate(txtFechaFactura.Text.Trim)) Then
                                 flagFechaFactura = True
                             Else
                                 flagFechaFactura = False
