@@ -125,7 +125,7 @@ Partial Public Class ent_PesoProducto
         Dim _Imprimir As Boolean
 
         _GeneraEtiqueta = New GeneraEtiqueta_Class
-        _IDBodega = txtIDBodega.Text
+        If txtIDBodega.Text <> Nothing Then _IDBodega = txtIDBodega.Text
         _IDCompania = txtIDCompania.Text
         _IDProducto = txtProductoID.Text.Trim
 
@@ -203,11 +203,14 @@ Partial Public Class ent_PesoProducto
         ' Session("Pesos") must already hold the table from InicioGrid; if it is Nothing this line
         ' throws before any Try.
         _Last = _Tabla.Rows.Count
+        If _Last > 0 Then
+            _Last = CInt(_Tabla.Compute("Max(Detalle)", String.Empty))
+        End If
 
         Try
             _Renglon = _Tabla.NewRow
-            ' Detalle is the row count plus one, so after a removal it can repeat an existing
-            ' Detalle; the Add only fails when the weight is also the same.
+            ' Detalle is the highest existing Detalle plus one, so it does not repeat after a
+            ' removal.
             _Detalle = _Last + 1
 
             ' Stores the weight rounded to two decimals, e.g. 3.456 becomes 3.46.
@@ -221,7 +224,7 @@ Partial Public Class ent_PesoProducto
                 ' With implicit conversion the text is read as a number and the sum is written
                 ' back as text, e.g. "2.5" plus 1.25 gives "3.75"; non-numeric text throws into
                 ' the Catch.
-                txtPesoTotal.Text += CDbl(txtPeso.Text)
+                txtPesoTotal.Text += _Peso
                 DGDatos.DataSource = dv
                 DGDatos.DataBind()
                 ' The input clears only after the total and grid updated without error.

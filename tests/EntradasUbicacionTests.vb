@@ -277,6 +277,25 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
+    ' ENT-10: after a removal the next weight gets a number of its own, even when it equals the weight
+    ' left in the list; printing it on accept with no warehouse asks for the warehouse.
+    <Fact>
+    Public Sub PesoProductoNumeraTrasBorrarYPideBodegaAlImprimir()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Criterio("S6"),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Entradas/ent_PesoProducto.aspx")
+                N.Llena(N.Nombre("txtProductoID"), "S6P1").Llena(N.Nombre("txtPeso"), "12.5").Clic(N.Nombre("cmdAceptar"))
+                N.Llena(N.Nombre("txtPeso"), "7").Clic(N.Nombre("cmdAceptar"))
+                N.Llena(N.Nombre("chkSelecciona"), "on").Clic(N.Nombre("cmdBorrar"))
+                N.Llena(N.Nombre("txtPeso"), "7").Llena(N.Nombre("chAceptarImprimir"), "on").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("2 7 3 7 Total registros: 2 Total peso: 14", N.Texto)
+                Assert.Contains("Falta el IDBodega", N.Html)
+            End Sub)
+    End Sub
+
     ' Packing labels S6EMP1 (box 1) and S6EMP2 (box 2) of shipment S6EMB1, picked (state 5) for the
     ' outbound document S6DS1 to destination S6DEST.
     Private Const Empaques As String = Destino &
