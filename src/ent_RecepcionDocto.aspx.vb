@@ -775,6 +775,7 @@ Public Class ent_RecepcionDocto
                     IDDestino = CStr(IIf(dttDetalleIngreso.Rows(Fila).IsNull("IDDestino") = True, Nothing, dttDetalleIngreso.Rows(Fila).Item("IDDestino")))
 
                     SolicitaArmado = CStr(dttDetalleIngreso.Rows(Fila).Item("SolicitaArmado"))
+                    lnIDRecepcionTransporte = -1
 
                     ' SolicitaArmado sets the box layout passed on to the receipt. SI, NO,
                     ' VARIABLE and SINORIGEN use the stored values, and nulls become 0. SINORIGEN
