@@ -89,7 +89,7 @@ Public Class ent_RecepcionPartida
         Dim _IDRol As Integer = Session("Rol")
         Dim _IDNivelImpresionEtiqueta As Integer = ddlNivelImpresion.SelectedValue
         Dim _PesarProducto As String = txtPesarProducto.Text.Trim
-        Dim _Pesar As String = txtPesarProducto.Text.Trim
+        Dim _Pesar As String = txtPesar.Text.Trim
         Dim _VerificacionAutomatica As String = txtVerificacionAutomatica.Text.Trim
         Dim _UbicacionAutomatica As String = txtUbicacionAutomatica.Text.Trim
         Dim _ConfirmacionAutomatica As String = txtConfirmacionAutomatica.Text.Trim
@@ -170,7 +170,7 @@ Public Class ent_RecepcionPartida
         Dim _IDRol As Integer = Session("Rol")
         Dim _IDNivelImpresionEtiqueta As Integer = ddlNivelImpresion.SelectedValue
         Dim _PesarProducto As String = txtPesarProducto.Text.Trim
-        Dim _Pesar As String = txtPesarProducto.Text.Trim
+        Dim _Pesar As String = txtPesar.Text.Trim
         Dim _VerificacionAutomatica As String = txtVerificacionAutomatica.Text.Trim
         Dim _UbicacionAutomatica As String = txtUbicacionAutomatica.Text.Trim
         Dim _ConfirmacionAutomatica As String = txtConfirmacionAutomatica.Text.Trim
@@ -254,7 +254,7 @@ Public Class ent_RecepcionPartida
     Private Sub EtiquetaDetalle()
         Dim clsVariablesPC As New VariablesPC_Class
         Dim clsGeneraEtiqueta As New GeneraEtiqueta_Class
-        Dim _IDBodega As Long = txtIDBodega.Text
+        Dim _IDBodega As Long = ddlBodega.SelectedValue
         Dim _IDCompania As Long = txtIDCompania.Text
         Dim _IDTipoIngreso As Integer = txtIDTipoIngreso.Text
         Dim _IDDocumentoIngreso As String = txtDocto.Text.Trim
@@ -443,6 +443,8 @@ Public Class ent_RecepcionPartida
         Dim dttDistribucionIngreso As DataTable
         Dim c As Integer = 0
         Dim _RecibePallet As Boolean = False
+        Dim _LoteFabricanteCapturado As String = txtLoteFabricante.Text
+        Dim _LoteProveedorCapturado As String = txtLoteProveedor.Text
 
         clsDistribucionIngreso.IDDocumentoIngreso = _IDDocumentoIngreso
         clsDistribucionIngreso.IDDetalleIngreso = _IDDetalleIngreso
@@ -462,9 +464,13 @@ Public Class ent_RecepcionPartida
                     clsDistribucionIngreso.CantidadRecibida = IIf(dttDistribucionIngreso.Rows(c).IsNull("CantidadRecibida"), 0, dttDistribucionIngreso.Rows(c)("CantidadRecibida"))
                     If clsDistribucionIngreso.LoteFabricante <> Nothing Then
                         txtLoteFabricante.Text = clsDistribucionIngreso.LoteFabricante
+                    Else
+                        txtLoteFabricante.Text = _LoteFabricanteCapturado
                     End If
                     If clsDistribucionIngreso.LoteProveedor <> Nothing Then
                         txtLoteProveedor.Text = clsDistribucionIngreso.LoteProveedor
+                    Else
+                        txtLoteProveedor.Text = _LoteProveedorCapturado
                     End If
                     _CantidadRecibida = clsDistribucionIngreso.CantidadPedida - clsDistribucionIngreso.CantidadRecibida
                     _RecibePallet = ControlaRecibePartidaDI(clsDistribucionIngreso.IDDestino, _CantidadRecibida)
@@ -551,7 +557,7 @@ Public Class ent_RecepcionPartida
             Exit Sub
         End If
         If txtPesar.Text = "NO" Then
-            _Ingreso.CreaIngresoDetalleConVerificaUbicaConfirma(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, _Nota1, _Nota2, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _CajaXConjunto, _UnidadXCaja, Nothing)
+            _Ingreso.CreaIngresoDetalleConVerificaUbicaConfirma(_IDDocumentoIngreso, _IDDetalleIngreso, _IDBodega, _IDUsuario, _IDTipoContenedor, _IDEstadoCalidad, _IDArmado, _IDUbicacion, _LoteFabricante, _LoteProveedor, _FacturaOriginal, _NumeroPartidaOriginal, _FechaFactura, _FechaCaducidad, _Observacion, _Nota1, _Nota2, _Cantidad, _IDRol, _IDNivelImpresionEtiqueta, Nothing, Nothing, _CajaXConjunto, _UnidadXCaja, _IDImpresora)
             _TipoMensaje = TipoTransaccion.ConfirmaUbicacion
             Exit Sub
         End If
@@ -710,14 +716,14 @@ Public Class ent_RecepcionPartida
         End If
     End Sub
     Private Sub ValidaCantidad(ByVal _Cantidad As Double)
-        Dim _CajasTotales As Integer
+        Dim _CajasTotales As Decimal
         Dim _UniadXCaja As Double
 
         If txtVerificacionConCajas.Text = "NO" Or txtIngresoConPesos.Text = "SI" Then
             Call ControlaIngreso()
         Else
             _UniadXCaja = txtUnidadXCaja.Text
-            _CajasTotales = _Cantidad Mod _UniadXCaja
+            _CajasTotales = CDec(_Cantidad) Mod CDec(_UniadXCaja)
             If _CajasTotales = 0 Then
                 Call ControlaIngreso()
             Else
@@ -1492,7 +1498,7 @@ Public Class ent_RecepcionPartida
         Dim subproyecto As String = Common_Class.ObtieneSubProyecto(Session("Cia"))
         If txtLoteProveedor.Text.Trim <> Nothing And subproyecto = "daldavan" Then
             Dim lpro As String = txtLoteProveedor.Text.Trim
-            lpro = lpro.Substring(lpro.Length - 3, 3)
+            lpro = lpro.Substring(Math.Max(lpro.Length - 3, 0))
             txtFechaCaducidad.Text = General_Module.ObtieneCaducidad(lpro, txtProductoID.Text.Trim)
         Else
             If txtFechaCaducidad.Text.Trim <> Nothing Then
