@@ -998,6 +998,8 @@ Partial Public Class ent_RecepcionPartidaDI
             _IDDestino = Me.DGDatos.Items(_i).Cells(0).Text
 
             'lotes
+            _LoteFabricante = Nothing
+            _LoteProveedor = Nothing
             If Me.DGDatos.Items(_i).Cells(2).Text <> "&nbsp;" Then
                 _LoteFabricante = Me.DGDatos.Items(_i).Cells(2).Text
             End If
