@@ -1138,7 +1138,7 @@ Public Class ent_RecepcionPartidaPallet
 
     ' Realiza las sumatorias de la cantidad pedida + las cantidades recibidas de las distribuciones
 
-    Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
+    Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound
         Select Case e.Item.ItemType
             ' The header is bound before the items, so resetting the totals here starts each
             ' binding at zero. Items add to the totals, and the footer shows them.
