@@ -426,10 +426,10 @@ Public Class ent_RecepcionPartidaPeso
         Dim _DR As DataRow
         Dim _Lista As DataView
         Dim _Numreg As Integer
-        _DT = CType(Session("Pesos"), DataTable)
-        _Numreg = _DT.Rows.Count
-
         Try
+            _DT = CType(Session("Pesos"), DataTable)
+            _Numreg = 0
+            If _DT.Rows.Count > 0 Then _Numreg = CInt(_DT.Compute("Max(Detalle)", ""))
             _DR = _DT.NewRow()
             'Asigna valores al renglon
             _Detalle = _Numreg + 1
