@@ -171,9 +171,10 @@ Public Partial Class ent_ReimpresionAcuseRecibo
 
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
 
-        ' With no warehouse chosen the grid is not refreshed and only the name is cleared.
-        If Me.txtIDBodega.Text <> Nothing Then
-            Me.txtNombreBodega.Text = Bodega_Class.readIndex(CLng(Me.txtIDBodega.Text))
+        ' With no valid warehouse chosen the grid is not refreshed and only the name is cleared.
+        Dim lIDBodega As Long
+        If Me.txtIDBodega.Text <> Nothing AndAlso Long.TryParse(Me.txtIDBodega.Text, lIDBodega) Then
+            Me.txtNombreBodega.Text = Bodega_Class.readIndex(lIDBodega)
             If _CampoOrdena = Nothing Then
                 refreshGrid()
             Else
