@@ -348,11 +348,21 @@ Public Class ent_ReimpresionAcuseReciboRecepcion
     End Sub
 
     Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
+        ViewState("CampoOrdena") = e.SortExpression
         AplicaFiltro(e.SortExpression)
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
+        Dim Campo As String = CStr(ViewState("CampoOrdena"))
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        AplicaFiltro()
+        If Campo <> Nothing AndAlso lblSort.Text = Campo Then
+            lblSort.Text = Nothing
+            AplicaFiltro(Campo)
+        ElseIf Campo <> Nothing AndAlso lblSort.Text = Nothing Then
+            lblSort.Text = Campo
+            AplicaFiltro(Campo)
+        Else
+            AplicaFiltro()
+        End If
     End Sub
     Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound
         Select Case e.Item.ItemType
@@ -393,9 +403,9 @@ Public Class ent_ReimpresionAcuseReciboRecepcion
         Dim myStr As String
         sqlStr = "     declare @Recepcion as VarChar(200)"
         sqlStr += "    set @Recepcion=''"
-        sqlStr += "    select Top 1 @Recepcion=IDRecepcionTransporte+', '+@Recepcion from ("
+        sqlStr += "    select @Recepcion=IDRecepcionTransporte+', '+@Recepcion from ("
         sqlStr += "    select idrecepciontransporte,iddocumentoingreso from recepciondoctoingreso"
-        sqlStr += "    union all"
+        sqlStr += "    union"
         sqlStr += "    select idrecepciontransporte,iddocumentoingreso from HistRecepcionDetIngreso)a"
         sqlStr += "    where iddocumentoingreso='" + txtIDDocumentoIngreso.Text.Trim.Replace("'", "''") + "'"
         sqlStr += "    select @Recepcion"
