@@ -97,11 +97,11 @@ Public Class ent_ReporteAcuseReciboXDoctoTrans
         Else
             ' The configuration button is enabled only after the grid data loads without error.
             cmdConfiguracion.Disabled = False
+            ' This runs before DataBind, so the saved visibility is already set on the columns
+            ' when the footer is bound.
+            VistaReporte()
             DGDatos.DataSource = dtsDatos
             DGDatos.DataBind()
-            ' This runs after DataBind, so the saved visibility is applied to the grid that was
-            ' just bound.
-            VistaReporte()
         End If
 
         ' The timestamp is written even when the query failed.
@@ -307,12 +307,12 @@ Public Class ent_ReporteAcuseReciboXDoctoTrans
 
                 ' The "Total: " label appears only when at least one total column is visible.
                 If _
-                    e.Item.Cells(10).Visible = True Or _
-                    e.Item.Cells(11).Visible = True Or _
-                    e.Item.Cells(12).Visible = True Or _
-                    e.Item.Cells(13).Visible = True Or _
-                    e.Item.Cells(14).Visible = True Or _
-                    e.Item.Cells(15).Visible = True _
+                    DGDatos.Columns(10).Visible = True Or _
+                    DGDatos.Columns(11).Visible = True Or _
+                    DGDatos.Columns(12).Visible = True Or _
+                    DGDatos.Columns(13).Visible = True Or _
+                    DGDatos.Columns(14).Visible = True Or _
+                    DGDatos.Columns(15).Visible = True _
                 Then
                     e.Item.Cells(7).Text = "Total: "
                 End If
