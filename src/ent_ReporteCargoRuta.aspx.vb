@@ -47,9 +47,10 @@ Partial Public Class ent_ReporteCargoRuta
 
         oData = oRuta.Selecciona(CostoRuta_Class.TipoConsulta.RangoPeso)
 
-        ' A query failure is shown here, but _Err is not set, so the caller's check does not see
-        ' it.
+        ' A query failure is shown here, and _Err is set, so the caller's check sees it.
         If oRuta.Err Then
+            _Err = True
+            _ErrorStr = oRuta.ErrorStr
             Common_Class.DisplayError(Me, oRuta.ErrorStr, False)
         Else
 
@@ -59,10 +60,10 @@ Partial Public Class ent_ReporteCargoRuta
 
                 For Each oRow In oTable.Rows
 
-                    oRuta.Costo = CDbl(oTable.Rows(0)("Costo"))
+                    oRuta.Costo = CDbl(oRow("Costo"))
                     ' A null Peso becomes 0 through CDbl(Nothing), so that row never counts as a
                     ' match.
-                    oRuta.Peso = CDbl(IIf(oTable.Rows(0).IsNull("Peso") = True, Nothing, oTable.Rows(0)("Peso")))
+                    oRuta.Peso = CDbl(IIf(oRow.IsNull("Peso") = True, Nothing, oRow("Peso")))
                     If (oRuta.Peso > 0) Then
                         _Err = False
                         _ErrorStr = Nothing
@@ -119,10 +120,10 @@ Partial Public Class ent_ReporteCargoRuta
 
             If oTable.Rows.Count > 0 Then
                 For Each oRow In oTable.Rows
-                    oRutaDestino.IDRuta = CInt(oTable.Rows(0)("IDRuta"))
+                    oRutaDestino.IDRuta = CInt(oRow("IDRuta"))
                     ' A null ValorComparativo becomes 0, and only a positive value is returned to
                     ' the caller.
-                    oRutaDestino.ValorComparativo = CDbl(IIf(oTable.Rows(0).IsNull("ValorComparativo") = True, Nothing, oTable.Rows(0)("ValorComparativo")))
+                    oRutaDestino.ValorComparativo = CDbl(IIf(oRow.IsNull("ValorComparativo") = True, Nothing, oRow("ValorComparativo")))
                     If (oRutaDestino.ValorComparativo > 0) Then
                         _Err = False
                         _ErrorStr = Nothing
@@ -132,7 +133,7 @@ Partial Public Class ent_ReporteCargoRuta
                     End If
                     i = i + 1
                 Next
-                If oRutaDestino.ValorComparativo = 0 Then oRutaDestino.ValorComparativo = 1
+                If oRutaDestino.ValorComparativo = 0 Then dValorComparativo = 1
             Else
                 _Err = True
                 _ErrorStr = "Falta información en la entidad RutaDestino para el Destino " & txtIDDestino.Text.Trim
@@ -183,7 +184,7 @@ Partial Public Class ent_ReporteCargoRuta
             CostoRuta(iRuta, dPesoDiv, dCostoRuta, dPesoCalculado)
             If _Err = False Then
                 txtPesoEstimado.Text = Math.Round(CDbl(dPesoDiv), nDECIMALES)
-                If dPesoDiv > 0 Then
+                If dPesoDiv > 0 AndAlso dPesoCalculado > 0 Then
                     txtImporteTotal.Text = CStr(dCostoRuta / dPesoCalculado * dPesoDiv)
                 Else
                     txtImporteTotal.Text = 0
