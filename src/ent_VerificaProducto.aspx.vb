@@ -575,11 +575,9 @@ Partial Class ent_VerificaProducto
             txtIDDetalleIngreso.Text = CStr(CInt(Me.Page.Request.QueryString.Get("IDDetalleIngreso")))
             txtIDConjunto.Text = CStr(Me.Page.Request.QueryString.Get("IDConjunto").Trim())
             txtCantidad.Text = CStr(CDbl(Me.Page.Request.QueryString.Get("Cantidad")))
-            ' CLng rounds the quantity before the zero test, so any value below 0.5 is also
-            ' cleared. For example, 0.4 becomes 0 and the box is emptied, while 0.6 becomes 1 and
-            ' the text "0.6" is kept. An empty box lets refreshCampos fill in the pallet's stored
-            ' quantity.
-            If CLng(txtCantidad.Text) = 0 Then
+            ' Only a quantity of exactly zero clears the box. An empty box lets refreshCampos
+            ' fill in the pallet's stored quantity.
+            If CDbl(txtCantidad.Text) = 0 Then
                 txtCantidad.Text = Nothing
             End If
 
