@@ -35,6 +35,7 @@ Public Class ent_VerificaConjunto
     Private DatosVerificacion As EstructuraDatosVerificacion
     Private ConfiguracionIngreso As ConfiguracionIngreso_Class
     Private Conjunto As Conjunto_Class
+    Private ErrorInterfaz As Boolean
 
     Private Sub VerificaPallet()
         Dim Ingreso As New VerificaIngreso_Class
@@ -104,6 +105,7 @@ Public Class ent_VerificaConjunto
                         ' txtIDConjunto, so each pending ID is written into the box before they
                         ' run. Page_Load clears the box afterwards.
                         txtIDConjunto.Text = DtsDatos.Tables(0).Rows(J).Item("IDConjunto")
+                        Me.Conjunto = Nothing : ConfiguracionIngreso = Nothing
 
                         If ValidaConjunto() Then
                             If ObtieneConfiguracion() Then
@@ -191,7 +193,7 @@ Public Class ent_VerificaConjunto
         '   Ejecuto INTERFAZ
         Interfaz()
         '   Libero ANDEN
-        If LiberacionAnden() Then
+        If LiberacionAnden() AndAlso Not ErrorInterfaz Then
             DisplayMsg(Me, "Acuse de recibo", "Exito en el cierre del documento")
             DGDatos.DataSource = Nothing
             DGDatos.DataBind()
@@ -238,6 +240,11 @@ Public Class ent_VerificaConjunto
                     End If
                     Contador += 1
                 End While
+                If _Interfaz.Err Then
+                    DisplayError(Me, _Interfaz.ErrorStr)
+                    ErrorInterfaz = True
+                    Exit For
+                End If
             End If
         Next
 
@@ -974,16 +981,16 @@ Public Class ent_VerificaConjunto
                             Detalle.IDCompania = txtIDCompania.Text
                             Detalle.IDDocumentoIngreso = txtDocumentoIngreso.Text
                             Detalle.IDProducto = Trim(txtProductoID.Text)
-                            ' MaxDetalle returns 0 when the maximum cannot be read, and that 0 is
-                            ' then used as the line number.
+                            ' MaxDetalle returns 0 when the maximum cannot be read, and no line
+                            ' is then added.
                             Detalle.IDDetalleIngreso = MaxDetalle()
                             Detalle.IDEstadoIngreso = 1
                             ' The pallet ID is stored as the supplier lot of the new line, which
                             ' is ordered with a quantity of 1.
                             Detalle.LoteProveedor = Trim(txtIDConjunto.Text)
                             Detalle.CantidadPedida = 1
-                            Detalle.Agrega()
-                            If Not Detalle.Err Then
+                            If Detalle.IDDetalleIngreso > 0 Then Detalle.Agrega()
+                            If Detalle.IDDetalleIngreso > 0 AndAlso Not Detalle.Err Then
                                 Dim _RecepcionDoctoIngreso As New RecepcionDoctoIngreso_Class
                                 Dim RecepcionDetIngreso As New RecepcionDetIngreso_Class
                                 Dim DocumentoIngreso As New DocumentoIngreso_Class
@@ -1031,7 +1038,7 @@ Public Class ent_VerificaConjunto
                                 DocumentoIngreso = Nothing
                                 RecepcionDetIngreso = Nothing
                                 _RecepcionDoctoIngreso = Nothing
-                            Else
+                            ElseIf Detalle.IDDetalleIngreso > 0 Then
                                 DisplayError(Me, Detalle.ErrorStr)
                             End If
                         Else
