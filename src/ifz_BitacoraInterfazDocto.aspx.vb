@@ -125,9 +125,14 @@ Public Class ifz_BitacoraInterfazDocto
         Dim lCuenta As Long
 
         oEmbarque.IDEmbarque = txtDocumento.Text.Trim
-        ' The detail field must hold a whole number, because CInt raises an exception for empty or
-        ' non-numeric text.
-        oEmbarque.IDDetalleEmbarque = CInt(txtIDDetalleEmbarque.Text)
+        ' The detail field must hold a whole number; empty or non-numeric text is reported to the
+        ' user.
+        Dim iDetalle As Integer
+        If Not Integer.TryParse(txtIDDetalleEmbarque.Text.Trim, iDetalle) Then
+            Common_Class.DisplayError(Me, "El detalle de embarque debe ser numerico", False)
+            Return
+        End If
+        oEmbarque.IDDetalleEmbarque = iDetalle
         lCuenta = oEmbarque.CuentaPorCondicion(DetalleEmbarque_Class.OpcionCuenta.CuentaPorLlave)
 
         If oEmbarque.Err Then
