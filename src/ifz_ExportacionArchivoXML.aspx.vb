@@ -15,6 +15,7 @@ Public Class ifz_ExportacionArchivoXML
     Dim IDDocumentoSalida As String = ""
     Dim IDTipoIngresoImportacion As String
     Dim IDTipoSalidaImportacion As String
+    Dim ErrorFTP As Boolean = False
 
 
     Private Function BodegaUsuarioCompania() As Boolean
@@ -38,6 +39,11 @@ Public Class ifz_ExportacionArchivoXML
             _Class = Nothing
 
         End If
+
+    End Function
+    Private Function BodegaPermitida() As Boolean
+
+        Return txtIDBodega.Text.Trim() = "" OrElse BodegaUsuarioCompania()
 
     End Function
     Private Function VerificaTipoDocumento() As Boolean
@@ -95,6 +101,13 @@ Public Class ifz_ExportacionArchivoXML
         Dim I As Integer
 
         Dim iddoc As String
+
+        If Not BodegaPermitida() Then
+            Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
+            Exit Sub
+        End If
+
+        ErrorFTP = False
         For I = 0 To DGDatos.Items.Count - 1
             If CType(DGDatos.Items(I).Cells(DGDatos.Columns.Count - 1).Controls(1), CheckBox).Checked = True Then
 
@@ -102,11 +115,17 @@ Public Class ifz_ExportacionArchivoXML
 
                 creaXML(iddoc)
 
+                If ErrorFTP Then
+                    Exit For
+                End If
+
             End If
         Next
 
         cmdAplicar_Click(Nothing, EventArgs.Empty)
-        Common_Class.DisplayMsg(Me, "Error", "Se generaron los XML con exito.", False)
+        If Not ErrorFTP Then
+            Common_Class.DisplayMsg(Me, "Error", "Se generaron los XML con exito.", False)
+        End If
 
 
     End Sub
@@ -200,7 +219,7 @@ Public Class ifz_ExportacionArchivoXML
 
                                 contenido = contenido & vbTab & vbTab & vbTab & _DSCampos.Tables(0).Rows(k)("AbreTag")
 
-                                contenido = contenido & _DScampos2.Tables(0).Rows(l).Item(k)
+                                contenido = contenido & System.Security.SecurityElement.Escape("" & _DScampos2.Tables(0).Rows(l).Item(k))
 
                                 contenido = contenido & _DSCampos.Tables(0).Rows(k)("CierraTag") & Chr(13) & Chr(10)
 
@@ -253,13 +272,21 @@ Public Class ifz_ExportacionArchivoXML
 
                     Dim requestStream As IO.Stream = request.GetRequestStream()
 
-                    requestStream.Write(fileContents, 0, fileContents.Length)
+                    Try
 
-                    requestStream.Close()
+                        requestStream.Write(fileContents, 0, fileContents.Length)
 
-                    requestStream.Dispose()
+                    Finally
+
+                        requestStream.Close()
+
+                        requestStream.Dispose()
+
+                    End Try
 
                 Catch ex As Exception
+
+                    ErrorFTP = True
 
                     Common_Class.DisplayMsg(Me, "Error", "Error al subir los documentos vía ftp", False)
 
@@ -275,9 +302,11 @@ Public Class ifz_ExportacionArchivoXML
 
             End If
 
-            sQuery = "UPDATE " & _DS.Tables(0).Rows(0)("Tabla") & " SET IDEstadoInterfaz=2 WHERE " & _DS.Tables(0).Rows(0)("campoLlave") & " = '" & Replace(iddoc, "'", "''") & "'"
+            sCampos = _DS.Tables(0).Rows(0)("Tabla").ToString
 
-            sQuery = sQuery.Replace(" m", "")
+            sCampos = sCampos.Replace(" m", "")
+
+            sQuery = "UPDATE " & sCampos & " SET IDEstadoInterfaz=2 WHERE " & _DS.Tables(0).Rows(0)("campoLlave") & " = '" & Replace(iddoc, "'", "''") & "'"
 
             sQuery = _Class2.EjecutaQuery(sQuery)
 
@@ -302,6 +331,11 @@ Public Class ifz_ExportacionArchivoXML
     End Sub
 
     Protected Sub DDLTipoDocumento_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DDLTipoDocumento.SelectedIndexChanged
+
+        If Not BodegaPermitida() Then
+            Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
+            Exit Sub
+        End If
 
         Dim _DS As New DataSet
         Dim _Class As New DBNew_Class
@@ -329,6 +363,11 @@ Public Class ifz_ExportacionArchivoXML
 
     Protected Sub cmdAplicar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAplicar.Click
 
+        If Not BodegaPermitida() Then
+            Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
+            Exit Sub
+        End If
+
 
         Dim _DS As New DataSet
         Dim _Class As New DBNew_Class
@@ -342,12 +381,12 @@ Public Class ifz_ExportacionArchivoXML
 
             Dim sDate() As String
 
-            If fecdel.Text.Length > 7 Then
+            If fecdel.Text.Length > 7 AndAlso fecdel.Text.Split("/"c).Length > 2 Then
                 sDate = fecdel.Text.Split("/")
                 sQuery = sQuery & " AND " & _DS.Tables(0).Rows(0).Item(3) & ">='" & Replace(sDate(2), "'", "''") & "-" & Replace(sDate(1), "'", "''") & "-" & Replace(sDate(0), "'", "''") & "'"
             End If
 
-            If fecal.Text.Length > 7 Then
+            If fecal.Text.Length > 7 AndAlso fecal.Text.Split("/"c).Length > 2 Then
                 sDate = fecal.Text.Split("/")
                 sQuery = sQuery & " AND " & _DS.Tables(0).Rows(0).Item(3) & "<='" & Replace(sDate(2), "'", "''") & "-" & Replace(sDate(1), "'", "''") & "-" & Replace(sDate(0), "'", "''") & "'"
             End If

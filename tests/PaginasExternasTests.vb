@@ -47,6 +47,39 @@ Public Class PaginasExternasTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+    ' ifz_ExportacionArchivoXML (H11): a value holding "&" and "<" is written escaped, so the file
+    ' stays well-formed XML.
+    <Fact>
+    Public Sub ExportacionXMLEscapaLosValores()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = Persistencia_Class._LeerConfiguracion(ConfigurationSettings.AppSettings("InterfazConfig"), "rutaXML") & "Prueba_XML_XML9002.xml"
+        Dim DB As New DBNew_Class
+        Dim Limpia As String = "Delete From ConfiguracionImportacionXML Where IDConfiguracionImportacionXML = 9002;" &
+            " Delete From DetalleImportacionXML Where IDConfiguracionImportacionXML = 9002;" &
+            " Delete From CamposImportacionXML Where IDDetalleImportacionXML = 9002;" &
+            " Delete From DetalleCamposImportacionXML Where IDCampoImportacionXML = 9002;" &
+            " Delete From DocumentoIngresoExportacion Where IDDocumentoIngreso = 'XML9002'"
+        DB.EjecutaQuery(Limpia)
+        Directory.CreateDirectory(Path.GetDirectoryName(Archivo))
+        Try
+            DB.EjecutaQuery("Insert Into ConfiguracionImportacionXML (IDConfiguracionImportacionXML, Nombre, QueryListado, CampoFiltro3, CampoLlave, HeaderText, FooterText, Tabla)" &
+                " Values (9002, 'Prueba XML', 'SELECT IDDocumentoIngreso AS ID FROM DocumentoIngresoExportacion WHERE IDDocumentoIngreso = ''XML9002''', 'FechaDocumento', 'IDDocumentoIngreso', '<Documentos>', '</Documentos>', 'DocumentoIngresoExportacion');" &
+                " Insert Into DetalleImportacionXML (IDConfiguracionImportacionXML, IDDetalleImportacionXML, Orden, TagAbre, TagCierra) Values (9002, 9002, '1', '<Documento>', '</Documento>');" &
+                " Insert Into CamposImportacionXML (IDCamposImportacionXMLTabla, IDDetalleImportacionXML, Tabla, CampoLlave, AbreTag, CierraTag, Base)" &
+                " Values (9002, 9002, 'DocumentoIngresoExportacion', 'IDDocumentoIngreso', '<Encabezado>', '</Encabezado>', 'Interfaz');" &
+                " Insert Into DetalleCamposImportacionXML (IDCampoImportacionXML, Campo, AbreTag, CierraTag, Orden) Values (9002, 'DocumentoReferencia', '<Referencia>', '</Referencia>', '1');" &
+                " Insert Into DocumentoIngresoExportacion (IDDocumentoIngreso, IDEstadoInterfaz, DocumentoReferencia) Values ('XML9002', 1, 'FAC&77<A>')")
+            Dim N As Navegador = Navegador.Firmado()
+            N.Abre("/LORSANIX/WebServices/ifz_ExportacionArchivoXML.aspx")
+            N.Llena(N.Nombre("DDLTipoDocumento"), "9002").Clic(N.Nombre("cmdAplicar"))
+            N.Llena(N.Nombre("chkExporta"), "on").Clic(N.Nombre("cmdEjecuta"))
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("<Referencia>FAC&amp;77&lt;A&gt;</Referencia>", File.ReadAllText(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
     ' emp_EmpaqueXcontenedor2 (H13): closing a box of a DalnoDex company reads the weight from the
     ' user's scale file in <strRutaFTP>Pendientes, stores it on the box label and moves the file to
     ' Procesados.
