@@ -23,11 +23,12 @@ Public Class ifz_ProcesadorManual
         Dim ColaTarea As New ColaTarea_Class
         Try
             ColaTarea.ConfirmaSalidaConjuntos()
-            ' Only failures flagged through Err and ErrorStr reach the message list.
+            ' Failures flagged through Err and ErrorStr, and thrown exceptions, reach the message list.
             If ColaTarea.Err Then
                 EscribeMsgLista(lbMensajes, "ConfirmaSalidaConjuntos: Error. " + ColaTarea.ErrorStr)
             End If
         Catch ex As Exception
+            EscribeMsgLista(lbMensajes, "ConfirmaSalidaConjuntos: Error. " + ex.Message)
         End Try
         ColaTarea = Nothing
     End Sub
