@@ -616,7 +616,12 @@ Public Class inv_CierreInventarioCiclico
         Dim wok As Boolean = False
 
         'Refesca Configuracion de Ingreso
-        ConfiguracionIngreso()
+        If txtIDTipoIngreso.Text <> Nothing Then
+            ConfiguracionIngreso()
+        Else
+            _Err = True
+            _ErrorStr = "Capturar el tipo de ingreso"
+        End If
         If Not _Err Then
             '-------------------------------------------------------------------
             'Valida Los Checks, si existe alguno diferente de vacio hay accion

@@ -315,6 +315,18 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
+    ' INV-02: Aceptar on the close page with no receipt type asks for it instead of failing.
+    <Fact>
+    Public Sub CierreInventarioCiclicoSinTipoDeIngresoLoPide()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Cierre de inventario cíclico")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro")).Clic(N.Nombre("cmdAceptar"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Capturar el tipo de ingreso", N.Html)
+              End Sub)
+    End Sub
+
     ' INV-02: location 6600 counted with 4 pieces of S9P1 (6 in the system) and 3 of S9P2 (none): the
     ' pallet of S9P2 is not created from its adjust pop-up while S9P1 still awaits its adjustment down;
     ' once S9P1 is adjusted (the location still in adjustment), it is: pallet S9C1 of 3 pieces, and the
