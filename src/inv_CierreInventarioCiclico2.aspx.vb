@@ -199,8 +199,9 @@ Public Class inv_CierreInventarioCiclico2
 
     ''' <summary>
     ''' Closes one location, then tries to prepare dynamic picking for its products. Returns False
-    ''' only when the close reports Err or throws. Anything thrown while preparing picking is
-    ''' swallowed, and the close is still reported as successful.
+    ''' only when the close reports Err or throws. Anything thrown while preparing picking, with
+    ''' PickingDinamico "SI", is added to the picking warning list, and the close is still reported
+    ''' as successful.
     ''' </summary>
     Private Function CierreInventarioCiclico(ByVal _IDUbicacion As Long) As Boolean
         Dim objInventario As Inventario_Class
@@ -285,7 +286,10 @@ Public Class inv_CierreInventarioCiclico2
                         End If
                     End If
                 Catch ex As Exception
-
+                    If _PickingDinamico = "SI" Then
+                        bandera = True
+                        listaProductos &= "Ubicacion " & _IDUbicacion.ToString & " (" & ex.Message & "), "
+                    End If
                 End Try
 
                 CierreInventarioCiclico = True
