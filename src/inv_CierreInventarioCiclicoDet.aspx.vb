@@ -169,8 +169,8 @@ Public Class inv_CierreInventarioCiclicoDet
 
 #Region " Eventos Grilla"
     ''' <summary>
-    ''' Runs on every bind, and Page_Load binds on every request, so rows with no difference are
-    ''' closed again on each load, sort, page change or paging toggle.
+    ''' Runs on every bind; rows with no difference are closed only while their status is not
+    ''' already 12.
     ''' </summary>
     Private Sub DGDatosCalculoCeldas(ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
         Dim ex As Double = e.Item.Cells(5).Text
@@ -184,7 +184,9 @@ Public Class inv_CierreInventarioCiclicoDet
             ' is 0.
             e.Item.Cells(11).Text = 0
             e.Item.Cells(12).Text = "Ninguna acción"
-            CierraInventarioCiclicoPorUbicacionProducto(e)
+            If e.Item.Cells(3).Text.Trim <> "12" Then
+                CierraInventarioCiclicoPorUbicacionProducto(e)
+            End If
         ElseIf dif > 0 Then
             ' Example: dif 3 with ex 5 and sis 8 gives code 1; dif 3 with sis 0 gives code 2.
             If ex > 0 And sis > 0 Then
@@ -266,10 +268,10 @@ Public Class inv_CierreInventarioCiclicoDet
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name
             Inicializa()
+            ' Runs only on the first request; sort, page and paging handlers bind the grid on
+            ' postbacks.
+            refreshGrid()
         End If
-        ' Runs on every request before postback event handlers, so sort, page and paging handlers
-        ' bind the grid a second time.
-        refreshGrid()
     End Sub
 
 #End Region
