@@ -118,8 +118,8 @@ Public Class inv_CierreInventarioCiclicoDetRecepcionPartida
 
         Dim TipoAccion As Integer = txtTipoAccion.Text
 
-        Dim LoteFabricante2 As String = Me.Page.Request.QueryString.Get("LoteFabricante").Replace("|", "+").Replace("[", "&")
-        Dim LoteProveedor2 As String = Me.Page.Request.QueryString.Get("LoteProveedor").Replace("|", "+").Replace("[", "&")
+        Dim LoteFabricante2 As String = If(Me.Page.Request.QueryString.Get("LoteFabricante"), "").Replace("|", "+").Replace("[", "&")
+        Dim LoteProveedor2 As String = If(Me.Page.Request.QueryString.Get("LoteProveedor"), "").Replace("|", "+").Replace("[", "&")
         Dim FechaCaducidad2 As Date = IIf(IsDate(Me.Page.Request.QueryString.Get("FechaCaducidad")) = False, Nothing, Me.Page.Request.QueryString.Get("FechaCaducidad"))
 
         If txtIDArmado.Text <> Nothing Then
@@ -390,8 +390,8 @@ Public Class inv_CierreInventarioCiclicoDetRecepcionPartida
         Dim LoteFabricante As String = txtLoteFabricante.Text
         Dim LoteProveedor As String = txtLoteProveedor.Text
         Dim FechaCaducidad As String = IIf(txtFechaCaducidad.Text = "", Nothing, txtFechaCaducidad.Text)
-        Dim LoteFabricante2 As String = IIf(Me.Page.Request.QueryString.Get("LoteFabricante") = "" Or Me.Page.Request.QueryString.Get("LoteFabricante") = Nothing, Nothing, Me.Page.Request.QueryString.Get("LoteFabricante").Replace("|", "+").Replace("[", "&"))
-        Dim LoteProveedor2 As String = IIf(Me.Page.Request.QueryString.Get("LoteProveedor") = "" Or Me.Page.Request.QueryString.Get("LoteProveedor") = Nothing, Nothing, Me.Page.Request.QueryString.Get("LoteProveedor").Replace("|", "+").Replace("[", "&"))
+        Dim LoteFabricante2 As String = If(Me.Page.Request.QueryString.Get("LoteFabricante") = "" Or Me.Page.Request.QueryString.Get("LoteFabricante") = Nothing, Nothing, Me.Page.Request.QueryString.Get("LoteFabricante").Replace("|", "+").Replace("[", "&"))
+        Dim LoteProveedor2 As String = If(Me.Page.Request.QueryString.Get("LoteProveedor") = "" Or Me.Page.Request.QueryString.Get("LoteProveedor") = Nothing, Nothing, Me.Page.Request.QueryString.Get("LoteProveedor").Replace("|", "+").Replace("[", "&"))
         Dim FechaCaducidad2 As Date = IIf(IsDate(Me.Page.Request.QueryString.Get("FechaCaducidad")) = False, Nothing, Me.Page.Request.QueryString.Get("FechaCaducidad"))
 
 
@@ -603,7 +603,7 @@ Public Class inv_CierreInventarioCiclicoDetRecepcionPartida
                     If esSupervisor = "NO" Then 'si no es supervisor
                         cargaMes = DatePart(DateInterval.Month, CDate(txtFechaFactura.Text.Trim))
 
-                        If actualMes = cargaMes Then
+                        If actualMes = cargaMes And DatePart(DateInterval.Year, today) = DatePart(DateInterval.Year, CDate(txtFechaFactura.Text.Trim)) Then
                             bValidaFechaFactura = True
                         Else
                             bValidaFechaFactura = False
