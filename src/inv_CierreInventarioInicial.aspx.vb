@@ -66,7 +66,7 @@ Public Class inv_CierreInventarioInicial
             InventarioInicial.CampoOrdena = CStr(ViewState("CampoOrdena"))
             InventarioInicial.TipoOrdena = CStr(ViewState("TipoOrdena"))
         End If
-        Dim ds As DataSet = InventarioInicial.Selecciona(InventarioInicial_Class.OpcionConsulta.CierreInventarioConteoUno)
+        Dim ds As DataSet = InventarioInicial.Selecciona(InventarioInicial_Class.OpcionConsulta.CierreInventario)
         If InventarioInicial.Err Then
             Common_Class.DisplayError(Me, InventarioInicial.ErrorStr)
         Else
