@@ -321,12 +321,13 @@ Partial Public Class inv_DetalleUbicacion
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
         txtNombreCompania.Text = Compania_Class.readIndex(CLng(txtIDCompania.Text))
         txtIDEstadoInventario.Text = Me.Page.Request.QueryString.Get("IDEstadoInventario")
-        If txtIDEstadoInventario.Text <> Nothing And CDbl(txtIDEstadoInventario.Text) > 0 Then
+        If txtIDEstadoInventario.Text <> Nothing AndAlso CDbl(txtIDEstadoInventario.Text) > 0 Then
             txtNombreEstadoInventario.Text = EntidadC_Class.readIndex(CInt(txtIDEstadoInventario.Text), EntidadC_Class.Entidad.EstadoInventario)
-        ElseIf txtIDEstadoInventario.Text <> Nothing And CDbl(txtIDEstadoInventario.Text) = 0 Then
+        ElseIf txtIDEstadoInventario.Text <> Nothing AndAlso CDbl(txtIDEstadoInventario.Text) = 0 Then
             txtNombreEstadoInventario.Text = "Todos los estados"
         Else
             txtNombreEstadoInventario.Text = "Sin contar"
+            If txtIDEstadoInventario.Text = Nothing Then txtIDEstadoInventario.Text = CStr(CInt(EstadoInventario.SinContar))
         End If
         txtListaEstadoInventario.Text = ObtieneListaEstadoInventario(CInt(txtIDEstadoInventario.Text))
     End Sub
