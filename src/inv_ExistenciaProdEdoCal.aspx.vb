@@ -416,6 +416,9 @@ Public Class inv_ExistenciaProdEdoCal
 
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
         Dim InventarioBodega As New InventarioBodega_Class
+        FiltroInventario(InventarioBodega)
+        FiltroAsignado(InventarioBodega)
+        FiltroDisponible(InventarioBodega)
 
         ' Grid sort expressions are translated to the table alias used by the query that the
         ' current view and option select. That query is chosen in FiltroIngresadosAlgunaVez or
@@ -497,7 +500,7 @@ Public Class inv_ExistenciaProdEdoCal
         ' text is replaced before it is summed, so the figure displayed and the figure totalled
         ' always agree.
         If e.Item.Cells.Item(6).Text <> "&nbsp;" Then
-            If CInt(e.Item.Cells.Item(6).Text) < 0 Then
+            If CDbl(e.Item.Cells.Item(6).Text) < 0 Then
                 e.Item.Cells.Item(6).Text = 0
             End If
             ' The running total is kept as text in the textbox and parsed back for each row. Both
@@ -506,13 +509,13 @@ Public Class inv_ExistenciaProdEdoCal
             Me.txtTotalInventario.Text = Math.Round(CDbl(Me.txtTotalInventario.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells.Item(6).Text), nDECIMALES)
         End If
         If e.Item.Cells.Item(7).Text <> "&nbsp;" Then
-            If CInt(e.Item.Cells.Item(7).Text) < 0 Then
+            If CDbl(e.Item.Cells.Item(7).Text) < 0 Then
                 e.Item.Cells.Item(7).Text = 0
             End If
             Me.txtTotalAsignado.Text = Math.Round(CDbl(Me.txtTotalAsignado.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells.Item(7).Text), nDECIMALES)
         End If
         If e.Item.Cells.Item(8).Text <> "&nbsp;" Then
-            If CInt(e.Item.Cells.Item(8).Text) < 0 Then
+            If CDbl(e.Item.Cells.Item(8).Text) < 0 Then
                 e.Item.Cells.Item(8).Text = 0
             End If
             Me.txtTotalDisponible.Text = Math.Round(CDbl(Me.txtTotalDisponible.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells.Item(8).Text), nDECIMALES)

@@ -111,6 +111,22 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
+    ' INV-07 inv_ExistenciaProdEdoCal: with "with available" chosen first, sorting by state still leaves
+    ' the Q state (nothing available) out.
+    <Fact>
+    Public Sub ExistenciasConDisponibleSeOrdenaSinPerderElFiltro()
+        If EnOtroDominio() Then Return
+        ConTarima(Existencia("Q", 8, 4), "", Sub(DB, N)
+            N.Abre("/LORSANIX/Inventario/inv_ExistenciaProdEdoCal.aspx")
+            N.Llena(N.Nombre("txtBodegaID"), "5200").Llena(N.Nombre("txtIDEstadoCalidad"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+            N.Llena(N.Nombre("rblOpcionDisponible"), "2").Evento(N.Nombre("rblOpcionDisponible") & "$1")
+            N.LigaDelGrid("IDEstadoCalidad")
+            Assert.Equal("", N.ErrorServidor)
+            Assert.Contains("Registros: 1", N.Texto)
+            Assert.DoesNotContain("Cuarentena", N.Texto)
+        End Sub)
+    End Sub
+
     ' Pallet IDConjunto of Cantidad pieces of product IDProducto in warehouse 5200, received with line
     ' IDDetalleIngreso of document T2DI1 Dias days ago (Recibo).
     Private Shared Function Recibida(ByVal IDConjunto As String, ByVal IDProducto As String, ByVal Cantidad As Integer, ByVal IDDetalleIngreso As Integer, ByVal Dias As Integer) As String
