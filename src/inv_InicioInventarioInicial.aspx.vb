@@ -46,7 +46,13 @@ Public Class inv_InicioInventarioInicial
         wobjClass = New Inventario_Class
 
         ' The warehouse ID is read from the text box again at click time.
-        wobjClass.IniciaInventarioInicial(CLng(txtIDBodega.Text))
+        Dim llngIDBodega As Long
+        If Not Long.TryParse(txtIDBodega.Text, llngIDBodega) Then
+            Common_Class.DisplayError(Me, "Capture un número de bodega válido")
+            wobjClass = Nothing
+            Exit Sub
+        End If
+        wobjClass.IniciaInventarioInicial(llngIDBodega)
 
         If Not wobjClass.Err Then
             Common_Class.DisplayMsg(Me, "Inicio de inventario inicial", "Inicialización de inventario inicial completado con exito")
