@@ -135,8 +135,10 @@ Partial Class inv_InventarioCiclicoH
                 Next
             Else
                 ' With no saved layout, every column position and header text is passed through
-                ' ConcatenaCadena with a comma separator. The result is added onto whatever the
-                ' text boxes already hold.
+                ' ConcatenaCadena with a comma separator. The text boxes are emptied first so the
+                ' lists are rebuilt on every refresh.
+                Me.txtPosiciones.Text = vbNullString
+                Me.txtNombreColumnas.Text = vbNullString
                 For Posicion = 0 To Me.DGDatos.Columns.Count - 1
                     Me.txtPosiciones.Text = ConcatenaCadena(Me.txtPosiciones.Text, CStr(Posicion), ",")
                     Me.txtNombreColumnas.Text = ConcatenaCadena(Me.txtNombreColumnas.Text, Me.DGDatos.Columns(Posicion).HeaderText.Trim, ",")
