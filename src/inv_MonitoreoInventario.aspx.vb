@@ -140,9 +140,9 @@ Public Class inv_MonitoreoInventario
     Private Sub Porcentaje()
         Dim Porcentaje, PorcentajeTotalUbicaciones1, PorcentajeTotalUbicaciones2, PorcentajeTotalUbicaciones3, PorcentajeTotalUbicaciones4, PorcentajeTotalUbicaciones5, PorcentajeTotalUbicaciones6 As Double
         Dim PorcentajeUbicacionesSC, PorcentajeTotalIC As Double
-        ' Only the location total is checked for zero. When it is zero, no percentage is
-        ' rewritten, the boxes keep their earlier text and the filter is not saved, because
-        ' EscribeValores is called only from here.
+        ' Only the location total is checked for zero. When it is zero, the percentage boxes
+        ' are cleared. The filter is saved in either case, because EscribeValores is called
+        ' only from here.
         If CDbl(txtTotalUbicaciones.Text) > 0 Then
             Porcentaje = 100
             ' Each stage share is its count over the filtered location total, rounded to two
@@ -167,8 +167,18 @@ Public Class inv_MonitoreoInventario
             txtPorcentajeUbicaciones6.Text = Math.Round(PorcentajeTotalUbicaciones6, 2) & "%"
             txtPorcentajeUbicacionesSC.Text = Math.Round(PorcentajeUbicacionesSC, 2) & "%"
             txtPorcentajeIC.Text = Math.Round(PorcentajeTotalIC, 2) & "%"
-            EscribeValores()
+        Else
+            txtPorcentajeUbicaciones.Text = Nothing
+            txtPorcentajeUbicaciones1.Text = Nothing
+            txtPorcentajeUbicaciones2.Text = Nothing
+            txtPorcentajeUbicaciones3.Text = Nothing
+            txtPorcentajeUbicaciones4.Text = Nothing
+            txtPorcentajeUbicaciones5.Text = Nothing
+            txtPorcentajeUbicaciones6.Text = Nothing
+            txtPorcentajeUbicacionesSC.Text = Nothing
+            txtPorcentajeIC.Text = Nothing
         End If
+        EscribeValores()
     End Sub
     ''' <summary>
     ''' Each count runs only if the one before it succeeded. On the first error its message is
@@ -400,7 +410,10 @@ Public Class inv_MonitoreoInventario
     ''' name from an earlier filter stays on screen.
     ''' </summary>
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
-        ' The warehouse box must not be empty here, because CLng throws on an empty string.
+        ' Without a warehouse nothing is loaded, because CLng throws on an empty string.
+        If txtIDBodega.Text = Nothing Then
+            Exit Sub
+        End If
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
         If txtIDNave.Text <> Nothing Then
             txtNombreNave.Text = Nave_Class.readIndex(CLng(txtIDBodega.Text), CLng(txtIDNave.Text))
@@ -428,8 +441,7 @@ Public Class inv_MonitoreoInventario
         Else
             LimpiaCoordenadas()
         End If
-        ' Recupera recomputes the counts and, through Porcentaje, saves this filter for the user
-        ' when any location matches.
+        ' Recupera recomputes the counts and, through Porcentaje, saves this filter for the user.
         Recupera()
     End Sub
 #End Region

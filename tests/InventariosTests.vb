@@ -254,6 +254,24 @@ Public Class InventariosTests
                   Assert.Contains("Registros: 2", N.Texto)
               End Sub)
     End Sub
+    ' INV-03: the monitor's Aplicar filtro with the warehouse box empty shows the page again; after
+    ' warehouse 6600 (its adjusted location, 100%), a filter that matches no location (nave 99) shows
+    ' 0 locations and no percentages.
+    <Fact>
+    Public Sub MonitoreoInventarioSinUbicacionesNoDejaPorcentajes()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("100%", N.Valor("txtPorcentajeUbicaciones"))
+                  N.Llena(N.Nombre("txtIDNave"), "99").Clic(N.Nombre("cmdAplicaFiltro"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Equal("0", N.Valor("txtTotalUbicaciones"))
+                  Assert.Equal("", N.Valor("txtPorcentajeUbicaciones"))
+              End Sub)
+    End Sub
     ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
     ' there: the close page's differences link shows them to be made into a pallet; its adjust link
     ' (a pop-up, accepted) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own,
