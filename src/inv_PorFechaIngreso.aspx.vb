@@ -32,14 +32,19 @@ Public Class inv_PorFechaIngreso
 
 #Region " Variables o Constantes Generales "
     ''' <summary>
-    ''' Fills each filter's name from its ID. Only the warehouse permission check can make this
-    ''' return False and show an error; an empty ID just clears its name.
+    ''' Fills each filter's name from its ID. A non-numeric ID or the warehouse permission check
+    ''' makes this return False and show an error; an empty ID just clears its name.
     ''' </summary>
     Private Function _RecuperaNombreDatos() As Boolean
         Dim sError As String
 
+        If Not (_IDValido(txtIDBodega.Text) AndAlso _IDValido(txtIDTipoProducto.Text) AndAlso _IDValido(txtIDDivisionProducto.Text) AndAlso _IDValido(txtIDGrupoProducto.Text) AndAlso _IDValido(txtIDFamiliaProducto.Text) AndAlso _IDValido(txtIDLineaVenta.Text)) Then
+            Common_Class.DisplayError(Me, "Los filtros por ID deben ser numéricos.", False)
+            Return False
+        End If
+
         ' In VB, comparing a string to Nothing treats Nothing as an empty string, so this is a
-        ' blank check. A non-numeric ID makes CLng or CInt throw.
+        ' blank check. Non-numeric IDs are rejected above, since CLng or CInt would throw.
         If Trim(txtIDBodega.Text) <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
             sError = General_Module.ValidaPermisoBodega(CLng(txtIDBodega.Text), CLng(Session.Item("Cia")), User.Identity.Name)
@@ -92,6 +97,11 @@ Public Class inv_PorFechaIngreso
             Return False
         End If
 
+    End Function
+
+    Private Function _IDValido(ByVal sTexto As String) As Boolean
+        Dim iValor As Integer
+        Return Trim(sTexto) = Nothing OrElse Integer.TryParse(Trim(sTexto), iValor)
     End Function
 
     ''' <summary>
@@ -209,7 +219,9 @@ Public Class inv_PorFechaIngreso
         End If
 
         ' The new AllowPaging setting takes effect only when the grid is bound again.
-        refreshGrid()
+        If _RecuperaNombreDatos() Then
+            refreshGrid()
+        End If
 
     End Sub
 
@@ -217,7 +229,9 @@ Public Class inv_PorFechaIngreso
 
         ' The new page index must be set before rebinding, or the old page is shown.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        If _RecuperaNombreDatos() Then
+            refreshGrid()
+        End If
 
     End Sub
 
