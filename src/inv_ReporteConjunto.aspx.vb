@@ -150,6 +150,7 @@ Public Class inv_ReporteConjunto
             txtNombreEstadoInventario.Text = EntidadC_Class.readIndex(CInt(txtIDEstadoInventario.Text), EntidadC_Class.Entidad.EstadoInventario)
         Else
             txtNombreEstadoInventario.Text = "Todos los estados"
+            If txtIDEstadoInventario.Text = Nothing Then txtIDEstadoInventario.Text = "0"
         End If
 
         ' Each count stage also lists its in-process state, so stage 2 gives "2,6". Ajustada (12)
