@@ -171,10 +171,11 @@ Public Class inv_ReporteUbicacion
         txtNombreCompania.Text = CType(Session("CiaDesc"), String)
 
         txtIDEstadoInventario.Text = Page.Request.QueryString.Get("IDEstadoInventario")
-        If Not txtIDEstadoInventario.Text = String.Empty Or txtIDEstadoInventario.Text > 0 Then
+        If Not txtIDEstadoInventario.Text = String.Empty AndAlso CInt(txtIDEstadoInventario.Text) > 0 Then
             txtNombreEstadoInventario.Text = EntidadC_Class.readIndex(txtIDEstadoInventario.Text, EntidadC_Class.Entidad.EstadoInventario)
         Else
             txtNombreEstadoInventario.Text = "Todos los estados"
+            If txtIDEstadoInventario.Text = String.Empty Then txtIDEstadoInventario.Text = "0"
         End If
 
         ' This builds the state filter for the query. Count N lists itself and its in-process
