@@ -70,6 +70,8 @@ Public Class kar_AutoKardex
             Else
                 ' With no saved layout for this user and page, every column index and header is
                 ' passed to ConcatenaCadena with "," so the configuration screen can list them.
+                txtPosiciones.Text = ""
+                txtNombreColumnas.Text = ""
                 For i = 0 To DGDatos.Columns.Count - 1
                     txtPosiciones.Text = General_Module.ConcatenaCadena(txtPosiciones.Text, CStr(i), ",")
                     txtNombreColumnas.Text = General_Module.ConcatenaCadena(txtNombreColumnas.Text, DGDatos.Columns(i).HeaderText.Trim, ",")
@@ -176,7 +178,8 @@ Public Class kar_AutoKardex
                 e.Item.Cells(1).Text = DGDatos.Items.Count.ToString
             ' Only plain rows reach this case; AlternatingItem rows fall through untouched.
             Case ListItemType.Item
-                Dim dblValue As Double = CDbl((e.Item.Cells(3).Text))
+                Dim dblValue As Double
+                If IsNumeric(e.Item.Cells(3).Text) Then dblValue = CDbl((e.Item.Cells(3).Text))
         End Select
     End Sub
 
