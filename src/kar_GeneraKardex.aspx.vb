@@ -59,6 +59,11 @@ Public Class kar_GeneraKardex : Inherits System.Web.UI.Page
         Dim dtFechaKardex As DataTable
 
         'Condiciones para la busqueda
+        If txtIDBodega.Text = vbNullString Then
+            _Err = 1
+            _ErrorStr = "Seleccione una bodega"
+            Exit Sub
+        End If
         oFechaKardex.IDBodega = CLng(txtIDBodega.Text)
         ' CLng throws if the session has no numeric company code.
         oFechaKardex.IDCompania = CLng(CStr(Session("Cia")))
@@ -73,9 +78,9 @@ Public Class kar_GeneraKardex : Inherits System.Web.UI.Page
             Dim dtFechaFinal As Date
 
             If dtFechaKardex.Rows.Count > 0 Then
-                ' Rows are sorted ascending, so row 0 is the period with the earliest
-                ' FechaInicial, and its FechaFinal becomes the suggested start.
-                dtFechaInicial = CDate(dtFechaKardex.Rows(0).Item("FechaFinal"))
+                ' Rows are sorted ascending, so the last row is the most recent period,
+                ' and its FechaFinal becomes the suggested start.
+                dtFechaInicial = CDate(dtFechaKardex.Rows(dtFechaKardex.Rows.Count - 1).Item("FechaFinal"))
                 dtFechaFinal = Date.Now
 
                 ' _Err is an Integer, so False stores 0, which is what cmdPeriodos tests for.
@@ -143,6 +148,9 @@ Public Class kar_GeneraKardex : Inherits System.Web.UI.Page
 
         If txtIDBodega.Text <> vbNullString Then
             txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
+        Else
+            Common_Class.DisplayError(Me, "Seleccione una bodega", False)
+            Exit Sub
         End If
 
         ' The start time is captured before CalculaKardex, so start and end bracket the whole

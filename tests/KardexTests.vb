@@ -141,6 +141,13 @@ Public Class KardexTests
             End Sub)
     End Sub
 
+    ' KAR-01: sin bodega, Periodos y Aceptar piden la bodega en vez de fallar.
+    <Fact>
+    Public Sub GeneraKardexSinBodegaPideLaBodega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioT3, LimpiaT3, "", Sub(DB) GeneraKardex("", "Seleccione una bodega"))
+    End Sub
+
     ' KAR-01: una bodega sin kardex por ingreso configurado no se genera: la página muestra qué falta y
     ' no escribe ningún renglón de kardex ni periodo.
     <Fact>
