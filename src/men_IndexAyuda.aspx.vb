@@ -202,9 +202,11 @@ Public Class men_IndexAyuda
                 txtIDSistemaPadre.Text = IDSistema
                 txtIDModuloPadre.Text = IDModulo
                 txtIDSubmoduloPadre.Text = IDSubmodulo
-                ' Each successful load goes one level deeper, e.g. a first load with NodoRaiz 0
-                ' leaves it at 1.
-                txtNodoRaiz.Text = CInt(txtNodoRaiz.Text) + 1
+                ' A successful load with bSubeNivel goes one level deeper, e.g. a first load with
+                ' NodoRaiz 0 leaves it at 1.
+                If bSubeNivel Then
+                    txtNodoRaiz.Text = CInt(txtNodoRaiz.Text) + 1
+                End If
             Else
                 ' On an empty result the parent fields and NodoRaiz stay as they were.
                 Call Common_Class.DisplayError(Me, "Falta información en la entidad Submodulo", False)
@@ -254,7 +256,7 @@ Public Class men_IndexAyuda
     Private Sub ImgModulo0_Click(sender As Object, e As System.Web.UI.ImageClickEventArgs) Handles ImgModulo0.Click
         ' The clicked row's system and module become the parent, and NodoRaiz is passed unchanged
         ' because the new request adds the level itself.
-        Response.Redirect("/LORSANIX/Menu/men_IndexAyuda.aspx?" & "IDSistema=" & txtIDSistema0.Text & "&IDModulo=" & txtIDModulo0.Text & "&IDSubmodulo=" & txtIDSubmodulo0.Text & "&NodoRaiz=" & txtNodoRaiz.Text & "&IDSistemaPadre=" & txtIDSistema.Text & "&IDModuloPadre=" & txtIDModulo.Text & "&IDSubmoduloPadre=" & txtIDSubmodulo0.Text)
+        Response.Redirect("/LORSANIX/Menu/men_IndexAyuda.aspx?" & "IDSistema=" & txtIDSistema0.Text & "&IDModulo=" & txtIDModulo0.Text & "&IDSubmodulo=" & txtIDSubmodulo0.Text & "&NodoRaiz=" & txtNodoRaiz.Text & "&IDSistemaPadre=" & txtIDSistema0.Text & "&IDModuloPadre=" & txtIDModulo0.Text & "&IDSubmoduloPadre=" & txtIDSubmodulo0.Text)
     End Sub
 
     Private Sub ImgRegresar_Click(sender As Object, e As System.Web.UI.ImageClickEventArgs) Handles ImgRegresar.Click
@@ -266,8 +268,8 @@ Public Class men_IndexAyuda
         If (bel_reg) Then
             Response.Redirect("/LORSANIX/Menu/IndexAyuda.aspx")
         Else
-            ' Reloads from the stored parent fields, and Submodulo adds 1 to NodoRaiz again, e.g.
-            ' 2 becomes 1 here and 2 after the reload.
+            ' Reloads from the stored parent fields without raising NodoRaiz, e.g. 2 becomes 1
+            ' here and stays 1 after the reload.
             Call Submodulo(False)
         End If
     End Sub
