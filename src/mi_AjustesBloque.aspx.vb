@@ -370,6 +370,7 @@ Public Class mi_AjustesBloque
         Dim X As Long
         Dim XUb As Long
         Dim Limit As Long
+        Dim sIDDocumento As String
 
         sIDUsuario = User.Identity.Name
         nIDRolUsuario = CInt(Session("Rol"))
@@ -389,9 +390,11 @@ Public Class mi_AjustesBloque
                 ' observation. The adjustment type, quantity, motive and cost fields on the form
                 ' are not used here.
                 AjusteClass.AjustaConjunto(sIDConjunto, sIDUsuario, 6, 1, Ajuste_Class.TipoDeAjuste.AjusteACero, 0.0, nIDRolUsuario, "Ajuste para inventario inicial.", Nothing, Nothing)
+                If AjusteClass.Err = True Then Exit For
                 ' Each pallet's document is sent on before the next row is processed, so one
                 ' pallet's retries delay all the pallets after it.
                 Me.Interfaz(AjusteClass.IDDocumentoMovimientoInterno)
+                sIDDocumento = AjusteClass.IDDocumentoMovimientoInterno
                 AjusteClass = Nothing
                 ' A new instance per pallet, so each adjustment starts without state left over
                 ' from the previous one.
@@ -404,8 +407,7 @@ Public Class mi_AjustesBloque
             ' Resets the confirmation flag so the next postback does not run the adjustment again
             ' through Page_Load.
             txtConfirma.Text = "NO"
-            Me.Interfaz(AjusteClass.IDDocumentoMovimientoInterno)
-            Common_Class.DisplayMsg(Me, "Ajuste de pallet", "Ajuste completado con exito con el documento interno: " & AjusteClass.IDDocumentoMovimientoInterno, False)
+            Common_Class.DisplayMsg(Me, "Ajuste de pallet", "Ajuste completado con exito con el documento interno: " & sIDDocumento, False)
         Else
             Common_Class.DisplayError(Me, AjusteClass.ErrorStr, False)
         End If
@@ -555,6 +557,8 @@ Public Class mi_AjustesBloque
                     Else
                         ValidaUnidadProducto = True
                     End If
+                Else
+                    Common_Class.DisplayError(Me, CriterioSurtidoClass.ErrorStr, False)
                 End If
             Else
                 Common_Class.DisplayError(Me, ConjuntoClass.ErrorStr, False)
