@@ -440,6 +440,9 @@ Public Class mi_AjustesProducto
                 End If
             Next
         End If
+        If Interfaz.Err Then
+            Common_Class.DisplayError(Me, Interfaz.ErrorStr)
+        End If
         Interfaz = Nothing
     End Sub
 
@@ -527,6 +530,13 @@ Public Class mi_AjustesProducto
                     End With
                     lngIndx = lngIndx + 1
                 End While
+                If blnOK = True And Math.Round(dblCantidadResidual_WIP, nDECIMALES) > 0 Then
+                    blnOK = False
+                    strMsg = "No se puede ajustar el IDProducto,IDBodega,IDCompania,IDEstadoCalidad "
+                    strMsg = strMsg & IDProducto & "," & IDBodega.ToString & "," & IDCompania.ToString & "," & IDEstadoCalidad & ". "
+                    strMsg = strMsg & "La cantidad a ajustar excede la cantidad disponible en los pallets"
+                    Common_Class.DisplayError(Me, strMsg)
+                End If
             Else
                 blnOK = False
                 strMsg = "No se puede ajustar el IDProducto,IDBodega,IDCompania,IDEstadoCalidad "
@@ -583,24 +593,32 @@ Public Class mi_AjustesProducto
         strInicioTransaccion = "NO"
         strFinTransaccion = "NO"
 
-        strError = ValidaPermisoBodega(txtBodegaID.Text, CLng(Session("Cia")), User.Identity.Name)
-        If strError <> Nothing Then
-            Common_Class.DisplayError(Me, strError)
-            Exit Sub
-        End If
-
         lngTotalProductos = CLng(DGDatos1.Items.Count)
+        ' Each selected row is adjusted in its own warehouse, so the permission is checked for each.
+        For lngIndx = 0 To lngTotalProductos - 1
+            strError = ValidaPermisoBodega(CLng(DGDatos1.Items(lngIndx).Cells(0).Text), CLng(Session("Cia")), User.Identity.Name)
+            If strError <> Nothing Then
+                Common_Class.DisplayError(Me, strError)
+                Exit Sub
+            End If
+        Next
+
         lngIndx = 0
-        lngBodega = Trim(txtBodegaID.Text)
         lngIDCompania = CLng(Session("Cia"))
         TransaccionDB = TipoTransaccionDB("strConnSQL")
         While lngIndx < lngTotalProductos And blnTransaccionOK = True
+            lngBodega = CLng(DGDatos1.Items(lngIndx).Cells(0).Text)
             strIndProducto = DGDatos1.Items(lngIndx).Cells(2).Text
             strIDEstadoCalidad = DGDatos1.Items(lngIndx).Cells(4).Text
-            strCantidadAAjustar = CStr(CDbl(CType(DGDatos1.Items(lngIndx).Cells(9).Controls(1), TextBox).Text))
-            blnTransaccionOK = AjustaProducto(lngBodega, lngIDCompania, strIndProducto, _
-                        strIDEstadoCalidad, CDbl(strCantidadAAjustar), strIDDocumentoMovimientoInterno, _
-                        strInicioTransaccion, strFinTransaccion, TransaccionDB)
+            strCantidadAAjustar = CType(DGDatos1.Items(lngIndx).Cells(9).Controls(1), TextBox).Text
+            If IsNumeric(strCantidadAAjustar) Then
+                blnTransaccionOK = AjustaProducto(lngBodega, lngIDCompania, strIndProducto, _
+                            strIDEstadoCalidad, CDbl(strCantidadAAjustar), strIDDocumentoMovimientoInterno, _
+                            strInicioTransaccion, strFinTransaccion, TransaccionDB)
+            Else
+                blnTransaccionOK = False
+                Common_Class.DisplayError(Me, "Cantidad a ajustar no valida para el IDProducto " & strIndProducto)
+            End If
             lngIndx = lngIndx + 1
         End While
         If blnTransaccionOK = True Then

@@ -356,6 +356,27 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
+    ' MOV-01 mi_AjustesProducto: product S7P1 picked on warehouse 6400 is adjusted in its own warehouse
+    ' with the warehouse box emptied after; 7 pieces off its 6 are refused and nothing is kept, 2 off
+    ' leave pallet S7T1 with 4.
+    <Fact>
+    Public Sub AjustePorProductoEnLaBodegaDelProducto()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraMotivoAjuste), Datos(MotivoAjuste),
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu(Menu, "Ajustes por producto")
+                N.Llena(N.Nombre("txtBodegaID"), "6400").Clic(N.Nombre("cmdAplicaFiltro"))
+                N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdSelecciona"))
+                N.Llena(N.Nombre("txtBodegaID"), "").Llena(N.Nombre("ddlClaseMotivoAjuste"), "1").Llena(N.Nombre("txtIDMotivoAjuste"), "6400")
+                For Each Caso As String() In {New String() {"7", "excede la cantidad disponible", "6"}, New String() {"2", "Ajuste completado con exito", "4"}}
+                    N.Llena(N.Nombre("txtCantidadAjustar"), Caso(0)).Clic(N.Nombre("cmdAjustar"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains(Caso(1), N.Html)
+                    Assert.Equal(Caso(2), DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'S7T1'"))
+                Next
+            End Sub)
+    End Sub
+
     ' MOV-01 mi_Ajustes: a quantity that is not a number, or more pieces off than the pallet holds, are
     ' refused, and so is Ajustar with no pallet ticked; the pallet keeps its 6 pieces.
     <Fact>
