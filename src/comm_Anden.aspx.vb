@@ -78,7 +78,7 @@ Public Class comm_Anden
 
         Select Case _CampoOrdena
             Case "IDAnden"
-                objAgen.CampoOrdena = "A.IDBodega"
+                objAgen.CampoOrdena = "A.IDAnden"
             Case "Nombre"
                 objAgen.CampoOrdena = "A.Nombre"
             Case Else
