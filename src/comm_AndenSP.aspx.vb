@@ -94,7 +94,7 @@ Public Class comm_AndenSP
 
         Select Case _CampoOrdena
             Case "IDAnden"
-                objAgen.CampoOrdena = "A.IDBodega"
+                objAgen.CampoOrdena = "A.IDAnden"
             Case "Nombre"
                 objAgen.CampoOrdena = "A.Nombre"
             Case Else
