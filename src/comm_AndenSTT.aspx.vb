@@ -86,7 +86,7 @@ Partial Public Class comm_AndenSTT
         Dim o As New Anden_Class
         Select Case _CampoOrdena
             Case "IDAnden"
-                o.CampoOrdena = "A.IDBodega"
+                o.CampoOrdena = "A.IDAnden"
             Case "Nombre"
                 o.CampoOrdena = "A.Nombre"
             Case Else
