@@ -225,10 +225,20 @@ Partial Public Class comm_CajonCTT
         LlenaComboBodega()
         LlenaComboAreaCajon()
 
+        'posiciona el combo
+        If Page.Request.QueryString.Get("IDAreaCajon") <> Nothing Then
+            Me.ddlAreaCajon.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlAreaCajon, CStr(CLng(Page.Request.QueryString.Get("IDAreaCajon"))))
+        End If
+
         ' Aisles and sides are loaded only when the level above has a selection. This avoids CInt
         ' on an empty value.
         If Me.ddlAreaCajon.SelectedValue <> Nothing Then
             LlenaComboPasilloCajon()
+        End If
+
+        If Page.Request.QueryString.Get("IDPasilloCajon") <> Nothing Then
+            ' The aisle id is text, so it is only trimmed instead of converted to a number.
+            Me.ddlPasilloCajon.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlPasilloCajon, Trim(Page.Request.QueryString.Get("IDPasilloCajon")))
         End If
 
         If Me.ddlPasilloCajon.SelectedValue <> Nothing Then
@@ -241,18 +251,8 @@ Partial Public Class comm_CajonCTT
             Common_Class.BuscaEnCombo(Me.ddlBodega, CStr(CLng(Page.Request.QueryString.Get("IDBodega"))))
         End If
 
-        'posiciona el combo
-        If Page.Request.QueryString.Get("IDAreaCajon") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlAreaCajon, CStr(CLng(Page.Request.QueryString.Get("IDAreaCajon"))))
-        End If
-
-        If Page.Request.QueryString.Get("IDPasilloCajon") <> Nothing Then
-            ' The aisle id is text, so it is only trimmed instead of converted to a number.
-            Common_Class.BuscaEnCombo(Me.ddlPasilloCajon, Trim(Page.Request.QueryString.Get("IDPasilloCajon")))
-        End If
-
         If Page.Request.QueryString.Get("IDLadoCajon") <> Nothing Then
-            Common_Class.BuscaEnCombo(Me.ddlLadoCajon, CStr(CLng(Page.Request.QueryString.Get("IDLadoCajon"))))
+            Me.ddlLadoCajon.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlLadoCajon, CStr(CLng(Page.Request.QueryString.Get("IDLadoCajon"))))
         End If
 
     End Sub
@@ -288,11 +288,19 @@ Partial Public Class comm_CajonCTT
 
     Private Sub ddlBodega_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlBodega.SelectedIndexChanged
 
-        ' A new warehouse invalidates every lower level, so all three combos are reloaded before
-        ' the grid.
+        ' A new warehouse invalidates every lower level, so the area combo is reloaded and the aisle
+        ' and side combos are reloaded or emptied before the grid.
         LlenaComboAreaCajon()
-        LlenaComboPasilloCajon()
-        LlenaComboLadoCajon()
+        If Me.ddlAreaCajon.SelectedValue <> Nothing Then
+            LlenaComboPasilloCajon()
+        Else
+            ddlPasilloCajon.Items.Clear()
+        End If
+        If Me.ddlPasilloCajon.SelectedValue <> Nothing Then
+            LlenaComboLadoCajon()
+        Else
+            ddlLadoCajon.Items.Clear()
+        End If
 
         refreshGrid()
 
