@@ -272,7 +272,7 @@ Partial Public Class comm_CajonCTT
         refreshGrid()
     End Sub
 
-    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs)
+    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
         refreshGrid(e.SortExpression)
     End Sub
 
@@ -306,7 +306,7 @@ Partial Public Class comm_CajonCTT
 
     End Sub
 
-    Private Sub ddlAreaCajon_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ddlAreaCajon_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlAreaCajon.SelectedIndexChanged
 
         LlenaComboPasilloCajon()
         LlenaComboLadoCajon()
@@ -315,7 +315,7 @@ Partial Public Class comm_CajonCTT
 
     End Sub
 
-    Private Sub ddlPasilloCajon_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ddlPasilloCajon_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlPasilloCajon.SelectedIndexChanged
 
         LlenaComboLadoCajon()
 
@@ -323,7 +323,7 @@ Partial Public Class comm_CajonCTT
 
     End Sub
 
-    Private Sub ddlLadoCajon_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ddlLadoCajon_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlLadoCajon.SelectedIndexChanged
 
         refreshGrid()
 
