@@ -209,7 +209,7 @@ Public Class emb_SurtidoPorEstacion
                 Next
             End If
             If Banderita Then
-                If CDbl(rblOpcion.SelectedValue) = 1 AndAlso _
+                If CDbl(rblOpcion.SelectedValue) = 0 AndAlso _
                 txtListaEstaciones.Text = Nothing AndAlso _
                 Not chkEstacion.Checked Then
                     chkEstacion.Checked = True
