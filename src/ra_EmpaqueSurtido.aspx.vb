@@ -476,7 +476,7 @@ Partial Class ra_EmpaqueSurtido
             'Esto por si el producto ya no esta en la etiqueta, le pasemos cantidad mayO
             If _CantidadTotal >= Cantidad Then
                 _str = "  SELECT RS.*,CS.CONFIRMAPRODUCTOEMPAQUE FROM REGISTROSURTIDO RS(NOLOCK)"
-                _str += "     INNER JOIN DOCUMENTOSALIDA DS(NOLOCK)ON DS.IDDOCUMENTOSALIDA=RS.IDDOCUMENTOSALIDA AND RS.IDCOMPANIA=RS.IDCOMPANIA"
+                _str += "     INNER JOIN DOCUMENTOSALIDA DS(NOLOCK)ON DS.IDDOCUMENTOSALIDA=RS.IDDOCUMENTOSALIDA AND DS.IDCOMPANIA=RS.IDCOMPANIA"
                 _str += "     INNER JOIN CONFIGURACIONSURTIDO CS(NOLOCK)ON CS.IDBODEGA=DS.IDBODEGA AND CS.IDCOMPANIA=DS.IDCOMPANIA AND CS.IDTIPOSALIDA=DS.IDTIPOSALIDA"
                 _str += " WHERE RS.ETIQUETAMAESTRA='" & SqlTexto(objVariables.ObtieneValor(User.Identity.Name, "EtiquetaMaestra")) & "'"
                 _str += "     AND RS.IDESTADOREGISTROSURTIDO=2 AND RS.IDPRODUCTO='" & SqlTexto(IDProducto) & "' AND RS.IDDOCUMENTOSALIDA='" & SqlTexto(objVariables.ObtieneValor(User.Identity.Name, "IDDocumentoSalida")) & "'"
