@@ -367,7 +367,7 @@ Partial Public Class ra_EmpaqueSurtido2
         If CantidadTotal > 0 Then
             If CantidadTotal >= Cantidad Then
                 sSQL = "  SELECT RS.*,CS.CONFIRMAPRODUCTOEMPAQUE FROM REGISTROSURTIDO RS(NOLOCK)"
-                sSQL &= "     INNER JOIN DOCUMENTOSALIDA DS(NOLOCK)ON DS.IDDOCUMENTOSALIDA=RS.IDDOCUMENTOSALIDA AND RS.IDCOMPANIA=RS.IDCOMPANIA"
+                sSQL &= "     INNER JOIN DOCUMENTOSALIDA DS(NOLOCK)ON DS.IDDOCUMENTOSALIDA=RS.IDDOCUMENTOSALIDA AND DS.IDCOMPANIA=RS.IDCOMPANIA"
                 sSQL &= "     INNER JOIN CONFIGURACIONSURTIDO CS(NOLOCK)ON CS.IDBODEGA=DS.IDBODEGA AND CS.IDCOMPANIA=DS.IDCOMPANIA AND CS.IDTIPOSALIDA=DS.IDTIPOSALIDA"
                 sSQL &= " WHERE RS.ETIQUETAMAESTRA IN ('" & _EscapaSQL(_VariablesRF.ObtieneValor(User.Identity.Name, "EtiquetaMaestraMultiple")).Replace(",", "','") & "' )"
                 sSQL &= "     AND RS.IDESTADOREGISTROSURTIDO=2 AND RS.IDPRODUCTO='" & _EscapaSQL(IDProducto) & "' AND RS.IDDOCUMENTOSALIDA='" & _EscapaSQL(_VariablesRF.ObtieneValor(User.Identity.Name, "IDDocumentoSalida")) & "'"
