@@ -34,8 +34,8 @@ Public Class ent_ReporteAcuseReciboXDocto
 
         ovdsReporte = oReporte.Selecciona(VistaReporte_Class.TipoConsulta.PorUsuarioReporte)
 
-        ' Runs after DataBind, so each user's saved visibility is applied to the columns of the
-        ' bound grid.
+        ' Runs before DataBind, so each user's saved visibility is set on the columns before the
+        ' grid binds.
         If Not oReporte.Err Then
             '	Se obtiene la información
             otblReporte = ovdsReporte.Tables(0)
@@ -109,10 +109,9 @@ Public Class ent_ReporteAcuseReciboXDocto
             Common_Class.DisplayError(Me, ods.ErrorStr, False)
         Else
             cmdConfiguracion.Disabled = False
+            VistaReporte()
             DGDatos.DataSource = ovds
             DGDatos.DataBind()
-
-            VistaReporte()
         End If
 
         lblTimeStamp.Text = Now.ToString
@@ -346,7 +345,7 @@ Public Class ent_ReporteAcuseReciboXDocto
             Case Web.UI.WebControls.ListItemType.Footer
                 e.Item.Cells(5).Text = "Registros: " & DGDatos.Items.Count.ToString
                 ' The "Total: " label is shown only when at least one total column is visible.
-                If e.Item.Cells(9).Visible Or e.Item.Cells(10).Visible Or e.Item.Cells(11).Visible Or e.Item.Cells(12).Visible Or e.Item.Cells(13).Visible Or e.Item.Cells(14).Visible Then
+                If DGDatos.Columns(9).Visible Or DGDatos.Columns(10).Visible Or DGDatos.Columns(11).Visible Or DGDatos.Columns(12).Visible Or DGDatos.Columns(13).Visible Or DGDatos.Columns(14).Visible Then
                     e.Item.Cells(6).Text = "Total: "
                 End If
                 e.Item.Cells(9).Text = System.Math.Round(CDbl(txtTotalCantidadImportada.Text), nDECIMALES)
