@@ -126,6 +126,10 @@ Public Class ent_ReimpresionConjunto
         ViewState("CampoOrdena") = objConjunto.CampoOrdena
         ViewState("TipoOrdena") = objConjunto.TipoOrdena
 
+        If txtIDBodega.Text <> Nothing Then
+            objConjunto.IDBodega = Trim(txtIDBodega.Text)
+        End If
+
         If txtIDConjunto.Text <> Nothing Then
             objConjunto.IDConjunto = Replace(Replace(txtIDConjunto.Text.Trim(), " ", ""), ",", "','")
         End If
@@ -150,6 +154,17 @@ Public Class ent_ReimpresionConjunto
         End If
 
         objConjunto.IDCompania = CLng(txtIDCompania.Text)
+
+        If txtLoteProveedor.Text <> Nothing Then
+            objConjunto.LoteProveedor = Trim(txtLoteProveedor.Text)
+        End If
+
+        If txtLoteFabricante.Text <> Nothing Then
+            objConjunto.LoteFabricante = Trim(txtLoteFabricante.Text)
+        End If
+        If txtIDEstadoCalidad.Text <> Nothing Then
+            objConjunto.IDEstadoCalidad = txtIDEstadoCalidad.Text
+        End If
 
         ds = objConjunto.SeleccionaBuscaGeneral2(False)
 
@@ -292,7 +307,7 @@ Public Class ent_ReimpresionConjunto
 
             txtIDProducto.Text = Page.Request.QueryString.Get("IDProducto")
 
-            If txtIDBodega.Text <> Nothing Then
+            If txtIDProducto.Text <> Nothing Then
                 txtNombreProducto.Text = Producto_Class.readIndex(txtIDCompania.Text, txtIDProducto.Text.Trim)
             End If
 
@@ -456,6 +471,7 @@ Public Class ent_ReimpresionConjunto
                 'Tomando tipo pallet
                 If (activeLot <> _IDDocumentoIngreso) Then
                     _Respuesta = DoctoIngreso(_IDDocumentoIngreso, _IDTipoIngreso)
+                    If Not _Respuesta Then Exit For
 
                     idconjuntos += "," & _IDConjunto
                     bultos += 1
@@ -579,8 +595,10 @@ Public Class ent_ReimpresionConjunto
                 If contador > 0 Then
                     _Respuesta = GeneraArchivo(_Extension, _CadenaEtiqueta, 1)
                 End If
-                Recupera()
-                Common_Class.DisplayMsg(Me, "Impresion de pallets", "Impresión completada con exito. Numero de etiquetas generadas: " & numeroEtiquetas.ToString, False)
+                If _Respuesta Then
+                    Recupera()
+                    Common_Class.DisplayMsg(Me, "Impresion de pallets", "Impresión completada con exito. Numero de etiquetas generadas: " & numeroEtiquetas.ToString, False)
+                End If
 
             End If
         Else
