@@ -1515,7 +1515,7 @@ Public Class ent_RecepcionPartida
                 If _Continua Then
                     If txtEsSupervisor.Text = "NO" Then
                         mesfac = DatePart(DateInterval.Month, CDate(txtFechaFactura.Text.Trim))
-                        If mesactual = mesfac Then
+                        If mesactual = mesfac AndAlso DatePart(DateInterval.Year, fecha) = DatePart(DateInterval.Year, CDate(txtFechaFactura.Text.Trim)) Then
                             _Continua = True
                         Else
                             _Continua = False
