@@ -273,7 +273,7 @@ Public Class ent_ReimpresionAcuseReciboRecepcion
 
     End Sub
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
-        If txtIDBodega.Text <> Nothing Then
+        If IsNumeric(txtIDBodega.Text) Then
             txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
             If ddlTipo.SelectedValue = Tipo.Vigente.ToString Then
                 If _CampoOrdena = Nothing Then
