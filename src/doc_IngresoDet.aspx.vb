@@ -835,8 +835,8 @@ Partial Class doc_IngresoDet
     End Sub
 
     Private Sub cmdNuevo_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNuevo.ServerClick
-        IniciaCamposGrid(TipoInicia.Agrega)
         resetCampos()
+        IniciaCamposGrid(TipoInicia.Agrega)
     End Sub
 
     Private Sub DGDatos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDatos.SelectedIndexChanged
