@@ -210,21 +210,21 @@ Partial Public Class doc_SalidaPalletXDestinoRemision
         End Try
     End Sub
     ''' <summary>
-    ''' Success is decided by TransaccionDB.Err after the commit attempt. On Err the message is
-    ''' shown and the transaction is rolled back.
+    ''' Success requires the commit to complete and TransaccionDB.Err to stay unset. On Err the
+    ''' message is shown and the transaction is rolled back.
     ''' </summary>
     Private Function Procesa(ByVal TransaccionDB As Object) As Boolean
         Dim RetVal As Object = False
         Try
             TransaccionDB.commit()
+            RetVal = True
         Catch ex As Exception
             Common_Class.DisplayError(Me, ex.Message)
         Finally
             If TransaccionDB.Err Then
                 Common_Class.DisplayError(Me, TransaccionDB.ErrorStr)
                 Me.Rollback(TransaccionDB)
-            Else
-                RetVal = True
+                RetVal = False
             End If
         End Try
         Return RetVal
@@ -278,8 +278,7 @@ Partial Public Class doc_SalidaPalletXDestinoRemision
         LiberacionEmbarque = Me.ObtieneAnden(IDAnden)
         If LiberacionEmbarque Then
             ' A Long compared with Nothing is compared with 0. When no free virtual dock is
-            ' counted, the release is skipped and the function still returns True, so the
-            ' unreleased shipment goes on to Procesa for commit.
+            ' counted, the release is skipped and False is returned.
             If IDAnden <> Nothing Then
                 Salida.LiberaEmbarque(_IDEmbarque, _IDDetalleEmbarque, bodega, IDAnden, _
                                       _InicioTransaccion, _FinTransaccion, _TransaccionDB, _
@@ -294,6 +293,8 @@ Partial Public Class doc_SalidaPalletXDestinoRemision
                     _FinTransaccion = "SI"
                     LiberacionEmbarque = True
                 End If
+            Else
+                LiberacionEmbarque = False
             End If
         End If
         Salida = Nothing
