@@ -128,13 +128,13 @@ Public Class doc_IngresoDocRecibido
                 oDatos.CampoOrdena = _CampoOrdena
         End Select
 
-        ' A second click on the same column sorts DESC and clears lblSort, so a third click sorts
-        ' ASC again. lblSort holds the last ascending column of either grid.
-        If (_CampoOrdena = lblSort.Text) Then
-            lblSort.Text = Nothing
+        ' A second click on the same column sorts DESC and clears the saved column, so a third
+        ' click sorts ASC again. ViewState("Sort1") holds the last ascending column of this grid.
+        If (_CampoOrdena = CStr(ViewState("Sort1"))) Then
+            ViewState("Sort1") = Nothing
             oDatos.TipoOrdena = "DESC"
         Else
-            lblSort.Text = _CampoOrdena
+            ViewState("Sort1") = _CampoOrdena
             oDatos.TipoOrdena = "ASC"
         End If
         ViewState("CampoOrdena1") = oDatos.CampoOrdena
@@ -196,7 +196,8 @@ Public Class doc_IngresoDocRecibido
         oDatos = Nothing
     End Sub
     ''' <summary>
-    ''' Same sort handling as refreshGrid1, but with the DI and DIR aliases of this grid's query.
+    ''' Same sort handling as refreshGrid1, but lblSort holds this grid's last ascending column and
+    ''' the DI and DIR aliases of this grid's query are used.
     ''' </summary>
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
         Dim oDatos As New DetalleIngresoRecibido_Class
