@@ -618,7 +618,7 @@ Partial Public Class doc_DoctoEntRecibido
                             e.Item.Cells(6).Text = "Total: "
                         End If
                     Case 5 ' Agrupa por producto
-                        e.Item.Cells(7).Text = "Registros: " & DGDatos.Items.Count.ToString
+                        e.Item.Cells(8).Text = "Registros: " & DGDatos.Items.Count.ToString
                         If e.Item.Cells(10).Visible Or _
                            e.Item.Cells(11).Visible Or _
                            e.Item.Cells(12).Visible Or _
