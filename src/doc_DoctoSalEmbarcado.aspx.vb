@@ -525,7 +525,7 @@ Public Class doc_DoctoSalEmbarcado
                         If e.Item.Cells(11).Visible Or e.Item.Cells(12).Visible Or e.Item.Cells(13).Visible Or e.Item.Cells(14).Visible Or e.Item.Cells(15).Visible Or e.Item.Cells(16).Visible Or e.Item.Cells(17).Visible Then e.Item.Cells(6).Text = "Total: "
                     Case Opcion.AgrupadoProducto
                         e.Item.Cells(7).Text = "Registros: " + DGDatos.Items.Count.ToString
-                        If e.Item.Cells(11).Visible Or e.Item.Cells(12).Visible Or e.Item.Cells(13).Visible Or e.Item.Cells(14).Visible Or e.Item.Cells(15).Visible Or e.Item.Cells(16).Visible Or e.Item.Cells(17).Visible Then e.Item.Cells(9).Text = "Total: "
+                        If e.Item.Cells(11).Visible Or e.Item.Cells(12).Visible Or e.Item.Cells(13).Visible Or e.Item.Cells(14).Visible Or e.Item.Cells(15).Visible Or e.Item.Cells(16).Visible Or e.Item.Cells(17).Visible Then e.Item.Cells(8).Text = "Total: "
                     Case Opcion.AgrupadoOrigenProducto
                         e.Item.Cells(3).Text = "Registros: " + DGDatos.Items.Count.ToString
                         If e.Item.Cells(11).Visible Or e.Item.Cells(12).Visible Or e.Item.Cells(13).Visible Or e.Item.Cells(14).Visible Or e.Item.Cells(15).Visible Or e.Item.Cells(16).Visible Or e.Item.Cells(17).Visible Then e.Item.Cells(4).Text = "Total: "
