@@ -110,22 +110,22 @@ Public Class inv_InventarioBodega
     ''' </summary>
     Private Sub CeldaGrid(ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
 
-        ' The DataGrid renders an empty or null value as "&nbsp;", which CInt cannot convert, so
+        ' The DataGrid renders an empty or null value as "&nbsp;", which CDbl cannot convert, so
         ' that text is skipped. Columns 11 to 13 depend on the column order declared in the grid.
         If e.Item.Cells(11).Text <> "&nbsp;" Then
-            If CInt(e.Item.Cells(11).Text) < 0 Then
+            If CDbl(e.Item.Cells(11).Text) < 0 Then
                 e.Item.Cells(11).Text = 0
             End If
         End If
 
         If e.Item.Cells(12).Text <> "&nbsp;" Then
-            If CInt(e.Item.Cells(12).Text) < 0 Then
+            If CDbl(e.Item.Cells(12).Text) < 0 Then
                 e.Item.Cells(12).Text = 0
             End If
         End If
 
         If e.Item.Cells(13).Text <> "&nbsp;" Then
-            If CInt(e.Item.Cells(13).Text) < 0 Then
+            If CDbl(e.Item.Cells(13).Text) < 0 Then
                 e.Item.Cells(13).Text = 0
             End If
         End If
