@@ -332,12 +332,13 @@ Public Class inv_DetalleConjunto
 
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
         txtNombreCompania.Text = Compania_Class.readIndex(txtIDCompania.Text)
-        If txtIDEstadoInventario.Text <> Nothing And CDbl(txtIDEstadoInventario.Text) > 0 Then
+        If txtIDEstadoInventario.Text <> Nothing AndAlso CDbl(txtIDEstadoInventario.Text) > 0 Then
             txtNombreEstadoInventario.Text = EntidadC_Class.readIndex(CInt(txtIDEstadoInventario.Text), EntidadC_Class.Entidad.EstadoInventario)
-        ElseIf txtIDEstadoInventario.Text <> Nothing And CDbl(txtIDEstadoInventario.Text) = 0 Then
+        ElseIf txtIDEstadoInventario.Text <> Nothing AndAlso CDbl(txtIDEstadoInventario.Text) = 0 Then
             txtNombreEstadoInventario.Text = "Todos los estados"
         Else
             txtNombreEstadoInventario.Text = "Sin contar"
+            If txtIDEstadoInventario.Text = Nothing Then txtIDEstadoInventario.Text = "-1"
         End If
 
         ' Builds the comma-separated state filter. For example, SegundoConteo gives "2,6",
