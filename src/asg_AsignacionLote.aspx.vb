@@ -62,7 +62,12 @@ Public Class asg_AsignacionLote
         Dim myDocumentoSalida As New DocumentoSalida_Class
         myDocumentoSalida.CampoOrdena = "DS.IDDocumentoSalida"
 
-        ' Requires a numeric warehouse ID in txtIDBodega, or CLng throws.
+        ' Without a numeric warehouse ID the grid is shown empty.
+        If Not IsNumeric(txtIDBodega.Text) Then
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+            Exit Sub
+        End If
         myDocumentoSalida.IDBodega = CLng(txtIDBodega.Text)
         myDocumentoSalida.IDCompania = CLng(Session("Cia"))
         myDocumentoSalida.IDUsuario = User.Identity.Name
