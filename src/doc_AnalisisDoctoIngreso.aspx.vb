@@ -275,7 +275,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(7).Text <> "&nbsp;" Then
 
             'Traspasa los valores a la instancia de Conjunto
-            Conjunto.IDCompania = CInt(CLng(txtIDCompania.Text))
+            If Not txtIDCompania.Text = Nothing Then Conjunto.IDCompania = CInt(CLng(txtIDCompania.Text))
             Conjunto.IDProducto = e.Item.Cells(7).Text
 
             'Procede a realizar la consulta

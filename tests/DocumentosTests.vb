@@ -370,6 +370,28 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
+    ' DOC-05 doc_AnalisisDoctoIngreso: with the company box left empty, the pallets in the warehouse
+    ' regroup by product.
+    <Fact>
+    Public Sub AnalisisSinCompaniaAgrupaPorProducto()
+        If EnOtroDominio() Then Return
+        ConDatos(Documento("S3DI05", 3, "2024-03-05") & Recibido("S3DI05", "2024-03-06") &
+                 " Insert Into Conjunto (IDConjunto, IDContenedor, IDBodega, IDCompania, IDProducto, IDEstadoCalidad, Cantidad, IDDocumentoIngreso, IDDetalleIngreso)" &
+                 " Values ('S3CJ01', 'S3CJ01', 1, 1, 'S3P01', 'A', 30, 'S3DI05', 1);" &
+                 " Insert Into InventarioBodega (IDBodega, IDCompania, IDProducto, IDTipoContenedor, IDEstadoCalidad, LoteInterno, CajaXConjunto, UnidadXCaja, Asignado, Inventario) Values (1, 1, 'S3P01', 1, 'A', 'S3L1', 1, 1, 0, 30)", Sub(DB, N)
+            Try
+                N.DesdeMenu("men_IndexManejoFisico", "Análisis de documento de ingreso")
+                N.Llena(N.Nombre("chkVisible8"), "on").Evento(N.Nombre("chkVisible8"))
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDCompania"), "").Llena(N.Nombre("txtIDOrigen"), "S3ORI").Clic(N.Nombre("cmdAplicaFiltroT"))
+                N.Llena(N.Nombre("rblOpcion8"), "5").Evento(N.Nombre("rblOpcion8") & "$4")
+                SinError(N)
+                Assert.True(Tabla(N, "DGDatos8").Contains("S3P01 Caja S3 1 0 1 0 1"), Tabla(N, "DGDatos8"))
+            Finally
+                DB.EjecutaQuery("Delete From InventarioBodega Where IDProducto = 'S3P01'")
+            End Try
+        End Sub)
+    End Sub
+
     Private Const LimpiaK4 As String = "Delete From DetalleIngreso Where IDDocumentoIngreso Like 'K4%'; Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'K4%';" &
         " Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'K4%'; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'K4%'"
 
