@@ -33,7 +33,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(9).Text <> "&nbsp;" Then
             txtTotalRecibidos.Text = Math.Round(CDbl(txtTotalRecibidos.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(9).Text), nDECIMALES)
         End If
-        If e.Item.Cells(6).Text <> "&nbsp;" Then
+        If e.Item.Cells(6).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(6).Text) <> 0 Then
             If e.Item.Cells(8).Text <> "&nbsp;" And e.Item.Cells(9).Text <> "&nbsp;" Then
                 ' The fill percentage is cells 8 and 9 together over cell 6, to two decimals; with
                 ' 30 and 120 over 200 it shows 75.
@@ -176,7 +176,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
             Me.txtTotalVolumen.Text = Math.Round(CDbl(Me.txtTotalVolumen.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(16).Text), nDECIMALES)
         End If
 
-        If e.Item.Cells(11).Text <> "&nbsp;" Then
+        If e.Item.Cells(11).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(11).Text) <> 0 Then
             If e.Item.Cells(13).Text <> "&nbsp;" Then
                 ' Cell 17 is cell 13 as a percentage of cell 11, to two decimals; with 20 and 80
                 ' it shows 25.
