@@ -49,8 +49,9 @@ Partial Public Class doc_AnalisisDoctoIngreso
             txtTotalVolumenS.Text = CType(Math.Round(CType(txtTotalVolumenS.Text, Double), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(16).Text), nDECIMALES), String)
         End If
         ' Cell 17 is cell 12 as a percent of cell 10, always rounded to 2 places whatever
-        ' nDECIMALES is. For example, 60 / 80 * 100 gives 75. A blank cell 10 or cell 12 yields 0.
-        If e.Item.Cells(10).Text <> "&nbsp;" Then
+        ' nDECIMALES is. For example, 60 / 80 * 100 gives 75. A blank or zero cell 10, or a blank
+        ' cell 12, yields 0.
+        If e.Item.Cells(10).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(10).Text) <> 0 Then
             If e.Item.Cells(12).Text <> "&nbsp;" Then
                 e.Item.Cells(17).Text = CStr(Math.Round(CDbl(e.Item.Cells(12).Text) / CDbl(e.Item.Cells(10).Text) * 100, 2))
             Else
