@@ -510,13 +510,12 @@ Partial Class doc_AnalisisDoctoIngreso
             If e.Item.Cells(12).Text <> "&nbsp;" Then txtTotalVolumenI.Text = Math.Round(CDbl(txtTotalVolumenI.Text), nDECIMALES) + Math.Round(CDbl(e.Item.Cells(12).Text), nDECIMALES)
 
             'Calcula Importe
-            If e.Item.Cells(9).Text <> "&nbsp;" Then
-                ' A missing delivered or declared quantity shows 0 rather than a percentage.
+            If e.Item.Cells(9).Text <> "&nbsp;" AndAlso CDbl(e.Item.Cells(9).Text) <> 0 Then
+                ' A missing delivered or declared quantity, or a declared quantity of zero, shows
+                ' 0 rather than a percentage.
                 If e.Item.Cells(10).Text <> "&nbsp;" Then
                     ' Delivered as a percentage of declared, to two places. For example, 150
-                    ' delivered of 200 declared gives 75. A declared quantity of zero gives
-                    ' Infinity, or NaN when delivered is also zero, and Math.Round returns these
-                    ' unchanged.
+                    ' delivered of 200 declared gives 75.
                     e.Item.Cells(13).Text = Math.Round(CDbl(e.Item.Cells(10).Text) / CDbl(e.Item.Cells(9).Text) * 100, 2)
                 Else
                     e.Item.Cells(13).Text = 0
