@@ -58,8 +58,11 @@ Public Class diag_ConjSurtidosEnAlmacen
             myConjunto.TipoOrdena = CStr(ViewState("TipoOrdena"))
         End If
 
-        ' txtIDBodega must hold a number, or CType raises an exception here, before the query
-        ' runs.
+        ' txtIDBodega must hold a number, or a message is shown and the query does not run.
+        If Not IsNumeric(txtIDBodega.Text) Then
+            Common_Class.DisplayError(Me, "La bodega debe ser numerica", False)
+            Exit Sub
+        End If
         myConjunto.IDBodega = CType(txtIDBodega.Text, Long)
         ' The company comes from the session, not from txtIDCompania, so editing that box has no
         ' effect on the query.
