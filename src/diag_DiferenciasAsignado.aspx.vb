@@ -40,8 +40,12 @@ Partial Class diag_DiferenciasAsignado
             Reporte.TipoOrdena = CStr(ViewState("TipoOrdena"))
         End If
 
-        ' The warehouse must be a whole number, and the company is read from the session rather
-        ' than from txtIDCompania.
+        ' The warehouse must be a number, or a message is shown and the query does not run; the
+        ' company is read from the session rather than from txtIDCompania.
+        If Not IsNumeric(txtIDBodega.Text) Then
+            Common_Class.DisplayError(Me, "La bodega debe ser numerica", False)
+            Exit Sub
+        End If
         Reporte.IDBodega = CLng(txtIDBodega.Text)
         Reporte.IDCompania = CLng(Session.Item("Cia"))
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
