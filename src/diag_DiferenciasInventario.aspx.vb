@@ -28,6 +28,10 @@ Inherits System.Web.UI.Page
         l_InventarioBodega_Class.CampoOrdena = "IDBodega, IDCompania, IDProducto, IDEstadoCalidad"
         lblSort.Text = l_InventarioBodega_Class.CampoOrdena
         l_InventarioBodega_Class.TipoOrdena = "ASC"
+        If Not IsNumeric(txtIDBodega.Text) Then
+            Common_Class.DisplayError(Me, "La bodega debe ser numerica", False)
+            Exit Sub
+        End If
         ' El ID de la Bodega debe venir del grid.
         l_InventarioBodega_Class.IDBodega = CInt(CLng(txtIDBodega.Text))
         ' El ID de la Compania debe venir del grid.
