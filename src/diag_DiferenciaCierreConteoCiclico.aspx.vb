@@ -49,7 +49,11 @@ Public Class diag_DiferenciaCierreConteoCiclico
             objUbicacionProductoInventarioSis.CampoOrdena = CStr(ViewState("CampoOrdena"))
             objUbicacionProductoInventarioSis.TipoOrdena = CStr(ViewState("TipoOrdena"))
         End If
-        ' The warehouse textbox must hold a number, or CLng throws before any query runs.
+        ' The warehouse textbox must hold a number, or a message is shown before any query runs.
+        If Not IsNumeric(Me.txtIDBodega.Text) Then
+            Common_Class.DisplayError(Me, "La bodega debe ser numerica", False)
+            Exit Sub
+        End If
         objUbicacionProductoInventarioSis.IDBodega = CLng(Me.txtIDBodega.Text)
         ' The company is taken from the session, not from txtIDCompania.
         objUbicacionProductoInventarioSis.IDCompania = CLng(Session("Cia"))

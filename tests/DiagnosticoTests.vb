@@ -184,6 +184,21 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
+    ' DIA-03: a check applied before a warehouse is given asks for it and lists nothing.
+    <Fact>
+    Public Sub ChequeosSinBodegaPidenLaBodega()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "", "",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                For Each Texto As String In {"Diferencias de inventario", "Diferencias de asignado", "Diferencias de cierre de conteo cíclico", "Conjuntos surtidos en almacén"}
+                    N.DesdeMenu("men_IndexSistema", Texto).Clic(N.Nombre("cmdAplicaFiltro"))
+                    Assert.Equal("", N.ErrorServidor)
+                    Assert.Contains("La bodega debe ser numerica", N.Html)
+                Next
+            End Sub)
+    End Sub
+
     ' Products U4P1 (of the pallet fixture) and U4P2 of warehouse 4600 without picking criteria.
     Private Const SinCriterio As String = " Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'U4P1';" &
         " Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
