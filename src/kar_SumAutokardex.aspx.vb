@@ -181,7 +181,8 @@ Partial Public Class kar_SumAutoKardex
                 ' With paging on, Items holds only the rows of the current page.
                 e.Item.Cells(1).Text = DGDatos.Items.Count.ToString
             Case ListItemType.Item
-                Dim dato As Double = CDbl(e.Item.Cells(3).Text)
+                Dim dato As Double
+                Double.TryParse(e.Item.Cells(3).Text, dato)
         End Select
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
