@@ -150,6 +150,8 @@ Public Class kar_FechaKardex
         If txtIDBodega.Text <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
         End If
-        refreshGrid()
+        If txtFechaKardex.Text.Trim <> Nothing Then
+            refreshGrid()
+        End If
     End Sub
 End Class
