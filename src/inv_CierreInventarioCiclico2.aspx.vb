@@ -631,7 +631,12 @@ Public Class inv_CierreInventarioCiclico2
         Dim _Marcado As Boolean = False
         Dim _CierreInventario As Boolean = False
 
-        Me.ConfiguracionIngreso()
+        If txtIDTipoIngreso.Text <> Nothing Then
+            Me.ConfiguracionIngreso()
+        Else
+            _Err = True
+            _ErrorStr = "Capturar el tipo de ingreso"
+        End If
         If _Err = False Then
             For Contador = 0 To _CantidadAsList - 1
                 objChk = CType(DGDatos.Items(Contador).Cells((DGDatos.Columns.Count - 1)).Controls(1), CheckBox)
