@@ -170,7 +170,9 @@ Public Class kar_FechaAutoKardex
 		End If
 
 
-		Me.refreshGrid()
+		If Me.txtFechaKardex.Text.Trim <> Nothing Then
+			Me.refreshGrid()
+		End If
 	End Sub
 
 	Private Sub DGDatos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGDatos.SelectedIndexChanged
