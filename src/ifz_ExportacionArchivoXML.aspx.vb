@@ -107,7 +107,6 @@ Public Class ifz_ExportacionArchivoXML
             Exit Sub
         End If
 
-        ErrorFTP = False
         For I = 0 To DGDatos.Items.Count - 1
             If CType(DGDatos.Items(I).Cells(DGDatos.Columns.Count - 1).Controls(1), CheckBox).Checked = True Then
 
