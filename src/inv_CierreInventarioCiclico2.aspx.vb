@@ -24,9 +24,9 @@ Public Class inv_CierreInventarioCiclico2
     End Enum
 
     ''' <summary>
-    ''' bandera and listaProductos collect the products whose PasilloSurtido was not created, across
-    ''' every location closed in one postback. They start over on each request and are cleared again
-    ''' after the message is shown.
+    ''' bandera and listaProductos collect the products whose PasilloSurtido was not created, and
+    ''' the locations where preparing it threw, across every location closed in one postback. They
+    ''' start over on each request and are cleared again after the message is shown.
     ''' </summary>
     Private bandera As Boolean = False
     Private listaProductos As String = ""
