@@ -56,13 +56,10 @@ Public Class ent_EtiquetaEmpaqueEdicion
             Q += "Order By e.CantidadEmpaque" & vbCrLf
 
             ds = MyDB.ObtienConsulta(Q)
+            Me.DGDatos.DataSource = ds
+            Me.DGDatos.DataBind()
             If ds.Tables(0).Rows.Count > 0 Then
-                Me.DGDatos.DataSource = ds
-                Me.DGDatos.DataBind()
                 RecorreGrid()
-            Else
-                Me.DGDatos.DataSource = ds
-                Me.DGDatos.DataBind()
             End If
 
 
