@@ -28,9 +28,6 @@ Public Class emp_EmpaqueBascula
 
             InicializaForma()
         End If
-
-        ' The saved per-user scale is selected when the scale list is loaded; postbacks keep the
-        ' selection held in view state.
     End Sub
 
     Private Sub Bascula()
