@@ -47,11 +47,10 @@ Partial Public Class ent_ReporteCargoRuta
 
         oData = oRuta.Selecciona(CostoRuta_Class.TipoConsulta.RangoPeso)
 
-        ' A query failure is shown here, and _Err is set, so the caller's check sees it.
+        ' A query failure sets _Err, so the caller's check sees it and shows the error.
         If oRuta.Err Then
             _Err = True
             _ErrorStr = oRuta.ErrorStr
-            Common_Class.DisplayError(Me, oRuta.ErrorStr, False)
         Else
 
             oTable = oData.Tables(0)
