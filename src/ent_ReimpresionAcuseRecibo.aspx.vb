@@ -173,7 +173,7 @@ Public Partial Class ent_ReimpresionAcuseRecibo
 
         ' With no valid warehouse chosen the grid is not refreshed and only the name is cleared.
         Dim lIDBodega As Long
-        If Me.txtIDBodega.Text <> Nothing AndAlso Long.TryParse(Me.txtIDBodega.Text, lIDBodega) Then
+        If Long.TryParse(Me.txtIDBodega.Text, lIDBodega) Then
             Me.txtNombreBodega.Text = Bodega_Class.readIndex(lIDBodega)
             If _CampoOrdena = Nothing Then
                 refreshGrid()
