@@ -82,10 +82,10 @@ Public Class emp_ImpresionEmpXContenedor
         objDB = TipoDB("strConnSQL")
         strSQL = "  select IDEmbarque,IDBodega,IDCompania,IDTipoEmbarque,FechaSurtido,FechaEntrega,"
         strSQL = strSQL & "  CASE "
-        ' The lines of the shipment's output documents, and of the documents that name one of them
-        ' as DocumentoAlternativo, are counted when a null invoice turns into the placeholder. The
-        ' shipment is marked 'Facturado 100%' only when no line is left without an invoice. A
-        ' shipment with no output documents also counts zero and gets the mark.
+        ' The lines left without an invoice (a null invoice turns into the placeholder) are counted
+        ' over the shipment's output documents and the documents that name one of them as
+        ' DocumentoAlternativo. The shipment is marked 'Facturado 100%' only when that count is
+        ' zero. A shipment with no output documents also counts zero and gets the mark.
         strSQL = strSQL & "  WHEN (select count(isnull(FacturaCliente,'XXXSinFactura'))  from DetalleSalida DetS where DetS.iddocumentosalida in ("
         strSQL = strSQL & "  select iddocumentosalida from documentosalida where documentoalternativo in ("
         strSQL = strSQL & " select iddocumentosalida from detallesalida where idembarque = embarque.IDEmbarque)"
