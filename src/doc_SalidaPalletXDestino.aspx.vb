@@ -497,7 +497,7 @@ Public Class doc_SalidaPalletXDestino
                 _FinTransaccion = "SI"
                 Ok = True
             End If
-        ElseIf Ok Then
+        Else
             Ok = False
         End If
         DetalleEmbarque1 = Nothing
