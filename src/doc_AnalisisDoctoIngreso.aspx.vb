@@ -262,7 +262,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
 #Region "Funcion AgrupadoProducto8"
     ''' <summary>
-    ''' Same counts keyed on the product in cell 7, scoped to the company typed in txtIDCompania.
+    ''' Same counts keyed on the product in cell 7, scoped to the company typed in txtIDCompania, when one is typed.
     ''' </summary>
     Private Function AgrupadoProducto8(ByVal Conjunto As Conjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
         Dim Total As Double
