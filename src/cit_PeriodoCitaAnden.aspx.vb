@@ -181,10 +181,8 @@ Public Class cit_PeriodoCitaAnden
     Private Sub Grid1(ByVal _PeriodoCita As PeriodoCita_Class)
         Dim DS As DataSet
         Dim i As Integer
-        Dim Dia As String
         Dim Hora As String
 
-        Dia = Common_Class.DiaDeSemana(DatePart(DateInterval.Weekday, Date.Now, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1))
         Hora = ObtieneHora(Date.Now)
 
         _PeriodoCita.Dia = txtDia.Text
