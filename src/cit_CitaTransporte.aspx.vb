@@ -222,11 +222,8 @@ Public Class cit_CitaTransporte
             ' the key for the saved filters and paging.
             Me.lblUsuario.Text = User.Identity.Name
             InicializaPaginacion()
-        End If
-
-        ' The first request loads the company and applies the filter here; postbacks leave binding
-        ' to the sort, paging and filter handlers.
-        If Not IsPostBack Then
+            ' The first request loads the company and applies the filter here; postbacks leave
+            ' binding to the sort, paging and filter handlers.
             Inicializa()
         End If
     End Sub
