@@ -138,7 +138,6 @@ Public Class comm_VistaReporte
             _NombreColumna = DGDatos.Items(_Renglon).Cells(1).Text
             _Chk = CType(DGDatos.Items(_Renglon).Cells(DGDatos.Columns.Count - 1).Controls(1), CheckBox)
             If _Chk.Checked Then
-                _Seleccionado = True
                 _Visible = "SI"
             Else
                 _Visible = "NO"
@@ -149,13 +148,9 @@ Public Class comm_VistaReporte
             End If
         Next
 
-        If _Seleccionado Then
-            If _Modifica Then
-                refreshGrid()
-                Common_Class.DisplayMsg(Me, "Configuración de Reporte", "Configuración de reporte completado con exito", False)
-            End If
-        Else
-            Common_Class.DisplayMsg(Me, "Configuración de Reporte", "Seleccionar al menos una columna", False)
+        If _Modifica Then
+            refreshGrid()
+            Common_Class.DisplayMsg(Me, "Configuración de Reporte", "Configuración de reporte completado con exito", False)
         End If
     End Sub
 
