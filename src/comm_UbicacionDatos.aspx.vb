@@ -254,9 +254,6 @@ Public Class comm_UbicacionDatos
         ' Each address preset is matched right after its list is filled, before the lists below
         ' it. IDPasillo is only trimmed because aisle keys are text.
         LlenaComboBodega()
-        If Me.Page.Request.QueryString.Get("IDBodega") <> Nothing Then
-            Me.ddlBodega.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlBodega, CStr(CLng(Me.Page.Request.QueryString.Get("IDBodega"))))
-        End If
         If Me.ddlBodega.SelectedValue <> Nothing Then
             LlenaComboNave()
             If Me.Page.Request.QueryString.Get("IDNave") <> Nothing Then
