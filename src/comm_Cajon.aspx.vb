@@ -134,6 +134,11 @@ Public Class comm_Cajon
     End Sub
 
     Private Sub LlenaComboLadoCajon()
+        If Me.ddlPasilloCajon.SelectedValue = vbNullString Then
+            ' An empty aisle list leaves the side list empty.
+            Me.ddlLadoCajon.Items.Clear()
+            Exit Sub
+        End If
         Dim _LadoCajon_Class As New LadoCajon_Class
         Dim Err As Boolean
 
@@ -153,6 +158,11 @@ Public Class comm_Cajon
 
     End Sub
     Private Sub LlenaComboPasilloCajon()
+        If Me.ddlAreaCajon.SelectedValue = vbNullString Then
+            ' An empty area list leaves the aisle list empty.
+            Me.ddlPasilloCajon.Items.Clear()
+            Exit Sub
+        End If
         Dim _PasilloCajon_Class As New PasilloCajon_Class
         Dim Err As Boolean
 
@@ -259,14 +269,14 @@ Public Class comm_Cajon
         ' A new warehouse invalidates every dependent list, so they are reloaded from top to
         ' bottom before the grid.
         Me.LlenaComboAreaCajon()
-        If Me.ddlAreaCajon.SelectedValue <> vbNullString Then Me.LlenaComboPasilloCajon() Else Me.ddlPasilloCajon.Items.Clear()
-        If Me.ddlPasilloCajon.SelectedValue <> vbNullString Then Me.LlenaComboLadoCajon() Else Me.ddlLadoCajon.Items.Clear()
+        Me.LlenaComboPasilloCajon()
+        Me.LlenaComboLadoCajon()
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlAreaCajon_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlAreaCajon.SelectedIndexChanged
         Me.LlenaComboPasilloCajon()
-        If Me.ddlPasilloCajon.SelectedValue <> vbNullString Then Me.LlenaComboLadoCajon() Else Me.ddlLadoCajon.Items.Clear()
+        Me.LlenaComboLadoCajon()
         Me.refreshGrid()
     End Sub
 

@@ -156,6 +156,11 @@ Partial Public Class comm_CajonCTT
 
     'Esto es para llenar el Combo de Lado
     Private Sub LlenaComboLadoCajon()
+        If ddlPasilloCajon.SelectedValue = Nothing Then
+            ' An empty aisle list leaves the side list empty.
+            ddlLadoCajon.Items.Clear()
+            Exit Sub
+        End If
         Dim obj As New LadoCajon_Class
 
         ' CInt fails on an empty selection, so warehouse and area must already hold numeric values
@@ -174,6 +179,11 @@ Partial Public Class comm_CajonCTT
 
     'Esto es para llenar el Combo de Pasillo
     Private Sub LlenaComboPasilloCajon()
+        If ddlAreaCajon.SelectedValue = Nothing Then
+            ' An empty area list leaves the aisle list empty.
+            ddlPasilloCajon.Items.Clear()
+            Exit Sub
+        End If
         Dim obj As New PasilloCajon_Class
 
         obj.IDBodega = CInt(ddlBodega.SelectedValue)
@@ -288,19 +298,11 @@ Partial Public Class comm_CajonCTT
 
     Private Sub ddlBodega_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlBodega.SelectedIndexChanged
 
-        ' A new warehouse invalidates every lower level, so the area combo is reloaded and the aisle
-        ' and side combos are reloaded or emptied before the grid.
+        ' A new warehouse invalidates every lower level, so all three combos are reloaded before
+        ' the grid.
         LlenaComboAreaCajon()
-        If Me.ddlAreaCajon.SelectedValue <> Nothing Then
-            LlenaComboPasilloCajon()
-        Else
-            ddlPasilloCajon.Items.Clear()
-        End If
-        If Me.ddlPasilloCajon.SelectedValue <> Nothing Then
-            LlenaComboLadoCajon()
-        Else
-            ddlLadoCajon.Items.Clear()
-        End If
+        LlenaComboPasilloCajon()
+        LlenaComboLadoCajon()
 
         refreshGrid()
 

@@ -157,9 +157,14 @@ Public Class comm_UbicacionDatos
 
     ''' <summary>
     ''' Every dropdown above Lado must hold a numeric selection, since CInt of an empty value
-    ''' throws. The other fillers keep the same rule for their parents.
+    ''' throws; an empty list just above leaves Lado empty. The other fillers keep the same rule
+    ''' for their parents.
     ''' </summary>
     Private Sub LlenaComboLado()
+        If Me.ddlPasillo.SelectedValue = Nothing Then
+            Me.ddlLado.Items.Clear()
+            Exit Sub
+        End If
         Dim myObj As New Lado_Class
 
         myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
@@ -176,6 +181,10 @@ Public Class comm_UbicacionDatos
     End Sub
 
     Private Sub LlenaComboPasillo()
+        If Me.ddlSector.SelectedValue = Nothing Then
+            Me.ddlPasillo.Items.Clear()
+            Exit Sub
+        End If
         Dim myObj As New Pasillo_Class
 
         myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
@@ -191,6 +200,10 @@ Public Class comm_UbicacionDatos
     End Sub
 
     Private Sub LlenaComboSector()
+        If Me.ddlArea.SelectedValue = Nothing Then
+            Me.ddlSector.Items.Clear()
+            Exit Sub
+        End If
         Dim myObj As New Sector_Class
 
         myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
@@ -205,6 +218,10 @@ Public Class comm_UbicacionDatos
     End Sub
 
     Private Sub LlenaComboArea()
+        If Me.ddlNave.SelectedValue = Nothing Then
+            Me.ddlArea.Items.Clear()
+            Exit Sub
+        End If
         Dim myObj As New Area_Class
 
         myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
@@ -218,6 +235,10 @@ Public Class comm_UbicacionDatos
     End Sub
 
     Private Sub LlenaComboNave()
+        If Me.ddlBodega.SelectedValue = Nothing Then
+            Me.ddlNave.Items.Clear()
+            Exit Sub
+        End If
         Dim myObj As New Nave_Class
 
         myObj.IDBodega = CInt(Me.ddlBodega.SelectedValue)
@@ -314,71 +335,31 @@ Public Class comm_UbicacionDatos
         ' Every level below the changed one is refilled top-down, since each filler reads the
         ' dropdowns above it. The grid is rebound last.
         LlenaComboNave()
-        If Me.ddlNave.SelectedValue <> Nothing Then
-            LlenaComboArea()
-        Else
-            Me.ddlArea.Items.Clear()
-        End If
-        If Me.ddlArea.SelectedValue <> Nothing Then
-            LlenaComboSector()
-        Else
-            Me.ddlSector.Items.Clear()
-        End If
-        If Me.ddlSector.SelectedValue <> Nothing Then
-            LlenaComboPasillo()
-        Else
-            Me.ddlPasillo.Items.Clear()
-        End If
-        If Me.ddlPasillo.SelectedValue <> Nothing Then
-            LlenaComboLado()
-        Else
-            Me.ddlLado.Items.Clear()
-        End If
+        LlenaComboArea()
+        LlenaComboSector()
+        LlenaComboPasillo()
+        LlenaComboLado()
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlNave_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlNave.SelectedIndexChanged
         LlenaComboArea()
-        If Me.ddlArea.SelectedValue <> Nothing Then
-            LlenaComboSector()
-        Else
-            Me.ddlSector.Items.Clear()
-        End If
-        If Me.ddlSector.SelectedValue <> Nothing Then
-            LlenaComboPasillo()
-        Else
-            Me.ddlPasillo.Items.Clear()
-        End If
-        If Me.ddlPasillo.SelectedValue <> Nothing Then
-            LlenaComboLado()
-        Else
-            Me.ddlLado.Items.Clear()
-        End If
+        LlenaComboSector()
+        LlenaComboPasillo()
+        LlenaComboLado()
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlArea_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlArea.SelectedIndexChanged
         LlenaComboSector()
-        If Me.ddlSector.SelectedValue <> Nothing Then
-            LlenaComboPasillo()
-        Else
-            Me.ddlPasillo.Items.Clear()
-        End If
-        If Me.ddlPasillo.SelectedValue <> Nothing Then
-            LlenaComboLado()
-        Else
-            Me.ddlLado.Items.Clear()
-        End If
+        LlenaComboPasillo()
+        LlenaComboLado()
         Me.refreshGrid()
     End Sub
 
     Private Sub ddlSector_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlSector.SelectedIndexChanged
         LlenaComboPasillo()
-        If Me.ddlPasillo.SelectedValue <> Nothing Then
-            LlenaComboLado()
-        Else
-            Me.ddlLado.Items.Clear()
-        End If
+        LlenaComboLado()
         Me.refreshGrid()
     End Sub
 
