@@ -63,44 +63,20 @@ Partial Public Class con_ReimpresionContenedor
     End Sub
 
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
-        Dim objData As New Contenedor_Class
-
-        objData.CampoOrdena = _CampoOrdena
         ' Sorting the same column twice switches to DESC and clears lblSort, so a third click
-        ' sorts ASC again.
+        ' sorts ASC again. The sort is kept in ViewState and the filtered view is reloaded with it.
+        ViewState("CampoOrdena") = _CampoOrdena
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
-            objData.TipoOrdena = "DESC"
+            ViewState("TipoOrdena") = "DESC"
         Else
             lblSort.Text = _CampoOrdena
-            objData.TipoOrdena = "ASC"
-        End If
-        ViewState("CampoOrdena") = objData.CampoOrdena
-        ViewState("TipoOrdena") = objData.TipoOrdena
-
-        ' Sorting applies the same container, warehouse, company and lot filters as the filtered view.
-        If txtIDContenedor.Text <> Nothing Then objData.IDContenedor = Trim(txtIDContenedor.Text)
-        If txtIDBodega.Text <> Nothing Then objData.IDBodega = Trim(txtIDBodega.Text)
-        objData.IDCompania = Session("Cia")
-
-        Dim objDataSet As DataSet
-        If txtLoteFabricante.Text <> Nothing Or txtLoteProveedor.Text <> Nothing Then
-            If txtLoteFabricante.Text <> Nothing Then objData.LoteFabricante = Trim(txtLoteFabricante.Text)
-            If txtLoteProveedor.Text <> Nothing Then objData.LoteProveedor = Trim(txtLoteProveedor.Text)
-            objDataSet = objData.Selecciona(Contenedor_Class.OpcionConsulta.SeleccionaBuscaPorLote)
-        Else
-            objDataSet = objData.SeleccionaBuscaGeneral()
-        End If
-        If objData.Err Then
-            Common_Class.DisplayError(Me, objData.ErrorStr, False)
-        Else
-            ' Row order changes after sorting, so the previous selection is cleared.
-            DGDatos.SelectedIndex = -1
-            DGDatos.DataSource = objDataSet
-            DGDatos.DataBind()
+            ViewState("TipoOrdena") = "ASC"
         End If
 
-        objData = Nothing
+        ' Row order changes after sorting, so the previous selection is cleared.
+        DGDatos.SelectedIndex = -1
+        refreshGrid()
     End Sub
 
     Private Sub Recupera()
