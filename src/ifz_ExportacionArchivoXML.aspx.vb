@@ -43,7 +43,9 @@ Public Class ifz_ExportacionArchivoXML
     End Function
     Private Function BodegaPermitida() As Boolean
 
-        Return txtIDBodega.Text.Trim() = "" OrElse BodegaUsuarioCompania()
+        If txtIDBodega.Text.Trim() = "" OrElse BodegaUsuarioCompania() Then Return True
+        Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
+        Return False
 
     End Function
     Private Function VerificaTipoDocumento() As Boolean
@@ -102,10 +104,7 @@ Public Class ifz_ExportacionArchivoXML
 
         Dim iddoc As String
 
-        If Not BodegaPermitida() Then
-            Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
-            Exit Sub
-        End If
+        If Not BodegaPermitida() Then Exit Sub
 
         For I = 0 To DGDatos.Items.Count - 1
             If CType(DGDatos.Items(I).Cells(DGDatos.Columns.Count - 1).Controls(1), CheckBox).Checked = True Then
@@ -331,10 +330,7 @@ Public Class ifz_ExportacionArchivoXML
 
     Protected Sub DDLTipoDocumento_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DDLTipoDocumento.SelectedIndexChanged
 
-        If Not BodegaPermitida() Then
-            Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
-            Exit Sub
-        End If
+        If Not BodegaPermitida() Then Exit Sub
 
         Dim _DS As New DataSet
         Dim _Class As New DBNew_Class
@@ -362,10 +358,7 @@ Public Class ifz_ExportacionArchivoXML
 
     Protected Sub cmdAplicar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAplicar.Click
 
-        If Not BodegaPermitida() Then
-            Common_Class.DisplayMsg(Me, "Error", "No tiene permisos sobre la bodega seleccionada.", False)
-            Exit Sub
-        End If
+        If Not BodegaPermitida() Then Exit Sub
 
 
         Dim _DS As New DataSet
