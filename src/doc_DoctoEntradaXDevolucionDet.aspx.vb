@@ -62,19 +62,17 @@ Partial Public Class doc_DoctoEntradaXDevolucionDet
     ''' </summary>
     Private Function Procesa(ByVal TransaccionDB) As Boolean
         Dim bOK = False
-        Dim bFalloCommit As Boolean = False
         Try
             TransaccionDB.commit()
+            bOK = True
         Catch ex As Exception
-            bFalloCommit = True
             Rollback(TransaccionDB)
             Common_Class.DisplayError(Me, ex.Message)
         Finally
             If TransaccionDB.Err Then
                 Rollback(TransaccionDB)
                 Common_Class.DisplayError(Me, TransaccionDB.ErrorStr)
-            ElseIf Not bFalloCommit Then
-                bOK = True
+                bOK = False
             End If
         End Try
         Procesa = bOK
