@@ -182,7 +182,7 @@ Public Class mi_CambioCalidad
 
         Dim odatalayer As Object
         'Obtiene de la base de datos los estados de calidad destino del estado especificado
-        If _CuentaEstadoCalidad("") > 0 Then
+        If _CuentaEstadoCalidad(EdoCal) > 0 Then
             odatalayer = TipoDB("strConnSQL")
             ' Single quotes are doubled so the value stays inside the SQL string literal.
             _SQL = "SELECT IDEstadoCalidadDestino from CambiosCalidad where IDEstadoCalidadOrigen='" & Replace(EdoCal, "'", "''") & "'"
