@@ -228,7 +228,9 @@ Public Class mi_DivisionConjunto
     Private Sub ObtieneValores()
         Dim VC As New VariablesPC_Class
 
-        txtIDBodega.Text = VC.ObtieneValor(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString + ".IDBodega")
+        If txtIDBodega.Text = Nothing Then
+            txtIDBodega.Text = VC.ObtieneValor(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString + ".IDBodega")
+        End If
         If txtIDBodega.Text <> Nothing Then
             txtIDConjunto.Text = VC.ObtieneValor(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString + ".IDConjunto")
             txtDocumentoIngreso.Text = VC.ObtieneValor(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString + ".IDDocumentoIngreso")
@@ -302,7 +304,9 @@ Public Class mi_DivisionConjunto
     End Sub
 
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
-        Recupera()
+        If txtIDBodega.Text.Trim <> Nothing Then
+            Recupera()
+        End If
     End Sub
 
     Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
