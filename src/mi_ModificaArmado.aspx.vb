@@ -402,9 +402,12 @@ Public Class mi_ModificaArmado
         Dim oVariablePC As New VariablesPC_Class
 
         ' This replaces the bodega taken from the query string with the value remembered for this
-        ' user and page. The other filters are restored only when a bodega is present. IDCompania
+        ' user and page, when one exists. The other filters are restored only when a bodega is present. IDCompania
         ' is written but not read back, since the company comes from the session.
-        txtIDBodega.Text = oVariablePC.ObtieneValor(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString & ".IDBodega")
+        Dim strIDBodega As String = oVariablePC.ObtieneValor(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString & ".IDBodega")
+        If strIDBodega <> Nothing Then
+            txtIDBodega.Text = strIDBodega
+        End If
         If txtIDBodega.Text <> Nothing Then
             txtIDConjunto.Text = oVariablePC.ObtieneValor(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString & ".IDConjunto")
             txtDocumentoIngreso.Text = oVariablePC.ObtieneValor(lblUsuario.Text, Me.Page.Request.Url.AbsolutePath.ToString & ".IDDocumentoIngreso")
@@ -475,7 +478,11 @@ Public Class mi_ModificaArmado
 
 #Region "Filtro"
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
-        Recupera()
+        If IsNumeric(txtIDBodega.Text) AndAlso (txtIDUbicacion.Text = Nothing OrElse IsNumeric(txtIDUbicacion.Text)) Then
+            Recupera()
+        Else
+            Common_Class.DisplayError(Me, "La bodega y la ubicacion deben ser numericas", False)
+        End If
     End Sub
 #End Region
 
