@@ -213,13 +213,13 @@ Public Class mi_ModificaConjunto
                 _TransConjunto.IDDocumentoMovimientoInterno = _IDDocumentoMovimientoInterno
             End If
 
-            _TransConjunto.Agrega()
             _Conjunto.Modifica()
+            If Not _Conjunto.Err Then _TransConjunto.Agrega()
 
             ' Two more log entries record the container change, reusing the same copied record.
             ' Type 69 is written with the old container type and type 70 with the new one. Both
             ' come after the type 65 entry for the edit itself.
-            If txtIDTipoContenedor.Text <> Nothing And _IDTipoContenedorViejo <> _Conjunto.IDTipoContenedor Then
+            If Not _Conjunto.Err And txtIDTipoContenedor.Text <> Nothing And _IDTipoContenedorViejo <> _Conjunto.IDTipoContenedor Then
                 _TransConjunto.IDTipoContenedor = CInt(_IDTipoContenedorViejo)
                 _TransConjunto.IDTipoTransaccion = 69
                 _TransConjunto.Agrega()
@@ -236,8 +236,12 @@ Public Class mi_ModificaConjunto
                 ' failed pallet update leaves inventory and the other system untouched.
                 If txtIDTipoContenedor.Text <> Nothing And _IDTipoContenedorViejo <> _Conjunto.IDTipoContenedor Then
                     _ModificaInventarioBodega(_Conjunto, _IDTipoContenedorViejo)
-                    If _IDDocumentoMovimientoInterno <> Nothing Then
+                    If Not _Err And _IDDocumentoMovimientoInterno <> Nothing Then
                         Interfaz(_IDDocumentoMovimientoInterno)
+                    End If
+                    If _Err Then
+                        DisplayError(Me, _ErrorStr, False)
+                        EdicionChk = True
                     End If
                 End If
 
@@ -247,6 +251,7 @@ Public Class mi_ModificaConjunto
 
         Else
             DisplayError(Me, _ErrorStr, False)
+            EdicionChk = True
         End If
 
         _Conjunto = Nothing
@@ -328,6 +333,11 @@ Public Class mi_ModificaConjunto
 
                 _ContadorIntentos = _ContadorIntentos + 1
             Loop
+        End If
+
+        If _Interfaz.Err Then
+            _Err = True
+            _ErrorStr = _Interfaz.ErrorStr
         End If
 
         _Interfaz = Nothing
@@ -506,7 +516,7 @@ Public Class mi_ModificaConjunto
     Private Sub cmdEditar_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdEditar.ServerClick
 
         ' At least one edit field must hold a value, or nothing is sent.
-        If txtIDTipoContenedor.Text = Nothing And txtNota1.Text = Nothing And Not IsDate(txtFechaCaducidad.Text) And Not IsDate(txtFechaFabricacion.Text) And txtLoteProveedor.Text = Nothing And txtLoteFabricante.Text = Nothing And txtDestinoID.Text = Nothing And txtFacturaOriginal.Text = Nothing And txtIDRecepcionTransporte.Text = Nothing Then
+        If txtIDTipoContenedor.Text = Nothing And txtNota1.Text = Nothing And txtNota2.Text = Nothing And Not IsDate(txtFechaCaducidad.Text) And Not IsDate(txtFechaFabricacion.Text) And txtLoteProveedor.Text = Nothing And txtLoteFabricante.Text = Nothing And txtDestinoID.Text = Nothing And txtFacturaOriginal.Text = Nothing And txtIDRecepcionTransporte.Text = Nothing Then
             DisplayError(Me, "No hay datos para modificar.", False)
             Exit Sub
         End If

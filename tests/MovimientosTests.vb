@@ -165,6 +165,20 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
+    ' MOV-06: the second note alone is data to change: it is stored for the ticked pallet.
+    <Fact>
+    Public Sub ModificacionDePalletSoloConNota2()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(),
+            Sub(DB)
+                Dim N As Navegador = Lista("Modificación de pallet")
+                N.Llena(N.Nombre("chkAsig"), "on").Llena(N.Nombre("txtNota2"), "Nota2 S7").Clic(N.Nombre("cmdEditar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Edicion completado con exito", N.Html)
+                Assert.Equal("Nota2 S7", DB.ObtienePrimerDato("Select Nota2 From Conjunto Where IDConjunto = 'S7T1'"))
+            End Sub)
+    End Sub
+
     ' MOV-06 mi_ConjuntoDet: a pallet no longer in stock (S7T9) shows its creation record from the history.
     <Fact>
     Public Sub DetalleDePalletFueraDeInventarioMuestraElHistorico()
