@@ -93,13 +93,13 @@ Public Class mi_Reabasto
             Query &= " 	SELECT @i=1,@Cantidad=0,@Armado=0" & vbCrLf
             Query &= " 	SELECT @IDCompania=" & CLng(Session("Cia")) & ",@IDBodega=" & CLng(txtIDBodega.Text) & ",@FechaInicio='" & FormatoYYYYMMDD(CDate(txtFechaInicial.Text)) & "'" & vbCrLf
             Query &= " " & vbCrLf
-            ' This counts usable picking locations (use 2, state 1) not yet in PasilloSurtido. If
-            ' there are fewer than the distinct products in that date's orders, the batch returns
-            ' a message and changes nothing.
+            ' This counts usable picking locations (use 2, state 1) not held in PasilloSurtido by
+            ' another company. If there are fewer than the distinct products in that date's orders,
+            ' the batch returns a message and changes nothing.
             Query &= " 	SELECT @nUbicaciones=COUNT(IDUbicacion) " & vbCrLf
             Query &= " 	FROM Ubicacion(NOLOCK)" & vbCrLf
             Query &= " 	WHERE IDUsoUbicacion=2 AND IDEstadoUbicacion=1 AND IDBodega=@IDBodega" & vbCrLf
-            Query &= " 		AND IDUbicacion NOT IN (SELECT IDUbicacion FROM PasilloSurtido WHERE IDBodega=@IDBodega)" & vbCrLf
+            Query &= " 		AND IDUbicacion NOT IN (SELECT IDUbicacion FROM PasilloSurtido WHERE IDBodega=@IDBodega AND IDCompania<>@IDCompania)" & vbCrLf
             Query &= " " & vbCrLf
             Query &= " 	SELECT @nProductos=COUNT(DISTINCT DtS.IDPRODUCTO)" & vbCrLf
             Query &= " 	FROM DocumentoSalida DS(NOLOCK)" & vbCrLf
@@ -109,7 +109,7 @@ Public Class mi_Reabasto
             Query &= " 	IF @nUbicaciones<@nProductos BEGIN" & vbCrLf
             Query &= " 		SELECT 'No existen ubicaciones suficientes para el picking dinamico'" & vbCrLf
             Query &= " 	END ELSE BEGIN" & vbCrLf
-            Query &= " 		DELETE FROM PasilloSurtido" & vbCrLf
+            Query &= " 		DELETE FROM PasilloSurtido WHERE IDBodega=@IDBodega AND IDCompania=@IDCompania" & vbCrLf
             Query &= " 			" & vbCrLf
             Query &= " 		DECLARE Producto_Cursor CURSOR " & vbCrLf
             Query &= " 		FOR" & vbCrLf
@@ -125,6 +125,7 @@ Public Class mi_Reabasto
             ' Armado is the largest CajaXConjunto*UnidadXCaja for the product. If it is 0, the
             ' modulo below raises a divide-by-zero error, which the CATCH reports after a
             ' rollback.
+            Query &= " 					SET @Armado=0" & vbCrLf
             Query &= " 					SELECT TOP 1 @Armado=CajaXConjunto*UnidadXCaja " & vbCrLf
             Query &= " 					FROM Conjunto(NOLOCK)" & vbCrLf
             Query &= " 					WHERE IDCompania=@IDCompania AND IDBodega=@IDBodega AND IDProducto=@IDProducto" & vbCrLf
@@ -207,7 +208,11 @@ Public Class mi_Reabasto
         Res.RellenaPS = CStr(System.Configuration.ConfigurationSettings.AppSettings.GetValues("RellenaPS").GetValue(0))
         Res.CreaTareasResurtido(CLng(Session("Cia")), CLng(txtIDBodega.Text), Resurtido_Class.CriterioReabasto.PasilloParaSurtidoActual)
 
-        Common_Class.DisplayMsg(Me, "Crea tareas reabasto para surtido", "Se termino de crear las tareas de reabasto para surtido actual", False)
+        If Not Res.Err Then
+            Common_Class.DisplayMsg(Me, "Crea tareas reabasto para surtido", "Se termino de crear las tareas de reabasto para surtido actual", False)
+        Else
+            Common_Class.DisplayError(Me, Res.ErrorStr, False)
+        End If
     End Sub
 
     Private Sub CreaTareaParaFiltrosUbicacion()
@@ -225,7 +230,11 @@ Public Class mi_Reabasto
                 Fecha = ConvierteFecha(txtFechaInicial.Text.Trim)
                 Res.RellenaPS = CStr(System.Configuration.ConfigurationSettings.AppSettings.GetValues("RellenaPS").GetValue(0))
                 Res.CreaTareasResurtido(CLng(Session("Cia")), CLng(txtIDBodega.Text), Fecha)
-                Common_Class.DisplayMsg(Me, "Crea tareas reabasto para surtido", "Se termino de crear las tareas de reabasto para surtido actual", False)
+                If Not Res.Err Then
+                    Common_Class.DisplayMsg(Me, "Crea tareas reabasto para surtido", "Se termino de crear las tareas de reabasto para surtido actual", False)
+                Else
+                    Common_Class.DisplayError(Me, Res.ErrorStr, False)
+                End If
             Else
                 Common_Class.DisplayError(Me, "El formato de la fecha es incorrecto", False)
             End If

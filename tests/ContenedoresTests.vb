@@ -296,4 +296,18 @@ Public Class ContenedoresTests
                 GeneraTareas("No existen registros por procesar")
             End Sub)
     End Sub
+
+    ' MOV-07 mi_Reabasto: rebuilding the dynamic picking of warehouse 6500 for a date with no orders
+    ' keeps the picking location that company 2 holds in it.
+    <Fact>
+    Public Sub PickingDinamicoConservaElPasilloDeOtraCompania()
+        If EnOtroDominio() Then Return
+        Corre(PasilloSurtido & " Update PasilloSurtido Set IDCompania = 2 Where IDBodega = 6500;",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("Tareas de reabasto")
+                N.Llena(N.Nombre("txtIDBodega"), "6500").Llena(N.Nombre("rblTipoGeneracionTareas"), "4").Llena(N.Nombre("txtFechaInicial"), "01/01/2024").Clic(N.Nombre("cmdGeneraTareas"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From PasilloSurtido Where IDBodega = 6500 And IDCompania = 2"))
+            End Sub)
+    End Sub
 End Class
