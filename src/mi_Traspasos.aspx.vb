@@ -139,6 +139,9 @@ Partial Public Class mi_Traspasos
         If txtLoteInterno.Text <> Nothing Then _
             l_Movimiento_Class.LoteInterno = Trim(txtLoteInterno.Text)
 
+        If txtEstadoCalidad.Text <> Nothing Then _
+            l_Movimiento_Class.IDEstadoCalidad = Trim(txtEstadoCalidad.Text)
+
         l_Movimiento_Class.IDCompania = CLng(txtIDCompania.Text)
 
         Dim l_DataSet As DataSet
@@ -212,6 +215,11 @@ Partial Public Class mi_Traspasos
     ''' callers only need the flag.
     ''' </summary>
     Private Function TraspasarChk() As Boolean
+        If txtIDUbicacionDestino.Text.Trim = Nothing Then
+            Common_Class.DisplayError(Me, "Es necesario indicar la ubicacion destino.")
+            Return False
+        End If
+
         Dim l_Traspaso_Class As New Traspaso_Class
 
         Dim l_IDConjunto As String
@@ -244,7 +252,7 @@ Partial Public Class mi_Traspasos
         txtNombreCompania.Text = Session("CiaDesc")
 
         txtIDBodega.Text = Page.Request.QueryString.Get("IDBodega")
-        txtIDBodega.Text = 1
+        If txtIDBodega.Text = Nothing Then txtIDBodega.Text = 1
         If txtIDBodega.Text <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
 

@@ -291,6 +291,20 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
+    ' MOV-03 mi_Traspasos: with no destination the page asks for one and the pallet stays.
+    <Fact>
+    Public Sub TraspasoSinDestinoLoPide()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(BorraDestino), Datos(Destino),
+            Sub(DB)
+                Dim N As Navegador = Lista("Traspasos")
+                N.Llena(N.Nombre("chkAsig"), "on").Clic(N.Nombre("cmdTraspasar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Es necesario indicar la ubicacion destino.", N.Html)
+                Assert.Equal("6400", DB.ObtienePrimerDato("Select IDUbicacion From Conjunto Where IDConjunto = 'S7T1'"))
+            End Sub)
+    End Sub
+
     ' MOV-03 mi_TraspasosAutomaticos, mi_TraspasoAutomaticoProducto: a ticked pallet gets a transfer task
     ' (type 6, specified) to location 6401 for its 6 pieces and leaves the list; by product, 2 pieces of
     ' S7P1 get a product task to 6401.
@@ -327,6 +341,22 @@ Public Class MovimientosTests
                 N.Llena(N.Nombre("txtIDUbicacionDestino"), "S7").Clic(N.Nombre("cmdTraspasar"))
                 Assert.Contains("La ubicacaion destino debe de ser numerica.", N.Html)
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDBodega = 6400"))
+            End Sub)
+    End Sub
+
+    ' MOV-02 to MOV-05: a list opened with warehouse 6400 in its address (as the pallet detail's
+    ' Regresar opens it) lists that warehouse's pallets.
+    <Fact>
+    Public Sub ListasAbiertasConLaBodegaDeLaLiga()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(),
+            Sub(DB)
+                Dim Fallan As String = ""
+                For Each Pagina As String In {"mi_Traspasos", "mi_ControlCalidad", "mi_DivisionConjunto", "mi_ModificaArmado"}
+                    Dim N As Navegador = Navegador.Firmado(Usuario).Abre("/LORSANIX/MovimientoInterno/" & Pagina & ".aspx?IDBodega=6400")
+                    If N.ErrorServidor <> "" OrElse Not N.Texto.Contains("S7T1") Then Fallan &= Pagina & "; "
+                Next
+                Assert.Equal("", Fallan)
             End Sub)
     End Sub
     Private Const MotivoAjuste As String = " Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values (6400, 1, 'Conteo S7');"
