@@ -196,6 +196,7 @@ Public Class mi_TraspasosAutomaticos
         ' destination entered again.
         txtIDUbicacionDestino.Text = Nothing
         DGDatos.SelectedIndex = -1
+        If txtIDBodega.Text = Nothing Then Exit Sub
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
 
         If txtIDProducto.Text.Trim <> Nothing Then
@@ -465,6 +466,7 @@ Public Class mi_TraspasosAutomaticos
                                 Else
                                     Common_Class.DisplayError(Me, w_ObjTarea.ErrorStr)
                                     w_Proceso = False
+                                    Exit For
                                 End If
                                 w_Consecutivo = w_Consecutivo + 1
                             Next

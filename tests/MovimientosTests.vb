@@ -344,6 +344,23 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
+    ' MOV-02 to MOV-06: a list whose warehouse box is empty shows nothing when its filter is applied,
+    ' with no server error.
+    <Fact>
+    Public Sub ListasSinBodegaNoFallanAlFiltrar()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia(), Datos(),
+            Sub(DB)
+                Dim Fallan As String = ""
+                For Each Liga As String In {"División de pallet", "Modificación de armado", "Traspasos automáticos", "Traspaso automático por producto", "Modificación de pallet", "Traspasos", "Control de calidad"}
+                    Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu(Menu, Liga)
+                    N.Llena(N.Nombre("txtIDBodega"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+                    If N.ErrorServidor <> "" OrElse N.Texto.Contains("S7T1") Then Fallan &= Liga & "; "
+                Next
+                Assert.Equal("", Fallan)
+            End Sub)
+    End Sub
+
     ' MOV-02 to MOV-05: a list opened with warehouse 6400 in its address (as the pallet detail's
     ' Regresar opens it) lists that warehouse's pallets.
     <Fact>
