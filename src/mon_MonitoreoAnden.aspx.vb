@@ -85,7 +85,7 @@ Public Class mon_MonitoreoAnden
         Dim nPorcentajeOcupado As Double
 
         ' A group with zero docks is skipped to avoid dividing by zero, and its percentage boxes
-        ' keep whatever they held before. Example: 10 docks with 3 free gives 30% free and, with 7
+        ' are cleared. Example: 10 docks with 3 free gives 30% free and, with 7
         ' occupied, 70% occupied.
         nTemp = CDbl(txtCarga.Text)
         If nTemp > 0 Then
@@ -95,6 +95,10 @@ Public Class mon_MonitoreoAnden
             txtPorcentajeCarga.Text = CStr(Math.Round(nPorcentaje, nDECIMALES)) & "%"
             txtPorcentajeCargaLibre.Text = CStr(Math.Round(nPorcentajeLibre, nDECIMALES)) & "%"
             txtPorcentajeCargaOcupado.Text = CStr(Math.Round(nPorcentajeOcupado, nDECIMALES)) & "%"
+        Else
+            txtPorcentajeCarga.Text = ""
+            txtPorcentajeCargaLibre.Text = ""
+            txtPorcentajeCargaOcupado.Text = ""
         End If
 
         nTemp = CDbl(txtDescarga.Text)
@@ -105,6 +109,10 @@ Public Class mon_MonitoreoAnden
             txtPorcentajeDescarga.Text = CStr(Math.Round(nPorcentaje, nDECIMALES)) & "%"
             txtPorcentajeDescargaLibre.Text = CStr(Math.Round(nPorcentajeLibre, nDECIMALES)) & "%"
             txtPorcentajeDescargaOcupado.Text = CStr(Math.Round(nPorcentajeOcupado, nDECIMALES)) & "%"
+        Else
+            txtPorcentajeDescarga.Text = ""
+            txtPorcentajeDescargaLibre.Text = ""
+            txtPorcentajeDescargaOcupado.Text = ""
         End If
 
         nTemp = CDbl(txtCargaDescarga.Text)
@@ -115,6 +123,10 @@ Public Class mon_MonitoreoAnden
             txtPorcentajeCargaDescarga.Text = CStr(Math.Round(nPorcentaje, nDECIMALES)) & "%"
             txtPorcentajeCargaDescargaLibre.Text = CStr(Math.Round(nPorcentajeLibre, nDECIMALES)) & "%"
             txtPorcentajeCargaDescargaOcupado.Text = CStr(Math.Round(nPorcentajeOcupado, nDECIMALES)) & "%"
+        Else
+            txtPorcentajeCargaDescarga.Text = ""
+            txtPorcentajeCargaDescargaLibre.Text = ""
+            txtPorcentajeCargaDescargaOcupado.Text = ""
         End If
     End Sub
 
@@ -125,6 +137,7 @@ Public Class mon_MonitoreoAnden
     ''' </summary>
     Private Sub refreshGrid()
 
+        If Not IsNumeric(txtIDBodega.Text) Then Exit Sub
         Dim oAnden As New Anden_Class
         oAnden.IDBodega = CLng(txtIDBodega.Text)
 
