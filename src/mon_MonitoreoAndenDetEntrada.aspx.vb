@@ -81,7 +81,9 @@ Public Class mon_MonitoreoAndenDetEntrada
                 ' An empty string compares equal to Nothing in VB, so an empty first cell skips
                 ' the detail query.
                 If txtIDDocumentoIngreso.Text <> CType(Nothing, String) Then
+                    Dim sortActual As String = lblSort.Text
                     refreshGrid1()
+                    lblSort.Text = sortActual
                 End If
             End If
 
