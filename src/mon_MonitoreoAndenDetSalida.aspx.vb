@@ -144,7 +144,9 @@ Public Class mon_MonitoreoAndenDetSalida
                         Me.txtIDDetalleEmbarque.Text = .Cells(2).Text
                     End With
                     If Me.txtIDEmbarque.Text <> Nothing And Me.txtIDDetalleEmbarque.Text <> Nothing Then
+                        Dim strSort As String = Me.lblSort.Text
                         Me.refreshGrid1()
+                        Me.lblSort.Text = strSort
                     End If
                 End If
             End If
@@ -189,6 +191,9 @@ Public Class mon_MonitoreoAndenDetSalida
                 End Try
                 If (Me.DGDatos1.Items.Count = 0) Then
                     'No hay registros.
+                    Me.txtIDDocumentoSalida.Text = ""
+                    Me.DGDatos2.DataSource = Nothing
+                    Me.DGDatos2.DataBind()
                 Else
                     ' Cells(0) must hold IDDocumentoSalida, which is the key used to load
                     ' DGDatos2.
@@ -365,8 +370,9 @@ Public Class mon_MonitoreoAndenDetSalida
             .IDAnden = Me.txtIDAnden.Text
             ' SeleccionaProceso runs only when at least one reception is counted for this dock.
             Dim lCount As Long = .CuentaPorCondicion(RecepcionTransporte_Class.OpcionCuenta.CuentaPorAnden)
-            ' If the count fails, no message is shown, no grid is bound and the page stays empty.
+            ' If the count fails, the error is shown and no grid is bound.
             If .Err Then
+                Common_Class.DisplayError(Me, .ErrorStr, False)
             Else
                 If lCount > 0 Then
                     .SeleccionaProceso(RecepcionTransporte_Class.OpcionConsulta.SeleccionaXAnden)
