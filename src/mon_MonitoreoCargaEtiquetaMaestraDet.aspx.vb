@@ -312,12 +312,14 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         Dim _ListaTipoSalida As String = CType((ConfigurationSettings.AppSettings.GetValues("ListaDoctosNoCarga").GetValue(0)), String)
         Dim _Return As Double
 
-        ' The label comes from the query string, not txtEtiquetaMaestra.
-        _RegistroSurtido_Classorio.EtiquetaMaestra = Me.Page.Request.QueryString.Get("EtiquetaMaestra")
+        ' The label comes from txtEtiquetaMaestra, the same value used to register the load.
+        _RegistroSurtido_Classorio.EtiquetaMaestra = txtEtiquetaMaestra.Text
         _RegistroSurtido_Classorio.IDTipoSalida = _ListaTipoSalida
         _Return = _RegistroSurtido_Classorio.CuentaPorCondicion(RegistroSurtido_Class.OpcionCuenta.CuentaPorDocumentosSalTipoSalida)
         If _RegistroSurtido_Classorio.Err Then
             Common_Class.DisplayError(Me, _RegistroSurtido_Classorio.ErrorStr, False)
+            _RegistroSurtido_Classorio = Nothing
+            Return True
         End If
 
         ' True means the label has outgoing documents of the listed types, and that blocks load
