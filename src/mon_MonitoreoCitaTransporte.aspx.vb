@@ -84,7 +84,7 @@ Public Class mon_MonitoreoCitaTransporte
         Dim PorcentajeTotal As Double
         Dim dblPorcentajeProgramadas, dblPorcentajeCumplidasATiempo, dblPorcentajeCumplidasTarde, dblPorcentajeIncumplidas, dblPorcentajeCanceladas As Double
         ' Percentages are computed only when the total is above zero. Otherwise the percentage
-        ' boxes keep whatever they held before, so no division by zero happens. CDbl throws if any
+        ' boxes are set to "0%" and no division by zero happens. CDbl throws if any
         ' count box is empty or not numeric.
         If CDbl(txtGeneral.Text) > 0 Then
             PorcentajeTotal = 100
@@ -105,6 +105,13 @@ Public Class mon_MonitoreoCitaTransporte
             ' Filters are saved only here, after every count succeeded and the total was above
             ' zero. A failed or empty query leaves the user's last saved filters untouched.
             Me.EscribeValores()
+        Else
+            txtPorcentajeGeneral.Text = "0%"
+            txtPorcentajeProgramadas.Text = "0%"
+            txtPorcentajeCumplidasATiempo.Text = "0%"
+            txtPorcentajeCumplidasTarde.Text = "0%"
+            txtPorcentajeIncumplidas.Text = "0%"
+            txtPorcentajeCanceladas.Text = "0%"
         End If
     End Sub
     Private Sub HistTransCitaTransporte()
