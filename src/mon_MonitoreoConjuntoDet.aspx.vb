@@ -226,10 +226,12 @@ Public Class mon_MonitoreoConjuntoDet
     Private Sub refreshGrid()
         ' txtTipo holds "0" or "1" from Inicializa, so CInt fails if it is ever blank. Any value
         ' other than 0 shows the history.
+        ViewState.Remove("CampoOrdena")
         If CInt(txtTipo.Text) = Tipo.TransConjunto Then Transaccion() Else Historico()
     End Sub
 
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
+        ViewState("CampoOrdena") = _CampoOrdena
         If CInt(txtTipo.Text) = Tipo.TransConjunto Then Transaccion(_CampoOrdena) Else Historico(_CampoOrdena)
     End Sub
 
@@ -328,9 +330,15 @@ Public Class mon_MonitoreoConjuntoDet
 
         '	Cambia la página del datagrid
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        ' This reloads with the default IDConjunto ascending sort, so the column sort is lost when
-        ' the page changes.
-        refreshGrid()
+        ' This reloads with the column sort last chosen, keeping its direction, or with the
+        ' default IDConjunto ascending sort when no column was chosen.
+        Dim _CampoOrdena As String = CType(ViewState("CampoOrdena"), String)
+        If _CampoOrdena Is Nothing Then
+            refreshGrid()
+        Else
+            If lblSort.Text = _CampoOrdena Then lblSort.Text = Nothing Else lblSort.Text = _CampoOrdena
+            refreshGrid(_CampoOrdena)
+        End If
     End Sub
 
     Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound
