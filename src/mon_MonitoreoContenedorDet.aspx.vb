@@ -63,6 +63,8 @@ Partial Class mon_MonitoreoContenedorDet
             Else
                 ' When there is no saved layout, the visible columns' indices and headers are
                 ' appended as comma-separated lists.
+                Me.txtPosiciones.Text = String.Empty
+                Me.txtNombreColumnas.Text = String.Empty
                 For i = 0 To Me.DGDatos.Columns.Count - 1
                     If Me.DGDatos.Columns(i).Visible = True Then
                         Me.txtPosiciones.Text = ConcatenaCadena(Me.txtPosiciones.Text, i, ",")
