@@ -555,7 +555,7 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
             Me.DGDatos.Columns(3).Visible = False
             Me.DGDatos.Columns(4).Visible = False
         Else
-            Me.DGDatos.Columns(2).Visible = True
+            Me.DGDatos.Columns(3).Visible = True
             Me.DGDatos.Columns(4).Visible = True
         End If
         If Me.txtIDDestino.Text <> Nothing Then
