@@ -292,7 +292,7 @@ Salir:
             txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
         End If
         txtIDCompania.Text = Page.Request.QueryString.Get("IDCompania")
-        txtIDBodega.Text = 1
+        If txtIDBodega.Text = Nothing Then txtIDBodega.Text = 1
         If txtIDCompania.Text <> Nothing Then
             txtNombreCompania.Text = Compania_Class.readIndex(CLng(txtIDCompania.Text))
         Else

@@ -406,6 +406,19 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
+    ' MON-11: abierto con la bodega 4300 en la liga, el monitoreo de embarques cuenta los de esa bodega.
+    <Fact>
+    Public Sub EmbarquesDeLaBodegaDeLaLiga()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioU1)
+                Abre(N, "/LORSANIX/Monitoreo/mon_MonitoreoEmbarque.aspx?IDBodega=4300")
+                Assert.Equal("4300", N.Valor("txtIDBodega"))
+                Assert.Equal("1", N.Valor("txtSurtiendo"))
+            End Sub)
+    End Sub
+
     ' MON-11: mientras la tarea surte, "Revisa estado" no pasa el embarque a listo para cierre; con la
     ' tarea terminada (estado 8) lo pasa (estado 6).
     <Fact>
