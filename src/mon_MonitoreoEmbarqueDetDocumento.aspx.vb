@@ -49,6 +49,8 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
     Private designerPlaceholderDeclaration As System.Object
 
+    Private bErrorProcesa As Boolean
+
 #End Region
     ''Funciones para el manejo de errores
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
@@ -66,7 +68,6 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
             Call Common_Class.DisplayError(Me, ex.Message, False)
         Finally
             If TransaccionDB.Err Then
-                Call _Rollback(TransaccionDB)
                 Call Common_Class.DisplayError(Me, TransaccionDB.ErrorStr, False)
             End If
         End Try
@@ -78,13 +79,15 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
     ''' </summary>
     Public Sub _Procesa(ByRef TransaccionDB As Object)
         Try
+            bErrorProcesa = False
             TransaccionDB.commit()
         Catch ex As Exception
+            bErrorProcesa = True
             Call Common_Class.DisplayError(Me, ex.Message, False)
         Finally
             If TransaccionDB.Err Then
+                bErrorProcesa = True
                 Call _Rollback(TransaccionDB)
-                Call Common_Class.DisplayError(Me, TransaccionDB.ErrorStr, False)
             End If
         End Try
     End Sub
@@ -129,6 +132,9 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
         ' The commit happens only after both changes succeed. The button is hidden afterwards so
         ' the same cancel is not sent twice from this page.
         Call _Procesa(DB)
+        If bErrorProcesa Then
+            Exit Sub
+        End If
         Call Common_Class.DisplayMsg(Me, "Cancela Surtido", "Se cancelo el surtido del embarque con exito", False)
         cmdCancelaSurtido.Visible = False
 
@@ -1604,7 +1610,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
     Private Sub DGDatos2_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos2.PageIndexChanged
         DGDatos2.CurrentPageIndex = e.NewPageIndex
-        Call refreshGrid2()
+        If chkDetalleSalida.Checked Then
+            Call refreshGrid2(True)
+        Else
+            Call refreshGrid2()
+        End If
     End Sub
 
 
@@ -1697,7 +1707,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
     Private Sub DGDatos3_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos3.PageIndexChanged
         DGDatos3.CurrentPageIndex = e.NewPageIndex
-        Call refreshGrid3()
+        If chkDesgloseDetalleTareaSurtido.Checked Then
+            Call refreshGrid3(True)
+        Else
+            Call refreshGrid3()
+        End If
     End Sub
 
 
@@ -1766,7 +1780,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
     Private Sub DGDatos4_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos4.PageIndexChanged
         DGDatos4.CurrentPageIndex = e.NewPageIndex
-        Call refreshGrid4()
+        If chkTarea.Checked Then
+            Call refreshGrid4(True)
+        Else
+            Call refreshGrid4()
+        End If
     End Sub
 
 
@@ -1818,7 +1836,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
     Private Sub DGDatos5_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos5.PageIndexChanged
         DGDatos5.CurrentPageIndex = e.NewPageIndex
-        Call refreshGrid5()
+        If chkDetalleTarea.Checked Then
+            Call refreshGrid5(True)
+        Else
+            Call refreshGrid5()
+        End If
     End Sub
 
 
@@ -1870,7 +1892,11 @@ Partial Class mon_MonitoreoEmbarqueDetDocumento
 
     Private Sub DGDatos6_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos6.PageIndexChanged
         DGDatos6.CurrentPageIndex = e.NewPageIndex
-        Call refreshGrid6()
+        If chkRegistroSurtido.Checked Then
+            Call refreshGrid6(True)
+        Else
+            Call refreshGrid6()
+        End If
     End Sub
 
     Private Sub DGDatos6_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos6.ItemDataBound
