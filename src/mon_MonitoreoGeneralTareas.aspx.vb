@@ -343,7 +343,9 @@ LiberaMemoria:
     ''' only fills the counts on the first request.
     ''' </summary>
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
-        refreshGrid()
+        If txtIDBodega.Text <> Nothing Then
+            refreshGrid()
+        End If
 
     End Sub
 

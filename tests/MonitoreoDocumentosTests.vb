@@ -519,6 +519,17 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
+    ' MON-12: sin bodega, Aplicar filtro del monitoreo de tareas no falla ni cuenta tareas.
+    <Fact>
+    Public Sub TareasPorTipoSinBodega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenuConBodega("Monitoreo de tareas", "")
+                Assert.Equal("", N.Valor("txtTareasProcesoSurtido"))
+            End Sub)
+    End Sub
+
     ' MON-12: la lista de tareas de la bodega 4300 muestra sólo las tareas con mensaje: U1T1 aparece
     ' cuando lleva uno, con su producto, embarque y andén.
     <Fact>
