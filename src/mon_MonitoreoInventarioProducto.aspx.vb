@@ -373,8 +373,8 @@ Public Class mon_MonitoreoInventarioProducto
         Variablespc = Nothing
     End Sub
     Private Sub Inicializa()
-        ' txtTipo takes the list's initial selection here. Setting SelectedIndex from Tipo further
-        ' down does not update txtTipo, so the first query on load uses this value.
+        ' txtTipo takes the list's initial selection here. When Tipo selects an option further
+        ' down, txtTipo is updated to match it.
         txtTipo.Text = rblOpcion.SelectedValue
 
         Dim Err As String = Nothing
@@ -415,6 +415,7 @@ Public Class mon_MonitoreoInventarioProducto
         ' Tipo is 1-based and the list index is 0-based: Tipo=2 selects index 1. A missing Tipo
         ' converts to 0, giving index -1, which clears the selection. A non-numeric Tipo throws.
         rblOpcion.SelectedIndex = CInt(Me.Page.Request.QueryString.Get("Tipo")) - 1
+        If rblOpcion.SelectedIndex >= 0 Then txtTipo.Text = rblOpcion.SelectedValue
         ' On first load the grid fills only if the query string supplied a warehouse, product or
         ' quality status.
         If txtIDBodega.Text <> Nothing Or txtIDProducto.Text <> Nothing Or txtIDEstadoCalidad.Text <> Nothing Then
