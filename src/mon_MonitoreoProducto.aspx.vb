@@ -216,9 +216,10 @@ Public Class mon_MonitoreoProducto
     ''' </summary>
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
 
+        Try
         If txtIDTipoProducto.Text <> Nothing Then
-            ' A non-empty ID must be numeric, since CInt throws on other text and nothing here
-            ' catches it.
+            ' A non-empty ID must be numeric, since CInt throws on other text; the catch below
+            ' reports it and leaves the grid as it is.
             txtNombreTipo.Text = TipoProducto_Class.readIndex(CInt(General_Module.SSi(txtIDTipoProducto.Text, Nothing, txtIDTipoProducto.Text)))
         Else
             txtNombreTipo.Text = Nothing
@@ -243,6 +244,13 @@ Public Class mon_MonitoreoProducto
         Else
             txtNombreLineaVenta.Text = Nothing
         End If
+        Catch ex As InvalidCastException
+            Common_Class.DisplayError(Me, "El ID debe ser numérico.", False)
+            Exit Sub
+        Catch ex As OverflowException
+            Common_Class.DisplayError(Me, "El ID debe ser numérico.", False)
+            Exit Sub
+        End Try
         If txtIDProducto.Text <> Nothing Then
             ' The product ID is trimmed here and in the filter, so the name and the results use
             ' the same key.
@@ -272,7 +280,6 @@ Public Class mon_MonitoreoProducto
         txtNombreCompania.Text = Session.Item("CiaDesc")
 
         txtIDBodega.Text = Page.Request.QueryString.Get("IDBodega")
-        txtIDBodega.Text = 1
         If txtIDBodega.Text <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
 
