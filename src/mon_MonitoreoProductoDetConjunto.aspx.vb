@@ -71,9 +71,7 @@ Public Class mon_MonitoreoProductoDetConjunto
 
         'Campo Ordenamiento
         HTr.CampoOrdena = "HTC.IDConjunto"
-        ' lblSort receives the prefixed name "HTC.IDConjunto", so a later header click on
-        ' IDConjunto does not match it and sorts ascending first.
-        lblSort.Text = HTr.CampoOrdena
+        lblSort.Text = "IDConjunto"
         HTr.TipoOrdena = "ASC"
         HTr.IDConjunto = txtIDConjunto.Text.Trim
 
@@ -164,7 +162,7 @@ Public Class mon_MonitoreoProductoDetConjunto
 
         'Campo Ordenamiento
         Tr.CampoOrdena = "TC.IDConjunto"
-        lblSort.Text = Tr.CampoOrdena
+        lblSort.Text = "IDConjunto"
         Tr.TipoOrdena = "ASC"
         'Condiciones Segun Filtros
 
