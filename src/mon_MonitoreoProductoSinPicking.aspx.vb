@@ -135,6 +135,7 @@ Public Class mon_MonitoreoProductoSinPicking
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
 
         _Producto.IDCompania = CLng(txtIDCompania.Text)
+        _Producto.IDBodega = CLng(txtIDBodega.Text)
         txtNombreCompania.Text = Compania_Class.readIndex(CLng(txtIDCompania.Text))
         If txtIDTipoProducto.Text <> Nothing Then _Producto.IDTipoProducto = CInt(txtIDTipoProducto.Text)
         If txtIDDivisionProducto.Text <> Nothing Then _Producto.IDDivisionProducto = CInt(txtIDDivisionProducto.Text)

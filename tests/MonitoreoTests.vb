@@ -73,6 +73,25 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-05: a column sort keeps the warehouse: product T9P2, with its picking location in warehouse
+    ' 4200, stays off the list of 4200 (which shows T9P1) when the list is sorted by name.
+    <Fact>
+    Public Sub ProductoSinUbicacionDeSurtidoOrdenadoSigueEnLaBodega()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into Producto (IDCompania, IDProducto, IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, Nombre, Peso, Volumen, SeEmpaca, Etiqueta)" &
+                  " Values (1, 'T9P2', " & B & ", " & B & ", 'T9U', " & B & ", " & B & ", 2, 'Producto T9 dos', 1, 1, 'NO', 'NO');" &
+                  " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, Minimo, Reordenar, Prioridad) Values (" & B & ", " & B & ", 1, 'T9P2', 1, 1, 1);",
+                  "Delete From PasilloSurtido Where IDBodega = " & B & "; Delete From Producto Where IDCompania = 1 And IDProducto = 'T9P2';", Sub(DB, N)
+            Filtra(N, "Productos sin ubicación de surtido")
+            Assert.Contains("T9P1", N.Texto)
+            Assert.DoesNotContain("T9P2", N.Texto)
+            N.LigaDelGrid("Nombre")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("T9P1", N.Texto)
+            Assert.DoesNotContain("T9P2", N.Texto)
+        End Sub)
+    End Sub
+
     ' MON-06: from the menu, the current pallets of warehouse 4200 show pallet T9T1 with its
     ' quantity and total, and its transactions; the history of created pallets shows pallet T9T2
     ' (gone), the history of pallets shipped shows it with its outbound document, and its detail shows
