@@ -91,8 +91,13 @@ Public Class mon_MonitoreoRastreoDocEnt
         'Selecciona los datos por pantalla.
 
         If (txtIDBodega.Text <> Nothing) Then
-            ' The warehouse box must hold a whole number, or CType to Long throws here.
-            oDatos.IDBodega = CType(txtIDBodega.Text.Trim, Long)
+            ' The warehouse box must hold a whole number; any other value shows a message and stops.
+            Try
+                oDatos.IDBodega = CType(txtIDBodega.Text.Trim, Long)
+            Catch exp As Exception
+                Common_Class.DisplayError(Me, "La bodega debe ser un número entero.", False)
+                Exit Sub
+            End Try
         End If
 
         If (txtIDCompania.Text <> Nothing) Then
