@@ -50,7 +50,7 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
         objConjunto.IDDocumentoIngreso = txtIDDocumentoIngreso.Text
 
 
-        If txtIDDetalleIngreso.Text > 0 Then
+        If Val(txtIDDetalleIngreso.Text) > 0 Then
             objConjunto.IDDetalleIngreso = CInt(txtIDDetalleIngreso.Text)
         End If
 
@@ -102,7 +102,7 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
 
         objConjunto.IDDocumentoIngreso = txtIDDocumentoIngreso.Text
 
-        If txtIDDetalleIngreso.Text > 0 Then
+        If Val(txtIDDetalleIngreso.Text) > 0 Then
             objConjunto.IDDetalleIngreso = CInt(txtIDDetalleIngreso.Text)
         End If
 
@@ -150,7 +150,7 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
 
         ' A positive line ID narrows the query to that line. Otherwise only the document ID
         ' filters, so the whole document is shown.
-        If txtIDDetalleIngreso.Text > 0 Then
+        If Val(txtIDDetalleIngreso.Text) > 0 Then
             objConjunto.IDDetalleIngreso = CInt(txtIDDetalleIngreso.Text)
         End If
 
@@ -217,7 +217,7 @@ Partial Public Class mon_MonitoreoRastreoDocEntSurtido
             txtIDEstadoIngreso.Text = objDocumento.IDEstadoIngreso
             txtNombreEstadoIngreso.Text = objDocumento.NombreEstadoIngreso
             'Detalle del documento
-            If txtIDDetalleIngreso.Text > 0 Then
+            If Val(txtIDDetalleIngreso.Text) > 0 Then
                 objDetalleIngreso.IDDocumentoIngreso = txtIDDocumentoIngreso.Text
                 objDetalleIngreso.IDDetalleIngreso = CInt(txtIDDetalleIngreso.Text)
                 objDetalleIngreso.SeleccionaProceso()
