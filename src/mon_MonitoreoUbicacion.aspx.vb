@@ -288,27 +288,27 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
             Me.txtNombreBodega.Text = Nothing
         End If
 
-        If Me.txtIDNave.Text = Nothing Then
+        If Me.txtIDNave.Text = Nothing OrElse Trim(Me.txtIDBodega.Text) = Nothing Then
             Me.txtNombreNave.Text = Nothing
         Else
             Me.txtNombreNave.Text = CStr(Nave_Class.readIndex(CLng(Me.txtIDBodega.Text), CLng(Me.txtIDNave.Text)))
         End If
-        If Me.txtIDArea.Text = Nothing Then
+        If Me.txtIDArea.Text = Nothing OrElse Trim(Me.txtIDBodega.Text) = Nothing Then
             Me.txtNombreArea.Text = Nothing
         Else
             Me.txtNombreArea.Text = CStr(Area_Class.readIndex(CLng(Me.txtIDBodega.Text), CLng(SSi(Me.txtIDNave.Text, Nothing, Me.txtIDNave.Text)), CLng(Me.txtIDArea.Text)))
         End If
-        If Me.txtIDSector.Text = Nothing Then
+        If Me.txtIDSector.Text = Nothing OrElse Trim(Me.txtIDBodega.Text) = Nothing Then
             Me.txtNombreSector.Text = Nothing
         Else
             Me.txtNombreSector.Text = CStr(Sector_Class.readIndex(CLng(Me.txtIDBodega.Text), CLng(SSi(Me.txtIDNave.Text, Nothing, Me.txtIDNave.Text)), CLng(SSi(Me.txtIDArea.Text, Nothing, Me.txtIDArea.Text)), CLng(Me.txtIDSector.Text)))
         End If
-        If Me.txtIDPasillo.Text = Nothing Then
+        If Me.txtIDPasillo.Text = Nothing OrElse Trim(Me.txtIDBodega.Text) = Nothing Then
             Me.txtNombrePasillo.Text = Nothing
         Else
             Me.txtNombrePasillo.Text = CStr(Pasillo_Class.readIndex(CLng(Me.txtIDBodega.Text), CLng(SSi(Me.txtIDNave.Text, Nothing, Me.txtIDNave.Text)), CLng(SSi(Me.txtIDArea.Text, Nothing, Me.txtIDArea.Text)), CLng(SSi(Me.txtIDSector.Text, Nothing, Me.txtIDSector.Text)), CStr(Me.txtIDPasillo.Text.Trim)))
         End If
-        If Me.txtIDUbicacion.Text <> Nothing Then
+        If Me.txtIDUbicacion.Text <> Nothing AndAlso _AccOK = Nothing Then
             Coordenadas()
         Else
             ' Clearing the location also clears the coordinates left from an earlier lookup.
@@ -324,6 +324,7 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
                 refreshGrid(_CampoOrdena)
             End If
         Else
+            DGDatos.CurrentPageIndex = 0 : DGDatos.DataSource = Nothing : DGDatos.DataBind()
             Common_Class.DisplayError(Me, _AccOK, False)
         End If
     End Sub
@@ -382,7 +383,7 @@ Public Class mon_MonitoreoUbicacion : Inherits System.Web.UI.Page
 
             ' revisa si el filtro es por ubicacion
             Me.txtIDUbicacion.Text = Page.Request.QueryString.Get("IDUbicacion")
-            If Me.txtIDUbicacion.Text <> Nothing Then
+            If Me.txtIDUbicacion.Text <> Nothing AndAlso _AccOK = Nothing Then
                 Coordenadas()
             End If
 

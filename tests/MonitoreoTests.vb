@@ -336,6 +336,21 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' MON-02: after warehouse 4200 lists its location, a warehouse the user has no permission for
+    ' shows its message and no longer the rows of 4200.
+    <Fact>
+    Public Sub UbicacionSinPermisoDespuesDeOtraBodega()
+        If EnOtroDominio() Then Return
+        ConTarima("", "", Sub(DB, N)
+            Filtra(N, "Monitoreo de ubicaciones")
+            Assert.Contains("T9-P1-01", N.Texto)
+            N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("El usuario no tiene permisos para la bodega indicada", N.Html)
+            Assert.DoesNotContain("T9-P1-01", N.Texto)
+        End Sub)
+    End Sub
+
     ' Pallet T9T2 of product T9P1, gone: created and shipped with document T9DS1.
     Private Shared ReadOnly Historia As String = Transaccion("HistTransConjunto", "T9T2", "2024-01-10 09:00:00", 1, 4) & Transaccion("HistTransConjunto", "T9T2", "2024-01-12 09:00:00", 7, 4, "T9DS1")
 
