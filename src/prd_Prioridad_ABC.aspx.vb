@@ -16,7 +16,12 @@ Partial Public Class Prioridad_ABC
                 Me.cmdAceptar.Text = "Modificar"
                 Me.txtIDPrioridad.Text = Me.Page.Request.QueryString.Get("IDPrioridad")
                 ' The name is read again from the database; the Nombre value only picks the mode.
-                Me.txtNombrePrioridad.Text = NombrePrioridad(Me.Page.Request.QueryString.Get("IDPrioridad"))
+                Dim _Nombre As String = NombrePrioridad(Me.Page.Request.QueryString.Get("IDPrioridad"))
+                Me.txtNombrePrioridad.Text = _Nombre
+                If _Nombre Is Nothing Then
+                    Me.cmdAceptar.Enabled = False
+                    Common_Class.DisplayError(Me, "No se pudo obtener el nombre de la prioridad", False)
+                End If
                 ' The ID is locked in edit mode because it is the key that Modifica updates.
                 Me.txtIDPrioridad.Enabled = False
             Else
@@ -45,7 +50,7 @@ Partial Public Class Prioridad_ABC
             o.IDPrioridad = CLng(_IDPrioridad)
             ds = o.SeleccionaLlave()
             If Not o.Err Then
-                _Nombre = ds.Tables(0).Rows(0).Item("Nombre")
+                _Nombre = ds.Tables(0).Rows(0).Item("Nombre").ToString
             End If
         Catch ex As Exception
         End Try
