@@ -358,13 +358,18 @@ Public Class prod_CompraProducto
         Dim vl_consulta As New CompraProducto_Class
 
         ' The grid is reloaded only on success. On error it keeps whatever it showed before.
-        vl_consulta.CompraProducto(CLng(txtIDBodega.Text), CLng(txtIDCompania.Text), txtDia.Text.Trim, lblUsuario.Text)
-        If Not vl_consulta.Err Then
+        If txtIDBodega.Text <> Nothing Then
+            vl_consulta.CompraProducto(CLng(txtIDBodega.Text), CLng(txtIDCompania.Text), txtDia.Text.Trim, lblUsuario.Text)
+            If Not vl_consulta.Err Then
+                DGDatos.DataSource = Nothing
+                DGDatos.DataBind()
+                refreshGrid()
+            Else
+                DisplayError(Me, vl_consulta.ErrorStr, False)
+            End If
+        Else
             DGDatos.DataSource = Nothing
             DGDatos.DataBind()
-            refreshGrid()
-        Else
-            DisplayError(Me, vl_consulta.ErrorStr, False)
         End If
 
         vl_consulta = Nothing

@@ -80,7 +80,7 @@ Public Class ProductosReportesTests
 
     ' PRO-07 prod_CompraProducto: con 1 pieza disponible lo que hay que ordenar (15) pasa del mínimo y
     ' también se registra; sin calendario para el día el cálculo se rechaza con su mensaje y los
-    ' requerimientos registrados antes se quedan.
+    ' requerimientos registrados antes se quedan; sin bodega el cálculo no corre.
     <Fact>
     Public Sub CompraSinRequerimientoOSinCalendario()
         If EnOtroDominio() Then Return
@@ -95,6 +95,9 @@ Public Class ProductosReportesTests
             N.Clic(N.Nombre("cmdCalcular"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Falta información en la entidad CalendarioCompra para el IDBodega 4500 IDCompania 1 Dia " & Hoy(), N.Html)
+            Assert.Equal("5", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            N.Llena(N.Nombre("txtIDBodega"), "").Clic(N.Nombre("cmdCalcular"))
+            Assert.Equal("", N.ErrorServidor)
             Assert.Equal("5", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
         End Sub)
     End Sub
