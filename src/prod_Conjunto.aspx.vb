@@ -60,7 +60,7 @@ Public Class prod_Conjunto
     Private Sub refreshGrid()
         Dim sy As New Conjunto_Class
         '-- Carga los datos desde la Base de Datos de acuerdo al filtro
-        If txtIDBodega.Text <> Nothing Then sy.IDBodega = CLng(txtIDBodega.Text)
+        If Trim(txtIDBodega.Text) <> Nothing Then sy.IDBodega = CLng(txtIDBodega.Text)
         Dim idCompania As String = Convert.ToString(Session("Cia"))
         If idCompania <> Nothing Then sy.IDCompania = CLng(idCompania)
         If txtIDConjunto.Text <> Nothing Then sy.IDConjunto = Trim(txtIDConjunto.Text)
