@@ -921,7 +921,7 @@ Public Class prod_ConsumoProductoEstadistico
 
     Private Sub AumentaFechaFinal(ByVal dFechaInicial As Date, ByRef dFechaFinal As Date)
 
-        ' Periods include both ends. A Semanal period ends 7 days after its start, so it covers 8
+        ' Periods include both ends. A Semanal period ends 6 days after its start, so it covers 7
         ' days, and AumentaFechaInicial starts the next one the following day; periods neither
         ' overlap nor leave gaps. Diario starts and ends on the same day. The values must match
         ' the ones loaded into ddlTipoPromedio; any other value leaves the dates unchanged.
@@ -929,9 +929,9 @@ Public Class prod_ConsumoProductoEstadistico
             Case "Diario"
                 dFechaFinal = dFechaInicial
             Case "Semanal"
-                dFechaFinal = DateAdd(DateInterval.Day, 7, dFechaInicial)
+                dFechaFinal = DateAdd(DateInterval.Day, 6, dFechaInicial)
             Case "Quincenal"
-                dFechaFinal = DateAdd(DateInterval.Day, 15, dFechaInicial)
+                dFechaFinal = DateAdd(DateInterval.Day, 13, dFechaInicial)
             Case "Mensual"
                 dFechaFinal = DateAdd(DateInterval.Day, 30, dFechaInicial)
             Case "Anual"
@@ -948,9 +948,9 @@ Public Class prod_ConsumoProductoEstadistico
             Case "Diario"
                 dFechaInicial = DateAdd(DateInterval.Day, 1, dFechaInicial)
             Case "Semanal"
-                dFechaInicial = DateAdd(DateInterval.Day, 8, dFechaInicial)
+                dFechaInicial = DateAdd(DateInterval.Day, 7, dFechaInicial)
             Case "Quincenal"
-                dFechaInicial = DateAdd(DateInterval.Day, 16, dFechaInicial)
+                dFechaInicial = DateAdd(DateInterval.Day, 14, dFechaInicial)
             Case "Mensual"
                 dFechaInicial = DateAdd(DateInterval.Day, 31, dFechaInicial)
             Case "Anual"
@@ -1040,7 +1040,7 @@ Public Class prod_ConsumoProductoEstadistico
 
             ' Every period but the last ends where AumentaFechaFinal puts it. The last always ends
             ' on the chosen final date and absorbs the remainder. Example: 1 to 20 January,
-            ' Semanal, value 2.71 gives periods 1–8 and 9–20 January.
+            ' Semanal, value 2.71 gives periods 1–7 and 8–20 January.
             If Contador > 0 Then
                 While Contador > 0
 
@@ -1164,7 +1164,7 @@ Public Class prod_ConsumoProductoEstadistico
 
         If CreaTabla(TablaDatos) Then
             If Agregar(ConjuntoDatos, TablaDatos) Then
-                DGDatos.AllowPaging = False
+                DGDatos.AllowPaging = chkPaginacion.Checked
                 refreshGrid(TablaDatos)
             End If
         End If
@@ -1614,7 +1614,7 @@ Public Class prod_ConsumoProductoEstadistico
         Else
             VariosDias = DateDiff(DateInterval.Day, FechaFinal, dTempo)
             ValorPeriodo = VariosDias / iRangoDias
-            Me.txtValorPeriodo.Text = System.Math.Round(CDbl(Me.txtValorPeriodo.Text) + ValorPeriodo, nDECIMALES)
+            Me.txtValorPeriodo.Text = System.Math.Round(CDbl(Me.txtValorPeriodo.Text) - ValorPeriodo, nDECIMALES)
         End If
 
     End Sub

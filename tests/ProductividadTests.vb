@@ -400,4 +400,26 @@ Public Class ProductividadTests
                   Assert.Contains("El valor del periodo no puede ser igual a cero", Filtra(N, "05/03/2024", "05/03/2024").Html)
               End Sub)
     End Sub
+    ' PRO-06: by week, March 2024 is cut into weeks of seven days (1 to 7 March first, 22 to 31 March
+    ' last) in the product's periods and in the statistical report.
+    <Fact>
+    Public Sub ConsumoPorSemanaEnSemanasDeSieteDias()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  N.DesdeMenu(Menu, "Consumo de producto")
+                  N.Llena(N.Nombre("ddlTipoPromedio"), "Semanal")
+                  Dim Reporte As String = Filtra(N, "01/03/2024", "31/03/2024").Pagina
+
+                  N.Sigue("prod_ConsumoProductoDetPorPeriodo.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("<td>1</td><td>01/03/2024</td><td>07/03/2024</td>", N.Html)
+                  Assert.Contains("<td>4</td><td>22/03/2024</td><td>31/03/2024</td>", N.Html)
+
+                  N.Abre("/LORSANIX/" & Reporte)
+                  N.Abre(N.Destino("cmdEstadistico"))
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("1/3/2024 --> 7/3/2024", N.Texto)
+                  Assert.Contains("22/3/2024 --> 31/3/2024", N.Texto)
+              End Sub)
+    End Sub
 End Class
