@@ -314,8 +314,8 @@ Partial Class prod_ConsumoProducto
         If Not InventarioBodega.Err Then
             rblTipo.Enabled = True
             rblOpcion.Enabled = True
-            rblTipo.Items.FindByText("Requerido").Selected = True
-            rblOpcion.Items.FindByText("Todo").Selected = True
+            If rblTipo.SelectedIndex < 0 Then rblTipo.Items.FindByText("Requerido").Selected = True
+            If rblOpcion.SelectedIndex < 0 Then rblOpcion.Items.FindByText("Todo").Selected = True
             chkPaginacion.Enabled = True
             cmdConfiguracion.Disabled = False
             DGDatos.DataBind()
@@ -701,12 +701,12 @@ Partial Class prod_ConsumoProducto
         If Fecha = FechaFinal Then
             txtValorPeriodo.Text = txtValorPeriodo.Text
         Else
-            ' The leftover is taken as a positive day count either way, so a whole-period estimate
-            ' that overshoots the end date is also increased.
+            ' A shortfall is added as a positive day count, and a whole-period estimate that
+            ' overshoots the end date is reduced by the excess days.
             If Fecha < FechaFinal Then
                 BalancePeriodo = DateDiff(DateInterval.Day, Fecha, FechaFinal)
             Else
-                BalancePeriodo = DateDiff(DateInterval.Day, FechaFinal, Fecha)
+                BalancePeriodo = -DateDiff(DateInterval.Day, FechaFinal, Fecha)
             End If
 
             ValorPeriodo = BalancePeriodo / iRangoDias
@@ -784,6 +784,7 @@ Partial Class prod_ConsumoProducto
         Common_Class.LlenacomboPeriodo(ddlTipoPromedio)
 
         ObtieneValores()
+        txtOpcion.Text = rblOpcion.SelectedValue
         If txtIDBodega.Text <> Nothing Then
             VerificaFiltro()
         Else
@@ -832,6 +833,7 @@ Partial Class prod_ConsumoProducto
 
 #Region "Rutinas de los eventos de los Controles"
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
+        DGDatos.CurrentPageIndex = 0
         VerificaFiltro()
     End Sub
     Private Sub ddlTipoPromedio_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlTipoPromedio.SelectedIndexChanged
@@ -924,11 +926,13 @@ Partial Class prod_ConsumoProducto
     End Sub
     Private Sub rblTipo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rblTipo.SelectedIndexChanged
         txtTipo.Text = rblTipo.SelectedValue
+        DGDatos.CurrentPageIndex = 0
         VerificaFiltro()
     End Sub
     Private Sub rblOpcion_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rblOpcion.SelectedIndexChanged
         ' txtOpcion is what Requerido, Surtido, Consumido and Ajuste switch on.
         txtOpcion.Text = rblOpcion.SelectedValue
+        DGDatos.CurrentPageIndex = 0
         VerificaFiltro()
     End Sub
 #End Region

@@ -387,7 +387,8 @@ Public Class ProductividadTests
               End Sub)
     End Sub
     ' PRO-06: a period with nothing lists no product; dates in the wrong order or format are refused,
-    ' and so is a period shorter than one unit of the average (a month of one day).
+    ' and so is a period shorter than one unit of the average (a month of one day); a range across a
+    ' month end counts its days as part of a month, not as almost two months.
     <Fact>
     Public Sub ConsumoPeriodoVacioFechasYPeriodoCero()
         If EnOtroDominio() Then Return
@@ -398,6 +399,7 @@ Public Class ProductividadTests
                   Assert.Contains("El formato de la fecha inicial es incorrecto", Filtra(N, "1 de marzo", "31/03/2024").Html)
                   N.Llena(N.Nombre("ddlTipoPromedio"), "Mensual")
                   Assert.Contains("El valor del periodo no puede ser igual a cero", Filtra(N, "05/03/2024", "05/03/2024").Html)
+                  Assert.Equal("0.03", Filtra(N, "31/03/2024", "01/04/2024").Valor("txtValorPeriodo"))
               End Sub)
     End Sub
     ' PRO-06: by week, March 2024 is cut into weeks of seven days (1 to 7 March first, 22 to 31 March
