@@ -205,8 +205,10 @@ Public Class prod_ProductividadUsuarioConsolidado
             If ValidaFechaIni Then
                 If ValidaFechaFin Then
                     ' ahora verifica que la fecha inicial sea menor o igual que la fecha final
-                    Dim fechaInicial As Date = ConvierteFecha(txtFechaInicial.Text.Trim)
-                    Dim fechaFinal As Date = ConvierteFecha(txtFechaFinal.Text.Trim)
+                    Dim fechaInicial As Date = Date.MinValue
+                    Dim fechaFinal As Date = Date.MaxValue
+                    If txtFechaInicial.Text <> Nothing Then fechaInicial = ConvierteFecha(txtFechaInicial.Text.Trim)
+                    If txtFechaFinal.Text <> Nothing Then fechaFinal = ConvierteFecha(txtFechaFinal.Text.Trim)
                     ' Equal dates are allowed and select that single day.
                     If fechaInicial <= fechaFinal Then
                         AplicaFiltro()

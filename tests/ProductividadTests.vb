@@ -338,6 +338,19 @@ Public Class ProductividadTests
                   Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "31/03/2024", "01/03/2024").Html)
               End Sub)
     End Sub
+    ' PRO-01 to PRO-04: a period with one date only is open on the other side: up to 31 March it
+    ' counts what March counts, and from 1 March it is not refused.
+    <Fact>
+    Public Sub PeriodoConUnaSolaFecha()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  For Each Texto As String In {"consolidada", "en recibo", "en movimientos internos", "en salida"}
+                      Dim Marzo As String = Abre(N, "Productividad de usuario " & Texto, "01/03/2024", "31/03/2024").Valor("txtGeneral")
+                      Assert.Equal(Marzo, Filtra(N, "", "31/03/2024").Valor("txtGeneral"))
+                      Assert.DoesNotContain("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "01/03/2024", "").Html)
+                  Next
+              End Sub)
+    End Sub
     ' PRO-06: from the menu, the consumption of warehouse 4400 in March 2024 by month: U2P1's units
     ' required, their monthly average, stock, available and still to receive; its outbound lines,
     ' the receipts to come, its months (one, with its statistics) and the statistical report; picked
