@@ -312,8 +312,8 @@ Partial Public Class prod_ProductividadUsuarioIngreso
 
             If blnValidaIni Then
                 If blnValidaFin Then
-                    dteFechaIni = ConvierteFecha(Me.txtFechaInicial.Text.Trim)
-                    dteFechaFin = ConvierteFecha(Me.txtFechaFinal.Text.Trim)
+                    If Me.txtFechaInicial.Text <> Nothing Then dteFechaIni = ConvierteFecha(Me.txtFechaInicial.Text.Trim)
+                    If Me.txtFechaFinal.Text <> Nothing Then dteFechaFin = ConvierteFecha(Me.txtFechaFinal.Text.Trim) Else dteFechaFin = DateTime.MaxValue
                     ' Equal dates are accepted, giving a single-day range.
                     If dteFechaIni <= dteFechaFin Then
                         AplicaFiltro()
