@@ -66,9 +66,8 @@ Partial Class prod_ProductividadUsuarioMovtoInterno
     End Sub
 
     Private Sub Porcentaje()
-        ' Text is converted to a number at run time here. When the total is 0 the whole block is
-        ' skipped, which avoids dividing by zero, and every percentage box keeps whatever it
-        ' showed before.
+        ' Text is converted to a number at run time here. When the total is 0 the division is
+        ' skipped, which avoids dividing by zero, and every percentage box is cleared.
         If txtGeneral.Text > 0 Then
             Dim dc As Double = 100
 
@@ -98,6 +97,18 @@ Partial Class prod_ProductividadUsuarioMovtoInterno
             txtAjusteDiferenciaCargaCamionP.Text = Math.Round(dAjusteDiferenciaCargaCamion, 2) & "%"
             txtEntraCalidadP.Text = Math.Round(dEntraCalidad, 2) & "%"
             txtSaleCalidadP.Text = Math.Round(dSaleCalidad, 2) & "%"
+        Else
+            txtGeneralP.Text = String.Empty
+            txtIngresoProductoUbicacionP.Text = String.Empty
+            txtTraspasoInternoP.Text = String.Empty
+            txtTraspasoInternoPiezasP.Text = String.Empty
+            txtResurtidoPasilloSurtidoP.Text = String.Empty
+            txtAjusteCeroP.Text = String.Empty
+            txtAjusteMasP.Text = String.Empty
+            txtAjusteMenosP.Text = String.Empty
+            txtAjusteDiferenciaCargaCamionP.Text = String.Empty
+            txtEntraCalidadP.Text = String.Empty
+            txtSaleCalidadP.Text = String.Empty
         End If
     End Sub
 
@@ -306,11 +317,11 @@ Partial Class prod_ProductividadUsuarioMovtoInterno
 
             If bFechaInicialValida Then
                 If bFechaFinalValida Then
-                    dtFechaInicial = ConvierteFecha(txtFechaInicial.Text.Trim)
-                    dtFechaFinal = ConvierteFecha(txtFechaFinal.Text.Trim)
+                    If txtFechaInicial.Text <> Nothing Then dtFechaInicial = ConvierteFecha(txtFechaInicial.Text.Trim)
+                    If txtFechaFinal.Text <> Nothing Then dtFechaFinal = ConvierteFecha(txtFechaFinal.Text.Trim)
 
                     ' Equal dates are accepted, which allows a single-day range.
-                    If dtFechaInicial <= dtFechaFinal Then
+                    If txtFechaInicial.Text = Nothing OrElse txtFechaFinal.Text = Nothing OrElse dtFechaInicial <= dtFechaFinal Then
                         AplicaFiltro()
                     Else : Common_Class.DisplayError(Me, "La fecha inicial debe ser menor o igual a la fecha final", False)
                     End If

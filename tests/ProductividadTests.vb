@@ -351,6 +351,17 @@ Public Class ProductividadTests
                   Next
               End Sub)
     End Sub
+    ' PRO-01 to PRO-04: after a period with transactions, a period with none clears the shares.
+    <Fact>
+    Public Sub PeriodoVacioTrasUnoConCuentasBorraLosPorcentajes()
+        If EnOtroDominio() Then Return
+        Corre(Sub(N)
+                  For Each Texto As String In {"consolidada", "en recibo", "en movimientos internos", "en salida"}
+                      Assert.Equal("100%", Abre(N, "Productividad de usuario " & Texto, "01/03/2024", "31/03/2024").Valor("txtGeneralP"))
+                      Assert.Equal("", Filtra(N, "01/01/2023", "31/01/2023").Valor("txtGeneralP"))
+                  Next
+              End Sub)
+    End Sub
     ' PRO-06: from the menu, the consumption of warehouse 4400 in March 2024 by month: U2P1's units
     ' required, their monthly average, stock, available and still to receive; its outbound lines,
     ' the receipts to come, its months (one, with its statistics) and the statistical report; picked
