@@ -330,8 +330,8 @@ Public Class prod_ProductividadUsuarioSalida
             If ok1 Then
                 If ok2 Then
 
-                    fecha1 = General_Module.ConvierteFecha(txtFechaInicial.Text.Trim)
-                    fecha2 = General_Module.ConvierteFecha(txtFechaFinal.Text.Trim)
+                    If txtFechaInicial.Text <> Nothing Then fecha1 = General_Module.ConvierteFecha(txtFechaInicial.Text.Trim) Else fecha1 = DateTime.MinValue
+                    If txtFechaFinal.Text <> Nothing Then fecha2 = General_Module.ConvierteFecha(txtFechaFinal.Text.Trim) Else fecha2 = DateTime.MaxValue
 
                     ' Equal dates are accepted, which limits the report to a single day.
                     If fecha1 <= fecha2 Then
