@@ -144,8 +144,8 @@ Public Class prod_ProductoSinMovimiento
         If Trim(txtIDFamiliaProducto.Text) <> Nothing Then cConjunto.IDFamiliaProducto = CInt(Trim(txtIDFamiliaProducto.Text))
         ' The filters are read from the textboxes on each call, so paging and the paging checkbox
         ' query again with whatever the boxes hold on that postback.
-        If Trim(txtFechaInicial.Text) <> Nothing Then cConjunto.FechaInicio = General_Module.ConvierteFecha(txtFechaInicial.Text)
-        If Trim(txtFechaFinal.Text) <> Nothing Then cConjunto.FechaFin = General_Module.ConvierteFecha(txtFechaFinal.Text)
+        cConjunto.FechaInicio = General_Module.ConvierteFecha(txtFechaInicial.Text)
+        cConjunto.FechaFin = General_Module.ConvierteFecha(txtFechaFinal.Text)
 
         Select Case rblTipoReporte.SelectedValue
             Case 0
@@ -239,13 +239,23 @@ Public Class prod_ProductoSinMovimiento
         Else
             DGDatos.AllowPaging = True
         End If
-        refreshGrid()
+        If _VerificaFecha() AndAlso txtIDBodega.Text <> Nothing Then
+            refreshGrid()
+        Else
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+        End If
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The DataSource is not kept between postbacks, so the new page index only takes effect
         ' after the query runs again.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        refreshGrid()
+        If _VerificaFecha() AndAlso txtIDBodega.Text <> Nothing Then
+            refreshGrid()
+        Else
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+        End If
     End Sub
     Private Sub rblTipoReporte_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rblTipoReporte.SelectedIndexChanged
         ' Changing the layout clears the grid so rows from the other query are not shown under the

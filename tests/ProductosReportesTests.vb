@@ -191,7 +191,7 @@ Public Class ProductosReportesTests
     End Sub
 
     ' PRO-08 prod_ProductoSinMovimiento: una fecha inicial mal tecleada (una O en lugar del cero) se
-    ' rechaza con su mensaje, sin error del servidor.
+    ' rechaza con su mensaje, sin error del servidor, al filtrar y al cambiar la paginación.
     <Fact>
     Public Sub ProductosSinMovimientoFechaMalTecleada()
         If EnOtroDominio() Then Return
@@ -199,6 +199,10 @@ Public Class ProductosReportesTests
                           N.Abre("/LORSANIX/Productividad/prod_ProductoSinMovimiento.aspx")
                           N.Llena(N.Nombre("txtIDBodega"), "4500").Llena(N.Nombre("txtFechaInicial"), "O1/01/2024").Llena(N.Nombre("txtFechaFinal"), "02/01/2024")
                           N.Clic(N.Nombre("cmdAplicaFiltro"))
+                          Assert.Equal("", N.ErrorServidor)
+                          Assert.Contains("El formato de la fecha inicial o la fecha son incorrectos", N.Html)
+                          ' Lo mismo al cambiar la paginación con la fecha aún mal tecleada.
+                          N.Llena(N.Nombre("chkPaginacion"), "on").Evento(N.Nombre("chkPaginacion"))
                           Assert.Equal("", N.ErrorServidor)
                           Assert.Contains("El formato de la fecha inicial o la fecha son incorrectos", N.Html)
                       End Sub)
