@@ -294,8 +294,8 @@ Public Class prs_DesfirmarUsuario
                     Var_Aux = True
                     ' Column 0 holds the IDUsuario passed to DesconectaUsuario.
                     strVar = DGDatos.Items(I).Cells(0).Text
-                    ' Compares both as shown and uppercased against the signed-in user.
-                    If UCase(strVar) = User.Identity.Name Or strVar = User.Identity.Name Then
+                    ' Compares against the signed-in user ignoring case.
+                    If UCase(strVar) = UCase(User.Identity.Name) Then
                         Common_Class.DisplayMsg(Me, "Desconectar usuario", "No se permite desconectar al mismo usuario que esta firmado.", False)
                         ' Exits at the first self-selection or failure. Users earlier in the loop
                         ' stay disconnected and the grid is not refreshed.
