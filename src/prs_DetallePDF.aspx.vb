@@ -167,6 +167,7 @@ Public Class DetallePDF
         For Each fontFamily In System.Drawing.FontFamily.Families
             ddlFuente.Items.Add(fontFamily.Name)
         Next fontFamily
+        ifc.Dispose()
 
     End Sub
 
@@ -218,19 +219,29 @@ Public Class DetallePDF
     Private Sub Agrega()
         Dim clsDetallePDF As New DetallePDF_Class
         AsignaPropiedades(clsDetallePDF)
+        Dim clsSeguridad As New Seguridad_Class
+        Dim accion As AccionesClass.Acciones = AccionesClass.Acciones.Modifica
+        If (DGDatos.SelectedIndex = -1) Then accion = AccionesClass.Acciones.Agrega
+        If (clsSeguridad.Valida(User.Identity.Name(), Session("Rol"), AplicacionesClass.SubConjunto.Configuracion, AplicacionesClass.Conjunto.Personal, AplicacionesClass.Aplicaciones.Detalle_PDF, accion) = False) Then
+            Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
+        End If
+        clsSeguridad = Nothing
         ' With no grid row selected the entry is inserted, otherwise the selected one is updated.
         ' Only an update shows a success message.
         If (DGDatos.SelectedIndex = -1) Then
             clsDetallePDF.Agrega()
-            resetCampos()
-            MaxDetalle()
         Else
             clsDetallePDF.Modifica()
         End If
         If (clsDetallePDF.Err) Then
             Common_Class.DisplayError(Me, clsDetallePDF.ErrorStr, False)
         Else
-            If Not (DGDatos.SelectedIndex = -1) Then Common_Class.DisplayMsg(Me, "Modifica", "Información modificada", False)
+            If Not (DGDatos.SelectedIndex = -1) Then
+                Common_Class.DisplayMsg(Me, "Modifica", "Información modificada", False)
+            Else
+                resetCampos()
+                MaxDetalle()
+            End If
             refreshGrid()
         End If
         clsDetallePDF = Nothing
@@ -256,9 +267,10 @@ Public Class DetallePDF
                 ' empty selection.
                 ddlFuente.SelectedValue = clsDetallePDF.Fuente
             Catch ex As Exception
-                ddlFuente.SelectedValue = ""
+                ddlFuente.ClearSelection()
             End Try
 
+            txtTamaño.Text = clsDetallePDF.Tamano
             txtXi.Text = clsDetallePDF.Xi
             txtXf.Text = clsDetallePDF.Xf
             txtYi.Text = clsDetallePDF.Yi

@@ -503,4 +503,28 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' CFG-36: una línea cuya fuente no está en el servidor se abre (sin fuente elegida) y, cambiada sin
+    ' volver a escribir su tamaño, lo conserva; una línea con un número ya usado la rechaza la base de
+    ' datos y la forma conserva lo escrito.
+    <Fact>
+    Public Sub LineaPDFConservaTamanoYLoEscrito()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre("J6USR", "Delete From PDF Where IDPDF = 4001; Delete From DetallePDF Where IDPDF = 4001",
+            "Insert Into PDF (IDPDF, IDTipoPDF, Nombre, LineasDetalle, Campos) Values (4001, 2, 'J6 PDF', 5, 'IDDocumentoIngreso');" &
+            " Insert Into DetallePDF (IDPDF, IDDetallePDF, Campo, Fuente, Tamaño, Xi, Xf, Yi, Yf) Values (4001, 1, 'IDDocumentoIngreso', 'J6 Fuente', '8', 10, 100, 20, 30)",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado("J6USR").Abre("/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=4001&IDTipoPDF=2")
+                ClicEnGrid(N, "Seleccionar")
+                Assert.Equal("IDDocumentoIngreso", N.Valor("txtCampo"))
+                LlenaYAcepta(N, {"txtValor", "J6"})
+                Assert.Contains("Información modificada", N.Html)
+                Assert.Equal("8|J6", DB.ObtienePrimerDato("Select Concat(Tamaño, '|', Valor) From DetallePDF Where IDPDF = 4001 And IDDetallePDF = 1"))
+
+                N.Abre("/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=4001&IDTipoPDF=2")
+                LlenaYAcepta(N, {"txtIDDetallePDF", "1", "txtCampo", "NombreBodega"})
+                Assert.Contains("showErrorScript", N.Html)
+                Assert.Equal("NombreBodega", N.Valor("txtCampo"))
+            End Sub)
+    End Sub
+
 End Class
