@@ -49,8 +49,10 @@ Public Class prs_GeneralError
         ' Get last error from the server
         Dim exc As Exception = Server.GetLastError.GetBaseException
         ' Get specific error information regarding the error
-        Dim strErrorInrofmation As String = "<b>Error in: </b>" + Request.Url.ToString() + _
-        "<br><b>Error Message: </b>" + exc.Message.ToString() + "<hr><br><b>Stack Trace:</b><br>" + exc.StackTrace.ToString()
+        Dim strErrorInrofmation As String = "<b>Error in: </b>" + Server.HtmlEncode(Request.Url.ToString()) + _
+        "<br><b>Error Message: </b>" + Server.HtmlEncode(exc.Message.ToString())
+        ' The stack trace is written to the trace log rather than the page.
+        System.Diagnostics.Trace.WriteLine(exc.ToString())
         ' Save the error to a session.
         Session("GeneralError") = strErrorInrofmation.ToString()
         ' A generic redirection to Error page and then display session error information.
