@@ -62,8 +62,14 @@ Public Class Permiso
             objPermiso.CampoOrdena = CStr(ViewState("CampoOrdena1"))
             objPermiso.TipoOrdena = CStr(ViewState("TipoOrdena1"))
         End If
-        ' CInt throws if the role box is empty or not numeric.
-        objPermiso.IDRol = CInt(txtRol.Text)
+        ' An empty or non-numeric role box stops the refresh and marks the error for callers.
+        Dim intRol As Integer
+        If Not Integer.TryParse(Trim(txtRol.Text), intRol) Then
+            _Err = True
+            Common_Class.DisplayMsg(Me, "Permisos a rol", "Capturar un rol válido")
+            Exit Sub
+        End If
+        objPermiso.IDRol = intRol
 
         Dim dsDatos As DataSet
         ' A blank or whitespace-only filter compares equal to Nothing in VB, so it runs the
@@ -171,7 +177,12 @@ Public Class Permiso
             objPermiso.CampoOrdena = CStr(ViewState("CampoOrdena2"))
             objPermiso.TipoOrdena = CStr(ViewState("TipoOrdena2"))
         End If
-        objPermiso.IDRol = CInt(txtRol.Text)
+        Dim intRol As Integer
+        If Not Integer.TryParse(Trim(txtRol.Text), intRol) Then
+            Common_Class.DisplayMsg(Me, "Permisos a rol", "Capturar un rol válido")
+            Exit Sub
+        End If
+        objPermiso.IDRol = intRol
 
         Dim dsDatos As DataSet
         If Trim(txtBusqueda1.Text) = Nothing Then
@@ -240,11 +251,16 @@ Public Class Permiso
             Common_Class.DisplayError(Me, objPermiso.ErrorStr)
         Else
 
-            ' Clears the row selection before the rows are replaced. This overload binds without
-            ' the page-index retry.
+            ' Clears the row selection before the rows are replaced, then binds with the
+            ' page-index retry.
             DGDatos1.SelectedIndex = -1
             DGDatos1.DataSource = dsDatos
-            DGDatos1.DataBind()
+            Try
+                DGDatos1.DataBind()
+            Catch ex As Exception
+                DGDatos1.CurrentPageIndex = 0
+                DGDatos1.DataBind()
+            End Try
         End If
 
         objPermiso = Nothing

@@ -269,6 +269,18 @@ Public Class PermisosTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
+
+    ' SEC-06: filtering either list with the role box blank only asks for a valid role.
+    <Fact>
+    Public Sub FiltrarSinRolPideUnRol()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = Navegador.Firmado().Abre("/LORSANIX/Catalogos/Permiso.aspx")
+        For Each Boton As String In {"cmdFiltro", "cmdFiltro1"}
+            N.Clic(N.Nombre(Boton))
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Capturar un rol", N.Html)
+        Next
+    End Sub
 #End Region
 
 #Region "SEC-07"
