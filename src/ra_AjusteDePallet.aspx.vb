@@ -149,6 +149,8 @@ Public Class ra_AjusteDePallet
                     Else
                         ValidaUnidadProducto = True
                     End If
+                Else
+                    Me.LblMensaje.Text = oCnCriterioSurtido.ErrorStr
                 End If
             Else
                 Me.LblMensaje.Text = oCnConjunto.ErrorStr
@@ -336,9 +338,13 @@ Public Class ra_AjusteDePallet
                 LblTipoAjuste.Text = "Ajuste a mas"
                 LblTipoAjuste2.Text = "Ajuste a mas"
                 LblTipoAjuste3.Text = "Ajuste a mas"
+            Case CStr(3)
+                LblTipoAjuste.Text = "Ajuste a menos"
+                LblTipoAjuste2.Text = "Ajuste a menos"
+                LblTipoAjuste3.Text = "Ajuste a menos"
         End Select
 
-        LblPallet.Text = vrf.ObtieneValor(User.Identity.Name, "Pallet")
+        LblPallet.Text = vrf.ObtieneValor(User.Identity.Name, "IDConjunto")
         LblCantidad.Text = vrf.ObtieneValor(User.Identity.Name, "Cantidad")
         LblEstadoCalidad.Text = vrf.ObtieneValor(User.Identity.Name, "EstadoCalidad")
         lblProducto.Text = vrf.ObtieneValor(User.Identity.Name, "Producto")
@@ -544,6 +550,9 @@ Public Class ra_AjusteDePallet
                 LblMensaje.Text = ""
             End If
 
+        Else
+            LblMensaje.Text = _ConfiguracionCompania.ErrorStr
+            ActivaForma("frmMensaje")
         End If
 
 
@@ -625,6 +634,9 @@ Public Class ra_AjusteDePallet
                 LblMensaje.Text = ""
             End If
 
+        Else
+            LblMensaje.Text = _Configuracion.ErrorStr
+            ActivaForma("frmMensaje")
         End If
 
         If LblMensaje.Text = Nothing Then
@@ -658,6 +670,8 @@ Public Class ra_AjusteDePallet
 
             If _Valido Then
                 Me.Ajustar(_IDConjunto, _cant, _Observacion)
+            Else
+                ActivaForma("frmMensaje")
             End If
         End If
         _vrf = Nothing
