@@ -344,8 +344,12 @@ Public Class ra_AjusteUbicacion
                 c = c + 1
             End While
         End If
-        ' A failure that remains after the retries is not reported. The caller has already
-        ' recorded the adjustment as done.
+        ' A failure that remains after the retries is added to the message shown to the user. The
+        ' caller has already recorded the adjustment as done.
+        If i.Err = True Then
+            Dim lblErrorMsg As Label = CType(PanelError.Content.FindControl("lblErrorMsg"), Label)
+            lblErrorMsg.Text &= ". Error en la exportacion del documento: " & i.ErrorStr
+        End If
         i = Nothing
     End Sub
 
@@ -388,6 +392,7 @@ Public Class ra_AjusteUbicacion
                         ElseIf _IDTipoAjuste = 2 Then
                             _tipoAjuste = 1
                             _cantidadCVRS = _Cantidad
+                            _Cantidad = 0
                         End If
 
                         ' The set's quantity is subtracted before the unit check, so a set that
@@ -436,8 +441,8 @@ Public Class ra_AjusteUbicacion
         Dim c As New CriterioSurtido_Class
         Dim p As New Producto_Class
 
-        ' Types -1 and 1 skip the box check and always pass.
-        If _TipoAjuste = 0 Then
+        ' Type 0 skips the box check and always passes.
+        If _TipoAjuste <> 0 Then
             co.IDConjunto = _IDConjunto
             co.SeleccionaProceso(Conjunto_Class.OpcionConsulta.SeleccionaLlave)
             If Not co.Err Then
@@ -452,11 +457,11 @@ Public Class ra_AjusteUbicacion
                         p.IDProducto = co.IDProducto
                         p.SeleccionaProceso()
                         If Not p.Err Then
-                            ' Only for type 0. The set's stored quantity plus the adjustment must
-                            ' be a whole number of boxes. With 12 units per box, a set of 10
-                            ' adjusted by 10 gives 20 Mod 12 = 8, which is rejected. A set of 6
-                            ' adjusted by 6 gives 12 Mod 12 = 0, which passes.
-                            If (co.Cantidad + _Cantidad) Mod co.UnidadXCaja > 0 Then
+                            ' Only for types -1 and 1. The set's stored quantity plus or minus the
+                            ' adjustment must be a whole number of boxes. With 12 units per box, a
+                            ' set of 10 increased by 10 gives 20 Mod 12 = 8, which is rejected. A
+                            ' set of 6 increased by 6 gives 12 Mod 12 = 0, which passes.
+                            If (co.Cantidad + _TipoAjuste * _Cantidad) Mod co.UnidadXCaja > 0 Then
                                 Dim _observacion As String = "La unidad de surtido del producto del pallet es " & p.IDUnidadMedidaSalida & " de "
                                 _observacion = _observacion & co.UnidadXCaja.ToString & " unidades. "
                                 _observacion = _observacion & "La cantidad resultante para el ajuste del conjunto debe ser multiplos de la unidad de medida"
