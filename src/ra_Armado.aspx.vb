@@ -85,7 +85,7 @@ Public Class ra_Armado
                 End If
             Catch ex As Exception
                 lblError.Text = ex.Message
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
             End Try
         Else
             lblError.Text = "Falta valor de bodega en la cual esta firmado"
@@ -136,7 +136,7 @@ Public Class ra_Armado
                 End If
             Catch ex As Exception
                 lblError.Text = ex.Message
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
             End Try
         Else
             lblError.Text = "Falta valor de bodega en la cual esta firmado"
@@ -179,7 +179,7 @@ Public Class ra_Armado
             End If
         Catch ex As Exception
             lblError.Text = ex.Message
-            Stop
+            If System.Diagnostics.Debugger.IsAttached Then Stop
         End Try
         oOrigen = Nothing
         If dsOrigen IsNot Nothing Then
@@ -222,7 +222,7 @@ Public Class ra_Armado
             End If
         Catch ex As Exception
             lblError.Text = ex.Message
-            Stop
+            If System.Diagnostics.Debugger.IsAttached Then Stop
         End Try
         oProducto = Nothing
         If dsProducto IsNot Nothing Then
@@ -601,7 +601,8 @@ Public Class ra_Armado
     ''' <summary>
     ''' Duplicate check for a setup. The first count runs with CajaXConjunto and UnidadXCaja set;
     ''' zero means no clash. Otherwise CamaConjunto is also set and the count repeats. The setup is
-    ''' rejected only when this second count is non-zero as well.
+    ''' rejected only when this second count is non-zero as well, unless its one match is the stored
+    ''' setup being modified with the same values.
     ''' </summary>
     Private Function _ValidaAgregaModifica() As Boolean
         Dim lblError As Label = CType(PanelError.Content.FindControl("lblErrorMsg"), Label)
@@ -638,6 +639,8 @@ Public Class ra_Armado
                 If Not oArmado.Err Then
                     If dblCuenta = 0 Then
                         _ValidaAgregaModifica = True
+                    ElseIf dblCuenta = 1 AndAlso _EsMismoArmado(lngCajaxPallet, lngUnidadxCaja, lngCamaXPallet) Then
+                        _ValidaAgregaModifica = True
                     Else
                         lblError.Text = "No se puede agregar el armado porque ya existe para el producto " + strIDProducto + " con los valores cajaxpallet= " + _
                         lngCajaxPallet.ToString + " unidadxcaja= " + lngUnidadxCaja.ToString + " camaxpallet= " + lngCamaXPallet.ToString
@@ -652,6 +655,23 @@ Public Class ra_Armado
         oArmado = Nothing
 
         Return _ValidaAgregaModifica
+    End Function
+
+    Private Function _EsMismoArmado(ByVal intCaja As Integer, ByVal dblUnidad As Double, ByVal intCama As Integer) As Boolean
+        Dim oVariablesRF As New VariablesRF_Class
+        Dim oActual As New Armado_Class
+
+        If oVariablesRF.ObtieneValor(Me.User.Identity.Name, "Existe") = "SI" Then
+            oActual.IDArmado = CInt(oVariablesRF.ObtieneValor(Me.User.Identity.Name, "IDArmado"))
+            oActual.SeleccionaProceso(LORSANIX.Armado_Class.TipoConsulta.PorLlave)
+            If Not oActual.Err Then
+                _EsMismoArmado = oActual.CajaXConjunto = intCaja AndAlso oActual.UnidadXCaja = dblUnidad AndAlso oActual.CamaConjunto = intCama
+            End If
+        End If
+        oActual = Nothing
+        oVariablesRF = Nothing
+
+        Return _EsMismoArmado
     End Function
 
     ''' <summary>
@@ -1805,9 +1825,12 @@ Public Class ra_Armado
         End If
 
         oVariablesRF = Nothing
-        ' Load runs before the postback event handlers, so this styles the form that was active
-        ' when the request arrived.
+    End Sub
+
+    ' PreRender runs after the postback event handlers, so this styles the form that is shown.
+    Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
         AsignaEstiloRF(Me.ActiveForm)
+        MyBase.OnPreRender(e)
     End Sub
 
     ''' <summary>

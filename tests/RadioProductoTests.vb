@@ -380,6 +380,23 @@ Public Class RadioProductoTests
                       Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Armado Where IDProducto = 'V8P1'"))
                   End Sub)
     End Sub
+
+    ' RF-40: a build opened with Modificar and accepted unchanged is saved, not refused as repeated.
+    <Fact>
+    Public Sub ArmadoModificadoSinCambiosSeGuarda()
+        If EnOtroDominio() Then Return
+        ConTarima("", BorraArmado,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "5")
+                      Armado(N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto"), "4", "5", "2")
+                      N.Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      N.Clic(N.Nombre("olArmados"), "c0:Modificar")
+                      Armado(N, "4", "5", "2")
+                      Assert.DoesNotContain("No se puede agregar el armado", N.Html)
+                      Assert.Contains(N.Nombre("txtProductoID"), N.Html)
+                      Assert.Equal("4|5|2", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, '|', UnidadXCaja, '|', CamaConjunto) From Armado Where IDCompania = 1 And IDProducto = 'V8P1'"))
+                  End Sub)
+    End Sub
     ' RF-42: consulta de etiqueta maestra (Carga 4, ra_ConsultaEtiquetaMtra): the master label V8EM1 picked
     ' for shipment V8EMB (DatosSalida.Embarque at dock 3850) shows its warehouse, company, dock and state;
     ' Regresar asks for another label; an unknown label is refused; Cancelar goes back to the Carga menu.
