@@ -261,7 +261,7 @@ Public Class ra_Arrastre
 			' Ubica.Err reflects whichever of the lookup, reserve or assign calls ran last.
 			If Not Ubica.Err Then
 				'Segunda validacion : que no se repita con la lista del usuario
-				If Not vpallets.Contains(txtIDConjunto.Text) Then
+				If Not ("," & vpallets).Contains("," & txtIDConjunto.Text & ",") Then
 					' Obtiene la lista sin ubicar
 					dataVariables.Escribe(Me.User.Identity.Name, "IDPallet", txtIDConjunto.Text + "," + vpallets)
 					vubicacion = IIf(dataVariables.ObtieneValor(Me.User.Identity.Name, "IDUbicacion") = Nothing, "", dataVariables.ObtieneValor(Me.User.Identity.Name, "IDUbicacion"))
@@ -377,7 +377,7 @@ Public Class ra_Arrastre
 				vnombreubicacion = IIf(dataVariables.ObtieneValor(Me.User.Identity.Name, "NombreUbicacion") = Nothing, "", dataVariables.ObtieneValor(Me.User.Identity.Name, "NombreUbicacion"))
 
 				'Segunda validacion : que no se repita con la lista del usuario
-				If Not vpallets.Contains(txtIDConjunto.Text) Then
+				If Not ("," & vpallets).Contains("," & txtIDConjunto.Text & ",") Then
 					' Obtiene la lista sin ubicar
 					dataVariables.Escribe(Me.User.Identity.Name, "IDPallet", txtIDConjunto.Text + "," + vpallets)
 					'Mete el IDLocalidad para confirmar y lo manda a Ubicar
@@ -735,7 +735,7 @@ Public Class ra_Arrastre
 		' With no saved pallets, the value becomes a single comma before formatting.
 		conjuntosSaved = IIf(conjuntosSaved = Nothing, ",", conjuntosSaved)
 		clase.IDConjunto = Trim(DarFormatoSQLCadenaConComas(conjuntosSaved))
-		If conjuntosSaved <> Nothing Then
+		If conjuntosSaved <> "," Then
 			dataset = clase.SeleccionaLlaveContenedor
 			If Not clase.Err Then
 				olConjuntos.DataSource = dataset
