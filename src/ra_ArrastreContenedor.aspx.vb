@@ -222,6 +222,7 @@ Public Class ra_ArrastreContenedor
         Try
             If Not RevisaCalidad(_IDConjunto, _Cantidad, RecorreQuery) Then
                 ActiveForm = frmError
+                Exit Function
             Else
                 If RecorreQuery Then
                     RecorreCalidad(_IDConjunto, _Cantidad)
@@ -593,6 +594,8 @@ Public Class ra_ArrastreContenedor
                 If ObjConjuntoTarea.Err Then ValidaConjuntoTarea = False : lblMsg.Text = ObjConjuntoTarea.ErrorStr
             End If
         Catch ex As Exception
+            ValidaConjuntoTarea = False
+            lblMsg.Text = ex.Message
             ObjConjuntoTarea = Nothing
             Ejecuta = Nothing
         End Try
@@ -684,8 +687,14 @@ Public Class ra_ArrastreContenedor
 
                                                 UbicaPalletsPasilloSurtido()
                                             Else
-                                                lblMsg.Text = objConfirmaUbica.ErrorStr & _RechazaConjuntoConfirma()
+                                                lblMsg.Text = objConfirmaUbica.ErrorStr
+                                                ClaseAlmacenGeneralConjunto.RechazaConjuntoParaConfirmaUbica(CantidadConjuntoSalida, User.Identity.Name)
+                                                If ClaseAlmacenGeneralConjunto.Err Then lblMsg.Text &= ClaseAlmacenGeneralConjunto.ErrorStr
+                                                ActiveForm = frmError
                                             End If
+                                        Else
+                                            lblMsg.Text = objConfirmaUbica.ErrorStr
+                                            ActiveForm = frmError
                                         End If
                                     Else
                                         lblMsg.Text = objUbicaManual.ErrorStr
@@ -712,7 +721,11 @@ Public Class ra_ArrastreContenedor
                                             UbicaPalletsPasilloSurtido()
                                         Else
                                             lblMsg.Text = objConfirmaUbica.ErrorStr & _RechazaConjuntoConfirma()
+                                            ActiveForm = frmError
                                         End If
+                                    Else
+                                        lblMsg.Text = objConfirmaUbica.ErrorStr
+                                        ActiveForm = frmError
                                     End If
                                 Else
                                     lblMsg.Text = objUbicaManual.ErrorStr
@@ -811,14 +824,14 @@ Public Class ra_ArrastreContenedor
             IDRol = objVariables.ObtieneValor(User.Identity.Name, "IDRol")
 
             'Ubica conjunto en pasillo con jalado de producto
-            strQuery &= "select c.idconjunto,CEILING((c.Cantidad / c.UnidadXCaja)) 'CantidadDisponible',ps.idproducto,ps.IDUbicacion,ps.minimo,ps.reordenar,ps.prioridad," & vbNewLine
+            strQuery &= "select c.idconjunto,c.Cantidad 'CantidadDisponible',ps.idproducto,ps.IDUbicacion,ps.minimo,ps.reordenar,ps.prioridad," & vbNewLine
             strQuery &= "CAST((round(((ps.minimo + ps.reordenar) - (select isnull(sum(CEILING(convert(float,Cantidad) / convert(float,UnidadXCaja))),0) Existenica from conjunto" & vbNewLine
             strQuery &= "where idubicacion = ps.IDUbicacion and IDProducto = ps.IDProducto and idcompania = ps.IDCompania)),0)) * c.UnidadXCaja  as numeric(8,0)) as CantidadASurtir" & vbNewLine
             strQuery &= "from conjunto c" & vbNewLine
             strQuery &= "inner join pasillosurtido ps on ps.idcompania = c.idcompania and c.idproducto = ps.idproducto" & vbNewLine
             strQuery &= "inner join ubicacion u on ps.idubicacion = u.idubicacion" & vbNewLine
             strQuery &= "where c.idcontenedor = '" & TextoSql(IDContenedor) & "' and c.idcompania = '" & IDCompania & "'" & vbNewLine
-            strQuery &= "and ((ps.minimo + ps.reordenar) > (select isnull(sum(cantidad),0) Existenica from conjunto" & vbNewLine
+            strQuery &= "and ((ps.minimo + ps.reordenar) > (select isnull(sum(CEILING(convert(float,Cantidad) / convert(float,UnidadXCaja))),0) Existenica from conjunto" & vbNewLine
             strQuery &= "where idubicacion = ps.IDUbicacion and IDProducto = ps.IDProducto and idcompania = ps.IDCompania))" & vbNewLine
             strQuery &= "order by ps.prioridad" & vbNewLine
 
