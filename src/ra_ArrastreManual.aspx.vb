@@ -182,6 +182,7 @@ Public Class ra_ArrastreManual
         _VariablesRF.Escribe(Me.User.Identity.Name, "IDLado", _DatosUbicacion.IDLado)
         _VariablesRF.Escribe(Me.User.Identity.Name, "PosX", _DatosUbicacion.PosX)
         _VariablesRF.Escribe(Me.User.Identity.Name, "PosY", _DatosUbicacion.PosY)
+        _VariablesRF.Escribe(Me.User.Identity.Name, "NombreUbicacion", _DatosUbicacion.NombreUbicacion)
     End Sub
 
     Private Sub _ConfirmacionUbicacionConjunto()
