@@ -177,6 +177,7 @@ Public Class ra_ArrastreManualMultiple
         _VariablesRF.Escribe(User.Identity.Name, "IDLado", _DatosUbicacion.IDLado)
         _VariablesRF.Escribe(User.Identity.Name, "PosX", _DatosUbicacion.PosX)
         _VariablesRF.Escribe(User.Identity.Name, "PosY", _DatosUbicacion.PosY)
+        _VariablesRF.Escribe(User.Identity.Name, "NombreUbicacion", _DatosUbicacion.NombreUbicacion)
     End Sub
 
     ' ---
@@ -592,6 +593,7 @@ Public Class ra_ArrastreManualMultiple
             ' Free capacity is the location's capacity minus the pallets already counted at it.
             ' For example, a capacity of 10 with 3 pallets shows 7.
             lblCapacidadDisponible.Text = CStr(Ubicacion.Capacidad - Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaPorUbicacionPosicion, Conjunto_Class.TipoCuenta.CuentaPallet))
+            lblErrorMsg.Text = Nothing
         Else
             lblErrorMsg.Text = Ubicacion.ErrorStr
         End If
@@ -601,7 +603,6 @@ Public Class ra_ArrastreManualMultiple
         VariablesRF = Nothing
 
         txtIDConjunto.Text = Nothing
-        lblErrorMsg.Text = Nothing
 
         ActiveForm = frmSeleccionConjunto
     End Sub
@@ -879,9 +880,11 @@ Public Class ra_ArrastreManualMultiple
                     If _PickingDinamico() Then
                         _ConsultaConfirmaUbicacionConjunto()
                         If Not lblErrorMsg.Text = Nothing Then
+                            lblErrorMsg.Text = lblErrorMsg.Text & _RechazaConjunto()
                             _ActivaForma("frmError")
                         End If
                     Else
+                        lblErrorMsg.Text = lblErrorMsg.Text & _RechazaConjunto()
                         _ActivaForma("frmError")
                     End If
                 End If

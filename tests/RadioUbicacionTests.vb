@@ -218,6 +218,21 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
+    ' RF-12 ra_ArrastreManualMultiple: a pallet scanned for a rack that is not free is refused and no
+    ' longer held by V2RF: its task waits at the dock for any user again.
+    <Fact>
+    Public Sub ArrastreManualMultipleLiberaElPalletRechazado()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 3202, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 1, 2, 2, 3, 1, 2, 'RACK-V2-OCUPADO');",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreManualMultiple.aspx")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3202").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Rechazado(N, "txtIDConjunto", "V2CJ1", "cmdAceptaConjunto", "La ubicacion no se encuentra libre")
+                Assert.Equal("2 1 -", DB.ObtienePrimerDato("Select Concat(IDTipoTarea, ' ', IDEstadoTarea, ' ', IsNull(IDUsuario, '-')) From ConjuntoTarea Where IDConjunto = 'V2CJ1'"))
+            End Sub)
+    End Sub
+
     ' RF-11 ra_Arrastre: from the automatic tasks menu (1, 1), the pallet scanned at the dock gets
     ' the free rack of its storage range; confirming that rack places the pallet there, its task is
     ' gone, the move is in the history, and the page asks for the next pallet.
