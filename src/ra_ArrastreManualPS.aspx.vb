@@ -174,7 +174,8 @@ Public Class ra_ArrastreManualPS
         VariablesRF = New VariablesRF_Class
 
         _IDConjunto = Trim(VariablesRF.ObtieneValor(Me.User.Identity.Name, "IDConjunto"))
-        _ConfirmaUbica.RechazaConjuntoParaConfirmaUbica(_IDConjunto, Me.User.Identity.Name)
+        _IDConjunto = IIf(_IDConjunto = Nothing, "", _IDConjunto)
+        _ConfirmaUbica.RechazaConjuntoParaConfirmaUbica(_IDConjunto.Split(",")(0), Me.User.Identity.Name)
         If Not _ConfirmaUbica.Err Then
             lblerror.Text = Nothing
         Else
@@ -488,10 +489,8 @@ Public Class ra_ArrastreManualPS
                 _ConsultaUbicacionConjunto()
 
             Else
-                ' Neither record exists, so the unknown code is removed from the head of the list
-                ' before the error is shown.
-                _IDConjunto = _IDConjunto.Substring(_IDConjunto.IndexOf(",") + 1)
-                _VariablesRF.Escribe(Me.User.Identity.Name, "IDConjunto", _IDConjunto)
+                ' Neither record exists, so the error is set and the caller removes the unknown
+                ' code from the head of the list.
                 lblerror.Text = "No existe ningún pallet o contenedor con la información indicada"
             End If
         End If
@@ -541,7 +540,7 @@ Public Class ra_ArrastreManualPS
             IDConjunto = IIf(IDConjunto = Nothing, "", IDConjunto)
             ' Rejects a code already in the batch. Otherwise the code is prepended, so it becomes
             ' element 0 of the list, e.g. scanning "C" onto "B,A," gives "C,B,A,".
-            If Not IDConjunto.Contains(Trim(txtPallet.Text) & ",") Then
+            If Not ("," & IDConjunto).Contains("," & Trim(txtPallet.Text) & ",") Then
                 bRegreso = True
                 VariablesRF.Escribe(Me.User.Identity.Name, "IDConjunto", Trim(txtPallet.Text) & "," & IDConjunto)
             Else
@@ -798,11 +797,11 @@ Public Class ra_ArrastreManualPS
             cantidad = ubicacion.Capacidad.ToString()
             sal = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaPorUbicacionPosicion, Conjunto_Class.TipoCuenta.CuentaPallet)
             lblCapacidadDisponible.Text = Val(cantidad) - Val(sal)
+            lblerror.Text = Nothing
         Else
             lblerror.Text = ubicacion.ErrorStr
         End If
         TxtPallet.Text = Nothing
-        lblerror.Text = Nothing
         Me.ActiveForm = frmCapacidadUbicacion
     End Sub
 
@@ -986,7 +985,6 @@ Public Class ra_ArrastreManualPS
                             ' reopens the confirmation screen for the picking-aisle location.
                             VariablesRF.Escribe(Me.User.Identity.Name, "IDUbicacion", CStr(_IDUbicacion))
                             VariablesRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmConfirmaUbicacion")
-                            lblerror.Text = _ConfirmaUbica.ErrorStr
                             _ActivaForma("frmError")
                         End If
                     Else
@@ -1020,6 +1018,8 @@ Public Class ra_ArrastreManualPS
             ' keeps the operator on the error form.
             lblerror.Text = _RechazaConjunto()
             If lblerror.Text = Nothing Then
+                VariablesRF.Elimina(Me.User.Identity.Name, "IDConjunto")
+                VariablesRF.Elimina(Me.User.Identity.Name, "PalletSaved")
                 VariablesRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmSeleccionConjunto")
                 _ActivaForma("frmSeleccionConjunto")
             Else

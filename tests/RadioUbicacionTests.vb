@@ -155,6 +155,24 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
+    ' RF-12 ra_ArrastreManualPS: a code that is no pallet or container, scanned after V2CJ1 was added
+    ' to the run, is refused without taking V2CJ1 out of the run: after V2CJ2 is put away, V2CJ1 is next.
+    <Fact>
+    Public Sub ArrastreManualCodigoErroneoNoSacaElPalletAgregado()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & OtroPorUbicar,
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "2")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAgregarPallet"))
+                Rechazado(N, "txtIDConjunto", "V2NOEXISTE", "cmdAgregarPallet", "No existe ningún pallet o contenedor con la información indicada")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ2").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "Pallet: V2CJ2")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3201").Clic(N.Nombre("cmdAceptaUbicacion"))
+                N.Clic(N.Nombre("cmdAceptarCapacidadUbicacion"))
+                Muestra(N, "Pallet: V2CJ1")
+            End Sub)
+    End Sub
+
     ' RF-12 ra_ArrastreManualPS: the product has an empty fixed picking location 3203 (box
     ' replenishment, minimum 5), so the pallet scanned is sent there: another location confirmed is
     ' refused and the picking location shown again; confirming 3203 places the pallet there and the
@@ -174,6 +192,25 @@ Public Class RadioUbicacionTests
                 N.Llena(N.Nombre("txtIDUbicacionPS"), "3203").Clic(N.Nombre("cmdAceptaUbicacionPS"))
                 Muestra(N, "Pallet o contenedor")
                 Ubicado(DB, "V2CJ1", 3203)
+            End Sub)
+    End Sub
+
+    ' RF-12 ra_ArrastreManualPS: cancelling the picking location 3203 offered for V2CJ1 goes back to
+    ' scanning, and V2CJ1 scanned again is offered that location again.
+    <Fact>
+    Public Sub ArrastreManualCancelaElPasilloDeSurtidoYVuelveAlPallet()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
+            " Values (1, 3203, 3200, 1, 1, 'P1', 1, 1, 3200, 3200, 2, 2, 1, 3, 1, 2, 'PICKING-V2');" &
+            " Insert Into PasilloSurtido (IDBodega, IDUbicacion, IDCompania, IDProducto, IDTipoReposicion, Minimo, Reordenar, Prioridad, DisponibleSurtido) Values (1, 3203, 1, 'V2P1', 2, 5, 10, 1, 'SI');",
+            Sub(DB, N)
+                Menu(N, "1", "TareaAuto", "2")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "PICKING-V2")
+                N.Clic(N.Nombre("cmdCancelaUbicacionPS"))
+                Muestra(N, "Pallet o contenedor")
+                N.Llena(N.Nombre("txtIDConjunto"), "V2CJ1").Clic(N.Nombre("cmdAceptaConjunto"))
+                Muestra(N, "PICKING-V2")
             End Sub)
     End Sub
 
