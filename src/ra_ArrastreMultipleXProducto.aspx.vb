@@ -225,7 +225,7 @@ Partial Public Class ra_ArrastreMultipleXProducto
                                 ' rows in the ascending IDConjunto order set above. For a quantity
                                 ' of 3 it processes rows 0, 1 and 2, which are the three lowest
                                 ' set IDs.
-                                For _Cont = 0 To txtCantidad.Text - 1
+                                For _Cont = 0 To CInt(txtCantidad.Text) - 1
                                     ' _IDConjunto is a page field read by _UbicacionConjunto,
                                     ' _ConfirmaUbicacionConjunto and _RechazaConjuntoConfirma. It
                                     ' must be set here, before those calls, for each set.
