@@ -153,6 +153,7 @@ Public Class ra_AsociaContenedorUbicacion
         Else
             Dim cad As String
             cad = obj.ErrorStr
+            strError = cad
         End If
 
         obj = Nothing

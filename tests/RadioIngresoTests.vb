@@ -215,6 +215,24 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
+    ' RF-09 ra_AsociaContenedorUbicacion (Recibo, 7): at the dock's location a pallet of another quality
+    ' (V1CJ2) does not go into the container with V1CJ1 (the type does not mix them), so the page does
+    ' not say the container was associated.
+    <Fact>
+    Public Sub ContenedorAsociaLaUbicacionNoDaExitoSiUnPalletNoEntra()
+        If EnOtroDominio() Then Return
+        ConRecepcion(Contenedor & " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+                     " Values ('V1CJ2', 1, 'V1P1', 1, 3100, 'Q', 5, 1, 'V1DI1', 1, 1, 10, 'PZA', 'V1L1');", QuitaContenedor,
+            Sub(DB, N)
+                DesdeMenuRF(N, "3", "RecepcionVer", "7")
+                N.Llena(N.Nombre("txtIDUbicacion"), Numero.ToString()).Clic(N.Nombre("cmdAceptarUbicacion"))
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptarContenedor"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("Contenedor asociado con exito", N.Texto)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select Count(*) From Conjunto Where IDConjunto In ('V1CJ1', 'V1CJ2') And IDContenedor = 'V1CT1'"))
+            End Sub)
+    End Sub
+
     ' RF-09: a container that does not exist is refused; into the container goes neither the pallet it
     ' already holds nor a pallet of another quality (the type's configuration does not mix them); each
     ' error shows its message and Aceptar goes back to the form it came from.
