@@ -337,7 +337,7 @@ Public Class ra_AsociaContenedorXDestino
 
             If IsNumeric(TextUbicacion.Text) Then
                 ' The destination must differ from the origin location stored on the first screen.
-                If TextUbicacion.Text <> Variable.ObtieneValor(User.Identity.Name, "IDUbicacion") Then
+                If CLng(TextUbicacion.Text.Trim()) <> CLng(Variable.ObtieneValor(User.Identity.Name, "IDUbicacion")) Then
 
                     Dim IDBodega As Long = CLng(Variable.ObtieneValor(User.Identity.Name, "IDBodega"))
 
@@ -515,6 +515,7 @@ Public Class ra_AsociaContenedorXDestino
         Else
             MsgError.Text = "No ha indicado el contenedor"
         End If
+        _LogicaDB.Dispose()
         _LogicaDB = Nothing
         ContenedorBO = Nothing
         Variable = Nothing
@@ -614,6 +615,11 @@ Public Class ra_AsociaContenedorXDestino
             Next
         End If
 
+
+        If Not Error_Traspaso And (ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0) Then
+            MensajeError = "No hay inventario suficiente en la ubicacion origen para la cantidad solicitada"
+            Error_Traspaso = True
+        End If
 
         ds.Dispose()
         dt.Dispose()
