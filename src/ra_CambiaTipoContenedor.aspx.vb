@@ -66,7 +66,7 @@ Public Class ra_CambiaTipoContenedor
             .Dispose()
 
             If lcAplicaTipoContenedor = "NO" Then
-                Response.Redirect("ra_CambiaTipoContenedor.aspx?IDConjunto=" + txtIDConjunto.Text.ToString)
+                Response.Redirect("ra_CambiaTipoContenedor.aspx?IDConjunto=" + Server.UrlEncode(txtIDConjunto.Text.ToString))
             Else
                 Response.Redirect("ra_CambiaTipoContenedor.aspx?Mensaje=Falta configuracion en CriterioSurtido, AplicaTipoContenedor=NO")
             End If
@@ -90,7 +90,7 @@ Public Class ra_CambiaTipoContenedor
             If IsNumeric(lcReturn) Then
                 Response.Redirect("ra_CambiaTipoContenedor.aspx")
             Else
-                Response.Redirect("ra_CambiaTipoContenedor.aspx?Mensaje=" + lcReturn)
+                Response.Redirect("ra_CambiaTipoContenedor.aspx?Mensaje=" + Server.UrlEncode(lcReturn))
             End If
         End With
     End Sub
