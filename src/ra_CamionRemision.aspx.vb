@@ -151,6 +151,14 @@ Public Class ra_CamionRemision
         Return Cadena
     End Function
 
+    Private Function _EnListaTipoSalida(ByVal Lista As String, ByVal Tipo As String) As Boolean
+        Dim Elemento As String
+        For Each Elemento In Split(Lista, ",")
+            If Trim(Elemento) = Trim(Tipo) Then Return True
+        Next
+        Return False
+    End Function
+
     Private Function _ValidaEtiqueta() As Boolean
         Dim txtEtiqueta As TextBox
         txtEtiqueta = PanelSolEtiquetaMaestra.Content.FindControl("txtEtiquetaM")
@@ -482,12 +490,12 @@ Public Class ra_CamionRemision
                         ' first-pallet branch below runs instead.
                         If EvaluaVariable("IDTipoSalida") <> Nothing And IDTipoSalida > 0 Then
                             Dim InTS As Boolean
-                            ' TipoSalida is the first AppSettings value, tested by substring.
+                            ' TipoSalida is the first AppSettings value, tested entry by entry.
                             ' Listed types load by document, so the scan must match the stored
                             ' type exactly. An unlisted type may join only a stored type that is
                             ' also unlisted. Example with TipoSalida "3,5": stored 3 and scanned 3
                             ' pass, stored 3 and scanned 4 fail, stored 4 and scanned 6 pass.
-                            If InStr(TipoSalida, IDTipoSalida.ToString) > 0 Then
+                            If _EnListaTipoSalida(TipoSalida, IDTipoSalida.ToString) Then
                                 If EvaluaVariable("IDTipoSalida") = IDTipoSalida.ToString Then
                                     InTS = True
                                 Else
@@ -495,7 +503,7 @@ Public Class ra_CamionRemision
                                 End If
                             Else
                                 InTS = True
-                                If InStr(TipoSalida, EvaluaVariable("IDTipoSalida")) > 0 Then
+                                If _EnListaTipoSalida(TipoSalida, EvaluaVariable("IDTipoSalida")) Then
                                     InTS = False
                                 Else
                                     InTS = True
@@ -508,7 +516,7 @@ Public Class ra_CamionRemision
                                 ' types must share the stored destination. When either side of
                                 ' that comparison is empty, nothing is assigned here and
                                 ' IDDoctoSalida keeps the stored IDDoctoSalidaNvo.
-                                If InStr(TipoSalida, IDTipoSalida) > 0 Then
+                                If _EnListaTipoSalida(TipoSalida, IDTipoSalida) Then
                                     If EvaluaVariable("IDDocumentoSalida") <> Nothing And IDDocumentoSalida <> Nothing Then
                                         If EvaluaVariable("IDDocumentoSalida") = IDDocumentoSalida Then
                                             ' LiberaConjunto gets the document built so far. A
