@@ -208,11 +208,11 @@ Partial Class ra_CargaEmbarque
             ' Only IDDestino is removed; IDBodega, URL and the other variables stay.
             Variables.Elimina(VariablesRF_Class.TipoEliminacion.PorVariable)
             Variables.Escribe(User.Identity.Name, "FormaActual", "frmSelDestino")
+            ActiveForm = frmSelDestino
         Else
             ActiveForm = frmError
         End If
         lblNombreDestino.Text = Nothing
-        ActiveForm = frmSelDestino
         Variables = Nothing
     End Sub
 
@@ -275,12 +275,12 @@ Partial Class ra_CargaEmbarque
         _sQuery = _sQuery & vbTab & "ROLLBACK TRAN" & vbCrLf
         _sQuery = _sQuery & " END CATCH" & vbCrLf
         _sResultado = DBLocal.ObtienePrimerDato(_sQuery)
-        ' From here on this DBLocal targets the strConnInterfaz connection, so the insert goes to
-        ' the export interface database, not the loading database.
-        DBLocal.TipoDB = "strConnInterfaz"
-        _sQuery = "INSERT INTO DetalleCargaExportacion(IDCarga,EtiquetaMaestra,IDEstadoInterfaz,DateTime)VALUES('" & _TextoSQL(_ID) & "','" & _TextoSQL(_EtiquetaMaestra) & "',1,GETDATE())"
-        DBLocal.EjecutaQuery(_sQuery)
         If _sResultado = "EXITO" Then
+            ' From here on this DBLocal targets the strConnInterfaz connection, so the insert goes
+            ' to the export interface database, not the loading database.
+            DBLocal.TipoDB = "strConnInterfaz"
+            _sQuery = "INSERT INTO DetalleCargaExportacion(IDCarga,EtiquetaMaestra,IDEstadoInterfaz,DateTime)VALUES('" & _TextoSQL(_ID) & "','" & _TextoSQL(_EtiquetaMaestra) & "',1,GETDATE())"
+            DBLocal.EjecutaQuery(_sQuery)
             _b = True
         Else
             lblErrorMsg.Text = _sResultado
