@@ -10,6 +10,8 @@ Public Class ra_ChkAduana
 
     Public cmdRecibir As System.Web.UI.MobileControls.ObjectListCommand
 
+    Private errorConfigRecepcion As Boolean = False
+
 #Region " Código generado por el Diseñador de Web Forms "
 
     'El Diseñador de Web Forms requiere esta llamada.
@@ -352,6 +354,9 @@ Public Class ra_ChkAduana
 
             opciones.ubicacionautomatica = crear.UbicacionAutomatica
             variables.Escribe(Me.User.Identity.Name, "UbicacionAutomatica", crear.UbicacionAutomatica)
+        Else
+            errorConfigRecepcion = True
+            CType(Me.PanelError.Content.FindControl("lblErrorMsg"), Label).Text = crear.ErrorStr
         End If
 
         crear = Nothing
@@ -419,6 +424,11 @@ Public Class ra_ChkAduana
         Dim bodega As Long = variables.Valor
 
         info = Me.verificaConfiguracionIngresoRecepcion()
+
+        If errorConfigRecepcion Then
+            variables.Escribe(Me.User.Identity.Name, "FormaActual", "frmDoctoIngreso")
+            Return False
+        End If
 
         If info.ubicacionautomatica = "NO" And info.verificacionautomatica = "NO" Then
             ingreso.CreaIngreso(documento, bodega, Me.User.Identity.Name, info.contenedor, info.calidad, idUbicacion, rol, info.niveletiquetas, Nothing, Nothing)
@@ -562,7 +572,7 @@ Public Class ra_ChkAduana
                 ElseIf CLng(Cantidad.Text) = CLng(parametro(CadenaConjunto, tipoCampo.cantidad)) Then
                     CantidadLbl.Visible = False
                     Cantidad.Visible = False
-                    modificaParametro(CadenaCapturada, tipoCampo.cantidad, "#")
+                    CadenaCapturada = modificaParametro(CadenaCapturada, tipoCampo.cantidad, "#")
                 Else
                     Verifica = False
                     CadenaCapturada = modificaParametro(CadenaCapturada, tipoCampo.cantidad, Cantidad.Text)
@@ -590,7 +600,7 @@ Public Class ra_ChkAduana
                 If EstadoCalidad.Text = parametro(CadenaConjunto, tipoCampo.estadocalidad) Then
                     EstadoCalidadLbl.Visible = False
                     EstadoCalidad.Visible = False
-                    modificaParametro(CadenaCapturada, tipoCampo.estadocalidad, "#")
+                    CadenaCapturada = modificaParametro(CadenaCapturada, tipoCampo.estadocalidad, "#")
                 Else
                     Verifica = False
                     CadenaCapturada = modificaParametro(CadenaCapturada, tipoCampo.estadocalidad, EstadoCalidad.Text)
@@ -600,7 +610,7 @@ Public Class ra_ChkAduana
                     If Trim(parametro(CadenaCapturada, tipoCampo.estadocalidad)) = Trim(EstadoCalidad.Text) Then
                         EstadoCalidadLbl.Visible = False
                         EstadoCalidad.Visible = False
-                        modificaParametro(CadenaCapturada, tipoCampo.estadocalidad, "#")
+                        CadenaCapturada = modificaParametro(CadenaCapturada, tipoCampo.estadocalidad, "#")
                     Else
                         CadenaCapturada = modificaParametro(CadenaCapturada, tipoCampo.estadocalidad, " ")
                         EstadoCalidad.Text = Nothing
@@ -1346,7 +1356,7 @@ Public Class ra_ChkAduana
 
                 If Listado = 0 Then
                     variables.SeleccionaProceso(Me.User.Identity.Name, "IDAnden")
-                    If Not Me.listaDoctosPorAnden(CLng(variables.Valor)) Then Stop
+                    If Not Me.listaDoctosPorAnden(CLng(variables.Valor)) Then variables.Escribe(Me.User.Identity.Name, "FormaActual", "frmSeleccionAnden")
                 End If
 
                 Exit Select
