@@ -72,7 +72,7 @@ Public Class ra_CodigoProducto
             End If
         Catch ex As Exception
             lblError.Text = ex.Message
-            Stop
+            If System.Diagnostics.Debugger.IsAttached Then Stop
         End Try
         tmpProducto = Nothing
 
@@ -113,7 +113,7 @@ Public Class ra_CodigoProducto
             End If
         Catch ex As Exception
             lblError.Text = ex.Message
-            Stop
+            If System.Diagnostics.Debugger.IsAttached Then Stop
         End Try
         tmpProducto = Nothing
         If tmpDS IsNot Nothing Then
@@ -638,7 +638,9 @@ Public Class ra_CodigoProducto
         '********************************************************************************************
 
         Dim OLProductos As System.Web.UI.MobileControls.ObjectList = CType(PanelSeleccionProductoVista.Content.FindControl("olProductosVista"), System.Web.UI.MobileControls.ObjectList)
-        OLProductos.Commands.Add(Me.cmdSelProductosVista)
+        If OLProductos.Commands.IndexOf(Me.cmdSelProductosVista.Name) < 0 Then
+            OLProductos.Commands.Add(Me.cmdSelProductosVista)
+        End If
     End Sub
 
     Public Sub olProductosVista_command(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListCommandEventArgs)

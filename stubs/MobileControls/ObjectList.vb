@@ -48,6 +48,14 @@ Namespace System.Web.UI.MobileControls
 
     Public Class ObjectListCommandCollection
         Inherits ObjectModel.Collection(Of ObjectListCommand)
+
+        ' The position of the command with this name (any case), or -1.
+        Public Overloads Function IndexOf(ByVal name As String) As Integer
+            For i As Integer = 0 To Count - 1
+                If String.Equals(Item(i).Name, name, StringComparison.OrdinalIgnoreCase) Then Return i
+            Next
+            Return -1
+        End Function
     End Class
 
     Public Class ObjectListCommandEventArgs
