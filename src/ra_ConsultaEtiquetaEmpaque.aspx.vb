@@ -68,7 +68,7 @@ Partial Class ra_ConsultaEtiquetaEmpaque
     Private Sub _MuestraEmpaquesExcluyendo()
         Dim EmpaquesRegistrados As DataSet = _EmpaquesExluyendo()
 
-        If EmpaquesRegistrados.Tables(0).Rows.Count > 0 Then
+        If EmpaquesRegistrados IsNot Nothing AndAlso EmpaquesRegistrados.Tables(0).Rows.Count > 0 Then
             DLEtiquetaEmpaque.DataSource = EmpaquesRegistrados
             DLEtiquetaEmpaque.DataBind()
         Else
@@ -319,6 +319,7 @@ Partial Class ra_ConsultaEtiquetaEmpaque
 
     Protected Sub cmdCancelarEtiquetaEmpaque_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancelarEtiquetaEmpaque.Click
         Dim VariablesRF As New VariablesRF_Class
+        VariablesRF.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaEmbarque")
         _ActivaForma("frmSolicitaEmbarque")
     End Sub
 
@@ -389,8 +390,8 @@ Partial Class ra_ConsultaEtiquetaEmpaque
         Dim bodega As String = Bodega_Class.readIndex(VariablesRF.ObtieneValor(User.Identity.Name, "IDBodega"))
         Dim dt As System.Data.DataTable
         Dim sinexcluirDataSet As DataSet = _EmpaquesSinExcluir()
-        dt = sinexcluirDataSet.Tables(0)
-        If dt.Rows.Count > 0 Then
+        If sinexcluirDataSet IsNot Nothing Then dt = sinexcluirDataSet.Tables(0)
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             For Each dr As System.Data.DataRow In dt.Rows
                 ' The header is written before row index 0 and again before row index 100 only;
                 ' later rows get no further header.
@@ -428,7 +429,7 @@ Partial Class ra_ConsultaEtiquetaEmpaque
             ' The same variable is reused for the not-verified query. That section and its total
             ' are added only when that query returns rows.
             sinexcluirDataSet = _EmpaquesExluyendo()
-            If sinexcluirDataSet.Tables(0).Rows.Count > 0 Then
+            If sinexcluirDataSet IsNot Nothing AndAlso sinexcluirDataSet.Tables(0).Rows.Count > 0 Then
                 Salida += " ******************************************************************************"
                 Salida += ControlChars.NewLine
                 Salida += "  Empaques NO Verificados                 Cantidad     "

@@ -218,7 +218,8 @@ Public Class RadioEmpaqueTests
 
     ' RF-24 ra_ConsultaEtiquetaEmpaque: from Movimientos Internos, Consultas: a shipment without
     ' packing labels is not found; of a shipment's labels, one of another shipment is refused and one
-    ' scanned twice is refused the second time.
+    ' scanned twice is refused the second time; after Cancelar, a shipment not found asks for a
+    ' shipment again.
     <Fact>
     Public Sub ConsultaEtiquetaEmpaqueRechazaEmbarqueYEtiquetasAjenasORepetidas()
         If EnOtroDominio() Then Return
@@ -240,6 +241,12 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("V5EE3502", DB.ObtienePrimerDato("Select Valor From VariablesRF Where IDUsuario = 'V5RF' And NombreVariable = 'Empaque1'"))
                 N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EE3502").Clic(N.Nombre("cmdAceptarEtiquetaEmpaque"))
                 Muestra(N, "La etiqueta ya ha sido registrada para este embarque")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                N.Clic(N.Nombre("cmdCancelarEtiquetaEmpaque"))
+                N.Llena(N.Nombre("txtIDEmbarque"), "V5EMB3599").Clic(N.Nombre("cmdAceptaEmbarque"))
+                Muestra(N, "No se encuentra el embarque")
+                N.Clic(N.Nombre("cmdAceptarMensaje"))
+                Assert.Contains(N.Nombre("txtIDEmbarque"), N.Html)
             End Sub, Modelo)
     End Sub
     ' Warehouse 3510 of the pallet fixture (pallet V5T1: 6 of V5P1 at storage location 3510) with the
