@@ -338,7 +338,14 @@ Public Class ra_ConsultaEtiquetaMtra
             ' this is a fresh entry and warehouse access is checked.
             Rf.SeleccionaProceso(Me.User.Identity.Name, "FormaActual")
             If Not Rf.Err Then
-                _ActivaForma(Rf.Valor)
+                ' The result form has no label data on a fresh load, so it starts again on the
+                ' scan form.
+                If Rf.Valor = "frmConsultaEtiqueta" Then
+                    Rf.Escribe(Me.User.Identity.Name, "FormaActual", "frmSolEtiquetaMaestra")
+                    _ActivafrmSolEtiquetaMaestra()
+                Else
+                    _ActivaForma(Rf.Valor)
+                End If
             Else
                 If Not usuarioBodegaRF(Me.User.Identity.Name, Session("Rol"), lblErrorMsg.Text) Then
                     ' Saving "Menu" means that after the worker accepts the error,

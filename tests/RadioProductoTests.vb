@@ -399,7 +399,8 @@ Public Class RadioProductoTests
     End Sub
     ' RF-42: consulta de etiqueta maestra (Carga 4, ra_ConsultaEtiquetaMtra): the master label V8EM1 picked
     ' for shipment V8EMB (DatosSalida.Embarque at dock 3850) shows its warehouse, company, dock and state;
-    ' Regresar asks for another label; an unknown label is refused; Cancelar goes back to the Carga menu.
+    ' Regresar asks for another label; an unknown label is refused; the page opened again after a label
+    ' was shown asks for a label; Cancelar goes back to the Carga menu.
     <Fact>
     Public Sub ConsultaEtiquetaMaestraMuestraSuEstado()
         If EnOtroDominio() Then Return
@@ -414,6 +415,9 @@ Public Class RadioProductoTests
                 N.Clic(N.Nombre("cmdRegresar"))
                 Muestra(N.Teclea("txtEtiquetaM", "V8EMNO", "cmdAceptaEtiquetaM"), "V8EMNO")
                 AceptaYPide(N, "txtEtiquetaM")
+                Muestra(N.Teclea("txtEtiquetaM", "V8EM1", "cmdAceptaEtiquetaM"), "Por cargarse")
+                N.Abre("/LORSANIX/Radio/Carga/ra_ConsultaEtiquetaMtra.aspx")
+                Assert.Contains(N.Nombre("txtEtiquetaM"), N.Html)
                 N.Clic(N.Nombre("cmdCancelaEtiquetaM"))
                 Assert.Equal("Radio/ra_Index.aspx?SubMenu=Carga", N.Pagina)
             End Sub, "OPERADOR")
