@@ -261,7 +261,6 @@ Public Class ra_ConsultaPallet
             End If
         Catch ex As Exception
             lblErrorMsg.Text = ex.Message
-            Stop
         End Try
 
         _Conjunto = Nothing
