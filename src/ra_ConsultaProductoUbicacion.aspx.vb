@@ -92,7 +92,6 @@ Public Class ra_ConsultaProductoUbicacion
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -249,6 +248,9 @@ Public Class ra_ConsultaProductoUbicacion
                 End If
             End If
 
+        Else
+            lblErrorMsg.Text = newUbicacion.ErrorStr
+            _ActivaForma("frmError")
         End If
         newUbicacion = Nothing
         newVariables = Nothing
@@ -261,6 +263,7 @@ Public Class ra_ConsultaProductoUbicacion
     Private Sub _ActivaForma(ByVal NombreForma As String)
         Select Case NombreForma
             Case "frmSeleccionProducto" : ActiveForm = frmSeleccionProducto
+            Case "frmSeleccionUbicacion" : ActiveForm = frmSeleccionUbicacion
             Case "frmConsultaUbicacion" : _ActivafrmConsultaUbicacion()
             Case "frmMenu" : _MenuPrincipal()
             Case "frmError" : ActiveForm = frmError
