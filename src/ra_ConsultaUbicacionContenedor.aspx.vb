@@ -86,7 +86,6 @@ Public Class ra_conusltaUbicacionContenedor
                 End If
             Catch ex As Exception
                 lblMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -144,7 +143,6 @@ Public Class ra_conusltaUbicacionContenedor
                 End If
             Catch ex As Exception
                 lblMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -199,13 +197,14 @@ Public Class ra_conusltaUbicacionContenedor
         Dim txtUbicacion As System.Web.UI.MobileControls.TextBox
         Dim lblMsg As System.Web.UI.MobileControls.Label
         Dim ValidaUbic As Boolean = False
+        Dim IDUbicacion As Long
         Dim Variables As New VariablesRF_Class
         txtUbicacion = PanelSeleccionUbicacion.Content.FindControl("txtUbicacionID")
         lblMsg = PanelError.Content.FindControl("lblErrorMsg")
         ' In VB an empty string compares equal to Nothing, so blank or all-space input takes the
         ' missing-location branch.
         If Trim(txtUbicacion.Text) <> Nothing Then
-            If IsNumeric(Trim(txtUbicacion.Text)) Then
+            If Long.TryParse(Trim(txtUbicacion.Text), IDUbicacion) Then
                 ValidaUbic = True
                 ' The trimmed location is stored per user only after it passes both checks.
                 Variables.Escribe(Me.User.Identity.Name, "IDUbicacion", Trim(txtUbicacion.Text))
@@ -498,6 +497,8 @@ Public Class ra_conusltaUbicacionContenedor
                     Variables.Escribe(Me.User.Identity.Name, "FormaActual", "frmConsultaConjunto")
                     _ActivaForma("frmConsultaConjunto")
                 End If
+            Else
+                _ActivaForma("frmError")
             End If
         End If
         Variables = Nothing

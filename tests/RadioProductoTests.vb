@@ -141,7 +141,8 @@ Public Class RadioProductoTests
     End Sub
 
     ' RF-42: the inquiries refuse a missing or unknown product, a missing or non-numeric location,
-    ' an unknown location and an unknown pallet, each with its message, and ask for it again.
+    ' an unknown location and an unknown pallet, each with its message, and ask for it again; the
+    ' location inquiries (Consultas 3 and 6) refuse a number too long for a location the same way.
     <Fact>
     Public Sub ConsultasRechazanDatosFaltantesODesconocidos()
         If EnOtroDominio() Then Return
@@ -164,6 +165,10 @@ Public Class RadioProductoTests
                               Muestra(N.Teclea("txtIDConjunto", "V8NO", "cmdAceptaConjunto"), "No existe ningún pallet o contenedor con la información indicada")
                               AceptaYPide(N, "txtIDConjunto")
                               Sale(N, "cmdCancelaConjunto")
+                              N = Consulta("6")
+                              Muestra(N.Teclea("txtUbicacionID", "38000000000000000000", "cmdAceptaUbicacion"), "La ubicación debe ser un valor numérico")
+                              AceptaYPide(N, "txtUbicacionID")
+                              Sale(N, "cmdCancelaUbicacion")
                           End Sub)
     End Sub
     ' The label template 3800 (product label, type 6) set for V8P1 in warehouse 3800.
