@@ -114,7 +114,9 @@ Public Class ra_ConsultaUbicacionPallet
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then
+                    System.Diagnostics.Debugger.Break()
+                End If
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -195,9 +197,10 @@ Public Class ra_ConsultaUbicacionPallet
         ' Trim returns a String, so comparing with Nothing also rejects a blank or all-space
         ' entry.
         If Trim(txtUbicacionID.Text) <> Nothing Then
-            ' IsNumeric accepts decimals, and the later CLng rounds them to even, e.g. "12.5"
-            ' gives 12 and "13.5" gives 14. A value beyond the Long range throws in CLng.
-            If IsNumeric(Trim(txtUbicacionID.Text)) Then
+            ' Long.TryParse rejects decimals and values beyond the Long range, so the later CLng
+            ' receives a whole number that fits.
+            Dim lngUbicacion As Long
+            If Long.TryParse(Trim(txtUbicacionID.Text), lngUbicacion) Then
                 Correcto = True
                 ' The location is stored only when it passes both checks.
                 Variables.Escribe(User.Identity.Name, "IDUbicacion", Trim(txtUbicacionID.Text))
@@ -517,7 +520,13 @@ Public Class ra_ConsultaUbicacionPallet
                 ' An existing FormaActual resumes that screen. Otherwise the process starts fresh
                 ' and the warehouse must be resolved first.
                 If Not Variables.Err Then
-                    _ActivaForma(Variables.Valor)
+                    Dim stForma As String = Variables.Valor
+                    ' The list screen is rebuilt from the stored location, since a new request has no bound data.
+                    If stForma = "frmConsultaConjunto" Then
+                        CType(PanelSeleccionUbicacion.Content.FindControl("txtUbicacionID"), TextBox).Text = Variables.ObtieneValor(User.Identity.Name, "IDUbicacion")
+                        _ConsultaPallet()
+                    End If
+                    _ActivaForma(stForma)
                 Else
                     If Not _UsuarioBodega() Then
                         'Llena las variables de la pantalla

@@ -160,6 +160,8 @@ Public Class RadioProductoTests
                               AceptaYPide(N, "txtUbicacionID")
                               Muestra(N.Teclea("txtUbicacionID", "3899", "cmdAceptaUbicacion"), "Falta información en la entidad Ubicacion")
                               AceptaYPide(N, "txtUbicacionID")
+                              Muestra(N.Teclea("txtUbicacionID", "38000000000000000000", "cmdAceptaUbicacion"), "La ubicación debe ser un valor numérico")
+                              AceptaYPide(N, "txtUbicacionID")
                               Sale(N, "cmdCancelaUbicacion")
                               N = Consulta("4")
                               Muestra(N.Teclea("txtIDConjunto", "V8NO", "cmdAceptaConjunto"), "No existe ningún pallet o contenedor con la información indicada")
