@@ -166,6 +166,8 @@ Partial Public Class ra_ControlCalidad
                 _VariablesRF.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaConjunto")
                 Me.lblMensaje.Text = "Control de calidad completado con exito con el (los) documento(s): " & _MensajeGlobal
                 ActivaForma("frmMuestraMensaje")
+            Else
+                ActivaForma("frmMuestraMensaje")
             End If
         Else
             Me.lblMensaje.Text = "Control de calidad NO completado con exito"
@@ -233,6 +235,7 @@ Partial Public Class ra_ControlCalidad
         Else
             Me.dlEstadoCalidad.DataSource = ds
             Me.dlEstadoCalidad.DataBind()
+            frmEstadoCalidad.Visible = True
         End If
 
         _EntidadABCStr = Nothing ' Destruye objeto
@@ -243,7 +246,6 @@ Partial Public Class ra_ControlCalidad
         End If
 
 
-        frmEstadoCalidad.Visible = True
     End Sub
     Private Sub _MotivoCalidad()
         ' ===================================================================================
