@@ -173,7 +173,7 @@ Public Class ra_DesAsociaContenedor
     Private Sub _errorResume()
         Dim v As New VariablesRF_Class
         Dim url As String = v.ObtieneValor(Me.User.Identity.Name, "URL")
-        If url = "/LORSANIX/Radio/Contenedor/ra_AsociaContenedor.aspx" Then
+        If url = "/LORSANIX/Radio/Contenedor/ra_DesAsociaContenedor.aspx" Then
             v.SeleccionaProceso(Me.User.Identity.Name, "FormaActual")
             _ActivaForma(v.Valor)
         Else
