@@ -835,6 +835,8 @@ Public Class ra_DocumentoIngreso
                     _msgError.Text = "La cantidad ingresada debe ser menor o igual a la Cantidad Máxima."
                     ActiveForm = Me.frmError
                 End If
+            Else
+                ActiveForm = Me.frmError
             End If
         Else
             ActiveForm = Me.frmError

@@ -317,8 +317,8 @@ Public Class RadioIngresoTests
     End Sub
 
     ' RF-05: the document's number must be new and its origin known; the pallet must be one the origin
-    ' got back and not already in stock, and its quantity no more than was shipped; each error shows
-    ' its message and Aceptar goes back to the form that asked for it.
+    ' got back and not already in stock, and its quantity a number no more than was shipped; each
+    ' error shows its message and Aceptar goes back to the form that asked for it.
     <Fact>
     Public Sub DocumentoIngresoRechazaDocumentoOrigenPalletYCantidad()
         If EnOtroDominio() Then Return
@@ -334,6 +334,7 @@ Public Class RadioIngresoTests
                 Rechaza(N, "txtIDConjunto", "V1CJ8", "cmdAceptaConjunto", "El Pallet V1CJ8 no esta disponible para ser ingresado con la configuración actual.")
                 N.Llena(N.Nombre("txtIDConjunto"), "V1CJ9").Clic(N.Nombre("cmdAceptaConjunto"))
                 Rechaza(N, "txtCantidadRequerida", "9", "cmdAceptaCantidad", "La cantidad ingresada debe ser menor o igual a la Cantidad Máxima.")
+                Rechaza(N, "txtCantidadRequerida", "seis", "cmdAceptaCantidad", "La Cantidad Requerida debe de ser numerica.")
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngreso Where IDDocumentoIngreso = 'V1DI5'"))
             End Sub)
     End Sub
