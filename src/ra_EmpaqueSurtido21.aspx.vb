@@ -203,9 +203,9 @@ Partial Public Class ra_EmpaqueSurtido21
             If Not myRegistroSurtido.Err Then
                 olDoctoSalida.DataSource = ds
                 olDoctoSalida.DataBind()
-                ' From here on EtiquetaMaestra holds the quoted list, not the comma-terminated
-                ' scan list.
-                myVariables.Escribe(Me.User.Identity.Name, "EtiquetaMaestra", EtiquetasStr)
+                ' EtiquetaMaestra keeps the comma-terminated scan list. Each reader builds its own
+                ' quoted list from it.
+                myVariables.Escribe(Me.User.Identity.Name, "EtiquetaMaestra", EtiquetasMaestras)
                 myVariables.Escribe(Me.User.Identity.Name, "FormaActual", "frmSelDoctoSalida")
                 Me.ActiveForm = Me.frmSelDoctoSalida
             Else
@@ -447,7 +447,11 @@ Partial Public Class ra_EmpaqueSurtido21
                             ' moves to the new status at once.
                             myRegistroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
 
-                            Call InsertaEtiquetaMaestraCarga(myVariables.ObtieneValor(Me.User.Identity.Name, "EtiquetaEmpaque"))
+                            If myRegistroSurtido.Err Then
+                                ErrorStr = myRegistroSurtido.ErrorStr
+                            Else
+                                Call InsertaEtiquetaMaestraCarga(myVariables.ObtieneValor(Me.User.Identity.Name, "EtiquetaEmpaque"))
+                            End If
 
                         Else
                             ErrorStr = myRegistroSurtido.ErrorStr
@@ -457,11 +461,12 @@ Partial Public Class ra_EmpaqueSurtido21
 
 
                     Next
+                    myConsultas.Dispose()
+                    myConsultas = Nothing
                 Else
                     myConsultas.Dispose()
                     myConsultas = Nothing
-                    lblError.Text = "La etiqueta de empaque esta vacia"
-                    Me.ActiveForm = Me.frmError
+                    ErrorStr = "La etiqueta de empaque esta vacia"
                 End If
 
                 myRegistroSurtido = Nothing
@@ -614,7 +619,9 @@ Partial Public Class ra_EmpaqueSurtido21
         myVariables = Nothing
         myProducto = Nothing
 
-        If sError = Nothing Then
+        If Me.ActiveForm Is Me.frmConfirmaCantidadMenor Then
+            ' The confirmation prompt stays on screen until the operator answers it.
+        ElseIf sError = Nothing Then
             ' On success the data form is reloaded with fresh totals and an empty product field.
             Call EtiquetaPendiente()
         Else
@@ -650,7 +657,7 @@ Partial Public Class ra_EmpaqueSurtido21
                 ' Rows in packing hold the package label in ETIQUETAMAESTRA and the original
                 ' master label in ETIQUETAEMPAQUE. The columns are therefore read crosswise to
                 ' rebuild the session variables.
-                myVariables.Escribe(Me.User.Identity.Name, "EtiquetaMaestra", dr("EtiquetaEmpaque").ToString)
+                myVariables.Escribe(Me.User.Identity.Name, "EtiquetaMaestra", dr("EtiquetaEmpaque").ToString & ",")
                 myVariables.Escribe(Me.User.Identity.Name, "IDDocumentoSalida", dr("IDDocumentoSalida").ToString)
                 myVariables.Escribe(Me.User.Identity.Name, "EtiquetaEmpaque", dr("EtiquetaMaestra").ToString)
                 myVariables.Escribe(Me.User.Identity.Name, "FormaActual", "frmSelDatos")
@@ -698,7 +705,7 @@ Partial Public Class ra_EmpaqueSurtido21
                         EtiquetasStr = EtiquetasStr & ","
                     End If
                 Next
-                If i > Etiquetas.Length - 2 Then
+                If Etiquetas.Length < 2 Then
                     EtiquetasStr = "'" & EtiquetasMaestras & "'"
                 End If
             End If
@@ -748,6 +755,7 @@ Partial Public Class ra_EmpaqueSurtido21
                             myVariables.Escribe(Me.User.Identity.Name, "Cantidad", Cantidad.ToString)
 
                             ValidaCantidad()
+                            Return Nothing
 
                         End If
 
@@ -855,6 +863,7 @@ Partial Public Class ra_EmpaqueSurtido21
         myRegistroSurtido = Nothing
 
         myVariables = Nothing
+        myConsultas.Dispose()
         myConsultas = Nothing
 
         Return sErrorStr
@@ -962,6 +971,7 @@ Partial Public Class ra_EmpaqueSurtido21
         Dim myConsultas As New DBNew_Class
         Dim sel As String
         sel = myConsultas.ObtienePrimerDato("SELECT NOMBRE FROM PRODUCTO WHERE IDCOMPANIA=" & Me.Session("Cia") & " AND IDPRODUCTO='" & Replace(IDProducto, "'", "''") & "'")
+        myConsultas.Dispose()
 
         Return sel
 

@@ -161,10 +161,36 @@ Public Class RadioEmpaqueTests
                 N.Clic(N.Nombre("olDoctoSalida"), "c0:Seleccionar")
                 N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EP3501").Clic(N.Nombre("cmdAceptaEtiquetaEmpaque"))
                 SinError(N)
-                Muestra(N, "'V5EE3501'")
+                Muestra(N, "V5EE3501,")
                 Assert.Contains("txtProducto", N.Html)
                 Assert.Equal("V5DS3501|V5EP3501|frmSelDatos", DB.ObtienePrimerDato("Select Concat(Max(Case NombreVariable When 'IDDocumentoSalida' Then Valor End), '|', Max(Case NombreVariable When 'EtiquetaEmpaque' Then Valor End), '|'," &
                     " Max(Case NombreVariable When 'FormaActual' Then Valor End)) From VariablesRF Where IDUsuario = 'V5RF'"))
+            End Sub, Modelo)
+    End Sub
+
+    ' RF-23 ra_EmpaqueSurtido21: on the data form one piece of the master label's product is packed (a
+    ' part: the page asks to confirm, and packs nothing before); confirmed, that piece goes to the
+    ' packing label, in packing, and the rest stays in the master label.
+    <Fact>
+    Public Sub EmpaqueSurtido21EmpacaUnaPiezaAlConfirmar()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaque, Empaque,
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                N.Abre("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido21.aspx")
+                N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3501").Clic(N.Nombre("cmdAceptaEtiquetaMaestra"))
+                N.Clic(N.Nombre("cmdContinuar"))
+                N.Clic(N.Nombre("olDoctoSalida"), "s0")
+                N.Clic(N.Nombre("olDoctoSalida"), "c0:Seleccionar")
+                N.Llena(N.Nombre("txtEtiquetaEmpaque"), "V5EP3501").Clic(N.Nombre("cmdAceptaEtiquetaEmpaque"))
+                N.Llena(N.Nombre("txtProducto"), "V5P3501").Clic(N.Nombre("cmdAceptaDatos"))
+                SinError(N)
+                Muestra(N, "Está empacando una parcialidad para el producto: Libro V5")
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From RegistroSurtido Where EtiquetaMaestra = 'V5EP3501'"))
+                N.Clic(N.Nombre("cmdAceptarConfirmaCantidadMenor"))
+                SinError(N)
+                Assert.Equal("1|3|V5EE3501", DB.ObtienePrimerDato("Select Concat(Sum(CantidadSurtida), '|', Max(IDEstadoRegistroSurtido), '|', Max(EtiquetaEmpaque)) From RegistroSurtido Where EtiquetaMaestra = 'V5EP3501'"))
+                Assert.Equal("5|2", DB.ObtienePrimerDato("Select Concat(CantidadSurtida, '|', IDEstadoRegistroSurtido) From RegistroSurtido Where EtiquetaMaestra = 'V5EE3501'"))
             End Sub, Modelo)
     End Sub
     ' Packing label V5EE3502 closed (state 7) with 6 of V5P3502 for line 1 of document V5DS3502, shipment
