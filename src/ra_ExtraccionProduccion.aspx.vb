@@ -483,6 +483,7 @@ Public Class ra_ExtraccionProduccion
                     If Conjunto.Tables(0).Rows(Contador).Item("IDUbicacion") <> VariablesNegocios.ObtieneValor(User.Identity.Name, "IDUbicacionInicial") And Conjunto.Tables(0).Rows(Contador).Item("IDUbicacion") <> VariablesNegocios.ObtieneValor(User.Identity.Name, "IDUbicacionFinal") Then
 
                         lblUbicacion.Text = Conjunto.Tables(0).Rows(Contador).Item("IDUbicacion")
+                        Cuenta = Contador
                         Exit For
                     End If
                 Next
@@ -740,26 +741,40 @@ Public Class ra_ExtraccionProduccion
                 ' Every source pallet of the lot at the initial location is zeroed before any new
                 ' container is booked. The new stock therefore comes from the sum read above, not
                 ' from these rows.
+                Dim HuboError As Boolean = False
                 For i As Integer = 0 To NumeroIngresosDetalle.Tables(0).Rows.Count - 1
                     NegociosAjuste = New WMS.Ajuste_Class
                     NegociosAjuste.AjustaConjunto(NumeroIngresosDetalle.Tables(0).Rows(i).Item("IDConjunto"), User.Identity.Name, idmotivoajuste, idclasemotivoajuste, WMS.Ajuste_Class.TipoDeAjuste.AjusteACero, NumeroIngresosDetalle.Tables(0).Rows(i).Item("Cantidad"), -1, "Extraccion", Nothing, Nothing)
+                    If NegociosAjuste.Err Then
+                        lblMensaje.Text = NegociosAjuste.ErrorStr
+                        HuboError = True
+                        Exit For
+                    End If
                 Next
                 ' Splits the remaining pieces into full containers with a smaller last one. For
                 ' example, 12 units per box and 40 boxes per container give 480 per container, so
                 ' 1000 remaining books 480, 480 and 40.
-                While cantidadrestante > 0
+                While cantidadrestante > 0 AndAlso Not HuboError
                     If cantidadrestante < cantidadpiezas Then
                         cantidadpiezas = cantidadrestante
                     End If
                     NumeroIngresos = New WMS.IngresoUbicacion_Class
                     NumeroIngresos.IngresoProductoUbicacion(idbodega, idcia, User.Identity.Name, -1, indtipoingreso, idorigen, idubicacionfinal, idproducto, idtipocontenedor, IDEstadoCalidad, -1, Nothing, lote, Nothing, 0, Nothing,
                 Nothing, cantidadpiezas, "Extraccion", 1, Nothing, Nothing, 0, 0, 0, 0)
+                    If NumeroIngresos.Err Then
+                        lblMensaje.Text = NumeroIngresos.ErrorStr
+                        HuboError = True
+                    End If
                     cantidadrestante = cantidadrestante - cantidadpiezas
                 End While
-                lblMensaje.Text = "Impresión completada con exito"
-                txtLote.Text = Nothing
-                VariablesNegocioSesion.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaLote")
-                _ActivaForma("frmMuestraMensaje")
+                If HuboError Then
+                    _ActivaForma("frmMuestraMensaje")
+                Else
+                    lblMensaje.Text = "Impresión completada con exito"
+                    txtLote.Text = Nothing
+                    VariablesNegocioSesion.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaLote")
+                    _ActivaForma("frmMuestraMensaje")
+                End If
             End If
         End If
         conjuntonegocios = Nothing
@@ -988,7 +1003,6 @@ Public Class ra_ExtraccionProduccion
     End Sub
     Protected Sub cmdAceptarLote_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAceptarLote.Click
         Dim DetalleIngresoNegocios As WMS.DetalleIngreso_Class
-        Dim Vr As System.Data.DataSet
         Dim VariablesNegocioSesion As WMS.VariablesRF_Class
         Dim TipoContenedorNegocios As WMS.TipoContenedor_Class
         Dim ConjuntoNegocios As WMS.Conjunto_Class
@@ -1017,7 +1031,7 @@ Public Class ra_ExtraccionProduccion
 
                     TipoContenedorNegocios.UnidadPorCaja = numdetalle
 
-                    Vr = TipoContenedorNegocios.SeleccionaProceso(WMS.TipoContenedor_Class.OpcionConsulta.SeleccionaPorUnidadPorCaja)
+                    TipoContenedorNegocios.SeleccionaProceso(WMS.TipoContenedor_Class.OpcionConsulta.SeleccionaPorUnidadPorCaja)
 
                     If Not (TipoContenedorNegocios.Err) Then
 
@@ -1031,17 +1045,17 @@ Public Class ra_ExtraccionProduccion
                         Conjunto = ConjuntoNegocios.Selecciona(WMS.Conjunto_Class.OpcionConsulta.SeleccionaPorLoteProveedorExtraccion)
 
                         If Not ConjuntoNegocios.Err Then
-                            If Not Conjunto.Tables(0).Rows(0).IsNull("IDUbicacion") Then
-                                For Contador = 0 To Vr.Tables(0).Rows.Count - 1
+                            If Conjunto.Tables(0).Rows.Count > 0 AndAlso Not Conjunto.Tables(0).Rows(0).IsNull("IDUbicacion") Then
+                                For Contador = 0 To Conjunto.Tables(0).Rows.Count - 1
                                     lblUbicacion.Text = Conjunto.Tables(0).Rows(Contador).Item("IDUbicacion")
-                                    If Conjunto.Tables(0).Rows(0).Item("IDUbicacion") <> VariablesNegocioSesion.ObtieneValor(User.Identity.Name, "IDUbicacionInicial") And Conjunto.Tables(0).Rows(0).Item("IDUbicacion") <> VariablesNegocioSesion.ObtieneValor(User.Identity.Name, "IDUbicacionFinal") Then
+                                    If Conjunto.Tables(0).Rows(Contador).Item("IDUbicacion") <> VariablesNegocioSesion.ObtieneValor(User.Identity.Name, "IDUbicacionInicial") And Conjunto.Tables(0).Rows(Contador).Item("IDUbicacion") <> VariablesNegocioSesion.ObtieneValor(User.Identity.Name, "IDUbicacionFinal") Then
                                         Exit For
                                     End If
                                 Next
                                 If _valoresUbicacion(lblUbicacion.Text) Then
-                                    ' Cuenta starts at 0, so the location step reads row 0 of the
-                                    ' same lot query.
-                                    VariablesNegocioSesion.Escribe(User.Identity.Name, "Cuenta", "0")
+                                    ' Cuenta starts at the chosen row, so the location step reads
+                                    ' that row of the same lot query.
+                                    VariablesNegocioSesion.Escribe(User.Identity.Name, "Cuenta", CStr(Math.Min(Contador, Conjunto.Tables(0).Rows.Count - 1)))
                                     VariablesNegocioSesion.Escribe(User.Identity.Name, "IDEstadoCalidad", txtEstadoCalidad.Text)
                                     VariablesNegocioSesion.Escribe(User.Identity.Name, "LoteProveedor", txtLote.Text)
                                     VariablesNegocioSesion.Escribe(User.Identity.Name, "CajasXModelo", txtCajasXModelo.Text)

@@ -587,6 +587,22 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("3512|5|3527|V5LP|A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '|', Cantidad, '|', IDTipoContenedor, '|', LoteProveedor, '|', IDEstadoCalidad) From Conjunto Where IDBodega = 3510 And IDProducto = 'V5P1'"))
             End Sub, Modelo)
     End Sub
+    ' RF-27 ra_ExtraccionProduccion: a pallet of the lot already at the production location (first in the
+    ' lot's list) is passed over: the user is sent to the location of the lot's next pallet, and that
+    ' pallet is the one asked for.
+    <Fact>
+    Public Sub ExtraccionProduccionPasaPorAltoElPalletYaEnProduccion()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaExtraccion, Extraccion & "; Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDContenedor, Cantidad, UnidadXCaja, LoteProveedor)" &
+            " Values ('V5T0', 1, 'V5P1', 3510, 3512, 'A', 1, 'V5T0', 5, 5, 'V5LP')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("7", "Resurtido", "Resurtido", "5")
+                PideLote(N, "V5LP")
+                Muestra(N, "3510 Sector: Sector V5 Pasillo: Pasillo V5")
+                N.Llena(N.Nombre("txtIDUbicacion"), "3510").Clic(N.Nombre("cmdAceptarUbicacion"))
+                Muestra(N, "V5T1")
+            End Sub, Modelo)
+    End Sub
     ' RF-27 ra_ExtraccionProduccion: a supplier lot without pallets, a location other than the pallet's and
     ' a pallet other than the one shown are refused.
     <Fact>
