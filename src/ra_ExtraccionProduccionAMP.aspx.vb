@@ -370,10 +370,11 @@ Partial Class ra_ExtraccionProduccionAMP
                     Escribe.Escribe(User.Identity.Name, "IDConjunto", IDConjunto)
                 End If
             End If
-        ElseIf CantidadTemp = Cantidad Then
+        Else
             _DivisionError = _TraspasoConjunto(Escribe.ObtieneValor(User.Identity.Name, "IDBodega"), IDConjunto)
             If Not (_DivisionError) Then
                 Escribe.Escribe(User.Identity.Name, "IDConjunto", IDConjunto)
+                Escribe.Escribe(User.Identity.Name, "Cantidad", CantidadTemp)
             End If
         End If
 
@@ -422,6 +423,10 @@ Partial Class ra_ExtraccionProduccionAMP
                 'Los cuantos productos son conforme los va recolectando
                 Cuantos = IIf(Escribe.ObtieneValor(User.Identity.Name, "CuantosProductos") = vbNullString, 0, Escribe.ObtieneValor(User.Identity.Name, "CuantosProductos"))
                 Cuantos = Cuantos + 1
+                Dim piezastot As Integer
+                piezastot = IIf(Escribe.ObtieneValor(User.Identity.Name, "PiezasTotales") = vbNullString, 0, Escribe.ObtieneValor(User.Identity.Name, "PiezasTotales"))
+                piezastot = piezastot + CInt(Escribe.ObtieneValor(User.Identity.Name, "Piezas")) - CInt(Escribe.ObtieneValor(User.Identity.Name, "CantidadPendiente"))
+                Escribe.Escribe(User.Identity.Name, "PiezasTotales", piezastot)
                 Escribe.Escribe(User.Identity.Name, "CuantosProductos", Cuantos)
                 lblCuantos.Text = Escribe.ObtieneValor(User.Identity.Name, "CuantosProductos") & " Productos"
                 Escribe.Escribe(User.Identity.Name, "FormaActual", "frmDistribuir")
@@ -550,6 +555,7 @@ Partial Class ra_ExtraccionProduccionAMP
         Dim Contenedores As Double
         Dim Ds As DataSet
         Dim Asigna As Boolean
+        Dim HuboError As Boolean = False
 
         Dim I As Integer = 0
         Dim r As Integer = 0
@@ -625,7 +631,8 @@ Partial Class ra_ExtraccionProduccionAMP
                                 Escribe.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaTipoContenedor")
                             End If  'Asociamos el contenedor al conjunto que se esta procesando con el tipo de contenedor que se solicito
                         Catch ex As Exception
-
+                            lblMensaje.Text = ex.Message
+                            HuboError = True
                         End Try
 
                     Next
@@ -645,8 +652,9 @@ Partial Class ra_ExtraccionProduccionAMP
         cmdDistribuir.Enabled = True
 
         ' Asigna only becomes True after at least one pallet was moved and linked to a container.
-        ' Otherwise the operator sees the message form and stays where FormaActual points.
-        If Asigna = False Then
+        ' If none was, or any row failed, the operator sees the message form and stays where
+        ' FormaActual points.
+        If Asigna = False Or HuboError Then
             _ActivaForma("frmMuestraMensaje")
         Else
             _ActivaForma("frmSolicitaTipoContenedor")
@@ -834,6 +842,7 @@ Partial Class ra_ExtraccionProduccionAMP
             'Obtiene informacion del traspaso solicitado
             If Conjunto.Err = False Then
                 If Ds.Tables(0).Rows.Count > 0 Then
+                    lblUbicacion.Text = vbNullString
                     Dim i As Integer
                     For i = 0 To Ds.Tables(0).Rows.Count - 1
                         If Ds.Tables(0).Rows(i)("IDUbicacion") <> Escribe.ObtieneValor(User.Identity.Name, "IDUbicacionInicial") And Ds.Tables(0).Rows(i)("IDUbicacion") <> Escribe.ObtieneValor(User.Identity.Name, "IDUbicacionFinal") Then
@@ -1024,6 +1033,7 @@ Partial Class ra_ExtraccionProduccionAMP
                     ' Pending is requested minus what this pallet gave. Example: 100 requested
                     ' from a pallet of 60 leaves 40, and the operator is sent to another location.
                     pend = CDbl(Escribe.ObtieneValor(User.Identity.Name, "CantidadSol")) - CDbl(Escribe.ObtieneValor(User.Identity.Name, "Cantidad"))
+                    Escribe.Escribe(User.Identity.Name, "CantidadSol", pend)
                     Escribe.Escribe(User.Identity.Name, "CantidadPendiente", pend)
 
                     If pend > 0 Then
@@ -1117,6 +1127,7 @@ Partial Class ra_ExtraccionProduccionAMP
             ' The first failed label stops the loop. The file is generated only if every label
             ' before it succeeded.
             If Not (Exito) Then
+                _ActivaForma("frmMuestraMensaje")
                 Exit For
             End If
         Next
@@ -1129,6 +1140,8 @@ Partial Class ra_ExtraccionProduccionAMP
                     lblMensaje.Text = "Impresión completada con exito"
                     ' After a successful print, the flow starts over at the container type.
                     Escribe.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaTipoContenedor")
+                    _ActivaForma("frmMuestraMensaje")
+                Else
                     _ActivaForma("frmMuestraMensaje")
                 End If
             End If
