@@ -788,7 +788,7 @@ Public Class ra_Index
             Case "6" : RedirectToMobilePage("/LORSANIX/Radio/Consultas/ra_ConsultaUbicacionContenedor.aspx")
             Case "7" : RedirectToMobilePage("/LORSANIX/Radio/Carga/ra_ConsultaEtiquetaEmpaque.aspx")
             Case "8" : RedirectToMobilePage("/LORSANIX/Radio/Carga/ra_DetalleEtiquetaEmpaque.aspx")
-            Case "9" : ActiveForm = frmMenuPrincipal
+            Case "9" : ActiveForm = frmMenuMovInterno
             Case Else
                 RefIDSeleccion.Text = Nothing
         End Select
@@ -827,7 +827,7 @@ Public Class ra_Index
             Case "3" : RedirectToMobilePage("/LORSANIX/Radio/TareaAutomatica/ra_ArrastreMultipleXProducto.aspx")
             Case "4" : RedirectToMobilePage("/LORSANIX/Radio/TareaAutomatica/ra_Surtido.aspx?tipoEmb=Doc")
             Case "5" : RedirectToMobilePage("/LORSANIX/Radio/TareaAutomatica/ra_Surtido.aspx?tipoEmb=Emb")
-            Case "6" : RedirectToMobilePage("/LORSANIX/Radio/SalidaManual/ra_SurtidoSeleccion.aspx")
+            Case "6" : RedirectToMobilePage("/LORSANIX/Radio/SalidaManual/ra_SurtidoSeleccion.aspx?tipoEmb=Emb")
             Case "7" : RedirectToMobilePage("/LORSANIX/Radio/TareaAutomatica/ra_SurtidoCons.aspx")
             Case "8" : RedirectToMobilePage("/LORSANIX/Radio/TareaAutomatica/ra_UbicaEnAnden.aspx")
             Case "9" : ActiveForm = frmMenuPrincipal
