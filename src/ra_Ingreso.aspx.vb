@@ -149,7 +149,7 @@ Public Class ra_ingreso
                             _lblMsgError.Text = "La ubicación indicada no es de uso almacen patio"
                         End If
                     Else
-                        _lblMsgError.Text = .Err
+                        _lblMsgError.Text = .ErrorStr
                     End If
 
                 End With
@@ -336,10 +336,12 @@ Public Class ra_ingreso
                     _lblErrorMsg.Text = "El producto " + _DetalleIngreso.IDProducto + " para el documento "
                     _lblErrorMsg.Text += _DetalleIngreso.IDDocumentoIngreso + " ya fue recibido"
                     _VariablesRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmDetalleIngreso")
+                    Me.ActiveForm = frmError
                 End If
             Else
                 _lblErrorMsg.Text = _DetalleIngreso.ErrorStr
                 _VariablesRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmDetalleIngreso")
+                Me.ActiveForm = frmError
             End If
         End With
 
@@ -737,13 +739,15 @@ Public Class ra_ingreso
     End Sub
 
     ''' <summary>
-    ''' Adds the selection command whenever the list shows an item's commands.
+    ''' Adds the selection command when the list shows an item's commands, unless it is already there.
     ''' </summary>
     Public Sub addCommand(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListShowCommandsEventArgs)
         Dim _olDetalleIngreso As ObjectList
 
         _olDetalleIngreso = PanelDetalleIngreso.Content.FindControl("olDetalleIngreso")
-        _olDetalleIngreso.Commands.Add(cmdSelDetalleIngreso)
+        If _olDetalleIngreso.Commands.IndexOf("Seleccionar") < 0 Then
+            _olDetalleIngreso.Commands.Add(cmdSelDetalleIngreso)
+        End If
 
     End Sub
 
