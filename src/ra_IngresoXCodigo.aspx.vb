@@ -97,6 +97,9 @@ Public Class ra_IngresoXCodigo
                             ActiveForm = frmError
                             lblErrorMsg.Text = "No hay documento(s) asociado(s) al anden seleccionado"
                         End If
+                    Else
+                        ActiveForm = frmError
+                        lblErrorMsg.Text = .ErrorStr
                     End If
                 End With
             Else
@@ -270,6 +273,7 @@ Public Class ra_IngresoXCodigo
         Dim iIDBodega, iIDAnden As Long
         Dim oIDDocumentoIngreso As String
         Dim bRegreso As Boolean = False
+        Dim bFallo As Boolean = False
 
         objVariablesRF.SeleccionaProceso(Me.User.Identity.Name, "NumeroDeProductos")
 
@@ -343,8 +347,9 @@ Public Class ra_IngresoXCodigo
                     sCommand &= "	    AND DI.IDDetalleIngreso = " & Val(objVariablesRF.ObtieneValor(Me.User.Identity.Name, "IDDetalleIngreso" & NumeroProducto.ToString))
                 End If
                 dtResultado = oDataBase.ObtienConsulta(sCommand).Tables(0)
-                ' A slot with no matching row is skipped without a message.
-                If dtResultado.Rows.Count > 0 Then
+                ' A slot with no matching row, or with nothing left to receive, is skipped
+                ' without a message.
+                If dtResultado.Rows.Count > 0 AndAlso dCantidadProducto > 0 Then
                     ProductoRecibir = 0
                     Dim drRenglon As DataRow
                     For Each drRenglon In dtResultado.Rows
@@ -385,6 +390,7 @@ Public Class ra_IngresoXCodigo
                                 End If
                             Else
                                 lblErrorMsg.Text = "La cantidad es mayor a la requerida"
+                                bFallo = True
                                 ActiveForm = frmError
                                 ' Exit For leaves only the row loop. Later slots are still queried
                                 ' and received, and their results can set bRegreso.
@@ -399,6 +405,7 @@ Public Class ra_IngresoXCodigo
                                 dCantidadProducto = (dCantidadProducto - dCantidad).ToString
                             Else
                                 lblErrorMsg.Text = "La cantidad es mayor a la requerida"
+                                bFallo = True
                                 ActiveForm = frmError
                                 Exit For
                             End If
@@ -426,13 +433,13 @@ Public Class ra_IngresoXCodigo
                                 oRecibirProducto = -1
                                 lCajaXConjunto = dCantidad
                                 dUnidadXCaja = 1
-                            ' oRecibirProducto is not assigned in this case or in UXCIGUAL1. It
-                            ' keeps the value from the previous row or slot: -1 at start, or -2
-                            ' after a SINORIGEN row.
+                            ' This case and UXCIGUAL1 pass -1 as the armado id.
                             Case "UXCYCXC1"
+                                oRecibirProducto = -1
                                 lCajaXConjunto = IIf(dtResultado.Rows(ProductoRecibir).IsNull("CajaXConjunto"), 1, dtResultado.Rows(ProductoRecibir)("CajaXConjunto"))
                                 dUnidadXCaja = IIf(dtResultado.Rows(ProductoRecibir).IsNull("UnidadXCaja"), 1, dtResultado.Rows(ProductoRecibir)("UnidadXCaja"))
                             Case "UXCIGUAL1"
+                                oRecibirProducto = -1
                                 lCajaXConjunto = IIf(dtResultado.Rows(ProductoRecibir).IsNull("CajaXConjunto"), dCantidad, dtResultado.Rows(ProductoRecibir)("CajaXConjunto"))
                                 dUnidadXCaja = IIf(dtResultado.Rows(ProductoRecibir).IsNull("UnidadXCaja"), 1, dtResultado.Rows(ProductoRecibir)("UnidadXCaja"))
                             Case "SINORIGEN"
@@ -448,6 +455,12 @@ Public Class ra_IngresoXCodigo
                         End Select
 
                         RecibeCompleto(iIDBodega, oIDDocumentoIngreso, sIDDetalleIngreso, sIDEstadoCalidad, dCantidad, sLoteFabricante, sLoteProveedor, sFacturaOriginal, dFechaFactura, iNumeroPartidaOriginal, dFechaCaducidad, sObservacion, sVerificacionAutomatica, sUbicacionAutomatica, sConfirmacionAutomatica, iIDNivelImpresionEtiqueta, iIDTipoContenedor, oRecibirProducto, lCajaXConjunto, dUnidadXCaja, IDDestino, iIDAnden, bRegreso)
+                        If bRegreso Then
+                            objVariablesRF.Escribe(Me.User.Identity.Name, "Cantidad" & NumeroProducto.ToString, dCantidadProducto.ToString)
+                        Else
+                            bFallo = True
+                            Exit For
+                        End If
                         ProductoRecibir += 1
                         ' Stop once the slot quantity is fully placed, so lower-priority
                         ' destinations receive nothing.
@@ -456,10 +469,10 @@ Public Class ra_IngresoXCodigo
                 End If
             Next
         End If
-        ' bRegreso holds the result of the last RecibeCompleto call only. When it is true, the
-        ' cancel handler clears the user's variables and reloads the page, but only while
-        ' FormaActual is still frmSolProducto.
-        If bRegreso Then
+        ' bRegreso holds the result of the last RecibeCompleto call and bFallo marks any failure.
+        ' When every receipt succeeded, the cancel handler clears the user's variables and reloads
+        ' the page, but only while FormaActual is still frmSolProducto.
+        If bRegreso And Not bFallo Then
             cmdCancelaProducto_Click(sender, e)
         End If
         objVariablesRF = Nothing
