@@ -130,6 +130,9 @@ Partial Public Class ra_IngresoXProducto
                                     lbl.Text = "No hay documento(s) asociado(s) al anden seleccionado"
                                 End If
 
+                            Else
+                                Me.ActiveForm = frmError
+                                lbl.Text = RecepTrans.ErrorStr
                             End If
                         Else
                             'Si hubo error al leer los datos del anden
@@ -201,6 +204,9 @@ Partial Public Class ra_IngresoXProducto
                             Me.ActiveForm = frmError
                             lbl.Text = "No hay documento(s) asociado(s) al anden seleccionado"
                         End If
+                    Else
+                        Me.ActiveForm = frmError
+                        lbl.Text = RecepTrans.ErrorStr
                     End If
                 Catch ex As Exception
                     Me.ActiveForm = frmError
@@ -300,8 +306,6 @@ Partial Public Class ra_IngresoXProducto
                 lbl6.Visible = False
                 lbl9.Visible = False
                 lbl13.Visible = False
-                lblCantidadPedida.Visible = True
-                lbl3.Visible = True
             End If
 
             VarRF.Escribe(Me.User.Identity.Name, "FactorCaducidad", ConfiguracionI.FactorCaducidad)
@@ -468,7 +472,7 @@ Partial Public Class ra_IngresoXProducto
             Catch err As Exception
                 lblErrorStr.Text = err.Message
                 ' Puede existir error en el armado y se requiere notificar a personal de soporte, pantalla de armados
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
             End Try
         Else
             lblErrorStr.Text = "Falta valor de bodega en la cual esta firmado"
@@ -695,6 +699,7 @@ Partial Public Class ra_IngresoXProducto
                     ValidaFechaCaducidad = False
 
                 ElseIf FechaCad < FechaCaducidadCorto Then
+                    VarRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmAutorizacion")
                     Me.ActiveForm = frmAutorizacion
                     ValidaFechaCaducidad = False
                 Else
@@ -831,6 +836,7 @@ Partial Public Class ra_IngresoXProducto
             buscaPermiso = "select UBC.EsSupervisor from Usuario U"
             buscaPermiso &= "  inner join UsuarioBodegaCompania UBC on UBC.IDUsuario=U.IDUsuario"
             buscaPermiso = buscaPermiso & " where U.IDUsuario='" & Replace(_Usr, "'", "''") & "'"
+            buscaPermiso = buscaPermiso & " and UBC.IDBodega=" & CLng(VarRF.ObtieneValor(Me.User.Identity.Name, "IDBodega")) & " and UBC.IDCompania=" & CLng(Session("Cia"))
             If db.ObtienePrimerDato(buscaPermiso) = "SI" Then
                 AceptaDatos()
             Else
@@ -1125,6 +1131,9 @@ Partial Public Class ra_IngresoXProducto
                 VarRF.NombreVariable = "IDTipoIngreso"
                 VarRF.Elimina(VariablesRF_Class.TipoEliminacion.PorVariable)
             End If
+        Else
+            lbl.Text = "No hay cantidad pendiente por recibir para el producto."
+            Me.ActiveForm = frmError
         End If
     End Sub
 #End Region
@@ -1485,7 +1494,7 @@ Partial Public Class ra_IngresoXProducto
                 ActiveForm = frmSolDatos
             Case "frmMuestraProducto"
                 ActiveForm = frmMuestraProducto
-            Case "frmAutorizado"
+            Case "frmAutorizacion"
                 ActiveForm = frmAutorizacion
             Case "frmSolProducto"
                 ActiveForm = frmSolProducto
@@ -1505,7 +1514,7 @@ Partial Public Class ra_IngresoXProducto
                 ActiveForm = frmSolDatos
             Case "frmMuestraProducto"
                 ActiveForm = frmMuestraProducto
-            Case "frmAutorizado"
+            Case "frmAutorizacion"
                 ActiveForm = frmAutorizacion
             Case "frmSolProducto"
                 ActiveForm = frmSolProducto
