@@ -931,6 +931,7 @@ Public Class ra_Inventario
 
             End If
         Else
+            resultado = False
             lblErrorMsg.Text = _ConfiguracionInventario.ErrorStr
         End If
 
@@ -1376,7 +1377,7 @@ Public Class ra_Inventario
                             _LimpiaControles("frmSeleccionUbicacion")
                             _ActivafrmSeleccionUbicacion()
                         Else
-                            lblErrorMsg.Text = _Ubicacion.ErrorStr
+                            lblErrorMsg.Text = _UbicaInventario.ErrorStr
                             _Variables.Escribe(Me.User.Identity.Name, "FormaActual", "frmSeleccionUbicacion")
                             _LimpiaControles("frmSeleccionUbicacion")
                             ActiveForm = frmError
