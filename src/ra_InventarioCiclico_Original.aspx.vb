@@ -142,7 +142,7 @@ Public Class ra_InventarioCiclico_Original
 
             Catch ex As Exception
                 lblError.Text = ex.Message
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
             End Try
 
         Else
@@ -644,6 +644,14 @@ Public Class ra_InventarioCiclico_Original
                     CapXPasSur = oPasilloSurtido.Minimo + oPasilloSurtido.Reordenar
                     If CantidadTotal <= CapXPasSur Then
                         nResultado = True
+                        ConfiguracionInventario.IDTipoInventario = 2
+                        ConfiguracionInventario.IDProducto = Var.ObtieneValor(Me.User.Identity.Name, "IDProducto")
+                        ConfiguracionInventario.IDCompania = CLng(Var.ObtieneValor(Me.User.Identity.Name, "IDCompania"))
+                        ConfiguracionInventario.SeleccionaProceso()
+                        If ConfiguracionInventario.SolicitaArmado = "SI" Then
+                            Var.Escribe(Me.User.Identity.Name, "CajaXConjunto", TxtCaXCj.Text)
+                            Var.Escribe(Me.User.Identity.Name, "UnidadXCaja", TxtUnXCj.Text)
+                        End If
                     Else
                         nResultado = False
                         lblError.Text = "La configuracion del pasillo de surtido del producto no permiten almacenar el total del inventario que se contó, verifique la cantidad contada y/o modifique los parametros de almacenamiento para este producto y ubicacion de pasillo de surtido."
@@ -779,6 +787,10 @@ Public Class ra_InventarioCiclico_Original
                 End If
             End If
 
+            If Not IsNumeric(Variable.ObtieneValor(Me.User.Identity.Name, "CajaXConjunto")) Or Not IsNumeric(Variable.ObtieneValor(Me.User.Identity.Name, "UnidadXCaja")) Then
+                lblError.Text = "Las cantidades de Unidad X Caja y Cajas X Cojunto deben ser valores numericos"
+                Return False
+            End If
             Caja_X_Conjunto = CInt(Variable.ObtieneValor(Me.User.Identity.Name, "CajaXConjunto"))
             Unidad_X_Caja = CDbl(Variable.ObtieneValor(Me.User.Identity.Name, "UnidadXCaja"))
             oArmado.IDCompania = IDCompania
@@ -799,7 +811,7 @@ Public Class ra_InventarioCiclico_Original
                 End If
             Catch ex As Exception
                 lblError.Text = ex.Message
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
             End Try
         Else
             lblError.Text = "Falta valor de bodega en la cual esta firmado"
@@ -884,6 +896,7 @@ Public Class ra_InventarioCiclico_Original
                                     lblError.Text = "El producto no esta definido en el pasillo de surtido de la ubicación"
                                 End If
                             Else
+                                _DatosInventario.IDUnidadMedidaSalida = Producto.IDUnidadMedidaSalida
                                 _DatosInventario.NombreProducto = Producto.Nombre
                                 Var.Escribe(Me.User.Identity.Name, "IDProducto", _DatosInventario.IDProducto)
                                 nResultado = True
@@ -1067,7 +1080,7 @@ Public Class ra_InventarioCiclico_Original
 
             Catch ex As Exception
                 lblError.Text = ex.Message
-                Stop
+                If System.Diagnostics.Debugger.IsAttached Then Stop
             End Try
         Else
             lblError.Text = "Falta valor de bodega en la cual esta firmado"
