@@ -37,14 +37,14 @@ Public Class ra_LogOut
             'FINALIZA SESION.
             sesion.IDSesion = CInt(Session("IDSesion"))
             sesion.FinalizaSesion()
+        Catch ex As Exception
 
+        Finally
             Session.Clear()
             GC.Collect()
             GC.WaitForPendingFinalizers()
             Session.Abandon()
             Session.RemoveAll()
-        Catch ex As Exception
-
         End Try
         'LIMPIA ESTILO
         AsignaEstiloRF(ActiveForm)
