@@ -109,7 +109,7 @@ Public Class ra_PasilloSurtido
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -160,7 +160,7 @@ Public Class ra_PasilloSurtido
             End If
         Catch ex As Exception
             lblErrorMsg.Text = ex.Message
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
         End Try
 
         Producto = Nothing
@@ -493,9 +493,9 @@ Public Class ra_PasilloSurtido
                     Variables.Escribe(Me.User.Identity.Name, "DisponibleSurtido", Ubicacion.DisponibleSurtido)
                     Variables.Escribe(Me.User.Identity.Name, "Existe", "SI")
                 Else
-                    'Se generó un error al seleccionar, se dspliega el mensaje de error y se activa la ultima forma
+                    'Se generó un error al seleccionar, se dspliega el mensaje de error; el llamador activa frmError
+                    bRes = False
                     lblErrorMsg.Text = Ubicacion.ErrorStr
-                    _ActivaForma("frmError")
                 End If
             End If
         Else
@@ -912,9 +912,10 @@ Public Class ra_PasilloSurtido
         If lblErrorMsg.Text <> Nothing Then
             'Activando la última forma
             _ActivaForma("frmError")
+        Else
+            'Activando la siguiente forma
+            Me.ActiveForm = frmSeleccionProducto
         End If
-        'Activando la siguiente forma
-        Me.ActiveForm = frmSeleccionProducto
     End Sub
 
     ''' <summary>
@@ -1115,8 +1116,8 @@ Public Class ra_PasilloSurtido
         Dim olProductos As ObjectList = CType(PanelConsultaProducto.Content.FindControl("olProductos"), ObjectList)
 
         'Agregando commando a la lista
-        olProductos.Commands.Add(cmdModifProductos)
-        olProductos.Commands.Add(cmdElimProductos)
+        If olProductos.Commands.IndexOf(cmdModifProductos.Name) = -1 Then olProductos.Commands.Add(cmdModifProductos)
+        If olProductos.Commands.IndexOf(cmdElimProductos.Name) = -1 Then olProductos.Commands.Add(cmdElimProductos)
     End Sub
     ''' <summary>
     ''' The second field of the chosen item goes into the product box so that the usual product
@@ -1171,7 +1172,7 @@ Public Class ra_PasilloSurtido
         Dim olProductosVista As ObjectList = CType(PanelSeleccionProductoVista.Content.FindControl("olProductosVista"), ObjectList)
 
         'Agregando commando a la lista
-        olProductosVista.Commands.Add(cmdSelProductosVista)
+        If olProductosVista.Commands.IndexOf(cmdSelProductosVista.Name) = -1 Then olProductosVista.Commands.Add(cmdSelProductosVista)
     End Sub
     ''' <summary>
     ''' Only selection is offered from the search results. When _ValidaPasilloSurtido fails,
