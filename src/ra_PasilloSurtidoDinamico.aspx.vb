@@ -32,7 +32,7 @@ Partial Class ra_PasilloSurtidoDinamico
         Return PermisoModulo
     End Function
 
-    Private Function _ValidaUbicacion(ByVal _IDUbicacion As Integer) As Boolean
+    Private Function _ValidaUbicacion(ByVal _IDUbicacion As String) As Boolean
         'validamos que la ubicacion exista con respecto a la bodega
         If Not IsNumeric(_IDUbicacion) Then
             lblMensaje.Text = "Debe de ser numerico la Ubicacion.."
@@ -311,7 +311,7 @@ Partial Class ra_PasilloSurtidoDinamico
             Ubicacion.IDUbicacion = CLng(txtIDUbicacionDestino.Text)
             Ubicacion.SeleccionaProceso()
 
-            If CInt(Ubicacion.Err) <= 0 Then
+            If Not Ubicacion.Err Then
                 TxtMinimoOrdenar.Text = CStr(PasilloSurtido.Minimo)
                 TxtReordenar.Text = CStr(PasilloSurtido.Reordenar)
                 TxtPrioridad.Text = CStr(Ubicacion.PrioridadPS)
@@ -348,7 +348,7 @@ Partial Class ra_PasilloSurtidoDinamico
             Ubicacion.IDUbicacion = CLng(txtIDUbicacionDestino.Text)
             Ubicacion.SeleccionaProceso()
 
-            If CInt(Ubicacion.Err) <= 0 Then
+            If Not Ubicacion.Err Then
                 If dsPasillo.Tables(0).Rows.Count > 0 Then
                     TxtMinimoOrdenar.Text = dsPasillo.Tables(0).Rows(0).Item("Minimo").ToString
                     TxtReordenar.Text = dsPasillo.Tables(0).Rows(0).Item("Reordenar").ToString
@@ -691,7 +691,7 @@ Partial Class ra_PasilloSurtidoDinamico
                     End If
                 Else
                     ' The message panel's accept button later goes to the step written here.
-                    Var.Escribe(User.Identity.Name, "FormaActual", "FrmMenu")
+                    Var.Escribe(User.Identity.Name, "FormaActual", "frmMenu")
                     frmMuestraMensaje.Visible = True
                 End If
             Else
@@ -716,7 +716,7 @@ Partial Class ra_PasilloSurtidoDinamico
         frmSolicitaUbicacion.Visible = False
 
         If _ValidaForma("frmSolicitaUbicacion") Then
-            If _ValidaUbicacion(CInt(txtIDUbicacion.Text.Trim)) Then
+            If _ValidaUbicacion(txtIDUbicacion.Text.Trim) Then
                 If _ValidaEstadoUbicacion(CInt(txtIDUbicacion.Text.Trim)) = True Then
                     Var.Escribe(User.Identity.Name, "IDUbicacion", txtIDUbicacion.Text)
                     Var.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaProducto")
@@ -803,7 +803,7 @@ Partial Class ra_PasilloSurtidoDinamico
 
         frmSolicitaCantidad.Visible = False
 
-        If _ValidaCantidadSolicitada() Then
+        If _ValidaForma("frmSolicitaCantidad") AndAlso _ValidaCantidadSolicitada() Then
             ' Stored as CStr(CDbl(...)) so later reads get normalized text. For example, "007" is
             ' stored as "7".
             Var.Escribe(User.Identity.Name, "CantidadSol", CStr(CDbl(txtCantidad.Text)))
@@ -857,7 +857,7 @@ Partial Class ra_PasilloSurtidoDinamico
         frmSolicitaUbicacionDestino.Visible = False
 
         If _ValidaForma("frmSolicitaUbicacionDestino") Then
-            If _ValidaUbicacion(CInt(txtIDUbicacionDestino.Text.Trim)) Then
+            If _ValidaUbicacion(txtIDUbicacionDestino.Text.Trim) Then
                 If _ValidaEstadoUbicacion(CInt(txtIDUbicacionDestino.Text.Trim)) = True Then
                     ' Both branches reach the confirm screen. When the destination has no record
                     ' for this product, the boxes are prefilled from another record of the same
@@ -912,7 +912,7 @@ Partial Class ra_PasilloSurtidoDinamico
 
         frmConfirmaDatos.Visible = False
 
-        If _ValidaDatos() Then
+        If _ValidaForma("frmConfirmaDatos") AndAlso _ValidaDatos() Then
             If ActualizaPasilloSurtido() Then
                 'Ahora generamos el traspaso
                 If _Traspaso() = True Then
@@ -964,6 +964,10 @@ Partial Class ra_PasilloSurtidoDinamico
             PasilloSurtido.Modifica()
         Else
             _CreaPasilloSurtido(CInt(txtIDUbicacionDestino.Text.Trim))
+            If Not _ESPasilloSurtido(CInt(txtIDUbicacionDestino.Text.Trim)) Then
+                lblMensaje.Text = "No se pudo registrar la ubicacion destino en el pasillo surtido.."
+                Return False
+            End If
         End If
 
         If PasilloSurtido.Err Then
