@@ -144,7 +144,7 @@ Public Class ra_ReimpresionEtiquetaEmpaque
                            _ColoniaPoblacion, _DelegacionMunicipio, _EstadoFederativo, _CodigoPostal, _PesoTeorico, _PesoBascula, _NumeroEtiqueta, _NumeroEtiqueta, _NombreTipoSalida, _FechaHora, _Telefono, _RFC, _NombreBascula, Nothing, True, _IDEmbarque, _Observacion, _Nota1, _Nota2, _FacturaCliente, _UsuarioSurtio, Nothing, 0, 0)
 
         If EE.Err Then
-            Exit Sub
+            Response.Redirect("ra_ReimpresionEtiquetaEmpaque.aspx?Mensaje=Hubo un error al reimprimir la etiqueta de empaque.")
         End If
     End Sub
 
