@@ -247,7 +247,7 @@ Public Class ra_SalidaPalletXDestino
         Dim _CreaDocumentoAutomatico As String, _AsignaExistencias As String, _ArmadoEmbarque As String
         Dim _LiberacionEmbarque As String, _DistribucionSalida As String
 
-        If e.CommandName = "Seleccionar" Then
+        If e.CommandName = "Seleccionar" AndAlso _ValidaForma("frmSelTipoSalida") Then
             _IDBodega = _Sesion.ObtieneValor(User.Identity.Name, "IDBodega")
             ' The first field of the selected list item is the exit type ID.
             _IDTipoSalida = Trim(e.ListItem.Item(0))
@@ -719,7 +719,9 @@ Public Class ra_SalidaPalletXDestino
         ' One commit or rollback covers assignment, shipment header, detail, document assignment
         ' and release together.
         If _Bandera = True Then
-            Me.Procesa(_Transaccion1)
+            If _Transaccion1 Is Nothing = False Then
+                _Bandera = Me.Procesa(_Transaccion1)
+            End If
         Else
             Me.Rollback(_Transaccion1)
         End If
@@ -742,6 +744,7 @@ Public Class ra_SalidaPalletXDestino
                 _Salida.LiberaEmbarque(_IDEmbarque, _IDDetalleEmbarque, _IDBodega, _IDAnden, _InicioTransaccion, _FinTransaccion, _TransaccionDB, 0, 0)
                 If _Salida.Err = True Then
                     _Label.Text = _Salida.ErrorStr
+                    _Bandera = False
                 Else
                     _InicioTransaccion = "NO"
                     ' Release is the last step, so it ends with FinTransaccion "SI".
