@@ -26,8 +26,10 @@ Partial Public Class ra_Surtido
         Dim objConfiguracionEquipo As New ConfiguracionEquipo_Class
         Dim _Valido As Boolean = False
 
-        ' Empty or non-numeric text in the device box makes this cast throw instead of returning
-        ' False.
+        ' Empty or non-numeric text in the device box makes the validation return False.
+        If Not IsNumeric(txtEquipoID.Text) Then
+            Return False
+        End If
         objConfiguracionEquipo.IDEquipo = CType(txtEquipoID.Text, Integer)
         objConfiguracionEquipo.IDTipoMovimiento = TipoMovimiento_Enum.Normal
         objConfiguracionEquipo.IDTipoTarea = TipoTarea_Enum.Traslado
