@@ -653,7 +653,7 @@ Partial Public Class ra_Surtido
 
         Else
 
-            lblErrorMsg.Text = ctConjunto.Err
+            lblErrorMsg.Text = ctConjunto.ErrorStr
 
         End If
 
