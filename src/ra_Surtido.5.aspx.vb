@@ -216,8 +216,8 @@ Partial Class ra_Surtido
 
             If ColaTarea.ValidaEtiquetaMaestra(Trim(txtEtiquetaM.Text), _DatosSurtir.IDEmbarque, _DatosSurtir.IDDetalleEmbarque, _DatosSurtir.SecuenciaCarga, Me.User.Identity.Name) Then
 
-                ' From here on, every rejection leaves EtiquetaMaestra stored for this user,
-                ' because the value is written before the usage, volume and type checks run.
+                ' The value is written before the usage, volume and type checks run, and is
+                ' removed again below when any of them rejects the label.
                 vrVariableRF.Escribe(Me.User.Identity.Name, "EtiquetaMaestra", Trim(txtEtiquetaM.Text))
 
                 vrVariableRF.NombreVariable = "EtiquetaMaestra"
@@ -264,6 +264,7 @@ Partial Class ra_Surtido
                 Else
                     lblErrorMsg.Text = "La etiqueta se encuentra en uso por otro usuario u otro proceso"
                 End If
+                If Not esValidaEtiqueta Then vrVariableRF.Elimina(Me.User.Identity.Name, "EtiquetaMaestra")
             Else
                 lblErrorMsg.Text = ColaTarea.ErrorStr
             End If
