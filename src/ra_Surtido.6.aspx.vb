@@ -530,6 +530,8 @@ Partial Public Class ra_Surtido
                 Else
                     lblErrorMsg.Text = "No existen destinos por visualizar en el anden"
                 End If
+            Else
+                lblErrorMsg.Text = dt.ErrorStr
             End If
         Else
             lblErrorMsg.Text = "No existe registrado algun embarque para el anden indicado"
