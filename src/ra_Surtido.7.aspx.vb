@@ -594,7 +594,7 @@ Partial Public Class ra_Surtido
 
                 TareasReprocesando = trsDB.ObtienConsulta(strSQL)
 
-                If Not TareasReprocesando Is Nothing And TareasReprocesando.Tables(0).Rows.Count > 0 Then
+                If Not TareasReprocesando Is Nothing AndAlso TareasReprocesando.Tables(0).Rows.Count > 0 Then
                     olTareasReprocesando.DataSource = TareasReprocesando
                     olTareasReprocesando.DataBind()
 
@@ -754,8 +754,7 @@ Partial Public Class ra_Surtido
         trsDetTar.IDTarea = trsVariables.ObtieneValor(Me.User.Identity.Name, "IDTarea")
 
         If _ValidaForma("frmSeleccionProducto") Then
-            ' When cancelling is refused only the message is set here. The active form is not
-            ' switched.
+            ' When cancelling is refused the message is shown on the error screen.
             If trsDetTar.CancelaSurtidoSurtidor() Then
                 'Actualizamos el estado de detalleembarque
                 If _CierraTarea() Then
@@ -766,6 +765,7 @@ Partial Public Class ra_Surtido
                 End If
             Else
                 lblErrorMsg.Text = "No se tiene permiso para cancelar la tarea"
+                ActiveForm = frmError
             End If
         Else
             ActiveForm = frmError
