@@ -430,7 +430,8 @@ Partial Class ra_Surtido
             End If
 
         Catch ex As Exception
-
+            CType(PanelError.Content.FindControl("lblErrorMsg"), Label).Text = ex.Message
+            ActiveForm = frmError
         Finally
             VariablesRF_Class = Nothing
             Session("cmdAceptaSurtido") = Nothing
