@@ -18,9 +18,9 @@ Partial Public Class ra_Surtido
         Dim ControlName As String = txtIDUbicacionCambia.UniqueID
 
 
-        ' IsNumeric also accepts values such as "1.5", which the Long conversion below rounds to a
-        ' whole location number.
-        If IsNumeric(txtIDUbicacionCambia.Text) Then
+        ' IsNumeric also accepts values such as "1.5"; values with a fractional part are refused so
+        ' the Long conversion below never rounds to another location number.
+        If IsNumeric(txtIDUbicacionCambia.Text) AndAlso CDbl(txtIDUbicacionCambia.Text) = Fix(CDbl(txtIDUbicacionCambia.Text)) Then
             Ubicacion.IDBodega = CType(VariablesRF_Class.ObtieneValor(User.Identity.Name, "IDBodega"), Integer)
             Ubicacion.IDUbicacion = CType(txtIDUbicacionCambia.Text.Trim, Long)
             Ubicacion.SeleccionaProceso()
@@ -33,37 +33,56 @@ Partial Public Class ra_Surtido
 
 
                         'Actualizamos el actual bloqueo de la ubicacion
+                        Dim BloqueoAnterior As Object = Ubicacion.IDBloqueo
                         Ubicacion.IDBloqueo = 2
                         ' The entered location is set to lock 2 before the task detail is moved;
                         ' the old origin is set to lock 1 only after the detail update succeeds.
                         Ubicacion.Modifica()
-
-                        ' Read the task's current origin before it is overwritten with the entered
-                        ' location, so that the old location can have its lock changed afterwards.
-                        Ubicacion.IDUbicacion = DetalleTareaSurtidoCambia.IDUbicacionOrigen
-                        ' The old origin is looked up in the task's own warehouse, not the
-                        ' operator's stored IDBodega.
-                        Ubicacion.IDBodega = CType(DetalleTareaSurtidoCambia.IDBodega, Int32)
-
-                        'Actualizamos el detalle
-                        DetalleTareaSurtidoCambia.IDUbicacionOrigen = CType(txtIDUbicacionCambia.Text, Long)
-                        DetalleTareaSurtidoCambia.Modifica()
-                        If Not DetalleTareaSurtidoCambia.Err Then
-                            ' Reload the old origin so the lock change is written over its current
-                            ' stored record.
-                            Ubicacion.SeleccionaProceso()
-                            'Actualizamos el bloqueo de la ubicacion
-                            Ubicacion.IDBloqueo = 1
-                            Ubicacion.Modifica()
-
-                            ' Storing FormaActual lets a later fresh load reopen product selection
-                            ' through _ActivaForma.
-                            VariablesRF_Class.Escribe(User.Identity.Name, "IDUbicacion", txtIDUbicacionCambia.Text)
-                            VariablesRF_Class.Escribe(User.Identity.Name, "FormaActual", "frmSeleccionProducto")
-                            _ActivafrmSeleccionProducto()
-                        Else
-                            lblErrorMsg.Text = DetalleTareaSurtidoCambia.ErrorStr
+                        If Ubicacion.Err Then
+                            lblErrorMsg.Text = Ubicacion.ErrorStr
                             ActiveForm = frmError
+                        Else
+
+                            ' Read the task's current origin before it is overwritten with the entered
+                            ' location, so that the old location can have its lock changed afterwards.
+                            Ubicacion.IDUbicacion = DetalleTareaSurtidoCambia.IDUbicacionOrigen
+                            ' The old origin is looked up in the task's own warehouse, not the
+                            ' operator's stored IDBodega.
+                            Ubicacion.IDBodega = CType(DetalleTareaSurtidoCambia.IDBodega, Int32)
+
+                            'Actualizamos el detalle
+                            DetalleTareaSurtidoCambia.IDUbicacionOrigen = CType(txtIDUbicacionCambia.Text, Long)
+                            DetalleTareaSurtidoCambia.Modifica()
+                            If Not DetalleTareaSurtidoCambia.Err Then
+                                ' Reload the old origin so the lock change is written over its current
+                                ' stored record.
+                                Ubicacion.SeleccionaProceso()
+                                If Not Ubicacion.Err Then
+                                    'Actualizamos el bloqueo de la ubicacion
+                                    Ubicacion.IDBloqueo = 1
+                                    Ubicacion.Modifica()
+                                End If
+
+                                If Ubicacion.Err Then
+                                    lblErrorMsg.Text = Ubicacion.ErrorStr
+                                    ActiveForm = frmError
+                                Else
+                                    ' Storing FormaActual lets a later fresh load reopen product selection
+                                    ' through _ActivaForma.
+                                    VariablesRF_Class.Escribe(User.Identity.Name, "IDUbicacion", txtIDUbicacionCambia.Text)
+                                    VariablesRF_Class.Escribe(User.Identity.Name, "FormaActual", "frmSeleccionProducto")
+                                    _ActivafrmSeleccionProducto()
+                                End If
+                            Else
+                                lblErrorMsg.Text = DetalleTareaSurtidoCambia.ErrorStr
+                                ActiveForm = frmError
+                                ' Restore the entered location's previous lock.
+                                Ubicacion.IDBodega = CType(VariablesRF_Class.ObtieneValor(User.Identity.Name, "IDBodega"), Integer)
+                                Ubicacion.IDUbicacion = CType(txtIDUbicacionCambia.Text.Trim, Long)
+                                Ubicacion.SeleccionaProceso()
+                                Ubicacion.IDBloqueo = BloqueoAnterior
+                                Ubicacion.Modifica()
+                            End If
                         End If
                     Else
                         lblErrorMsg.Text = DetalleTareaSurtidoCambia.ErrorStr
