@@ -504,10 +504,14 @@ Partial Public Class ra_Surtido
                 ' produces the "no es de Empaque" message.
                 If CInt(oDatos.ObtienePrimerDato(sCadenaSQL)) = 7 Then
                     ' _ValidaAndenDestino reads txtAndenConf rather than a parameter. So the
-                    ' stored dock is written into that text box, and validation then runs against
+                    ' stored dock, or the stored destination location when TipoDestino is not
+                    ' "Anden", is written into that text box, and validation then runs against
                     ' the system value instead of operator input.
                     txtAndenConf.Text = sIDAnden
-                    ' An empty stored IDAnden stops the flow here with its own message, before any
+                    If VariablesRF1.ObtieneValor(Me.User.Identity.Name, "TipoDestino") <> "Anden" Then
+                        txtAndenConf.Text = VariablesRF1.ObtieneValor(Me.User.Identity.Name, "IDUbicacionDestino")
+                    End If
+                    ' An empty stored value stops the flow here with its own message, before any
                     ' validation or update.
                     If txtAndenConf.Text <> Nothing Then
 
