@@ -127,7 +127,7 @@ Public Class ra_SurtidoAjuste
             If IsNumeric(txtCantidad.Text.Trim) Then
                 Dim dblCantidadPallet As Double = Trim(loVarRF.ObtieneValor(User.Identity.Name, "Cantidad"))
                 Dim dblCantidad As Double = txtCantidad.Text.Trim
-                If dblCantidadPallet >= 0 Then
+                If dblCantidad > 0 Then
                     ' Equal to the pallet quantity is allowed and leads to a zero adjustment in
                     ' _AceptaSurtido.
                     If dblCantidad <= dblCantidadPallet Then
@@ -226,7 +226,6 @@ Public Class ra_SurtidoAjuste
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -272,7 +271,6 @@ Public Class ra_SurtidoAjuste
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"

@@ -132,6 +132,28 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
+    ' RF-16 ra_SurtidoAjuste: a quantity of zero on the pallet of the location is refused with its
+    ' message, and the pallet keeps its 10.
+    <Fact>
+    Public Sub SurtidoAjusteRechazaCantidadCero()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Datos,
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                N.Abre("/LORSANIX/Radio/ra_MenuIndex.aspx")
+                For Each Opcion As String In {"2", "1", "4"}
+                    N.Llena(N.Nombre("txtOpcionMenuPrincipal"), Opcion).Clic(N.Nombre("cmdAceptaOpcionMain"))
+                Next
+                N.Llena(N.Nombre("txtUbicacionID"), "3301").Clic(N.Nombre("cmdAceptaUbicacion"))
+                Elige(N, "olProductos", "V3P", "Surtir")
+                Elige(N, "olConjuntos", "V3C1", "Registrar")
+                N.Llena(N.Nombre("txtCantidad"), "0").Clic(N.Nombre("cmdAceptaSurtido"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("La cantidad debe ser mayor a cero", N.Texto)
+                Assert.Equal("10", DB.ObtienePrimerDato("Select Cantidad From Conjunto Where IDConjunto = 'V3C1'"))
+            End Sub)
+    End Sub
+
     ' RF-13 ra_Surtido (tareas automáticas, opción 4: surtido de documento): a document left empty, or
     ' one whose shipment is not released for picking (V3DS), is refused with its message.
     <Fact>
