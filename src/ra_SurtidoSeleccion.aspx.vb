@@ -508,6 +508,8 @@ Public Class ra_SurtidoSeleccion
                         If CBool(_ObtienePeso()) Then
                             Retval = True
                         End If
+                    Else
+                        Retval = False
                     End If
                 Else
                     _Rollback(TransaccionDB)
@@ -566,12 +568,11 @@ Public Class ra_SurtidoSeleccion
     End Function
 
     ''' <summary>
-    ''' Lists the pallets available at the location in txtUbicacionID, for the company in Session
+    ''' Lists the pallets available at the stored location IDUbicacion, for the company in Session
     ''' "Cia". An empty result is reported as no stock at the location. The DataSet is disposed only
     ''' after DataBind has built the list items.
     ''' </summary>
     Private Function _CargaConjuntos() As Boolean
-        Dim txtUbicacionID As TextBox = CType(PanelSeleccionUbicacion.Content.FindControl("txtUbicacionID"), TextBox)
         Dim olConjunto As System.Web.UI.MobileControls.ObjectList = CType(PanelSeleccionConjuntoVista.Content.FindControl("olConjuntosVista"), System.Web.UI.MobileControls.ObjectList)
         Dim lblErrorMsg As Label = CType(PanelError.Content.FindControl("lblErrorMsg"), Label)
         Dim VarRF As New VariablesRF_Class
@@ -587,7 +588,7 @@ Public Class ra_SurtidoSeleccion
             IDBodega = CLng(VarRF.Valor)
             Conjunto.IDBodega = CInt(IDBodega)
             Conjunto.IDCompania = CInt(Me.Session.Item("Cia"))
-            Conjunto.IDUbicacion = CLng(txtUbicacionID.Text.Trim)
+            Conjunto.IDUbicacion = CLng(VarRF.ObtieneValor(IDUsuario, "IDUbicacion"))
             Try
                 dsConjunto = Conjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaBuscaLocalidadConjuntoParaSurtir)
                 If Not Conjunto.Err Then
@@ -604,7 +605,6 @@ Public Class ra_SurtidoSeleccion
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -622,7 +622,6 @@ Public Class ra_SurtidoSeleccion
     ''' Same as _CargaConjuntos but lists products at the location.
     ''' </summary>
     Private Function _CargaProductos() As Boolean
-        Dim txtUbicacionID As TextBox = CType(PanelSeleccionUbicacion.Content.FindControl("txtUbicacionID"), TextBox)
         Dim olProducto As System.Web.UI.MobileControls.ObjectList = CType(PanelSeleccionProductoVista.Content.FindControl("olProductosVista"), System.Web.UI.MobileControls.ObjectList)
         Dim lblErrorMsg As Label = CType(PanelError.Content.FindControl("lblErrorMsg"), Label)
         Dim VarRF As New VariablesRF_Class
@@ -638,7 +637,7 @@ Public Class ra_SurtidoSeleccion
             IDBodega = CLng(VarRF.Valor)
             Producto.IDBodega = CInt(IDBodega)
             Producto.IDCompania = CInt(Me.Session.Item("Cia"))
-            Producto.IDUbicacion = CLng(txtUbicacionID.Text.Trim)
+            Producto.IDUbicacion = CLng(VarRF.ObtieneValor(IDUsuario, "IDUbicacion"))
             Try
                 dsProducto = Producto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaBuscaLocalidadProductoParaSurtir)
                 If Not Producto.Err Then
@@ -655,7 +654,6 @@ Public Class ra_SurtidoSeleccion
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                Stop
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -702,7 +700,6 @@ Public Class ra_SurtidoSeleccion
 
         Catch ex As Exception
             lblErrorMsg.Text = ex.Message
-            Stop
         End Try
 
         Destino = Nothing
@@ -916,7 +913,6 @@ Public Class ra_SurtidoSeleccion
             Else
                 lblErrorMsg.Text = "El producto indicado no se encuentra en la ubicacion"
             End If
-            Retval = True
         Else
             lblErrorMsg.Text = Conjunto.ErrorStr
         End If
@@ -1510,6 +1506,7 @@ Public Class ra_SurtidoSeleccion
 
         Catch e As Exception
             lblErrorMsg.Text = e.Message
+            ActiveForm = frmError
 
         End Try
         VarRF = Nothing
@@ -1939,7 +1936,7 @@ Public Class ra_SurtidoSeleccion
     End Sub
 
     ''' <summary>
-    ''' The location used for the list is read from txtUbicacionID, and success is judged by
+    ''' The location used for the list is the stored IDUbicacion, and success is judged by
     ''' lblErrorMsg, not by the return value.
     ''' </summary>
     Public Sub cmdVistaProducto_Click(sender As Object, e As EventArgs)
@@ -2192,6 +2189,7 @@ Public Class ra_SurtidoSeleccion
     ''' </summary>
     Public Sub cmdSalir_Click(sender As Object, e As EventArgs)
         If _ValidaForma("frmSeleccionDestino") Then
+            _LiberaEquipo()
             _ActivaForma("frmMenu")
         Else
             _ActivaForma("frmError")
