@@ -23,10 +23,15 @@ Public Class ra_traspasoAutomaticoProducto
             lblCantidad.Text = _ProductoTarea.CantidadTransito
             lblProducto.Text = _ProductoTarea.IDProducto
             _variablesRF.Escribe(User.Identity.Name, "Cantidad", _ProductoTarea.CantidadTransito)
-            ' The task is reserved before the origin form is activated. Otherwise the reload in
-            ' _UbicacionOrigen would find this same state 1 task again.
+            _variablesRF.Escribe(User.Identity.Name, "IDUbicacionActual", _ProductoTarea.IDUbicacionActual)
+            ' The task is reserved and the origin form is shown directly, without the reload in
+            ' _UbicacionOrigen, so the labels and stored values keep this task.
             _ApartaTarea(_ProductoTarea)
-            _ActivaPantalla("frmSolicitaUbicacionOrigen")
+            _oculta()
+            txtIDProducto.Text = Nothing
+            txtIDUbicacionOrigen.Text = Nothing
+            SetFocus(txtIDUbicacionOrigen)
+            frmSolicitaUbicacionOrigen.Visible = True
         Else
             lblMensaje.Text = _Ubicacion.ErrorStr
             _ActivaPantalla("frmMuestraMensaje")
@@ -460,7 +465,7 @@ Public Class ra_traspasoAutomaticoProducto
                         SetFocus(txtIDUbicacion)
                     End If
                 Else
-                    _VariablesRF.Escribe(User.Identity.Name, "FormaActual", "FrmMenu")
+                    _VariablesRF.Escribe(User.Identity.Name, "FormaActual", "frmMenu")
                     frmMuestraMensaje.Visible = True
                 End If
 
