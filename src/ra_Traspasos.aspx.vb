@@ -294,6 +294,14 @@ Public Class ra_Traspasos
         Dim VariablesRF As New VariablesRF_Class
         Dim blnResult As Boolean = False
 
+        ' Restaura el rol de la sesión desde las variables del usuario
+        If Session("Rol") = Nothing Then
+            VariablesRF.SeleccionaProceso(Me.User.Identity.Name, "IDRol")
+            If Not (VariablesRF.Err) Then
+                Session("Rol") = CLng(VariablesRF.Valor)
+            End If
+        End If
+
         ' Permisos Aceptacion Mov. Radio
         If Not Seguridad.Valida(Me.User.Identity.Name, CInt(Session("Rol")), 1, 8, 20, 5) Then
             LblMsgAcceso.Text = "No se tiene permiso para accesar a este modulo. "
@@ -432,7 +440,7 @@ Public Class ra_Traspasos
                         ' container must report the same IDUbicacion.
                         If ubicacionRF = Nothing Or ubicacionRF = dtt.Rows(0).Item("IDUbicacion") Then
                             txtConjuntoID.Text = txtConjuntoID.Text.Trim
-                            If palletsRF.Contains(txtConjuntoID.Text) Then
+                            If ("," & palletsRF).Contains("," & txtConjuntoID.Text & ",") Then
                                 txtConjuntoID.Text = ""
                             Else
                                 txtConjuntoID.Text = txtConjuntoID.Text & ","
@@ -447,6 +455,7 @@ Public Class ra_Traspasos
                             txtConjuntoID.Text = Nothing
                             Me.ActiveForm = Me.frmSeleccionaPallet
                         Else
+                            Traspaso1.RechazaConjuntoParaTraspaso(GeneralRF_Module.DarFormatoSQLCadenaConComas(txtConjuntoID.Text.Trim & ","), Me.User.Identity.Name)
                             lblError.Text = "El pallet ingresado tiene una ubicación distinta a la del pallet anterior"
                             ActiveForm = Me.frmError
                         End If
@@ -912,7 +921,7 @@ Public Class ra_Traspasos
         palletsRF = IIf(palletsRF = Nothing, ",", palletsRF)
         Pallets.IDConjunto = Trim(GeneralRF_Module.DarFormatoSQLCadenaConComas(palletsRF))
 
-        If palletsRF <> Nothing Then
+        If palletsRF <> "," Then
             dts = Pallets.SeleccionaLlaveContenedor()
 
             If Not Pallets.Err Then
