@@ -27,7 +27,7 @@ Public Class ra_TraspasosPieza
         If Not IsNothing(Request("Mensaje")) Then
             frmMuestraMensaje.Visible = True
 
-            lblMensaje.Text = Page.Request.QueryString("Mensaje").Trim
+            lblMensaje.Text = Server.HtmlEncode(Page.Request.QueryString("Mensaje").Trim)
 
             If Not IsNothing(Request("Error")) Then
                 If Page.Request.QueryString("Error").Trim = "NO" Then
@@ -283,7 +283,7 @@ Public Class ra_TraspasosPieza
 
         If oDt.Rows.Count < 1 Then
             bProcesoConError = True
-            Exit Sub
+            MensajeError = "No se encontro inventario del producto en la ubicacion."
         End If
 
 
@@ -498,6 +498,7 @@ Public Class ra_TraspasosPieza
             If myDs.Tables(0).Rows.Count >= 1 Then
 
                 oPasSurtido.IDUbicacion = CLng(myDs.Tables(0).Rows.Item(0).Item("IDUbicacion").ToString)
+                cIDUbicacion = myDs.Tables(0).Rows.Item(0).Item("IDUbicacion").ToString
                 myDsPasSurtido = oPasSurtido.SeleccionaLlave
 
                 If Not oPasSurtido.Err Then
@@ -570,6 +571,7 @@ Public Class ra_TraspasosPieza
 
 
         myDt = oData.ObtienConsulta(cSQL)
+        oData.Dispose()
 
         dlProductos.DataSource = myDt
         If myDt.Tables(0).Rows.Count > 0 Then
