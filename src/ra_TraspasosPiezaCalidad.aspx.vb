@@ -344,7 +344,7 @@ Partial Class ra_TraspasosPiezaCalidad
         Dim FinTransaccion As String = "NO"
 
         strSQL = " SELECT IDConjunto,Cantidad,IDEstadoCalidad FROM Conjunto(NOLOCK) "
-        strSQL = strSQL + " WHERE IDBodega=" & IDBodega & " AND IDProducto='" & TextoSQL(txtProducto.Text) & "' AND IDUbicacion=" & NumeroSQL(txtIDUbicacion.Text) & ""
+        strSQL = strSQL + " WHERE IDBodega=" & IDBodega & " AND IDCompania=" & Session("Cia") & " AND IDProducto='" & TextoSQL(txtProducto.Text) & "' AND IDUbicacion=" & NumeroSQL(txtIDUbicacion.Text) & ""
         strSQL = strSQL & " ORDER BY Cantidad"
 
         dsTraspaso = DBTool.ObtienConsulta(strSQL)
@@ -352,7 +352,7 @@ Partial Class ra_TraspasosPiezaCalidad
 
         If dtTraspaso.Rows.Count < 1 Then
             Flag = True
-            Exit Sub
+            MensajeError = "La ubicacion no tiene inventario."
         End If
 
         If Not Flag Then
@@ -389,7 +389,9 @@ Partial Class ra_TraspasosPiezaCalidad
                     strSQL = "SELECT IDConjunto FROM Conjunto(NOLOCK)WHERE ConjuntoOrigen ='" & TextoSQL(IDConjunto) & "' ORDER BY IDConjunto DESC"
                     IDConjunto = DBTool.ObtienePrimerDato(strSQL)
                 Else
-                    TransaccionDB = TipoTransaccionDB("strConnSQL") 'Creamos la Transaccion
+                    If IsNothing(TransaccionDB) Then
+                        TransaccionDB = TipoTransaccionDB("strConnSQL") 'Creamos la Transaccion
+                    End If
                 End If
 
                 ' The full pallet quantity is subtracted even when only part was split off. In the
@@ -474,16 +476,6 @@ Partial Class ra_TraspasosPiezaCalidad
         End If
 
         IDDocumentoMovimientoInterno = ClasControlCalidad.IDDocumentoMovimientoInterno
-        ClasControlCalidad = Nothing
-
-        ClasControlCalidad = New ControlCalidad_Class
-
-        ClasControlCalidad.ControlCalidadConjunto(_IDConjunto, IDUsuario, IDTipoMovimiento, IDEstadoCalidad, _Cantidad, IDRol, Observaciones, _
-                                                  IDSimulador, IDPalletOut, IDConjuntoCalidadOut, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
-
-        If ClasControlCalidad.Err Then
-            Return True
-        End If
 
         Calidad = False
 
