@@ -365,10 +365,12 @@ Public Class ra_UbicaEnAnden
         End If
 
 
-        ' The label is set only when there is a document. _ApartaRegistrosParaUbicar reads this
+        ' The label holds the document, and is cleared when there is none. _ApartaRegistrosParaUbicar reads this
         ' label on the accept postback and passes it with the reservation.
         If Me.DatosSurtido.IDDocumentoSalida <> Nothing Then
             lblIDDocumentoSalida.Text = Me.DatosSurtido.IDDocumentoSalida
+        Else
+            lblIDDocumentoSalida.Text = Nothing
         End If
 
 
