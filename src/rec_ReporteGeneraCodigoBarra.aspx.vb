@@ -582,7 +582,23 @@ Partial Class rec_DocumentoIngreso
 		Dim Resultado As Boolean = True
 
 		lastRow = Me.DGDatos.Items.Count
-		lastRow1 = Me.DGDatos1.Items.Count
+		' The Docto entries are written again as Docto0, Docto1 and so on, so new numbers
+		' start after the last existing one.
+		ListaDocumentos()
+		If _Err Then
+			Common_Class.DisplayError(Me, _ErrorStr, False)
+			Exit Sub
+		End If
+		lastRow1 = 0
+		If Me.txtListaDocumentos.Text <> Nothing Then
+			lastRow1 = Split(Me.txtListaDocumentos.Text, ",").Length
+			EliminaVariables("/LORSANIX/Recepcion/rec_IngresoRecepcion.aspx.Docto")
+			If _Err Then
+				Common_Class.DisplayError(Me, _ErrorStr, False)
+				Exit Sub
+			End If
+			EscribeListaDocumentos()
+		End If
 
 		' Processing stops at the first failed association. Reinicia is then skipped, so the
 		' grids keep their previous contents.
