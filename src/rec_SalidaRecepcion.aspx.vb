@@ -467,15 +467,15 @@ Public Class rec_SalidaRecepcion
             Case EstadoRecepcion.EsperaAndenCajon
                 LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Lista para salir")
             Case EstadoRecepcion.AsignacionAnden
-                LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con anden asignado")
+                LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con andén asignado")
             Case EstadoRecepcion.ConfirmacionAnden
-                LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con anden confirmado")
+                LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con andén confirmado")
             Case EstadoRecepcion.ComienzaDescarga
                 LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "En comienza descarga")
             Case EstadoRecepcion.ComienzaCarga
                 LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "En comienza carga")
             Case EstadoRecepcion.PendientePorLiberar
-                LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con anden pendiente de liberar")
+                LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con andén pendiente de liberar")
             Case EstadoRecepcion.AsignacionCajon
                 LORSANIX.Common_Class.BuscaEnCombo(Me.ddlOpcion, "Con cajón asignado")
             Case EstadoRecepcion.ConfirmacionCajon
@@ -509,7 +509,9 @@ Public Class rec_SalidaRecepcion
                 Me.BuscaEnComboOpcion()
             End If
             ' Finaliza Estado recepcion
-            Me.refreshGrid()
+            If Me.ConfiguracionBodegaCompania = True Then
+                Me.refreshGrid()
+            End If
         End If
     End Sub
 
@@ -562,6 +564,7 @@ Public Class rec_SalidaRecepcion
             ' ConfiguracionBodegaCompania, so a user without the exit permission cannot
             ' trigger SalidaRecepcion this way.
             If Me.txtConfirma.Text = "SI" AndAlso Me.cmdAceptar.Visible Then
+                Me.txtConfirma.Text = "NO"
                 Me.SalidaRecepcion()
             End If
         End If
