@@ -19,7 +19,7 @@ Partial Public Class sld_AcuseSalidaObservaciones
         sSQL &= " , Observacion='" & Replace(txtObservacion.Text, "'", "''") & "'"
 
         If (IsNumeric(txtTemperaturaSalida.Text)) Then
-            sSQL &= " , Nota3=" & txtTemperaturaSalida.Text
+            sSQL &= " , Nota3=" & CDbl(txtTemperaturaSalida.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
         End If
 
         sSQL &= " WHERE IDDocumentoSalida IN (SELECT IDDocumentoSalida FROM DetalleSalida(NOLOCK)"
