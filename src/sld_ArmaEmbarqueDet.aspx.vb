@@ -77,19 +77,19 @@ Public Class sld_ArmaEmbarqueDet
                 Case "Docto. Salida"
                     _DocumentoSalida.IDDocumentoSalida = txtBusqueda.Text.Trim
 
-                ' Tipo Salida, Zona and Ruta need numeric text; CInt or CLng throws on anything
-                ' else.
+                ' Tipo Salida, Zona and Ruta need numeric text; other text is not applied as a
+                ' filter.
                 Case "Tipo Salida"
-                    _DocumentoSalida.IDTipoSalida = CInt(txtBusqueda.Text.Trim)
+                    If IsNumeric(txtBusqueda.Text.Trim) Then _DocumentoSalida.IDTipoSalida = CInt(txtBusqueda.Text.Trim)
 
                 Case "Destino"
                     _DocumentoSalida.IDDestino = txtBusqueda.Text.Trim
 
                 Case "Zona"
-                    _DocumentoSalida.IDZona = CLng(txtBusqueda.Text.Trim)
+                    If IsNumeric(txtBusqueda.Text.Trim) Then _DocumentoSalida.IDZona = CLng(txtBusqueda.Text.Trim)
 
                 Case "Ruta"
-                    _DocumentoSalida.IDRuta = CLng(txtBusqueda.Text.Trim)
+                    If IsNumeric(txtBusqueda.Text.Trim) Then _DocumentoSalida.IDRuta = CLng(txtBusqueda.Text.Trim)
 
                 Case Else
                     txtBusqueda.Text = Nothing
