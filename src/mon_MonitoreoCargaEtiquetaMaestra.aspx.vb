@@ -25,7 +25,7 @@ Public Class mon_MonitoreoCargaEtiquetaMaestra
     Private Sub refreshGrid()
         Dim objRegistroSurtido As New RegistroSurtido_Class
         objRegistroSurtido.CampoOrdena = "RS.EtiquetaMaestra"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objRegistroSurtido.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "EtiquetaMaestra"
         objRegistroSurtido.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objRegistroSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))
