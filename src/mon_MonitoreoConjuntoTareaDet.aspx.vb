@@ -49,7 +49,7 @@ Public Class mon_MonitoreoConjuntoTareaDet
     Private Sub refreshGrid()
         Dim _Cliente As New TransConjunto_Class
         _Cliente.CampoOrdena = "TC.IDConjunto"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _Cliente.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDConjunto"
 
         _Cliente.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
