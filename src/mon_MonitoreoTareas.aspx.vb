@@ -44,7 +44,7 @@ Public Class mon_MonitoreoTareas
         End If
 
         '#2 - Asigna valores del embarque actual
-        objTar.IDBodega = CType(txtIDBodega.Text, Long)
+        If txtIDBodega.Text <> Nothing Then objTar.IDBodega = CType(txtIDBodega.Text, Long)
         objTar.IDCompania = CType(txtIDCompania.Text, Long)
 
         '#3 - Selecciona los datos
@@ -105,7 +105,7 @@ Public Class mon_MonitoreoTareas
 
 
         '#2 - Asigna valores del embarque actual
-        objTar.IDBodega = CType(txtIDBodega.Text, Long)
+        If txtIDBodega.Text <> Nothing Then objTar.IDBodega = CType(txtIDBodega.Text, Long)
         objTar.IDCompania = CType(txtIDCompania.Text, Long)
 
         '#3 - Selecciona los datos
@@ -139,8 +139,15 @@ Public Class mon_MonitoreoTareas
 
 
         If txtIDBodega.Text <> Nothing Then
+            Dim lngIDBodega As Long
+            Try
+                lngIDBodega = CType(txtIDBodega.Text, Long)
+            Catch exBodega As Exception
+                Common_Class.DisplayError(Me, "El código de bodega no es válido.", False)
+                Exit Sub
+            End Try
 
-            txtNombreBodega.Text = Bodega_Class.readIndex(CType(txtIDBodega.Text, Long))
+            txtNombreBodega.Text = Bodega_Class.readIndex(lngIDBodega)
         Else
             txtNombreBodega.Text = Nothing
         End If

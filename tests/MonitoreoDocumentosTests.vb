@@ -530,6 +530,18 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
+    ' MON-12: sin bodega, Aplicar filtro de la lista de tareas no falla y no lista tareas.
+    <Fact>
+    Public Sub ListaDeTareasSinBodega()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaEmbarque, DatosDocumentos & DatosEmbarque,
+            Sub(DB)
+                DB.EjecutaQuery("Update Tarea Set Mensaje = 'Ubicacion vacia U1' Where IDTarea = 'U1T1'")
+                Dim N As Navegador = DesdeMenuConBodega("Lista de tareas", "")
+                Assert.DoesNotContain("U1T1", N.Texto)
+            End Sub)
+    End Sub
+
     ' MON-12: la lista de tareas de la bodega 4300 muestra sólo las tareas con mensaje: U1T1 aparece
     ' cuando lleva uno, con su producto, embarque y andén.
     <Fact>
