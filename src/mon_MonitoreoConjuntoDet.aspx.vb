@@ -78,9 +78,7 @@ Public Class mon_MonitoreoConjuntoDet
 
         '	Obtiene el campo de ordenamiento
         _HistTransConjunto.CampoOrdena = "HTC.IDConjunto"
-        ' lblSort stores the qualified "HTC.IDConjunto" here, not "IDConjunto", so the first
-        ' header click on IDConjunto after a default refresh sorts ascending.
-        lblSort.Text = _HistTransConjunto.CampoOrdena
+        lblSort.Text = "IDConjunto"
         _HistTransConjunto.TipoOrdena = "ASC"
 
         '	Selecciona los registros
@@ -176,9 +174,7 @@ Public Class mon_MonitoreoConjuntoDet
 
         '	Obtiene el campo de ordenamiento
         _TransConjunto.CampoOrdena = "TC.IDConjunto"
-        ' lblSort stores the qualified "TC.IDConjunto" here, not "IDConjunto", so the first header
-        ' click on IDConjunto after a default refresh sorts ascending.
-        lblSort.Text = _TransConjunto.CampoOrdena
+        lblSort.Text = "IDConjunto"
         _TransConjunto.TipoOrdena = "ASC"
 
         '	Selecciona los registros
