@@ -28,7 +28,7 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
 
         iInventario.CampoOrdena = "TC.IDConjunto"
 
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = iInventario.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDConjunto"
 
         iInventario.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
@@ -85,8 +85,7 @@ Public Class mon_MonitoreoInventarioProductoDetConjuntoDet
         End Select
 
         ' Clicking the same column twice sorts it descending and clears lblSort, so a third click
-        ' sorts ascending again. After the default load lblSort holds "TC.IDConjunto", which never
-        ' matches a grid expression, so the first click on any column sorts ascending.
+        ' sorts ascending again.
         If _CampoOrdena = lblSort.Text Then
             ' se está invirtiendo el ordenamiento
             lblSort.Text = Nothing
