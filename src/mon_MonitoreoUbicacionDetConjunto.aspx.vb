@@ -68,7 +68,7 @@ Public Class mon_MonitoreoUbicacionDetConjunto
         Dim oRecordset As DataSet
 
         TransConjunto.CampoOrdena = "TC.IDConjunto" 'Este es el Order Default
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = TransConjunto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDConjunto"
         TransConjunto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             TransConjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
@@ -116,8 +116,7 @@ Public Class mon_MonitoreoUbicacionDetConjunto
                 TransConjunto.CampoOrdena = _CampoOrdena
         End Select
         ' Sorting toggles. A second click on the same column sorts it DESC and clears lblSort, so
-        ' a third click sorts it ASC again. lblSort keeps the raw grid expression, so the first
-        ' click on "IDConjunto" after the default "TC.IDConjunto" sort is ASC.
+        ' a third click sorts it ASC again.
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
             TransConjunto.TipoOrdena = "DESC"
