@@ -57,6 +57,8 @@ Public Class mon_MonitoreoContenedorDetConjunto
                 ' With no saved view, the visible column positions and their header texts are
                 ' appended as two comma lists in the same order, so entry n of one matches entry n
                 ' of the other.
+                txtPosiciones.Text = Nothing
+                txtNombreColumnas.Text = Nothing
                 For Renglon = 0 To DGDatos.Columns.Count - 1
                     If DGDatos.Columns(Renglon).Visible Then
                         txtPosiciones.Text = General_Module.ConcatenaCadena(txtPosiciones.Text, CStr(Renglon), ",")
