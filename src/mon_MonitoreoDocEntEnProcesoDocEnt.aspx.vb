@@ -133,6 +133,8 @@ Public Class mon_MonitoreoDocEntEnProcesoDocEnt
                 Next
             Else
                 'Inicializa Posiciones
+                Me.txtPosiciones.Text = Nothing
+                Me.txtNombreColumnas.Text = Nothing
                 For nPosicion = 0 To Me.DGDatos.Columns.Count - 1
                     If Me.DGDatos.Columns(nPosicion).Visible = True Then
                         Me.txtPosiciones.Text = ConcatenaCadena(Me.txtPosiciones.Text, nPosicion, ",")
