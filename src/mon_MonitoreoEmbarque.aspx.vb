@@ -138,10 +138,15 @@ Public Class mon_MonitoreoEmbarque
             txtPorcentajeEnTransito.Text = Math.Round(intEnTransito, 2) & "%"
             txtPorcentajeEntregaConfirmado.Text = Math.Round(intEntregaConfirmada, 2) & "%"
             txtPorcentajeCanceladoPorDevolucion.Text = Math.Round(intCanceladoPorDevolucion, 2) & "%"
+        Else
+            For Each txtCaja As System.Web.UI.WebControls.TextBox In New System.Web.UI.WebControls.TextBox() {txtPorcentajeGeneral, txtPorcentajeCreado, txtPorcentajeProgramado, txtPorcentajeLiberado, txtPorcentajeSurtiendo, txtPorcentajeEmpacando, txtPorcentajeSurtiendoPorCarga, txtPorcentajeSurtiendoEnProcesoCarga, txtPorcentajeSurtidoPorCarga, txtPorcentajeSurtidoEnProcesoCarga, txtPorcentajeSurtidoCargadoListoCierre, txtPorcentajeCerrado, txtPorcentajeEnTransito, txtPorcentajeEntregaConfirmado, txtPorcentajeCanceladoPorDevolucion}
+                txtCaja.Text = ""
+            Next
         End If
     End Sub
 
     Private Sub refreshGrid()
+        If Not IsNumeric(txtIDBodega.Text) Then Exit Sub
         Dim DetalleEmbarque As New DetalleEmbarque_Class
 
         'Asignamos los valores
@@ -299,9 +304,7 @@ Salir:
             txtIDCompania.Text = CType(Session("Cia"), String)
             txtNombreCompania.Text = CType(Session("CiaDesc"), String)
         End If
-        If txtIDBodega.Text <> Nothing Then
-            refreshGrid()
-        End If
+        refreshGrid()
     End Sub
 
     Private Sub ValidaPermisos()
