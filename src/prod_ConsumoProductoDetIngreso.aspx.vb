@@ -37,7 +37,7 @@ Partial Public Class prod_ConsumoProductoDetIngreso
     Private Sub refreshGrid()
         Dim oConsultas As New LORSANIX.DetalleIngreso_Class
         oConsultas.CampoOrdena = "DI.IDDocumentoIngreso"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = oConsultas.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDDocumentoIngreso"
         oConsultas.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             oConsultas.CampoOrdena = CStr(ViewState("CampoOrdena"))
