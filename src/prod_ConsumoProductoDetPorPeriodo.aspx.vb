@@ -569,7 +569,7 @@ Public Class prod_ConsumoProductoDetPorPeriodo
 
     ''' <summary>
     ''' Each end date is the start date plus the step, and the next start is the end plus one day. A
-    ''' weekly period from day 1 therefore ends on day 8, and the next one starts on day 9, so
+    ''' weekly period from day 1 therefore ends on day 7, and the next one starts on day 8, so
     ''' periods do not overlap. For any other text, both dates stay unchanged and every period
     ''' repeats the same range.
     ''' </summary>
@@ -578,9 +578,9 @@ Public Class prod_ConsumoProductoDetPorPeriodo
             Case "Diario"
                 dFechaFinal = dFechaInicial
             Case "Semanal"
-                dFechaFinal = DateAdd(DateInterval.Day, 7, dFechaInicial)
+                dFechaFinal = DateAdd(DateInterval.Day, 6, dFechaInicial)
             Case "Quincenal"
-                dFechaFinal = DateAdd(DateInterval.Day, 15, dFechaInicial)
+                dFechaFinal = DateAdd(DateInterval.Day, 13, dFechaInicial)
             Case "Mensual"
                 dFechaFinal = DateAdd(DateInterval.Day, 30, dFechaInicial)
             Case "Anual"
@@ -593,9 +593,9 @@ Public Class prod_ConsumoProductoDetPorPeriodo
             Case "Diario"
                 dFechaInicial = DateAdd(DateInterval.Day, 1, dFechaInicial)
             Case "Semanal"
-                dFechaInicial = DateAdd(DateInterval.Day, 8, dFechaInicial)
+                dFechaInicial = DateAdd(DateInterval.Day, 7, dFechaInicial)
             Case "Quincenal"
-                dFechaInicial = DateAdd(DateInterval.Day, 16, dFechaInicial)
+                dFechaInicial = DateAdd(DateInterval.Day, 14, dFechaInicial)
             Case "Mensual"
                 dFechaInicial = DateAdd(DateInterval.Day, 31, dFechaInicial)
             Case "Anual"
