@@ -52,8 +52,8 @@ Public Class prod_ProductividadUsuarioConsolidado
 
     ''' <summary>
     ''' Shares are taken from the warehouse-wide counts, not the user's. For example, 25 receipts
-    ''' out of 200 transactions gives 12.5%. With a total of zero nothing is written, so the
-    ''' percentage boxes keep their previous text.
+    ''' out of 200 transactions gives 12.5%. With a total of zero the percentage boxes are
+    ''' cleared.
     ''' </summary>
     Private Sub Porcentaje()
 
@@ -83,6 +83,11 @@ Public Class prod_ProductividadUsuarioConsolidado
             porcentajefinal = totalsalida / totalgeneral * Base
             txtSalidaP.Text = Math.Round(porcentajefinal, 2) & "%"
 
+        Else
+            txtGeneralP.Text = String.Empty
+            txtReciboP.Text = String.Empty
+            txtMovtoInternoP.Text = String.Empty
+            txtSalidaP.Text = String.Empty
         End If
     End Sub
 
