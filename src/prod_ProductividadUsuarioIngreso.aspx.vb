@@ -67,7 +67,7 @@ Partial Public Class prod_ProductividadUsuarioIngreso
         End If
     End Sub
     Private Sub PorcentajeT()
-        ' With a total of zero nothing is divided and the percentage boxes are left as they were.
+        ' With a total of zero nothing is divided and the percentage boxes are cleared.
         If CDbl(Me.txtGeneral.Text) > 0 Then
             Dim dblEntero As Double = 100
             Dim dblRecibida As Double = CDbl(Me.txtRecibida.Text) / CDbl(Me.txtGeneral.Text) * dblEntero
@@ -88,6 +88,14 @@ Partial Public Class prod_ProductividadUsuarioIngreso
             Me.txtPorSubirP.Text = CStr(Math.Round(dblPorSubir, 2)) & "%"
             Me.txtUbicadaP.Text = CStr(Math.Round(dblUbicada, 2)) & "%"
             Me.txtIngresoProductoUbicacionP.Text = CStr(Math.Round(dblIngresoProductoUbicacion, 2)) & "%"
+        Else
+            Me.txtGeneralP.Text = String.Empty
+            Me.txtRecibidaP.Text = String.Empty
+            Me.txtAduanadaP.Text = String.Empty
+            Me.txtPorConfirmarP.Text = String.Empty
+            Me.txtPorSubirP.Text = String.Empty
+            Me.txtUbicadaP.Text = String.Empty
+            Me.txtIngresoProductoUbicacionP.Text = String.Empty
         End If
     End Sub
 
@@ -105,6 +113,11 @@ Partial Public Class prod_ProductividadUsuarioIngreso
             Me.txtPorRecibirP.Text = CStr(Math.Round(dblRecibido, 2)) & "%"
             Me.txtRecibidosParcialP.Text = CStr(Math.Round(dblAduanado, 2)) & "%"
             Me.txtRecibidosP.Text = CStr(Math.Round(dblUbicado, 2)) & "%"
+        Else
+            Me.txtTotalP.Text = String.Empty
+            Me.txtPorRecibirP.Text = String.Empty
+            Me.txtRecibidosParcialP.Text = String.Empty
+            Me.txtRecibidosP.Text = String.Empty
         End If
     End Sub
 
