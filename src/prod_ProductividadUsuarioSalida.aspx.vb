@@ -59,7 +59,7 @@ Public Class prod_ProductividadUsuarioSalida
 
     ''' <summary>
     ''' Fills the percentage boxes from the totals already on the page. The check for a positive
-    ''' total avoids dividing by zero; at zero the percentage boxes keep whatever text they had.
+    ''' total avoids dividing by zero; at zero the percentage boxes are cleared.
     ''' Example: 200 general and 50 picking transactions give 25% for picking, and the general row
     ''' always shows 100%.
     ''' </summary>
@@ -79,6 +79,11 @@ Public Class prod_ProductividadUsuarioSalida
             txtSurtidoP.Text = CStr(Math.Round(PorSurtido, 2)) & "%"
             txtVerificaCargaP.Text = CStr(Math.Round(PorVerificaCarga, 2)) & "%"
             txtSalidaP.Text = CStr(Math.Round(PorSalida, 2)) & "%"
+        Else
+            txtGeneralP.Text = String.Empty
+            txtSurtidoP.Text = String.Empty
+            txtVerificaCargaP.Text = String.Empty
+            txtSalidaP.Text = String.Empty
         End If
     End Sub
 
