@@ -32,10 +32,10 @@ Public Class ConfiguracionCompania
         Dim detSvr As New ConfiguracionCompania_Class
         Dim dsTemp As DataSet
 
-        ' lblSort gets the prefixed name here, so a first click on the IDCompania header
-        ' ("IDCompania") does not match it and sorts ASC rather than DESC.
+        ' lblSort gets the raw sort expression here, so a first click on the IDCompania header
+        ' ("IDCompania") matches it and sorts DESC.
         detSvr.CampoOrdena = "CC.IDCompania"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = detSvr.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDCompania"
 
         detSvr.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then

@@ -204,6 +204,9 @@ Public Class ConfiguracionTests
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Configuración de compañía", "ConfiguracionCompania")
                 BuscaOrdenaYPagina(N, "Compania", "Compania R6 ", "NombreCompania", "Compania R6 ")
+                ' Opened again, the list is sorted by company, so one click on its header sorts it descending.
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionCompania.aspx")
+                BuscaOrdenaYPagina(N, "Compania", "Compania R6 ", "IDCompania", "Compania R6 ", Clics:=1)
 
                 SigueBoton(N, "cmdAlta")
                 Assert.Equal("Catalogos/ConfiguracionCompania_ABC.aspx?IDCompania=0", N.Pagina)
