@@ -78,7 +78,7 @@ Public Class ConfiguracionReabasto
         _ConfiguracionReabasto.IDUsuario = User.Identity.Name
         ' The default order is by warehouse, ascending.
         _ConfiguracionReabasto.CampoOrdena = "CR.IDBodega"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _ConfiguracionReabasto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDBodega"
         _ConfiguracionReabasto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionReabasto.CampoOrdena = CStr(ViewState("CampoOrdena"))

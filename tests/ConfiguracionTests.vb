@@ -413,6 +413,9 @@ Public Class ConfiguracionTests
             Sub(DB)
                 Dim N As Navegador = DesdeElMenu("Configuración de reabasto", "ConfiguracionReabasto")
                 BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "NombreBodega", "Bodega R6 ")
+                ' Opened again, the list is sorted by warehouse, so one click on its header sorts it descending.
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionReabasto.aspx")
+                BuscaOrdenaYPagina(N, "Bodega", "Bodega R6 ", "IDBodega", "Bodega R6 ", Clics:=1)
 
                 AltaDesdeLista(N, "ConfiguracionReabasto_ABC.aspx?IDBodega=0&IDEstacion=0&IDTipoReabasto=0", "txtIDBodega", "8620", "txtIDEstacion", "1",
                     "txtIDPrioridadReabasto", "1", "ddlUtilizarContenedor", "SI")
