@@ -449,8 +449,8 @@ Public Class ra_AjusteUbicacion
                 c.IDCompania = co.IDCompania
                 c.IDProducto = co.IDProducto
                 c.SeleccionaProceso()
-                ' If the picking-criteria lookup fails, False is returned and no message is
-                ' written to lblErrorMsg.
+                ' If the picking-criteria lookup fails, False is returned with its error in
+                ' lblErrorMsg.
                 If Not c.Err Then
                     If c.SurtidoConCajas = "SI" Then
                         p.IDCompania = co.IDCompania
@@ -475,6 +475,8 @@ Public Class ra_AjusteUbicacion
                     Else
                         _handle = True
                     End If
+                Else
+                    lblErrorMsg.Text = c.ErrorStr
                 End If
             Else
                 lblErrorMsg.Text = co.ErrorStr
