@@ -179,8 +179,8 @@ Public Class ra_AjusteDePallet
 
         Dim intentos As Integer = 0
 
-        ' The adjustment is already recorded when this runs. The export result does not change the
-        ' message shown to the operator.
+        ' The adjustment is already recorded when this runs. A failure that remains after the
+        ' retries is added to the message shown to the operator.
         cs.InterfazPredeterminada(InterfazComun_Class.TipoIntercambio.MovimientoInternoExportacion, _
         _IDDocumentoMovimientoInterno, Nothing)
         If cs.Err Then
@@ -207,6 +207,9 @@ Public Class ra_AjusteDePallet
                 End If
                 intentos = intentos + 1
             Loop
+        End If
+        If cs.Err Then
+            Me.LblMensaje.Text &= ". Error en la exportacion del documento: " & cs.ErrorStr
         End If
         cs = Nothing
     End Sub 'Interfaz
@@ -246,9 +249,6 @@ Public Class ra_AjusteDePallet
         _DetalleLote1)
         If Not (cn.Err) Then
 
-            ' The export runs only after a successful adjustment and uses the document it created.
-            Me.Interfaz(cn.IDDocumentoMovimientoInterno)
-
             ' The stored form is reset to pallet entry, so accepting the success message returns
             ' to scanning.
             vrf.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaPallet")
@@ -256,6 +256,9 @@ Public Class ra_AjusteDePallet
             txtPallet.Text = Nothing
             txtObservacion.Text = Nothing
             Me.LblMensaje.Text = "Ajuste completado con exito con el documento interno: " & cn.IDDocumentoMovimientoInterno
+
+            ' The export runs only after a successful adjustment and uses the document it created.
+            Me.Interfaz(cn.IDDocumentoMovimientoInterno)
             ActivaForma("frmMensaje")
         Else
             Me.LblMensaje.Text = cn.ErrorStr
