@@ -71,10 +71,10 @@ Public Class ConfiguracionBodega
     Private Sub refreshGrid()
         Dim _ConfiguracionBodega As New ConfiguracionBodega_Class
 
-        ' lblSort gets "CB.IDBodega", which never equals the "IDBodega" sort expression, so the
-        ' first click on that column after this is ASC.
+        ' lblSort gets the "IDBodega" sort expression, so the first click on that column after this
+        ' is DESC.
         _ConfiguracionBodega.CampoOrdena = "CB.IDBodega"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _ConfiguracionBodega.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDBodega"
         _ConfiguracionBodega.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             _ConfiguracionBodega.CampoOrdena = CStr(ViewState("CampoOrdena"))
