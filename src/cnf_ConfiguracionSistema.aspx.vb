@@ -37,7 +37,7 @@ Public Class ConfiguracionSistema
         ' This keeps the last column sort (the default ascending column until one is chosen), so
         ' paging or filtering keeps any column sort.
         objeto.CampoOrdena = "CS.IDSistema" 'Acomodo de --> lblSort.Text
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = objeto.CampoOrdena
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = "IDSistema"
         objeto.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
             objeto.CampoOrdena = CStr(ViewState("CampoOrdena"))
