@@ -67,7 +67,7 @@ Public Class ra_AsociaContenedorUbicacion
         If strError = vbNullString Then
             Response.Redirect("ra_AsociaContenedorUbicacion.aspx?Mensaje=Contenedor asociado con exito&Error=NO")
         Else
-            Response.Redirect("ra_AsociaContenedorUbicacion.aspx?Mensaje=" & strError)
+            Response.Redirect("ra_AsociaContenedorUbicacion.aspx?Mensaje=" & Server.UrlEncode(strError))
         End If
     End Sub
 
@@ -191,7 +191,7 @@ Public Class ra_AsociaContenedorUbicacion
             End If
         Else
             txtIDUbicacion.Text = vbNullString
-            Response.Redirect("ra_AsociaContenedorUbicacion.aspx?Mensaje=" & strResult)
+            Response.Redirect("ra_AsociaContenedorUbicacion.aspx?Mensaje=" & Server.UrlEncode(strResult))
         End If
     End Sub
 End Class
