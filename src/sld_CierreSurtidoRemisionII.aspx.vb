@@ -427,10 +427,9 @@ Public Class sld_CierreSurtidoRemisionII
 
         'Si la factura depende de la salida entonces la actualizacion no puede finalizarse hasta terminar la facturacion
         If Not _Err Then
-			' This is a plain substring test on the TipoSalida setting, not a split list. For
-			' example, with the setting "A,B" and IDTipoSalida "A", InStr returns 1 and the
-			' document is queued.
-			If InStr(vTipoSalidaExportacion, IDTipoSalida) > 0 Then
+			' The TipoSalida setting is a comma list, tested entry by entry. For example, with
+			' the setting "A,B" and IDTipoSalida "A" the document is queued; with "AB" it is not.
+			If InStr("," & Replace(vTipoSalidaExportacion, " ", "") & ",", "," & IDTipoSalida & ",") > 0 Then
 				' This runs after the commit and gets no Comando, so queuing the export is not
 				' part of the closing transaction.
 				Interfaz(DetalleSalida)
