@@ -1211,7 +1211,7 @@ Public Class ra_ArrastreManualPS
         _IDConjunto = VariablesRF.ObtieneValor(Me.User.Identity.Name, "PalletSaved")
         _IDConjunto = IIf(_IDConjunto = Nothing, ",", _IDConjunto)
         _Conjunto.IDConjunto = Trim(GeneralRF_Module.DarFormatoSQLCadenaConComas(_IDConjunto))
-        If _IDConjunto <> Nothing Then
+        If _IDConjunto <> "," Then
 
             dsGeneral = _Conjunto.SeleccionaLlaveContenedor
             If Not _Conjunto.Err Then
