@@ -141,7 +141,6 @@ Public Class ra_ConsultaProducto
 
             Catch ex As Exception
                 lblError.Text = ex.Message
-                System.Diagnostics.Debugger.Break()
             End Try
         Else
             lblError.Text = "Falta valor de bodega en la cual esta firmado"
