@@ -78,7 +78,6 @@ Public Class ra_EtiquetaProducto
             End If
         Catch ex As Exception
             lbErrorMsg.Text = ex.Message
-            Diagnostics.Debugger.Break()
         End Try
         p = Nothing
         If Not ds Is Nothing Then
@@ -441,7 +440,9 @@ Public Class ra_EtiquetaProducto
 
     Public Sub addCommandProductosVista(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListShowCommandsEventArgs)
         Dim olControl As ObjectList = CType(Me.PanelSeleccionProductoVista.Content.FindControl("olProductosVista"), ObjectList)
-        olControl.Commands.Add(cmdSelProductosVista)
+        If olControl.Commands.IndexOf(cmdSelProductosVista.Name) < 0 Then
+            olControl.Commands.Add(cmdSelProductosVista)
+        End If
     End Sub
 
 
