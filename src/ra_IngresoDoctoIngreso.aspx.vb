@@ -1038,7 +1038,9 @@ Public Class ra_IngresoDoctoIngreso
     ''' name.
     ''' </summary>
     Public Sub addCommand(ByVal sender As Object, ByVal e As ObjectListShowCommandsEventArgs)
-        CType(PanelDetalleIngreso.Content.FindControl("olDetalleIngreso"), ObjectList).Commands.Add(cmdSelDetalleIngreso)
+        If CType(PanelDetalleIngreso.Content.FindControl("olDetalleIngreso"), ObjectList).Commands.IndexOf(cmdSelDetalleIngreso.Name) < 0 Then
+            CType(PanelDetalleIngreso.Content.FindControl("olDetalleIngreso"), ObjectList).Commands.Add(cmdSelDetalleIngreso)
+        End If
     End Sub
     ''' <summary>
     ''' Item indexes follow the field order of olDetalleIngreso: 1 is the product, 3 the line and 4
@@ -1345,7 +1347,6 @@ Public Class ra_IngresoDoctoIngreso
             Catch ex As Exception
 
                 _LblError.Text = ex.Message
-                Stop
             End Try
 
         Else
