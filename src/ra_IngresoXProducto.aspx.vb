@@ -557,7 +557,9 @@ Partial Public Class ra_IngresoXProducto
 
     Public Sub addCommand(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListShowCommandsEventArgs)
         Dim olDetalleIngreso As ObjectList = PanelMuestraProducto.Content.FindControl("olDetalleIngreso")
-        olDetalleIngreso.Commands.Add(cmdSelProducto)
+        If olDetalleIngreso.Commands.IndexOf(cmdSelProducto.Name) < 0 Then
+            olDetalleIngreso.Commands.Add(cmdSelProducto)
+        End If
     End Sub
 
 
