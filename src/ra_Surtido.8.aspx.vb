@@ -116,7 +116,7 @@ Partial Class ra_Surtido
 
         ' Adds the Select command when the item's commands are shown.
         olEstaciones = PanelSeleccionEstacionVista.Content.FindControl("olEstacionesVista")
-        olEstaciones.Commands.Add(cmdSelEstacionVista)
+        If olEstaciones.Commands.IndexOf(cmdSelEstacionVista.Name) = -1 Then olEstaciones.Commands.Add(cmdSelEstacionVista)
     End Sub
     Sub olVistaDocumentos_command(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListCommandEventArgs)
         Dim _txtIDDocumento As TextBox
@@ -146,7 +146,7 @@ Partial Class ra_Surtido
         Dim olEstaciones As ObjectList
 
         olEstaciones = PnlVistaDocumento.Content.FindControl("olVistaDocumentos")
-        olEstaciones.Commands.Add(cmdSelVistaDocumento)
+        If olEstaciones.Commands.IndexOf(cmdSelVistaDocumento.Name) = -1 Then olEstaciones.Commands.Add(cmdSelVistaDocumento)
     End Sub
     Sub olEstacionesVista_command(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListCommandEventArgs)
         Dim _VariablesRF_Class As New VariablesRF_Class
@@ -164,7 +164,7 @@ Partial Class ra_Surtido
         Dim olDestinosVista As ObjectList
 
         olDestinosVista = PanelSeleccionDestinoVista.Content.FindControl("olDestinosVista")
-        olDestinosVista.Commands.Add(cmdSelDestinosVista)
+        If olDestinosVista.Commands.IndexOf(cmdSelDestinosVista.Name) = -1 Then olDestinosVista.Commands.Add(cmdSelDestinosVista)
     End Sub
     Sub olDestinosVista_command(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListCommandEventArgs)
         Dim _VariablesRF_Class As New VariablesRF_Class
@@ -182,7 +182,7 @@ Partial Class ra_Surtido
         Dim olDestinos As ObjectList
 
         olDestinos = PanelSeleccionaDestino.Content.FindControl("olDestinos")
-        olDestinos.Commands.Add(cmdSelDestinos)
+        If olDestinos.Commands.IndexOf(cmdSelDestinos.Name) = -1 Then olDestinos.Commands.Add(cmdSelDestinos)
     End Sub
     Sub olDestinos_command(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListCommandEventArgs)
         Dim _VariablesRF_Class As New VariablesRF_Class
