@@ -589,12 +589,12 @@ Public Class ra_SurtidoAjuste
 
     Public Sub addCommand(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListShowCommandsEventArgs)
         Dim olProductos As ObjectList = PanelConsultaProducto.Content.FindControl("olProductos")
-        olProductos.Commands.Add(cmdSurtir)
+        If olProductos.Commands.IndexOf(cmdSurtir.Name) = -1 Then olProductos.Commands.Add(cmdSurtir)
     End Sub
 
     Public Sub addCommandRegistro(ByVal sender As Object, ByVal e As System.Web.UI.MobileControls.ObjectListShowCommandsEventArgs)
         Dim olTarimas As ObjectList = PanelConsultaTarima.Content.FindControl("olConjuntos")
-        olTarimas.Commands.Add(cmdRegistro)
+        If olTarimas.Commands.IndexOf(cmdRegistro.Name) = -1 Then olTarimas.Commands.Add(cmdRegistro)
     End Sub
 
 
