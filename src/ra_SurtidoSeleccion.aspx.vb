@@ -1838,7 +1838,7 @@ Public Class ra_SurtidoSeleccion
 
     Public Sub addCommandConjuntosVista(sender As Object, e As ObjectListShowCommandsEventArgs)
         Dim olConjuntosVista As System.Web.UI.MobileControls.ObjectList = CType(PanelSeleccionConjuntoVista.Content.FindControl("olConjuntosVista"), System.Web.UI.MobileControls.ObjectList)
-        olConjuntosVista.Commands.Add(cmdSelConjuntosVista)
+        If olConjuntosVista.Commands.IndexOf(cmdSelConjuntosVista.Name) = -1 Then olConjuntosVista.Commands.Add(cmdSelConjuntosVista)
     End Sub
     Public Sub olConjuntosVista_command(sender As Object, e As ObjectListCommandEventArgs)
         Dim txtProductoID As TextBox = CType(PanelSeleccionProducto.Content.FindControl("txtProductoID"), TextBox)
@@ -1873,7 +1873,7 @@ Public Class ra_SurtidoSeleccion
 
     Public Sub addCommandProductosVista(sender As Object, e As ObjectListShowCommandsEventArgs)
         Dim olProductosVista As System.Web.UI.MobileControls.ObjectList = CType(PanelSeleccionProductoVista.Content.FindControl("olProductosVista"), System.Web.UI.MobileControls.ObjectList)
-        olProductosVista.Commands.Add(cmdSelProductosVista)
+        If olProductosVista.Commands.IndexOf(cmdSelProductosVista.Name) = -1 Then olProductosVista.Commands.Add(cmdSelProductosVista)
     End Sub
 
     Public Sub olProductosVista_command(sender As Object, e As ObjectListCommandEventArgs)
@@ -2122,7 +2122,7 @@ Public Class ra_SurtidoSeleccion
 
     Public Sub addCommandDestinosVista(sender As Object, e As ObjectListShowCommandsEventArgs)
         Dim olDestinosVista As System.Web.UI.MobileControls.ObjectList = CType(PanelSeleccionDestinoVista.Content.FindControl("olDestinosVista"), System.Web.UI.MobileControls.ObjectList)
-        olDestinosVista.Commands.Add(cmdSelDestinosVista)
+        If olDestinosVista.Commands.IndexOf(cmdSelDestinosVista.Name) = -1 Then olDestinosVista.Commands.Add(cmdSelDestinosVista)
 
     End Sub
 
