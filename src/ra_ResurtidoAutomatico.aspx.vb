@@ -1360,7 +1360,7 @@ Salir:
                 Me.ActiveForm = frmError
             End If
         Else
-            _lblError.Text = _DetalleTareaResurtido.Err
+            _lblError.Text = _DetalleTareaResurtido.ErrorStr
             Me.ActiveForm = frmError
         End If
         _VariablesRF = Nothing
