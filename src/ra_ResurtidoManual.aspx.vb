@@ -901,7 +901,7 @@ Public Class ra_ResurtidoManual
             End If
 
         Else
-            lblErrorMsg.Text = DetalleTareaResurtido.Err
+            lblErrorMsg.Text = DetalleTareaResurtido.ErrorStr
             ActiveForm = frmError
         End If
         Variables = Nothing
