@@ -57,7 +57,7 @@ Partial Class ra_EmpaqueSurtido
         If Not IsNothing(Request("Mensaje")) Then
             'si hay mensaje solamente muestralo
             frmMuestraMensaje.Visible = True
-            lblMensaje.Text = Me.Page.Request.QueryString("Mensaje").Trim
+            lblMensaje.Text = Server.HtmlEncode(Me.Page.Request.QueryString("Mensaje").Trim)
         Else
             If Not IsNothing(Request("Vista")) Then
                 txtEtiquetaMaestra.Text = Me.Page.Request.QueryString("EtiquetaMaestra").Trim
@@ -73,8 +73,8 @@ Partial Class ra_EmpaqueSurtido
                     Case 1 'se manda etiqueta maestra
                         txtEtiquetaMaestra.Text = Me.Page.Request.QueryString("EtiquetaMaestra").Trim
                         If objVariables.ObtieneValor(User.Identity.Name, "EmpaqueMultipleEtiqueta") = "SI" Then
-                            If txtEtiquetaMaestra.Text <> Nothing Then
-                                objVariables.Escribe(User.Identity.Name, "EtiquetaMaestraMultiple", txtEtiquetaMaestra.Text)
+                            If txtEtiquetaMaestra.Text <> Nothing And objVariables.ObtieneValor(User.Identity.Name, "EtiquetaMaestraMultiple") = Nothing Then
+                                objVariables.Escribe(User.Identity.Name, "EtiquetaMaestraMultiple", "'" & SqlTexto(txtEtiquetaMaestra.Text) & "'")
                             End If
                             CargaDoctoSalidaMultipleEtiqueta()
                         Else
@@ -163,6 +163,7 @@ Partial Class ra_EmpaqueSurtido
         Dim _Nombre As String
 
         _Nombre = o_DBNew.ObtienePrimerDato("SELECT NOMBRE FROM PRODUCTO WHERE IDCOMPANIA=" & Session("Cia") & " AND IDPRODUCTO='" & SqlTexto(IDProducto) & "'")
+        o_DBNew.Dispose()
         Return _Nombre
 
     End Function
@@ -194,7 +195,7 @@ Partial Class ra_EmpaqueSurtido
         v_Query += " FROM RegistroSurtido RS(NOLOCK)"
         v_Query += "   INNER JOIN DocumentoSalida DS(NOLOCK)ON RS.IDDocumentoSalida=DS.IDDocumentoSalida AND RS.IDBodega=DS.IDBodega AND RS.IDCompania=DS.IDCompania"
         v_Query += "   INNER JOIN TipoSalida TS(NOLOCK)ON TS.IDTipoSalida=DS.IDTipoSalida"
-        v_Query += " WHERE RS.EtiquetaMaestra IN ( '" & SqlTexto(o_VariablesRF.ObtieneValor(User.Identity.Name, "EmpaqueMultipleEtiqueta)")) & "')"
+        v_Query += " WHERE RS.EtiquetaMaestra IN ( " & o_VariablesRF.ObtieneValor(User.Identity.Name, "EtiquetaMaestraMultiple") & ")"
         v_Query += "   AND RS.IDEstadoRegistroSurtido=2 and DS.IDtiposalida in (" & _validaTipoSalidaMultiplesEtiquetas() & ")"
 
         dlIDDocumentoSalida.DataSource = o_DBNew.ObtienConsulta(v_Query)
@@ -555,7 +556,11 @@ Partial Class ra_EmpaqueSurtido
                                 If objSubRegistroSurtido.Err = False Then
                                     objRegistroSurtido.CantidadSurtida = objRegistroSurtido.CantidadSurtida - Cantidad
                                     objRegistroSurtido.Modifica()
-                                    AgregaTransConjunto(_IDConjunto, Cantidad, objRegistroSurtido)
+                                    If objRegistroSurtido.Err = False Then
+                                        AgregaTransConjunto(_IDConjunto, Cantidad, objRegistroSurtido)
+                                    Else
+                                        _Err = objRegistroSurtido.ErrorStr
+                                    End If
                                     Exit For
                                 Else
                                     _Err = objSubRegistroSurtido.ErrorStr
@@ -572,6 +577,9 @@ Partial Class ra_EmpaqueSurtido
                                 End If
                             End If
                             _Err = _Err & objRegistroSurtido.ErrorStr
+                        Else
+                            _Err = objRegistroSurtido.ErrorStr
+                            Exit For
                         End If
                         Cantidad = Cantidad - _Cantidad
                         If Cantidad <= 0 Then Exit For
@@ -805,13 +813,12 @@ Partial Class ra_EmpaqueSurtido
                 _objRegistroSurtido.EtiquetaMaestra = _objVariables.ObtieneValor(User.Identity.Name, "EtiquetaEmpaque")
                 _objRegistroSurtido.IDCompania = Session("Cia")
                 _objRegistroSurtido.IDBodega = CLng(Row.Item("IDBodega").ToString)
+                'Aqui cerramos la etiqueta que esta en el registro surtido, los cerramos por la etiquetamaestra y su IDBodega
+                _objRegistroSurtido.IDEstadoRegistroSurtido = CInt(_objVariables.ObtieneValor(User.Identity.Name, "IDEstadoRegistroSurtido"))
+                _objRegistroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
                 If _objRegistroSurtido.Err = False Then
-                    'Aqui cerramos la etiqueta que esta en el registro surtido, los cerramos por la etiquetamaestra y su IDBodega
-                    _objRegistroSurtido.IDEstadoRegistroSurtido = CInt(_objVariables.ObtieneValor(User.Identity.Name, "IDEstadoRegistroSurtido"))
-                    _objRegistroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
                     General_Module.InsertaEtiquetaMaestraCarga(_objRegistroSurtido.EtiquetaMaestra)
                 Else
-                    'Aqui los datos de registro surtido son insertados y cerrados en la primer etapa de surtido por lo tanto no hay nada que cerrar aqui
                     _Err = _objRegistroSurtido.ErrorStr
                 End If
                 Exit For
@@ -848,8 +855,10 @@ Partial Class ra_EmpaqueSurtido
         v_Query += "   AND RS.IDDocumentoSalida = '" & SqlTexto(o_VariablesRF.ObtieneValor(User.Identity.Name, "IDDocumentoSalida")) & "'"
         v_Query += "   AND RS.IDEstadoRegistroSurtido =3"
         If o_DBNew.ObtienConsulta(v_Query).Tables(0).Rows.Count > 0 Then
+            o_DBNew.Dispose()
             Response.Redirect("ra_EmpaqueSurtido.aspx?Mensaje=El empaque ya ha iniciado y no ha sido cerrado")
         Else
+            o_DBNew.Dispose()
             Response.Redirect("/LORSANIX/Radio/Empaque/ra_EmpaqueSurtido.aspx")
         End If
         o_VariablesRF = Nothing

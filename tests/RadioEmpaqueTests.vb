@@ -111,6 +111,21 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
+    ' RF-23 ra_EmpaqueSurtido: with the output type set to pack several master labels at once, the
+    ' master label added (AgregaEtiqMaestra) lists its document to choose.
+    <Fact>
+    Public Sub EmpaqueSurtidoAgregaEtiquetaMaestraYListaSuDocumento()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEmpaque & "; Delete From Etiqueta Where IDEtiqueta = 3501",
+            Empaque & "; Update ConfiguracionSurtido Set EmpaqueMultipleEtiqueta = 'SI' Where IDTipoSalida = 3501; Insert Into Etiqueta (IDEtiqueta, Nombre, IDTipoEtiqueta, Extension) Values (3501, 'Surtido V5', 3, '.txt')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("5", "CargaCamion", "CargaCamion", "5")
+                N.Llena(N.Nombre("txtEtiquetaMaestra"), "V5EE3501").Clic(N.Nombre("cmdAgregaEtiqMaestra"))
+                SinError(N)
+                Muestra(N, "V5DS3501")
+            End Sub, Modelo)
+    End Sub
+
     ' RF-23 ra_EmpaqueSurtido2 (the page's second version, not on the menu): the master label's
     ' document chosen from its list, the packing label scanned and the master label's one piece packed
     ' without asking (all of it); closing leaves it packed and, the shipment's picking task finished, the
