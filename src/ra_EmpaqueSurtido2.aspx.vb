@@ -530,6 +530,9 @@ Partial Public Class ra_EmpaqueSurtido2
             lblMensaje.Text = "Falta configuracion de surtido para empaques de multiples etiquetas"
             Call _ActivaPantalla("frmMuestraMensaje")
         End If
+        If resultado = Nothing Then
+            resultado = "NULL"
+        End If
 
         _VariablesRF = Nothing
         Return resultado
@@ -674,7 +677,7 @@ Partial Public Class ra_EmpaqueSurtido2
         mdsRegistrosSurtido = _DBNew.ObtienConsulta(SSQL).Tables(0)
         If mdsRegistrosSurtido.Rows.Count > 0 Then
             For Each dr In mdsRegistrosSurtido.Rows
-                _variablesRF.Escribe(User.Identity.Name, "EtiquetaEmpaque", dr.Item("EtiquetaEmpaque").ToString())
+                _variablesRF.Escribe(User.Identity.Name, "EtiquetaMaestra", dr.Item("EtiquetaEmpaque").ToString())
                 _variablesRF.Escribe(User.Identity.Name, "IDDocumentoSalida", dr.Item("IDDocumentoSalida").ToString())
                 _variablesRF.Escribe(User.Identity.Name, "EtiquetaEmpaque", dr.Item("EtiquetaMaestra").ToString())
                 _variablesRF.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaCantidadProducto")
@@ -1232,8 +1235,7 @@ Partial Public Class ra_EmpaqueSurtido2
                 Else
                     _DBNew.Dispose()
                     _DBNew = Nothing
-                    lblMensaje.Text = "La etiqueta de empaque esta vacia"
-                    Call _ActivaPantalla("frmMuestraMensaje")
+                    error1 = "La etiqueta de empaque esta vacia"
 
                 End If
                 registroSurtido = Nothing
@@ -1251,6 +1253,7 @@ Partial Public Class ra_EmpaqueSurtido2
                     Dim _IDDetalleEmbarque As Integer
                     _IDEmbarque = varFormaActual.ObtieneValor(User.Identity.Name, "IDEmbarque")
                     _IDDetalleEmbarque = CInt(varFormaActual.ObtieneValor(User.Identity.Name, "IDDetalleEmbarque"))
+                    lblMensaje.Text = Nothing
                     If ValidaListoCierre(_IDEmbarque, _IDDetalleEmbarque) = True Then
 
                         If varFormaActual.ObtieneValor(User.Identity.Name, "EmpaqueMultipleEtiqueta") = "SI" Then
@@ -1270,7 +1273,9 @@ Partial Public Class ra_EmpaqueSurtido2
                             Call cmdAceptarEtiqMaestra_Click(sender, e)
                         End If
                     Else
-                        lblMensaje.Text = error1
+                        If lblMensaje.Text = Nothing Then
+                            lblMensaje.Text = "El embarque no tiene tareas liberadas para el cierre."
+                        End If
                         Call _ActivaPantalla("frmMuestraMensaje")
                     End If
                 Else
