@@ -168,7 +168,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -670,6 +670,14 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                     CapacidadUbicacion = Surtido.Minimo + Surtido.Reordenar
                     If _Cantidad <= CapacidadUbicacion Then
                         OK = True
+                        Configuracion.IDTipoInventario = 2
+                        Configuracion.IDProducto = Variables.ObtieneValor(Me.User.Identity.Name, "IDProducto")
+                        Configuracion.IDCompania = Variables.ObtieneValor(Me.User.Identity.Name, "IDCompania")
+                        Configuracion.SeleccionaProceso()
+                        If Configuracion.SolicitaArmado = "SI" Then
+                            Variables.Escribe(Me.User.Identity.Name, "CajaXConjunto", txtCajaXConjunto.Text)
+                            Variables.Escribe(Me.User.Identity.Name, "UnidadXCaja", txtUnidadCaja.Text)
+                        End If
                     Else
                         OK = False
                         lblErrorMsg.Text = "La configuracion del pasillo de surtido del producto no permiten almacenar el total del inventario que se contó, verifique la cantidad contada y/o modifique los parametros de almacenamiento para este producto y ubicacion de pasillo de surtido."
@@ -793,6 +801,10 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                 Return True
             End If
 
+            If Not IsNumeric(Variables.ObtieneValor(Me.User.Identity.Name, "CajaXConjunto")) Or Not IsNumeric(Variables.ObtieneValor(Me.User.Identity.Name, "UnidadXCaja")) Then
+                lblErrorMsg.Text = "Las cantidades de Unidad X Caja y Cajas X Cojunto deben ser valores numericos"
+                Return False
+            End If
             CajaXConjunto = Variables.ObtieneValor(Me.User.Identity.Name, "CajaXConjunto")
             UnidadXCaja = Variables.ObtieneValor(Me.User.Identity.Name, "UnidadXCaja")
             Armado.IDCompania = _IDCompania
@@ -814,7 +826,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
@@ -897,6 +909,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                                     lblErrorMsg.Text = "El producto no esta definido en el pasillo de surtido de la ubicación"
                                 End If
                             Else
+                                _DatosInventario.IDUnidadMedidaSalida = Producto.IDUnidadMedidaSalida
                                 _DatosInventario.NombreProducto = Producto.Nombre
                                 Variables.Escribe(Me.User.Identity.Name, "IDProducto", _DatosInventario.IDProducto)
                                 Variables.Escribe(Me.User.Identity.Name, "FechaCaducidad", _DatosInventario.FechaCaducidad)
@@ -1055,7 +1068,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                 End If
             Catch ex As Exception
                 lblErrorMsg.Text = ex.Message
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             End Try
         Else
             lblErrorMsg.Text = "Falta valor de bodega en la cual esta firmado"
