@@ -450,7 +450,11 @@ Partial Public Class ra_EmpaqueSurtido2
                                     If Not _NuevoRegistroSurtido.Err Then
                                         _RegistroSurtido.CantidadSurtida = _RegistroSurtido.CantidadSurtida - Cantidad
                                         _RegistroSurtido.Modifica()
-                                        AgregaTransConjunto(resultado, Cantidad, _RegistroSurtido)
+                                        If Not _RegistroSurtido.Err Then
+                                            AgregaTransConjunto(resultado, Cantidad, _RegistroSurtido)
+                                        Else
+                                            _error = _RegistroSurtido.ErrorStr
+                                        End If
                                         Exit For
                                     Else
                                         _error = _NuevoRegistroSurtido.ErrorStr
@@ -468,6 +472,9 @@ Partial Public Class ra_EmpaqueSurtido2
                                 AgregaTransConjunto(_ds.Tables(0).Rows(contador).Item("IDConjunto").ToString(), CantidadSurtido, _RegistroSurtido)
                             End If
                             _error = _error & _RegistroSurtido.ErrorStr
+                        Else
+                            _error = _RegistroSurtido.ErrorStr
+                            Exit For
                         End If
                         Cantidad = Cantidad - CantidadSurtido
                         If Cantidad <= 0 Then
@@ -1223,12 +1230,12 @@ Partial Public Class ra_EmpaqueSurtido2
                         registroSurtido.IDCompania = CType(Session("Cia"), Long)
                         registroSurtido.IDBodega = dr.Item("IDBodega").ToString()
 
-                        If Not registroSurtido.Err Then
-                            registroSurtido.IDEstadoRegistroSurtido = CInt(varFormaActual.ObtieneValor(User.Identity.Name, "IDEstadoRegistroSurtido"))
-                            registroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
-                            InsertaEtiquetaMaestraCarga(varFormaActual.ObtieneValor(User.Identity.Name, "EtiquetaEmpaque"))
-                        Else
+                        registroSurtido.IDEstadoRegistroSurtido = CInt(varFormaActual.ObtieneValor(User.Identity.Name, "IDEstadoRegistroSurtido"))
+                        registroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
+                        If registroSurtido.Err Then
                             error1 = registroSurtido.ErrorStr
+                        Else
+                            InsertaEtiquetaMaestraCarga(varFormaActual.ObtieneValor(User.Identity.Name, "EtiquetaEmpaque"))
                         End If
                         Exit For
                     Next
