@@ -819,7 +819,11 @@ Partial Public Class ra_EmpaqueSurtido21
                                 If Not myRegistroSurtidoEnEmpaque.Err Then
                                     myRegistroSurtido.CantidadSurtida = myRegistroSurtido.CantidadSurtida - Cantidad
                                     myRegistroSurtido.Modifica()
-                                    Call AgregaTransConjunto(ds.Tables(0).Rows.Item(i).Item("IDConjunto").ToString, Cantidad, myRegistroSurtido)
+                                    If myRegistroSurtido.Err Then
+                                        sErrorStr = myRegistroSurtido.ErrorStr
+                                    Else
+                                        Call AgregaTransConjunto(ds.Tables(0).Rows.Item(i).Item("IDConjunto").ToString, Cantidad, myRegistroSurtido)
+                                    End If
                                     ' The split row always covers the whole remaining request, so
                                     ' nothing is left to pack.
                                     Exit For
@@ -838,6 +842,9 @@ Partial Public Class ra_EmpaqueSurtido21
 
                             sErrorStr &= myRegistroSurtido.ErrorStr
 
+                        Else
+                            sErrorStr = myRegistroSurtido.ErrorStr
+                            Exit For
                         End If
 
                         ' The request shrinks by the row's full quantity, and the loop stops once
