@@ -389,7 +389,7 @@ Partial Class mi_ControlCalidad
         txtNombreCompania.Text = Session("CiaDesc")
 
         txtIDBodega.Text = Page.Request.QueryString.Get("IDBodega")
-        txtIDBodega.Text = 1
+        If txtIDBodega.Text = Nothing Then txtIDBodega.Text = 1
         If txtIDBodega.Text <> Nothing Then
             txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
 
