@@ -276,7 +276,7 @@ Public Class ra_TraspasosPieza
 
 
         cSQL = " SELECT IDConjunto,Cantidad FROM Conjunto(NOLOCK) "
-        cSQL += " WHERE IDBodega=" & IDBodega & " AND IDProducto='" & txtProducto.Text.Replace("'", "''") & "' AND IDUbicacion=" & Val(txtIDUbicacion.Text)
+        cSQL += " WHERE IDBodega=" & IDBodega & " AND IDCompania=" & Session("Cia") & " AND IDProducto='" & txtProducto.Text.Replace("'", "''") & "' AND IDUbicacion=" & Val(txtIDUbicacion.Text)
         cSQL += " ORDER BY Cantidad"
         oDs = oData.ObtienConsulta(cSQL)
         oDt = oDs.Tables(0)
