@@ -137,6 +137,7 @@ Public Class mi_ModificaConjunto
         ' Clears the selection so a stale row index does not point into the rebound grid.
         DGDatos.SelectedIndex = -1
 
+        If txtIDBodega.Text = Nothing Then Exit Sub
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
         If txtIDProducto.Text.Trim <> Nothing Then
             txtNombreProducto.Text = Producto_Class.readIndex(CLng(txtIDCompania.Text), txtIDProducto.Text.Trim)
