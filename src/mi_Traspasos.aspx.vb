@@ -168,6 +168,7 @@ Partial Public Class mi_Traspasos
     Private Sub Recupera()
         txtIDUbicacionDestino.Text = Nothing
         DGDatos.SelectedIndex = -1
+        If txtIDBodega.Text = Nothing Then Exit Sub
 
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
 
