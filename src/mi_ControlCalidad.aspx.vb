@@ -222,6 +222,7 @@ Partial Class mi_ControlCalidad
         txtIDMotivoControlCalidad.Text = Nothing
         txtNombreMotivoControlCalidad.Text = Nothing
         txtObservacion.Text = Nothing
+        If txtIDBodega.Text = Nothing Then Exit Sub
 
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
 
