@@ -144,6 +144,7 @@ Public Class mi_TraspasoAutomaticoProducto
         ' the grid reloads.
         txtIDUbicacionDestino.Text = Nothing
         DGDatos.SelectedIndex = -1
+        If txtIDBodega.Text = Nothing Then Exit Sub
         txtNombreBodega.Text = Bodega_Class.readIndex(txtIDBodega.Text)
         If Not txtIDProducto.Text.Trim = Nothing Then
             txtNombreProducto.Text = Producto_Class.readIndex(txtIDCompania.Text, txtIDProducto.Text.Trim)
