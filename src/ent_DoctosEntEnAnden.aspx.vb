@@ -760,7 +760,6 @@ Public Class ent_DoctosEntEnAnden
                 ' runs only when at least one document was linked and no association failed.
                 If _ChecknoComienzaDescarga = "NO" Then
                     If _Ok Then
-                        _ChecknoComienzaDescarga = "NO"
                         _FinTransaccion = "SI"
                         If Not AsociaDocumento(_DocumentoAsociado, _IDRecepcionTransporte, _ChecknoComienzaDescarga, _FinTransaccion, _TransaccionDB) Then _Ok = False
 
