@@ -695,14 +695,12 @@ Public Class doc_SalidaPalletXDestino
         Dim Ok As Boolean = False
         Dim Identificador As String = Nothing
 
+        Ok = True
         If _AsignaExistencias = "SI" Then
-            Ok = True
             For Each Identificador In _IDDocumentoSalida
                 Ok = AsignaExistencias(Identificador, _InicioTransaccion, _FinTransaccion, _TransaccionDB)
                 If Not Ok Then Exit For
             Next
-        Else
-            Ok = True
         End If
 
         If Ok AndAlso _ArmadoEmbaque = "SI" Then
