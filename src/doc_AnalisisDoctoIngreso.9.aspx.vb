@@ -158,11 +158,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(11).Text <> "&nbsp;" Then
             ' Cell 14 is cell 11 minus cell 13, each rounded first; with 80 and 20 it holds 60.
             ' Cell 14 is always written here before it is added to its total below.
-            If e.Item.Cells(13).Text <> "&nbsp;" Then
-                e.Item.Cells(14).Text = Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES) - Math.Round(CDbl(e.Item.Cells(13).Text), nDECIMALES)
-            Else
-                e.Item.Cells(14).Text = Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES)
-            End If
+            e.Item.Cells(14).Text = Math.Round(CDbl(e.Item.Cells(11).Text), nDECIMALES) - If(e.Item.Cells(13).Text <> "&nbsp;", Math.Round(CDbl(e.Item.Cells(13).Text), nDECIMALES), 0.0)
         Else
             e.Item.Cells(14).Text = CStr(0)
         End If
