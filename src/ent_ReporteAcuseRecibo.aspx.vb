@@ -402,10 +402,10 @@ Public Class ent_ReporteAcuseRecibo
             ' An empty detail list shows an error and returns False.
             If dtDocumentoIngreso.Rows.Count > 0 Then
                 For Each rowDocumentoIngreso In dtDocumentoIngreso.Rows
+                    intIDDetalleIngreso = CInt(dtDocumentoIngreso.Rows(nRow).Item("IDDetalleIngreso"))
                     ' A null received or customs quantity counts as 0. IIf evaluates both
                     ' arguments, which is harmless here because Item returns DBNull rather than
                     ' throwing.
-                    intIDDetalleIngreso = CInt(dtDocumentoIngreso.Rows(nRow).Item("IDDetalleIngreso"))
                     dblQty = IIf(dtDocumentoIngreso.Rows(nRow).IsNull("CantidadRecibida"), 0, dtDocumentoIngreso.Rows(nRow).Item("CantidadRecibida"))
                     ' A line is set to partial (2) only when customs is below received. For
                     ' example, received 10 with customs 8 changes it; received 10 with customs 10
