@@ -95,8 +95,8 @@ Partial Public Class ent_ReporteCargoRuta
     End Sub
 
     ''' <summary>
-    ''' Finds the route and comparative value for the destination in txtIDDestino. The value is only
-    ''' returned when it is positive.
+    ''' Finds the route and comparative value for the destination in txtIDDestino. The first positive
+    ''' value is returned; when the last one read is 0, 1 is returned instead.
     ''' </summary>
     Private Sub RutaDestino(ByRef iRuta As Integer, ByRef dValorComparativo As Double)
 
