@@ -300,11 +300,7 @@ Public Class ifz_ExportacionArchivoXML
 
             End If
 
-            sCampos = _DS.Tables(0).Rows(0)("Tabla").ToString
-
-            sCampos = sCampos.Replace(" m", "")
-
-            sQuery = "UPDATE " & sCampos & " SET IDEstadoInterfaz=2 WHERE " & _DS.Tables(0).Rows(0)("campoLlave") & " = '" & Replace(iddoc, "'", "''") & "'"
+            sQuery = "UPDATE " & _DS.Tables(0).Rows(0)("Tabla").ToString.Replace(" m", "") & " SET IDEstadoInterfaz=2 WHERE " & _DS.Tables(0).Rows(0)("campoLlave") & " = '" & Replace(iddoc, "'", "''") & "'"
 
             sQuery = _Class2.EjecutaQuery(sQuery)
 
