@@ -217,18 +217,6 @@ Public Class mi_ModificaConjunto
             _Conjunto.Modifica()
             If Not _Conjunto.Err Then _TransConjunto.Agrega()
 
-            ' Two more log entries record the container change, reusing the same copied record.
-            ' Type 69 is written with the old container type and type 70 with the new one. Both
-            ' come after the type 65 entry for the edit itself.
-            If Not _Conjunto.Err And txtIDTipoContenedor.Text <> Nothing And _IDTipoContenedorViejo <> _Conjunto.IDTipoContenedor Then
-                _TransConjunto.IDTipoContenedor = CInt(_IDTipoContenedorViejo)
-                _TransConjunto.IDTipoTransaccion = 69
-                _TransConjunto.Agrega()
-                _TransConjunto.IDTipoContenedor = _Conjunto.IDTipoContenedor
-                _TransConjunto.IDTipoTransaccion = 70
-                _TransConjunto.Agrega()
-            End If
-
             EdicionChk = _Conjunto.Err
 
             If Not _Conjunto.Err Then
@@ -236,6 +224,15 @@ Public Class mi_ModificaConjunto
                 ' Stock is moved and the document is sent only when Modifica succeeded, so a
                 ' failed pallet update leaves inventory and the other system untouched.
                 If txtIDTipoContenedor.Text <> Nothing And _IDTipoContenedorViejo <> _Conjunto.IDTipoContenedor Then
+                    ' Two more log entries record the container change, reusing the same copied record.
+                    ' Type 69 is written with the old container type and type 70 with the new one. Both
+                    ' come after the type 65 entry for the edit itself.
+                    _TransConjunto.IDTipoContenedor = CInt(_IDTipoContenedorViejo)
+                    _TransConjunto.IDTipoTransaccion = 69
+                    _TransConjunto.Agrega()
+                    _TransConjunto.IDTipoContenedor = _Conjunto.IDTipoContenedor
+                    _TransConjunto.IDTipoTransaccion = 70
+                    _TransConjunto.Agrega()
                     _ModificaInventarioBodega(_Conjunto, _IDTipoContenedorViejo)
                     If Not _Err And _IDDocumentoMovimientoInterno <> Nothing Then
                         Interfaz(_IDDocumentoMovimientoInterno)
