@@ -131,6 +131,12 @@ Public Class prod_ProductoSinMovimiento
         Return bndRet
     End Function
     Private Sub refreshGrid()
+        ' Without valid dates and a warehouse the grid is emptied instead of queried.
+        If Not _VerificaFecha() OrElse txtIDBodega.Text = Nothing Then
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+            Exit Sub
+        End If
         Dim cConjunto As New Conjunto_Class, dsTemp As DataSet
         cConjunto.IDBodega = txtIDBodega.Text
         cConjunto.IDCompania = Session("Cia")
@@ -239,23 +245,13 @@ Public Class prod_ProductoSinMovimiento
         Else
             DGDatos.AllowPaging = True
         End If
-        If _VerificaFecha() AndAlso txtIDBodega.Text <> Nothing Then
-            refreshGrid()
-        Else
-            DGDatos.DataSource = Nothing
-            DGDatos.DataBind()
-        End If
+        refreshGrid()
     End Sub
     Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
         ' The DataSource is not kept between postbacks, so the new page index only takes effect
         ' after the query runs again.
         DGDatos.CurrentPageIndex = e.NewPageIndex
-        If _VerificaFecha() AndAlso txtIDBodega.Text <> Nothing Then
-            refreshGrid()
-        Else
-            DGDatos.DataSource = Nothing
-            DGDatos.DataBind()
-        End If
+        refreshGrid()
     End Sub
     Private Sub rblTipoReporte_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rblTipoReporte.SelectedIndexChanged
         ' Changing the layout clears the grid so rows from the other query are not shown under the
