@@ -165,14 +165,11 @@ Partial Public Class ra_ControlCalidad
                 Me.txtConjunto.Text = Nothing
                 _VariablesRF.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaConjunto")
                 Me.lblMensaje.Text = "Control de calidad completado con exito con el (los) documento(s): " & _MensajeGlobal
-                ActivaForma("frmMuestraMensaje")
-            Else
-                ActivaForma("frmMuestraMensaje")
             End If
         Else
             Me.lblMensaje.Text = "Control de calidad NO completado con exito"
-            ActivaForma("frmMuestraMensaje")
         End If
+        ActivaForma("frmMuestraMensaje")
 
 
         ' Destruye Objeto:
