@@ -174,7 +174,6 @@ Public Class ra_ArrastreManualPS
         VariablesRF = New VariablesRF_Class
 
         _IDConjunto = Trim(VariablesRF.ObtieneValor(Me.User.Identity.Name, "IDConjunto"))
-        _IDConjunto = IIf(_IDConjunto = Nothing, "", _IDConjunto)
         _ConfirmaUbica.RechazaConjuntoParaConfirmaUbica(_IDConjunto.Split(",")(0), Me.User.Identity.Name)
         If Not _ConfirmaUbica.Err Then
             lblerror.Text = Nothing
