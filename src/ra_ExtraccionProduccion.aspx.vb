@@ -767,14 +767,12 @@ Public Class ra_ExtraccionProduccion
                     End If
                     cantidadrestante = cantidadrestante - cantidadpiezas
                 End While
-                If HuboError Then
-                    _ActivaForma("frmMuestraMensaje")
-                Else
+                If Not HuboError Then
                     lblMensaje.Text = "Impresión completada con exito"
                     txtLote.Text = Nothing
                     VariablesNegocioSesion.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaLote")
-                    _ActivaForma("frmMuestraMensaje")
                 End If
+                _ActivaForma("frmMuestraMensaje")
             End If
         End If
         conjuntonegocios = Nothing
