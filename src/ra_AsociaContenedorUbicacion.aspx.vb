@@ -151,9 +151,7 @@ Public Class ra_AsociaContenedorUbicacion
         If obj.Err = False Then
             _AsociaConjunto = True
         Else
-            Dim cad As String
-            cad = obj.ErrorStr
-            strError = cad
+            strError = obj.ErrorStr
         End If
 
         obj = Nothing
