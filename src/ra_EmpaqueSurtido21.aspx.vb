@@ -461,13 +461,11 @@ Partial Public Class ra_EmpaqueSurtido21
 
 
                     Next
-                    myConsultas.Dispose()
-                    myConsultas = Nothing
                 Else
-                    myConsultas.Dispose()
-                    myConsultas = Nothing
                     ErrorStr = "La etiqueta de empaque esta vacia"
                 End If
+                myConsultas.Dispose()
+                myConsultas = Nothing
 
                 myRegistroSurtido = Nothing
                 myDetalleEmbarque = Nothing
