@@ -441,20 +441,14 @@ Partial Public Class ra_EmpaqueSurtido21
                         myRegistroSurtido.EtiquetaMaestra = myVariables.ObtieneValor(Me.User.Identity.Name, "EtiquetaEmpaque")
                         myRegistroSurtido.IDCompania = CType(Me.Session("Cia"), Long)
                         myRegistroSurtido.IDBodega = CType(dr("IDBodega").ToString, Long)
-                        If Not myRegistroSurtido.Err Then
-                            myRegistroSurtido.IDEstadoRegistroSurtido = CType(myVariables.ObtieneValor(Me.User.Identity.Name, "IDEstadoRegistroSurtido"), Integer)
-                            ' The status is changed by package label, so every row in the package
-                            ' moves to the new status at once.
-                            myRegistroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
-
-                            If myRegistroSurtido.Err Then
-                                ErrorStr = myRegistroSurtido.ErrorStr
-                            Else
-                                Call InsertaEtiquetaMaestraCarga(myVariables.ObtieneValor(Me.User.Identity.Name, "EtiquetaEmpaque"))
-                            End If
-
-                        Else
+                        myRegistroSurtido.IDEstadoRegistroSurtido = CType(myVariables.ObtieneValor(Me.User.Identity.Name, "IDEstadoRegistroSurtido"), Integer)
+                        ' The status is changed by package label, so every row in the package
+                        ' moves to the new status at once.
+                        myRegistroSurtido.Modifica(RegistroSurtido_Class.TipoModificacion.EstadoRegistroSurtidoXEtiqueta)
+                        If myRegistroSurtido.Err Then
                             ErrorStr = myRegistroSurtido.ErrorStr
+                        Else
+                            Call InsertaEtiquetaMaestraCarga(myVariables.ObtieneValor(Me.User.Identity.Name, "EtiquetaEmpaque"))
                         End If
 
                         Exit For
