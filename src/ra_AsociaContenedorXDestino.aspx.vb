@@ -616,7 +616,7 @@ Public Class ra_AsociaContenedorXDestino
         End If
 
 
-        If Not Error_Traspaso And (ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0) Then
+        If ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then
             MensajeError = "No hay inventario suficiente en la ubicacion origen para la cantidad solicitada"
             Error_Traspaso = True
         End If
