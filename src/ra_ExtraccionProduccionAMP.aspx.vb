@@ -1127,7 +1127,6 @@ Partial Class ra_ExtraccionProduccionAMP
             ' The first failed label stops the loop. The file is generated only if every label
             ' before it succeeded.
             If Not (Exito) Then
-                _ActivaForma("frmMuestraMensaje")
                 Exit For
             End If
         Next
@@ -1140,15 +1139,13 @@ Partial Class ra_ExtraccionProduccionAMP
                     lblMensaje.Text = "Impresión completada con exito"
                     ' After a successful print, the flow starts over at the container type.
                     Escribe.Escribe(User.Identity.Name, "FormaActual", "frmSolicitaTipoContenedor")
-                    _ActivaForma("frmMuestraMensaje")
-                Else
-                    _ActivaForma("frmMuestraMensaje")
                 End If
             End If
         Else
             lblMensaje.Text = "Seleccionar al menos un contenedor"
-            _ActivaForma("frmMuestraMensaje")
         End If
+        ' Every outcome, success or failure, ends on the message form.
+        _ActivaForma("frmMuestraMensaje")
 
         Escribe = Nothing
 
