@@ -745,7 +745,7 @@ Public Class ra_ingreso
         Dim _olDetalleIngreso As ObjectList
 
         _olDetalleIngreso = PanelDetalleIngreso.Content.FindControl("olDetalleIngreso")
-        If _olDetalleIngreso.Commands.IndexOf("Seleccionar") < 0 Then
+        If _olDetalleIngreso.Commands.IndexOf(cmdSelDetalleIngreso.Name) < 0 Then
             _olDetalleIngreso.Commands.Add(cmdSelDetalleIngreso)
         End If
 
