@@ -1038,9 +1038,9 @@ Public Class ra_IngresoDoctoIngreso
     ''' name.
     ''' </summary>
     Public Sub addCommand(ByVal sender As Object, ByVal e As ObjectListShowCommandsEventArgs)
-        If CType(PanelDetalleIngreso.Content.FindControl("olDetalleIngreso"), ObjectList).Commands.IndexOf(cmdSelDetalleIngreso.Name) < 0 Then
-            CType(PanelDetalleIngreso.Content.FindControl("olDetalleIngreso"), ObjectList).Commands.Add(cmdSelDetalleIngreso)
-        End If
+        With CType(PanelDetalleIngreso.Content.FindControl("olDetalleIngreso"), ObjectList).Commands
+            If .IndexOf(cmdSelDetalleIngreso.Name) < 0 Then .Add(cmdSelDetalleIngreso)
+        End With
     End Sub
     ''' <summary>
     ''' Item indexes follow the field order of olDetalleIngreso: 1 is the product, 3 the line and 4
