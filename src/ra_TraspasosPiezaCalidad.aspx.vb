@@ -477,8 +477,6 @@ Partial Class ra_TraspasosPiezaCalidad
 
         IDDocumentoMovimientoInterno = ClasControlCalidad.IDDocumentoMovimientoInterno
 
-        Calidad = False
-
         If IDDocumentoMovimientoInterno <> vbNullString Then
             Interfaz(ClasControlCalidad.IDDocumentoMovimientoInterno)
         End If
