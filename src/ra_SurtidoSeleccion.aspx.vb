@@ -2184,8 +2184,8 @@ Public Class ra_SurtidoSeleccion
     End Sub
 
     ''' <summary>
-    ''' Leaving from destination selection goes to the main menu, which clears all of this user's
-    ''' variables.
+    ''' Leaving from destination selection releases the reserved equipment and goes to the main
+    ''' menu, which clears all of this user's variables.
     ''' </summary>
     Public Sub cmdSalir_Click(sender As Object, e As EventArgs)
         If _ValidaForma("frmSeleccionDestino") Then
