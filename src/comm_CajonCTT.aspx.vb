@@ -240,20 +240,15 @@ Partial Public Class comm_CajonCTT
             Me.ddlAreaCajon.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlAreaCajon, CStr(CLng(Page.Request.QueryString.Get("IDAreaCajon"))))
         End If
 
-        ' Aisles and sides are loaded only when the level above has a selection. This avoids CInt
-        ' on an empty value.
-        If Me.ddlAreaCajon.SelectedValue <> Nothing Then
-            LlenaComboPasilloCajon()
-        End If
+        ' Each filler leaves its list empty when the level above has no selection.
+        LlenaComboPasilloCajon()
 
         If Page.Request.QueryString.Get("IDPasilloCajon") <> Nothing Then
             ' The aisle id is text, so it is only trimmed instead of converted to a number.
             Me.ddlPasilloCajon.SelectedIndex = Common_Class.BuscaEnCombo(Me.ddlPasilloCajon, Trim(Page.Request.QueryString.Get("IDPasilloCajon")))
         End If
 
-        If Me.ddlPasilloCajon.SelectedValue <> Nothing Then
-            LlenaComboLadoCajon()
-        End If
+        LlenaComboLadoCajon()
 
 
         'posiciona el combo
