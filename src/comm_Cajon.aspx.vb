@@ -224,8 +224,8 @@ Public Class comm_Cajon
         ' Order matters: each list is loaded from the selection of the list above it.
         Me.LlenaComboBodega()
         Me.LlenaComboAreaCajon()
-        If Me.ddlAreaCajon.SelectedValue <> vbNullString Then Me.LlenaComboPasilloCajon()
-        If Me.ddlPasilloCajon.SelectedValue <> vbNullString Then Me.LlenaComboLadoCajon()
+        Me.LlenaComboPasilloCajon()
+        Me.LlenaComboLadoCajon()
 
         If Me.Request.QueryString.Get("IDBodega") <> vbNullString Then BuscaEnCombo(Me.ddlBodega, CStr(CType(Me.Request.QueryString.Get("IDBodega"), Long)))
 
