@@ -27,9 +27,6 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(3).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
             '---------------------- Pallets Totales ---------------------
             Conjunto.IDOrigen = e.Item.Cells(3).Text
-            ' As in CuentaConjuntos8, a blank txtIDCompania leaves the company filter unset;
-            ' non-blank text must hold a whole number here.
-            If Not txtIDCompania.Text = Nothing Then Conjunto.IDCompania = CLng(txtIDCompania.Text)
             Conjunto.IDProducto = e.Item.Cells(7).Text
             ' Each count reuses the filters already set on Conjunto, so the IDs must be set before
             ' the first call. Err is checked after every call. The first failure shows its
@@ -89,7 +86,6 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(5).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
             '---------------------- Pallets Totales ---------------------
             Conjunto.IDDestino = e.Item.Cells(5).Text
-            If Not txtIDCompania.Text = Nothing Then Conjunto.IDCompania = CLng(txtIDCompania.Text)
             Conjunto.IDProducto = e.Item.Cells(7).Text
             nPallets = Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoDestinoProducto, Conjunto_Class.TipoCuenta.CuentaPallet)
             If Not Conjunto.Err Then
