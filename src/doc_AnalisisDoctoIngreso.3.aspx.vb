@@ -306,9 +306,7 @@ Partial Class doc_AnalisisDoctoIngreso
     '=======================================  Agrupado  Producto  =================================
     '==============================================================================================
     Private Function AgrupadoProducto6(ByVal HistTransConjunto As HistTransConjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
-        ' Keyed on the product in cell 7. The company is read again from txtIDCompania with the
-        ' same empty check that CuentaConjuntos6 uses. CLng throws on non-numeric text in that
-        ' box.
+        ' Keyed on the product in cell 7. The company filter is already set by CuentaConjuntos6.
         Dim rCantidad As Double
         Dim Errr As Boolean = True '' Verdadero
 
@@ -316,7 +314,6 @@ Partial Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(7).Text <> "&nbsp;" Then
 
             'Recupera Datos
-            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
             ' Cell 7 holds the product key for the three groupings that involve product.
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
@@ -361,9 +358,6 @@ Partial Class doc_AnalisisDoctoIngreso
 
             'Recupera Datos
             HistTransConjunto.IDOrigen = e.Item.Cells(3).Text
-            ' Same rule as the product grouping: a non-numeric company box makes CLng
-            ' throw.
-            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
             ' Origin comes from cell 3 and product from cell 7. Both must be present.
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
@@ -408,9 +402,6 @@ Partial Class doc_AnalisisDoctoIngreso
 
             'Recupera Datos
             HistTransConjunto.IDDestino = e.Item.Cells(5).Text
-            ' Same rule as the product grouping: a non-numeric company box makes CLng
-            ' throw.
-            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text) 'Se pone para que sea manejada la compañia
             ' Destination comes from cell 5 and product from cell 7. Both must be present.
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
