@@ -389,8 +389,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
     End Function
 
     ''' <summary>
-    ''' Same flow keyed by the product id in cell 7. The company id is set again here from
-    ''' txtIDCompania only when that box has text, so CLng throws if it is not numeric.
+    ''' Same flow keyed by the product id in cell 7.
     ''' </summary>
     Private Function AgrupadoProducto5(ByVal HistTransConjunto As HistTransConjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
         Dim ExitProc As Boolean = True
@@ -403,7 +402,6 @@ Partial Public Class doc_AnalisisDoctoIngreso
 
         If e.Item.Cells(7).Text <> "&nbsp;" Then
 
-            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
             lCuentaPalletDevWMS = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
@@ -460,8 +458,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
     End Function
 
     ''' <summary>
-    ''' Same flow keyed by the origin in cell 3 and the product in cell 7, with the company id read
-    ''' again from txtIDCompania.
+    ''' Same flow keyed by the origin in cell 3 and the product in cell 7.
     ''' </summary>
     Private Function AgrupadoOrigenProducto5(ByVal HistTransConjunto As HistTransConjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
         Dim ExitProc As Boolean = True
@@ -475,7 +472,6 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(3).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
 
             HistTransConjunto.IDOrigen = e.Item.Cells(3).Text
-            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
             lCuentaPalletDevWMS = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoOrigenProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
@@ -532,8 +528,7 @@ Partial Public Class doc_AnalisisDoctoIngreso
     End Function
 
     ''' <summary>
-    ''' Same flow keyed by the destination in cell 5 and the product in cell 7, with the company id
-    ''' read again from txtIDCompania.
+    ''' Same flow keyed by the destination in cell 5 and the product in cell 7.
     ''' </summary>
     Private Function AgrupadoDestinoProducto5(ByVal HistTransConjunto As HistTransConjunto_Class, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) As Boolean
         Dim ExitProc As Boolean = True
@@ -547,7 +542,6 @@ Partial Public Class doc_AnalisisDoctoIngreso
         If e.Item.Cells(5).Text <> "&nbsp;" And e.Item.Cells(7).Text <> "&nbsp;" Then
 
             HistTransConjunto.IDDestino = e.Item.Cells(5).Text
-            If txtIDCompania.Text <> Nothing Then HistTransConjunto.IDCompania = CLng(txtIDCompania.Text)
             HistTransConjunto.IDProducto = e.Item.Cells(7).Text
 
             lCuentaPalletDevWMS = HistTransConjunto.CuentaPorCondicion(HistTransConjunto_Class.OpcionCuenta.CuentaConjuntosAgrupadoDestinoProducto, HistTransConjunto_Class.TipoCuenta.CuentaPallet)
