@@ -805,4 +805,21 @@ Public Class Common_Class
     End Sub
 
 
+    ''' <summary>
+    ''' Returns the url only when it is a relative path on this site, otherwise an empty string, so
+    ''' the return link then holds just the query string. Any control or whitespace character, a
+    ''' leading "//", "/\" or "\", or a colon before the first "/", "?" or "#" rejects it.
+    ''' </summary>
+    Public Shared Function UrlRetornoLocal(ByVal url As String) As String
+        If String.IsNullOrEmpty(url) Then Return String.Empty
+        For Each c As Char In url
+            If Char.IsControl(c) OrElse Char.IsWhiteSpace(c) Then Return String.Empty
+        Next
+        If url.StartsWith("//") OrElse url.StartsWith("/\") OrElse url.StartsWith("\") Then Return String.Empty
+        Dim fin As Integer = url.IndexOfAny(New Char() {"/"c, "?"c, "#"c})
+        Dim dosPuntos As Integer = url.IndexOf(":"c)
+        If dosPuntos >= 0 AndAlso (fin < 0 OrElse dosPuntos < fin) Then Return String.Empty
+        Return url
+    End Function
+
 End Class

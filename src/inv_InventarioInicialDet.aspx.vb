@@ -119,24 +119,8 @@ Public Class inv_InventarioInicialDet
         txtTotalUbicaciones.Text = Me.Page.Request.QueryString.Get("TotalUbicaciones")
         ' IDTipoIngreso and TotalUbicaciones must be integer text, because CInt throws on an empty
         ' or missing value. The round trip normalizes them, so " 07" is sent as "7".
-        txtUrl.Text = UrlRetornoLocal(Me.Page.Request.QueryString.Get("Url")) + "?IDBodega=" + txtIDBodega.Text + "&IDTipoIngreso=" + CStr(CInt(txtIDTipoIngreso.Text)) + "&IDOrigen=" + txtIDOrigen.Text.Trim + "&TotalUbicaciones=" + CStr(CInt(txtTotalUbicaciones.Text))
+        txtUrl.Text = Common_Class.UrlRetornoLocal(Me.Page.Request.QueryString.Get("Url")) + "?IDBodega=" + txtIDBodega.Text + "&IDTipoIngreso=" + CStr(CInt(txtIDTipoIngreso.Text)) + "&IDOrigen=" + txtIDOrigen.Text.Trim + "&TotalUbicaciones=" + CStr(CInt(txtTotalUbicaciones.Text))
     End Sub
-    ''' <summary>
-    ''' Returns the url only when it is a relative path on this site, otherwise an empty string, so
-    ''' the return link then holds just the query string. Any control or whitespace character, a
-    ''' leading "//", "/\" or "\", or a colon before the first "/", "?" or "#" rejects it.
-    ''' </summary>
-    Private Function UrlRetornoLocal(ByVal url As String) As String
-        If String.IsNullOrEmpty(url) Then Return String.Empty
-        For Each c As Char In url
-            If Char.IsControl(c) OrElse Char.IsWhiteSpace(c) Then Return String.Empty
-        Next
-        If url.StartsWith("//") OrElse url.StartsWith("/\") OrElse url.StartsWith("\") Then Return String.Empty
-        Dim fin As Integer = url.IndexOfAny(New Char() {"/"c, "?"c, "#"c})
-        Dim dosPuntos As Integer = url.IndexOf(":"c)
-        If dosPuntos >= 0 AndAlso (fin < 0 OrElse dosPuntos < fin) Then Return String.Empty
-        Return url
-    End Function
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Runs only on the first request. On postback the controls keep their posted values and
         ' nothing is reloaded.

@@ -212,25 +212,10 @@ Public Class mi_ConjuntoDet
         ' The return link is built from the query string values before the record load overwrites
         ' these boxes, so it carries the caller's filters, not the record's. If no relative Url
         ' parameter within this site is given, the link holds only the query part.
-        txtUrl.Text = UrlRetornoLocal(Page.Request.QueryString.Get("Url")) + "?IDBodega=" + Server.UrlEncode(txtIDBodega.Text) + "&IDConjuntoFiltro=" + Server.UrlEncode(txtIDConjuntoFiltro.Text.Trim) + "&DocumentoIngreso=" + _
+        txtUrl.Text = Common_Class.UrlRetornoLocal(Page.Request.QueryString.Get("Url")) + "?IDBodega=" + Server.UrlEncode(txtIDBodega.Text) + "&IDConjuntoFiltro=" + Server.UrlEncode(txtIDConjuntoFiltro.Text.Trim) + "&DocumentoIngreso=" + _
                       Server.UrlEncode(txtIDDocumentoIngreso.Text) + "&IDProducto=" + Server.UrlEncode(txtIDProducto.Text.Trim) + "&IDUbicacion=" + Server.UrlEncode(txtIDUbicacion.Text.Trim) + "&LoteInterno=" + Server.UrlEncode(txtLoteInterno.Text.Trim) + "&IDEstadoCalidad=" + Server.UrlEncode(txtIDEstadoCalidad.Text.Trim)
 
     End Sub
-    ''' <summary>
-    ''' Returns the Url parameter only when it is a relative path within this site; otherwise "".
-    ''' </summary>
-    Private Function UrlRetornoLocal(ByVal url As String) As String
-        If url Is Nothing Then Return ""
-        Dim valor As String = url.Trim()
-        For Each c As Char In valor
-            If Char.IsControl(c) Then Return ""
-        Next
-        Dim ruta As String = valor.Replace("\", "/")
-        Dim fin As Integer = ruta.IndexOfAny(New Char() {"?"c, "#"c})
-        If fin >= 0 Then ruta = ruta.Substring(0, fin)
-        If ruta.StartsWith("//") OrElse ruta.IndexOf(":"c) >= 0 Then Return ""
-        Return valor
-    End Function
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Introducir aquí el código de usuario para inicializar la página
 
