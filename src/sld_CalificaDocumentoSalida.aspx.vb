@@ -60,9 +60,14 @@ Partial Public Class sld_CalificaDocumentoSalida
                 Call RecorreGrid()
             Catch ex As Exception
                 ' A bind can fail when the page index is past the new page count; binding again
-                ' from page 0 skips RecorreGrid, so the priority boxes stay blank.
+                ' from page 0 and then filling the priority boxes.
                 DGDatos.CurrentPageIndex = 0
                 DGDatos.DataBind()
+                Try
+                    Call RecorreGrid()
+                Catch exGrid As Exception
+                    Call Common_Class.DisplayError(Me, exGrid.Message, False)
+                End Try
             End Try
         End If
         ObjDocumento = Nothing
@@ -98,14 +103,16 @@ Partial Public Class sld_CalificaDocumentoSalida
                 If ObjDocumento.Err Then
                     Call Common_Class.DisplayError(Me, ObjDocumento.ErrorStr, False)
                     ' Rows before the failing one are already saved, and the grid still reloads
-                    ' below.
+                    ' below when the warehouse is numeric.
                     Exit For
                 End If
                 ObjDocumento = Nothing
             End If
 
         Next
-        Call refreshGrid()
+        If IsNumeric(txtBodegaID.Text) Then
+            Call refreshGrid()
+        End If
     End Sub
 
     Private Sub RecorreGrid()

@@ -206,13 +206,15 @@ Public Class SalidasCargaColaTests
             End Sub)
     End Sub
 
-    ' SAL-18: a priority that is not a number leaves the document as it was; a document already in a
-    ' shipment is not offered.
+    ' SAL-18: accepting before a warehouse is given does nothing; a priority that is not a number
+    ' leaves the document as it was; a document already in a shipment is not offered.
     <Fact>
     Public Sub CalificaIgnoraPrioridadNoNumericaYDocumentosEmbarcados()
         If EnOtroDominio() Then Return
         Corre(PorEmbarcar(),
             Sub(N, DB)
+                N.DesdeMenu(Menu, "Calificación de documentos de salida").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
                 Documentos(N)
                 N.Llena(DelGrid(N, "txtPrioridad")(0), "A").Clic(N.Nombre("cmdAceptar"))
                 Assert.Equal("", N.ErrorServidor)
