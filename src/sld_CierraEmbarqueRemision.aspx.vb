@@ -102,18 +102,21 @@ Partial Public Class sld_CierraEmbarqueRemision
             Common_Class.DisplayError(Me, ex.Message, False)
         Finally
             If TransaccionDB.Err Then
-                _Rollback(TransaccionDB)
                 Common_Class.DisplayError(Me, TransaccionDB.ErrorStr, False)
             End If
         End Try
     End Sub
+    Private _ErrorProcesa As Boolean
     Sub _Procesa(ByRef TransaccionDB As Object)
+        _ErrorProcesa = False
         Try
             TransaccionDB.commit
         Catch ex As System.Exception
+            _ErrorProcesa = True
             Common_Class.DisplayError(Me, ex.Message, False)
         Finally
             If TransaccionDB.Err Then
+                _ErrorProcesa = True
                 _Rollback(TransaccionDB)
                 Common_Class.DisplayError(Me, TransaccionDB.ErrorStr, False)
             End If
@@ -145,7 +148,9 @@ Partial Public Class sld_CierraEmbarqueRemision
                 Common_Class.DisplayError(Me, _DetalleSurtido.ErrorStr, False)
             Else
                 _Procesa(TransaccionDB)
-                Common_Class.DisplayMsg(Me, "Cancela Surtido", "Se cancelo el surtido del embarque con exito", False)
+                If Not _ErrorProcesa Then
+                    Common_Class.DisplayMsg(Me, "Cancela Surtido", "Se cancelo el surtido del embarque con exito", False)
+                End If
             End If
         End If
         TransaccionDB = Nothing
