@@ -100,8 +100,6 @@ Public Class sld_CierreEmbarques
         End If
         txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
         refreshGrid()
-
-        txtBodegaID.Text = CStr(1)
     End Sub
 
     Private Sub ValidaPermisos()

@@ -207,6 +207,16 @@ Public Class SalidasSurtidoTests
             End Sub, Manual)
     End Sub
 
+    ' SAL-08: la lista de embarques por cerrar abierta para la bodega 2 (como la abre Regresar de la
+    ' página de cierre) se queda en la bodega 2.
+    <Fact>
+    Public Sub PorCerrarConservaLaBodega()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = Navegador.Firmado().Abre("/LORSANIX/Salidas/sld_CierreEmbarques.aspx?BodegaID=2")
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Equal("2", N.Valor("txtBodegaID"))
+    End Sub
+
     ' La lista de embarques de remisión por cerrar (menú de Manejo físico) de la bodega 1, el embarque
     ' T5EMB y el andén Anden.
     Private Shared Function Remisiones(ByVal N As Navegador, ByVal Anden As String) As Navegador
