@@ -80,6 +80,9 @@ Public Class sld_CierreSurtido
                     Exit For
                 End If
             Next
+            If i.Err Then
+                Common_Class.DisplayError(Me, i.ErrorStr, False)
+            End If
         End If
         i = Nothing
     End Sub
@@ -249,16 +252,13 @@ Public Class sld_CierreSurtido
         _UnidadTransporte.IDUnidadTransporte = CLng(Me.txtUnidadIDAnt.Text)
         _UnidadTransporte.SeleccionaProceso()
         If Not _UnidadTransporte.Err Then
-            If _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar Then
+            If _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.Asignado Then
                 _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar
                 _UnidadTransporte.Modifica()
                 If _UnidadTransporte.Err Then
                     _Err = _UnidadTransporte.Err
                     _ErrorStr = _UnidadTransporte.ErrorStr
                 End If
-            Else
-                _Err = True
-                _ErrorStr = "La unidad de transporte " & Me.txtUnidadID.Text & " ya se encuentra asignada por otro usuario"
             End If
         Else
             _Err = _UnidadTransporte.Err
@@ -423,10 +423,10 @@ Public Class sld_CierreSurtido
         If Not _Err Then
             'La notificación se debe de realizar cuando ya se haya terminado de mandar el embarque al sacarlo.
             MandarNotificacion(Me.txtEmbarque.Text.Trim, CLng(Me.txtDetEmbarque.Text), Me.txtBodegaID.Text)
-            Common_Class.DisplayMsg(Me, "Cierre", "Cierre completado con exito", False)
-            Me.cmdCierre.Disabled = True
             'Interfaz
             Me.Interfaz()
+            Common_Class.DisplayMsg(Me, "Cierre", "Cierre completado con exito", False)
+            Me.cmdCierre.Disabled = True
             'Mandamos el actualizar los detalles al TMS de soloembarques
             cc.IDCompania = CLng(Session("Cia"))
             cc.SeleccionaProceso()
@@ -455,6 +455,7 @@ Public Class sld_CierreSurtido
         Dim mySalida As String
         Dim dblTotal As Double = 0
         Dim imageFilePath As String = "AcuseRecibo_"
+        Dim docsEnviados As New List(Of String)
 
         '*** Creamos el acuse
         de.IDEmbarque = _IDEmbarque
@@ -465,7 +466,8 @@ Public Class sld_CierreSurtido
             For iCiclos = 0 To dtMatriz.Rows.Count - 1
                 mySalida = dtMatriz.Rows(iCiclos)("IDDocumentoSalida")
                 dblTotal = 0
-                If mySalida <> Nothing Then
+                If mySalida <> Nothing AndAlso Not docsEnviados.Contains(mySalida) Then
+                    docsEnviados.Add(mySalida)
                     dtMatrizDeta = Nothing
                     d.IDDocumentoSalida = mySalida
                     d.SeleccionaProceso()
@@ -644,7 +646,7 @@ Public Class sld_CierreSurtido
             Me.ObtieneValores()
         End If
         Me.txtNombreTipoEmbarque.Text = EntidadC_Class.readIndex(CInt(Me.txtIDTipoEmbarque.Text), EntidadC_Class.Entidad.TipoEmbarque)
-        Me.txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(Me.Page.Request.QueryString.Get("BodegaID")))
+        Me.txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(Me.txtBodegaID.Text))
         '**** Inicializamos la forma
         Me.InicializaForma()
         Me.LlenaCombos()
@@ -669,16 +671,12 @@ Public Class sld_CierreSurtido
         Dim strNombreConfiguracion As String = ConfigurationSettings.AppSettings.GetValues("InterfazConfig").GetValue(0) 'Se tiene que poner igual al nombre del ComboBox
         Dim _ReturnValue As Boolean = False
 
-        '*** Verificamos el valor del objeto en PC
-        If Me.txtBDHost.Text = Nothing Then
-            Me.txtBDHost.Text = Persistencia_Class._LeerConfiguracion(strNombreConfiguracion, "BDHost")
-            If Not Persistencia_Class.Err Then
-                _ReturnValue = True
-            Else
-                Common_Class.DisplayError(Me, Persistencia_Class.ErrStr, False)
-            End If
-        Else
+        '*** Leemos el valor de la configuración
+        Me.txtBDHost.Text = Persistencia_Class._LeerConfiguracion(strNombreConfiguracion, "BDHost")
+        If Not Persistencia_Class.Err Then
             _ReturnValue = True
+        Else
+            Common_Class.DisplayError(Me, Persistencia_Class.ErrStr, False)
         End If
 
         Return _ReturnValue
@@ -721,6 +719,8 @@ Public Class sld_CierreSurtido
         'Averiguamos si en lo captura hay tipos de salida que no se carga(ajuste)
         myCount = rs.CuentaPorCondicion(RegistroSurtido_Class.OpcionCuenta.CuentaPorEmbarqueDetEmbarque)
         If rs.Err Then
+            _Err = True
+            _ErrorStr = rs.ErrorStr
             Common_Class.DisplayError(Me, rs.ErrorStr, False)
         End If
         If myCount > 0 Then
@@ -774,11 +774,11 @@ Public Class sld_CierreSurtido
                         Common_Class.DisplayError(Me, "SPTerminaRemisionCamion sin exito.", False)
                     End If
                 End If
-            Else
+            ElseIf Not _Err Then
                 Cierre()
             End If
         Else
-            If Subproyecto = "GALVAREL" Then
+            If Subproyecto = "GALVAREL" And Not _Err Then
                 Common_Class.DisplayError(Me, "El embarque no se puede cerrar debido a que no se a concluido el flujo con el Sorter", False)
             End If
         End If
@@ -796,9 +796,15 @@ Public Class sld_CierreSurtido
                 If CInt(ValSorter) = 0 Then
                     ValidaSorter = True
                 End If
+            Else
+                _Err = True
+                _ErrorStr = ValSorter
+                Common_Class.DisplayError(Me, ValSorter, False)
             End If
         Catch ex As Exception
-
+            _Err = True
+            _ErrorStr = ex.Message
+            Common_Class.DisplayError(Me, ex.Message, False)
         End Try
         Return ValidaSorter
     End Function

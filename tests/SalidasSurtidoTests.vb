@@ -166,14 +166,24 @@ Public Class SalidasSurtidoTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
+    ' La unidad de transporte 5500, asignada (estado 2) al embarque surtido.
+    Private Const Unidad As String = "Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre) Values (5500, 1, 'Tipo T5');" &
+        " Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (5500, 'Linea T5');" &
+        " Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre, Placas, Refrigerador)" &
+        " Values (5500, 5500, 2, 5500, 8, 'Unidad T5', 'T5-1', 'NO'); Update DetalleEmbarque Set IDTipoTransporte = 5500, IDUnidadTransporte = 5500 Where IDEmbarque = 'T5EMB'"
+
+    Private Const SinUnidad As String = "Delete From TipoTransporte Where IDTipoTransporte = 5500; Delete From LineaTransporte Where IDLineaTransporte = 5500; Delete From UnidadTransporte Where IDUnidadTransporte = 5500"
+
     ' SAL-08: el embarque surtido aparece por cerrar; su página de cierre abre sus observaciones y
-    ' temperaturas (guardadas en el documento) y lo cierra (estado 7): sale de la lista.
+    ' temperaturas (guardadas en el documento) y, quitada su unidad de transporte, lo cierra (estado 7)
+    ' y libera la unidad (estado 1): sale de la lista.
     <Fact>
     Public Sub CierreDeEmbarqueDesdeElMenu()
         If EnOtroDominio() Then Return
         ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
             Sub(DB)
                 Surte(DB)
+                DB.EjecutaQuery(Unidad)
                 Dim N As Navegador = PorCerrar()
                 N.Sigue("sld_CierreSurtido.aspx?embarqueID=T5EMB&amp;detalleEmbarqueID=1")
                 Assert.Equal("", N.ErrorServidor)
@@ -184,12 +194,14 @@ Public Class SalidasSurtidoTests
                 Assert.Contains("Informacion agregada.", N.Html)
                 Assert.Equal("Caja sellada|4", DB.ObtienePrimerDato("Select Concat(Nota1, '|', Nota3) From DocumentoSalida Where IDDocumentoSalida = 'T5DS'"))
                 N.Abre(Cierre)
-                N.Clic(N.Nombre("cmdCierre"))
+                Assert.Equal("5500", N.Valor("txtUnidadID"))
+                N.Llena(N.Nombre("txtUnidadID"), "").Clic(N.Nombre("cmdCierre"))
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.True(N.Html.Contains("Cierre completado con exito"), Aviso(N))
                 Assert.Equal("7", Estado(DB))
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoUnidadTransporte From UnidadTransporte Where IDUnidadTransporte = 5500"))
                 Assert.DoesNotContain("T5EMB", PorCerrar().Html)
-            End Sub, Manual)
+            End Sub, Manual, SinUnidad)
     End Sub
 
     ' SAL-08: un embarque sin surtir no aparece por cerrar; una temperatura que no es número se rechaza
