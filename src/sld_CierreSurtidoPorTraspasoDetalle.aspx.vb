@@ -410,7 +410,9 @@ Partial Public Class sld_CierreSurtidoPorTraspasoDetalle
 
         Dim oTransaccionDB As Object = TipoTransaccionDB("strConnSQL")
         Dim oConexionDB As Object = TipoConexionDB()
+        Dim bTransaccionAbierta As Boolean = True
 
+        Try
         bRegresa = False
         If Embarque(oConexionDB, oTransaccionDB, _idEmbarque) Then
             lIDDetalleEmbarque = 1
@@ -456,6 +458,7 @@ Partial Public Class sld_CierreSurtidoPorTraspasoDetalle
                                 Else
                                     bRegresa = False
                                     ErrorStr = dDetalleConjuntoTraspaso.ErrorStr
+                                    Exit For
                                 End If
                             Else
                                 bRegresa = False
@@ -469,7 +472,7 @@ Partial Public Class sld_CierreSurtidoPorTraspasoDetalle
                     End If
                 Else
                     ErrorStr = dDetalleConjuntoTraspaso.ErrorStr
-                    bRegresa = True
+                    bRegresa = False
                 End If
                 If Not bRegresa Then Exit For
             Next
@@ -484,21 +487,30 @@ Partial Public Class sld_CierreSurtidoPorTraspasoDetalle
                 _Err = DS.Err
                 _ErrorStr = DS.ErrorStr
 
-                Call Procesa(oTransaccionDB)
-                Interfaz(_idEmbarque, lIDDetalleEmbarque)
+                bTransaccionAbierta = False
+                If Procesa(oTransaccionDB) Then
+                    Interfaz(_idEmbarque, lIDDetalleEmbarque)
+                Else
+                    bRegresa = False
+                End If
 
                 DS = Nothing
             Else
                 Rollback(oTransaccionDB)
-                Common_Class.DisplayError(Me, ErrorStr, False)
+                bRegresa = False
+                ErrorStr = DS.ErrorStr
 
             End If
         Else
             Rollback(oTransaccionDB)
         End If
-
-        oConexionDB.Close()
-        oConexionDB.Dispose()
+        Catch
+            If bTransaccionAbierta Then Rollback(oTransaccionDB)
+            Throw
+        Finally
+            oConexionDB.Close()
+            oConexionDB.Dispose()
+        End Try
 
         dDetalleConjuntoTraspaso = Nothing
         If Not dsSurtidoTraspaso Is Nothing Then
