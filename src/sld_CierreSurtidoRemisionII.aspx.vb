@@ -67,7 +67,6 @@ Public Class sld_CierreSurtidoRemisionII
             DisplayError(Me, ex.Message, False)
         Finally
             If TransaccionDB.Err Then
-                _Rollback(TransaccionDB)
                 DisplayError(Me, TransaccionDB.ErrorStr, False)
             End If
         End Try
@@ -77,9 +76,11 @@ Public Class sld_CierreSurtidoRemisionII
         Try
             TransaccionDB.commit()
         Catch ex As Exception
+            _Err = True
             DisplayError(Me, ex.Message, False)
         Finally
             If TransaccionDB.Err Then
+                _Err = True
                 _Rollback(TransaccionDB)
                 DisplayError(Me, TransaccionDB.ErrorStr, False)
             End If
@@ -121,8 +122,9 @@ Public Class sld_CierreSurtidoRemisionII
 
 
         _Procesa(TransDB)
+        If _Err Then Exit Sub
         DisplayMsg(Me, "Cancela Surtido", "Se cancelo el surtido del embarque con exito", False)
-        ' The button is hidden only after the commit attempt, so a second cancel cannot be sent
+        ' The button is hidden only after a successful commit, so a second cancel cannot be sent
         ' from this page view.
         cmdCancelaSurtido.Visible = False
 
@@ -414,10 +416,25 @@ Public Class sld_CierreSurtidoRemisionII
                                     End If
                                 End If
                             End If
+                        Else
+                            _Err = True
+                            _ErrorStr = "No se eliminaron las tareas del documento " & DetalleSalida.IDDocumentoSalida
                         End If
+                    Else
+                        _Err = True
+                        _ErrorStr = DetalleSalida.ErrorStr
                     End If
+                Else
+                    _Err = True
+                    _ErrorStr = DetalleSalida.ErrorStr
                 End If
+            Else
+                _Err = True
+                _ErrorStr = "No se encontro el documento del embarque " & txtEmbarque.Text.Trim
             End If
+        Else
+            _Err = True
+            _ErrorStr = DetalleSalida.ErrorStr
         End If
 
         ' Every step above runs on one transaction. Procesa commits only when _Err is still False
@@ -433,6 +450,10 @@ Public Class sld_CierreSurtidoRemisionII
 				' This runs after the commit and gets no Comando, so queuing the export is not
 				' part of the closing transaction.
 				Interfaz(DetalleSalida)
+				If _Err Then
+					DisplayError(Me, _ErrorStr, False)
+					Exit Sub
+				End If
 
 			End If
 			cmdCierre.Disabled = True
@@ -617,7 +638,7 @@ Public Class sld_CierreSurtidoRemisionII
 		End If
 
 		txtNombreTipoEmbarque.Text = EntidadC_Class.readIndex(CInt(txtIDTipoEmbarque.Text), LORSANIX.EntidadC_Class.Entidad.TipoEmbarque)
-		txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(Me.Page.Request.QueryString.Get("BodegaID")))
+		txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
 		InicializaForma()
 		refreshGrid()
 		ValidaEmbarque()
