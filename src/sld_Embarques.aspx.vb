@@ -171,7 +171,14 @@ Public Class sld_Embarques
 
         ' Obtiene la la Descripcion de la bodega despues de escribir el ID y darle TAB
         If txtBodegaID.Text <> Nothing Then
-            txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
+            Dim lngBodega As Long
+            Try
+                lngBodega = CLng(txtBodegaID.Text)
+            Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                Common_Class.DisplayError(Me, "La bodega debe ser numerica")
+                Exit Sub
+            End Try
+            txtBodegaDesc.Text = Bodega_Class.readIndex(lngBodega)
             If _CampoOrdena = Nothing Then
                 refreshGrid()
             Else
