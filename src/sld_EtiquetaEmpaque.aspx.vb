@@ -23,7 +23,7 @@ Partial Public Class sld_EtiquetaEmpaque
         Dim GeneraEtiqueta_Class As New GeneraEtiqueta_Class()
 
         Dim lIDBodega As Long = CLng(txtIDBodega.Text)
-        Dim lIDCompania As Long = CLng(txtIDCompania.Text)
+        Dim lIDCompania As Long = CLng(Session("Cia"))
         Dim sUsuario As String = CStr(lblUsuario.Text.Trim())
         Dim lNumeroEtiquetas As Long = CLng(txtNumeroEtiquetas.Text)
 
