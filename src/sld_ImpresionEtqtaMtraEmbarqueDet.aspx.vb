@@ -150,9 +150,9 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
         txtNombreAnden.Text = Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
         txtIDEmbarque.Text = Request.QueryString.Get("IDEmbarque")
         txtIDDetalleEmbarque.Text = Request.QueryString.Get("IDDetalleEmbarque")
-        ' And binds tighter than Or, so the grid loads when any of the first three values is
-        ' present, or when the last two both are.
-        If Not txtIDBodega.Text = Nothing Or Not txtIDAnden.Text = Nothing Or Not txtIDEmbarque.Text = Nothing And Not txtIDDetalleEmbarque.Text = Nothing Then
+        ' The grid loads when any of the first three values is present and IDDetalleEmbarque is
+        ' present too.
+        If (Not txtIDBodega.Text = Nothing Or Not txtIDAnden.Text = Nothing Or Not txtIDEmbarque.Text = Nothing) And Not txtIDDetalleEmbarque.Text = Nothing Then
             refreshGrid()
         End If
     End Sub
@@ -216,9 +216,8 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
         Dim CadenaEtiquetas As String = Nothing
         Dim Extension, Contenido As String
 
-        ' The loop stops at the first unticked row, so only the unbroken run of ticked rows from
-        ' the top is printed. If the first row is unticked, nothing prints and the "select at
-        ' least one" message shows.
+        ' Unticked rows are skipped, so every ticked row is printed. If no row is ticked, nothing
+        ' prints and the "select at least one" message shows.
         For Count = 0 To DGDatos.Items.Count - 1 Step 1
             ' The tick box is read as the second control of the last column. Moving that column or
             ' adding markup before the box breaks this cast.
@@ -230,7 +229,7 @@ Partial Public Class sld_ImpresionEtqtaMtraEmbarqueDet
                     Exit For
                 End If
             Else
-                Exit For
+                Continue For
             End If
         Next
         If Seleccion Then

@@ -337,7 +337,7 @@ Public Class EmpaqueExternosTests
         End Try
     End Sub
     ' SAL-15: the master labels of shipment F7EMB15 at dock 1 of warehouse 9600, ticked on its detail
-    ' page, go to the spool as one truck-load label file.
+    ' page, go to the spool as one truck-load label file; the second label ticked alone prints alone.
     <Fact>
     Public Sub EtiquetasMaestrasDelEmbarque()
         If EnOtroDominio() Then Return
@@ -361,6 +361,9 @@ Public Class EmpaqueExternosTests
             Assert.Equal("", N.ErrorServidor)
             SigueLiga(N, "IDEmbarque=F7EMB15")
             Assert.Equal("", N.ErrorServidor)
+            N.Llena(Text.RegularExpressions.Regex.Matches(N.Html, "name=""([^""]*chkImprime)""")(1).Groups(1).Value, "on").Clic(N.Nombre("cmdImprimirEtiqueta"))
+            Assert.Equal("^FDF7M152" & vbCrLf & "^FBBodega F7" & vbCrLf & vbCrLf, File.ReadAllText(Archivo))
+            File.Delete(Archivo)
             For Each Casilla As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(N.Html, "name=""([^""]*chkImprime)""")
                 N.Llena(Casilla.Groups(1).Value, "on")
             Next
