@@ -95,8 +95,9 @@ Public Class sld_LiberacionEmbarques
         If txtBodegaID.Text <> Nothing Then
             txtBodegaDesc.Text = Bodega_Class.readIndex(txtBodegaID.Text)
             refreshGrid()
+        Else
+            txtBodegaID.Text = 1
         End If
-        txtBodegaID.Text = 1
     End Sub
 
     '------------------------------------------------------------------------------------------------------------------------

@@ -381,7 +381,8 @@ Public Class SalidasTests
     End Sub
 
     ' SAL-03: the releasable shipments of warehouse 1 (T4L01 to T4L11, scheduled) sorted by shipment
-    ' descending keep that order when paged: T4L11 on the first page, T4L01 on the second.
+    ' descending keep that order when paged: T4L11 on the first page, T4L01 on the second. Moved to
+    ' warehouse 5400, that warehouse's list (as linked with its BodegaID) still lists them when sorted.
     <Fact>
     Public Sub ListaDeLiberacionOrdenaYPagina()
         If EnOtroDominio() Then Return
@@ -398,6 +399,11 @@ Public Class SalidasTests
                 ListaYABC.ClicEnGrid(N, "2")
                 Assert.Contains("T4L01", N.Texto)
                 Assert.DoesNotContain("T4L11", N.Texto)
+                DB.EjecutaQuery("Update Embarque Set IDBodega = 5400 Where IDEmbarque Like 'T4L%';" &
+                    " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('T4USR', 5400, 1, 'SI')")
+                N.Abre("/LORSANIX/Salidas/sld_LiberacionEmbarques.aspx?BodegaID=5400")
+                ListaYABC.ClicEnGrid(N, "IDEmbarque")
+                Assert.Contains("T4L11", N.Texto)
             End Sub)
     End Sub
 
