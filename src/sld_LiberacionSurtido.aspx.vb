@@ -465,16 +465,13 @@ Public Class sld_LiberacionSurtido
         _UnidadTransporte.IDUnidadTransporte = CType(txtUnidadIDAnt.Text, Long)
         _UnidadTransporte.SeleccionaProceso()
         If _UnidadTransporte.Err = False Then
-            If _UnidadTransporte.IDEstadoUnidadTransporte = 1 Then ' Si esta disponible la unidad
-                _UnidadTransporte.IDEstadoUnidadTransporte = 1
+            If _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.Asignado Then ' Si esta asignada la unidad
+                _UnidadTransporte.IDEstadoUnidadTransporte = EstadoUnidadTransporte.SinAsignar
                 _UnidadTransporte.Modifica()
                 If _UnidadTransporte.Err = True Then
                     _Err = _UnidadTransporte.Err
                     _ErrorStr = _UnidadTransporte.ErrorStr
                 End If
-            Else
-                _Err = True
-                _ErrorStr = "La unidad de transporte " + txtUnidadID.Text + " ya se encuentra asignada por otro usuario"
             End If
         Else
             _Err = _UnidadTransporte.Err
@@ -498,8 +495,8 @@ Public Class sld_LiberacionSurtido
             _ErrorStr = Nothing
 
         ElseIf txtUnidadID.Text = Nothing And txtUnidadIDAnt.Text <> Nothing Then
-            ' Only a previous unit is set. That unit must still be in state 1 (SinAsignar), or the
-            ' release fails with the already-assigned message.
+            ' Only a previous unit is set. An assigned unit (state 2) is set back to SinAsignar; a
+            ' unit already free is left as it is.
             UnidadTransporteAsignada(_UnidadTransporte)
 
         ElseIf txtUnidadID.Text <> Nothing And txtUnidadIDAnt.Text = Nothing Then
@@ -600,9 +597,9 @@ Public Class sld_LiberacionSurtido
             If CType(txtAndenIDAnt.Text, Long) <> CType(txtAndenID.Text, Long) Then
                 ' Se actualiza a estado libre del andén anterior
                 CambioAnden(_Anden)
-                ' The new dock becomes the baseline, so a later submit on this page sees no dock
-                ' change.
-                txtAndenIDAnt.Text = txtAndenID.Text
+            Else
+                ' The same dock was freed by LiberaAndenActual, so it is occupied again.
+                AndenOcupado(_Anden)
             End If
 
         End If
@@ -818,6 +815,7 @@ Public Class sld_LiberacionSurtido
         ' Frees the dock stored on the shipment detail before any other step. Within this
         ' transaction that dock then counts as free when the chosen dock is checked and occupied
         ' later.
+        Try
         Me.LiberaAndenActual(TransaccionDB)
 
         If Not _Err Then
@@ -843,6 +841,10 @@ Public Class sld_LiberacionSurtido
                 End If
             End If
         End If
+        Catch exc As Exception
+            _Err = True
+            _ErrorStr = exc.Message
+        End Try
 
         ' Always reached, whether or not a step failed; Procesa picks commit or rollback from
         ' _Err.
@@ -853,6 +855,9 @@ Public Class sld_LiberacionSurtido
         ' Everything below runs only after a successful commit. Sorter rows and emails are sent
         ' outside the transaction, so a failure there does not undo the release.
         If Not _Err Then
+            ' After the commit the new dock becomes the baseline, so a later submit on this page
+            ' sees no dock change.
+            txtAndenIDAnt.Text = txtAndenID.Text
             l_strSubProyecto = Common_Class.ObtieneSubProyecto(CType(Session("Cia"), String))
             ' Only this subproject feeds the sorter.
             If l_strSubProyecto = "GALVAREL" Then
@@ -1174,7 +1179,10 @@ Public Class sld_LiberacionSurtido
             ' The stored grouping and sequence type override the defaults from LlenaCombos and
             ' from the configuration.
             ddlTipoAgrupacion.SelectedIndex = Common_Class.BuscaEnCombo(ddlTipoAgrupacion, CType(_DetalleEmbarque.IDTipoAgrupacion, String))
-            ddlTipoSecuenciaCarga.SelectedIndex = Common_Class.BuscaEnCombo(ddlTipoSecuenciaCarga, CType(_DetalleEmbarque.IDTipoSecuenciaCarga, String))
+            ' A detail with no stored sequence type (0) keeps the configured default.
+            If _DetalleEmbarque.IDTipoSecuenciaCarga <> 0 Then
+                ddlTipoSecuenciaCarga.SelectedIndex = Common_Class.BuscaEnCombo(ddlTipoSecuenciaCarga, CType(_DetalleEmbarque.IDTipoSecuenciaCarga, String))
+            End If
 
 
             ValidaTipoEmbarque()
@@ -1247,8 +1255,14 @@ Public Class sld_LiberacionSurtido
             LlenaCombos()
             IniciaCamposGrid()
             InicializaForma()
+            Dim l_intTipoSecuenciaCarga As Integer = ddlTipoSecuenciaCarga.SelectedIndex
 
             FuncionalidadTipoAgrupacion()
+            ' The stored sequence type takes precedence over the configured default reapplied above.
+            If l_intTipoSecuenciaCarga >= 0 AndAlso ddlTipoSecuenciaCarga.SelectedIndex <> l_intTipoSecuenciaCarga Then
+                ddlTipoSecuenciaCarga.SelectedIndex = l_intTipoSecuenciaCarga
+                refreshGrid()
+            End If
         End If
     End Sub
 

@@ -340,8 +340,8 @@ Public Class SalidasTests
     ' SAL-03: from the transport menu's shipment sub-menu, the releasable shipment T4EMB/1 of
     ' warehouse 1 (grouped as consolidated) is released grouped by sequence instead, with the first
     ' load sequence type (the page then lists its destinations), destination T4D given load
-    ' sequence 7: the line is released (state 3) at dock 5400 with that sequence and its picking
-    ' task made.
+    ' sequence 7: the line is released (state 3) at dock 5400, now occupied, with that sequence and
+    ' its picking task made.
     <Fact>
     Public Sub LiberacionPorSecuenciaDeCarga()
         If EnOtroDominio() Then Return
@@ -358,8 +358,30 @@ Public Class SalidasTests
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
                 Assert.Equal("3|2|1|5400", DB.ObtienePrimerDato("Select Concat(IDEstadoEmbarque, '|', IDTipoAgrupacion, '|', IDTipoSecuenciaCarga, '|', IDAnden) From DetalleEmbarque Where IDEmbarque = 'T4EMB' And IDDetalleEmbarque = 1"))
+                Assert.Equal("2", DB.ObtienePrimerDato("Select IDEstadoAnden From Anden Where IDBodega = 1 And IDAnden = 5400"))
                 Assert.Equal("7", DB.ObtienePrimerDato("Select SecuenciaCarga From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
                 Assert.Equal("10", DB.ObtienePrimerDato("Select Round(Sum(CantidadRequerida), 0) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
+            End Sub)
+    End Sub
+
+    ' SAL-03: the shipment's transport unit 5400 (assigned) cleared on the release page is released
+    ' with the shipment and set back to unassigned (state 1).
+    <Fact>
+    Public Sub LiberacionSinUnidadLiberaLaUnidadAnterior()
+        If EnOtroDominio() Then Return
+        Dim Unidad As String = "Delete From UnidadTransporte Where IDUnidadTransporte = 5400; Delete From TipoTransporte Where IDTipoTransporte = 5400; Delete From LineaTransporte Where IDLineaTransporte = 5400"
+        ConEmbarque(Unidad & "; Insert Into TipoTransporte (IDTipoTransporte, IDClaseTipoTransporte, Nombre) Values (5400, 1, 'Tipo T4'); Insert Into LineaTransporte (IDLineaTransporte, Nombre) Values (5400, 'Linea T4');" &
+            " Insert Into UnidadTransporte (IDUnidadTransporte, IDTipoTransporte, IDEstadoUnidadTransporte, IDLineaTransporte, IDClaseUnidadTransporte, Nombre, Placas, Refrigerador) Values (5400, 5400, 2, 5400, 8, 'Camion T4', 'T4-1', 'NO');" &
+            " Update DetalleEmbarque Set IDUnidadTransporte = 5400 Where IDEmbarque = 'T4EMB'",
+            Sub(DB)
+                Try
+                    Dim N As Navegador = AbreLiberacion()
+                    N.Llena(N.Nombre("txtUnidadID"), "").Clic(N.Nombre("cmdGenerarSurtido"))
+                    Assert.True(N.Html.Contains("Liberacion de surtido completado con exito"), Aviso(N))
+                    Assert.Equal("1", DB.ObtienePrimerDato("Select IDEstadoUnidadTransporte From UnidadTransporte Where IDUnidadTransporte = 5400"))
+                Finally
+                    DB.EjecutaQuery(Unidad)
+                End Try
             End Sub)
     End Sub
 
