@@ -48,8 +48,16 @@ Public Class sld_SurtidoContenedor
         Dim Conjunto As Conjunto_Class = New Conjunto_Class
         Dim DSDatos As DataSet
 
-        ' CLng throws unless the warehouse box holds a number, so a warehouse must be set before
-        ' this runs.
+        ' A new query drops any earlier selection, so a movement target only comes from a fresh pick.
+        Me.DGDatos.SelectedIndex = -1
+        Me.txtIDConjuntoASurtir.Text = Nothing
+        Me.cmdAplicaMovimiento.Disabled = True
+
+        ' CLng throws unless the warehouse box holds a number, so the value is checked first.
+        If Not IsNumeric(Me.txtIDBodega.Text) Then
+            DisplayError(Me, "La bodega debe ser numerica", 0)
+            Exit Sub
+        End If
         Conjunto.IDBodega = CLng(Me.txtIDBodega.Text)
         If Me.txtIDContenedor.Text <> Nothing Then Conjunto.IDContenedor = Trim(Me.txtIDContenedor.Text)
         If Me.txtDocumentoIngreso.Text <> Nothing Then Conjunto.IDDocumentoIngreso = Trim(Me.txtDocumentoIngreso.Text)
@@ -57,9 +65,13 @@ Public Class sld_SurtidoContenedor
         If Me.txtIDUbicacion.Text <> Nothing Then Conjunto.IDUbicacion = Me.txtIDUbicacion.Text
         If Me.txtLoteProveedor.Text <> Nothing Then Conjunto.LoteProveedor = Trim(Me.txtLoteProveedor.Text)
         Conjunto.IDCompania = Me.txtIDCompania.Text
-        ' The order is fixed here. A sort click just re-runs this same query, so the row order
-        ' never changes.
-        Conjunto.CampoOrdena = "IDContenedor"
+        ' The order defaults to IDContenedor. A sort click stores its sort expression and re-runs
+        ' this query with it.
+        If ViewState("CampoOrdena") Is Nothing Then
+            Conjunto.CampoOrdena = "IDContenedor"
+        Else
+            Conjunto.CampoOrdena = CStr(ViewState("CampoOrdena"))
+        End If
         Conjunto.TipoOrdena = "ASC"
 
         DSDatos = Conjunto.Selecciona(Conjunto_Class.OpcionConsulta.SeleccionaContenedorPatio)
@@ -87,7 +99,8 @@ Public Class sld_SurtidoContenedor
     End Sub
 
     Private Sub Recupera()
-        Me.txtNombreBodega.Text = Bodega_Class.readIndex(Me.txtIDBodega.Text)
+        ' A warehouse that is not a number clears its name; refreshGrid then reports it.
+        If IsNumeric(Me.txtIDBodega.Text) Then Me.txtNombreBodega.Text = Bodega_Class.readIndex(Me.txtIDBodega.Text) Else Me.txtNombreBodega.Text = Nothing
         ' Trimming before the test means a whitespace-only product clears the product name.
         If Me.txtIDProducto.Text.Trim <> Nothing Then
             Me.txtNombreProducto.Text = Producto_Class.readIndex(Me.txtIDCompania.Text, Me.txtIDProducto.Text.Trim)
@@ -155,6 +168,7 @@ Public Class sld_SurtidoContenedor
     End Sub
 
     Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
+        ViewState("CampoOrdena") = e.SortExpression
         refreshGrid()
     End Sub
 
@@ -178,6 +192,7 @@ Public Class sld_SurtidoContenedor
         Dim SelectedMovement As String
 
         SelectedMovement = rblTipoMovimiento.SelectedValue
+        If SelectedMovement = "" Then Exit Sub
         ' SelectedValue is a string compared against the enum values, so the radio list item
         ' values must be "0", "1" and "2" to match these cases. When nothing matches, no redirect
         ' happens and the page just posts back.

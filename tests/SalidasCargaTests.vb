@@ -208,6 +208,24 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
+    ' SAL-12: with container T6K1 chosen, filtering again with the warehouse left blank says the
+    ' warehouse must be a number and leaves no pallet chosen to move.
+    <Fact>
+    Public Sub SurtidoDeContenedorPideBodegaNumerica()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, BorraPatio, Patio,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre(Liga(N, "Surtido de contenedores"))
+                N.Llena(N.Nombre("txtIDBodega"), "5650").Clic(N.Nombre("cmdAplicaFiltro"))
+                N.LigaDelGrid("T6K1")
+                N.Llena(N.Nombre("txtIDBodega"), "").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("La bodega debe ser numerica", DatosSalida.Aviso(N))
+                Assert.Equal("", N.Valor("txtIDConjuntoASurtir"))
+            End Sub)
+    End Sub
+
     ' SAL-12: a dock that does not exist, or one that is occupied, stops the pick on its page with
     ' nothing made; moving the container into storage goes to sld_SurtidoContenedorIA, a page the
     ' sources lack (not written).
