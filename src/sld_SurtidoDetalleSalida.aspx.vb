@@ -360,6 +360,7 @@ Partial Public Class sld_SurtidoDetalleSalida
             ' On every postback this is checked before button and grid events, because Page_Load
             ' runs first.
             If txtConfirma.Text = "SI" Then
+                txtConfirma.Text = "NO"
                 Call CierraSurtido()
             End If
         End If

@@ -572,6 +572,9 @@ Public Class SalidasTests
                 Assert.True(N.Html.Contains("Cierre de surtido de producto completado con exito"), Aviso(N))
                 Assert.Equal("13|6", DB.ObtienePrimerDato("Select Concat(IDEstadoTarea, '|', Round(CantidadSurtida, 0)) From DetalleTareaSurtido Where IDEmbarque = 'T4EMB'"))
                 Assert.DoesNotContain("T4REF", N.Texto)
+                N.Clic(N.Nombre("cmdRegistraSurtido"))
+                Assert.Contains("Seleccionar al menos un producto", N.Html)
+                Assert.DoesNotContain("Cierre de surtido de producto completado con exito", N.Html)
             End Sub)
     End Sub
 
