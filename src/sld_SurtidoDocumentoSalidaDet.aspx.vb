@@ -830,7 +830,9 @@ Public Class sld_SurtidoDocumentoSalidaDet
                 ' Assignment ran but no build is configured. State 0 makes FinalizaProceso only
                 ' refresh the grid and show the message.
                 If CType(bEstadoEmbarque, Boolean) Then
-                    FinalizaProceso(Nothing, 0, 0, sMensaje)
+                    If vTransaccionDB Is Nothing OrElse Procesa(vTransaccionDB) Then
+                        FinalizaProceso(Nothing, 0, 0, sMensaje)
+                    End If
                 Else
                     DisplayMsg(Me, "Surtido de documento", "La configuración de surtido tiene el armado de embarque con un valor de NO")
                 End If

@@ -257,6 +257,22 @@ Public Class SalidasTests
                 End Sub))
     End Sub
 
+    ' SAL-06: with T4DS's output type assigning stock but building no shipment, accepting the
+    ' unassigned document on its picking page assigns its 10 pieces and keeps them.
+    <Fact>
+    Public Sub SurtidoDeDocumentoSoloAsignaExistencias()
+        If EnOtroDominio() Then Return
+        ConEmbarque(SinAsignar & "; Update ConfiguracionSurtido Set ArmadoEmbarque = 'NO' Where IDTipoSalida = 5400",
+            Sub(DB) ConAsignacion(DB,
+                Sub()
+                    Dim N As Navegador = Navegador.Firmado(Usuario).Abre("/LORSANIX/Salidas/sld_SurtidoDocumentoSalidaDet.aspx?IDDocumentoSalida=T4DS")
+                    Assert.Equal("", N.ErrorServidor)
+                    N.Clic(N.Nombre("cmdAceptar"))
+                    Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                    Assert.Equal("10|2", DB.ObtienePrimerDato("Select Concat(CantidadAsignada, '|', IDEstadoAsignacion) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
+                End Sub))
+    End Sub
+
     ' SAL-02: with its shipment line being picked (state 3, a finished picking task of T4USR), the
     ' assigned document T4DS is not offered for stock release.
     <Fact>
