@@ -567,8 +567,7 @@ Public Class sld_SurtidoListaSurtido
                 If ValidaSurtidoAdicional(_DatosSurtir) Then
                     If RegistraSurtidoConPeso(_DatosSurtir) Then
                         If _DatosSurtir.IDTipoMovimiento = TipoMovimiento.TarimaCompleta Then
-                            RegistraProductoEnAnden(_DatosSurtir)
-                            Exito = True
+                            Exito = RegistraProductoEnAnden(_DatosSurtir)
                         Else
                             Exito = True
                         End If
@@ -1568,9 +1567,10 @@ Public Class sld_SurtidoListaSurtido
             lblUsuario.Text = User.Identity.Name()
             InicializaForma()
         Else
-            ' txtConfirma is set to NO only on the first load. Any postback that arrives with SI
-            ' closes the task held in txtIDTarea.
+            ' txtConfirma is set to NO on the first load and after each close. A postback that
+            ' arrives with SI closes the task held in txtIDTarea.
             If txtConfirma.Text = "SI" Then
+                txtConfirma.Text = "NO"
                 CierraSurtido()
             End If
         End If
@@ -1595,8 +1595,11 @@ Public Class sld_SurtidoListaSurtido
         ' The web device is reserved for the user for the whole pick and released afterwards, even
         ' if a row failed. Releasing it is also what triggers the shipment close check.
         If ApartaEquipo() Then
-            ControlaSurtido()
-            LiberaEquipo()
+            Try
+                ControlaSurtido()
+            Finally
+                LiberaEquipo()
+            End Try
         End If
     End Sub
 
