@@ -48,8 +48,8 @@ Partial Class sld_SurtidoProductoSeleccionado
 
         _DocumentoSalida.IDBodega = txtBodegaID.Text
         _DocumentoSalida.IDCompania = Session("Cia")
-        ' The equipment filter applies only when an ID was typed. CInt fails on text that is not
-        ' numeric.
+        ' The equipment filter applies only when an ID was typed. AplicaFiltro has already
+        ' checked that it is numeric.
         If Not CStr(txtIDEquipo.Text) = Nothing Then
             _DocumentoSalida.IDEquipo = CInt(txtIDEquipo.Text)
         End If
@@ -226,10 +226,24 @@ lSalida:
         ' With no warehouse the grid is not refreshed. Equipment is looked up only when a
         ' warehouse is given.
         If CStr(txtBodegaID.Text) <> Nothing Then
-            txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
+            Dim _IDBodega As Long
+            Try
+                _IDBodega = CLng(txtBodegaID.Text)
+            Catch exBodega As Exception
+                DisplayError(Me, "La bodega debe ser numerica", False)
+                Exit Sub
+            End Try
+            txtBodegaDesc.Text = Bodega_Class.readIndex(_IDBodega)
             If CStr(txtIDEquipo.Text) <> Nothing Then
+                Dim _IDEquipo As Integer
+                Try
+                    _IDEquipo = CInt(txtIDEquipo.Text)
+                Catch exEquipo As Exception
+                    DisplayError(Me, "El equipo debe ser un valor numérico", False)
+                    Exit Sub
+                End Try
 
-                txtNombreEquipo.Text = Equipo_Class.readIndex(CStr(CInt(txtIDEquipo.Text)))
+                txtNombreEquipo.Text = Equipo_Class.readIndex(CStr(_IDEquipo))
             Else
                 txtNombreEquipo.Text = Nothing
             End If
