@@ -246,7 +246,10 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
                 bSurtidoTareas = oSalida.SurtidoTareas(_IDEmbarque, _IDDetalleEmbarque, lIDBodega, iIDAnden, lIDCompania, sUsuario, lIDRol)
                 dCuenta = oDetalleTareaSurtido.CuentaPorCondicion(DetalleTareaSurtido_Class.OpcionCuenta.CuentaDetalleTareaPorSurtirPorEmbarqueB)
 
-                If oDetalleTareaSurtido.Err Then
+                If oSalida.Err Then
+                    DisplayError(Me, oSalida.ErrorStr, False)
+                    bSurtidoTareas = False
+                ElseIf oDetalleTareaSurtido.Err Then
                     DisplayError(Me, oDetalleTareaSurtido.ErrorStr, False)
                 Else
                     If dCuenta > 0 Then
@@ -286,7 +289,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         Return bProcesadorAutomatico
     End Function
 
-    Private Function VerificaSurtido(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer) As Boolean
+    Private Function VerificaSurtido(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _TotalTareas As Integer) As Boolean
         Dim oDetalleTareaSurtido As New DetalleTareaSurtido_Class
         Dim iTotalTareas As Integer
         Dim iTotalTareasCanTer As Integer
@@ -295,6 +298,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
         oDetalleTareaSurtido.IDEmbarque = _IDEmbarque
         oDetalleTareaSurtido.IDDetalleEmbarque = _IDDetalleEmbarque
         iTotalTareas = oDetalleTareaSurtido.TotalTareasEmbarque
+        _TotalTareas = iTotalTareas
         iTotalTareasCanTer = oDetalleTareaSurtido.TotalTareasEmbarqueCanTer
 
         If iTotalTareas > 0 Then
@@ -312,8 +316,9 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
 
     Private Function SurtidoEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _Mensaje As String) As Boolean
         Dim bSurtidoEmbarque As Boolean = False
+        Dim iTotalTareas As Integer
 
-        bSurtidoEmbarque = VerificaSurtido(_IDEmbarque, _IDDetalleEmbarque)
+        bSurtidoEmbarque = VerificaSurtido(_IDEmbarque, _IDDetalleEmbarque, iTotalTareas)
 
         If bSurtidoEmbarque Then
             bSurtidoEmbarque = ProcesadorAutomatico(_IDEmbarque, _IDDetalleEmbarque)
@@ -325,7 +330,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
                 End If
             End If
         Else
-            bSurtidoEmbarque = True
+            bSurtidoEmbarque = iTotalTareas > 0
         End If
 
 
@@ -383,12 +388,15 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
             End If
         Else
             'Elimina equipo
+            oTransaccionDB = TipoTransaccionDB("strConnSQL")
             If (EquipoDoctoSalida(oTransaccionDB)) Then
                 If Procesa(oTransaccionDB) Then
                     FinalizaProceso(sIDEmbarque, iIDDetalleEmbarque, EstadoEmbarque.SurtidoCargandoListoCierre, sMensaje)
                 Else
                     Rollback(oTransaccionDB)
                 End If
+            Else
+                Rollback(oTransaccionDB)
             End If
         End If
     End Sub
@@ -423,6 +431,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
                         End If
                     Else
                         'Elimina equipo
+                        oTransaccionDB = TipoTransaccionDB("strConnSQL")
                         If (EquipoDoctoSalida(oTransaccionDB)) Then
                             If Procesa(oTransaccionDB) Then
                                 FinalizaProceso(sIDEmbarque, iIDDetalleEmbarque, EstadoEmbarque.SurtidoCargandoListoCierre, sMensaje)
@@ -481,6 +490,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
                                     End If
                                 Else
                                     'Elimina equipo
+                                    oTransaccionDB = TipoTransaccionDB("strConnSQL")
                                     If (EquipoDoctoSalida(oTransaccionDB)) Then
                                         If Procesa(oTransaccionDB) Then
                                             FinalizaProceso(sIDEmbarque, iIDDetalleEmbarque, EstadoEmbarque.SurtidoCargandoListoCierre, sMensaje)
@@ -640,6 +650,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
                                             End If
                                         Else
                                             'Elimina equipo
+                                            oTransaccionDB = TipoTransaccionDB("strConnSQL")
                                             If (EquipoDoctoSalida(oTransaccionDB)) Then
                                                 If Procesa(oTransaccionDB) Then
                                                     FinalizaProceso(sIDEmbarque, iIDDetalleEmbarque, EstadoEmbarque.SurtidoCargandoListoCierre, sMensaje)
@@ -835,7 +846,7 @@ Partial Class sld_SurtidoProductoSeleccionadoDet
             'cantidad requerida
             txtCantidadRequerida.Text = dCantidadBase - dCantidadPresurtida
 
-            If CInt(txtCantidadRequerida.Text) = 0 Then
+            If CDbl(txtCantidadRequerida.Text) = 0 Then
                 NoEditable(txtCantidadRequerida)
                 txtCantidadRequerida.Enabled = False
                 ckbSurtir.Enabled = False

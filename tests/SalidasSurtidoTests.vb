@@ -127,6 +127,21 @@ Public Class SalidasSurtidoTests
             End Sub, Equipo, SinEquipo)
     End Sub
 
+    ' SAL-07: con cierre activo y el camión sin cargar, surtir la partida marcada deja el embarque
+    ' surtido (estado 6), por cargar, y libera el montacargas de su documento.
+    <Fact>
+    Public Sub SurtidoDeProductoSeleccionadoConCierreLiberaElMontacargas()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI', CierreEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = Producto()
+                N.Llena(N.Nombre("ckbSurtir"), "on").Clic(N.Nombre("cmdAceptar"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Surtido(DB)
+                Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From EquipoDoctoSalida Where IDEquipo = 5500"))
+            End Sub, Equipo & "; Update DetalleEmbarque Set CargaCamion = 'SI' Where IDEmbarque = 'T5EMB'", SinEquipo)
+    End Sub
+
     ' SAL-07: sin partida marcada no se surte nada ("Seleccionar al menos un producto").
     <Fact>
     Public Sub SurtidoDeProductoSinSeleccionNoSurte()
