@@ -27,6 +27,11 @@ Public Class transp_Embarque
 
 
     Private Sub refreshGrid()
+        If txtIDBodega.Text = Nothing Then
+            txtNombreBodega.Text = Nothing
+            Common_Class.DisplayError(Me, "Falta la bodega", False)
+            Exit Sub
+        End If
         Dim cl_det As New DetalleEmbarque_Class
         cl_det.IDBodega = CLng(txtIDBodega.Text)
         txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
