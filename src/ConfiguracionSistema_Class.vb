@@ -682,8 +682,6 @@ Public Class ConfiguracionSistema_Class
             _ErrorStr = ex.Message
         Finally
             If TransaccionDB.Err Then
-                ' Regresa a su valor original
-                _Rollback(TransaccionDB)
                 _Err = True
                 _ErrorStr = TransaccionDB.ErrorStr
             End If
