@@ -36,7 +36,7 @@ Partial Class sld_SurtidoDocumentoSalida
 
         Dim Datos As DataSet
 
-        ' CLng throws on non-numeric text. AplicaFiltro only guards against an empty value.
+        ' AplicaFiltro calls this only with a numeric warehouse.
         _DocumentoSalida.IDBodega = CLng(txtBodegaID.Text)
         _DocumentoSalida.IDCompania = CLng(Session("Cia"))
 
@@ -182,6 +182,10 @@ Partial Class sld_SurtidoDocumentoSalida
 
         ' With no warehouse, the grid is left unrefreshed and only the description is cleared.
         If Not txtBodegaID.Text = Nothing Then
+            If Not IsNumeric(txtBodegaID.Text) Then
+                DisplayError(Me, "La bodega debe ser numerica", False)
+                Return
+            End If
             txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
 
             If _CampoOrdena = Nothing Then

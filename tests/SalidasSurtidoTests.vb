@@ -106,6 +106,20 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
+    ' SAL-06: en la lista de documentos por surtir, una bodega que no es número se rechaza con su
+    ' mensaje, sin error de la página.
+    <Fact>
+    Public Sub ListaDeDocumentosConBodegaNoNumerica()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'SI', SurtidoEmbarque = 'SI'",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Surtido de documento de salida")
+                N.Llena(N.Nombre("txtBodegaID"), "A").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.Contains("La bodega debe ser numerica", N.Html)
+            End Sub)
+    End Sub
+
     ' El montacargas 5500 (tipo 5500) con el documento T5DS asignado.
     Private Const Equipo As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (5500, 'Montacargas T5');" &
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (5500, 5500, 1, 'Montacargas T5', 1);" &
