@@ -185,9 +185,13 @@ Partial Public Class doc_DoctosSalida
     End Sub
 
     Private Sub AplicaFiltro(Optional ByVal _CampoOrdena As String = Nothing)
-        ' Nothing is loaded while no warehouse is set. A non-numeric value still reaches CLng,
-        ' which throws.
+        ' Nothing is loaded while no warehouse is set. A non-numeric value is refused with a
+        ' message.
         If txtBodegaID.Text <> Nothing Then
+            If Not IsNumeric(txtBodegaID.Text) Then
+                Common_Class.DisplayError(Me, "La bodega debe ser numerica", False)
+                Return
+            End If
             txtBodegaDesc.Text = Bodega_Class.readIndex(CLng(txtBodegaID.Text))
             ' In Visual Basic an empty string compares equal to Nothing. An empty sort expression
             ' therefore also keeps the last column sort.
