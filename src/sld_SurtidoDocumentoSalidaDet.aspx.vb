@@ -227,7 +227,7 @@ Public Class sld_SurtidoDocumentoSalidaDet
     ''' <summary>
     ''' Returns False when no task is pending at the start. After the first picking pass it counts
     ''' again. If tasks are still pending, a second pass runs, and that pass's result is returned.
-    ''' If nothing is left after the first pass, it returns True.
+    ''' If nothing is left after a first pass without error, it returns True.
     ''' </summary>
     Private Function SurtidoTareas(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer) As Boolean
         Dim MiDetalleTareaSurtido As New DetalleTareaSurtido_Class()
@@ -254,7 +254,10 @@ Public Class sld_SurtidoDocumentoSalidaDet
             If dCuenta > 0 Then
                 SurtidoTareas = MiSalida.SurtidoTareas(_IDEmbarque, _IDDetalleEmbarque, iIDBodega, iIDAnden, iIDCompania, sLogin, iIDRol)
                 dCuenta = MiDetalleTareaSurtido.CuentaPorCondicion(DetalleTareaSurtido_Class.OpcionCuenta.CuentaDetalleTareaPorSurtirPorEmbarqueB)
-                If Not MiDetalleTareaSurtido.Err Then
+                If MiSalida.Err Then
+                    DisplayError(Me, MiSalida.ErrorStr)
+                    SurtidoTareas = False
+                ElseIf Not MiDetalleTareaSurtido.Err Then
                     If dCuenta > 0 Then
                         SurtidoTareas = MiSalida.SurtidoTareas(_IDEmbarque, _IDDetalleEmbarque, iIDBodega, iIDAnden, iIDCompania, sLogin, iIDRol)
                         If MiSalida.Err Then
@@ -306,9 +309,10 @@ Public Class sld_SurtidoDocumentoSalidaDet
     ''' <summary>
     ''' True only when some tasks are neither cancelled nor finished. Example: 5 tasks with 5
     ''' cancelled or finished gives False, so there is nothing to pick. 5 tasks with 3 done gives
-    ''' True. Zero tasks shows an error and gives False.
+    ''' True. Zero tasks shows an error and gives False. The task count is handed back in
+    ''' _TotalTareas.
     ''' </summary>
-    Private Function VerificaSurtido(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer) As Boolean
+    Private Function VerificaSurtido(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _TotalTareas As Integer) As Boolean
         Dim MiDetalleTareaSurtido As New DetalleTareaSurtido_Class()
         Dim iTotal As Integer
         Dim iTotalCanceladoTermino As Integer
@@ -318,6 +322,7 @@ Public Class sld_SurtidoDocumentoSalidaDet
         MiDetalleTareaSurtido.IDEmbarque = _IDEmbarque
         MiDetalleTareaSurtido.IDDetalleEmbarque = _IDDetalleEmbarque
         iTotal = MiDetalleTareaSurtido.TotalTareasEmbarque()
+        _TotalTareas = iTotal
         iTotalCanceladoTermino = MiDetalleTareaSurtido.TotalTareasEmbarqueCanTer()
         If iTotal > 0 Then
             If iTotal = iTotalCanceladoTermino Then
@@ -333,9 +338,11 @@ Public Class sld_SurtidoDocumentoSalidaDet
 #End Region
 
     Private Function SurtidoEmbarque(ByVal _IDEmbarque As String, ByVal _IDDetalleEmbarque As Integer, ByRef _Mensaje As String) As Boolean
+        Dim iTotalTareas As Integer
+
         SurtidoEmbarque = False
 
-        SurtidoEmbarque = VerificaSurtido(_IDEmbarque, _IDDetalleEmbarque)
+        SurtidoEmbarque = VerificaSurtido(_IDEmbarque, _IDDetalleEmbarque, iTotalTareas)
 
         If SurtidoEmbarque Then
             ' ProcesadorAutomatico is declared without a return type, so it returns Object and
@@ -348,9 +355,9 @@ Public Class sld_SurtidoDocumentoSalidaDet
                 End If
             End If
         Else
-            ' Nothing left to pick counts as success, so the chain can go on to the close step.
-            ' This also happens after the "no tasks" error, and the message is not changed.
-            SurtidoEmbarque = True
+            ' Nothing left to pick counts as success, so the chain can go on to the close step. A
+            ' shipment with no tasks at all (the "no tasks" error) has nothing picked and does not.
+            SurtidoEmbarque = iTotalTareas > 0
         End If
     End Function
 
@@ -472,8 +479,8 @@ Public Class sld_SurtidoDocumentoSalidaDet
                     FinalizaProceso(CType(svIDEmbarque, String), iIDDetalleEmbarque, EstadoEmbarque.SurtidoCargandoListoCierre, sMensaje)
                 End If
             Else
-                ' SurtidoEmbarque returned False, so the processor or the picking passes failed or
-                ' left work pending.
+                ' SurtidoEmbarque returned False, so the shipment has no tasks, or the processor or
+                ' the picking passes failed or left work pending.
                 DisplayMsg(Me, "Surtido de documento", "No se realizo el surtido. Falta procesar ubicaciones el procesador automatico")
             End If
         Else
