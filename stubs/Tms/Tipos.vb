@@ -1,5 +1,5 @@
 ' Stand-in for the TMS web service ActualizaBitacora (HOSTS.md H5): the message types it receives,
-' with the element names and namespace (http://tempuri.org/) of the proxy types in src/TMS/Reference.2.vb.
+' with the element names and namespace (http://tempuri.org/) of the proxy types in src/TMS/Reference.Tipos.vb.
 Imports System.Xml.Serialization
 
 Namespace StubTms
