@@ -1,371 +1,555 @@
-Partial Public Class ent_IngresoUbicacion
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ent_IngresoUbicacionRecepcionPartida
 
     '''<summary>
-    '''Control txtIDBodega.
+    '''txtIDCompania control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtIDBodega As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtNombreBodega.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreBodega As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtIDCompania.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtIDCompania As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtNombreCompania.
+    '''txtIDBodega control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtNombreCompania As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtIDBodega As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtIDProducto.
+    '''txtIDTipoContenedor control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtIDProducto As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtIDTipoContenedor As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtNombreProducto.
+    '''txtIDUbicacion control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreProducto As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtIDUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtIDUbicacion As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtCantidad.
+    '''txtIDTipoIngreso control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtCantidad As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control DGDatos.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents DGDatos As Global.System.Web.UI.WebControls.DataGrid
-
-    '''<summary>
-    '''Control cmdBodega.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdBodega As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control cmdProducto.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdProducto As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control cmdUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdUbicacion As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control cmdAplicaFiltro.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdAplicaFiltro As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control Button3.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents Button3 As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control cmdIngreso.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdIngreso As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control txtIDEstadoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtIDEstadoUbicacion As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtNombreEstadoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreEstadoUbicacion As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtIDTipoIngreso.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtIDTipoIngreso As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtNombreTipoIngreso.
+    '''txtIDOrigen control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreTipoIngreso As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtIDOrigen.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtIDOrigen As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtNombreOrigen.
+    '''txtSolicitaEstadoCalidad control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtNombreOrigen As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtSolicitaEstadoCalidad As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control cmdTipoIngreso.
+    '''txtSolicitaTipoContenedor control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdTipoIngreso As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents txtSolicitaTipoContenedor As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control cmdOrigen.
+    '''txtSolicitaArmado control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdOrigen As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents txtSolicitaArmado As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control lblSort.
+    '''txtSolicitaLoteFabricante control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lblSort As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents txtSolicitaLoteFabricante As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control lblUsuario.
+    '''txtSolicitaLoteProveedor control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lblUsuario As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents txtSolicitaLoteProveedor As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control cmdRegresar3.
+    '''txtSolicitaFacturaOriginal control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdRegresar3 As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents txtSolicitaFacturaOriginal As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtIngreso.
+    '''txtSolicitaFechaCaducidad control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtIngreso As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtSolicitaFechaCaducidad As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtNombreDestino.
+    '''txtPorcentajeReciboAdicional control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtNombreDestino As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtPorcentajeReciboAdicional As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtIDDestino.
+    '''txtSolicitaObservacion control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtSolicitaObservacion As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtPesarProducto control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtPesarProducto As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtProductoID control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtProductoID As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtProductoDesc control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtProductoDesc As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtPesar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtPesar As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblEstadoCalidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblEstadoCalidad As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ddlEstadoCalidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ddlEstadoCalidad As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''txtIDEstadoCalidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDEstadoCalidad As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblTipoContenedor control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblTipoContenedor As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ddlTipoContenedor control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ddlTipoContenedor As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''lblArmado control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblArmado As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''ddlArmado control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ddlArmado As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''txtIDArmado control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDArmado As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblLoteFabricante control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblLoteFabricante As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtLoteFabricante control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtLoteFabricante As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblLoteProveedor control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblLoteProveedor As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtLoteProveedor control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtLoteProveedor As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblFacturaOriginal control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblFacturaOriginal As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtFacturaOriginal control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtFacturaOriginal As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblNumeroPartidaOriginal control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblNumeroPartidaOriginal As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtNumeroPartidaOriginal control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtNumeroPartidaOriginal As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblFechaCaducidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblFechaCaducidad As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtFechaCaducidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtFechaCaducidad As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblObservacion control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblObservacion As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtObservacion control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtObservacion As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtCantidad control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidad As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''cmdAceptar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdAceptar As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''cmdRegresar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents cmdRegresar As Global.System.Web.UI.HtmlControls.HtmlInputButton
+
+    '''<summary>
+    '''txtCantidadDetalle control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtCantidadDetalle As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''ddlNivelImpresion control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ddlNivelImpresion As Global.System.Web.UI.WebControls.DropDownList
+
+    '''<summary>
+    '''txtIDNivelImpresionEtiqueta control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDNivelImpresionEtiqueta As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtSolicitaFechaFactura control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtSolicitaFechaFactura As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtFechaFactura control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtFechaFactura As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''lblFechaFactura control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lblFechaFactura As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''txtEsSupervisor control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtEsSupervisor As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDDestino control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtIDDestino As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control cmdDestino.
+    '''txtVerificacionConCajas control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdDestino As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents txtVerificacionConCajas As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtUnidadProducto.
+    '''txtUnidadXCaja control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtUnidadProducto As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control cmdUnidadProducto.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdUnidadProducto As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control txtUnidadXCaja.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtUnidadXCaja As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtFactorSalidaAlmacen.
+    '''txtCajaXConjunto control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtFactorSalidaAlmacen As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtCajaXConjunto.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtCajaXConjunto As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control ddlClaseMotivoAjuste.
+    '''txtUnidadProducto control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ddlClaseMotivoAjuste As Global.System.Web.UI.WebControls.DropDownList
+    Protected WithEvents txtUnidadProducto As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtIDMotivoAjuste.
+    '''txtFactorSalidaAlmacen control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtFactorSalidaAlmacen As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDClaseMotivoAjuste control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtIDClaseMotivoAjuste As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''txtIDMotivoAjuste control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtIDMotivoAjuste As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtNombreMotivoAjuste.
+    '''txtAplicaMotivoAjuste control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreMotivoAjuste As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control cmdMotivoAjuste.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdMotivoAjuste As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control txtAplicaMotivoAjuste.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents txtAplicaMotivoAjuste As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control cmdIngreso1.
+    '''ChkAgrupar control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdIngreso1 As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents ChkAgrupar As Global.System.Web.UI.WebControls.CheckBox
+
+    '''<summary>
+    '''ChkInterfazar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents ChkInterfazar As Global.System.Web.UI.WebControls.CheckBox
+
+    '''<summary>
+    '''txtValidaMes control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents txtValidaMes As Global.System.Web.UI.WebControls.TextBox
 End Class
