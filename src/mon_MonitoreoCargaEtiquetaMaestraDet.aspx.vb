@@ -68,15 +68,15 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
     ''' this user and shipment blocks the move.
     ''' </summary>
     Private Sub ValidaLlevaAnden(ByVal _IDUsuario As String, ByVal _IDEmbarque As String)
-        Dim _VariablesRF_Classorio As New VariablesRF_Class
+        Dim _VariablesRF As New VariablesRF_Class
         Dim _Return As Long
 
-        _VariablesRF_Classorio.IDUsuario = _IDUsuario
-        _VariablesRF_Classorio.NombreVariable = "IDEmbarque"
-        _VariablesRF_Classorio.Valor = _IDEmbarque
-        _Return = _VariablesRF_Classorio.CuentaPorCondicion(VariablesRF_Class.OpcionCuenta.CuentaPorLlave)
+        _VariablesRF.IDUsuario = _IDUsuario
+        _VariablesRF.NombreVariable = "IDEmbarque"
+        _VariablesRF.Valor = _IDEmbarque
+        _Return = _VariablesRF.CuentaPorCondicion(VariablesRF_Class.OpcionCuenta.CuentaPorLlave)
 
-        If Not _VariablesRF_Classorio.Err Then
+        If Not _VariablesRF.Err Then
             If _Return = 0 Then
                 _Err = False
                 _ErrStr = Nothing
@@ -86,15 +86,15 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
             End If
         Else
             _Err = True
-            _ErrStr = _VariablesRF_Classorio.ErrorStr
+            _ErrStr = _VariablesRF.ErrorStr
         End If
 
-        _VariablesRF_Classorio = Nothing
+        _VariablesRF = Nothing
     End Sub
 
     Private Sub LlevaAnden()
-        Dim _RegistroSurtido_Classorio As New RegistroSurtido_Class
-        Dim _ColaTarea_Classorio As New ColaTarea_Class
+        Dim _RegistroSurtido As New RegistroSurtido_Class
+        Dim _ColaTarea As New ColaTarea_Class
         Dim _DsRegistroSurtido As DataSet
         Dim _DtRegistroSurtido As DataTable
         Dim _Row As DataRow
@@ -106,11 +106,11 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         Dim _EtiquetaMaestra As String = txtEtiquetaMaestra.Text.Trim
 
         'Recupera los registros de surtido por etiqueta maestra
-        _RegistroSurtido_Classorio.EtiquetaMaestra = _EtiquetaMaestra
-        _RegistroSurtido_Classorio.CampoOrdena = "IDUsuario, IDEquipo"
-        _RegistroSurtido_Classorio.TipoOrdena = "ASC"
-        _DsRegistroSurtido = _RegistroSurtido_Classorio.Selecciona(RegistroSurtido_Class.TipoConsulta.PorUbicarEnAnden)
-        If Not _RegistroSurtido_Classorio.Err Then
+        _RegistroSurtido.EtiquetaMaestra = _EtiquetaMaestra
+        _RegistroSurtido.CampoOrdena = "IDUsuario, IDEquipo"
+        _RegistroSurtido.TipoOrdena = "ASC"
+        _DsRegistroSurtido = _RegistroSurtido.Selecciona(RegistroSurtido_Class.TipoConsulta.PorUbicarEnAnden)
+        If Not _RegistroSurtido.Err Then
             _DtRegistroSurtido = _DsRegistroSurtido.Tables(0)
             ' When no rows are pending, no message is shown and the grid is not refreshed.
             If _DtRegistroSurtido.Rows.Count > 0 Then
@@ -136,13 +136,13 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
                         End If
 
                         Dim _IDLineaTarea As Integer = -1
-                        _ColaTarea_Classorio.UbicaSurtidoEnAnden(_IDUsuarioTemp, _IDEquipoTemp, _IDBodega, _IDUbicacionDestinoTemp, _IDAndenTemp, _EtiquetaMaestra, _IDLineaTarea)
-                        If Not _ColaTarea_Classorio.Err Then
+                        _ColaTarea.UbicaSurtidoEnAnden(_IDUsuarioTemp, _IDEquipoTemp, _IDBodega, _IDUbicacionDestinoTemp, _IDAndenTemp, _EtiquetaMaestra, _IDLineaTarea)
+                        If Not _ColaTarea.Err Then
                             _Err = False
                             _ErrStr = Nothing
                         Else
-                            _Err = _ColaTarea_Classorio.Err
-                            _ErrStr = _ColaTarea_Classorio.ErrorStr
+                            _Err = _ColaTarea.Err
+                            _ErrStr = _ColaTarea.ErrorStr
                             Exit For
                         End If
                     End If
@@ -160,11 +160,11 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
                 End If
             End If
         Else
-            Common_Class.DisplayError(Me, _RegistroSurtido_Classorio.ErrorStr, False)
+            Common_Class.DisplayError(Me, _RegistroSurtido.ErrorStr, False)
         End If
 
-        _ColaTarea_Classorio = Nothing
-        _RegistroSurtido_Classorio = Nothing
+        _ColaTarea = Nothing
+        _RegistroSurtido = Nothing
 
         ' DataSet and DataTable are disposed only when the query returned them.
         If Not _DsRegistroSurtido Is Nothing Then
@@ -178,7 +178,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
     End Sub
 
     Private Sub refreshGrid()
-        Dim _RegistroSurtido_Classorio As New RegistroSurtido_Class
+        Dim _RegistroSurtido As New RegistroSurtido_Class
 
         ' Both buttons start disabled on every bind. ItemDataBound enables them only for rows
         ' whose state allows the action.
@@ -186,21 +186,21 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         cmdRegistraCarga.Disabled = True
 
         ' This default is stored in lblSort, so the first click on any column always sorts ASC.
-        _RegistroSurtido_Classorio.CampoOrdena = "RS.IDCompania, RS.IDProducto"
-        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _RegistroSurtido_Classorio.CampoOrdena
-        _RegistroSurtido_Classorio.TipoOrdena = "ASC"
+        _RegistroSurtido.CampoOrdena = "RS.IDCompania, RS.IDProducto"
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = _RegistroSurtido.CampoOrdena
+        _RegistroSurtido.TipoOrdena = "ASC"
         If ViewState("CampoOrdena") IsNot Nothing Then
-            _RegistroSurtido_Classorio.CampoOrdena = CStr(ViewState("CampoOrdena"))
-            _RegistroSurtido_Classorio.TipoOrdena = CStr(ViewState("TipoOrdena"))
+            _RegistroSurtido.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            _RegistroSurtido.TipoOrdena = CStr(ViewState("TipoOrdena"))
         End If
-        _RegistroSurtido_Classorio.EtiquetaMaestra = txtEtiquetaMaestra.Text.Trim
+        _RegistroSurtido.EtiquetaMaestra = txtEtiquetaMaestra.Text.Trim
         ' In Visual Basic an empty string equals Nothing, so an empty state box adds no state
         ' filter.
-        If txtIDEstadoRegistroSurtido.Text <> Nothing Then _RegistroSurtido_Classorio.IDEstadoRegistroSurtido = CType(txtIDEstadoRegistroSurtido.Text.Trim, Integer)
+        If txtIDEstadoRegistroSurtido.Text <> Nothing Then _RegistroSurtido.IDEstadoRegistroSurtido = CType(txtIDEstadoRegistroSurtido.Text.Trim, Integer)
 
-        Dim _DsRegistroSurtido As DataSet = _RegistroSurtido_Classorio.Selecciona(RegistroSurtido_Class.TipoConsulta.PorCargarCargandoCargadaUnaEtiquetaMaestra)
-        If _RegistroSurtido_Classorio.Err Then
-            Common_Class.DisplayError(Me, _RegistroSurtido_Classorio.ErrorStr, False)
+        Dim _DsRegistroSurtido As DataSet = _RegistroSurtido.Selecciona(RegistroSurtido_Class.TipoConsulta.PorCargarCargandoCargadaUnaEtiquetaMaestra)
+        If _RegistroSurtido.Err Then
+            Common_Class.DisplayError(Me, _RegistroSurtido.ErrorStr, False)
         Else
             DGDatos.DataSource = _DsRegistroSurtido
             Try
@@ -214,7 +214,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
             End Try
         End If
 
-        _RegistroSurtido_Classorio = Nothing
+        _RegistroSurtido = Nothing
         If Not _DsRegistroSurtido Is Nothing Then
             _DsRegistroSurtido.Dispose()
             _DsRegistroSurtido = Nothing
@@ -222,7 +222,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
     End Sub
 
     Private Sub refreshGrid(ByVal _CampoOrdena As String)
-        Dim _RegistroSurtido_Classorio As New RegistroSurtido_Class
+        Dim _RegistroSurtido As New RegistroSurtido_Class
 
         cmdLlevarAnden.Disabled = True
         cmdRegistraCarga.Disabled = True
@@ -231,35 +231,35 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         'no es asi se ordena por el campo recibido
         Select Case _CampoOrdena
             Case "IDProducto"
-                _RegistroSurtido_Classorio.CampoOrdena = "RS.IDProducto"
+                _RegistroSurtido.CampoOrdena = "RS.IDProducto"
             Case "IDUsuario"
-                _RegistroSurtido_Classorio.CampoOrdena = "RS.IDUsuario"
+                _RegistroSurtido.CampoOrdena = "RS.IDUsuario"
             Case "IDEquipo"
-                _RegistroSurtido_Classorio.CampoOrdena = "RS.IDEquipo"
+                _RegistroSurtido.CampoOrdena = "RS.IDEquipo"
             Case "IDEstadoRegistroSurtido"
-                _RegistroSurtido_Classorio.CampoOrdena = "RS.IDEstadoRegistroSurtido"
+                _RegistroSurtido.CampoOrdena = "RS.IDEstadoRegistroSurtido"
             Case Else
-                _RegistroSurtido_Classorio.CampoOrdena = _CampoOrdena
+                _RegistroSurtido.CampoOrdena = _CampoOrdena
         End Select
 
         'Si el input en donde se almacena la columna por la cual se ordena es la misma, 
         'solamente se voltea la dirección
         If _CampoOrdena = lblSort.Text Then
             lblSort.Text = Nothing
-            _RegistroSurtido_Classorio.TipoOrdena = "DESC"
+            _RegistroSurtido.TipoOrdena = "DESC"
         Else
             lblSort.Text = _CampoOrdena
-            _RegistroSurtido_Classorio.TipoOrdena = "ASC"
+            _RegistroSurtido.TipoOrdena = "ASC"
         End If
-        ViewState("CampoOrdena") = _RegistroSurtido_Classorio.CampoOrdena
-        ViewState("TipoOrdena") = _RegistroSurtido_Classorio.TipoOrdena
+        ViewState("CampoOrdena") = _RegistroSurtido.CampoOrdena
+        ViewState("TipoOrdena") = _RegistroSurtido.TipoOrdena
 
-        _RegistroSurtido_Classorio.EtiquetaMaestra = txtEtiquetaMaestra.Text.Trim
-        If txtIDEstadoRegistroSurtido.Text <> Nothing Then _RegistroSurtido_Classorio.IDEstadoRegistroSurtido = CType(txtIDEstadoRegistroSurtido.Text.Trim, Integer)
+        _RegistroSurtido.EtiquetaMaestra = txtEtiquetaMaestra.Text.Trim
+        If txtIDEstadoRegistroSurtido.Text <> Nothing Then _RegistroSurtido.IDEstadoRegistroSurtido = CType(txtIDEstadoRegistroSurtido.Text.Trim, Integer)
 
-        Dim _DsRegistroSurtido As DataSet = _RegistroSurtido_Classorio.Selecciona(RegistroSurtido_Class.TipoConsulta.PorCargarCargandoCargadaUnaEtiquetaMaestra)
-        If _RegistroSurtido_Classorio.Err Then
-            Common_Class.DisplayError(Me, _RegistroSurtido_Classorio.ErrorStr, False)
+        Dim _DsRegistroSurtido As DataSet = _RegistroSurtido.Selecciona(RegistroSurtido_Class.TipoConsulta.PorCargarCargandoCargadaUnaEtiquetaMaestra)
+        If _RegistroSurtido.Err Then
+            Common_Class.DisplayError(Me, _RegistroSurtido.ErrorStr, False)
         Else
             DGDatos.DataSource = _DsRegistroSurtido
             Try
@@ -271,7 +271,7 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
             End Try
         End If
 
-        _RegistroSurtido_Classorio = Nothing
+        _RegistroSurtido = Nothing
         If Not _DsRegistroSurtido Is Nothing Then
             _DsRegistroSurtido.Dispose()
             _DsRegistroSurtido = Nothing
@@ -307,28 +307,28 @@ Partial Class mon_MonitoreoCargaEtiquetaMaestraDet
         End If
     End Sub
     Private Function ValidaListaDoctosNoCarga() As Boolean
-        Dim _RegistroSurtido_Classorio As New RegistroSurtido_Class
+        Dim _RegistroSurtido As New RegistroSurtido_Class
         ' Only the first value of the ListaDoctosNoCarga app setting is used.
         Dim _ListaTipoSalida As String = CType((ConfigurationSettings.AppSettings.GetValues("ListaDoctosNoCarga").GetValue(0)), String)
         Dim _Return As Double
 
         ' The label comes from txtEtiquetaMaestra, the same value used to register the load.
-        _RegistroSurtido_Classorio.EtiquetaMaestra = txtEtiquetaMaestra.Text
-        _RegistroSurtido_Classorio.IDTipoSalida = _ListaTipoSalida
-        _Return = _RegistroSurtido_Classorio.CuentaPorCondicion(RegistroSurtido_Class.OpcionCuenta.CuentaPorDocumentosSalTipoSalida)
-        If _RegistroSurtido_Classorio.Err Then
-            Common_Class.DisplayError(Me, _RegistroSurtido_Classorio.ErrorStr, False)
-            _RegistroSurtido_Classorio = Nothing
+        _RegistroSurtido.EtiquetaMaestra = txtEtiquetaMaestra.Text
+        _RegistroSurtido.IDTipoSalida = _ListaTipoSalida
+        _Return = _RegistroSurtido.CuentaPorCondicion(RegistroSurtido_Class.OpcionCuenta.CuentaPorDocumentosSalTipoSalida)
+        If _RegistroSurtido.Err Then
+            Common_Class.DisplayError(Me, _RegistroSurtido.ErrorStr, False)
+            _RegistroSurtido = Nothing
             Return True
         End If
 
         ' True means the label has outgoing documents of the listed types, and that blocks load
         ' registration.
         If _Return > 0 Then
-            _RegistroSurtido_Classorio = Nothing
+            _RegistroSurtido = Nothing
             Return True
         Else
-            _RegistroSurtido_Classorio = Nothing
+            _RegistroSurtido = Nothing
             Return False
         End If
     End Function

@@ -577,13 +577,13 @@ Partial Public Class ra_ArrastreContenedor
     Protected WithEvents pnlfrmSeleccionaUbicacionManual As Global.System.Web.UI.MobileControls.Panel
 
     '''<summary>
-    '''DeviceSpecific3dd control.
+    '''DevicespecificSeleccionaUbicacionManual control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents DeviceSpecific3dd As Global.System.Web.UI.MobileControls.DeviceSpecific
+    Protected WithEvents DevicespecificSeleccionaUbicacionManual As Global.System.Web.UI.MobileControls.DeviceSpecific
 
     '''<summary>
     '''txtIDUbicacionManual control.

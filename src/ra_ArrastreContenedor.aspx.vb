@@ -17,81 +17,81 @@ Public Class ra_ArrastreContenedor
     End Sub
 
 #End Region
-    Protected WithEvents lblTitulo455 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label16fhdh444 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label203333 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label1sdfsdf As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloSeleccionaUbicacionManual As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaSinUbicacionSugerida As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaUbicacionManual As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioSeleccionaUbicacionManual As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaUbicacionManual As System.Web.UI.MobileControls.Command
-    Protected WithEvents lblTitulodgdgwertr As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label20fhddggg As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label1h78 As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloSeleccionContenedor As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaContenedorVacio As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioSeleccionContenedor As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaContendedor As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdMenuInicio As System.Web.UI.MobileControls.Command
-    Protected WithEvents lblTitulodfdfgsrte As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label20fhdfhgg As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label78651 As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloUbicacionTemporal As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaUbicacionTemporal As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioUbicacionTemporal As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaUbicacionTemporal As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdMenuInicioUbicacionTemporal As System.Web.UI.MobileControls.Command
     Protected WithEvents lblTitulo As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label20fhdhfhfeer As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label13435 As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaPalletConjunto As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioSeleccionaConjunto As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaConjunto As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdCancelaConjunto As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdVerLista As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdUbicarPallets As System.Web.UI.MobileControls.Command
-    Protected WithEvents Label15454 As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloVistaConjuntos As System.Web.UI.MobileControls.Label
     Protected WithEvents olConjuntos As System.Web.UI.MobileControls.ObjectList
     Protected WithEvents cmdCancelarConjuntos As System.Web.UI.MobileControls.Command
-    Protected WithEvents Label2790 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label3jjtgj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label11fhdhj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label4kghjk As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label1578989 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label6ddgh As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label9fghdjhjh As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label13fghgfjdf As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label12ghfhjgjr As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloConfirmaUbicacion As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaArea As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaSector As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaPasillo As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaLado As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaXY As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaNombreUbicacion As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaConfirmaUbicacion As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioConfirmaUbicacion As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaUbicacion As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdIniciaCancelaProceso As System.Web.UI.MobileControls.Command
     Protected WithEvents DevicespecificCancelar As System.Web.UI.MobileControls.DeviceSpecific
-    Protected WithEvents Label263264 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label3ruty As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label11fhjgjhkd As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloCancelaProceso As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaCancelaProceso As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioCancelaProceso As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaCancelaProceso As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdCancelaCancelaProceso As System.Web.UI.MobileControls.Command
-    Protected WithEvents Label256758 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label3trjfjh As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label11fghdhrt As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label4gfdgdgh As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label154465 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label6dhjgjf As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label9gjfgj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label13fhdhdgfh As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaPallet As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaIDProducto As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaNombreProducto As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaCantidad As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaIDConjuntoUbica As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaCantidadUbica As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioUbicaPallet As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioUbicaPallet2 As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdUbicaProducto As System.Web.UI.MobileControls.Command
-    Protected WithEvents Label25778 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label3gjhgj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label11ryryudgfhg As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label4jfgjkj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label167878 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label6fdhdhjj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label9dsghgjk As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label13fhfhryru As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label7ghjgjf As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label10dhdgdgrt As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label15fhdfh As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label14fhggdhfghff As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label12ghddgfhfjh As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloUbicaGeneral As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaAreaG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaSectorG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaPasilloG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaLadoG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaXYG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaNombreUbicacionG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaPalletG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaIProductoG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaDescripcionG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaCantidadG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaConfirmaUbicacionG As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioUbicaGeneral As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaUbicacionG As System.Web.UI.MobileControls.Command
     Protected WithEvents cmdCancelaUbicacionG As System.Web.UI.MobileControls.Command
-    Protected WithEvents Label23357567 As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label3tubj As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label12sgfhtyrs As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloFinal As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblLeyendaFinal As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioFinal As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaFin As System.Web.UI.MobileControls.Command
-    Protected WithEvents Label5jfdddgh As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label12dgfhjrtr As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label8fghdjfjh As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloError As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioError As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblTituloNoAcceso As System.Web.UI.MobileControls.Label
     Protected WithEvents lblMsgAcceso As System.Web.UI.MobileControls.Label
-    Protected WithEvents Label11fghdhghgf As System.Web.UI.MobileControls.Label
+    Protected WithEvents lblEspacioNoAcceso As System.Web.UI.MobileControls.Label
     Protected WithEvents cmdAceptaNoAcceso As System.Web.UI.MobileControls.Command
     Public ArregloDocumentos(999) As String
     Public TotalDocumentos As Integer = 0
