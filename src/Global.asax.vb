@@ -34,11 +34,11 @@ Public Class [Global]
 #End Region
 
     Sub Application_Start(ByVal sender As Object, ByVal e As EventArgs)
-        ' Se desencadena cuando se inicia la aplicaci f3n
+        ' Se desencadena cuando se inicia la aplicación
     End Sub
 
     Sub Session_Start(ByVal sender As Object, ByVal e As EventArgs)
-        ' Se desencadena cuando se inicia la sesi f3n
+        ' Se desencadena cuando se inicia la sesión
     End Sub
 
     Sub Application_BeginRequest(ByVal sender As Object, ByVal e As EventArgs)
@@ -46,7 +46,7 @@ Public Class [Global]
     End Sub
 
     Sub Application_AuthenticateRequest(ByVal sender As Object, ByVal e As EventArgs)
-        ' Se desencadena durante un intento de utilizaci f3n del m f3 todo de autenticaci f3n
+        ' Se desencadena durante un intento de utilización del método de autenticación
     End Sub
 
     ''' <summary>
@@ -57,11 +57,11 @@ Public Class [Global]
     End Sub
 
     Sub Session_End(ByVal sender As Object, ByVal e As EventArgs)
-        ' Se desencadena cuando finaliza la sesi f3n
+        ' Se desencadena cuando finaliza la sesión
     End Sub
 
     Sub Application_End(ByVal sender As Object, ByVal e As EventArgs)
-        ' Se desencadena cuando finaliza la aplicaci f3n
+        ' Se desencadena cuando finaliza la aplicación
     End Sub
 
 End Class
