@@ -1,155 +1,96 @@
-Partial Public Class ConfiguracionUbicacionEtiq_ABC
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class ConfiguracionUbicacionEtiq
 
     '''<summary>
-    '''Control txtIDBodega.
+    '''ddlBusqueda control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtIDBodega As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents ddlBusqueda As Global.System.Web.UI.WebControls.DropDownList
 
     '''<summary>
-    '''Control txtNombreBodega.
+    '''txtBusqueda control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtNombreBodega As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtBusqueda As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''Control txtIDEtiqueta.
+    '''DGDatos control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtIDEtiqueta As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents DGDatos As Global.System.Web.UI.WebControls.DataGrid
 
     '''<summary>
-    '''Control txtNombreEtiqueta.
+    '''lblSort control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtNombreEtiqueta As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents lblSort As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
-    '''Control lblUsuario.
+    '''lblUsuario control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents lblUsuario As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
-    '''Control cmdBodega.
+    '''cmdAplicaFiltro control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdBodega As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents cmdAplicaFiltro As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     '''<summary>
-    '''Control cmdEtiqueta.
+    '''cmdAlta control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents cmdEtiqueta As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents cmdAlta As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     '''<summary>
-    '''Control cmdAceptar.
+    '''cmdRegresar control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdAceptar As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control cmdBorrar.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdBorrar As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control cmdRegresar.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents cmdRegresar As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     '''<summary>
-    '''Control cmdRegresar3.
+    '''cmdRegresar3 control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents cmdRegresar3 As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     '''<summary>
-    '''Control txtIDUsoUbicacion.
+    '''chkPaginacion control.
     '''</summary>
     '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtIDUsoUbicacion As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtNombreUsoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreUsoUbicacion As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control cmdUsoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdUsoUbicacion As Global.System.Web.UI.HtmlControls.HtmlInputButton
-
-    '''<summary>
-    '''Control txtNombreTipoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtNombreTipoUbicacion As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control txtIDTipoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents txtIDTipoUbicacion As Global.System.Web.UI.WebControls.TextBox
-
-    '''<summary>
-    '''Control cmdTipoUbicacion.
-    '''</summary>
-    '''<remarks>
-    '''Campo generado automáticamente.
-    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
-    '''</remarks>
-    Protected WithEvents cmdTipoUbicacion As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents chkPaginacion As Global.System.Web.UI.WebControls.CheckBox
 End Class

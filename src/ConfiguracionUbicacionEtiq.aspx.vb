@@ -1,193 +1,241 @@
-Imports System.Drawing
-Imports System.Web.UI
-Imports System.Web.UI.WebControls
-
-Partial Public Class ConfiguracionUbicacionEtiq_ABC
+Public Class ConfiguracionUbicacionEtiq
     Inherits System.Web.UI.Page
 
-#Region " Windows Form Designer generated code "
+    Private designerPlaceholderDeclaration As System.Object
 
-    'This call is required by the Web Form Designer.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
 
-    Private designerPlaceholderDeclaration As System.Object
-
+    'WebForm Override
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
-        'CODEGEN: This method call is required by the Web Form Designer
-        'Do not modify it using the code editor.
+        '
+        'CODEGEN: This call is required by the ASP.NET Web Form Designer.
+        '
         InitializeComponent()
     End Sub
 
-#End Region
-
     ''' <summary>
-    ''' Deletes the row whose key is given by the three query values.
+    ''' Binds in the last column sort (bodega, uso, tipo ascending until one is chosen) and resets
+    ''' lblSort until a column sort is chosen, so paging, filtering or toggling paging keeps any column sort the user chose.
     ''' </summary>
-    Private Sub Elimina()
-        Dim _ConfiguracionUbicacionEtiq As New ConfiguracionUbicacionEtiq_Class
-        _ConfiguracionUbicacionEtiq.IDBodega = CLng(Page.Request.QueryString.Get("IDBodega"))
-        _ConfiguracionUbicacionEtiq.IDUsoUbicacion = CInt(Page.Request.QueryString.Get("IDUsoUbicacion"))
-        _ConfiguracionUbicacionEtiq.IDTipoUbicacion = CInt(Page.Request.QueryString.Get("IDTipoUbicacion"))
-        _ConfiguracionUbicacionEtiq.Elimina()
-        If _ConfiguracionUbicacionEtiq.Err Then
-            Common_Class.DisplayError(Me, _ConfiguracionUbicacionEtiq.ErrorStr, False)
+    Private Sub refreshGrid()
+        Dim obj As New ConfiguracionUbicacionEtiq_Class
+
+        obj.CampoOrdena = "CUE.IDBodega, CUE.IDUsoUbicacion, CUE.IDTipoUbicacion" 'Campo Default para ordenar
+        If ViewState("CampoOrdena") Is Nothing Then lblSort.Text = obj.CampoOrdena
+
+        obj.TipoOrdena = "ASC"
+        If ViewState("CampoOrdena") IsNot Nothing Then
+            obj.CampoOrdena = CStr(ViewState("CampoOrdena"))
+            obj.TipoOrdena = CStr(ViewState("TipoOrdena"))
+        End If
+
+        Dim ds As DataSet
+
+        ' Trim turns a blank or whitespace-only filter into an empty string, which VB compares
+        ' equal to Nothing, so it counts as no filter.
+        If (Trim(txtBusqueda.Text) = Nothing) Then 'Si no hay ningun criterio de busqueda
+            ds = obj.Selecciona
         Else
-            Common_Class.DisplayMsg(Me, "Elimina", "Información eliminada", False)
-            Response.Redirect("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx")
+            ' The index is looked up through ComboSeleccion, so the dropdown's item order must
+            ' match the list ComboBusqueda filled in IniciaCamposGrid.
+            obj.CampoBusca = obj.ComboSeleccion(ddlBusqueda.SelectedIndex)
+            obj.ValorBusca = Trim(txtBusqueda.Text)
+            ds = obj.SeleccionaBusca 'Si hay criterio de busqueda
         End If
-        _ConfiguracionUbicacionEtiq = Nothing
-    End Sub
 
-    Private Sub Inicializa()
-        txtIDBodega.Text = Nothing
-        txtNombreBodega.Text = Nothing
-        txtIDUsoUbicacion.Text = Nothing
-        txtNombreUsoUbicacion.Text = Nothing
-        txtIDTipoUbicacion.Text = Nothing
-        txtNombreTipoUbicacion.Text = Nothing
-        txtIDEtiqueta.Text = Nothing
-        txtNombreEtiqueta.Text = Nothing
-    End Sub
-
-    Private Sub Actualiza()
-        Dim _ConfiguracionUbicacionEtiq As New ConfiguracionUbicacionEtiq_Class
-        ' The label ID must be numeric before any save is attempted.
-        Dim _IDEtiqueta As Integer
-        If Not Integer.TryParse(txtIDEtiqueta.Text, _IDEtiqueta) Then
-            Common_Class.DisplayError(Me, "Etiqueta inválida", False)
-            Exit Sub
-        End If
-        _ConfiguracionUbicacionEtiq.IDEtiqueta = _IDEtiqueta
-        ' Modify only when all three query keys are non-zero, as in Page_Load; in any other case
-        ' a new row is added.
-        If Not (Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDUsoUbicacion") <> "0" And Page.Request.QueryString.Get("IDTipoUbicacion") <> "0") Then
-            _ConfiguracionUbicacionEtiq.IDBodega = CLng(txtIDBodega.Text)
-            _ConfiguracionUbicacionEtiq.IDUsoUbicacion = CInt(txtIDUsoUbicacion.Text)
-            _ConfiguracionUbicacionEtiq.IDTipoUbicacion = CInt(txtIDTipoUbicacion.Text)
-            _ConfiguracionUbicacionEtiq.Agrega()
+        If obj.Err Then
+            Common_Class.DisplayError(Me, obj.ErrorStr, False)
         Else
-            ' On modify the key comes from the query, not the text boxes, because the key boxes
-            ' are read-only in edit mode; only the label can change.
-            _ConfiguracionUbicacionEtiq.IDBodega = CLng(Page.Request.QueryString.Get("IDBodega"))
-            _ConfiguracionUbicacionEtiq.IDUsoUbicacion = CInt(Page.Request.QueryString.Get("IDUsoUbicacion"))
-            _ConfiguracionUbicacionEtiq.IDTipoUbicacion = CInt(Page.Request.QueryString.Get("IDTipoUbicacion"))
-            _ConfiguracionUbicacionEtiq.Modifica()
+            DGDatos.DataSource = ds
+
+            Try
+                chkPaginacion.Enabled = True 'Siempre enciende el Link de Paginacion
+                DGDatos.DataBind()
+                Common_Class.RevisaTamanoGrid(chkPaginacion, 1, DGDatos)
+
+            Catch ex As Exception
+                'Puede ser que la ultima pagina en base a un cambio de paginacion, quede con un valor mayor al limite
+                DGDatos.CurrentPageIndex = 0
+                DGDatos.DataBind()
+                Common_Class.RevisaTamanoGrid(chkPaginacion, 1, DGDatos)
+
+            Finally
+                ' With rows shown, the paging checkbox state is saved under the user name and page
+                ' path; with none, the grid is bound to Nothing so it renders empty.
+                If (DGDatos.Items.Count > 0) Then
+                    Common_Class.EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)
+                Else
+                    DGDatos.DataSource = Nothing
+                    DGDatos.DataBind()
+                End If
+            End Try
         End If
-        If _ConfiguracionUbicacionEtiq.Err Then
-            Common_Class.DisplayError(Me, _ConfiguracionUbicacionEtiq.ErrorStr, False)
+        obj = Nothing
+    End Sub
+
+    Private Sub refreshGrid(ByVal _CampoOrdena As String)
+        Dim obj As New ConfiguracionUbicacionEtiq_Class
+        Dim ds As DataSet
+        ' Known sort expressions are qualified with the CUE alias; any other expression is passed
+        ' through unchanged.
+        Select Case _CampoOrdena
+            Case "IDBodega"
+                obj.CampoOrdena = "CUE.IDBodega"
+            Case "IDUsoUbicacion"
+                obj.CampoOrdena = "CUE.IDUsoUbicacion"
+            Case "IDTipoUbicacion"
+                obj.CampoOrdena = "CUE.IDTipoUbicacion"
+            Case "IDEtiqueta"
+                obj.CampoOrdena = "CUE.IDEtiqueta"
+            Case Else
+                obj.CampoOrdena = _CampoOrdena
+        End Select
+
+        ' Clicking the same column twice sorts it DESC and clears lblSort, so a third click sorts
+        ' ASC again. lblSort holds the raw sort expression, so after the default load (which
+        ' stores the qualified three-column list) the first click on any column is ASC.
+        If _CampoOrdena = lblSort.Text Then 'Si la columna por la que se desea ordernar es la misma, cambia la direccion
+            lblSort.Text = Nothing
+            obj.TipoOrdena = "DESC"
         Else
-            ' After an add the form is cleared for the next entry; after a modify the page reloads
-            ' without the query.
-            If Not (Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDUsoUbicacion") <> "0" And Page.Request.QueryString.Get("IDTipoUbicacion") <> "0") Then
-                Common_Class.DisplayMsg(Me, "Agrega", "Información agregada", False)
-                Inicializa()
-            Else
-                Common_Class.DisplayMsg(Me, "Modifica", "Información modificada", False)
-                Response.Redirect("/LORSANIX/Catalogos/ConfiguracionUbicacionEtiq.aspx")
-            End If
+            lblSort.Text = _CampoOrdena
+            obj.TipoOrdena = "ASC"
         End If
-        _ConfiguracionUbicacionEtiq = Nothing
-    End Sub
+        ViewState("CampoOrdena") = obj.CampoOrdena
+        ViewState("TipoOrdena") = obj.TipoOrdena
 
-    ''' <summary>
-    ''' Copies a loaded row into the form, with the numeric IDs as text.
-    ''' </summary>
-    Private Sub AsignaControles(ByVal _ConfiguracionUbicacionEtiq As ConfiguracionUbicacionEtiq_Class)
-        txtIDBodega.Text = CStr(_ConfiguracionUbicacionEtiq.IDBodega)
-        txtNombreBodega.Text = _ConfiguracionUbicacionEtiq.NombreBodega
-        txtIDUsoUbicacion.Text = CStr(_ConfiguracionUbicacionEtiq.IDUsoUbicacion)
-        txtNombreUsoUbicacion.Text = _ConfiguracionUbicacionEtiq.NombreUsoUbicacion
-        txtIDTipoUbicacion.Text = CStr(_ConfiguracionUbicacionEtiq.IDTipoUbicacion)
-        txtNombreTipoUbicacion.Text = _ConfiguracionUbicacionEtiq.NombreTipoUbicacion
-        txtIDEtiqueta.Text = CStr(_ConfiguracionUbicacionEtiq.IDEtiqueta)
-        txtNombreEtiqueta.Text = _ConfiguracionUbicacionEtiq.NombreEtiqueta
-    End Sub
-
-    Private Sub refreshCampos()
-        Dim _ConfiguracionUbicacionEtiq As New ConfiguracionUbicacionEtiq_Class
-        _ConfiguracionUbicacionEtiq.IDBodega = CLng(Page.Request.QueryString.Get("IDBodega"))
-        _ConfiguracionUbicacionEtiq.IDUsoUbicacion = CInt(Page.Request.QueryString.Get("IDUsoUbicacion"))
-        _ConfiguracionUbicacionEtiq.IDTipoUbicacion = CInt(Page.Request.QueryString.Get("IDTipoUbicacion"))
-        _ConfiguracionUbicacionEtiq.SeleccionaProceso()
-        ' On a failed read the error is shown and the controls stay empty.
-        If _ConfiguracionUbicacionEtiq.Err Then
-            Common_Class.DisplayError(Me, _ConfiguracionUbicacionEtiq.ErrorStr, False)
+        If (Trim(txtBusqueda.Text) = Nothing) Then 'Si no hay ningun criterio de busqueda
+            ds = obj.Selecciona
         Else
-            AsignaControles(_ConfiguracionUbicacionEtiq)
+            obj.CampoBusca = obj.ComboSeleccion(ddlBusqueda.SelectedIndex)
+            obj.ValorBusca = Trim(txtBusqueda.Text)
+            ds = obj.SeleccionaBusca 'Si hay criterio de busqueda
         End If
-        _ConfiguracionUbicacionEtiq = Nothing
+
+        If obj.Err Then
+            Common_Class.DisplayError(Me, obj.ErrorStr, False)
+        Else
+            DGDatos.DataSource = ds
+
+            Try
+                chkPaginacion.Enabled = True 'Siempre enciende el Link de Paginacion
+                DGDatos.DataBind()
+                Common_Class.RevisaTamanoGrid(chkPaginacion, 1, DGDatos)
+
+            Catch ex As Exception
+                'Puede ser que la ultima pagina en base a un cambio de paginacion, quede con un valor mayor al limite
+                DGDatos.CurrentPageIndex = 0
+                DGDatos.DataBind()
+                Common_Class.RevisaTamanoGrid(chkPaginacion, 1, DGDatos)
+
+            Finally
+                If (DGDatos.Items.Count > 0) Then
+                    Common_Class.EscribePaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion.Checked, Nothing)
+                Else
+                    DGDatos.DataSource = Nothing
+                    DGDatos.DataBind()
+                End If
+            End Try
+        End If
+        obj = Nothing
     End Sub
 
-    Private Sub InhabilitaDetalle()
-        cmdAceptar.Visible = False
-        cmdBorrar.Visible = False
-        txtIDEtiqueta.ReadOnly = True
-        cmdEtiqueta.Visible = False
+    Private Sub InicializaPaginacion()
+        Common_Class.IniciaPaginacion(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, chkPaginacion, Nothing)
+
+        If Not chkPaginacion.Checked Then
+            DGDatos.AllowPaging = False
+        Else
+            DGDatos.AllowPaging = True 'Default 
+        End If
     End Sub
 
-    ''' <summary>
-    ''' The three IDs identify the row, so they are locked in edit mode, and delete is enabled.
-    ''' </summary>
-    Private Sub InhabilitaModifica()
-        cmdBorrar.Disabled = False
-        txtIDBodega.ReadOnly = True
-        cmdBodega.Visible = False
-        txtIDUsoUbicacion.ReadOnly = True
-        cmdUsoUbicacion.Visible = False
-        txtIDTipoUbicacion.ReadOnly = True
-        cmdTipoUbicacion.Visible = False
+    Private Sub IniciaCamposGrid()
+        Dim obj As New ConfiguracionUbicacionEtiq_Class
+
+        obj.ComboBusqueda(ddlBusqueda)
+
+        If obj.Err Then
+            Common_Class.DisplayError(Me, obj.ErrorStr, False)
+        Else
+            Common_Class.IniciaBusqueda(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, ddlBusqueda, txtBusqueda)
+            InicializaPaginacion()
+        End If
+        obj = Nothing
     End Sub
 
     Private Sub ValidaPermisos()
-        Dim _Seguridad As New Seguridad_Class
+        Dim seguridad As New Seguridad_Class
 
         If Page.IsPostBack Then
-            _Seguridad.EliminaCookie(Page)
+            seguridad.EliminaCookie(Page)
         End If
 
-        If Not _Seguridad.Valida(User.Identity.Name, CInt(Session("Rol")), 1, 5, 216) Then
+        If Not (seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 216)) Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
         Else
-            ' The edit branch checks permission with 4 and the add branch with 2; a mix of zero
-            ' and non-zero keys falls to the add check.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDUsoUbicacion") <> "0" And Page.Request.QueryString.Get("IDTipoUbicacion") <> "0" Then
-                cmdAceptar.Visible = _Seguridad.Valida(User.Identity.Name, CInt(Session("Rol")), 1, 5, 216, 4)
-            Else
-                cmdAceptar.Visible = _Seguridad.Valida(User.Identity.Name, CInt(Session("Rol")), 1, 5, 216, 2)
-            End If
-            ' Delete visibility is checked apart from the save button in either mode.
-            cmdBorrar.Visible = _Seguridad.Valida(User.Identity.Name, CInt(Session("Rol")), 1, 5, 216, 3)
+            ' The Alta button needs the same check plus the extra argument 2.
+            cmdAlta.Visible = seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 5, 216, 2)
         End If
-
-        _Seguridad = Nothing
+        seguridad = Nothing
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
-        ' Runs on every request, first load or postback, so a user without access is redirected
-        ' before any data is read.
+        ' Runs on every request, postbacks included, before any event handler.
         ValidaPermisos()
-        ' Load the stored row only on the first request, so a postback keeps the user's edits for
-        ' the click handler, which runs after Load.
-        If Page.IsPostBack = False Then
+
+        ' lblUsuario must be set before IniciaCamposGrid, since it is the key for the stored
+        ' search and paging settings.
+        If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name
-            ' Edit mode only when all three keys in the query are non-zero; otherwise the page
-            ' stays in add mode with empty fields.
-            If Page.Request.QueryString.Get("IDBodega") <> "0" And Page.Request.QueryString.Get("IDUsoUbicacion") <> "0" And Page.Request.QueryString.Get("IDTipoUbicacion") <> "0" Then
-                cmdAceptar.Value = "Modificar"
-                InhabilitaModifica()
-                refreshCampos()
-            End If
+            IniciaCamposGrid()
+            refreshGrid()
         End If
     End Sub
 
-    Private Sub cmdAceptar_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAceptar.ServerClick
-        Actualiza()
+    Private Sub DGDatos_SortCommand1(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
+        refreshGrid(e.SortExpression)
     End Sub
 
-    Private Sub cmdBorrar_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdBorrar.ServerClick
-        Elimina()
+    Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
+        ' The grid is refreshed only when EscribeBusqueda returns True; otherwise the previous
+        ' results stay.
+        If Common_Class.EscribeBusqueda(lblUsuario.Text, Page.Request.Url.AbsolutePath.ToString, ddlBusqueda.SelectedValue, txtBusqueda.Text) Then refreshGrid()
     End Sub
+
+    Private Sub DGDatos_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles DGDatos.PageIndexChanged
+        ' The new index must be set before refreshing, because binding uses CurrentPageIndex.
+        DGDatos.CurrentPageIndex = e.NewPageIndex
+        refreshGrid()
+    End Sub
+
+    Private Sub txtBusqueda_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If (Trim(txtBusqueda.Text) = Nothing) Then
+            DGDatos.AllowPaging = True 'Default 
+        Else
+            DGDatos.AllowPaging = False
+        End If
+    End Sub
+
+    Private Sub chkPaginacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPaginacion.CheckedChanged
+        If Not chkPaginacion.Checked Then
+            DGDatos.AllowPaging = False
+        Else
+            DGDatos.AllowPaging = True 'Default 
+        End If
+        refreshGrid()
+    End Sub
+
+    Private Sub DGDatos_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DGDatos.ItemDataBound
+        Select Case e.Item.ItemType
+            Case ListItemType.Footer
+                e.Item.Cells(0).Text = "Registros:"
+                ' With paging on, Items holds only the current page's rows, so this is the page
+                ' count, not the total.
+                e.Item.Cells(1).Text = DGDatos.Items.Count.ToString()
+        End Select
+    End Sub
+
 End Class
