@@ -1,4 +1,4 @@
-' Stands in for ASP.NET's mobile controls (List, SelectionList, MobileListItem, ObjectList and their events), which Mono lacks.
+' Stands in for ASP.NET's mobile controls (List, SelectionList, MobileListItem and their events), which Mono lacks.
 Imports System.Collections
 Imports System.Collections.Specialized
 Imports System.Data
