@@ -403,7 +403,7 @@ Public Class TdsReader
         p.IsOutput = (status And 1) <> 0
         Dim t = U8()
         p.TdsType = t
-        Dim cp1252 = Encoding.Latin1
+        Dim latin1 = Encoding.Latin1
         Select Case t
             Case &H30 : p.Value = CInt(U8()) ' INT1
             Case &H34 : p.Value = CShort(BitConverter.ToInt16(Take(2), 0))
@@ -489,7 +489,7 @@ Public Class TdsReader
                 ElseIf t = &HE7 OrElse t = &HEF Then
                     p.Value = Encoding.Unicode.GetString(data)
                 ElseIf t = &HA7 OrElse t = &HAF Then
-                    p.Value = cp1252.GetString(data)
+                    p.Value = latin1.GetString(data)
                 Else
                     p.Value = data
                 End If
@@ -501,7 +501,7 @@ Public Class TdsReader
                     p.Value = DBNull.Value
                 Else
                     Dim d = Take(n)
-                    p.Value = If(t = &H63, CObj(Encoding.Unicode.GetString(d)), If(t = &H23, CObj(cp1252.GetString(d)), CObj(d)))
+                    p.Value = If(t = &H63, CObj(Encoding.Unicode.GetString(d)), If(t = &H23, CObj(latin1.GetString(d)), CObj(d)))
                 End If
             Case &HF1 ' XML
                 Dim schemaPresent = U8()
