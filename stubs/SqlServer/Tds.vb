@@ -406,7 +406,7 @@ Public Class TdsReader
         Dim latin1 = Encoding.Latin1
         Select Case t
             Case &H30 : p.Value = CInt(U8()) ' INT1
-            Case &H34 : p.Value = CShort(BitConverter.ToInt16(Take(2), 0))
+            Case &H34 : p.Value = BitConverter.ToInt16(Take(2), 0)
             Case &H38 : p.Value = I32()
             Case &H7F : p.Value = BitConverter.ToInt64(Take(8), 0)
             Case &H32 : p.Value = (U8() <> 0)
