@@ -289,10 +289,10 @@ Namespace System.Web.UI.MobileControls
                 Next
                 writer.Write("<button type=""submit"" name=""" & UniqueID & """ value=""b"">" & Encode(BackCommandText) & "</button>")
             Else
-                Dim lf As Integer = Math.Max(0, Array.FindIndex(_fields, Function(f) String.Equals(f, LabelField, StringComparison.OrdinalIgnoreCase)))
+                Dim labelIndex As Integer = Math.Max(0, Array.FindIndex(_fields, Function(f) String.Equals(f, LabelField, StringComparison.OrdinalIgnoreCase)))
                 For i As Integer = 0 To _rows.Count - 1
                     Dim values As String() = CType(_rows(i), String())
-                    Dim label As String = If(lf < values.Length, values(lf), "")
+                    Dim label As String = If(labelIndex < values.Length, values(labelIndex), "")
                     writer.Write("<button type=""submit"" name=""" & UniqueID & """ value=""s" & i & """>" & Encode(label) & "</button> ")
                     writer.Write("<button type=""submit"" name=""" & UniqueID & """ value=""s" & i & """>" & Encode(MoreText) & "</button><br />")
                 Next
