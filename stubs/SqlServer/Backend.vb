@@ -118,8 +118,8 @@ Public Class Backend
         End Try
         ' A table read WITH (NOLOCK) sees rows that other transactions have not committed yet, as on
         ' SQL Server: such a batch runs at READ UNCOMMITTED (unless it is inside a transaction).
-        Dim sucio As Boolean = Not _inTran AndAlso RegularExpressions.Regex.IsMatch(sql, "\(\s*NOLOCK\s*\)", RegularExpressions.RegexOptions.IgnoreCase)
-        If sucio Then Exec("SET SESSION TRANSACTION ISOLATION LEVEL READ UNCOMMITTED")
+        Dim readUncommitted As Boolean = Not _inTran AndAlso RegularExpressions.Regex.IsMatch(sql, "\(\s*NOLOCK\s*\)", RegularExpressions.RegexOptions.IgnoreCase)
+        If readUncommitted Then Exec("SET SESSION TRANSACTION ISOLATION LEVEL READ UNCOMMITTED")
         Try
             For Each u In units
                 Try
@@ -135,7 +135,7 @@ Public Class Backend
                 End Try
             Next
         Finally
-            If sucio Then Exec("SET SESSION TRANSACTION ISOLATION LEVEL REPEATABLE READ")
+            If readUncommitted Then Exec("SET SESSION TRANSACTION ISOLATION LEVEL REPEATABLE READ")
         End Try
         w.Done(finalTok, 0, 0, 0)
         Return Nothing
