@@ -30,7 +30,6 @@ Public Module DbLoader
             Dim batches = Regex.Split(text, "^\s*GO\s*;?\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
             For Each b In batches
                 If b.Trim() = "" Then Continue For
-                Dim w As New TdsWriter()
                 Dim err = be.ExecuteForLoad(b)
                 If err Is Nothing Then
                     ok += 1

@@ -216,7 +216,6 @@ Public Class Translator
             Case TypeOf st Is BeginTransactionStatement : Return "START TRANSACTION"
             Case TypeOf st Is CommitTransactionStatement : Return "COMMIT"
             Case TypeOf st Is RollbackTransactionStatement
-                Dim rb = CType(st, RollbackTransactionStatement)
                 Return "ROLLBACK"
             Case TypeOf st Is SaveTransactionStatement
                 Return "SAVEPOINT " & Qt(CType(st, SaveTransactionStatement).Name.Value)
