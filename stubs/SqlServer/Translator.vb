@@ -1208,8 +1208,7 @@ Public Class Translator
             Case TypeOf f Is InPredicate : Return InPred(CType(f, InPredicate))
             Case TypeOf f Is BooleanNotExpression : Return "NOT " & Rx(CType(f, BooleanNotExpression).Expression)
             Case TypeOf f Is ExistsPredicate
-                Dim ex = CType(f, ExistsPredicate)
-                Return "EXISTS (" & Rx(ex.Subquery.QueryExpression) & ")"
+                Return "EXISTS (" & Rx(CType(f, ExistsPredicate).Subquery.QueryExpression) & ")"
             Case TypeOf f Is ScalarSubquery : Return "(" & Rx(CType(f, ScalarSubquery).QueryExpression) & ")"
             Case TypeOf f Is SubqueryComparisonPredicate
                 Dim s = CType(f, SubqueryComparisonPredicate)
@@ -1514,8 +1513,7 @@ Public Class Translator
             Case "APP_NAME" : Return "''"
             Case "STUFF" : Return "INSERT(" & a(0) & ", " & a(1) & ", " & a(2) & ", " & a(3) & ")"
             Case "PATINDEX"
-                Dim pat = a(0)
-                Return "LOCATE(REPLACE(" & pat & ", '%', ''), " & a(1) & ")"
+                Return "LOCATE(REPLACE(" & a(0) & ", '%', ''), " & a(1) & ")"
             Case "LOG" : If a.Count = 1 Then Return "LN(" & a(0) & ")"
             Case "CEILING" : name = "CEILING"
             Case "ATN2" : name = "ATAN2"
