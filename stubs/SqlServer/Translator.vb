@@ -403,8 +403,8 @@ Public Class Translator
         MarkNaming(s.QueryExpression)
         Dim q = TryCast(s.QueryExpression, QuerySpecification)
         If s.Into IsNot Nothing Then
-            Dim tmp = s.Into.BaseIdentifier.Value.StartsWith("#")
-            Return "CREATE " & If(tmp, "TEMPORARY ", "") & "TABLE " & ObjName(s.Into) & " AS " & Rx(s.QueryExpression)
+            Dim isTempTable = s.Into.BaseIdentifier.Value.StartsWith("#")
+            Return "CREATE " & If(isTempTable, "TEMPORARY ", "") & "TABLE " & ObjName(s.Into) & " AS " & Rx(s.QueryExpression)
         End If
         ' SELECT @a = x, @b = y without FROM: plain SET
         If q IsNot Nothing AndAlso q.FromClause Is Nothing AndAlso q.SelectElements.All(Function(e) TypeOf e Is SelectSetVariable) Then
@@ -660,8 +660,8 @@ Public Class Translator
             Dim u = TryCast(tc, UniqueConstraintDefinition)
             If u IsNot Nothing AndAlso Not u.IsPrimaryKey Then lines.Add("UNIQUE KEY (" & String.Join(", ", u.Columns.Select(Function(c) ColName(c.Column))) & ")")
         Next
-        Dim tmp = ct.SchemaObjectName.BaseIdentifier.Value.StartsWith("#")
-        Dim sql = "CREATE " & If(tmp, "TEMPORARY ", "") & "TABLE " & ObjName(ct.SchemaObjectName) & " (" & vbLf & "  " & String.Join("," & vbLf & "  ", lines) & vbLf & ")"
+        Dim isTempTable = ct.SchemaObjectName.BaseIdentifier.Value.StartsWith("#")
+        Dim sql = "CREATE " & If(isTempTable, "TEMPORARY ", "") & "TABLE " & ObjName(ct.SchemaObjectName) & " (" & vbLf & "  " & String.Join("," & vbLf & "  ", lines) & vbLf & ")"
         If identitySeed IsNot Nothing AndAlso identitySeed <> "1" Then sql &= " AUTO_INCREMENT=" & identitySeed
         Return sql
     End Function
