@@ -186,15 +186,11 @@ Public Class Etiqueta
     End Sub
 
     Private Sub cmdAplicaFiltro_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAplicaFiltro.ServerClick
-        Dim result As Boolean
-
         'Almacena el criterio de búsqueda
-        result = Common_Class.EscribeBusqueda(lblUsuario.Text, _
+        If Common_Class.EscribeBusqueda(lblUsuario.Text, _
                                     Page.Request.Url.AbsolutePath.ToString(), _
                                     ddlBusqueda.SelectedValue, _
-                                    txtBusqueda.Text)
-
-        If result = True Then
+                                    txtBusqueda.Text) = True Then
             refreshGrid()
         End If
     End Sub
