@@ -181,7 +181,7 @@ Public Class Etiqueta
         End If
     End Sub
 
-    Private Sub DGDatos_SortCommand1(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
+    Private Sub DGDatos_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DGDatos.SortCommand
         refreshGrid(e.SortExpression)
     End Sub
 
