@@ -52,27 +52,27 @@ Partial Public Class ReportePDF_Class
                     ' Label, box and weight are printed once per package; its product lines follow.
                     If dataRow.Item("EtiquetaEmpaque") & "" <> strEtiqueta Then
                         strEtiqueta = dataRow.Item("EtiquetaEmpaque") & ""
-                        oContent.ShowTextAligned(0, strEtiqueta, 30, PageSize.LETTER.Height - intPosY, 0)
-                        oContent.ShowTextAligned(2, dataRow.Item("NumeroCaja") & "", 160, PageSize.LETTER.Height - intPosY, 0)
-                        oContent.ShowTextAligned(2, dataRow.Item("Peso") & "", 560, PageSize.LETTER.Height - intPosY, 0)
+                        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, strEtiqueta, 30, PageSize.LETTER.Height - intPosY, 0)
+                        oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, dataRow.Item("NumeroCaja") & "", 160, PageSize.LETTER.Height - intPosY, 0)
+                        oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, dataRow.Item("Peso") & "", 560, PageSize.LETTER.Height - intPosY, 0)
                         dblPesoT += Val(dataRow.Item("Peso") & "")
                     End If
-                    oContent.ShowTextAligned(0, dataRow.Item("IDDocumentoSalida") & "", 170, PageSize.LETTER.Height - intPosY, 0)
-                    oContent.ShowTextAligned(0, dataRow.Item("EAN13") & "", 250, PageSize.LETTER.Height - intPosY, 0)
-                    oContent.ShowTextAligned(0, UCase(Mid(dataRow.Item("Titulo") & " " & dataRow.Item("Autor"), 1, 40)), 320, PageSize.LETTER.Height - intPosY, 0)
-                    oContent.ShowTextAligned(0, dataRow.Item("NombreContenedor") & "", 470, PageSize.LETTER.Height - intPosY, 0)
-                    oContent.ShowTextAligned(2, CDbl(dataRow.Item("CantidadSurtida")).ToString, 520, PageSize.LETTER.Height - intPosY, 0)
+                    oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, dataRow.Item("IDDocumentoSalida") & "", 170, PageSize.LETTER.Height - intPosY, 0)
+                    oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, dataRow.Item("EAN13") & "", 250, PageSize.LETTER.Height - intPosY, 0)
+                    oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Mid(dataRow.Item("Titulo") & " " & dataRow.Item("Autor"), 1, 40)), 320, PageSize.LETTER.Height - intPosY, 0)
+                    oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, dataRow.Item("NombreContenedor") & "", 470, PageSize.LETTER.Height - intPosY, 0)
+                    oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, CDbl(dataRow.Item("CantidadSurtida")).ToString, 520, PageSize.LETTER.Height - intPosY, 0)
                     dblCantidadT += CDbl(dataRow.Item("CantidadSurtida"))
                     intPosY = intPosY + 10
                 Next
 
                 intPosY = intPosY + 10
                 oContent.SetFontAndSize(oFuenteB, 9)
-                oContent.ShowTextAligned(0, "TOTALES ", 320, PageSize.LETTER.Height - intPosY, 0)
-                oContent.ShowTextAligned(2, dblCantidadT.ToString, 520, PageSize.LETTER.Height - intPosY, 0)
-                oContent.ShowTextAligned(2, dblPesoT.ToString, 560, PageSize.LETTER.Height - intPosY, 0)
+                oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "TOTALES ", 320, PageSize.LETTER.Height - intPosY, 0)
+                oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, dblCantidadT.ToString, 520, PageSize.LETTER.Height - intPosY, 0)
+                oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, dblPesoT.ToString, 560, PageSize.LETTER.Height - intPosY, 0)
                 intPosY = intPosY + 20
-                oContent.ShowTextAligned(0, "OBSERVACION: " & UCase(Mid(dtLista.Rows(0).Item("Observacion") & "", 1, 100)), 30, PageSize.LETTER.Height - intPosY, 0)
+                oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "OBSERVACION: " & UCase(Mid(dtLista.Rows(0).Item("Observacion") & "", 1, 100)), 30, PageSize.LETTER.Height - intPosY, 0)
 
                 oContent.EndText()
                 oPDFWriter.Flush()
@@ -100,25 +100,25 @@ Partial Public Class ReportePDF_Class
     ''' </summary>
     Private Function EncabezadoListaEmpaque(ByVal oContent As PdfContentByte, ByVal oFuente As BaseFont, ByVal Fila As DataRow, ByVal IDEmbarque As String) As Integer
         oContent.SetFontAndSize(oFuente, 12)
-        oContent.ShowTextAligned(1, "LISTA DE EMPAQUE", 306, PageSize.LETTER.Height - 40, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_CENTER, "LISTA DE EMPAQUE", 306, PageSize.LETTER.Height - 40, 0)
         oContent.SetFontAndSize(oFuente, 9)
-        oContent.ShowTextAligned(0, UCase(Fila.Item("CompaniaRazonSocial") & ""), 30, PageSize.LETTER.Height - 60, 0)
-        oContent.ShowTextAligned(0, UCase(Fila.Item("BodegaNombre") & " " & Fila.Item("BodegaCalleNumero") & " " & Fila.Item("BodegaColoniaPoblacion")), 30, PageSize.LETTER.Height - 70, 0)
-        oContent.ShowTextAligned(0, "EMBARQUE: " & IDEmbarque, 30, PageSize.LETTER.Height - 90, 0)
-        oContent.ShowTextAligned(2, "FECHA: " & Fila.Item("FechaHora"), 560, PageSize.LETTER.Height - 90, 0)
-        oContent.ShowTextAligned(0, UCase(Fila.Item("DestinoNombre") & ""), 30, PageSize.LETTER.Height - 105, 0)
-        oContent.ShowTextAligned(0, UCase(Fila.Item("DestinoCallenumero") & " " & Fila.Item("DestinoColoniaPoblacion")), 30, PageSize.LETTER.Height - 115, 0)
-        oContent.ShowTextAligned(0, UCase(Fila.Item("DestinoDelegacionMunicipio") & " " & Fila.Item("DestinoEstadoFederativo") & " " & Fila.Item("DestinoCodigoPostal")), 30, PageSize.LETTER.Height - 125, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Fila.Item("CompaniaRazonSocial") & ""), 30, PageSize.LETTER.Height - 60, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Fila.Item("BodegaNombre") & " " & Fila.Item("BodegaCalleNumero") & " " & Fila.Item("BodegaColoniaPoblacion")), 30, PageSize.LETTER.Height - 70, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "EMBARQUE: " & IDEmbarque, 30, PageSize.LETTER.Height - 90, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, "FECHA: " & Fila.Item("FechaHora"), 560, PageSize.LETTER.Height - 90, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Fila.Item("DestinoNombre") & ""), 30, PageSize.LETTER.Height - 105, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Fila.Item("DestinoCallenumero") & " " & Fila.Item("DestinoColoniaPoblacion")), 30, PageSize.LETTER.Height - 115, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, UCase(Fila.Item("DestinoDelegacionMunicipio") & " " & Fila.Item("DestinoEstadoFederativo") & " " & Fila.Item("DestinoCodigoPostal")), 30, PageSize.LETTER.Height - 125, 0)
 
         oContent.SetFontAndSize(oFuente, 8)
-        oContent.ShowTextAligned(0, "ETIQUETA", 30, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(2, "CAJAS", 160, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(0, "DOCUMENTO", 170, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(0, "EAN13", 250, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(0, "TITULO - AUTOR", 320, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(0, "CONTENEDOR", 470, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(2, "CANT", 520, PageSize.LETTER.Height - 145, 0)
-        oContent.ShowTextAligned(2, "PESO", 560, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "ETIQUETA", 30, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, "CAJAS", 160, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "DOCUMENTO", 170, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "EAN13", 250, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "TITULO - AUTOR", 320, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_LEFT, "CONTENEDOR", 470, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, "CANT", 520, PageSize.LETTER.Height - 145, 0)
+        oContent.ShowTextAligned(PdfContentByte.ALIGN_RIGHT, "PESO", 560, PageSize.LETTER.Height - 145, 0)
         Return 160
     End Function
 #End Region
