@@ -9,7 +9,7 @@ Imports Xunit
 Public Class BusquedasTests
     Inherits PruebaEnSitio
 
-    ' COM-01: from the location labels page, the warehouse look-up finds the test warehouse by name;
+    ' From the location labels page, the warehouse look-up finds the test warehouse by name;
     ' handed back to the caller it names it; the building look-up of that warehouse pages and sorts
     ' its buildings and hands back the chosen one.
     <Fact>
@@ -53,7 +53,7 @@ Public Class BusquedasTests
         End Try
     End Sub
 
-    ' COM-01: a catalogue name the page does not know, and a building look-up opened without its
+    ' A catalogue name the page does not know, and a building look-up opened without its
     ' warehouse, stop with the error page; a search that matches nothing leaves the grid empty.
     <Fact>
     Public Sub EntidadIDNomSinEntidadSinBodegaOSinCoincidencias()
@@ -69,7 +69,7 @@ Public Class BusquedasTests
         Assert.Empty(N.Selecciones())
     End Sub
 
-    ' COM-02: the documents-at-dock page opens the dock look-up on the trucks' (occupied) unloading
+    ' The documents-at-dock page opens the dock look-up on the trucks' (occupied) unloading
     ' docks of its warehouse, the radio list turns it to the free ones; the free-dock look-ups by
     ' transport type and without it list only the docks of that use and state; the yard-bay
     ' look-ups page the bays of the warehouse chosen; each row hands back its keys.
@@ -131,7 +131,7 @@ Public Class BusquedasTests
         End Try
     End Sub
 
-    ' COM-03: the cyclic-count closing page opens the location look-up on its warehouse; choosing
+    ' The cyclic-count closing page opens the location look-up on its warehouse; choosing
     ' the test building narrows the lists below it and the grid to its locations, which page; the
     ' row hands back the location and its coordinates.
     <Fact>
@@ -170,7 +170,7 @@ Public Class BusquedasTests
         End Try
     End Sub
 
-    ' COM-04: the pallet-exit page opens the product look-up (searched by name, paged, sorted) and
+    ' The pallet-exit page opens the product look-up (searched by name, paged, sorted) and
     ' the quality-state one; the product page opens the product-unit one; the pallet-build look-up
     ' of a product and the volume look-up; each row hands back its key (and name).
     <Fact>
@@ -227,7 +227,7 @@ Public Class BusquedasTests
         End Try
     End Sub
 
-    ' COM-02, COM-04: a dock look-up opened without its warehouse lists no dock (the missing key reads
+    ' A dock look-up opened without its warehouse lists no dock (the missing key reads
     ' as warehouse 0); a pallet-build look-up opened without its company stops with the error page; a
     ' product search that matches nothing leaves the grid empty.
     <Fact>

@@ -42,7 +42,7 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
-    ' CAT-01: from the menu, the dock list searches warehouse 7500, sorts by name both ways and pages
+    ' From the menu, the dock list searches warehouse 7500, sorts by name both ways and pages
     ' by ten; a dock is added, edited and deleted through Anden_ABC.
     <Fact>
     Public Sub AndenesListaAltaCambioYBaja()
@@ -66,7 +66,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-01: a dock added with no number takes the next one of its warehouse (Maximo + 1).
+    ' A dock added with no number takes the next one of its warehouse (Maximo + 1).
     <Fact>
     Public Sub AndenSinNumeroTomaElSiguiente()
         If EnOtroDominio() Then Return
@@ -80,7 +80,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-01: a dock number already in the warehouse is refused by the database and shown; the
+    ' A dock number already in the warehouse is refused by the database and shown; the
     ' stored dock keeps its name.
     <Fact>
     Public Sub AndenRepetidoNoSeAgrega()
@@ -92,7 +92,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-01: a dock's state may change to free or blocked, never to occupied.
+    ' A dock's state may change to free or blocked, never to occupied.
     <Fact>
     Public Sub AndenNoPasaAOcupado()
         If EnOtroDominio() Then Return
@@ -106,14 +106,14 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-01: a receiving dock a truck reception still names is neither deleted nor changed in use.
+    ' A receiving dock a truck reception still names is neither deleted nor changed in use.
     <Fact>
     Public Sub AndenEnUsoDeReciboNoSeBorraNiCambiaDeUso()
         If EnOtroDominio() Then Return
         AndenEnUsoNoSeBorraNiCambiaDeUso(1, "Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDAnden) Values ('Q5RT', 7500, 5)", "usandose en recibo")
     End Sub
 
-    ' CAT-01: a shipping dock that a shipment in picking (state 3 to 6) still names is neither
+    ' A shipping dock that a shipment in picking (state 3 to 6) still names is neither
     ' deleted nor changed in use.
     <Fact>
     Public Sub AndenEnUsoDeSurtidoNoSeBorraNiCambiaDeUso()
@@ -135,7 +135,7 @@ Public Class CatalogosBodegaTests
                 Assert.Equal(IDUsoAnden.ToString() & "|1", DB.ObtienePrimerDato("Select Concat(IDUsoAnden, '|', Count(*)) From Anden Where IDBodega = 7500 And IDAnden = 5 Group By IDUsoAnden"))
             End Sub)
     End Sub
-    ' CAT-01: an entry-and-exit dock that a shipment in picking still names keeps its use when it is
+    ' An entry-and-exit dock that a shipment in picking still names keeps its use when it is
     ' changed to entry only.
     <Fact>
     Public Sub AndenEntradaSalidaEnSurtidoNoPasaAEntrada()
@@ -152,7 +152,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-02: from the menu, the dock-type list searches its class, sorts by name both ways and pages
+    ' From the menu, the dock-type list searches its class, sorts by name both ways and pages
     ' by ten. Its add page (TipoAnden_ABC) is not in the sources: the add button goes nowhere.
     <Fact>
     Public Sub TiposDeAndenListaBuscaOrdenaYPagina()
@@ -167,7 +167,7 @@ Public Class CatalogosBodegaTests
                 Assert.DoesNotContain("TipoAnden_ABC", N.Html)
             End Sub)
     End Sub
-    ' CAT-03: from the menu, the dock-location list searches warehouse 7500, sorts by dock both ways
+    ' From the menu, the dock-location list searches warehouse 7500, sorts by dock both ways
     ' and pages by ten; a dock-use location is tied to a dock through UbicacionAnden_ABC, opened from
     ' the list (where the link cannot be changed) and deleted.
     <Fact>
@@ -191,7 +191,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-03: only a location of dock use is tied to a dock, and only to one: a storage location and
+    ' Only a location of dock use is tied to a dock, and only to one: a storage location and
     ' a location another dock holds are refused.
     <Fact>
     Public Sub UbicacionAjenaOYaTomadaNoSeLigaAlAnden()
@@ -209,7 +209,7 @@ Public Class CatalogosBodegaTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From UbicacionAnden Where IDBodega = 7500 And IDAnden = 2"))
             End Sub)
     End Sub
-    ' CAT-04: from the menu, the warehouse list searches by name, sorts by name both ways and pages
+    ' From the menu, the warehouse list searches by name, sorts by name both ways and pages
     ' by ten; its add button opens Bodega_ABC with the next number (adding stops at the licence:
     ' CatalogosExternosTests.BodegaNuevaSeDetieneEnLaLicencia); a warehouse is edited and deleted.
     <Fact>
@@ -238,7 +238,7 @@ Public Class CatalogosBodegaTests
 
     Private Const LimpiaCompaniasQ5 As String = "Delete From Compania Where IDCompania Between 7500 And 7599"
 
-    ' CAT-05: from the menu, the company list searches by name, sorts by name both ways and pages by
+    ' From the menu, the company list searches by name, sorts by name both ways and pages by
     ' ten; a company is added through Compania_ABC (which then proposes the next number), edited and deleted.
     <Fact>
     Public Sub CompaniasListaAltaCambioYBaja()
@@ -260,7 +260,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-05: a company number already taken is refused by the database and shown; the stored
+    ' A company number already taken is refused by the database and shown; the stored
     ' company keeps its name.
     <Fact>
     Public Sub CompaniaRepetidaNoSeAgrega()
@@ -282,7 +282,7 @@ Public Class CatalogosBodegaTests
 
     Private Const LimpiaBodegaCompaniasQ5 As String = LimpiaBodegaQ5 & "; " & LimpiaCompaniasQ5 & "; Delete From BodegaCompania Where IDBodega = 7500"
 
-    ' CAT-06: from the menu, the warehouse-company list searches warehouse 7500, sorts by company both
+    ' From the menu, the warehouse-company list searches warehouse 7500, sorts by company both
     ' ways and pages by ten; company 7512 is tied to it through BodegaCompania_ABC, then opened from
     ' the list (where the link cannot be changed) and untied.
     <Fact>
@@ -301,7 +301,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-06: a warehouse already tied to the company is refused by the database and shown.
+    ' A warehouse already tied to the company is refused by the database and shown.
     <Fact>
     Public Sub BodegaCompaniaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -322,7 +322,7 @@ Public Class CatalogosBodegaTests
         Return Alta
     End Function
 
-    ' CAT-07: from the menu, the list of the docks of the user's company searches warehouse 7500, sorts
+    ' From the menu, the list of the docks of the user's company searches warehouse 7500, sorts
     ' by dock both ways and pages by ten; dock 12 is given to the company through
     ' BodegaCompaniaAnden_ABC, its priority changed and the dock taken back.
     <Fact>
@@ -343,7 +343,7 @@ Public Class CatalogosBodegaTests
             End Sub)
     End Sub
 
-    ' CAT-07: a dock the company already has is refused by the database and shown; its priority stays.
+    ' A dock the company already has is refused by the database and shown; its priority stays.
     <Fact>
     Public Sub AndenDeCompaniaRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return

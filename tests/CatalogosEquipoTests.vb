@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CAT-22 to CAT-28: warehouse layout, docks, yard and equipment catalogues (volumes, equipment,
+' Warehouse layout, docks, yard and equipment catalogues (volumes, equipment,
 ' equipment types, places a type may not enter, stations and their locations), each reached from its
 ' area menu, listed, searched, sorted and paged, and kept through its _ABC page.
 Public Class CatalogosEquipoTests
@@ -122,7 +122,7 @@ Public Class CatalogosEquipoTests
         Return Regex.Match(N.Html, "showErrorScript\('Error', '([^']*)'\)").Groups(1).Value
     End Function
 
-    ' CAT-22: volumes from the catalogue menu: listed, searched, sorted and paged; one added on
+    ' Volumes from the catalogue menu: listed, searched, sorted and paged; one added on
     ' Volumen_ABC, edited from its row's link and deleted there.
     <Fact>
     Public Sub VolumenSeListaAgregaModificaYBorra()
@@ -152,7 +152,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-22: a measure left empty stops the save before anything is stored (CDbl of the empty box),
+    ' A measure left empty stops the save before anything is stored (CDbl of the empty box),
     ' and a volume whose key is taken is refused by the database, the stored one untouched.
     <Fact>
     Public Sub VolumenSinMedidaOConLlaveRepetidaNoSeGuarda()
@@ -176,7 +176,7 @@ Public Class CatalogosEquipoTests
                 Assert.Equal("1", DB.ObtienePrimerDato("Select Volumen From Volumen Where IDVolumen = 7852"))
             End Sub)
     End Sub
-    ' CAT-24: equipment types from the equipment menu: listed, searched by name, sorted and paged; one
+    ' Equipment types from the equipment menu: listed, searched by name, sorted and paged; one
     ' added on TipoEquipo_ABC with its capacity type picked from the list, edited and deleted.
     <Fact>
     Public Sub TipoEquipoSeListaAgregaModificaYBorra()
@@ -207,7 +207,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-24: a type whose key is taken is refused by the database and the stored one keeps its name.
+    ' A type whose key is taken is refused by the database and the stored one keeps its name.
     <Fact>
     Public Sub TipoEquipoConLlaveRepetidaNoSeGuarda()
         If EnOtroDominio() Then Return
@@ -225,7 +225,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-24: the list searched by capacity type shows only the types of that capacity.
+    ' The list searched by capacity type shows only the types of that capacity.
     <Fact>
     Public Sub TipoEquipoSeBuscaPorCapacidad()
         If EnOtroDominio() Then Return
@@ -244,7 +244,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-24: a type saved with its name left empty opens again on TipoEquipo_ABC.
+    ' A type saved with its name left empty opens again on TipoEquipo_ABC.
     <Fact>
     Public Sub TipoEquipoSinNombreSeAbre()
         If EnOtroDominio() Then Return
@@ -264,7 +264,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-23: equipment from the equipment menu: listed, searched by name, sorted and paged; a lift
+    ' Equipment from the equipment menu: listed, searched by name, sorted and paged; a lift
     ' truck added on Equipo_ABC with its type, state and dates, edited from its row and deleted.
     <Fact>
     Public Sub EquipoSeListaAgregaModificaYBorra()
@@ -297,7 +297,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-23: a date not in day/month/year form, or a previous service after the next one, is refused
+    ' A date not in day/month/year form, or a previous service after the next one, is refused
     ' with its message and nothing is stored.
     <Fact>
     Public Sub EquipoConFechasInvalidasNoSeGuarda()
@@ -319,7 +319,7 @@ Public Class CatalogosEquipoTests
                 Next
             End Sub)
     End Sub
-    ' CAT-25: the places each equipment type may not enter, from the equipment menu: listed with the
+    ' The places each equipment type may not enter, from the equipment menu: listed with the
     ' type's and the warehouse's names, searched by type name, sorted and paged (its add/edit page is
     ' not in the sources).
     <Fact>
@@ -341,7 +341,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-27: work stations from the catalogue menu: listed, searched by name, sorted and paged; one
+    ' Work stations from the catalogue menu: listed, searched by name, sorted and paged; one
     ' added on Estacion_ABC in warehouse 1, renamed from its row's link and deleted.
     <Fact>
     Public Sub EstacionSeListaAgregaModificaYBorra()
@@ -368,7 +368,7 @@ Public Class CatalogosEquipoTests
             End Sub)
     End Sub
 
-    ' CAT-27: a station added with no number takes the one after the highest; one whose number is taken
+    ' A station added with no number takes the one after the highest; one whose number is taken
     ' in the warehouse is refused by the database, the stored one untouched.
     <Fact>
     Public Sub EstacionSinNumeroTomaElSiguienteYRepetidaNoSeGuarda()
@@ -404,7 +404,7 @@ Public Class CatalogosEquipoTests
     Private Const UbicacionQ8 As String = "Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion," &
         " IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad) Values (1, {0}, 7880, 7880, 7880, 'Q8U', 1, 1, 7880, 7880, 1, 1, 1, {1}, 2, 10)"
 
-    ' CAT-26, CAT-28: the assignments of Tabla (EquipoUbicacion, EstacionUbicacion, also its pages'
+    ' The assignments of Tabla (EquipoUbicacion, EstacionUbicacion, also its pages'
     ' name), keyed by Llave, of the holder ID named Nombre (Entidad in the look-up), in warehouse 1:
     ' the locations 7850 to 7861, all the holder's, listed, searched, sorted and paged; location 7850
     ' assigned on the _ABC page (its look-ups list the holder and, its building picked, the
@@ -445,7 +445,7 @@ Public Class CatalogosEquipoTests
         Borra(N, Tabla, Fila, Cuenta)
     End Sub
 
-    ' CAT-26, CAT-28 rules: on Tabla's _ABC page, warehouse 1's location 7850 (held by the holder
+    ' The assignment rules: on Tabla's _ABC page, warehouse 1's location 7850 (held by the holder
     ' Otro) is refused to the holder ID with MensajeOcupada, 7851 because docks use it, and 7889
     ' because it is not in the layout; nothing is stored.
     Private Shared Sub RechazaUbicaciones(ByVal DB As LORSANIX.DBNew_Class, ByVal Tabla As String, ByVal Llave As String, ByVal ID As String, ByVal Otro As String, ByVal MensajeOcupada As String)
@@ -464,7 +464,7 @@ Public Class CatalogosEquipoTests
         Next
     End Sub
 
-    ' The holders of the CAT-26 and CAT-28 tests, equipment 7870 and 7871 (and their type) or stations
+    ' The holders of the equipment-location and station-location tests, equipment 7870 and 7871 (and their type) or stations
     ' 7870 and 7871 of warehouse 1, and what those tests leave: their assignments, holders, the
     ' layout and the user.
     Private Const Equipos As String = "Insert Into TipoEquipo (IDTipoEquipo, IDTipoCapacidadEquipo, Nombre, SurtePaquetes) Values (7880, 7880, 'Tipo Q8U', 'NO');" &
@@ -475,7 +475,7 @@ Public Class CatalogosEquipoTests
     Private Const SinEstacionUbicacion As String = "Delete From EstacionUbicacion Where IDBodega = 1 And IDUbicacion Between 7850 And 7899;" &
         " Delete From Estacion Where IDEstacion Between 7870 And 7879; " & SinTrazo & ""
 
-    ' CAT-26: equipment locations from the equipment menu: listed, searched, sorted and paged; one
+    ' Equipment locations from the equipment menu: listed, searched, sorted and paged; one
     ' assigned on EquipoUbicacion_ABC, shown from its row and deleted there.
     <Fact>
     Public Sub EquipoUbicacionSeListaAgregaMuestraYBorra()
@@ -483,7 +483,7 @@ Public Class CatalogosEquipoTests
         DatosPrueba.Corre(Usuario, SinEquipoUbicacion, ConTrazo & "; " & Equipos, Sub(DB) RecorreAsignacion(DB, "men_IndexEquipo", "EquipoUbicacion", "IDEquipo", "7870", "MontacargasQ8U", "Equipo"))
     End Sub
 
-    ' CAT-26: a location another equipment holds, one docks use, or one not in the layout is refused.
+    ' A location another equipment holds, one docks use, or one not in the layout is refused.
     <Fact>
     Public Sub EquipoUbicacionOcupadaDeAndenOInexistenteNoSeGuarda()
         If EnOtroDominio() Then Return
@@ -491,7 +491,7 @@ Public Class CatalogosEquipoTests
                                                                          "No se puede agregar o modificar porque la ubicacion ya pertenece a otra Equipo"))
     End Sub
 
-    ' CAT-28: station locations from the catalogue menu: listed, searched, sorted and paged; one
+    ' Station locations from the catalogue menu: listed, searched, sorted and paged; one
     ' assigned on EstacionUbicacion_ABC, shown from its row and deleted there.
     <Fact>
     Public Sub EstacionUbicacionSeListaAgregaMuestraYBorra()
@@ -499,7 +499,7 @@ Public Class CatalogosEquipoTests
         DatosPrueba.Corre(Usuario, SinEstacionUbicacion, ConTrazo & "; " & Estaciones, Sub(DB) RecorreAsignacion(DB, "men_IndexCatalogo", "EstacionUbicacion", "IDEstacion", "7870", "EmpaqueQ8U", "Estacion"))
     End Sub
 
-    ' CAT-28: a location another station holds, one docks use, or one not in the layout is refused.
+    ' A location another station holds, one docks use, or one not in the layout is refused.
     <Fact>
     Public Sub EstacionUbicacionOcupadaDeAndenOInexistenteNoSeGuarda()
         If EnOtroDominio() Then Return
@@ -507,7 +507,7 @@ Public Class CatalogosEquipoTests
                                                                               "No se puede agregar o modificar porque la ubicacion ya pertenece a otra estacion"))
     End Sub
 
-    ' CAT-26, CAT-28: saving an assignment with the location left blank shows a message, not a
+    ' Saving an assignment with the location left blank shows a message, not a
     ' server error, and stores nothing.
     <Fact>
     Public Sub UbicacionEnBlancoNoSeGuarda()

@@ -8,7 +8,7 @@ Imports Xunit
 Public Class CatalogosExternosTests
     Inherits PruebaEnSitio
 
-    ' SEC-01: adding a user asks the licence for its user count (Licencia_Class.licUsuarios); with
+    ' Adding a user asks the licence for its user count (Licencia_Class.licUsuarios); with
     ' no licence installed the add stops there and no user is stored.
     <Fact>
     Public Sub UsuarioNuevoSeDetieneEnLaLicencia()
@@ -28,7 +28,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' CAT-04: adding a warehouse asks the licence how many it allows; with no licence installed the
+    ' Adding a warehouse asks the licence how many it allows; with no licence installed the
     ' add stops in Licencia_Class and no warehouse is stored.
     <Fact>
     Public Sub BodegaNuevaSeDetieneEnLaLicencia()
@@ -47,7 +47,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' CFG-07: the inventory settings form shows the licence contract (appSettings LicContrato) when
+    ' The inventory settings form shows the licence contract (appSettings LicContrato) when
     ' it opens; with no licence installed it stops there and offers no form.
     <Fact>
     Public Sub ConfiguracionInventarioSeDetieneEnLaLicencia()
@@ -58,7 +58,7 @@ Public Class CatalogosExternosTests
         Assert.DoesNotContain("cmdAceptar", N.Html)
     End Sub
 
-    ' SAL-10: closing picking by transfer (which writes the interface rows) starts from a list that
+    ' Closing picking by transfer (which writes the interface rows) starts from a list that
     ' shows the licence contract; with no licence installed it stops there, nothing is listed.
     <Fact>
     Public Sub CierrePorTraspasoSeDetieneEnLaLicencia()
@@ -69,7 +69,7 @@ Public Class CatalogosExternosTests
         Assert.DoesNotContain("cmdAplicaFiltro", N.Html)
     End Sub
 
-    ' PRD-01: after adding a product with "storage criteria" ticked, ProductoConfig = NO in the
+    ' After adding a product with "storage criteria" ticked, ProductoConfig = NO in the
     ' interface settings file sends the user on to the storage criteria of the new product.
     <Fact>
     Public Sub ProductoNuevoSigueSegunLaInterfaz()
@@ -99,7 +99,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' PRD-03: after adding a product's configuration with "picking criteria" ticked,
+    ' After adding a product's configuration with "picking criteria" ticked,
     ' ProductoConfig = NO in the interface settings file sends the user on to its picking criteria.
     <Fact>
     Public Sub ConfiguracionProductoSigueSegunLaInterfaz()
@@ -128,7 +128,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' PRD-19: the uploaded CSV is kept in strRutaTemp and applied: the old product's stock moves to
+    ' The uploaded CSV is kept in strRutaTemp and applied: the old product's stock moves to
     ' the new code, divided by the row's factor, and the old product is gone.
     <Fact>
     Public Sub CambioDeIDProductoAplicaElCsvSubido()
@@ -157,7 +157,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' PRD-18: the ticked product's label, built from the label its warehouse configuration names,
+    ' The ticked product's label, built from the label its warehouse configuration names,
     ' is written as a text file to strRutaEtiqueta for the outside spooler.
     <Fact>
     Public Sub EtiquetaProductoDejaElArchivoEnLaCola()
@@ -204,7 +204,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' CIT-01: "send mail" on an appointment builds its PDF in strRutaArchivoAdjunto and mails it to
+    ' "send mail" on an appointment builds its PDF in strRutaArchivoAdjunto and mails it to
     ' the supplier through the SMTP server of ConfiguracionSistema; the PDF is deleted after.
     <Fact>
     Public Sub CitaSeMandaAlProveedorConSuPdf()
@@ -249,7 +249,7 @@ Public Class CatalogosExternosTests
         End Try
     End Sub
 
-    ' PAR-02: with the company linked to the TMS, a destination added on Destino_ABC is sent to the
+    ' With the company linked to the TMS, a destination added on Destino_ABC is sent to the
     ' TMS (ActualizaBitacora) with its business name and postcode.
     <Fact>
     Public Sub DestinoNuevoSeExportaAlTms()

@@ -84,7 +84,7 @@ Public Class CatalogosGenericosTests
 
     Private Const LimpiaImpresorasQ9 As String = "Delete From Impresora Where IDImpresora Between 7900 And 7999"
 
-    ' CAT-29: printers of warehouse 1, from the catalogue menu: listed, paged, searched by name and
+    ' Printers of warehouse 1, from the catalogue menu: listed, paged, searched by name and
     ' sorted; printer 7910 renamed through its Modificar link and deleted.
     <Fact>
     Public Sub ImpresorasSeListanModificanYBorran()
@@ -110,7 +110,7 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
-    ' CAT-29: Alta adds the printer; the page has no warehouse field,
+    ' Alta adds the printer; the page has no warehouse field,
     ' so the printer is stored under warehouse 0, which no warehouse's list shows. The same number
     ' is not added twice (the key's error is shown).
     <Fact>
@@ -139,7 +139,7 @@ Public Class CatalogosGenericosTests
     End Function
     Private Const LimpiaContenedoresQ9 As String = "Delete From Contenedor Where IDContenedor Like 'Q9%'; Delete From TipoContenedor Where IDTipoContenedor Between 7900 And 7999"
 
-    ' CAT-30: containers, from the catalogue menu: listed, paged, searched by container-type
+    ' Containers, from the catalogue menu: listed, paged, searched by container-type
     ' number (the one of B) and by type name (only A's eleven), and sorted by IDContenedor.
     ' Its add/edit page is not in the sources: Alta goes nowhere.
     <Fact>
@@ -160,7 +160,7 @@ Public Class CatalogosGenericosTests
 
     Private Const LimpiaTiposQ9 As String = "Delete From TipoContenedor Where IDTipoContenedor Between 7900 And 7999"
 
-    ' CAT-31: container types, from the catalogue menu: listed, paged and searched by name; type
+    ' Container types, from the catalogue menu: listed, paged and searched by name; type
     ' 7911 added through Alta with its adjustment-reason class, renamed through its Modificar link
     ' and deleted.
     <Fact>
@@ -179,7 +179,7 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
-    ' CAT-31: a type number already used is not added again (the key's error is shown and the row
+    ' A type number already used is not added again (the key's error is shown and the row
     ' keeps its name); a search that finds no type shows the page's own message.
     <Fact>
     Public Sub TipoDeContenedorRepetidoNoSeAgrega()
@@ -194,7 +194,7 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
-    ' CAT-31: container types searched by name and then sorted by name keep the rows found, in the
+    ' Container types searched by name and then sorted by name keep the rows found, in the
     ' name's order.
     <Fact>
     Public Sub TiposDeContenedorBuscadosSeOrdenan()
@@ -212,7 +212,7 @@ Public Class CatalogosGenericosTests
     Private Const LimpiaDefinicionesQ9 As String = "Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje Between 7900 And 7999;" &
         " Delete From ClaseDefinicionAlmacenaje Where IDClaseDefinicionAlmacenaje Between 7900 And 7999"
 
-    ' CAT-32: storage definitions 7900 to 7910 of the test's class 7900, from the catalogue menu:
+    ' Storage definitions 7900 to 7910 of the test's class 7900, from the catalogue menu:
     ' listed, paged, searched by class name and sorted by name. Its add/edit page is not in the
     ' sources: Alta goes nowhere.
     <Fact>
@@ -246,7 +246,7 @@ Public Class CatalogosGenericosTests
 
     Private Const LimpiaFamiliasQ9 As String = "Delete From FamiliaProducto Where IDFamiliaProducto Between 7900 And 7999"
 
-    ' CAT-33: product families (EntidadABC.aspx?Entidad=FamiliaProducto), from the catalogue menu:
+    ' Product families (EntidadABC.aspx?Entidad=FamiliaProducto), from the catalogue menu:
     ' listed, paged, searched by name and sorted by number; family 7911 added through Alta, renamed
     ' through its Modificar link and deleted, each step back on the same catalogue.
     <Fact>
@@ -259,7 +259,7 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
-    ' CAT-33: a number already in the catalogue is not added again (the key's error is shown); an
+    ' A number already in the catalogue is not added again (the key's error is shown); an
     ' ?Entidad= the pages do not handle has no permission and goes to the access-denied page.
     <Fact>
     Public Sub CatalogoNumericoRepetidoOEntidadDesconocida()
@@ -276,7 +276,7 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
-    ' CAT-33: Alta with the number left empty shows its message and adds nothing.
+    ' Alta with the number left empty shows its message and adds nothing.
     <Fact>
     Public Sub CatalogoNumericoSinNumeroNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -292,7 +292,7 @@ Public Class CatalogosGenericosTests
 
     Private Const LimpiaCentrosQ9 As String = "Delete From CentroCosto Where IDCentroCosto Like 'Q9%'"
 
-    ' CAT-34: cost centres (EntidadABCStr.aspx?Entidad=CentroCosto), from the catalogue menu:
+    ' Cost centres (EntidadABCStr.aspx?Entidad=CentroCosto), from the catalogue menu:
     ' listed, paged, searched by name and sorted by key; centre Q9CC11 added through Alta, renamed
     ' through its Modificar link and deleted; a key already used is not added again (the key's
     ' error is shown and the row keeps its name).
@@ -309,7 +309,7 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
-    ' CAT-35: the task states (EntidadC.aspx?Entidad=EstadoTarea), from the system menu: its
+    ' The task states (EntidadC.aspx?Entidad=EstadoTarea), from the system menu: its
     ' fourteen rows sorted by number (first descending, as the list opens sorted by it), searched by
     ' number and paged; an ?Entidad= the page does not handle goes to the access-denied page.
     <Fact>

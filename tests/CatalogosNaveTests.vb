@@ -56,7 +56,7 @@ Public Class CatalogosNaveTests
     Private Const LimpiaPatioQ6 As String = "Delete From BodegaCompaniaCajon Where IDAreaCajon = 7600; Delete From Cajon Where IDAreaCajon = 7600;" &
         " Delete From LadoCajon Where IDAreaCajon = 7600; Delete From PasilloCajon Where IDAreaCajon = 7600; Delete From AreaCajon Where IDAreaCajon = 7600"
 
-    ' CAT-08: yard bays of warehouse 1 for company 1, from the catalogue menu: listed, paged,
+    ' Yard bays of warehouse 1 for company 1, from the catalogue menu: listed, paged,
     ' searched and sorted; bay 12 added through Alta, its priority changed and then deleted.
     <Fact>
     Public Sub CajonesPorBodegaCompaniaSeListanAgreganModificanYBorran()
@@ -92,7 +92,7 @@ Public Class CatalogosNaveTests
             End Sub)
     End Sub
 
-    ' CAT-08: a bay already given to the company is not given twice (the key's error is shown and
+    ' A bay already given to the company is not given twice (the key's error is shown and
     ' the row stays alone); a bay left empty is not a number and stops the add.
     <Fact>
     Public Sub CajonPorBodegaCompaniaRepetidoOVacioNoSeAgrega()
@@ -128,7 +128,7 @@ Public Class CatalogosNaveTests
     End Function
     Private Const LimpiaEquiposQ6 As String = "Delete From BodegaCompaniaEquipo Where IDEquipo Between 7600 And 7699; Delete From Equipo Where IDEquipo Between 7600 And 7699"
 
-    ' CAT-09: equipment of warehouse 1 for company 1, from the equipment menu: listed, paged,
+    ' Equipment of warehouse 1 for company 1, from the equipment menu: listed, paged,
     ' searched by name and sorted; equipment 7611 added through Alta and then deleted; equipment
     ' already given is not given twice.
     <Fact>
@@ -220,7 +220,7 @@ Public Class CatalogosNaveTests
             End Sub)
     End Sub
 
-    ' CAT-10: buildings of warehouse 1 from the catalogue menu; building 7611 added, not added
+    ' Buildings of warehouse 1 from the catalogue menu; building 7611 added, not added
     ' twice, renamed and deleted.
     <Fact>
     Public Sub NavesSeListanAgreganModificanYBorran()
@@ -230,7 +230,7 @@ Public Class CatalogosNaveTests
                           "Nave_ABC.aspx?IDBodega=1&IDNave=7611", "From Nave Where IDBodega = 1 And IDNave = 7611", " Nave Q6 d'Sur ")
     End Sub
 
-    ' CAT-11: areas of building 7600 from the catalogue menu; area 7611 added, not added twice,
+    ' Areas of building 7600 from the catalogue menu; area 7611 added, not added twice,
     ' renamed and deleted.
     <Fact>
     Public Sub AreasSeListanAgreganModificanYBorran()
@@ -240,7 +240,7 @@ Public Class CatalogosNaveTests
                           "Area_ABC.aspx?IDBodega=1&IDNave=7600&IDArea=7611", "From Area Where IDBodega = 1 And IDNave = 7600 And IDArea = 7611", "Area Q6 d'Sur")
     End Sub
 
-    ' CAT-12: sectors of area 7600 from the catalogue menu; sector 7611 added, not added twice,
+    ' Sectors of area 7600 from the catalogue menu; sector 7611 added, not added twice,
     ' renamed and deleted.
     <Fact>
     Public Sub SectoresSeListanAgreganModificanYBorran()
@@ -251,7 +251,7 @@ Public Class CatalogosNaveTests
                           "From Sector Where IDBodega = 1 And IDNave = 7600 And IDArea = 7600 And IDSector = 7611", "Sector Q6 d'Sur")
     End Sub
 
-    ' CAT-13: aisles of sector 7600 from the catalogue menu; aisle Q6P11 added, not added twice,
+    ' Aisles of sector 7600 from the catalogue menu; aisle Q6P11 added, not added twice,
     ' renamed and deleted.
     <Fact>
     Public Sub PasillosSeListanAgreganModificanYBorran()
@@ -262,7 +262,7 @@ Public Class CatalogosNaveTests
                           "From Pasillo Where IDBodega = 1 And IDNave = 7600 And IDSector = 7600 And IDPasillo = 'Q6P11'", "Pasillo Q6 d'Sur")
     End Sub
 
-    ' CAT-14: sides of aisle Q6P00 from the catalogue menu (searched by aisle); side 7611 added,
+    ' Sides of aisle Q6P00 from the catalogue menu (searched by aisle); side 7611 added,
     ' not added twice and deleted (a side has no field to change).
     <Fact>
     Public Sub LadosSeListanAgreganYBorran()

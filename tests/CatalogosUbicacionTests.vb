@@ -89,7 +89,7 @@ Public Class CatalogosUbicacionTests
         Assert.Equal("0", DB.ObtienePrimerDato(Cuenta))
     End Sub
 
-    ' CAT-15: zones from the menu: add two through Zona_ABC, find them by name on the list, sort by
+    ' Zones from the menu: add two through Zona_ABC, find them by name on the list, sort by
     ' name both ways, page them, edit one from its link and delete it.
     <Fact>
     Public Sub ZonasAltaBusquedaOrdenCambioYBaja()
@@ -131,7 +131,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-15: a zone key already used is refused by the database; the page shows the error and
+    ' A zone key already used is refused by the database; the page shows the error and
     ' the first zone keeps its name.
     <Fact>
     Public Sub ZonaConLlaveRepetidaMuestraElError()
@@ -152,7 +152,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-15: a zone key typed as letters is refused with a message; no zone is added.
+    ' A zone key typed as letters is refused with a message; no zone is added.
     <Fact>
     Public Sub ZonaConLlaveNoNumericaPideUnNumero()
         If EnOtroDominio() Then Return
@@ -171,7 +171,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-16: storage locations from the menu: add one through Ubicacion_ABC (its name is built from
+    ' Storage locations from the menu: add one through Ubicacion_ABC (its name is built from
     ' its coordinates), find it, sort, open its detail read-only, edit it and delete it.
     <Fact>
     Public Sub UbicacionAltaBusquedaDetalleCambioYBaja()
@@ -207,7 +207,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-16: a block of locations by coordinate ranges: X 1 to 3 by Y 1 to 2 on side 2 of the test
+    ' A block of locations by coordinate ranges: X 1 to 3 by Y 1 to 2 on side 2 of the test
     ' aisle makes six locations, each named by its coordinates, in one transaction.
     <Fact>
     Public Sub UbicacionesPorBloque()
@@ -229,7 +229,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-16: a block opened from one of its locations changes every position of the range: the
+    ' A block opened from one of its locations changes every position of the range: the
     ' capacity typed reaches both locations at X 1 and 2 of side 2.
     <Fact>
     Public Sub UbicacionesPorBloqueCambio()
@@ -249,7 +249,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-16: a location key already used in the warehouse is refused (the first one keeps its
+    ' A location key already used in the warehouse is refused (the first one keeps its
     ' coordinates); a location added with its key left blank takes the warehouse's next number.
     <Fact>
     Public Sub UbicacionConLlaveRepetidaOEnBlanco()
@@ -274,7 +274,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-17: the location finder from the menu: filtered by warehouse, building, aisle and side it
+    ' The location finder from the menu: filtered by warehouse, building, aisle and side it
     ' shows only that side's location, with the names of the filters and without warehouse columns.
     <Fact>
     Public Sub ConsultaDeUbicacionesFiltra()
@@ -299,7 +299,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-17: a building filter without a warehouse, and a warehouse the user may not see, each
+    ' A building filter without a warehouse, and a warehouse the user may not see, each
     ' stop the search with their message and an empty list.
     <Fact>
     Public Sub ConsultaDeUbicacionesSinBodegaOSinPermiso()
@@ -323,7 +323,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-17: a location filter typed as letters stops the search with its message and an empty list.
+    ' A location filter typed as letters stops the search with its message and an empty list.
     <Fact>
     Public Sub ConsultaDeUbicacionesConFiltroNoNumerico()
         If EnOtroDominio() Then Return
@@ -355,7 +355,7 @@ Public Class CatalogosUbicacionTests
         Return N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDNave"), "7700").Llena(N.Nombre("txtIDPasillo"), "Q7A").Clic(N.Nombre("cmdAplicaFiltro"))
     End Function
 
-    ' CAT-18: location labels from the menu: filter the test aisle, sort by location both ways, tick
+    ' Location labels from the menu: filter the test aisle, sort by location both ways, tick
     ' only the first row (7702) and print: its label alone goes to the label queue.
     <Fact>
     Public Sub EtiquetasDeUbicacionFiltraOrdenaEImprimeLaMarcada()
@@ -382,7 +382,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-18: printing with no row ticked asks for one; a ticked location whose use and type have no
+    ' Printing with no row ticked asks for one; a ticked location whose use and type have no
     ' label configured shows the error and writes no label file.
     <Fact>
     Public Sub EtiquetasDeUbicacionSinMarcaOSinConfiguracion()
@@ -426,7 +426,7 @@ Public Class CatalogosUbicacionTests
         Next
     End Sub
 
-    ' CAT-19: yard areas from the menu: add two, find them by name, sort both ways, edit one from its
+    ' Yard areas from the menu: add two, find them by name, sort both ways, edit one from its
     ' link and delete it.
     <Fact>
     Public Sub AreasDeCajonAltaBusquedaOrdenCambioYBaja()
@@ -449,7 +449,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-21: yard aisles from the menu: add two in the test area, find them by area, sort by name
+    ' Yard aisles from the menu: add two in the test area, find them by area, sort by name
     ' both ways, edit one from its link and delete it.
     <Fact>
     Public Sub PasillosDeCajonAltaBusquedaOrdenCambioYBaja()
@@ -473,7 +473,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-21: a yard aisle added with its area left empty is refused with a message and not stored.
+    ' A yard aisle added with its area left empty is refused with a message and not stored.
     <Fact>
     Public Sub PasilloDeCajonSinAreaPideLaBodegaYElArea()
         If EnOtroDominio() Then Return
@@ -488,7 +488,7 @@ Public Class CatalogosUbicacionTests
             End Sub)
     End Sub
 
-    ' CAT-20: yard bays from the menu: add two on the test aisle side (state and lock start as
+    ' Yard bays from the menu: add two on the test aisle side (state and lock start as
     ' free and unlocked), find them by aisle, sort by bay both ways, open one's detail read-only,
     ' lock it from the edit page and delete it.
     <Fact>
@@ -519,7 +519,7 @@ Public Class CatalogosUbicacionTests
         End Try
     End Sub
 
-    ' CAT-21: two bays added one after the other on the add page, the bay number left as the page
+    ' Two bays added one after the other on the add page, the bay number left as the page
     ' leaves it, take the next numbers of their side (1, then 2); the list then finds them by side.
     ' Rows: area 1700, aisle W5P, user W5USR.
     <Fact>
@@ -544,7 +544,7 @@ Public Class CatalogosUbicacionTests
             End Sub)
     End Sub
 
-    ' CAT-19, CAT-21, CAT-20: a yard area, aisle or bay whose key is already used is refused; each
+    ' A yard area, aisle or bay whose key is already used is refused; each
     ' page shows the error and the row stays alone.
     <Fact>
     Public Sub PatioConLlaveRepetidaMuestraElError()

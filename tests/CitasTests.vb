@@ -81,7 +81,7 @@ Public Class CitasTests
         Assert.Contains("cit_CitaTransporte_ABC.aspx", N.Pagina)
     End Sub
 
-    ' CIT-01: a Descarga appointment for the supplier at 10:00 on its day, from the menu: added (the
+    ' A Descarga appointment for the supplier at 10:00 on its day, from the menu: added (the
     ' supplier mailed), found in the list, its inbound document associated, changed, seen in its
     ' detail and deleted (its documents let go, its moves kept in history).
     <Fact>
@@ -142,7 +142,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' CIT-01: an appointment is not made on a past day (cmdAnden) nor on a non-working day (Aceptar), and
+    ' An appointment is not made on a past day (cmdAnden) nor on a non-working day (Aceptar), and
     ' a warehouse without the appointment module lists none.
     <Fact>
     Public Sub CitaEnFechaPasadaONoLaborableNoSeAgrega()
@@ -172,7 +172,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' CIT-01: a field's default value from the appointment's field configuration is put in its box on
+    ' A field's default value from the appointment's field configuration is put in its box on
     ' a new appointment; Aplica filtro on the list with no warehouse lists nothing, with no error.
     <Fact>
     Public Sub ValorPorOmisionYListaSinBodega()
@@ -191,7 +191,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' CIT-01: a period of today's weekday earlier than now is offered for the same weekday next week.
+    ' A period of today's weekday earlier than now is offered for the same weekday next week.
     <Fact>
     Public Sub HorarioTempranoSeOfreceLaSemanaSiguiente()
         If EnOtroDominio() Then Return
@@ -221,7 +221,7 @@ Public Class CitasTests
         Return IDCita
     End Function
 
-    ' CIT-01: with the period's one appointment of the day taken (made by Cita_Class with the supplier's
+    ' With the period's one appointment of the day taken (made by Cita_Class with the supplier's
     ' document), a new appointment is not offered that period, and the document is no longer pending.
     <Fact>
     Public Sub HorarioYDocumentoOcupadosNoSeOfrecen()
@@ -266,7 +266,7 @@ Public Class CitasTests
         Return N
     End Function
 
-    ' REC-02: an unloaded truck waiting in the yard is listed ready to leave, its detail opens, and its
+    ' An unloaded truck waiting in the yard is listed ready to leave, its detail opens, and its
     ' exit is registered: the reception goes, its moves kept in history.
     <Fact>
     Public Sub CamionDescargadoRegistraSalida()
@@ -293,7 +293,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' REC-02: a truck still unloading may not leave; one still loaded leaves only once the user
+    ' A truck still unloading may not leave; one still loaded leaves only once the user
     ' confirms; none ticked, nothing done; a warehouse without the yard module lists none.
     <Fact>
     Public Sub SalidaSoloEnEsperaYConfirmada()
@@ -340,7 +340,7 @@ Public Class CitasTests
         Return N
     End Function
 
-    ' CIT-02: the supplier's appointment at dock 9750 is listed to fulfil, its inbound document is
+    ' The supplier's appointment at dock 9750 is listed to fulfil, its inbound document is
     ' shown ready to receive, and its link goes on to dock receiving with the appointment and the
     ' dock; the page keeps the appointment for the user's next visit.
     <Fact>
@@ -370,7 +370,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' CIT-02: a date search is checked for its format; with the appointment's dock taken, its
+    ' A date search is checked for its format; with the appointment's dock taken, its
     ' document is shown but not offered for receiving.
     <Fact>
     Public Sub IngresoPorCitaFechaMalYAndenOcupado()
@@ -397,7 +397,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' CIT-02: the dock given to an appointment without one when its truck arrives
+    ' The dock given to an appointment without one when its truck arrives
     ' (Cita_Class.AgregaAndenACita) is the one stored on the appointment.
     <Fact>
     Public Sub AndenAsignadoALaLlegadaQuedaEnLaCita()
@@ -427,7 +427,7 @@ Public Class CitasTests
         Return N
     End Function
 
-    ' CIT-03: the supplier with its one programmed appointment, then its appointment, then the
+    ' The supplier with its one programmed appointment, then its appointment, then the
     ' appointment's inbound document, each grid from the row chosen in the one before.
     <Fact>
     Public Sub MonitoreoDeProveedorCitaYDocumentos()
@@ -454,7 +454,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' CIT-03: appointments outside the dates are not counted; a warehouse without the appointment
+    ' Appointments outside the dates are not counted; a warehouse without the appointment
     ' module shows none and may not add one.
     <Fact>
     Public Sub MonitoreoFueraDeFechasOSinModulo()
@@ -497,7 +497,7 @@ Public Class CitasTests
         SinError(N)
     End Sub
 
-    ' REC-01: from the menu the reception type is chosen (on to the truck entry page); at the gate
+    ' From the menu the reception type is chosen (on to the truck entry page); at the gate
     ' the supplier's document goes into the truck's list and back out; in the yard it is
     ' associated with the reception and dissociated, and the page returns to the receptions with
     ' their read-only detail.
@@ -544,7 +544,7 @@ Public Class CitasTests
         End Try
     End Sub
 
-    ' REC-01: Asocia or Desasocia with no document ticked does nothing; a document whose inbound type
+    ' Asocia or Desasocia with no document ticked does nothing; a document whose inbound type
     ' is not under the yard module is not offered.
     <Fact>
     Public Sub AsociaSinDocumentoOFueraDelModuloPatios()

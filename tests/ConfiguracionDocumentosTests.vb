@@ -81,7 +81,7 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
-    ' CFG-21: from the menu, the shipment document field settings search warehouse 8800, sort by
+    ' From the menu, the shipment document field settings search warehouse 8800, sort by
     ' field both ways and page by ten; a setting is added, edited and deleted through its _ABC page.
     <Fact>
     Public Sub ConfiguracionDoctoEmbarqueListaAltaCambioYBaja()
@@ -90,7 +90,7 @@ Public Class ConfiguracionDocumentosTests
             "DetalleEmbarque", "Placas", "R8-PLACA")
     End Sub
 
-    ' CFG-21: a field already set for the warehouse, company and shipment type is refused by the
+    ' A field already set for the warehouse, company and shipment type is refused by the
     ' database and shown; the stored setting stays.
     <Fact>
     Public Sub ConfiguracionDoctoEmbarqueRepetidoNoSeAgrega()
@@ -106,7 +106,7 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
-    ' CFG-22: from the menu, the appointment document field settings search warehouse 8800, sort by
+    ' From the menu, the appointment document field settings search warehouse 8800, sort by
     ' field both ways and page by ten; a setting is added, edited and deleted through its _ABC page.
     <Fact>
     Public Sub ConfiguracionDoctoCitaListaAltaCambioYBaja()
@@ -181,7 +181,7 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
-    ' CFG-23: from the menu, the lot sequences search prefix R8P, sort by prefix both ways and page
+    ' From the menu, the lot sequences search prefix R8P, sort by prefix both ways and page
     ' by ten; warehouse 8800's lot sequence is added, edited and deleted through Secuencia_ABC.
     <Fact>
     Public Sub SecuenciaListaAltaCambioYBaja()
@@ -189,7 +189,7 @@ Public Class ConfiguracionDocumentosTests
         SecuenciaListaAltaCambioYBaja("Secuencias de lote", "Secuencia", "SecuenciaLote", "&amp;IDCompania=1", "R8P", 11)
     End Sub
 
-    ' CFG-24: from the menu, the master-label sequences (one a warehouse) search prefix R8E, sort
+    ' From the menu, the master-label sequences (one a warehouse) search prefix R8E, sort
     ' and page (by twenty: the list asks for the second minimum page size); warehouse 8800's is added, edited and deleted through SecuenciaB_ABC.
     <Fact>
     Public Sub SecuenciaBListaAltaCambioYBaja()
@@ -197,7 +197,7 @@ Public Class ConfiguracionDocumentosTests
         SecuenciaListaAltaCambioYBaja("Secuencias de etiqueta maestra", "SecuenciaB", "SecuenciaEtiquetaMaestra", "", "R8E", 21)
     End Sub
 
-    ' CFG-24: a start date later than today or not a date is refused with its message, and nothing
+    ' A start date later than today or not a date is refused with its message, and nothing
     ' is added.
     <Fact>
     Public Sub SecuenciaBFechaInicioInvalidaNoSeAgrega()
@@ -215,7 +215,7 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
-    ' CFG-23: a prefix another sequence already uses (of any table) is refused with its message,
+    ' A prefix another sequence already uses (of any table) is refused with its message,
     ' both on adding and on changing a sequence; its own unchanged prefix is kept on an edit.
     <Fact>
     Public Sub SecuenciaPrefijoRepetidoNoSeGuarda()
@@ -265,7 +265,7 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
-    ' CFG-25: from the menu, the sequence settings search the warehouses named R8B, sort by warehouse
+    ' From the menu, the sequence settings search the warehouses named R8B, sort by warehouse
     ' both ways and page by ten; warehouse 8800's lot-sequence setting is added, edited and deleted
     ' through ConfiguracionSecuencia_ABC.
     <Fact>
@@ -278,7 +278,7 @@ Public Class ConfiguracionDocumentosTests
             "ConfiguracionSecuencia_ABC.aspx?IDBodega=8800&amp;IDCompania=1&amp;IDTipoSecuencia=8", "SINONO|SISI", {"ddlMes", "NO", "ddlNmonicoCompania", "SI"})
     End Sub
 
-    ' CFG-26: from the menu, the per-warehouse sequence settings search the warehouses named R8B,
+    ' From the menu, the per-warehouse sequence settings search the warehouses named R8B,
     ' sort by warehouse both ways and page by ten; warehouse 8800's master-label sequence setting is
     ' added, edited and deleted through ConfiguracionSecuenciaB_ABC.
     <Fact>
@@ -291,7 +291,7 @@ Public Class ConfiguracionDocumentosTests
             "ConfiguracionSecuenciaB_ABC.aspx?IDBodega=8800&amp;IDTipoSecuenciaB=1", "NOSINO|NO", {"ddlDia", "NO", "ddlNmonicoBodega", "NO"})
     End Sub
 
-    ' CFG-27: from the menu, the sequence periods search the periods named R8S, sort by name both
+    ' From the menu, the sequence periods search the periods named R8S, sort by name both
     ' ways and page by ten (their add/edit page is not in the sources).
     <Fact>
     Public Sub PeriodoSecuenciaListaBuscaOrdenaYPagina()
@@ -370,7 +370,7 @@ Public Class ConfiguracionDocumentosTests
             End Sub)
     End Sub
 
-    ' CFG-28: from the menu, the storage-definition ranges search warehouse 8800, sort by definition
+    ' From the menu, the storage-definition ranges search warehouse 8800, sort by definition
     ' both ways and page by ten; a range is added, edited, viewed and deleted through its _ABC page.
     <Fact>
     Public Sub RangoDefinicionAlmacenajeListaAltaCambioVistaYBaja()
@@ -379,7 +379,7 @@ Public Class ConfiguracionDocumentosTests
             Function(i) (8800 + i).ToString(), "R8A", "8811", 11)
     End Sub
 
-    ' CFG-29: from the menu, the destination ranges search warehouse 8800, sort by destination both
+    ' From the menu, the destination ranges search warehouse 8800, sort by destination both
     ' ways and page by twenty (the list asks for the second minimum page size); a range is added, edited, viewed and deleted through its _ABC page.
     <Fact>
     Public Sub RangoDestinoListaAltaCambioVistaYBaja()

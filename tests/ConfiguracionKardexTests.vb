@@ -27,7 +27,7 @@ Public Class ConfiguracionKardexTests
     Private Const LimpiaTiposTransaccionS1 As String = "Delete From ClaseTipoTransaccion Where IDClaseTipoTransaccion = 9650;" &
         " Delete From TipoTransaccion Where IDTipoTransaccion Between 9650 And 9699"
 
-    ' CFG-39: desde el menú del sistema, la lista de tipos de transacción (sólo consulta, sin Alta)
+    ' Desde el menú del sistema, la lista de tipos de transacción (sólo consulta, sin Alta)
     ' busca por nombre, ordena por nombre en ambos sentidos y pagina de diez; también busca por el
     ' nombre de la clase.
     <Fact>
@@ -114,28 +114,28 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
-    ' CFG-40: kardex por ajuste: lista, alta, cambio y baja.
+    ' Kardex por ajuste: lista, alta, cambio y baja.
     <Fact>
     Public Sub KardexAjusteListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
         KardexListaAltaCambioYBaja("Ajuste", "Kardex por ajuste")
     End Sub
 
-    ' CFG-41: kardex por ingreso: lista, alta, cambio y baja.
+    ' Kardex por ingreso: lista, alta, cambio y baja.
     <Fact>
     Public Sub KardexIngresoListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
         KardexListaAltaCambioYBaja("Ingreso", "Kardex por ingreso")
     End Sub
 
-    ' CFG-42: kardex por salida: lista, alta, cambio y baja.
+    ' Kardex por salida: lista, alta, cambio y baja.
     <Fact>
     Public Sub KardexSalidaListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
         KardexListaAltaCambioYBaja("Salida", "Kardex por salida")
     End Sub
 
-    ' CFG-40, CFG-41, CFG-42: en cada kardex, una llave que ya existe la rechaza la base de datos y la
+    ' En cada kardex, una llave que ya existe la rechaza la base de datos y la
     ' página lo muestra; la fila guardada no cambia de signo.
     <Fact>
     Public Sub KardexRepetidoNoSeAgrega()
@@ -174,21 +174,21 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
-    ' CFG-43: tipos de salida: lista, alta, cambio y baja.
+    ' Tipos de salida: lista, alta, cambio y baja.
     <Fact>
     Public Sub TiposSalidaListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
         CatalogoListaAltaCambioYBaja("TipoSalida", "Tipos de salida", "Fraccionar")
     End Sub
 
-    ' CFG-44: tipos de proceso de bitácora: lista, alta, cambio y baja.
+    ' Tipos de proceso de bitácora: lista, alta, cambio y baja.
     <Fact>
     Public Sub TiposProcesoBitacoraListaAltaCambioYBaja()
         If EnOtroDominio() Then Return
         CatalogoListaAltaCambioYBaja("TipoProcesoBitacora", "Tipos de proceso de bitácora", "Activo")
     End Sub
 
-    ' CFG-43, CFG-44: un número de tipo de salida o de proceso de bitácora que ya existe lo rechaza la
+    ' Un número de tipo de salida o de proceso de bitácora que ya existe lo rechaza la
     ' base de datos y la página lo muestra; la fila guardada no cambia.
     <Fact>
     Public Sub TipoSalidaYProcesoRepetidoNoSeAgrega()
@@ -212,7 +212,7 @@ Public Class ConfiguracionKardexTests
 
     Private Const LimpiaPrioridadS1 As String = "Delete From Prioridad Where IDPrioridad Between 9650 And 9699"
 
-    ' CFG-45: desde el menú del sistema, la lista de prioridades busca por nombre, ordena por nombre en
+    ' Desde el menú del sistema, la lista de prioridades busca por nombre, ordena por nombre en
     ' ambos sentidos y pagina de diez; Alta abre Prioridad_ABC, donde una prioridad se agrega (con
     ' porcentaje 100) y vuelve a la lista; luego se cambia y se borra por su liga, que lleva el nombre.
     <Fact>
@@ -243,7 +243,7 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
-    ' CFG-45: una prioridad con un número que no es número la rechaza la página, y una con un número
+    ' Una prioridad con un número que no es número la rechaza la página, y una con un número
     ' que ya existe la rechaza la base de datos; ninguna se agrega.
     <Fact>
     Public Sub PrioridadNoNumericaORepetidaNoSeAgrega()
@@ -273,14 +273,14 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
-    ' CFG-46: prioridades de reabasto: lista, búsqueda, orden y paginación.
+    ' Prioridades de reabasto: lista, búsqueda, orden y paginación.
     <Fact>
     Public Sub PrioridadesReabastoListaBuscaOrdenaYPagina()
         If EnOtroDominio() Then Return
         PrioridadListaBuscaOrdenaYPagina("PrioridadReabasto", "Prioridades de reabasto")
     End Sub
 
-    ' CFG-47: prioridades de surtido: lista, búsqueda, orden y paginación.
+    ' Prioridades de surtido: lista, búsqueda, orden y paginación.
     <Fact>
     Public Sub PrioridadesSurtidoListaBuscaOrdenaYPagina()
         If EnOtroDominio() Then Return

@@ -110,7 +110,7 @@ Public Class ConfiguracionOperacionTests
         Return Alta
     End Function
 
-    ' CFG-11: from the menu, the restocking settings per product list searches the products of the
+    ' From the menu, the restocking settings per product list searches the products of the
     ' user's warehouse 8701 by name, sorts by product both ways and pages by ten.
     <Fact>
     Public Sub SurtidoPorProductoListaBuscaOrdenaYPagina()
@@ -128,7 +128,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-11: the list shows only the warehouses the user is given: without warehouse 8701 its
+    ' The list shows only the warehouses the user is given: without warehouse 8701 its
     ' product settings are not listed.
     <Fact>
     Public Sub SurtidoPorProductoSoloDeLasBodegasDelUsuario()
@@ -142,7 +142,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-12, CFG-13, CFG-14: from the menu, the picking, dock and yard, and appointment settings
+    ' From the menu, the picking, dock and yard, and appointment settings
     ' lists (one row a warehouse 8701 to 8711) search the warehouses "Bodega R7", sort by warehouse
     ' both ways and page by ten.
     <Fact>
@@ -159,7 +159,7 @@ Public Class ConfiguracionOperacionTests
         Next
     End Sub
 
-    ' CFG-12 to CFG-14: a setting whose warehouse is not linked to the company is not listed.
+    ' A setting whose warehouse is not linked to the company is not listed.
     <Fact>
     Public Sub ConfiguracionSinBodegaCompaniaNoSeLista()
         If EnOtroDominio() Then Return
@@ -171,7 +171,7 @@ Public Class ConfiguracionOperacionTests
                 Assert.DoesNotContain("Bodega R7 01", N.Texto)
             End Sub)
     End Sub
-    ' CFG-15: from the menu, the put-away location rules list searches the warehouses "Bodega R7",
+    ' From the menu, the put-away location rules list searches the warehouses "Bodega R7",
     ' sorts by warehouse both ways and pages by ten; a rule is added, viewed, edited and deleted
     ' through ConfiguracionUbicacion_ABC.
     <Fact>
@@ -195,7 +195,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-15: a rule whose keys are already set is not added twice: the page shows the database's
+    ' A rule whose keys are already set is not added twice: the page shows the database's
     ' refusal and the rule keeps its priority.
     <Fact>
     Public Sub UbicacionDuplicadaNoSeAgrega()
@@ -206,7 +206,7 @@ Public Class ConfiguracionOperacionTests
             "Select Prioridad From ConfiguracionUbicacion Where IDBodega = 8702", "1")
     End Sub
 
-    ' CFG-16: from the menu, the location label settings list searches the warehouses "Bodega R7",
+    ' From the menu, the location label settings list searches the warehouses "Bodega R7",
     ' sorts by warehouse both ways and pages by twenty; a setting is added, edited (its label) and
     ' deleted through ConfiguracionUbicacionEtiq_ABC.
     <Fact>
@@ -228,7 +228,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-16: a second label setting for the same warehouse, location use and type is refused and
+    ' A second label setting for the same warehouse, location use and type is refused and
     ' the first keeps its label.
     <Fact>
     Public Sub UbicacionEtiqDuplicadaNoSeAgrega()
@@ -239,7 +239,7 @@ Public Class ConfiguracionOperacionTests
             "Select IDEtiqueta From ConfiguracionUbicacionEtiq Where IDBodega = 8702", "1")
     End Sub
 
-    ' CFG-17: from the menu, the container settings list (ConfiguracionContenedor.aspx, written
+    ' From the menu, the container settings list (ConfiguracionContenedor.aspx, written
     ' here) searches the warehouses "Bodega R7", sorts by warehouse both ways and pages by ten; a
     ' setting is added, edited (its label) and deleted through ConfiguracionContenedor_ABC.
     <Fact>
@@ -257,7 +257,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-17: a second setting for the same warehouse, company and container type is refused and
+    ' A second setting for the same warehouse, company and container type is refused and
     ' the first keeps its label.
     <Fact>
     Public Sub ContenedorDuplicadoNoSeAgrega()
@@ -268,7 +268,7 @@ Public Class ConfiguracionOperacionTests
             "Select IDEtiqueta From ConfiguracionContenedor Where IDBodega = 8702", "1")
     End Sub
 
-    ' CFG-17: a setting with its label left empty is refused and not added.
+    ' A setting with its label left empty is refused and not added.
     <Fact>
     Public Sub ContenedorSinEtiquetaNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -277,7 +277,7 @@ Public Class ConfiguracionOperacionTests
             "Select Count(*) From ConfiguracionContenedor Where IDBodega = 8702", "0")
     End Sub
 
-    ' CFG-19: from the menu, the inbound document field settings list (ConfiguracionDoctoIngreso.aspx,
+    ' From the menu, the inbound document field settings list (ConfiguracionDoctoIngreso.aspx,
     ' written here) searches the warehouses "Bodega R7", sorts by warehouse both ways and pages by
     ' ten; a field setting (note 2 of the document, with its default value) is added, edited and
     ' deleted through ConfiguracionDoctoIngreso_ABC.
@@ -296,7 +296,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-19: a second setting of the same document field for the warehouse and receipt type is
+    ' A second setting of the same document field for the warehouse and receipt type is
     ' refused and the first keeps its default value.
     <Fact>
     Public Sub DoctoIngresoDuplicadoNoSeAgrega()
@@ -307,7 +307,7 @@ Public Class ConfiguracionOperacionTests
             "Select ValorDefault From ConfiguracionDocumentoIngreso Where IDBodega = 8702", "Nota R7")
     End Sub
 
-    ' CFG-19: after a field setting of warehouse 8702 is added with a default (the destination, the
+    ' After a field setting of warehouse 8702 is added with a default (the destination, the
     ' first field), the next one added on the same page, for another receipt type, has no default.
     <Fact>
     Public Sub DoctoIngresoSegundaAltaSinValorAnterior()
@@ -324,7 +324,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-18: from the menu, the container type to location use rules list searches the warehouses
+    ' From the menu, the container type to location use rules list searches the warehouses
     ' "Bodega R7", sorts by warehouse both ways and pages by ten; a rule is added, viewed, edited
     ' and deleted through ConfiguracionContenedorUbicaUbica_ABC.
     <Fact>
@@ -347,7 +347,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-18: a second rule for the same warehouse, company, container type and location use is
+    ' A second rule for the same warehouse, company, container type and location use is
     ' refused and the first keeps its priority.
     <Fact>
     Public Sub ContenedorUbicaDuplicadaNoSeAgrega()
@@ -358,7 +358,7 @@ Public Class ConfiguracionOperacionTests
             "Select Prioridad From ConfiguracionContenedorUbica Where IDBodega = 8702", "1")
     End Sub
 
-    ' CFG-20: from the menu, the outbound document field settings list searches the warehouses
+    ' From the menu, the outbound document field settings list searches the warehouses
     ' "Bodega R7", sorts by warehouse both ways and pages by ten; a field setting (note 1 of the
     ' document, with its default value) is added, edited and deleted through ConfiguracionDoctoSalida_ABC.
     <Fact>
@@ -376,7 +376,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-20: a second setting of the same document field for the warehouse and exit type is refused
+    ' A second setting of the same document field for the warehouse and exit type is refused
     ' and the first keeps its default value.
     <Fact>
     Public Sub DoctoSalidaDuplicadaNoSeAgrega()
@@ -387,7 +387,7 @@ Public Class ConfiguracionOperacionTests
             "Select ValorDefault From ConfiguracionDocumentoSalida Where IDBodega = 8702", "Nota R7")
     End Sub
 
-    ' CFG-15: a rule's range type is edited with its priority, and both are saved.
+    ' A rule's range type is edited with its priority, and both are saved.
     <Fact>
     Public Sub UbicacionCambiaTipoRango()
         If EnOtroDominio() Then Return
@@ -399,7 +399,7 @@ Public Class ConfiguracionOperacionTests
             End Sub)
     End Sub
 
-    ' CFG-16: a label setting saved with its label left empty is refused with a message, not an
+    ' A label setting saved with its label left empty is refused with a message, not an
     ' error page.
     <Fact>
     Public Sub UbicacionEtiqSinEtiquetaNoSeAgrega()

@@ -63,7 +63,7 @@ Public Class ConfiguracionReglasTests
             "txtIDPasillo", "R9P", "txtIDLado", "1", "txtPosXi", "1", "txtPosXf", "5", "txtPosYi", "1", "txtPosYf", "3", "txtPrioridad", Prioridad}
     End Function
 
-    ' CFG-30: desde el menú de sistema, la lista de rangos por origen busca la bodega 8900, ordena por
+    ' Desde el menú de sistema, la lista de rangos por origen busca la bodega 8900, ordena por
     ' origen en ambos sentidos y pagina de diez; un rango se agrega por RangoOrigen_ABC (estado de
     ' calidad en mayúsculas), se consulta por su liga Detalle (sin Aceptar ni Borrar), se cambia su
     ' prioridad y se borra.
@@ -75,7 +75,7 @@ Public Class ConfiguracionReglasTests
             "IDOrigen=R9O20&amp;IDEstadoCalidad=A", "R9O20", "Origen R9 20")
     End Sub
 
-    ' CFG-31: la lista de rangos por tipo de contenedor, de la misma forma, por el tipo de contenedor.
+    ' La lista de rangos por tipo de contenedor, de la misma forma, por el tipo de contenedor.
     <Fact>
     Public Sub RangosTipoContenedorListaAltaConsultaCambioYBaja()
         If EnOtroDominio() Then Return
@@ -84,7 +84,7 @@ Public Class ConfiguracionReglasTests
             "Select Prioridad From RangoTipoContenedor Where IDBodega = 8900 And IDTipoContenedor = 8920", "", "IDTipoContenedor=8920", "8920", "R9 TC 20")
     End Sub
 
-    ' CFG-31: un rango que empieza en la posición 0 se abre por su liga en modo de cambio, con su
+    ' Un rango que empieza en la posición 0 se abre por su liga en modo de cambio, con su
     ' prioridad, y el cambio de prioridad se guarda.
     <Fact>
     Public Sub RangoTipoContenedorEnPosicionCeroSeCambia()
@@ -130,7 +130,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-30: un rango con la misma llave que otro lo rechaza la base de datos y la página lo muestra.
+    ' Un rango con la misma llave que otro lo rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub RangoOrigenRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -145,7 +145,7 @@ Public Class ConfiguracionReglasTests
     Private Const LigaCambioCalidad As String = "CambioCalidad_ABC.aspx?IDBodega=8900&amp;IDEstadoCalidadOrigen="
     Private Const AltaCambioCalidad As String = "/LORSANIX/Catalogos/CambioCalidad_ABC.aspx?IDBodega=0&IDEstadoCalidadOrigen=0&IDEstadoCalidadDestino=0"
 
-    ' CFG-32: desde el menú de sistema, la lista de cambios de calidad muestra los de la bodega 8900 y
+    ' Desde el menú de sistema, la lista de cambios de calidad muestra los de la bodega 8900 y
     ' ordena por tipo de movimiento en ambos sentidos; un cambio de Q a A se agrega por
     ' CambioCalidad_ABC, se cambia a destino S y se borra, volviendo cada vez a la lista.
     <Fact>
@@ -179,7 +179,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-32: un cambio que la bodega ya tiene no se agrega, ni otro se cambia a él: la página dice
+    ' Un cambio que la bodega ya tiene no se agrega, ni otro se cambia a él: la página dice
     ' "El registro ya existe" y no vuelve a la lista.
     <Fact>
     Public Sub CambioCalidadRepetidoNoSeAgregaNiSeCambia()
@@ -207,7 +207,7 @@ Public Class ConfiguracionReglasTests
     End Function
     Private Const LimpiaMotivosAjusteR9 As String = "Delete From MotivoAjuste Where IDMotivoAjuste Between 8900 And 8999"
 
-    ' CFG-33: desde el menú de sistema, la lista de motivos de ajuste busca por nombre, ordena por
+    ' Desde el menú de sistema, la lista de motivos de ajuste busca por nombre, ordena por
     ' nombre en ambos sentidos y pagina de diez; un motivo se agrega por MotivoAjuste_ABC (que luego
     ' propone el número siguiente), se cambia de nombre y se borra.
     <Fact>
@@ -228,7 +228,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-33: un motivo con el número y la clase de otro lo rechaza la base de datos y la página lo muestra.
+    ' Un motivo con el número y la clase de otro lo rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub MotivoAjusteRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -242,7 +242,7 @@ Public Class ConfiguracionReglasTests
     End Function
     Private Const LimpiaEtiquetasR9 As String = "Delete From Etiqueta Where IDEtiqueta Between 8900 And 8999"
 
-    ' CFG-34: desde el menú de sistema, la lista de etiquetas (Etiqueta.aspx) ordena todas por nombre,
+    ' Desde el menú de sistema, la lista de etiquetas (Etiqueta.aspx) ordena todas por nombre,
     ' busca por extensión y por nombre, ordena por nombre en ambos sentidos y pagina de diez; una
     ' etiqueta se agrega por Etiqueta_ABC (que luego propone el número siguiente), se cambia y se borra.
     <Fact>
@@ -269,7 +269,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-34: una etiqueta con el número de otra la rechaza la base de datos y la página lo muestra.
+    ' Una etiqueta con el número de otra la rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub EtiquetaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -283,7 +283,7 @@ Public Class ConfiguracionReglasTests
     End Function
     Private Const LimpiaTiposEtiquetaMaestraR9 As String = "Delete From TipoEtiquetaMaestra Where IDTipoEtiquetaMaestra Between 8900 And 8999"
 
-    ' CFG-35: desde el menú de sistema, la lista de tipos de etiqueta maestra busca por nombre, ordena
+    ' Desde el menú de sistema, la lista de tipos de etiqueta maestra busca por nombre, ordena
     ' por nombre (no por número) en ambos sentidos y pagina de veinte; un tipo se agrega por
     ' TipoEtiquetaMaestra_ABC, se cambia y se borra.
     <Fact>
@@ -314,7 +314,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-35: un tipo con el número de otro lo rechaza la base de datos y la página lo muestra.
+    ' Un tipo con el número de otro lo rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub TipoEtiquetaMaestraRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -334,7 +334,7 @@ Public Class ConfiguracionReglasTests
             " Delete From " & Tipo & "Transaccion Where IDTipo" & Tipo & " = 8900"
     End Function
 
-    ' CFG-37: desde el menú de sistema, la lista de transacciones de ingreso busca el tipo de ingreso
+    ' Desde el menú de sistema, la lista de transacciones de ingreso busca el tipo de ingreso
     ' 8900, ordena por el nombre de la transacción en ambos sentidos y pagina de diez; una transacción
     ' se liga al tipo por IngresoTransaccion_ABC, que la muestra después con Aceptar deshabilitado, y
     ' se desliga con Borrar.
@@ -344,7 +344,7 @@ Public Class ConfiguracionReglasTests
         TransaccionesListaAltaYBaja("Ingreso", "Transacciones de ingreso")
     End Sub
 
-    ' CFG-38: la lista de transacciones de salida, de la misma forma, por el tipo de salida 8900.
+    ' La lista de transacciones de salida, de la misma forma, por el tipo de salida 8900.
     <Fact>
     Public Sub TransaccionesSalidaListaAltaYBaja()
         If EnOtroDominio() Then Return
@@ -367,14 +367,14 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-37: una transacción ya ligada al tipo de ingreso la rechaza la base de datos y la página lo muestra.
+    ' Una transacción ya ligada al tipo de ingreso la rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub TransaccionIngresoRepetidaNoSeLiga()
         If EnOtroDominio() Then Return
         TransaccionRepetidaNoSeLiga("Ingreso")
     End Sub
 
-    ' CFG-38: lo mismo con el tipo de salida.
+    ' Lo mismo con el tipo de salida.
     <Fact>
     Public Sub TransaccionSalidaRepetidaNoSeLiga()
         If EnOtroDominio() Then Return
@@ -392,7 +392,7 @@ Public Class ConfiguracionReglasTests
     End Function
     Private Const LimpiaPlantillasPDFR9 As String = "Delete From PDF Where IDPDF Between 8900 And 8999; Delete From DetallePDF Where IDPDF Between 8900 And 8999"
 
-    ' CFG-36: desde el menú de sistema, la lista de plantillas PDF busca por nombre, ordena por nombre
+    ' Desde el menú de sistema, la lista de plantillas PDF busca por nombre, ordena por nombre
     ' en ambos sentidos y pagina de diez; una plantilla se agrega por PDF_ABC con la consulta que arma
     ' de los campos de ingreso elegidos (y muestra los de salida al cambiar de documento); sus líneas
     ' se agregan, cambian y borran en DetallePDF; PDF_CamposIngreso y PDF_CamposSalida arman sus
@@ -463,7 +463,7 @@ Public Class ConfiguracionReglasTests
         Return Regex.Replace(Web.HttpUtility.HtmlDecode(Texto), "\s+", " ").Trim()
     End Function
 
-    ' CFG-36: una plantilla con el número de otra la rechaza la base de datos y la página lo muestra.
+    ' Una plantilla con el número de otra la rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub PlantillaPDFRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -471,7 +471,7 @@ Public Class ConfiguracionReglasTests
                     "txtIDPDF", "8903", "txtNombre", "R9 PDF Otra", "txtIDTipoPDF", "2", "txtLineasDetalle", "1")
     End Sub
 
-    ' CFG-36: la consulta de una plantilla nueva armada dos veces, y después la de salida, trae cada
+    ' La consulta de una plantilla nueva armada dos veces, y después la de salida, trae cada
     ' tabla una sola vez.
     <Fact>
     Public Sub PlantillaPDFArmadaOtraVezNoRepiteTablas()
@@ -489,7 +489,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-36: las líneas de una plantilla ofrecen en su lista de campos los campos que la plantilla guarda.
+    ' Las líneas de una plantilla ofrecen en su lista de campos los campos que la plantilla guarda.
     <Fact>
     Public Sub LineasPDFOfrecenLosCamposDeLaPlantilla()
         If EnOtroDominio() Then Return
@@ -503,7 +503,7 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
-    ' CFG-36: una línea cuya fuente no está en el servidor se abre (sin fuente elegida) y, cambiada sin
+    ' Una línea cuya fuente no está en el servidor se abre (sin fuente elegida) y, cambiada sin
     ' volver a escribir su tamaño, lo conserva; una línea con un número ya usado la rechaza la base de
     ' datos y la forma conserva lo escrito.
     <Fact>

@@ -56,7 +56,7 @@ Public Class ConfiguracionTests
         "txtTiempoTareasSurtidoAutomatico", "3", "txtHora", "23", "txtMinuto", "5", "txtSegundo", "0", "txtServidorSMTP", "smtp.r6.local",
         "txtPuertoSMTP", "25", "txtUsuarioSMTP", "r6", "txtPasswordSMTP", "secreto", "txtCorreoElectronico", "r6@prueba.local"}
 
-    ' CFG-01: from the menu, the system settings list searches by system name, sorts by it both ways
+    ' From the menu, the system settings list searches by system name, sorts by it both ways
     ' and pages by ten; settings are added for system 8620, shown read-only (Detalle), edited with
     ' the SMTP password left empty (the stored one is kept) and deleted.
     <Fact>
@@ -109,7 +109,7 @@ Public Class ConfiguracionTests
         Return " Insert Into ConfiguracionBodega (IDBodega, IDEtiquetaCargaCamion, IDPrioridadReabasto, SurtirPorEstacion, ModoUbicarReabasto) Values (" & IDBodega & ", 1, 1, 'NO', 'Manual');"
     End Function
 
-    ' CFG-02: from the menu, the warehouse settings list searches by warehouse name, sorts by it
+    ' From the menu, the warehouse settings list searches by warehouse name, sorts by it
     ' both ways and pages by ten; settings are added for warehouse 8620 (the picking priorities
     ' left empty), edited and deleted.
     <Fact>
@@ -137,7 +137,7 @@ Public Class ConfiguracionTests
             " Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & UsuarioR6 & "', " & IDBodega & ", 1, 'NO');"
     End Function
 
-    ' CFG-03: from the menu, the warehouse-company settings list searches by warehouse name, sorts
+    ' From the menu, the warehouse-company settings list searches by warehouse name, sorts
     ' by it both ways and pages by ten; settings are added for warehouse 8620 and company 1, edited
     ' and deleted.
     <Fact>
@@ -159,7 +159,7 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
-    ' CFG-03: a warehouse-company setting added for warehouse 2400 with a product conversion receipt
+    ' A warehouse-company setting added for warehouse 2400 with a product conversion receipt
     ' type (Tipo Ingreso 2) keeps that type.
     <Fact>
     Public Sub ConfiguracionBodegaCompaniaAltaGuardaTipoIngresoConversion()
@@ -194,7 +194,7 @@ Public Class ConfiguracionTests
         Return Alta
     End Function
 
-    ' CFG-04: from the menu, the company settings list searches by company name, sorts by it both
+    ' From the menu, the company settings list searches by company name, sorts by it both
     ' ways and pages by ten; settings are added for company 8620 linked to TMS (the page goes back
     ' to the list), opened with the name of their product label, edited and deleted.
     <Fact>
@@ -239,7 +239,7 @@ Public Class ConfiguracionTests
         Return " Insert Into ConfiguracionEstacion (IDBodega, IDEstacion, IDPrioridadSurtidoEmbarque, IDPrioridadSurtidoConsolidado, SurtidoConsConEtiqMtra) Values (8600, " & IDEstacion & ", 0, 0, 'NO');"
     End Function
 
-    ' CFG-05: from the menu, the station settings list (first in warehouse and station order)
+    ' From the menu, the station settings list (first in warehouse and station order)
     ' searches by station name, sorts by it both ways and pages by ten; settings are added for
     ' station 8620 of warehouse 8600 with no picking priorities, edited and deleted.
     <Fact>
@@ -274,7 +274,7 @@ Public Class ConfiguracionTests
         Return Alta
     End Function
 
-    ' CFG-06: from the menu, the equipment settings list (its page written here) searches by
+    ' From the menu, the equipment settings list (its page written here) searches by
     ' equipment name, sorts by it both ways and pages by ten; settings are added for equipment 8620
     ' with no number (they take the next one of the equipment: 1, then 2), edited and deleted.
     <Fact>
@@ -310,7 +310,7 @@ Public Class ConfiguracionTests
         Return Alta
     End Function
 
-    ' CFG-07: from the menu, the inventory settings list of the user's company searches by product
+    ' From the menu, the inventory settings list of the user's company searches by product
     ' name, sorts by it both ways and pages by ten; each row links to its _ABC page by company,
     ' product and inventory type (that page stops at the licence:
     ' CatalogosExternosTests.ConfiguracionInventarioSeDetieneEnLaLicencia).
@@ -334,7 +334,7 @@ Public Class ConfiguracionTests
             " Insert Into ConfiguracionInventarioEtiq (IDBodega, IDCompania, IDTipoInventario, IDEtiqueta) Values (" & IDBodega & ", 1, 1, 1);"
     End Function
 
-    ' CFG-08: from the menu, the list of inventory labels of the user's company searches by
+    ' From the menu, the list of inventory labels of the user's company searches by
     ' warehouse name, sorts by it both ways and pages by ten; the label of the cyclic inventory of
     ' warehouse 8620 is added, changed to label 8600 and deleted.
     <Fact>
@@ -365,7 +365,7 @@ Public Class ConfiguracionTests
             " Values (" & IDBodega & ", 1, 'R6P01', 'A', 1, 1, 1, 1, 0);"
     End Function
 
-    ' CFG-09: from the menu, the product receiving settings list of the user's company searches by
+    ' From the menu, the product receiving settings list of the user's company searches by
     ' warehouse name, sorts by it both ways and pages by ten; the settings of product R6P01 in
     ' warehouse 8620 are added (the quality state typed in lower case is kept in upper case),
     ' edited and deleted.
@@ -403,7 +403,7 @@ Public Class ConfiguracionTests
             " Insert Into Estacion (IDBodega, IDEstacion, Nombre) Values (" & IDBodega & ", 1, 'Estacion R6');"
     End Function
 
-    ' CFG-10: from the menu, the replenishment settings list of the user's warehouses searches by
+    ' From the menu, the replenishment settings list of the user's warehouses searches by
     ' warehouse name, sorts by it both ways and pages by ten; the automatic replenishment of station
     ' 1 of warehouse 8620 is added, edited and deleted.
     <Fact>
@@ -427,7 +427,7 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
-    ' CFG-01, CFG-02, CFG-03: settings added for a key that already has them (system 8601, warehouse
+    ' Settings added for a key that already has them (system 8601, warehouse
     ' 8601, warehouse 8601 with company 1) are refused by the database and shown; the stored rows
     ' keep their values.
     <Fact>
@@ -455,7 +455,7 @@ Public Class ConfiguracionTests
         Next
     End Sub
 
-    ' CFG-03, CFG-05, CFG-10: the warehouse-company, station and replenishment settings lists show
+    ' The warehouse-company, station and replenishment settings lists show
     ' only the warehouses the user works in: those of warehouse 8605, which R6USR does not work in,
     ' are not listed.
     <Fact>
@@ -478,7 +478,7 @@ Public Class ConfiguracionTests
             End Sub)
     End Sub
 
-    ' CFG-07, CFG-08, CFG-09: the inventory, inventory label and product receiving settings lists
+    ' The inventory, inventory label and product receiving settings lists
     ' show only the rows of the user's company (1): those of company 8601 in the same warehouse and
     ' for a product of its own are not listed.
     <Fact>

@@ -73,7 +73,7 @@ Public Class ContenedoresTests
         Muestra(N, Mensaje)
     End Sub
 
-    ' MOV-12 con_Conjunto: container S8C1 lists its pallet S8T1; the pallet's link opens its detail
+    ' con_Conjunto: container S8C1 lists its pallet S8T1; the pallet's link opens its detail
     ' (product, lot, location) and the container's link the lots in it.
     <Fact>
     Public Sub ContenidoDeContenedorMuestraTarimasDetalleYLotes()
@@ -98,7 +98,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-08 con_AsociaContenedor, con_DesasociaContenedor: pallet S8T1 ticked in the list of warehouse
+    ' con_AsociaContenedor, con_DesasociaContenedor: pallet S8T1 ticked in the list of warehouse
     ' 6500 goes into container S8C1, and ticked in the dissociate list leaves it again (a pallet on its
     ' own is its own container).
     <Fact>
@@ -115,7 +115,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-08: with no pallet ticked the page asks for one; into a container that does not exist the
+    ' With no pallet ticked the page asks for one; into a container that does not exist the
     ' pallet is not associated.
     <Fact>
     Public Sub AsociarSinTarimaOAContenedorInexistenteNoAsocia()
@@ -132,7 +132,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-08: the filter applied with no warehouse lists no pallet on either page.
+    ' The filter applied with no warehouse lists no pallet on either page.
     <Fact>
     Public Sub FiltroSinBodegaNoListaTarimas()
         If EnOtroDominio() Then Return
@@ -156,7 +156,7 @@ Public Class ContenedoresTests
         Return N
     End Function
 
-    ' MOV-09 con_TraspasoContenedor: container S8C1, selected in the list, moves with its pallet to
+    ' con_TraspasoContenedor: container S8C1, selected in the list, moves with its pallet to
     ' location 6501.
     <Fact>
     Public Sub TraspasoDeContenedorLoLlevaAOtraUbicacion()
@@ -168,7 +168,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-09: to a location that does not exist the container is not moved.
+    ' To a location that does not exist the container is not moved.
     <Fact>
     Public Sub TraspasoAUbicacionInexistenteNoMueveElContenedor()
         If EnOtroDominio() Then Return
@@ -179,7 +179,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-09: with no destination the page asks for a number and the container is not moved.
+    ' With no destination the page asks for a number and the container is not moved.
     <Fact>
     Public Sub TraspasoSinDestinoPideUnNumero()
         If EnOtroDominio() Then Return
@@ -194,7 +194,7 @@ Public Class ContenedoresTests
     Private Const PorUbicar As String = " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEquipo, IDEstadoTarea, CantidadTransito, IDUsuario)" &
         " Values ('S8T1', 2, 6500, 6500, 0, 0, 1, 0, NULL);"
 
-    ' MOV-10 con_AsignacionUbicacion, con_ConfirmacionUbicacion: container S8C1, whose pallet waits
+    ' con_AsignacionUbicacion, con_ConfirmacionUbicacion: container S8C1, whose pallet waits
     ' for put-away, is given a location, then confirmed there.
     <Fact>
     Public Sub ContenedorSeAsignaYConfirmaEnUbicacion()
@@ -211,7 +211,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-10: with no container ticked the page asks for one and the pallet keeps waiting for put-away.
+    ' With no container ticked the page asks for one and the pallet keeps waiting for put-away.
     <Fact>
     Public Sub AsignacionSinContenedorPideUno()
         If EnOtroDominio() Then Return
@@ -224,7 +224,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-11 con_ReimpresionContenedor (H12): container S8C1 ticked in the list of warehouse 6500 has
+    ' con_ReimpresionContenedor (H12): container S8C1 ticked in the list of warehouse 6500 has
     ' its label written again to the spool folder.
     <Fact>
     Public Sub ReimpresionDeContenedorDejaLaEtiquetaEnLaCola()
@@ -246,7 +246,7 @@ Public Class ContenedoresTests
         End Try
     End Sub
 
-    ' MOV-11: with no label count the page asks for one.
+    ' With no label count the page asks for one.
     <Fact>
     Public Sub ReimpresionSinNumeroDeEtiquetasPideUno()
         If EnOtroDominio() Then Return
@@ -271,7 +271,7 @@ Public Class ContenedoresTests
         Return N
     End Function
 
-    ' MOV-07 mi_Reabasto: the picking location 6501 of product S8P1, below its minimum, gets a
+    ' mi_Reabasto: the picking location 6501 of product S8P1, below its minimum, gets a
     ' replenishment task from the pallet at 6500; deleting the tasks of warehouse 6500 removes it.
     <Fact>
     Public Sub TareasDeReabastoSeGeneranYEliminan()
@@ -287,7 +287,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-07: a warehouse with no picking locations has no tasks to make.
+    ' A warehouse with no picking locations has no tasks to make.
     <Fact>
     Public Sub ReabastoSinPasilloDeSurtidoNoTieneQueProcesar()
         If EnOtroDominio() Then Return
@@ -297,7 +297,7 @@ Public Class ContenedoresTests
             End Sub)
     End Sub
 
-    ' MOV-07 mi_Reabasto: rebuilding the dynamic picking of warehouse 6500 for a date with no orders
+    ' mi_Reabasto: rebuilding the dynamic picking of warehouse 6500 for a date with no orders
     ' keeps the picking location that company 2 holds in it.
     <Fact>
     Public Sub PickingDinamicoConservaElPasilloDeOtraCompania()

@@ -26,7 +26,7 @@ Public Class DiagnosticoTests
         Return N.Valor("txtPassword")
     End Function
 
-    ' DIA-01: with the day's generated password, a statement adds 12 rows, a query shows them
+    ' With the day's generated password, a statement adds 12 rows, a query shows them
     ' sorted and in pages of 10, the last sort kept.
     <Fact>
     Public Sub AnalizadorEjecutaYConsultaConElPasswordDelDia()
@@ -55,7 +55,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-01: a wrong password is refused and the analyser runs nothing; a statement that fails
+    ' A wrong password is refused and the analyser runs nothing; a statement that fails
     ' shows the database's error.
     <Fact>
     Public Sub AnalizadorRechazaPasswordErroneoYMuestraElError()
@@ -76,7 +76,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-02: the hand-held user's RF variables left by its sign-in are listed by user and sorted;
+    ' The hand-held user's RF variables left by its sign-in are listed by user and sorted;
     ' Reiniciar removes them all.
     <Fact>
     Public Sub VariablesRFSeListanYSeReinician()
@@ -107,7 +107,7 @@ Public Class DiagnosticoTests
         End Try
     End Sub
 
-    ' DIA-02: a user that does not exist shows the user's error and lists nothing.
+    ' A user that does not exist shows the user's error and lists nothing.
     <Fact>
     Public Sub VariablesRFDeUsuarioInexistenteMuestraElError()
         If EnOtroDominio() Then Return
@@ -136,7 +136,7 @@ Public Class DiagnosticoTests
         Return N
     End Function
 
-    ' DIA-03: stock that does not agree shows on each check: inventory of 9 against a pallet of 6
+    ' Stock that does not agree shows on each check: inventory of 9 against a pallet of 6
     ' (and the generic row of 6 against none), 4 assigned against 3 pending on an outbound line,
     ' 5 counted against 6 in the system, and the pallet left in a picking location.
     <Fact>
@@ -165,7 +165,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-03: stock that agrees shows on no check, and a pallet in a picking location with a task
+    ' Stock that agrees shows on no check, and a pallet in a picking location with a task
     ' pending is not one left behind.
     <Fact>
     Public Sub ChequeosDeExistenciasSinDiferenciasNoMuestranNada()
@@ -184,7 +184,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-03: a check applied before a warehouse is given asks for it and lists nothing.
+    ' A check applied before a warehouse is given asks for it and lists nothing.
     <Fact>
     Public Sub ChequeosSinBodegaPidenLaBodega()
         If EnOtroDominio() Then Return
@@ -215,7 +215,7 @@ Public Class DiagnosticoTests
         N.Llena(N.Nombre("txtConfirma"), "SI").Evento("")
     End Sub
 
-    ' DIA-04: the products without picking criteria are listed; the ticked one gets the default
+    ' The products without picking criteria are listed; the ticked one gets the default
     ' criteria and leaves the list; the other one's criteria are given on its own page.
     <Fact>
     Public Sub ProductosSinCriterioDeSurtidoRecibenElCriterio()
@@ -242,7 +242,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-04: with nothing ticked no criteria are made; the criteria page of a product that has
+    ' With nothing ticked no criteria are made; the criteria page of a product that has
     ' them already shows the duplicate's error.
     <Fact>
     Public Sub ProductosSinCriterioSinSeleccionODuplicadoNoAgregan()
@@ -272,7 +272,7 @@ Public Class DiagnosticoTests
             Function(i) "'U4B" & i.ToString("00") & "', 1, 4600, 'U4USR', '" & If(i = 0, "2024-03-04 10:00:00", "2024-03-05 10:" & i.ToString("00") & ":00") &
                 "', 'U4 sentencia " & i.ToString("00") & "', 'U4Forma', 'U4 mensaje " & i.ToString("00") & "', 'U4 error " & i.ToString("00") & "'")
 
-    ' DIA-05: the log searched by process type, user and day shows that day's entries in its five
+    ' The log searched by process type, user and day shows that day's entries in its five
     ' grids (entry, statement, form, message, error), sorted and in pages; a grid can be hidden and
     ' the warehouse columns go when a warehouse is chosen.
     <Fact>
@@ -320,7 +320,7 @@ Public Class DiagnosticoTests
         Next
     End Sub
 
-    ' DIA-05: the day's range is checked before the search.
+    ' The day's range is checked before the search.
     <Fact>
     Public Sub BitacoraValidaLasFechas()
         If EnOtroDominio() Then Return
@@ -347,7 +347,7 @@ Public Class DiagnosticoTests
         End Try
     End Sub
 
-    ' DIA-06: the web-service log opens on the user's warehouse with the calls newest first, and
+    ' The web-service log opens on the user's warehouse with the calls newest first, and
     ' pages them.
     <Fact>
     Public Sub BitacoraWebServicePaginaLasLlamadas()
@@ -368,7 +368,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-06: the day's range is checked before the log is searched (the list shown stays).
+    ' The day's range is checked before the log is searched (the list shown stays).
     <Fact>
     Public Sub BitacoraWebServiceValidaLasFechas()
         If EnOtroDominio() Then Return
@@ -383,7 +383,7 @@ Public Class DiagnosticoTests
         Return N.Acepta(New String() {"txtDocumento", Documento}.Concat(Campos).ToArray())
     End Function
 
-    ' DIA-07: an internal movement document made by an adjustment (mi_Ajustes) whose export was lost
+    ' An internal movement document made by an adjustment (mi_Ajustes) whose export was lost
     ' is exported again to the interface tables from the menu's internal-movement interface.
     <Fact>
     Public Sub InterfazDeMovimientoInternoLoVuelveAExportar()
@@ -405,7 +405,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-07: the line of shipment U4EMB (DatosSalida.Embarque) is not exported while the shipment is
+    ' The line of shipment U4EMB (DatosSalida.Embarque) is not exported while the shipment is
     ' open; once closed (state 7, its 10 pieces loaded) it is exported with its outbound document.
     <Fact>
     Public Sub InterfazDeEmbarqueCerradoExportaSuDocumento()
@@ -435,7 +435,7 @@ Public Class DiagnosticoTests
         End Try
     End Sub
 
-    ' DIA-07: a document of each kind that does not exist, and an inbound document with a reception
+    ' A document of each kind that does not exist, and an inbound document with a reception
     ' it does not have, are refused with their message and nothing is exported.
     <Fact>
     Public Sub InterfazDeDocumentoInexistenteSeRechaza()
@@ -492,7 +492,7 @@ Public Class DiagnosticoTests
         End Try
     End Sub
 
-    ' DIA-08: the day's pending documents of the layout are listed; the ticked one is written as XML
+    ' The day's pending documents of the layout are listed; the ticked one is written as XML
     ' in rutaXML (no upload with enviaXML-FTP off), marked exported and leaves the list.
     <Fact>
     Public Sub ExportacionXMLEscribeElDocumentoDelDia()
@@ -514,7 +514,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-08: with nothing ticked nothing is written; with the FTP server down the upload's error is
+    ' With nothing ticked nothing is written; with the FTP server down the upload's error is
     ' shown and the document stays pending.
     <Fact>
     Public Sub ExportacionXMLSinSeleccionOSinFtpNoExporta()
@@ -585,7 +585,7 @@ Public Class DiagnosticoTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' DIA-09: an order file of two lines and a receipt file of one line, each read with its
+    ' An order file of two lines and a receipt file of one line, each read with its
     ' warehouse's layout, are left pending import in the interface database.
     <Fact>
     Public Sub ArchivoXMLDejaPedidoYEntradaEnLaInterfaz()
@@ -606,7 +606,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-09: without a file nothing is read; a file of a type the output type does not accept is
+    ' Without a file nothing is read; a file of a type the output type does not accept is
     ' refused and nothing is left in the interface.
     <Fact>
     Public Sub ArchivoXMLSinArchivoODeOtroTipoNoSeImporta()
@@ -622,7 +622,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-10: the shipped pallet U4T1 (its task of leaving by loading, to attend) is confirmed out by
+    ' The shipped pallet U4T1 (its task of leaving by loading, to attend) is confirmed out by
     ' the manual processor: its movements go to history, its location is free again, and the pallet
     ' and its task are gone, with no error in the page's messages.
     <Fact>
@@ -644,7 +644,7 @@ Public Class DiagnosticoTests
             End Sub)
     End Sub
 
-    ' DIA-10: a pallet whose task is not to attend (state 2) is not confirmed out, and a task whose
+    ' A pallet whose task is not to attend (state 2) is not confirmed out, and a task whose
     ' pallet no longer exists is left as it is.
     <Fact>
     Public Sub ProcesadorManualDejaLasTareasQueNoSonPorConfirmar()

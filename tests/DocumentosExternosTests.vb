@@ -24,7 +24,7 @@ Public Class DocumentosExternosTests
             DatosPrueba.ConfiguracionIngreso(9207, 9207, 9207, 9207))
     End Sub
 
-    ' DIA-06 bit_BitacoraWebService: the web-service call log is read from the interface database,
+    ' bit_BitacoraWebService: the web-service call log is read from the interface database,
     ' the day's filter keeps the call of that day and leaves out the one before.
     <Fact>
     Public Sub BitacoraWebServiceMuestraLasLlamadasDelDia()
@@ -48,7 +48,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' DIA-07 ifz_BitacoraInterfazDocto: re-running the export of one inbound document writes it and
+    ' ifz_BitacoraInterfazDocto: re-running the export of one inbound document writes it and
     ' its received line to the interface tables (DocumentoIngresoExportacion, DetalleIngresoExportacion).
     <Fact>
     Public Sub InterfazDeUnDocumentoDeIngresoLoExporta()
@@ -77,7 +77,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' DOC-03 doc_CancelaDoctosEntrada: cancelling a pending inbound document closes its lines and queues
+    ' doc_CancelaDoctosEntrada: cancelling a pending inbound document closes its lines and queues
     ' it to the interface tables marked CANCELADO.
     <Fact>
     Public Sub CancelaDocumentoDeEntradaLoMandaALaInterfaz()
@@ -112,7 +112,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' WS-01 Interfaz.asmx AgregaDocumentoIngresoImportacion: the host's SOAP request adds the inbound
+    ' Interfaz.asmx AgregaDocumentoIngresoImportacion: the host's SOAP request adds the inbound
     ' document with its line and the call is logged in the interface database's web-service log.
     <Fact>
     Public Sub InterfazImportaDocumentoDeIngresoPorSoap()
@@ -138,7 +138,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' WS-01 Interfaz.asmx AgregaDocumentoIngresoImportacion: a line's distribution sent without lots
+    ' Interfaz.asmx AgregaDocumentoIngresoImportacion: a line's distribution sent without lots
     ' stores both lots as NULL, not as the text NULL.
     <Fact>
     Public Sub InterfazImportaDistribucionSinLotesComoNulos()
@@ -163,7 +163,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' WS-01: in a list of two inbound documents sent with the host's company and warehouse codes,
+    ' In a list of two inbound documents sent with the host's company and warehouse codes,
     ' both documents are stored with the program's codes, not only the first.
     <Fact>
     Public Sub InterfazImportaVariosDocumentosConLosCodigosDelHost()
@@ -193,7 +193,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' WS-02 Interfaz.asmx AgregaOrigenImportacion: the host's company code is translated through the
+    ' Interfaz.asmx AgregaOrigenImportacion: the host's company code is translated through the
     ' interface database's VALORREFERENCIA and the supplier is added to that company's catalogue.
     <Fact>
     Public Sub InterfazImportaOrigenConLaCompaniaDelHost()
@@ -218,7 +218,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' DIA-09 ifz_InterfazArchivoXML: an outbound order uploaded as an XML file is read with the
+    ' ifz_InterfazArchivoXML: an outbound order uploaded as an XML file is read with the
     ' company's XML layout (ConfiguracionInterfazXML) and written to the interface database's
     ' DocumentoSalidaImportacion and DetalleSalidaImportacion, pending import.
     <Fact>
@@ -260,7 +260,7 @@ Public Class DocumentosExternosTests
         End Try
     End Sub
 
-    ' DOC-08 doc_SalidaPalletXDestino: with the company linked to the TMS, the outbound document made
+    ' doc_SalidaPalletXDestino: with the company linked to the TMS, the outbound document made
     ' from the ticked container (and its shipment) goes to the TMS with AgregaDocumentos, then to its
     ' log with GenerarBitacora; the document is marked exported.
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Outbound document jobs (DOC-06 to DOC-09) through their pages, as user S4USR (the shipped documents,
+' Outbound document jobs through their pages, as user S4USR (the shipped documents,
 ' the cross-dock and the remission as T1USR): each test makes its own rows (keys starting S4, numbers
 ' 6100-6199; T1 and 5100-5199) and removes them after.
 Public Class DocumentosSalidaTests
@@ -19,7 +19,7 @@ Public Class DocumentosSalidaTests
         " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('S4D', 1, 'Tienda S4');" &
         " Insert Into Producto (IDCompania, IDProducto, Nombre, Volumen) Values (1, 'S4P', 'Caja S4', 0.5)"
 
-    ' DOC-06 doc_DoctosSalida: from the menu, a new outbound document (doc_SalidaHea) goes on to its
+    ' doc_DoctosSalida: from the menu, a new outbound document (doc_SalidaHea) goes on to its
     ' lines (doc_SalidaDet), where a line is added, changed and deleted; the header is changed and
     ' deleted from the list's link.
     <Fact>
@@ -62,7 +62,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-06 doc_SalidaHea, doc_SalidaDet: a start date after the end date, or a lot type with no lot,
+    ' doc_SalidaHea, doc_SalidaDet: a start date after the end date, or a lot type with no lot,
     ' are refused and nothing is written.
     <Fact>
     Public Sub FechasYLoteSeValidan()
@@ -82,7 +82,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-06 doc_SalidaDetInventario: the stock pop-up shows the product's stock by lot; the quantity
+    ' doc_SalidaDetInventario: the stock pop-up shows the product's stock by lot; the quantity
     ' typed on a row becomes a line of the document with that lot; with none typed nothing is added.
     <Fact>
     Public Sub InventarioDisponibleAgregaPartida()
@@ -179,7 +179,7 @@ Public Class DocumentosSalidaTests
     ' button opens it (done, the page goes on to that shipment detail).
     Private Const Cruce As String = "/LORSANIX/Documentos/doc_DoctoCruceAnden.aspx?IDEmbarque=T1E01&IDDetalleEmbarque=1"
 
-    ' DOC-09 doc_DoctoCruceAnden: the menu's Cruce de andén line names the page, which opens only for a
+    ' doc_DoctoCruceAnden: the menu's Cruce de andén line names the page, which opens only for a
     ' shipment detail; pallet T1C01 received for S4D becomes outbound document T1DS01 with a line of
     ' its 12 units on shipment T1E01's detail 1, now scheduled, and the page goes back to that
     ' shipment detail (sld_ArmaEmbarqueDet).
@@ -198,7 +198,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-09: a pallet of another destination, a pallet already on an outbound document (T1DS02 holds
+    ' A pallet of another destination, a pallet already on an outbound document (T1DS02 holds
     ' T1C01's lot) or an output type that does not make documents from pallets: refused, no document is
     ' made and the shipment detail stays as it was.
     <Fact>
@@ -233,7 +233,7 @@ Public Class DocumentosSalidaTests
         Return N.Clic(N.Nombre("cmdAplicaFiltro"))
     End Function
 
-    ' DOC-07 doc_DoctoSalEmbarcado: from the menu, the documents shipped to S4D on 05/03/2024 show
+    ' doc_DoctoSalEmbarcado: from the menu, the documents shipped to S4D on 05/03/2024 show
     ' T1DS01 with its 12 units, by document, by line and by destination; with "Con cantidad surtida"
     ' (nothing picked yet) it is not shown.
     <Fact>
@@ -259,7 +259,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-07: a range whose final date is missing or before the initial one is refused with its
+    ' A range whose final date is missing or before the initial one is refused with its
     ' message; a range without the shipment's pick date does not show its document.
     <Fact>
     Public Sub RangoDeFechasDeEmbarcadosSeValida()
@@ -288,7 +288,7 @@ Public Class DocumentosSalidaTests
 
     Private Const Remision As String = "/LORSANIX/Documentos/doc_SalidaPalletXDestinoRemision.aspx"
 
-    ' DOC-08 doc_SalidaPalletXDestinoRemision: only the pallets at a dock are offered (T1C03, T1C04, not
+    ' doc_SalidaPalletXDestinoRemision: only the pallets at a dock are offered (T1C03, T1C04, not
     ' S4C08 nor T1C01 in a storage location); the ticked T1C03 becomes outbound document T1DS03 for S4D
     ' with a line of its 7 units, put on a new shipment (output type 6108 builds shipments).
     <Fact>
@@ -317,7 +317,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-08 doc_SalidaPalletXDestinoRemision: nothing ticked, or a pallet of another destination:
+    ' doc_SalidaPalletXDestinoRemision: nothing ticked, or a pallet of another destination:
     ' refused, no document is made.
     <Fact>
     Public Sub RemisionSinMarcaUOtroDestino()
@@ -330,7 +330,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-08 doc_SalidaPalletXDestinoRemision, doc_SalidaPalletXDestino: with output type 6108 set to
+    ' doc_SalidaPalletXDestinoRemision, doc_SalidaPalletXDestino: with output type 6108 set to
     ' build no shipment, the ticked pallet still becomes its outbound document (T1DS03 of T1C03's 7
     ' units, T1DS01 of T1C01's 12) and the page shows no server error.
     <Fact>
@@ -350,7 +350,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-08 doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
+    ' doc_SalidaPalletXDestino: from the menu, the container's content opens (doc_DetalleContenedorSalida);
     ' the ticked container becomes outbound document S4DS08 for destination S4D with a line of its 12
     ' units, on a shipment.
     <Fact>
@@ -375,7 +375,7 @@ Public Class DocumentosSalidaTests
             End Sub)
     End Sub
 
-    ' DOC-08: nothing ticked, a document id already taken, or an output type that does not make
+    ' Nothing ticked, a document id already taken, or an output type that does not make
     ' documents from pallets: refused, no document is made.
     <Fact>
     Public Sub SalidaDePalletSinMarcaRepetidaOTipoQueNoLaAcepta()

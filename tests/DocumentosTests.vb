@@ -58,7 +58,7 @@ Public Class DocumentosTests
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
     End Sub
 
-    ' DOC-01 doc_DoctosEntrada: from the menu to the list, Nuevo with the receipt type opens the header
+    ' doc_DoctosEntrada: from the menu to the list, Nuevo with the receipt type opens the header
     ' page, which adds the document and goes on to its lines; a line is added, changed and given a
     ' distribution, the line's and the document's detail pop-ups show them, then the line and the header
     ' are deleted.
@@ -129,7 +129,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-01 doc_IngresoHea: a document whose key is taken is refused with the database's error, and a
+    ' doc_IngresoHea: a document whose key is taken is refused with the database's error, and a
     ' start date after the end date is refused before saving; neither leaves the header page.
     <Fact>
     Public Sub DocumentoDeEntradaRepetidoOConFechasInvertidasNoSeAgrega()
@@ -150,7 +150,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-01 doc_IngresoDet: a line without a numeric quantity is refused and not added.
+    ' doc_IngresoDet: a line without a numeric quantity is refused and not added.
     <Fact>
     Public Sub PartidaSinCantidadNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -165,7 +165,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-01 doc_DoctosEntrada: the list searched by document (S3L01 to S3L11), sorted and paged.
+    ' doc_DoctosEntrada: the list searched by document (S3L01 to S3L11), sorted and paged.
     <Fact>
     Public Sub ListaDeDocumentosDeEntradaBuscaOrdenaYPagina()
         If EnOtroDominio() Then Return
@@ -188,7 +188,7 @@ Public Class DocumentosTests
             " Insert Into DetalleIngresoRecibido (IDDocumentoIngreso, IDDetalleIngreso, IDBodega, IDEstadoCalidad, CantidadRecibida, CantidadAduana) Values ('" & ID & "', 1, 1, 'A', 30, 30);"
     End Function
 
-    ' DOC-02 doc_DoctoEntRecibido: from the menu, the received documents of supplier S3ORI in a date range
+    ' doc_DoctoEntRecibido: from the menu, the received documents of supplier S3ORI in a date range
     ' show the received document with its quantities, grouped by document and by line; its link opens
     ' doc_IngresoDocRecibido with the received line and its transaction.
     <Fact>
@@ -213,7 +213,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-02 doc_DoctoEntRecibido: a range whose final date is missing or before the initial one is
+    ' doc_DoctoEntRecibido: a range whose final date is missing or before the initial one is
     ' refused with its message, and a range with no receipt shows no document.
     <Fact>
     Public Sub RangoDeFechasDeRecibidosSeValida()
@@ -230,7 +230,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-03 doc_CancelaDoctosEntrada: from the menu, the pending documents of a document date range
+    ' doc_CancelaDoctosEntrada: from the menu, the pending documents of a document date range
     ' (a received one is not offered); the line detail page shows the document's line, and the chosen
     ' document is cancelled with its lines and queued to the interface.
     <Fact>
@@ -262,7 +262,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-03 doc_CancelaDoctosEntrada: a range with nothing to cancel shows no document, Aceptar with none
+    ' doc_CancelaDoctosEntrada: a range with nothing to cancel shows no document, Aceptar with none
     ' chosen asks for one, and a document date range that ends before it starts is refused.
     <Fact>
     Public Sub CancelacionSinDocumentosNoCancelaNada()
@@ -292,7 +292,7 @@ Public Class DocumentosTests
             " Values ('S3DS01', 1, 1, 1, 'S3P01', 'A', 'S3EM01', 1, 12, 12, 12);"
     End Function
 
-    ' DOC-04 doc_DoctoEntradaXDevolucion: from the menu, the shipped outbound document is listed; with
+    ' doc_DoctoEntradaXDevolucion: from the menu, the shipped outbound document is listed; with
     ' receipt type 9801 its page shows its loaded line, and the chosen line (10 of the 12 returned) makes
     ' the return receipt S3DI09 from supplier S3ORI, pending, with that line.
     <Fact>
@@ -319,7 +319,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-04: a document still on an open shipment is not offered; a receipt whose number is taken, or
+    ' A document still on an open shipment is not offered; a receipt whose number is taken, or
     ' with no line chosen, is not made.
     <Fact>
     Public Sub DevolucionRepetidaOSinPartidaNoSeCrea()
@@ -340,7 +340,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-05 doc_AnalisisDoctoIngreso: from the menu, with its nine grids shown, the analysis of supplier
+    ' doc_AnalisisDoctoIngreso: from the menu, with its nine grids shown, the analysis of supplier
     ' S3ORI's receipts gives the received document's quantities (30 asked, 30 received, none left to
     ' receive, 100%), counts it among the received documents, and shows its pallet in the warehouse with its
     ' quantity; the quantities regroup by supplier.
@@ -370,7 +370,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-05 doc_AnalisisDoctoIngreso: with the company box left empty, the pallets in the warehouse
+    ' doc_AnalisisDoctoIngreso: with the company box left empty, the pallets in the warehouse
     ' regroup by product.
     <Fact>
     Public Sub AnalisisSinCompaniaAgrupaPorProducto()
@@ -395,7 +395,7 @@ Public Class DocumentosTests
     Private Const LimpiaK4 As String = "Delete From DetalleIngreso Where IDDocumentoIngreso Like 'K4%'; Delete From DocumentoIngreso Where IDDocumentoIngreso Like 'K4%';" &
         " Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'K4%'; Delete From DetalleIngresoRecibido Where IDDocumentoIngreso Like 'K4%'"
 
-    ' DOC-01 doc_IngresoHea: a new receipt, with no adjustment made, is kept without adjustment class or reason.
+    ' doc_IngresoHea: a new receipt, with no adjustment made, is kept without adjustment class or reason.
     <Fact>
     Public Sub DocumentoDeEntradaNuevoSinMotivoDeAjuste()
         If EnOtroDominio() Then Return
@@ -411,7 +411,7 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
-    ' DOC-05 doc_AnalisisDoctoIngreso: grouped by destination, S3ORI's received documents give only the
+    ' doc_AnalisisDoctoIngreso: grouped by destination, S3ORI's received documents give only the
     ' one sent to S3DES; the one without a destination stays out of the groups and the totals.
     <Fact>
     Public Sub AnalisisPorDestinoSinLoQueNoTieneDestino()

@@ -65,7 +65,7 @@ Public Class EasyWMSEntradaTests
         Return DB.ObtienePrimerDato("Select Concat(IDTipoInterfaz, ' ', Mensaje) From BitacoraWebService Where " & Condicion)
     End Function
 
-    ' WS-06 ValidaSCode: the outbound document EasyWMS names exists.
+    ' ValidaSCode: the outbound document EasyWMS names exists.
     <Fact>
     Public Sub ValidaSCodeReconoceElDocumentoDeSalida()
         If EnOtroDominio() Then Return
@@ -74,14 +74,14 @@ Public Class EasyWMSEntradaTests
                             End Sub)
     End Sub
 
-    ' WS-06 ValidaSCode: an outbound document that doesn't exist.
+    ' ValidaSCode: an outbound document that doesn't exist.
     <Fact>
     Public Sub ValidaSCodeRechazaUnDocumentoDesconocido()
         If EnOtroDominio() Then Return
         Assert.Contains("<ValidaSCodeResult>false</ValidaSCodeResult>", Llama("ValidaSCode", "<_SCode>W3NODS</_SCode>"))
     End Sub
 
-    ' WS-06 RegresaIDConjunoCSO: a return confirmation (CSO) gives its pallet (SSCC 00002300 is pallet
+    ' RegresaIDConjunoCSO: a return confirmation (CSO) gives its pallet (SSCC 00002300 is pallet
     ' P2300) and its order code.
     <Fact>
     Public Sub RegresaIDConjunoCSODaElPalletYElDocumento()
@@ -94,7 +94,7 @@ Public Class EasyWMSEntradaTests
                    End Sub)
     End Sub
 
-    ' WS-06 RegresaIDConjunoCSO: a file shorter than the pallet's field is refused with a fault.
+    ' RegresaIDConjunoCSO: a file shorter than the pallet's field is refused with a fault.
     <Fact>
     Public Sub RegresaIDConjunoCSORechazaUnArchivoCorto()
         If EnOtroDominio() Then Return
@@ -106,7 +106,7 @@ Public Class EasyWMSEntradaTests
                    End Sub)
     End Sub
 
-    ' WS-06 RegresaIDConjunoCCO, ValidaStatusCCO: a container confirmation (CCO) gives its pallet, and
+    ' RegresaIDConjunoCCO, ValidaStatusCCO: a container confirmation (CCO) gives its pallet, and
     ' its status IN_WAREHOUSE is valid.
     <Fact>
     Public Sub RegresaIDConjunoCCODaElPalletEnAlmacen()
@@ -120,7 +120,7 @@ Public Class EasyWMSEntradaTests
                    End Sub)
     End Sub
 
-    ' WS-06 ValidaStatusCCO: any other status (the comparison heeds case) isn't valid.
+    ' ValidaStatusCCO: any other status (the comparison heeds case) isn't valid.
     <Fact>
     Public Sub ValidaStatusCCORechazaOtroEstado()
         If EnOtroDominio() Then Return
@@ -130,7 +130,7 @@ Public Class EasyWMSEntradaTests
                    End Sub)
     End Sub
 
-    ' WS-06 RegresaIDConjunoCCO: a name with a folder part is refused (the files are read only from
+    ' RegresaIDConjunoCCO: a name with a folder part is refused (the files are read only from
     ' EasyWMS's folder).
     <Fact>
     Public Sub RegresaIDConjunoCCORechazaUnaRuta()
@@ -140,7 +140,7 @@ Public Class EasyWMSEntradaTests
         Assert.DoesNotContain("RegresaIDConjunoCCOResult", Respuesta)
     End Sub
 
-    ' WS-06 GeneraTraspaso: EasyWMS moves pallet W3C1 to location 2300 of warehouse 1.
+    ' GeneraTraspaso: EasyWMS moves pallet W3C1 to location 2300 of warehouse 1.
     <Fact>
     Public Sub GeneraTraspasoMueveElPallet()
         If EnOtroDominio() Then Return
@@ -151,7 +151,7 @@ Public Class EasyWMSEntradaTests
                             End Sub)
     End Sub
 
-    ' WS-06 GeneraTraspaso: an unknown pallet isn't moved: answer 3 and the failure in the log.
+    ' GeneraTraspaso: an unknown pallet isn't moved: answer 3 and the failure in the log.
     <Fact>
     Public Sub GeneraTraspasoRegistraElPalletDesconocido()
         If EnOtroDominio() Then Return
@@ -162,7 +162,7 @@ Public Class EasyWMSEntradaTests
                             End Sub)
     End Sub
 
-    ' WS-06 AgregaErrorBitacora: EasyWMS's error is logged as an EasyWMS (type 4) entry.
+    ' AgregaErrorBitacora: EasyWMS's error is logged as an EasyWMS (type 4) entry.
     <Fact>
     Public Sub AgregaErrorBitacoraRegistraElError()
         If EnOtroDominio() Then Return
@@ -182,7 +182,7 @@ Public Class EasyWMSEntradaTests
         Return "SOR       W3DS".PadRight(60) & vbCrLf & "SOR" & vbCrLf & "00002300".PadRight(100) & "W3P".PadRight(60) & Cantidad & vbCrLf
     End Function
 
-    ' WS-06 ActualizaDetalleSalida: an outbound confirmation records the 12.5 picked on line 1 of W3DS
+    ' ActualizaDetalleSalida: an outbound confirmation records the 12.5 picked on line 1 of W3DS
     ' and puts its pallet P2300 at the shipping location 100003; the move to 100002, a location this
     ' warehouse lacks, is logged as failed.
     <Fact>
@@ -201,7 +201,7 @@ Public Class EasyWMSEntradaTests
                     End Sub)
     End Sub
 
-    ' WS-06 ActualizaDetalleSalida: a quantity that isn't a number is refused with a fault, and the line
+    ' ActualizaDetalleSalida: a quantity that isn't a number is refused with a fault, and the line
     ' and its pallet stay as they were.
     <Fact>
     Public Sub ActualizaDetalleSalidaRechazaUnaCantidadInvalida()

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Linq
 Imports Xunit
 
-' WS-05: the EasyWMS outgoing messages besides the product master (container receipt CON05, outbound
+' The EasyWMS outgoing messages besides the product master (container receipt CON05, outbound
 ' orders SOR09 by product and by pallet, quality change CST05, stock request PST04), each built by
 ' InterfazEasyWMS and uploaded as a fixed-width file to the FTP stand-in's folder: CON05 and the pallet
 ' order sent by Traspaso_Class on a LORMETIX pallet's moves, CST05 by mi_ControlCalidad, the order by
@@ -25,7 +25,7 @@ Public Class EasyWMSTests
         Return Texto.Replace(vbCr, "").Split(CChar(vbLf))
     End Function
 
-    ' WS-05 CON05: the web method refuses a pallet in the approved state ("A") with its message and
+    ' CON05: the web method refuses a pallet in the approved state ("A") with its message and
     ' uploads no file.
     <Fact>
     Public Sub RecepcionDeContenedorAprobadoRechazada()
@@ -35,7 +35,7 @@ Public Class EasyWMSTests
         Assert.Empty(Directory.GetFiles(Ftp, "CON05*").Except(Antes))
     End Sub
 
-    ' WS-05 SalidasPorProducto: the products chosen in Rep_InventarioSugerido go out as one order
+    ' SalidasPorProducto: the products chosen in Rep_InventarioSugerido go out as one order
     ' of the document, one numbered line per product with its own quantity.
     <Fact>
     Public Sub SalidasPorProducto()
@@ -50,7 +50,7 @@ Public Class EasyWMSTests
         Assert.StartsWith("/0000000002W2P2" & Space(46) & Space(50) & "000000400000", Lineas(2))
     End Sub
 
-    ' WS-05 PST04: the stock request asks for its fixed product with request type "T".
+    ' PST04: the stock request asks for its fixed product with request type "T".
     <Fact>
     Public Sub PeticionDeExistencias()
         If EnOtroDominio() Then Return
@@ -84,7 +84,7 @@ Public Class EasyWMSTests
         " Delete From ConjuntoTarea Where IDBodega = 2200; Delete From Compania Where IDCompania = 2200; Delete From ConfiguracionCompania Where IDCompania = 2200; Delete From BodegaCompania Where IDCompania = 2200;" &
         " Delete From Producto Where IDCompania = 2200 And IDProducto = 'W2P1'; Delete From CriterioSurtido Where IDCompania = 2200 And IDProducto = 'W2P1';"
 
-    ' WS-05 CON05 and SalidasPorPallet as the program sends them: a LORMETIX pallet moved
+    ' CON05 and SalidasPorPallet as the program sends them: a LORMETIX pallet moved
     ' (Traspaso_Class, as ra_Traspasos moves it) into the entry 100001 takes state "ME" and goes out
     ' as a container receipt of its 6 pieces; moved on into 100000 it sends nothing; moved out of
     ' 100000 to 100002 it is sent to the exit 100003, takes state "A" and goes out as an order of the
@@ -116,7 +116,7 @@ Public Class EasyWMSTests
             Assert.Equal("100003 A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', IDEstadoCalidad) From Conjunto Where IDConjunto = 'W2T1'"))
         End Sub)
     End Sub
-    ' WS-05: a LORMETIX pallet moved straight into the automated warehouse (100000) from anywhere but
+    ' A LORMETIX pallet moved straight into the automated warehouse (100000) from anywhere but
     ' its entry is refused with its message; moved into an occupied entry (100001) it is refused
     ' too. Either way it stays where it was and no receipt is sent.
     <Fact>
@@ -134,7 +134,7 @@ Public Class EasyWMSTests
             Assert.Empty(Directory.GetFiles(Ftp).Except(Antes))
         End Sub)
     End Sub
-    ' WS-05 CST05 as the program sends it: from the menu's quality control (mi_ControlCalidad), the
+    ' CST05 as the program sends it: from the menu's quality control (mi_ControlCalidad), the
     ' whole LORMETIX pallet W2T1 in the automated warehouse (100000) sent to quarantine goes out as a
     ' quality change of its product and pallet (as SSCC) with status QTY.
     <Fact>

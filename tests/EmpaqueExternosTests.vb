@@ -29,7 +29,7 @@ Public Class EmpaqueExternosTests
         N.Abre(Web.HttpUtility.HtmlDecode(Liga.Groups(1).Value))
     End Sub
 
-    ' SAL-14: blank truck-load labels and blank packing labels for warehouse 9600, each batch one file
+    ' Blank truck-load labels and blank packing labels for warehouse 9600, each batch one file
     ' in the spool holding every new number of the warehouse's sequences.
     <Fact>
     Public Sub EtiquetasEnBlancoCargaCamionYEmpaque()
@@ -69,7 +69,7 @@ Public Class EmpaqueExternosTests
             File.Delete(Carga) : File.Delete(Empaque)
         End Try
     End Sub
-    ' EMP-06: the packed shipment listed by emp_ImpresionEmpXContenedor opens ImpresionEmpaquePDF, which
+    ' The packed shipment listed by emp_ImpresionEmpXContenedor opens ImpresionEmpaquePDF, which
     ' writes its packing list PDF to strRutaPDF and sends the browser to it under /LORSANIX/PDF/
     ' (strRutaPDF is relative to the folder the site runs in, src/, as start.sh starts it).
     <Fact>
@@ -115,7 +115,7 @@ Public Class EmpaqueExternosTests
         End Try
     End Sub
 
-    ' EMP-08: the carrier's label PDF dropped under Etiquetas/EtiquetaFedex is where
+    ' The carrier's label PDF dropped under Etiquetas/EtiquetaFedex is where
     ' ImpresionEtiquetaEnvioPDF sends the browser for its tracking number.
     <Fact>
     Public Sub EtiquetaDeEnvioPorGuia()
@@ -146,7 +146,7 @@ Public Class EmpaqueExternosTests
             "<" & Metodo & " xmlns=""" & Espacio & """>" & Parametros & "</" & Metodo & "></soap:Body></soap:Envelope>")
     End Function
 
-    ' WS-03: the TMS posts its outbound orders to ImportaTMS.asmx AgregaEmbarque; a shipment with the
+    ' The TMS posts its outbound orders to ImportaTMS.asmx AgregaEmbarque; a shipment with the
     ' warehouse's next folio and the TMS's remark is made and the orders' lines join it.
     <Fact>
     Public Sub TmsCreaEmbarqueConSusOrdenes()
@@ -181,7 +181,7 @@ Public Class EmpaqueExternosTests
         End Try
     End Sub
 
-    ' WS-04: the TMS's destination look-up MuestraDestino on ImportTMS.asmx answers with no
+    ' The TMS's destination look-up MuestraDestino on ImportTMS.asmx answers with no
     ' destination (the method holds no code).
     <Fact>
     Public Sub TmsConsultaDestino()
@@ -189,7 +189,7 @@ Public Class EmpaqueExternosTests
         Dim Respuesta As String = LlamaServicio("ImportTMS.asmx", "MuestraDestino", "http://tempuri.org/", "")
         Assert.Contains("<MuestraDestinoResponse xmlns=""http://tempuri.org/"" />", Respuesta)
     End Sub
-    ' EMP-07: the ticked weighed box of shipment F7EMB7 is reprinted as one ZPL job in the spool, under
+    ' The ticked weighed box of shipment F7EMB7 is reprinted as one ZPL job in the spool, under
     ' the printer chosen on the page, with its contents, weight and barcode.
     <Fact>
     Public Sub ReimprimeEtiquetaEmpaqueEnZpl()
@@ -229,7 +229,7 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
-    ' EMP-05: for box F7EE5, emp_ImpresionEmpaque prints its packing label with the chosen reprint
+    ' For box F7EE5, emp_ImpresionEmpaque prints its packing label with the chosen reprint
     ' template and its packing list (products, units per box, boxes) to the spool.
     <Fact>
     Public Sub EtiquetaYListaDeEmpaque()
@@ -291,7 +291,7 @@ Public Class EmpaqueExternosTests
             " Values (1, 1, 9600, 'A', 2, " & IDEtiqueta & ", 2" & String.Concat(Enumerable.Repeat(", 'NO'", Banderas.Split(","c).Length)) & ")"
     End Function
 
-    ' SAL-13: from the closed outbound documents of warehouse 1, F7DS13's page prints its retail
+    ' From the closed outbound documents of warehouse 1, F7DS13's page prints its retail
     ' shipping label (purchase order, invoice, packages, destination) to the spool.
     <Fact>
     Public Sub EtiquetaDeSalidaDelDocumento()
@@ -336,7 +336,7 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
-    ' SAL-15: the master labels of shipment F7EMB15 at dock 1 of warehouse 9600, ticked on its detail
+    ' The master labels of shipment F7EMB15 at dock 1 of warehouse 9600, ticked on its detail
     ' page, go to the spool as one truck-load label file; the second label ticked alone prints alone.
     <Fact>
     Public Sub EtiquetasMaestrasDelEmbarque()
@@ -376,7 +376,7 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
-    ' EMP-02: box F7EE2 is weighed on scale 9600 (its reading in table Bascula); the weight goes on the
+    ' Box F7EE2 is weighed on scale 9600 (its reading in table Bascula); the weight goes on the
     ' box and its picking rows, and the box's detail label with that weight goes to the spool.
     <Fact>
     Public Sub EmpaqueConPesoDeLaBascula()
@@ -422,7 +422,7 @@ Public Class EmpaqueExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
-    ' EMP-03: the picked line of master label F7M3 is packed into box F7EE3 of its outbound document,
+    ' The picked line of master label F7M3 is packed into box F7EE3 of its outbound document,
     ' and the box's packing list goes to the spool.
     <Fact>
     Public Sub EmpaqueDeLoSurtidoConListaDeEmpaque()
@@ -465,7 +465,7 @@ Public Class EmpaqueExternosTests
             File.Delete(Lista)
         End Try
     End Sub
-    ' WS-06: EasyWMS drops an error file (EIM) and an order confirmation (SOR) in strRutaArchivosWebS
+    ' EasyWMS drops an error file (EIM) and an order confirmation (SOR) in strRutaArchivosWebS
     ' and calls InterfazEasyWMS.asmx: LeeMensaje reads each one, ProcesaDocumento files the error
     ' under ConError and the confirmation under Procesados.
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-' Packing jobs from the physical-handling menu (EMP-01 to EMP-08), each run through its pages as a
+' Packing jobs from the physical-handling menu, each run through its pages as a
 ' user of its own (T8USR) on boxes of its own (DatosSalida.CajaEmpacada, ids T8..., numbers 4100-4199).
 Public Class EmpaqueTests
     Inherits PruebaEnSitio
@@ -18,7 +18,7 @@ Public Class EmpaqueTests
         DatosPrueba.Corre(Usuario, Bajas, Altas, Prueba)
     End Sub
 
-    ' EMP-04 emp_EmpaqueListoCierre: from the menu, the weighed box T8EE4101 of warehouse 1 (picked, in
+    ' emp_EmpaqueListoCierre: from the menu, the weighed box T8EE4101 of warehouse 1 (picked, in
     ' packing) is listed and, ticked, marked ready for closing (state 7); the box with no weight is not listed.
     <Fact>
     Public Sub ListoCierreMarcaLaCajaPesada()
@@ -42,7 +42,7 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
-    ' EMP-04: with no row ticked the page asks for one and marks nothing.
+    ' With no row ticked the page asks for one and marks nothing.
     <Fact>
     Public Sub ListoCierreSinSeleccion()
         If EnOtroDominio() Then Return
@@ -59,7 +59,7 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
-    ' EMP-02 emp_EmpaqueBascula: from the menu, undoing packed box T8EE4121 puts its picking row back
+    ' emp_EmpaqueBascula: from the menu, undoing packed box T8EE4121 puts its picking row back
     ' in picking (state 2, master label the box, no packing label), records the unpacking on its pallet
     ' (transaction 76) and in the box's history.
     <Fact>
@@ -79,7 +79,7 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
-    ' EMP-02: with scale 4124 chosen, Aplica filtro shows its reading and the lines of box T8EE4124
+    ' With scale 4124 chosen, Aplica filtro shows its reading and the lines of box T8EE4124
     ' waiting to be weighed (state 4).
     <Fact>
     Public Sub BasculaListaLaCajaYSuPeso()
@@ -99,7 +99,7 @@ Public Class EmpaqueTests
             "Delete From Bascula Where IDBodega = 1 And IDBascula = 4124")
     End Sub
 
-    ' EMP-02: weighing needs the detail label chosen (with the box label type it records nothing), and a
+    ' Weighing needs the detail label chosen (with the box label type it records nothing), and a
     ' box already packed (its picking row closed, state 7) is not found for packing.
     <Fact>
     Public Sub BasculaSinEtiquetaDetalleOCajaYaEmpacada()
@@ -123,7 +123,7 @@ Public Class EmpaqueTests
             "Delete From Bascula Where IDBodega = 1 And IDBascula = 4122; Delete From Etiqueta Where IDEtiqueta = 4122")
     End Sub
 
-    ' EMP-07 emp_ReimprimirEtiquetaEmpaqueXContenedor: from the menu, the shipment's boxes are listed;
+    ' emp_ReimprimirEtiquetaEmpaqueXContenedor: from the menu, the shipment's boxes are listed;
     ' reprinting with none ticked reprints nothing and says so.
     <Fact>
     Public Sub ReimpresionSinSeleccion()
@@ -142,7 +142,7 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
-    ' EMP-06 emp_ImpresionEmpXContenedor, ImpresionEmpaquePDF: from the menu the packed shipment is
+    ' emp_ImpresionEmpXContenedor, ImpresionEmpaquePDF: from the menu the packed shipment is
     ' listed; a shipment with no packing list gets no PDF (the page stays, no redirect).
     <Fact>
     Public Sub ListaDeEmpaqueDesdeElMenu()
@@ -163,7 +163,7 @@ Public Class EmpaqueTests
             "Delete From Embarque Where IDEmbarque = 'T8EMB4161'")
     End Sub
 
-    ' EMP-08 ImpresionEtiquetaEnvioPDF: the menu's page, given a tracking number, sends the browser to
+    ' ImpresionEtiquetaEnvioPDF: the menu's page, given a tracking number, sends the browser to
     ' the carrier's label PDF; slashes in the number are dropped from the file name.
     <Fact>
     Public Sub EtiquetaDeEnvioDesdeElMenu()
@@ -186,7 +186,7 @@ Public Class EmpaqueTests
             DatosPrueba.BorraUsuario(Usuario)
         End Try
     End Sub
-    ' EMP-03 emp_EmpaqueSurtido: from the menu, the picked line of master label T8EE4131 is shown; a box
+    ' emp_EmpaqueSurtido: from the menu, the picked line of master label T8EE4131 is shown; a box
     ' label the warehouse does not have, and the label of a box already closed (T8EE4132, state 7),
     ' are refused and nothing is packed; printing labels asks how many.
     <Fact>
@@ -210,7 +210,7 @@ Public Class EmpaqueTests
             End Sub)
     End Sub
 
-    ' EMP-03: packing more than was picked is refused; the picked line keeps its 6 and nothing goes
+    ' Packing more than was picked is refused; the picked line keeps its 6 and nothing goes
     ' into the box.
     <Fact>
     Public Sub EmpaqueSurtidoRechazaCantidadMayorALaSurtida()
@@ -229,7 +229,7 @@ Public Class EmpaqueTests
             "Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'T8EE4134'; Delete From TransConjunto Where IDConjunto = 'T8EE4133'")
     End Sub
 
-    ' EMP-05 emp_ImpresionEmpaqueDetalle: from the menu, packed box T8EE4151 (no line left in picking)
+    ' emp_ImpresionEmpaqueDetalle: from the menu, packed box T8EE4151 (no line left in picking)
     ' shows its lines and prints its detail label (template 4151, the box and its products) to the spool
     ' under the chosen printer T8ZEBRA.
     <Fact>
@@ -261,7 +261,7 @@ Public Class EmpaqueTests
             "Delete From Impresora Where IDBodega = 1 And IDImpresora = 4151; Delete From Etiqueta Where IDEtiqueta = 4151; Delete From DetalleEtiqueta Where IDEtiqueta = 4151")
     End Sub
 
-    ' EMP-05: a box label no picking row carries shows nothing to print, and printing with no template
+    ' A box label no picking row carries shows nothing to print, and printing with no template
     ' chosen asks for one.
     <Fact>
     Public Sub EtiquetaDetalleSinCajaOSinPlantilla()
@@ -279,7 +279,7 @@ Public Class EmpaqueTests
                 Assert.Contains("Selecciona un IDEtiqueta válido.", N.Html)
             End Sub)
     End Sub
-    ' EMP-01 emp_EmpaqueXcontenedor2: from the menu, scanning master label T8EE4111 starts packing its
+    ' emp_EmpaqueXcontenedor2: from the menu, scanning master label T8EE4111 starts packing its
     ' shipment T8EMB4111 for its destination; the same label again, a label of another shipment
     ' (T8EE4112) and a label with nothing to pack are each refused with their reason.
     <Fact>
@@ -306,7 +306,7 @@ Public Class EmpaqueTests
                 Assert.DoesNotContain(">T8EE4112</option>", N.Html)
             End Sub)
     End Sub
-    ' EMP-01: warehouse 1400 of company 1400 (packing of several units a scan allowed) with its packing-label
+    ' Warehouse 1400 of company 1400 (packing of several units a scan allowed) with its packing-label
     ' set-up (template 1400, ConfiguracionBodegaCompania.IDEtiquetaEmpaque, sequence SecuenciaEmpaque
     ' prefix Z4); user Z4USR works there. Master label Z4EM of shipment Z4EMB holds the picked lines of
     ' Z4DS (destination Z4D): 4 of Z4P1 (pallet Z4C1) and 3 of Z4P2 (pallet Z4C2).
@@ -357,7 +357,7 @@ Public Class EmpaqueTests
         Return String.Join(";", Filas)
     End Function
 
-    ' EMP-01: from the menu, user Z4USR scans master label Z4EM, packs 4 of Z4P1 and 3 of Z4P2 (quantity*product)
+    ' From the menu, user Z4USR scans master label Z4EM, packs 4 of Z4P1 and 3 of Z4P2 (quantity*product)
     ' into a new box, whose label the warehouse's sequence makes, and closes it: both picking rows carry the
     ' box label (the master label kept as their packing label) and are closed (state 7), and the box is
     ' numbered 1 of its destination and logged closed.
@@ -393,7 +393,7 @@ Public Class EmpaqueTests
             File.Delete(Etiqueta)
         End Try
     End Sub
-    ' EMP-05 emp_ImpresionEmpaque: from the menu, a box label no picking row carries lists nothing and
+    ' emp_ImpresionEmpaque: from the menu, a box label no picking row carries lists nothing and
     ' the page says so.
     <Fact>
     Public Sub ImpresionEmpaqueSinCaja()
@@ -409,7 +409,7 @@ Public Class EmpaqueTests
                 Assert.DoesNotContain("Registros:", N.Texto)
             End Sub)
     End Sub
-    ' EMP-01: unpacking product T8P4114 from box T8CAJA4114 (4 packed of master label T8EE4114, 6 more
+    ' Unpacking product T8P4114 from box T8CAJA4114 (4 packed of master label T8EE4114, 6 more
     ' still to pack) puts its picking row back under the master label in picking (state 2), and the
     ' product shows nothing packed; with no product typed the page asks for one.
     <Fact>

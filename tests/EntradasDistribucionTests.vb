@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports LORSANIX
 Imports Xunit
 
-' ENT-01 receiving by distribution when the quantity differs (ent_RecepcionPartida →
+' Receiving by distribution when the quantity differs (ent_RecepcionPartida →
 ' ent_RecepcionPartidaDI), reached from the physical-handling menu as the user Z2USR on a reception of
 ' its own (DatosPrueba.RecepcionEnAnden: dock 1200, document Z2DI1 with line 1 of 10 units of Z2P1,
 ' receipt type 1200 with distribution on), the line shared between the destinations Z2D1 (6) and Z2D2 (4).
@@ -47,7 +47,7 @@ Public Class EntradasDistribucionTests
         Next
     End Sub
 
-    ' ENT-01 ent_RecepcionPartidaDI: the 7 units received are shared out as typed per destination (4 to
+    ' ent_RecepcionPartidaDI: the 7 units received are shared out as typed per destination (4 to
     ' Z2D1, 3 to Z2D2): a pallet each (its own container) with its quantity and destination at the
     ' dock, the line received (7 of 10), each destination's received quantity, each pallet's label
     ' queued for the printer and the line's label file with both pallets in the spool folder.
@@ -77,7 +77,7 @@ Public Class EntradasDistribucionTests
         End Sub)
     End Sub
 
-    ' ENT-01 ent_RecepcionPartidaDI: a destination is refused once the line is received: Z2D1's 10 units
+    ' ent_RecepcionPartidaDI: a destination is refused once the line is received: Z2D1's 10 units
     ' receive the whole line, Z2D2's 4 are refused ("Ya está recibido"; the page shows only its first
     ' message, Z2D1's), the receiving stops there: Z2D2 gets no pallet and nothing received, and the
     ' line's label file is not written.
@@ -98,7 +98,7 @@ Public Class EntradasDistribucionTests
         End Sub)
     End Sub
 
-    ' ENT-01 ent_RecepcionPartida: the quantity the distribution still waits for keeps its fraction
+    ' ent_RecepcionPartida: the quantity the distribution still waits for keeps its fraction
     ' (6 and 2.5 ordered, nothing received: 8.5), so a receipt of 8.5 matches it.
     <Fact>
     Public Sub CantidadPendienteDeDistribucionConservaDecimales()

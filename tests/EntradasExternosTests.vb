@@ -29,7 +29,7 @@ Public Class EntradasExternosTests
         Next
     End Sub
 
-    ' ENT-11 ent_ReimpresionConjunto (H12): the ticked pallet's label, built from its receipt type's
+    ' ent_ReimpresionConjunto (H12): the ticked pallet's label, built from its receipt type's
     ' template at the pallet level, goes to the spool folder under the chosen printer's name.
     <Fact>
     Public Sub ReimpresionConjuntoDejaLaEtiquetaDelPallet()
@@ -51,7 +51,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-10 ent_PesoProducto (H12): a weight accepted for a weighed product, with "print on accept"
+    ' ent_PesoProducto (H12): a weight accepted for a weighed product, with "print on accept"
     ' ticked, goes to the spool folder as the product's label (line number and weight).
     <Fact>
     Public Sub PesoProductoImprimeLaEtiquetaDelPeso()
@@ -78,7 +78,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-03 ent_DoctosEntEnAnden (H9): associating a pending document with the truck at dock 9300,
+    ' ent_DoctosEntEnAnden (H9): associating a pending document with the truck at dock 9300,
     ' with the receipt type's EnviarAlerta on, e-mails the supplier the reception and the lines to verify.
     <Fact>
     Public Sub DoctosEnAndenAvisaAlProveedor()
@@ -105,7 +105,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-06 ent_ReporteAcuseReciboXRecepcion (PDF): the reprint link of a closed reception (PDF=true)
+    ' ent_ReporteAcuseReciboXRecepcion (PDF): the reprint link of a closed reception (PDF=true)
     ' writes the acknowledgement PDF to strRutaPDF (relative to src/, where start.sh runs the site)
     ' and sends the browser to it: reception, supplier, document line, observation.
     <Fact>
@@ -138,7 +138,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-06 ent_ReporteAcuseReciboXRecepcion (PDF, SYVELIN layout): two alike lines of 10 units with
+    ' ent_ReporteAcuseReciboXRecepcion (PDF, SYVELIN layout): two alike lines of 10 units with
     ' factor 2 print as one row whose TOTAL is 20 x 2 = 40, the factor taken once.
     <Fact>
     Public Sub ReimpresionAcuseReciboSyvelinAplicaUnaVezElFactor()
@@ -172,7 +172,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-04 ent_PreingresoDoctoIngreso (H12): pre-receiving 2 units of a line of a document at a dock
+    ' ent_PreingresoDoctoIngreso (H12): pre-receiving 2 units of a line of a document at a dock
     ' takes 2 folios and prints one pallet label per folio (receipt type 1, as the page asks for it).
     <Fact>
     Public Sub PreingresoImprimeUnaEtiquetaPorFolio()
@@ -203,7 +203,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-05 ent_AcuseRecibo (H9, H2, PDF): releasing the dock of a received document, with the receipt
+    ' ent_AcuseRecibo (H9, H2, PDF): releasing the dock of a received document, with the receipt
     ' type's EnviarAlerta on, mails the supplier the acknowledgement with its PDF (built in
     ' strRutaArchivoAdjunto, removed after sending) and writes the document to the interface table.
     <Fact>
@@ -238,7 +238,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-09 ent_IngresoUbicacionRecepcionPartida (H2, H12): entering 10 units of C7P1 straight into
+    ' ent_IngresoUbicacionRecepcionPartida (H2, H12): entering 10 units of C7P1 straight into
     ' storage location 9301, with "interface" ticked, creates the receipt document, its pallet and
     ' its label, and writes the document to the interface table.
     <Fact>
@@ -266,7 +266,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-01 ent_RecepcionPartida (H12): receiving the 10 units of line 1 of the document at dock 9300
+    ' ent_RecepcionPartida (H12): receiving the 10 units of line 1 of the document at dock 9300
     ' makes its pallet and queues its label (pallet level) for automatic printing on the chosen printer.
     <Fact>
     Public Sub RecepcionPartidaEncolaLaEtiquetaDelPallet()
@@ -290,7 +290,7 @@ Public Class EntradasExternosTests
         End Try
     End Sub
 
-    ' ENT-13 ent_VerificacionProducto, ent_VerificaConjunto (H2): verifying the document's pallet waiting
+    ' ent_VerificacionProducto, ent_VerificaConjunto (H2): verifying the document's pallet waiting
     ' for verification, then releasing its dock, writes the document to the interface table.
     <Fact>
     Public Sub VerificacionLiberaAndenYExporta()

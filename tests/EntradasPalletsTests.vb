@@ -1,7 +1,7 @@
 Imports LORSANIX
 Imports Xunit
 
-' Dock receiving by weighed pallets (ENT-01, ent_RecepcionPartidaPallet), as its user Z1USR reaches
+' Dock receiving by weighed pallets (ent_RecepcionPartidaPallet), as its user Z1USR reaches
 ' it from the physical-handling menu, on a reception of the test's own (DatosPrueba.RecepcionEnAnden:
 ' dock 1100, truck reception Z1RT1, document Z1DI1 with line 1 of 10 units of Z1P1 to receive),
 ' receipt type 1100 received by weight and by distribution, the line distributed to destinations
@@ -36,7 +36,7 @@ Public Class EntradasPalletsTests
         Return N.Llena(N.Nombre("txtPesoPallet"), PesoPallet).Llena(N.Nombre("txtPesoTarima"), "15").Llena(N.Nombre("txtPesoTara"), "1").Llena(N.Nombre("txtCajasPorPallet"), "5")
     End Function
 
-    ' ENT-01 by weight: a pallet of 30 (pallet base 15, tare 1 a box, 5 boxes: 10 net, 2 a box) is
+    ' By weight: a pallet of 30 (pallet base 15, tare 1 a box, 5 boxes: 10 net, 2 a box) is
     ' shared out by destination: a pallet of 6 for 1100 and one of 4 for 1101 at the dock, each its
     ' own container, the line and its distribution received, nothing left pending, and both pallets'
     ' labels queued.
@@ -63,7 +63,7 @@ Public Class EntradasPalletsTests
         End Sub)
     End Sub
 
-    ' ENT-01 by weight: a pallet that weighs less than its base and tares (10 - 15 - 5) is refused
+    ' By weight: a pallet that weighs less than its base and tares (10 - 15 - 5) is refused
     ' with its net quantity, and nothing is received.
     <Fact>
     Public Sub RecepcionPorPesoRechazaPesoNetoNoValido()

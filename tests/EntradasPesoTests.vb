@@ -1,7 +1,7 @@
 Imports LORSANIX
 Imports Xunit
 
-' Receiving by weight at the dock (ENT-01: ent_RecepcionPartidaPeso, and ent_VerificaProducto on the
+' Receiving by weight at the dock (ent_RecepcionPartidaPeso, and ent_VerificaProducto on the
 ' way back to it), as the user Z3USR reaches them from the physical-handling menu, on a reception of
 ' the tests' own (DatosPrueba.RecepcionEnAnden: dock 1300, truck reception Z3RT1, document Z3DI1 with
 ' line 1 of 10 units of Z3P1 still to receive, receipt type 1300): the product weighed (its picking
@@ -66,7 +66,7 @@ Public Class EntradasPesoTests
             " From ImpresionEtiquetas Where Referencia = 'Z3DI1' And IDDetalleIngreso = 1 And IDTipoEtiqueta = 2 And IDEstadoImpresion = 1"))
     End Sub
 
-    ' ENT-01 weighing: the line received at the dock goes on to be weighed; two weights (the second's
+    ' Weighing: the line received at the dock goes on to be weighed; two weights (the second's
     ' label printed, from the product's receiving settings) make the pallet's quantity, and Verificar
     ' verifies it, with no pallet of the line left to weigh.
     <Fact>
@@ -92,7 +92,7 @@ Public Class EntradasPesoTests
         End Sub)
     End Sub
 
-    ' ENT-01 weighing: a weight that is not a number is refused and adds nothing to the pallet's weights.
+    ' Weighing: a weight that is not a number is refused and adds nothing to the pallet's weights.
     <Fact>
     Public Sub RecepcionPorPesoRechazaUnPesoQueNoEsNumero()
         If EnOtroDominio() Then Return
@@ -107,7 +107,7 @@ Public Class EntradasPesoTests
         End Sub)
     End Sub
 
-    ' ENT-01 product verification: with the supplier's lot to verify, Verificar on the weighing page
+    ' Product verification: with the supplier's lot to verify, Verificar on the weighing page
     ' opens the pallet's verification with its weight as the quantity; the lot typed, the pallet is
     ' verified and the page goes back to weighing, with no pallet of the line left.
     <Fact>
@@ -126,7 +126,7 @@ Public Class EntradasPesoTests
         End Sub)
     End Sub
 
-    ' ENT-01 product verification: without the supplier's lot it asks for it, and the pallet stays
+    ' Product verification: without the supplier's lot it asks for it, and the pallet stays
     ' waiting for verification with its 10 units.
     <Fact>
     Public Sub VerificaProductoSinLoteProveedorLoPide()

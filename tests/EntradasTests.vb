@@ -1,7 +1,7 @@
 Imports LORSANIX
 Imports Xunit
 
-' Receiving at the dock (jobs ENT-01 to ENT-06) through their pages, as their user S5USR reaches
+' Receiving jobs at the dock through their pages, as their user S5USR reaches
 ' them from the physical-handling menu, on a reception of the tests' own (DatosPrueba.RecepcionEnAnden:
 ' dock 6200, truck reception S5RT1, document S5DI1 with line 1 of 10 units of S5P1, receipt type 6200).
 Public Class EntradasTests
@@ -50,7 +50,7 @@ Public Class EntradasTests
         Return N
     End Function
 
-    ' ENT-01: the document at dock 6200 is received line by line: its 10 units make a pallet at the
+    ' The document at dock 6200 is received line by line: its 10 units make a pallet at the
     ' dock's location and the line is received; the document's lines show none pending.
     <Fact>
     Public Sub RecepcionEnAndenRecibeLaPartida()
@@ -66,7 +66,7 @@ Public Class EntradasTests
             Assert.Equal("10", DB.ObtienePrimerDato("Select CantidadRecibida From DetalleIngreso Where IDDocumentoIngreso = 'S5DI1' And IDDetalleIngreso = 1"))
         End Sub)
     End Sub
-    ' ENT-01: a document of total receipt (condition 1) with two lines is received line by line: once
+    ' A document of total receipt (condition 1) with two lines is received line by line: once
     ' line 1 is received whole and the document is partly received, line 2 is received too.
     <Fact>
     Public Sub IngresoTotalRecibeLaSegundaLinea()
@@ -85,7 +85,7 @@ Public Class EntradasTests
                 Assert.Equal("3", DB.ObtienePrimerDato("Select IDEstadoIngreso From DocumentoIngreso Where IDDocumentoIngreso = 'J1DI2'"))
             End Sub)
     End Sub
-    ' ENT-01: the receiving page refuses what the receipt type's configuration does not allow, and
+    ' The receiving page refuses what the receipt type's configuration does not allow, and
     ' makes no pallet: more than its maximum quantity a reception, and no expiry date where it is asked.
     <Fact>
     Public Sub RecepcionPartidaRechazaLoQueLaConfiguracionNoPermite()
@@ -108,7 +108,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-01: a dock with no reception shows no documents and says so.
+    ' A dock with no reception shows no documents and says so.
     <Fact>
     Public Sub RecepcionEnAndenSinDocumentosLoDice()
         If EnOtroDominio() Then Return
@@ -134,7 +134,7 @@ Public Class EntradasTests
         Return N
     End Function
 
-    ' ENT-02: a line received blind is captured on the document (line 2, 5 units of S5P1 to
+    ' A line received blind is captured on the document (line 2, 5 units of S5P1 to
     ' receive), and Recibe goes on to dock receiving of the document, where the line waits.
     <Fact>
     Public Sub RecepcionCiegaCapturaLaPartidaYVaARecibir()
@@ -153,7 +153,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-02: a captured line with an expiry date in a wrong format is not added.
+    ' A captured line with an expiry date in a wrong format is not added.
     <Fact>
     Public Sub RecepcionCiegaRechazaFechaInvalida()
         If EnOtroDominio() Then Return
@@ -176,7 +176,7 @@ Public Class EntradasTests
         Return N
     End Function
 
-    ' ENT-03: the pending document S5DI1 is associated with the truck reception at dock 6200 and
+    ' The pending document S5DI1 is associated with the truck reception at dock 6200 and
     ' dissociated again: the reception's documents hold it, then no more.
     <Fact>
     Public Sub DoctosEnAndenAsociaYDesasocia()
@@ -194,7 +194,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-03: dissociating the last pending document from a real truck's reception (transport type
+    ' Dissociating the last pending document from a real truck's reception (transport type
     ' 1) leaves that reception in place (reception W4RT1 at dock 1600, user W4USR).
     <Fact>
     Public Sub DoctosEnAndenDesasociaSinBorrarLaRecepcionDelCamion()
@@ -210,7 +210,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-03: associating or dissociating with no document ticked asks for one and changes nothing.
+    ' Associating or dissociating with no document ticked asks for one and changes nothing.
     <Fact>
     Public Sub DoctosEnAndenSinDocumentoMarcadoLoPide()
         If EnOtroDominio() Then Return
@@ -241,7 +241,7 @@ Public Class EntradasTests
         Return N
     End Function
 
-    ' ENT-04: pre-receiving 3 units of line 1 takes 3 folios of the line and prints their labels
+    ' pre-receiving 3 units of line 1 takes 3 folios of the line and prints their labels
     ' (with the receipt configuration of type 1, the one the page prints with, made when missing).
     <Fact>
     Public Sub PreingresoRegistraLosFolios()
@@ -262,7 +262,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-04: more labels than the line's imported units, or a quantity that is not a number, are
+    ' More labels than the line's imported units, or a quantity that is not a number, are
     ' refused and take no folio.
     <Fact>
     Public Sub PreingresoRechazaCantidadesQueNoCaben()
@@ -294,7 +294,7 @@ Public Class EntradasTests
         Return N
     End Function
 
-    ' ENT-05: the acknowledgement of the reception at dock 6200 shows the received line; closing it
+    ' The acknowledgement of the reception at dock 6200 shows the received line; closing it
     ' with the dock released writes the document to the interface table and goes back to the
     ' acknowledgement page.
     <Fact>
@@ -313,7 +313,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-05: a reception whose documents are all still to receive has no acknowledgement.
+    ' A reception whose documents are all still to receive has no acknowledgement.
     <Fact>
     Public Sub AcuseReciboSinDocumentoRecibidoLoDice()
         If EnOtroDominio() Then Return
@@ -325,7 +325,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-05: the reception's auxiliary notes and temperatures, from the acknowledgement's pop-up: a
+    ' The reception's auxiliary notes and temperatures, from the acknowledgement's pop-up: a
     ' temperature that is not a number is refused, numbers are kept on the reception.
     <Fact>
     Public Sub AcuseReciboObservacionesGuardaTemperaturas()
@@ -350,7 +350,7 @@ Public Class EntradasTests
         "; Insert Into HistRecepcionDetIngreso (IDRecepcionTransporte, IDDocumentoIngreso, IDDetalleIngreso, CantidadPedida, CantidadRecibida, CantidadAduana) Values ('S5RT1', 'S5DI1', 1, 10, 10, 10);" &
         " Insert Into HistTransRecepcionTransporte (FechaHora, IDUsuario, IDTipoTransaccion, IDRecepcionTransporte, IDBodega, IDCompania, IDTipoRecepcion, IDSubtipoRecepcion, IDEstadoRecepcion, IDEstadoOperacion, IDAnden) Values ('2024-03-05 10:00:00', 'S5USR', 37, 'S5RT1', 1, 1, 1, -1, 3, 1, 6200)"
 
-    ' ENT-06: the acknowledgement of S5DI1 reprinted from the document list, for all its receipts,
+    ' The acknowledgement of S5DI1 reprinted from the document list, for all its receipts,
     ' shows its received line; its transactions report opens from the same row.
     <Fact>
     Public Sub ReimpresionAcuseReciboPorDocumento()
@@ -372,7 +372,7 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
-    ' ENT-06: the acknowledgement of the current reception S5RT1 reprinted from the list of
+    ' The acknowledgement of the current reception S5RT1 reprinted from the list of
     ' receptions, as a page (no PDF), shows the document's line.
     <Fact>
     Public Sub ReimpresionAcuseReciboPorRecepcion()

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Receiving jobs from the physical-handling menu (ENT-07 to ENT-13), each run through its pages as a
+' Receiving jobs from the physical-handling menu, each run through its pages as a
 ' user of its own (S6USR) on the receiving tests' reception (RecepcionPrueba) in its own copy: document
 ' S6DI1 (receipt type 6300, product S6P1, supplier S6PROV) with pallet S6CJ1 at dock 6300.
 Public Class EntradasUbicacionTests
@@ -29,7 +29,7 @@ Public Class EntradasUbicacionTests
     Private Const LimpiaRuta As String = "Delete From Destino Where IDDestino = 'S6DEST'; Delete From Ruta Where IDRuta = 6300;" &
         " Delete From RutaDestino Where IDRuta = 6300; Delete From CostoRuta Where IDCostoRuta = 6300"
 
-    ' ENT-07 ent_ImpresionCargoRuta, ent_ReporteCargoRuta: from the menu, the warehouse's documents
+    ' ent_ImpresionCargoRuta, ent_ReporteCargoRuta: from the menu, the warehouse's documents
     ' searched by document; its link opens the charge sheet of its current reception: 10 units of 12 kg
     ' and 0.05 m3 weigh 120, by volume 125: the rate's 500 a 100 kg gives 625.
     <Fact>
@@ -57,7 +57,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-07: a document whose destination has no route gets no charge, and the sheet says so.
+    ' A document whose destination has no route gets no charge, and the sheet says so.
     <Fact>
     Public Sub CargoRutaSinRutaDelDestino()
         If EnOtroDominio() Then Return
@@ -79,7 +79,7 @@ Public Class EntradasUbicacionTests
     Private Const SegundoPallet As String = "Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
         " Values ('S6CJ2', 1, 'S6P1', 1, 'A', 5, 1, 'S6DI1', 1, 1, 5, 'PZA', 'S6L2')"
 
-    ' ENT-11 ent_ReimpresionConjunto: from the menu, the document's pallets filtered by warehouse and
+    ' ent_ReimpresionConjunto: from the menu, the document's pallets filtered by warehouse and
     ' document and sorted by pallet; printing with no pallet ticked asks for one and writes no label.
     <Fact>
     Public Sub ReimpresionConjuntoPideUnPallet()
@@ -103,7 +103,7 @@ Public Class EntradasUbicacionTests
     ' The document received and its pallet S6CJ1 at dock 6300 waiting for verification (task 1).
     Private Shared ReadOnly PorVerificar As String = DatosPrueba.PalletPorVerificar("S6", 6300)
 
-    ' ENT-13 ent_VerificacionProducto: from the menu (pre-verification, with no choice saved), the
+    ' ent_VerificacionProducto: from the menu (pre-verification, with no choice saved), the
     ' document's pallet waiting for verification is listed; cancelling it removes the pallet and its task.
     <Fact>
     Public Sub VerificacionCancelaElPallet()
@@ -124,7 +124,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-13 ent_VerificaConjunto: a pallet not waiting for verification is refused, and the dock is
+    ' ent_VerificaConjunto: a pallet not waiting for verification is refused, and the dock is
     ' not released while the document has a pallet to verify.
     <Fact>
     Public Sub VerificaConjuntoNoLiberaConPalletsPendientes()
@@ -158,7 +158,7 @@ Public Class EntradasUbicacionTests
         N.Llena(N.Nombre("txtIDDestino"), "").Llena(N.Nombre("txtIDProducto"), "S6P1").Llena(N.Nombre("txtCantidad"), Cantidad).Clic(N.Nombre("cmdIngreso1"))
     End Sub
 
-    ' ENT-09 ent_IngresoUbicacion, ent_IngresoUbicacionRecepcionPartida: from the menu, 10 units of
+    ' ent_IngresoUbicacion, ent_IngresoUbicacionRecepcionPartida: from the menu, 10 units of
     ' S6P1 asked for location 6301 open the entry window; accepting it there (1 box of 10) makes the
     ' receipt document and its pallet in the location, which the first page then lists.
     <Fact>
@@ -196,7 +196,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-09 ent_IngresoUbicacionRecepcionPartida: 5 units of J1P1 entered into location 2501 in boxes
+    ' ent_IngresoUbicacionRecepcionPartida: 5 units of J1P1 entered into location 2501 in boxes
     ' of 2.5, one box a pallet, make two full pallets of 2.5 each, so the stock holds all 5.
     <Fact>
     Public Sub IngresoUbicacionConCajaFraccionariaGuardaTodaLaCantidad()
@@ -221,7 +221,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-09 ent_IngresoUbicacion: a quantity that is not a number, and (with the receipt type asking
+    ' ent_IngresoUbicacion: a quantity that is not a number, and (with the receipt type asking
     ' for an adjustment reason) an entry with no reason, open no entry window.
     <Fact>
     Public Sub IngresoUbicacionPideCantidadYMotivo()
@@ -239,7 +239,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-10 ent_PesoProducto: from the menu, two weights of the weighed product S6P1 make the list
+    ' ent_PesoProducto: from the menu, two weights of the weighed product S6P1 make the list
     ' and its total; the ticked first one is removed from both; printing with none ticked asks for one.
     <Fact>
     Public Sub PesoProductoListaYBorraPesos()
@@ -262,7 +262,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-10: a product that is not weighed takes no weight.
+    ' A product that is not weighed takes no weight.
     <Fact>
     Public Sub PesoProductoRechazaProductoQueNoSePesa()
         If EnOtroDominio() Then Return
@@ -277,7 +277,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-10: after a removal the next weight gets a number of its own, even when it equals the weight
+    ' After a removal the next weight gets a number of its own, even when it equals the weight
     ' left in the list; printing it on accept with no warehouse asks for the warehouse.
     <Fact>
     Public Sub PesoProductoNumeraTrasBorrarYPideBodegaAlImprimir()
@@ -306,7 +306,7 @@ Public Class EntradasUbicacionTests
     Private Const LimpiaEmpaques As String = "Delete From Destino Where IDDestino = 'S6DEST'; Delete From DocumentoSalida Where IDDocumentoSalida = 'S6DS1';" &
         " Delete From EtiquetaEmpaque Where IDEmbarque = 'S6EMB1'; Delete From RegistroSurtido Where IDEmbarque = 'S6EMB1'; Delete From HistEtiquetaEmpaque Where IDEmbarque = 'S6EMB1'"
 
-    ' ENT-12 ent_EtiquetaEmpaqueEdicion: from the menu, the shipment's packing labels load with their
+    ' ent_EtiquetaEmpaqueEdicion: from the menu, the shipment's packing labels load with their
     ' box numbers; box 3 for the first one is saved to the label and its history.
     <Fact>
     Public Sub EtiquetaEmpaqueGuardaLaCaja()
@@ -328,7 +328,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-12: with no shipment nothing loads; a box left empty, or no box changed, saves nothing.
+    ' With no shipment nothing loads; a box left empty, or no box changed, saves nothing.
     <Fact>
     Public Sub EtiquetaEmpaquePideEmbarqueYCajas()
         If EnOtroDominio() Then Return
@@ -347,7 +347,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-12: a label with no box number yet loads with an empty box (listed first), and the box
+    ' A label with no box number yet loads with an empty box (listed first), and the box
     ' typed for it is saved.
     <Fact>
     Public Sub EtiquetaEmpaqueSinCajaSeCaptura()
@@ -369,7 +369,7 @@ Public Class EntradasUbicacionTests
         "; Update Conjunto Set IDUbicacion = 6300, IDRecepcionTransporte = 'S6RT1', FechaCaducidad = '2099-12-31' Where IDConjunto = 'S6CJ1';" &
         " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('S6CJ1', 2, 1, 6300, 4, 0)"
 
-    ' ENT-08 ent_AsignacionUbicacion, ent_ConfirmacionUbicacion: from the menu, the pallet waiting
+    ' ent_AsignacionUbicacion, ent_ConfirmacionUbicacion: from the menu, the pallet waiting
     ' for a location is listed; the ticked pallet gets the receipt type's default location 6301;
     ' confirming it there puts it away.
     <Fact>
@@ -399,7 +399,7 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
-    ' ENT-08 ent_AsignacionUbicacion: with no pallet ticked nothing is assigned; with no default
+    ' ent_AsignacionUbicacion: with no pallet ticked nothing is assigned; with no default
     ' location and no location rule for its receipt type, container, assembly and quality, the pallet
     ' gets none and keeps waiting.
     <Fact>

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Stock inquiries and the automated warehouse's stock (INV-06 to INV-10), each run through its page
+' Stock inquiries and the automated warehouse's stock, each run through its page
 ' as a user clicks it, from the physical-handling menu. Rows of warehouse 5200 and 'T2...' (the pallet
 ' fixture of DatosMovimiento), signed in as T2USR; each test removes its rows after.
 Public Class ExistenciasTests
@@ -22,7 +22,7 @@ Public Class ExistenciasTests
             " Values (5200, 1, 'T2P1', -1, '" & IDEstadoCalidad & "', 'GENERICO', -1, -1, " & Asignado & ", " & Inventario & ");"
     End Function
 
-    ' INV-06 inv_InventarioBodega: from the menu, the stock of warehouse 5200 shows product T2P1 per
+    ' inv_InventarioBodega: from the menu, the stock of warehouse 5200 shows product T2P1 per
     ' quality state with its inventory, assigned and available quantities; an assignment above the
     ' inventory shows its available quantity as 0.
     <Fact>
@@ -45,7 +45,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-06 inv_InventarioBodega: a warehouse the user has no permission for is refused with its
+    ' inv_InventarioBodega: a warehouse the user has no permission for is refused with its
     ' message and the rows shown before are cleared; a product with no stock shows no row.
     <Fact>
     Public Sub ExistenciasDeBodegaSinPermisoOSinCoincidencias()
@@ -65,7 +65,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-07 inv_ExistenciaProdEdoCal: from the menu, the approved stock (the state it starts with) of
+    ' inv_ExistenciaProdEdoCal: from the menu, the approved stock (the state it starts with) of
     ' warehouse 5200 shows product T2P1 with its inventory, assigned and available quantities and their
     ' totals; the view of all products shows it too, and the supplier-lot option shows pallet T2T1's lot.
     <Fact>
@@ -88,7 +88,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-07 inv_ExistenciaProdEdoCal: with no quality state, every state of the product shows (an
+    ' inv_ExistenciaProdEdoCal: with no quality state, every state of the product shows (an
     ' assignment above the inventory shows 0 available, and counts 0 in the total); "with available"
     ' leaves that state out; sorting by state puts Q before A the second time; a product with no stock
     ' shows no row.
@@ -111,7 +111,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-07 inv_ExistenciaProdEdoCal: with "with available" chosen first, sorting by state still leaves
+    ' inv_ExistenciaProdEdoCal: with "with available" chosen first, sorting by state still leaves
     ' the Q state (nothing available) out.
     <Fact>
     Public Sub ExistenciasConDisponibleSeOrdenaSinPerderElFiltro()
@@ -141,7 +141,7 @@ Public Class ExistenciasTests
             " Values ('" & Now.AddDays(-Dias).ToString("yyyy-MM-dd") & " 10:00:00', 'T2USR', 1, " & IDDetalleIngreso & ", 'T2DI1', '" & IDProducto & "', 1, 3, " & Cantidad & ", " & Cantidad & ", " & Cantidad & ");"
     End Function
 
-    ' INV-08 inv_PorFechaIngreso: from the menu, the stock of warehouse 5200 by receipt date: pallet
+    ' inv_PorFechaIngreso: from the menu, the stock of warehouse 5200 by receipt date: pallet
     ' T2T1 (6 pieces) received 20 days ago falls in the 15-30 day column, and T2T2 (4 pieces of the
     ' same product) received 200 days ago in the 180-360 day column, on one row of the product.
     <Fact>
@@ -158,7 +158,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-08 inv_PorFechaIngreso: a warehouse the user has no permission for is refused with its
+    ' inv_PorFechaIngreso: a warehouse the user has no permission for is refused with its
     ' message; eleven received products page by ten; a product with no stock shows no row.
     <Fact>
     Public Sub ExistenciasPorFechaDeIngresoPaginaYValidaBodega()
@@ -200,7 +200,7 @@ Public Class ExistenciasTests
 
     Private Const SinMerma As String = " Delete From DetalleSalida Where IDDocumentoSalida = 'T2DS1'; Delete From Armado Where IDArmado = 5201; Delete From InvTotalLormetix Where IDBodega = 5200;"
 
-    ' INV-09 Rep_InventarioMecalux: from the menu, the user's warehouse is filled in and the pallet in
+    ' Rep_InventarioMecalux: from the menu, the user's warehouse is filled in and the pallet in
     ' shrinkage that the open demand needs is listed; accepting it with an observation returns it to
     ' approved stock with internal movement document T2M1, which keeps the observation.
     <Fact>
@@ -224,7 +224,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-09 Rep_InventarioMecalux: accepting with no pallet ticked asks for one; a pallet whose
+    ' Rep_InventarioMecalux: accepting with no pallet ticked asks for one; a pallet whose
     ' shrinkage stock is assigned asks for confirmation and stays as it was; once approved stock
     ' covers the demand, the pallet is no longer listed.
     <Fact>
@@ -264,7 +264,7 @@ Public Class ExistenciasTests
 
     Private Const SinDesplazamiento As String = " Delete From DetalleSalida Where IDDocumentoSalida Like 'T2%'; Delete From DocumentoSalida Where IDBodega = 5200; Delete From SecuenciaDocumentoSalida Where IDBodega = 5200;"
 
-    ' INV-10 Rep_InventarioSugerido: from the menu, product T2P1, which shipped 20 pieces this month
+    ' Rep_InventarioSugerido: from the menu, product T2P1, which shipped 20 pieces this month
     ' with 6 in general stock and 8 in the automated warehouse, is suggested 14; generating the
     ' outbound document with it adds document T2S1 with a line of 14 pieces and uploads its order to
     ' the automated warehouse.
@@ -292,7 +292,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-10 Rep_InventarioSugerido: the list sorts by the suggested quantity; generating with no
+    ' Rep_InventarioSugerido: the list sorts by the suggested quantity; generating with no
     ' product ticked is refused with its message and adds no line; an outbound document older than
     ' the chosen period (a week) leaves its product out.
     <Fact>
@@ -315,7 +315,7 @@ Public Class ExistenciasTests
         End Sub)
     End Sub
 
-    ' INV-10 Rep_InventarioSugerido: a second pallet in general stock (T2T4, 4 pieces) adds to the
+    ' Rep_InventarioSugerido: a second pallet in general stock (T2T4, 4 pieces) adds to the
     ' stock without counting the shipped pieces once per pallet: 20 shipped, 10 on hand, suggested 10.
     <Fact>
     Public Sub InventarioSugeridoConDosTarimas()

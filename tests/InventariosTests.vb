@@ -1,7 +1,7 @@
 Imports System.Data
 Imports Xunit
 
-' Inventory count jobs (INV-01 to INV-05) run through their pages as a user clicks them, on warehouse
+' Inventory count jobs run through their pages as a user clicks them, on warehouse
 ' 6600 of the pallet fixture (DatosMovimiento: location 6600 holding pallet S9T1 of product S9P1, 6 pieces)
 ' and user S9USR; counts recorded with the classes the RF count page uses. Each test removes its rows.
 Public Class InventariosTests
@@ -45,8 +45,8 @@ Public Class InventariosTests
         Assert.Contains(Mensaje, N.Html)
     End Sub
 
-    ' Location 6600 started (INV-01), counted with Cantidad pieces of S9P1 as the RF count page records
-    ' it (Cuenta), and closed from the menu (INV-02).
+    ' Location 6600 started, counted with Cantidad pieces of S9P1 as the RF count page records
+    ' it (Cuenta), and closed from the menu.
     Private Shared Function CuentaYCierra(ByVal DB As DBNew_Class, ByVal Cantidad As Double) As Navegador
         Dim N As Navegador = Contada(DB, Cantidad)
         MarcaYAcepta(N, "Cierre de inventario ciclico completado con exito")
@@ -75,7 +75,7 @@ Public Class InventariosTests
 
     Private Const Iniciado As String = "Inicio de inventario ciclico completado con exito"
 
-    ' INV-01: starting the cyclic count of location 6600 (held by a process) clears its last count
+    ' Starting the cyclic count of location 6600 (held by a process) clears its last count
     ' (kept in the history) and sets its lock to 1, ready to be counted.
     <Fact>
     Public Sub InicioInventarioCiclicoBloqueaLaUbicacion()
@@ -90,7 +90,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-02: location 6600 counted with 4 pieces of S9P1 and closed from the menu (CuentaYCierra):
+    ' Location 6600 counted with 4 pieces of S9P1 and closed from the menu (CuentaYCierra):
     ' pallet S9T1 goes from 6 to 4 pieces and the location's count ends adjusted (state 12).
     <Fact>
     Public Sub CierreInventarioCiclicoAjustaLaTarimaAlConteo()
@@ -119,7 +119,7 @@ Public Class InventariosTests
         Assert.Equal(Nothing, Conteo.ErrorStr)
     End Sub
 
-    ' INV-04: after a count of 4 against 6 is closed and the location started again (its count goes
+    ' After a count of 4 against 6 is closed and the location started again (its count goes
     ' to the history), both versions of the history page (the menu's and inv_InventarioCiclicoH) show
     ' the location's 6 initial, 4 final and a difference of 2.
     <Fact>
@@ -144,7 +144,7 @@ Public Class InventariosTests
         Return Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Histórico de inventario cíclico")
     End Function
 
-    ' INV-04: the history's date range takes whole days: a range ending today lists the count closed
+    ' The history's date range takes whole days: a range ending today lists the count closed
     ' and restarted today, a range ending yesterday does not.
     <Fact>
     Public Sub HistoricoInventarioCiclicoFiltraPorDiasCompletos()
@@ -160,7 +160,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-05: starting the initial inventory of warehouse 6600 from the menu (one storage location)
+    ' Starting the initial inventory of warehouse 6600 from the menu (one storage location)
     ' leaves location 6600 ready for its first count; the close page then lists no counted pallet and
     ' refuses to close.
     <Fact>
@@ -182,7 +182,7 @@ Public Class InventariosTests
                   Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DocumentoIngreso Where IDBodega = 6600 And IDDocumentoIngreso <> 'S9DI1'"))
               End Sub)
     End Sub
-    ' INV-03: location 6600 started and counted with 4 pieces (inventoried): the monitor from the menu
+    ' Location 6600 started and counted with 4 pieces (inventoried): the monitor from the menu
     ' counts it among the inventoried locations; its button lists the location, whose link shows
     ' S9P1 counted 4 against 6 in the system (adjust down); the list's report shows the location.
     <Fact>
@@ -213,7 +213,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-03: location 6600 counted in the initial inventory (a pallet of 6 under a new label, not
+    ' Location 6600 counted in the initial inventory (a pallet of 6 under a new label, not
     ' closed): the monitor's inventoried button lists it, its pallet link shows the counted pallet and
     ' the pallet report opened there shows it too.
     <Fact>
@@ -235,7 +235,7 @@ Public Class InventariosTests
                   Assert.Contains(Pallet, N.Texto)
               End Sub)
     End Sub
-    ' INV-03: location 6600 counted twice by S9USR (pallet Y3T1 of 6 pieces in each count) and
+    ' Location 6600 counted twice by S9USR (pallet Y3T1 of 6 pieces in each count) and
     ' inventoried: the pallet link of the monitor's inventoried button lists the pallet once per count.
     <Fact>
     Public Sub MonitoreoInventarioMuestraCadaConteoUnaVez()
@@ -254,7 +254,7 @@ Public Class InventariosTests
                   Assert.Contains("Registros: 2", N.Texto)
               End Sub)
     End Sub
-    ' INV-03: the monitor's Aplicar filtro with the warehouse box empty shows the page again; after
+    ' The monitor's Aplicar filtro with the warehouse box empty shows the page again; after
     ' warehouse 6600 (its adjusted location, 100%), a filter that matches no location (nave 99) shows
     ' 0 locations and no percentages.
     <Fact>
@@ -272,7 +272,7 @@ Public Class InventariosTests
                   Assert.Equal("", N.Valor("txtPorcentajeUbicaciones"))
               End Sub)
     End Sub
-    ' INV-02: with pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
+    ' With pallet S9T1 moved out of location 6600 before its count, 2 pieces of S9P1 are counted
     ' there: the close page's differences link shows them to be made into a pallet; its adjust link
     ' (a pop-up, accepted) creates pallet S9C1 of 2 pieces in 6600 with an inbound document of its own,
     ' and the location's count ends adjusted.
@@ -288,7 +288,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-02: location 6600 counted with 4 pieces against 6: its differences page shows S9P1 to adjust
+    ' Location 6600 counted with 4 pieces against 6: its differences page shows S9P1 to adjust
     ' down by 2, and opening the product's adjust pop-up adjusts pallet S9T1 to the 4 counted and ends
     ' the location's count (adjusted).
     <Fact>
@@ -319,7 +319,7 @@ Public Class InventariosTests
         Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
     End Sub
 
-    ' INV-02: location 6600 counted with the 6 pieces the system holds: opening its differences page
+    ' Location 6600 counted with the 6 pieces the system holds: opening its differences page
     ' closes S9P1 with no adjustment (shown as finished) and with it the location's count.
     <Fact>
     Public Sub CierreInventarioCiclicoSinDiferenciaSeCierraAlRevisarla()
@@ -333,7 +333,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-02: Aceptar on the close page with no receipt type asks for it instead of failing.
+    ' Aceptar on the close page with no receipt type asks for it instead of failing.
     <Fact>
     Public Sub CierreInventarioCiclicoSinTipoDeIngresoLoPide()
         If EnOtroDominio() Then Return
@@ -345,7 +345,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-02: location 6600 counted with 4 pieces of S9P1 (6 in the system) and 3 of S9P2 (none): the
+    ' Location 6600 counted with 4 pieces of S9P1 (6 in the system) and 3 of S9P2 (none): the
     ' pallet of S9P2 is not created from its adjust pop-up while S9P1 still awaits its adjustment down;
     ' once S9P1 is adjusted (the location still in adjustment), it is: pallet S9C1 of 3 pieces, and the
     ' location's count ends.
@@ -382,7 +382,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-02: location 2900 (its pallet of 6 moved out) counted with 10 pieces of J4P1, whose build is
+    ' Location 2900 (its pallet of 6 moved out) counted with 10 pieces of J4P1, whose build is
     ' 3 boxes of 2.5: closing the product as the adjust pop-up closes it (pallet creation) makes pallets
     ' of 2.5 and 7.5, and the warehouse stock of J4P1 goes from 6 to 16: no piece lost to a full pallet
     ' rounded down.
@@ -416,7 +416,7 @@ Public Class InventariosTests
         End Try
     End Sub
 
-    ' INV-02: the second version of the close page (opened by its address: nothing links it) closes
+    ' The second version of the close page (opened by its address: nothing links it) closes
     ' location 6600 counted with 4 pieces: pallet S9T1 goes from 6 to 4 pieces.
     <Fact>
     Public Sub CierreInventarioCiclico2AjustaLaTarimaAlConteo()
@@ -427,7 +427,7 @@ Public Class InventariosTests
                   Assert.Equal("12", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 6600 And IDUbicacion = 6600"))
               End Sub)
     End Sub
-    ' INV-05: the initial inventory of warehouse 6600 (one count, by the warehouse's set-up) started from
+    ' The initial inventory of warehouse 6600 (one count, by the warehouse's set-up) started from
     ' the menu, location 6600 counted as the RF page records it (a pallet of 6 pieces under a new
     ' label), and closed from the menu's close page: the counted pallet is listed, and the close makes
     ' it a pallet of 6 pieces of S9P1 in location 6600 received with an inbound document of its own.
@@ -484,7 +484,7 @@ Public Class InventariosTests
         Assert.False(Ubicacion.Err, Ubicacion.ErrorStr)
         Return Etiqueta
     End Function
-    ' INV-01, INV-02: neither the start nor the close of a cyclic count acts without a ticked location;
+    ' Neither the start nor the close of a cyclic count acts without a ticked location;
     ' a location in count (started, not yet counted) is not offered again for a start, nor for a close.
     <Fact>
     Public Sub InventarioCiclicoSinUbicacionMarcadaOEnConteoNoSeIniciaNiSeCierra()
@@ -508,7 +508,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-03: with two locations (6601, 6602) never counted next to the adjusted 6600, the monitor
+    ' With two locations (6601, 6602) never counted next to the adjusted 6600, the monitor
     ' counts one adjusted location and two uncounted of three (66.67%; 33.33% in inventory), and the
     ' uncounted button lists 6601 and 6602 alone, sorted either way by location.
     <Fact>
@@ -529,7 +529,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
-    ' INV-05: the RF initial count refuses a location not started for the inventory, a location outside
+    ' The RF initial count refuses a location not started for the inventory, a location outside
     ' the naves the user may count, and a pallet label already counted.
     <Fact>
     Public Sub ConteoInicialRechazaUbicacionNoPreparadaFueraDeNaveYEtiquetaRepetida()

@@ -93,7 +93,7 @@ Public Class KardexTests
             " And IDProducto = 'T3P1' And FechaInicial = '" & Inicio & "'")
     End Function
 
-    ' KAR-01: desde el menú, la bodega 5300 sin kardex propone el último año; Aceptar genera su kardex:
+    ' Desde el menú, la bodega 5300 sin kardex propone el último año; Aceptar genera su kardex:
     ' T3P1 abre en 0 y cierra en 12 (entran 20, se ajustan 3, salen 5), con un renglón por ingreso,
     ' ajuste y salida, y el periodo queda en FechaKardex.
     <Fact>
@@ -115,7 +115,7 @@ Public Class KardexTests
             End Sub)
     End Sub
 
-    ' KAR-01: con un periodo ya generado, Periodos propone su fin como nuevo inicio; el siguiente
+    ' Con un periodo ya generado, Periodos propone su fin como nuevo inicio; el siguiente
     ' kardex empieza donde acabó el anterior, abre T3P1 con su cierre (12), no vuelve a contar los
     ' movimientos ya cerrados y suma sólo la entrada nueva (4): cierra en 16; FechaKardex guarda sólo el
     ' periodo nuevo.
@@ -141,14 +141,14 @@ Public Class KardexTests
             End Sub)
     End Sub
 
-    ' KAR-01: sin bodega, Periodos y Aceptar piden la bodega en vez de fallar.
+    ' Sin bodega, Periodos y Aceptar piden la bodega en vez de fallar.
     <Fact>
     Public Sub GeneraKardexSinBodegaPideLaBodega()
         If EnOtroDominio() Then Return
         ConDatos(UsuarioT3, LimpiaT3, "", Sub(DB) GeneraKardex("", "Seleccione una bodega"))
     End Sub
 
-    ' KAR-01: una bodega sin kardex por ingreso configurado no se genera: la página muestra qué falta y
+    ' Una bodega sin kardex por ingreso configurado no se genera: la página muestra qué falta y
     ' no escribe ningún renglón de kardex ni periodo.
     <Fact>
     Public Sub BodegaSinConfiguracionNoGeneraKardex()
@@ -160,7 +160,7 @@ Public Class KardexTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From FechaKardex Where IDBodega = 5301"))
             End Sub)
     End Sub
-    ' KAR-01: dos salidas del mismo tipo (5 y 3) se acumulan en un renglón de 8, y T3P1 cierra en 9
+    ' Dos salidas del mismo tipo (5 y 3) se acumulan en un renglón de 8, y T3P1 cierra en 9
     ' (entran 20, se ajustan 3, salen 8).
     <Fact>
     Public Sub DosSalidasDelMismoTipoSeSuman()
@@ -173,7 +173,7 @@ Public Class KardexTests
                 Assert.Equal("8", DB.ObtienePrimerDato("Select Cantidad From KardexSalida Where IDBodega = 5300 And IDProducto = 'T3P1' And IDTipoSalida = 5300 And IDTipoTransaccion = 5303"))
             End Sub)
     End Sub
-    ' KAR-01: un cierre anterior con fracción (12.5) abre el siguiente kardex sin redondear: con la
+    ' Un cierre anterior con fracción (12.5) abre el siguiente kardex sin redondear: con la
     ' entrada nueva de 4, T3P1 cierra en 16.5.
     <Fact>
     Public Sub KardexSiguienteAbreConElCierreFraccionario()
@@ -217,7 +217,7 @@ Public Class KardexTests
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
     End Sub
 
-    ' KAR-02: desde el menú, la consulta de kardex de la bodega 5300 del día de hoy lista el periodo
+    ' Desde el menú, la consulta de kardex de la bodega 5300 del día de hoy lista el periodo
     ' generado; su liga abre el kardex (T3P1 abre en 0 y cierra en 12, también buscando T3P), y de ahí
     ' sus ingresos (20 de T3 Entrada, +), ajustes (3 de T3 Merma, -) y salidas (5 de T3 Embarque, -);
     ' Resumen abre las fechas del kardex automático de la bodega.
@@ -259,7 +259,7 @@ Public Class KardexTests
             End Sub)
     End Sub
 
-    ' KAR-02: un día sin kardex generado no lista ningún periodo, y en el resumen un día sin kardex
+    ' Un día sin kardex generado no lista ningún periodo, y en el resumen un día sin kardex
     ' automático no ofrece fechas ni deja aplicar el filtro.
     <Fact>
     Public Sub DiaSinKardexNoListaPeriodos()
@@ -292,7 +292,7 @@ Public Class KardexTests
         Return N
     End Function
 
-    ' KAR-03: desde el menú, el kardex automático de la bodega 5300 del 15/01/2026 lista sus dos
+    ' Desde el menú, el kardex automático de la bodega 5300 del 15/01/2026 lista sus dos
     ' periodos, ordenados por fecha final en ambos sentidos; la liga del primero muestra T3P1 (abre en
     ' 10, entran 5, salen 2, cierra en 13); el resumen de 0 a 12 horas abre con el inicio del primero
     ' (10), suma entradas (9), salidas (2) y merma (1) y cierra con el final del segundo (16).
@@ -317,7 +317,7 @@ Public Class KardexTests
             End Sub)
     End Sub
 
-    ' KAR-03: el resumen deja ver sólo las columnas que el usuario marcó visibles y sólo los productos
+    ' El resumen deja ver sólo las columnas que el usuario marcó visibles y sólo los productos
     ' con algo en alguna de ellas: con SalidasGral visible y InventarioAsignado oculto, de 0 a 12 horas
     ' T3P1 sale (salieron 2) sin la columna oculta; de 6 a 12 horas, sin salidas, no sale.
     <Fact>
@@ -337,7 +337,7 @@ Public Class KardexTests
             End Sub)
     End Sub
 
-    ' KAR-03: un día sin kardex automático no lista ningún periodo.
+    ' Un día sin kardex automático no lista ningún periodo.
     <Fact>
     Public Sub DiaSinKardexAutomaticoNoListaPeriodos()
         If EnOtroDominio() Then Return

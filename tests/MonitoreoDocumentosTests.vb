@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Trabajos MON-09 a MON-15 del monitoreo: documentos de entrada y de salida en proceso, embarques,
+' Trabajos del monitoreo: documentos de entrada y de salida en proceso, embarques,
 ' tareas, carga por etiqueta maestra, citas de transporte y rastreo de documentos de entrada; cada uno
 ' desde su línea del menú de visualización. Datos propios: claves "U1..." y números 4300-4399;
 ' usuario U1USR.
@@ -121,7 +121,7 @@ Public Class MonitoreoDocumentosTests
         Assert.True(N.ErrorServidor = "", N.ErrorServidor)
     End Sub
 
-    ' MON-09: con la bodega 1, el proveedor U1PROV y el destino U1DEST elegidos, desde el menú los
+    ' Con la bodega 1, el proveedor U1PROV y el destino U1DEST elegidos, desde el menú los
     ' documentos de entrada en proceso muestran U1DI1 y U1DI2 con sus cantidades (pedidas 10 y 4,
     ' recibidas 10) y la última recepción de U1DI1; sus partidas: la 1 de U1P1, 10 recibidas.
     <Fact>
@@ -146,7 +146,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-09: "Andén" deja sólo los documentos recibidos en un andén (U1DI1, andén 4300; U1DI2 no), y
+    ' "Andén" deja sólo los documentos recibidos en un andén (U1DI1, andén 4300; U1DI2 no), y
     ' la búsqueda por documento deja sólo el buscado.
     <Fact>
     Public Sub DocumentosDeEntradaPorAndenYBusqueda()
@@ -168,7 +168,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-10: desde el menú, el resumen de documentos de salida de la bodega 1 y el destino U1DEST
+    ' Desde el menú, el resumen de documentos de salida de la bodega 1 y el destino U1DEST
     ' cuenta 2 documentos, 1 asignado y 1 con faltante de asignación; "Faltantes de asignación" lista
     ' sólo U1DS2 y su liga muestra su partida (8 pedidas, 3 asignadas); el total lista ambos.
     <Fact>
@@ -197,7 +197,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-10: en las partidas de un documento del total, la opción "Faltantes de asignación" deja
+    ' En las partidas de un documento del total, la opción "Faltantes de asignación" deja
     ' fuera la partida ya asignada de U1DS1, y "Asignadas" la muestra.
     <Fact>
     Public Sub PartidasDeSalidaPorOpcion()
@@ -217,7 +217,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-10: sin bodega, Aplicar filtro no cuenta documentos ni guarda filtros: los totales quedan
+    ' Sin bodega, Aplicar filtro no cuenta documentos ni guarda filtros: los totales quedan
     ' vacíos.
     <Fact>
     Public Sub ResumenDeSalidasSinBodegaNoCuenta()
@@ -238,7 +238,7 @@ Public Class MonitoreoDocumentosTests
         Return DesdeMenuConBodega("Rastreo de documentos de entrada", "1", Filtros)
     End Function
 
-    ' MON-15: desde el menú, el rastreo de U1DI1 muestra el documento y sus partidas; la partida 1 lleva
+    ' Desde el menú, el rastreo de U1DI1 muestra el documento y sus partidas; la partida 1 lleva
     ' a su tarima U1CJ1 (10 piezas), a dónde se surtió (4 a U1DS3, destino U1DEST, embarque U1E1 con
     ' placas U1-PLACA) y a sus movimientos: el surtido de las 09:00 y, con "Salida de tarimas", la
     ' salida de las 10:00.
@@ -267,7 +267,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-15: por proveedor el rastreo lista U1DI1 y U1DI2 y muestra las partidas del primero;
+    ' Por proveedor el rastreo lista U1DI1 y U1DI2 y muestra las partidas del primero;
     ' "Partidas" de U1DI2 muestra las suyas (4 pedidas); los filtros se recuerdan en la siguiente visita.
     <Fact>
     Public Sub RastreoPorProveedorEligeDocumentoYRecuerdaFiltros()
@@ -313,7 +313,7 @@ Public Class MonitoreoDocumentosTests
         Return N
     End Function
 
-    ' MON-14: desde el menú, las citas vigentes de la bodega 4300 son 2: 1 programada (50%) y 1
+    ' Desde el menú, las citas vigentes de la bodega 4300 son 2: 1 programada (50%) y 1
     ' cumplida a tiempo; las cumplidas a tiempo llevan a U1CT2 (con su entrada y placas) y al historial
     ' de la bodega (U1CT2 programada y cumplida); las programadas, a U1CT1 en el andén 4300.
     <Fact>
@@ -342,7 +342,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-14: el histórico cuenta las citas con historial (sólo U1CT2, programada y cumplida a tiempo),
+    ' El histórico cuenta las citas con historial (sólo U1CT2, programada y cumplida a tiempo),
     ' y la bodega y el tipo elegidos se recuerdan en la siguiente visita.
     <Fact>
     Public Sub CitasHistoricasYFiltrosRecordados()
@@ -377,7 +377,7 @@ Public Class MonitoreoDocumentosTests
         Return N
     End Function
 
-    ' MON-11: desde el menú, la bodega 4300 tiene 1 embarque, surtiendo (100%); su lista muestra U1E1 en
+    ' Desde el menú, la bodega 4300 tiene 1 embarque, surtiendo (100%); su lista muestra U1E1 en
     ' el andén 4300 con placas U1-PLACA y 6 asignadas; de ahí su documento U1DS3, su partida (6
     ' asignadas, 4 surtidas), la tarea U1T1 de U1USR, su detalle y el registro de surtido en U1EM1.
     <Fact>
@@ -406,7 +406,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-11: abierto con la bodega 4300 en la liga, el monitoreo de embarques cuenta los de esa bodega.
+    ' Abierto con la bodega 4300 en la liga, el monitoreo de embarques cuenta los de esa bodega.
     <Fact>
     Public Sub EmbarquesDeLaBodegaDeLaLiga()
         If EnOtroDominio() Then Return
@@ -419,7 +419,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-11: mientras la tarea surte, "Revisa estado" no pasa el embarque a listo para cierre; con la
+    ' Mientras la tarea surte, "Revisa estado" no pasa el embarque a listo para cierre; con la
     ' tarea terminada (estado 8) lo pasa (estado 6).
     <Fact>
     Public Sub EmbarqueSurtiendoNoPasaAListoParaCierre()
@@ -436,7 +436,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-11: "Cancela surtido" cancela la tarea de surtido del embarque y su detalle (estado 13).
+    ' "Cancela surtido" cancela la tarea de surtido del embarque y su detalle (estado 13).
     <Fact>
     Public Sub CancelaElSurtidoDelEmbarque()
         If EnOtroDominio() Then Return
@@ -449,7 +449,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' Del monitoreo de embarques de la bodega 4300 (línea del menú de MON-13), las etiquetas maestras
+    ' Del monitoreo de embarques de la bodega 4300, las etiquetas maestras
     ' de U1E1 en su andén y el detalle de U1EM1.
     Private Shared Function DetalleDeEtiqueta() As Navegador
         Dim N As Navegador = MonitoreoEmbarques("Monitoreo de carga por etiqueta maestra")
@@ -464,7 +464,7 @@ Public Class MonitoreoDocumentosTests
         Return N
     End Function
 
-    ' MON-13: la línea del menú lleva a los embarques de la bodega 4300; del embarque U1E1 en su andén,
+    ' La línea del menú lleva a los embarques de la bodega 4300; del embarque U1E1 en su andén,
     ' sus etiquetas maestras: U1EM1 por cargar (estado 5) al destino U1DEST, secuencia 1; su detalle,
     ' 4 surtidas de U1P1, 0 cargadas, con "Registra carga" disponible y "Llevar al andén" no.
     <Fact>
@@ -479,7 +479,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-13: una etiqueta maestra que el surtidor aún tiene (su registro con usuario) no se registra
+    ' Una etiqueta maestra que el surtidor aún tiene (su registro con usuario) no se registra
     ' como cargada: la página lo dice y el registro sigue por cargar, sin cantidad cargada.
     <Fact>
     Public Sub EtiquetaEnSurtidoNoSeRegistraCarga()
@@ -492,7 +492,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-12: desde el menú, las tareas de la bodega 4300 cuentan 1 tarea en proceso de surtido, ninguna
+    ' Desde el menú, las tareas de la bodega 4300 cuentan 1 tarea en proceso de surtido, ninguna
     ' por surtir ni por reabastecer, y 1 tarima por cargar; sus detalles muestran la tarea U1T1 de U1USR
     ' y la etiqueta maestra U1EM1 por cargar.
     <Fact>
@@ -519,7 +519,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-12: sin bodega, Aplicar filtro del monitoreo de tareas no falla ni cuenta tareas.
+    ' Sin bodega, Aplicar filtro del monitoreo de tareas no falla ni cuenta tareas.
     <Fact>
     Public Sub TareasPorTipoSinBodega()
         If EnOtroDominio() Then Return
@@ -530,7 +530,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-12: sin bodega, Aplicar filtro de la lista de tareas no falla y no lista tareas.
+    ' Sin bodega, Aplicar filtro de la lista de tareas no falla y no lista tareas.
     <Fact>
     Public Sub ListaDeTareasSinBodega()
         If EnOtroDominio() Then Return
@@ -542,7 +542,7 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
-    ' MON-12: la lista de tareas de la bodega 4300 muestra sólo las tareas con mensaje: U1T1 aparece
+    ' La lista de tareas de la bodega 4300 muestra sólo las tareas con mensaje: U1T1 aparece
     ' cuando lleva uno, con su producto, embarque y andén.
     <Fact>
     Public Sub ListaDeTareasConMensaje()

@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports Xunit
 
-' The monitoring inquiries (MON-01 to MON-08), each opened from the visualization menu and followed
+' The monitoring inquiries, each opened from the visualization menu and followed
 ' through its drill-downs as a user clicks them. Rows of warehouse 4200 and 'T9...' (the pallet
 ' fixture of DatosMovimiento), signed in as T9USR; each test removes its rows after.
 Public Class MonitoreoTests
@@ -52,7 +52,7 @@ Public Class MonitoreoTests
         Assert.Contains("Registros: " & Registros, N.Texto)
     End Sub
 
-    ' MON-05: from the menu (no warehouse yet: no rows), warehouse 4200 lists product T9P1, which has
+    ' From the menu (no warehouse yet: no rows), warehouse 4200 lists product T9P1, which has
     ' no picking location there; once it has one it is no longer listed.
     <Fact>
     Public Sub ProductoSinUbicacionDeSurtido()
@@ -73,7 +73,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-05: a column sort keeps the warehouse: product T9P2, with its picking location in warehouse
+    ' A column sort keeps the warehouse: product T9P2, with its picking location in warehouse
     ' 4200, stays off the list of 4200 (which shows T9P1) when the list is sorted by name.
     <Fact>
     Public Sub ProductoSinUbicacionDeSurtidoOrdenadoSigueEnLaBodega()
@@ -92,7 +92,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-06: from the menu, the current pallets of warehouse 4200 show pallet T9T1 with its
+    ' From the menu, the current pallets of warehouse 4200 show pallet T9T1 with its
     ' quantity and total, and its transactions; the history of created pallets shows pallet T9T2
     ' (gone), the history of pallets shipped shows it with its outbound document, and its detail shows
     ' its transactions from the history.
@@ -123,7 +123,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-06: in the history of created pallets of warehouse 6900, pallet K8T2, created again by a
+    ' In the history of created pallets of warehouse 6900, pallet K8T2, created again by a
     ' cyclic count after a first creation at the same time as pallet K8T4's, is listed once.
     <Fact>
     Public Sub HistoricoDePalletsCreadosMuestraCadaPalletUnaVez()
@@ -138,7 +138,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-06: a product with no pallet shows none; in the history a period whose start is after its
+    ' A product with no pallet shows none; in the history a period whose start is after its
     ' end, or a date not written as a date, is refused with its message.
     <Fact>
     Public Sub PalletsSinCoincidenciasOPeriodoInvalido()
@@ -155,7 +155,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-06: in the history of warehouse 3900, a period given only by its start date lists the
+    ' In the history of warehouse 3900, a period given only by its start date lists the
     ' pallet created after it (J5T2).
     <Fact>
     Public Sub HistoricoConSoloFechaInicial()
@@ -170,7 +170,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-06: for a user with no saved column view, applying the filter to the history of warehouse
+    ' For a user with no saved column view, applying the filter to the history of warehouse
     ' 3900 again leaves the column list that Configuración sends with each column once.
     <Fact>
     Public Sub FiltroRepetidoNoRepiteLasColumnas()
@@ -194,7 +194,7 @@ Public Class MonitoreoTests
 
     Private Const SinTareas As String = " Delete From ConjuntoTarea Where IDConjunto Like 'T9%';"
 
-    ' MON-08: from the menu, warehouse 4200 lists pallet T9T1 with its pending location task, and the
+    ' From the menu, warehouse 4200 lists pallet T9T1 with its pending location task, and the
     ' pallet's transactions; the warehouse chosen is kept for the next visit.
     <Fact>
     Public Sub PalletConTareaPendienteYSusTransacciones()
@@ -215,7 +215,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-08: a pallet whose task is a picking reservation (type 5) is not pending; a pallet filter
+    ' A pallet whose task is a picking reservation (type 5) is not pending; a pallet filter
     ' with no match shows none.
     <Fact>
     Public Sub PalletConTareaDeSurtidoOSinCoincidencias()
@@ -241,7 +241,7 @@ Public Class MonitoreoTests
 
     Private Const SinContenedor As String = " Delete From Contenedor Where IDContenedor Like 'T9%';"
 
-    ' MON-07: from the menu, warehouse 4200 shows container T9C1 with the total of its two pallets;
+    ' From the menu, warehouse 4200 shows container T9C1 with the total of its two pallets;
     ' its detail lists both pallets, the pallets of the container list them again, and pallet T9T1
     ' leads to its transactions.
     <Fact>
@@ -268,7 +268,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-07: container T9C1 with a third pallet Y3T1 (5 pieces) at position 2 while its other two are
+    ' Container T9C1 with a third pallet Y3T1 (5 pieces) at position 2 while its other two are
     ' at position 1: warehouse 4200 shows the container with the total of its three pallets, once.
     <Fact>
     Public Sub ContenedorConPalletsEnDistintasPosiciones()
@@ -282,7 +282,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-07: a container filter with no match shows none; the detail of a key that is no container
+    ' A container filter with no match shows none; the detail of a key that is no container
     ' (pallet T9T1) goes to that pallet's transactions.
     <Fact>
     Public Sub ContenedorSinCoincidenciasOQueEsPallet()
@@ -299,7 +299,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-02: from the menu, warehouse 4200 lists its location 4200 with its coordinates; the location
+    ' From the menu, warehouse 4200 lists its location 4200 with its coordinates; the location
     ' shows pallet T9T1 at it, and the pallet its transactions.
     <Fact>
     Public Sub UbicacionConSuPalletYTransacciones()
@@ -319,7 +319,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-02: a warehouse the user has no permission for is refused with its message; an aisle with
+    ' A warehouse the user has no permission for is refused with its message; an aisle with
     ' no location shows none.
     <Fact>
     Public Sub UbicacionSinPermisoOSinCoincidencias()
@@ -336,7 +336,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-02: after warehouse 4200 lists its location, a warehouse the user has no permission for
+    ' After warehouse 4200 lists its location, a warehouse the user has no permission for
     ' shows its message and no longer the rows of 4200.
     <Fact>
     Public Sub UbicacionSinPermisoDespuesDeOtraBodega()
@@ -354,7 +354,7 @@ Public Class MonitoreoTests
     ' Pallet T9T2 of product T9P1, gone: created and shipped with document T9DS1.
     Private Shared ReadOnly Historia As String = Transaccion("HistTransConjunto", "T9T2", "2024-01-10 09:00:00", 1, 4) & Transaccion("HistTransConjunto", "T9T2", "2024-01-12 09:00:00", 7, 4, "T9DS1")
 
-    ' MON-04: from the menu, product T9P1 of warehouse 4200 shows its current pallet T9T1 and the
+    ' From the menu, product T9P1 of warehouse 4200 shows its current pallet T9T1 and the
     ' pallet's transactions; in the history it shows pallet T9T2, created and gone, with its
     ' transactions from the history.
     <Fact>
@@ -382,7 +382,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-04: a product filter with no match shows no product.
+    ' A product filter with no match shows no product.
     <Fact>
     Public Sub ProductoSinCoincidencias()
         If EnOtroDominio() Then Return
@@ -393,7 +393,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-03: from the menu, the stock of product T9P1 in warehouse 4200 (6 approved pieces), by use
+    ' From the menu, the stock of product T9P1 in warehouse 4200 (6 approved pieces), by use
     ' and type of location, its pallet T9T1 there, and the pallet's transactions.
     <Fact>
     Public Sub InventarioDeProductoHastaTransaccionesDelPallet()
@@ -413,7 +413,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-03: a warehouse the user has no permission for is refused with its message; a quality state
+    ' A warehouse the user has no permission for is refused with its message; a quality state
     ' with no stock of the product shows none.
     <Fact>
     Public Sub InventarioDeProductoSinPermisoOSinExistencia()
@@ -444,7 +444,7 @@ Public Class MonitoreoTests
         " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, DocumentoReferencia) Values ('T9DS1', 4200, 1, 1, 'REF-T9S');" &
         " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, CantidadRequerida, IDEmbarque, IDDetalleEmbarque) Values ('T9DS1', 1, 1, 1, 'T9P1', 5, 'T9E1', 1);"
 
-    ' MON-01: from the menu, warehouse 4200 counts its two unloading docks (one free, one occupied:
+    ' From the menu, warehouse 4200 counts its two unloading docks (one free, one occupied:
     ' 50% each) and its free loading dock (100% free, 0% occupied); the group of docks for both has
     ' none and shows no percentage. The occupied unloading docks open in the dock list, and the free
     ' loading dock, with no reception, shows its outbound activity: shipment T9E1, its document and
@@ -491,7 +491,7 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
-    ' MON-01: the inbound activity at the occupied dock of a reception (DatosPrueba.RecepcionEnAnden,
+    ' The inbound activity at the occupied dock of a reception (DatosPrueba.RecepcionEnAnden,
     ' warehouse 1, dock 4201): its document T9DI1, and the document's line received there, also when
     ' the document is chosen.
     <Fact>

@@ -30,7 +30,7 @@ Public Class MovimientosExternosTests
         Return DatosMovimiento.BorraTarima(9400, "D7", "D7ADMIN")
     End Function
 
-    ' MOV-01 mi_Ajustes (H2): adjusting pallet D7T1 up by 4 pieces makes an internal movement document
+    ' mi_Ajustes (H2): adjusting pallet D7T1 up by 4 pieces makes an internal movement document
     ' that is exported to the interface tables (header and one line with the 4 pieces).
     <Fact>
     Public Sub AjusteDeTarimaSeExportaALaInterfaz()
@@ -56,7 +56,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' MOV-06 mi_ModificaConjunto (H2): changing pallet D7T1's container type makes an internal movement
+    ' mi_ModificaConjunto (H2): changing pallet D7T1's container type makes an internal movement
     ' document whose lines (out of the old type, into the new one) are exported to the interface tables.
     <Fact>
     Public Sub CambioDeContenedorDeTarimaSeExportaALaInterfaz()
@@ -106,7 +106,7 @@ Public Class MovimientosExternosTests
             Plantilla(9402, 8, Lineas)
     End Function
 
-    ' MOV-04 mi_DivisionConjunto (H12): splitting 2 pieces off pallet D7T1 makes pallet D7T2 and writes
+    ' mi_DivisionConjunto (H12): splitting 2 pieces off pallet D7T1 makes pallet D7T2 and writes
     ' its pallet label to the spool folder.
     <Fact>
     Public Sub DivisionDeTarimaDejaLaEtiquetaEnLaCola()
@@ -138,7 +138,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' MOV-05 mi_ModificaArmado (H12): giving pallet D7T1 the product's build of 3 boxes of 4 stores it
+    ' mi_ModificaArmado (H12): giving pallet D7T1 the product's build of 3 boxes of 4 stores it
     ' and writes the pallet's new label to the spool folder.
     <Fact>
     Public Sub CambioDeArmadoDejaLaEtiquetaEnLaCola()
@@ -168,7 +168,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' MOV-02 mi_ControlCalidad (H2): putting pallet D7T1 in quarantine makes an internal movement
+    ' mi_ControlCalidad (H2): putting pallet D7T1 in quarantine makes an internal movement
     ' document exported to the interface tables with the pallet's 6 pieces and the new quality state.
     <Fact>
     Public Sub ControlCalidadSeExportaALaInterfaz()
@@ -194,7 +194,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' INV-09 Rep_InventarioMecalux (H2): pallet D7T1, in shrinkage (ME) while an open outbound line
+    ' Rep_InventarioMecalux (H2): pallet D7T1, in shrinkage (ME) while an open outbound line
     ' asks for 5 pieces of its product, is listed; accepting it returns it to approved stock with an
     ' internal movement document exported to the interface tables.
     <Fact>
@@ -224,7 +224,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' INV-02 inv_CierreInventarioCiclico (H2): closing the cyclic count of location 9400, where 4 pieces
+    ' inv_CierreInventarioCiclico (H2): closing the cyclic count of location 9400, where 4 pieces
     ' of D7P1 were counted against 6 in the system, takes 2 pieces off pallet D7T1 with an internal
     ' movement document exported to the interface tables.
     <Fact>
@@ -257,7 +257,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' MOV-11 con_EtiquetaContenedor (H12): two new containers of warehouse 9400 take 'D7' numbers from
+    ' con_EtiquetaContenedor (H12): two new containers of warehouse 9400 take 'D7' numbers from
     ' the container sequence, are stored, and their labels go to the spool folder in one file.
     <Fact>
     Public Sub EtiquetaContenedorDejaLasEtiquetasEnLaCola()
@@ -285,7 +285,7 @@ Public Class MovimientosExternosTests
         End Try
     End Sub
 
-    ' INV-05 inv_EtiquetaInventarioInicial (H12): count labels of warehouse 9400 carry the next pallet
+    ' inv_EtiquetaInventarioInicial (H12): count labels of warehouse 9400 carry the next pallet
     ' numbers of its pallet sequence and go to the spool folder.
     <Fact>
     Public Sub EtiquetaInventarioInicialDejaLasEtiquetasEnLaCola()

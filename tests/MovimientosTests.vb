@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Internal movement jobs (MOV-01 to MOV-06) run from the physical-handling menu on a pallet fixture of
+' Internal movement jobs run from the physical-handling menu on a pallet fixture of
 ' their own (DatosMovimiento: pallet S7T1, 6 pieces of product S7P1 at location 6400 of warehouse 6400),
 ' signed in as S7USR; each test removes its rows after.
 Public Class MovimientosTests
@@ -43,7 +43,7 @@ Public Class MovimientosTests
     Private Const BorraSecuencias As String =
         " Delete From SecuenciaConjunto Where IDBodega = 6400; Delete From SecuenciaLote Where IDBodega = 6400; Delete From Lote Where IDLote Like 'S7%';"
 
-    ' MOV-04 mi_DivisionConjunto: splitting 2 pieces off pallet S7T1 leaves it with 4 and makes pallet
+    ' mi_DivisionConjunto: splitting 2 pieces off pallet S7T1 leaves it with 4 and makes pallet
     ' S7T2 with 2 at the same location, both logged in TransConjunto, the warehouse stock unchanged;
     ' the page lists both pallets again.
     <Fact>
@@ -64,7 +64,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-04: the split quantity must be less than the pallet's (7 and 6 of 6 are refused), and a pallet
+    ' The split quantity must be less than the pallet's (7 and 6 of 6 are refused), and a pallet
     ' in a blocked location can't be split; the pallet keeps its 6 pieces.
     <Fact>
     Public Sub DivisionRechazaCantidadDelPalletYUbicacionBloqueada()
@@ -88,7 +88,7 @@ Public Class MovimientosTests
         " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto, PesoContenedor, LargoContenedor, AnchoContenedor, AltoContenedor, VolumenContenedor, TiempoCarga, TiempoDescarga)" &
         " Values (6400, 1, 'S7P1', 3, 4, 1, 0, 0, 0, 0, 0, 0, 0), (6401, 1, 'S7P1', 6, 1, 1, 0, 0, 0, 0, 0, 0, 0);"
 
-    ' MOV-05 mi_ModificaArmado: choosing build 6401 for pallet S7T1 shows its 6 boxes of 1; Modificar stores
+    ' mi_ModificaArmado: choosing build 6401 for pallet S7T1 shows its 6 boxes of 1; Modificar stores
     ' it with the observation, and the page lists the pallet again with its new build.
     <Fact>
     Public Sub CambioDeArmadoDesdeElMenu()
@@ -108,7 +108,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-05: a product with no build can't take a new one: the page says so and keeps Modificar disabled.
+    ' A product with no build can't take a new one: the page says so and keeps Modificar disabled.
     <Fact>
     Public Sub CambioDeArmadoSinArmadoDelProducto()
         If EnOtroDominio() Then Return
@@ -119,7 +119,7 @@ Public Class MovimientosTests
                 Assert.Matches("<input[^>]*id=""cmdModificar""[^>]*disabled", N.Html)
             End Sub)
     End Sub
-    ' MOV-06 mi_ModificaConjunto, mi_ConjuntoDet: new supplier lot, expiry date and note for ticked pallet
+    ' mi_ModificaConjunto, mi_ConjuntoDet: new supplier lot, expiry date and note for ticked pallet
     ' S7T1 are stored and logged (TransConjunto type 65, no movement document: the container type stays);
     ' the pallet's detail shows them and its Regresar goes back to the list with the same filter.
     <Fact>
@@ -149,7 +149,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-06: Editar with no data to change, or with no pallet ticked, changes nothing.
+    ' Editar with no data to change, or with no pallet ticked, changes nothing.
     <Fact>
     Public Sub ModificacionDePalletSinDatosNiPallet()
         If EnOtroDominio() Then Return
@@ -165,7 +165,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-06: the second note alone is data to change: it is stored for the ticked pallet.
+    ' The second note alone is data to change: it is stored for the ticked pallet.
     <Fact>
     Public Sub ModificacionDePalletSoloConNota2()
         If EnOtroDominio() Then Return
@@ -179,7 +179,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-06 mi_ConjuntoDet: a pallet no longer in stock (S7T9) shows its creation record from the history.
+    ' mi_ConjuntoDet: a pallet no longer in stock (S7T9) shows its creation record from the history.
     <Fact>
     Public Sub DetalleDePalletFueraDeInventarioMuestraElHistorico()
         If EnOtroDominio() Then Return
@@ -204,7 +204,7 @@ Public Class MovimientosTests
     Private Const Motivo As String = " Insert Into MotivoControlCalidad (IDMotivoControlCalidad, Nombre) Values (6400, 'Muestreo S7');"
     Private Const BorraMotivo As String = " Delete From MotivoControlCalidad Where IDMotivoControlCalidad = 6400; Delete From CambiosCalidad Where IDBodega = 6400;"
 
-    ' MOV-02 mi_ControlCalidad: sending 2 of pallet S7T1's 6 pieces to quarantine splits them off into
+    ' mi_ControlCalidad: sending 2 of pallet S7T1's 6 pieces to quarantine splits them off into
     ' pallet S7T2 in state Q with an internal movement document S7M1; S7T1 keeps 4 approved pieces.
     <Fact>
     Public Sub ControlCalidadDeParteDelPalletDesdeElMenu()
@@ -221,7 +221,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-02 mi_ControlCalidad, mi_CambioCalidad: more pieces than the pallet holds are refused (after the
+    ' mi_ControlCalidad, mi_CambioCalidad: more pieces than the pallet holds are refused (after the
     ' page's confirmation that the stock falls below what is assigned); a pallet
     ' in a state with allowed changes (S to Q, listed in the quality-change inquiry) can't go to
     ' another state (ME); with no pallet ticked nothing is done. The pallet keeps its 6 pieces in S.
@@ -254,7 +254,7 @@ Public Class MovimientosTests
     Private Shared ReadOnly BorraDestino As String = DatosMovimiento.BorraAlmacenaje(6400) &
         " Delete From ConjuntoTarea Where IDBodega = 6400; Delete From ProductoTarea Where IDBodega = 6400;"
 
-    ' MOV-03 mi_Traspasos: ticked pallet S7T1 moves to location 6401; the move is logged and the page
+    ' mi_Traspasos: ticked pallet S7T1 moves to location 6401; the move is logged and the page
     ' lists the pallet at its new location.
     <Fact>
     Public Sub TraspasoDeTarimaDesdeElMenu()
@@ -271,7 +271,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-03 mi_Traspasos: a blocked or occupied destination is refused and the pallet stays; with no
+    ' mi_Traspasos: a blocked or occupied destination is refused and the pallet stays; with no
     ' pallet ticked nothing moves.
     <Fact>
     Public Sub TraspasoRechazaDestinoBloqueadoUOcupado()
@@ -291,7 +291,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-03 mi_Traspasos: with no destination the page asks for one and the pallet stays.
+    ' mi_Traspasos: with no destination the page asks for one and the pallet stays.
     <Fact>
     Public Sub TraspasoSinDestinoLoPide()
         If EnOtroDominio() Then Return
@@ -305,7 +305,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-03 mi_TraspasosAutomaticos, mi_TraspasoAutomaticoProducto: a ticked pallet gets a transfer task
+    ' mi_TraspasosAutomaticos, mi_TraspasoAutomaticoProducto: a ticked pallet gets a transfer task
     ' (type 6, specified) to location 6401 for its 6 pieces and leaves the list; by product, 2 pieces of
     ' S7P1 get a product task to 6401.
     <Fact>
@@ -329,7 +329,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-03 mi_TraspasosAutomaticos: the destination is required and must be a number; no task is made.
+    ' mi_TraspasosAutomaticos: the destination is required and must be a number; no task is made.
     <Fact>
     Public Sub TraspasoAutomaticoSinDestinoValido()
         If EnOtroDominio() Then Return
@@ -344,7 +344,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-02 to MOV-06: a list whose warehouse box is empty shows nothing when its filter is applied,
+    ' A list whose warehouse box is empty shows nothing when its filter is applied,
     ' with no server error.
     <Fact>
     Public Sub ListasSinBodegaNoFallanAlFiltrar()
@@ -361,7 +361,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-02 to MOV-05: a list opened with warehouse 6400 in its address (as the pallet detail's
+    ' A list opened with warehouse 6400 in its address (as the pallet detail's
     ' Regresar opens it) lists that warehouse's pallets.
     <Fact>
     Public Sub ListasAbiertasConLaBodegaDeLaLiga()
@@ -386,7 +386,7 @@ Public Class MovimientosTests
             .Llena(N.Nombre("ddlClaseMotivoAjuste"), "1").Llena(N.Nombre("txtIDMotivoAjuste"), "6400").Clic(N.Nombre("cmdAjustar"))
     End Function
 
-    ' MOV-01 mi_Ajustes, mi_AjustesBloque, mi_AjustesProducto: taking 2 pieces off pallet S7T1 leaves 4
+    ' mi_Ajustes, mi_AjustesBloque, mi_AjustesProducto: taking 2 pieces off pallet S7T1 leaves 4
     ' in the pallet and in the warehouse stock with internal document S7M1; the by-product page lists the
     ' product's stock; the block adjustment then takes the ticked pallet to zero with document S7M2.
     <Fact>
@@ -417,7 +417,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-01 mi_AjustesProducto: product S7P1 picked on warehouse 6400 is adjusted in its own warehouse
+    ' mi_AjustesProducto: product S7P1 picked on warehouse 6400 is adjusted in its own warehouse
     ' with the warehouse box emptied after; 7 pieces off its 6 are refused and nothing is kept, 2 off
     ' leave pallet S7T1 with 4.
     <Fact>
@@ -438,7 +438,7 @@ Public Class MovimientosTests
             End Sub)
     End Sub
 
-    ' MOV-01 mi_Ajustes: a quantity that is not a number, or more pieces off than the pallet holds, are
+    ' mi_Ajustes: a quantity that is not a number, or more pieces off than the pallet holds, are
     ' refused, and so is Ajustar with no pallet ticked; the pallet keeps its 6 pieces.
     <Fact>
     Public Sub AjusteRechazaCantidadYSinPallet()

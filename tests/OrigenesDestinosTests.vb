@@ -65,7 +65,7 @@ Public Class OrigenesDestinosTests
 
 
 
-    ' PAR-01: from the menu, the origin list searches R4O, sorts by name both ways and pages by ten;
+    ' From the menu, the origin list searches R4O, sorts by name both ways and pages by ten;
     ' an origin is added, edited and deleted through Origen_ABC.
     <Fact>
     Public Sub OrigenesListaAltaCambioYBaja()
@@ -81,7 +81,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-02: from the menu, the destination list searches R4D, sorts by name and pages; with the
+    ' From the menu, the destination list searches R4D, sorts by name and pages; with the
     ' company linked to the TMS (its stand-in listening), a destination is added, edited and deleted
     ' through Destino_ABC.
     <Fact>
@@ -100,7 +100,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-02: a destination added through Destino_ABC with its customer destination and the expiry
+    ' A destination added through Destino_ABC with its customer destination and the expiry
     ' days left blank is saved, with the customer destination and no expiry days.
     <Fact>
     Public Sub DestinoConClienteYSinDiasCaducidad()
@@ -125,7 +125,7 @@ Public Class OrigenesDestinosTests
         End Try
     End Sub
 
-    ' PAR-03: from the menu, the customer-destination list searches R4C, sorts by name and pages; a
+    ' From the menu, the customer-destination list searches R4C, sorts by name and pages; a
     ' customer destination is added, edited and deleted through ClienteDestino_ABC.
     <Fact>
     Public Sub ClientesDestinoListaAltaCambioYBaja()
@@ -141,7 +141,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-04: from the menu, the chain and tax-address list searches "Destino R4", sorts by
+    ' From the menu, the chain and tax-address list searches "Destino R4", sorts by
     ' destination and pages (twenty a page); the chain and tax address of destination R4X are added, edited and deleted through
     ' CadenaDireccionFiscal_ABC.
     <Fact>
@@ -157,7 +157,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-05: from the menu, the list of container types per destination searches R4D, sorts by
+    ' From the menu, the list of container types per destination searches R4D, sorts by
     ' destination and pages; container type 1 of destination R4X is added through
     ' DestinoTipoContenedor_ABC, shown there with its keys fixed (Aceptar disabled) and deleted.
     <Fact>
@@ -173,7 +173,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-06: from the menu, the list of shelf-life days per destination (DiasCaducidadDestino.aspx)
+    ' From the menu, the list of shelf-life days per destination (DiasCaducidadDestino.aspx)
     ' searches "Destino R4", sorts by days and pages; the days of R4X for exit type 2 are added,
     ' edited and deleted through DiasCaducidadDestino_ABC.
     <Fact>
@@ -189,7 +189,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-07: from the menu, the carrier list searches "Linea R4", sorts by name and pages; a carrier
+    ' From the menu, the carrier list searches "Linea R4", sorts by name and pages; a carrier
     ' is added, edited and deleted through LineaTransporte_ABC.
     <Fact>
     Public Sub LineasTransporteListaAltaCambioYBaja()
@@ -204,7 +204,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-08: from the menu, the transport-type list searches "Tipo R4", sorts by name and pages.
+    ' From the menu, the transport-type list searches "Tipo R4", sorts by name and pages.
     <Fact>
     Public Sub TiposTransporteLista()
         If EnOtroDominio() Then Return
@@ -213,7 +213,7 @@ Public Class OrigenesDestinosTests
             Sub(DB) ListaBuscaOrdenaYPagina("Tipos de transporte", "TipoTransporte", "Nombre", "Tipo R4", "Nombre", "Tipo R4 "))
     End Sub
 
-    ' PAR-09: from the menu, the transport-unit list searches "Unidad R4", sorts by name and pages
+    ' From the menu, the transport-unit list searches "Unidad R4", sorts by name and pages
     ' (twenty a page);
     ' a unit is added, viewed (Detalle: nothing to save), edited and deleted through UnidadTransporte_ABC.
     <Fact>
@@ -240,7 +240,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-09: saving a new transport unit with its type, state, line and class boxes empty (as the
+    ' Saving a new transport unit with its type, state, line and class boxes empty (as the
     ' page leaves them after an add) asks for them; no unit is added.
     <Fact>
     Public Sub UnidadTransporteSinClavesLasPide()
@@ -256,7 +256,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-01: an origin added through Origen_ABC with company 0 (saved without a company) opens again
+    ' An origin added through Origen_ABC with company 0 (saved without a company) opens again
     ' in its edit page with its data.
     <Fact>
     Public Sub OrigenSinCompaniaSeAbre()
@@ -273,7 +273,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-01: an origin added with the key of one that exists is refused with the program's message
+    ' An origin added with the key of one that exists is refused with the program's message
     ' (the page stays open) and the existing origin keeps its data.
     <Fact>
     Public Sub OrigenConClaveExistenteNoSeAgrega()
@@ -289,7 +289,7 @@ Public Class OrigenesDestinosTests
             End Sub)
     End Sub
 
-    ' PAR-07: the edit page of a carrier that no longer exists (deleted since the list was shown)
+    ' The edit page of a carrier that no longer exists (deleted since the list was shown)
     ' says what is missing, and Aceptar then saves nothing.
     <Fact>
     Public Sub LineaTransporteInexistenteAvisaYNoGuarda()

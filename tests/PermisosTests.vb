@@ -3,7 +3,7 @@ Imports System.Linq
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' SEC-05 to SEC-07: building permissions per user, role permissions and the menu/permission
+' Building permissions per user, role permissions and the menu/permission
 ' structure browser, each reached from the security menu (men_IndexSeguridadSistema).
 Public Class PermisosTests
     Inherits PruebaEnSitio
@@ -76,7 +76,7 @@ Public Class PermisosTests
         Return N
     End Function
 
-#Region "SEC-05"
+#Region "Permisos de nave"
     ' Two users of the test's own (Q2ADM administrative, Q2OPE operational) and buildings
     ' 7200-7211 of warehouse 1.
     Private Shared Function PreparaNaves(ByVal DB As DBNew_Class) As Navegador
@@ -102,7 +102,7 @@ Public Class PermisosTests
         Return DB.ObtienePrimerDato("Select Count(*) From PermisoNave Where IDUsuario = '" & IDUsuario & "'")
     End Function
 
-    ' SEC-05: from the menu, an administrative user gets two buildings through the add page; the
+    ' From the menu, an administrative user gets two buildings through the add page; the
     ' list finds them by user, sorts by building both ways and pages; the edit page shows one and
     ' deletes it.
     <Fact>
@@ -169,7 +169,7 @@ Public Class PermisosTests
         End Try
     End Sub
 
-    ' SEC-05: an operational user may hold one building only; a second one is refused with the
+    ' An operational user may hold one building only; a second one is refused with the
     ' page's message.
     <Fact>
     Public Sub UsuarioOperativoSoloTieneUnaNave()
@@ -177,7 +177,7 @@ Public Class PermisosTests
         SegundoPermisoNaveSeRechaza("Q2OPE", 7201, "no puede tener permiso a más de una nave")
     End Sub
 
-    ' SEC-05: the same user, warehouse and building twice is refused by the key.
+    ' The same user, warehouse and building twice is refused by the key.
     <Fact>
     Public Sub PermisoNaveDuplicadoSeRechaza()
         If EnOtroDominio() Then Return
@@ -185,7 +185,7 @@ Public Class PermisosTests
     End Sub
 #End Region
 
-#Region "SEC-06"
+#Region "Permisos de rol"
     ' The check box of a process of sub-module 5.7200 in one of the role's grids.
     Private Shared Function CasillaProceso(ByVal N As Navegador, ByVal Grid As String, ByVal IDProceso As Integer) As String
         Return Casilla(N, Grid, New Integer() {0, 2, 4}, New String() {"5", "7200", CStr(IDProceso)})
@@ -206,7 +206,7 @@ Public Class PermisosTests
         Return String.Join(",", Procesos)
     End Function
 
-    ' SEC-06: from the menu, role 7200 is picked; the available processes are searched by
+    ' From the menu, role 7200 is picked; the available processes are searched by
     ' sub-module, two are granted, the granted list sorts by process both ways, and one is
     ' revoked.
     <Fact>
@@ -239,7 +239,7 @@ Public Class PermisosTests
         End Try
     End Sub
 
-    ' SEC-06: granting or revoking with no process ticked only asks to tick one.
+    ' Granting or revoking with no process ticked only asks to tick one.
     <Fact>
     Public Sub OtorgarSinSeleccionPideUnPermiso()
         If EnOtroDominio() Then Return
@@ -254,7 +254,7 @@ Public Class PermisosTests
         End Try
     End Sub
 
-    ' SEC-06: a role that does not exist is refused and neither list is loaded.
+    ' A role that does not exist is refused and neither list is loaded.
     <Fact>
     Public Sub RolInexistenteNoCargaProcesos()
         If EnOtroDominio() Then Return
@@ -270,7 +270,7 @@ Public Class PermisosTests
         End Try
     End Sub
 
-    ' SEC-06: filtering either list with the role box blank only asks for a valid role.
+    ' Filtering either list with the role box blank only asks for a valid role.
     <Fact>
     Public Sub FiltrarSinRolPideUnRol()
         If EnOtroDominio() Then Return
@@ -283,8 +283,8 @@ Public Class PermisosTests
     End Sub
 #End Region
 
-#Region "SEC-07"
-    ' SEC-07: from the menu, the modules are searched and sorted by name; the sub-modules list
+#Region "Estructura de módulos y procesos"
+    ' From the menu, the modules are searched and sorted by name; the sub-modules list
     ' finds 5.7200, drills down to its child 5.7201 and on to the child's processes, which sort by
     ' process; Regresar goes back to the child list.
     <Fact>
@@ -337,7 +337,7 @@ Public Class PermisosTests
         End Try
     End Sub
 
-    ' SEC-07: the child list of 5.7200 searched by security state 2 shows only the inactive child.
+    ' The child list of 5.7200 searched by security state 2 shows only the inactive child.
     <Fact>
     Public Sub HijosSeBuscanPorEstadoDeSeguridad()
         If EnOtroDominio() Then Return
@@ -358,7 +358,7 @@ Public Class PermisosTests
         End Try
     End Sub
 
-    ' SEC-07: the processes page keeps only a local return address; one on another site is
+    ' The processes page keeps only a local return address; one on another site is
     ' dropped and Regresar keeps only the child list's keys.
     <Fact>
     Public Sub RegresoAOtroSitioSeDescarta()

@@ -93,7 +93,7 @@ Public Class ProductividadTests
         Return N
     End Function
 
-    ' PRO-01: from the menu, the consolidated productivity of warehouse 4400 in March 2024 counts the
+    ' From the menu, the consolidated productivity of warehouse 4400 in March 2024 counts the
     ' transactions of each class, the users who made them and each class's share; the receipts go
     ' to their users (U2USR alone) and U2USR's to their transaction types.
     <Fact>
@@ -119,7 +119,7 @@ Public Class ProductividadTests
               End Sub)
     End Sub
 
-    ' PRO-01: a period with no transactions counts zero everywhere (no shares written) and its
+    ' A period with no transactions counts zero everywhere (no shares written) and its
     ' drill-down lists no user; dates in the wrong order or format are refused; over March the
     ' users of the general class sort by their transactions both ways.
     <Fact>
@@ -146,7 +146,7 @@ Public Class ProductividadTests
               End Sub)
     End Sub
 
-    ' PRO-05: from U2USR's receipts by type, the transactions of type 1 (current and history), each
+    ' From U2USR's receipts by type, the transactions of type 1 (current and history), each
     ' source alone, sorted by pallet; each one's detail (from history or current) and back to the
     ' list; a row's movements of the product; a transaction gone since it was listed is missing.
     <Fact>
@@ -196,7 +196,7 @@ Public Class ProductividadTests
                   Assert.Contains("Falta información en la entidad HistTransConjunto para el IDConjunto U2T1", N.Html)
               End Sub)
     End Sub
-    ' PRO-02: from the menu, the receiving productivity of warehouse 4400 in March 2024 counts the
+    ' From the menu, the receiving productivity of warehouse 4400 in March 2024 counts the
     ' documents by state and the receiving transactions by type (warehouse, users, shares); the
     ' received pallets and all receiving types go to their users with each one's share, and a user
     ' to the transactions.
@@ -233,7 +233,7 @@ Public Class ProductividadTests
                   Assert.DoesNotContain(">U2T2</a>", N.Html)
               End Sub)
     End Sub
-    ' PRO-02: a period with nothing counts zero documents and transactions with no shares, and its
+    ' A period with nothing counts zero documents and transactions with no shares, and its
     ' drill-down lists no user; dates in the wrong order are refused.
     <Fact>
     Public Sub IngresoPeriodoVacioYFechasEnDesorden()
@@ -251,7 +251,7 @@ Public Class ProductividadTests
                                   Abre(N, "Productividad de usuario en recibo", "31/03/2024", "01/03/2024").Html)
               End Sub)
     End Sub
-    ' PRO-03: from the menu, the internal-movement productivity of warehouse 4400 in March 2024
+    ' From the menu, the internal-movement productivity of warehouse 4400 in March 2024
     ' counts each movement type (warehouse, users, shares); the transfers go to their user with its
     ' share, all types to each user's, and a user to the transactions.
     <Fact>
@@ -279,7 +279,7 @@ Public Class ProductividadTests
               End Sub)
     End Sub
 
-    ' PRO-03: a period with nothing counts zero with no shares; a date in the wrong format is
+    ' A period with nothing counts zero with no shares; a date in the wrong format is
     ' refused.
     <Fact>
     Public Sub MovimientoInternoPeriodoVacioYFechaErronea()
@@ -290,7 +290,7 @@ Public Class ProductividadTests
               End Sub)
     End Sub
 
-    ' PRO-04: from the menu, the shipping productivity of warehouse 4400 in March 2024 counts the
+    ' From the menu, the shipping productivity of warehouse 4400 in March 2024 counts the
     ' outbound documents and each shipping type (warehouse, users who shipped, shares); the
     ' shipments go to their user with its share, all types to each user's, and a user to the
     ' transactions.
@@ -324,7 +324,7 @@ Public Class ProductividadTests
               End Sub)
     End Sub
 
-    ' PRO-04: a period with no transactions counts zero with no shares; dates in the wrong order are
+    ' A period with no transactions counts zero with no shares; dates in the wrong order are
     ' refused.
     <Fact>
     Public Sub SalidaPeriodoVacioYFechasEnDesorden()
@@ -338,7 +338,7 @@ Public Class ProductividadTests
                   Assert.Contains("La fecha inicial debe ser menor o igual a la fecha final", Filtra(N, "31/03/2024", "01/03/2024").Html)
               End Sub)
     End Sub
-    ' PRO-01 to PRO-04: a period with one date only is open on the other side: up to 31 March it
+    ' A period with one date only is open on the other side: up to 31 March it
     ' counts what March counts, and from 1 March it is not refused.
     <Fact>
     Public Sub PeriodoConUnaSolaFecha()
@@ -351,7 +351,7 @@ Public Class ProductividadTests
                   Next
               End Sub)
     End Sub
-    ' PRO-01 to PRO-04: after a period with transactions, a period with none clears the shares.
+    ' After a period with transactions, a period with none clears the shares.
     <Fact>
     Public Sub PeriodoVacioTrasUnoConCuentasBorraLosPorcentajes()
         If EnOtroDominio() Then Return
@@ -362,7 +362,7 @@ Public Class ProductividadTests
                   Next
               End Sub)
     End Sub
-    ' PRO-06: from the menu, the consumption of warehouse 4400 in March 2024 by month: U2P1's units
+    ' From the menu, the consumption of warehouse 4400 in March 2024 by month: U2P1's units
     ' required, their monthly average, stock, available and still to receive; its outbound lines,
     ' the receipts to come, its months (one, with its statistics) and the statistical report; picked
     ' instead of required.
@@ -410,7 +410,7 @@ Public Class ProductividadTests
                   Assert.Matches(">U2P1</a></td><td>Producto U2</td><td><a[^>]*>15</a></td><td>15</td>", N.Html)
               End Sub)
     End Sub
-    ' PRO-06: a period with nothing lists no product; dates in the wrong order or format are refused,
+    ' A period with nothing lists no product; dates in the wrong order or format are refused,
     ' and so is a period shorter than one unit of the average (a month of one day); a range across a
     ' month end counts its days as part of a month, not as almost two months.
     <Fact>
@@ -426,7 +426,7 @@ Public Class ProductividadTests
                   Assert.Equal("0.03", Filtra(N, "31/03/2024", "01/04/2024").Valor("txtValorPeriodo"))
               End Sub)
     End Sub
-    ' PRO-06: by week, March 2024 is cut into weeks of seven days (1 to 7 March first, 22 to 31 March
+    ' By week, March 2024 is cut into weeks of seven days (1 to 7 March first, 22 to 31 March
     ' last) in the product's periods and in the statistical report.
     <Fact>
     Public Sub ConsumoPorSemanaEnSemanasDeSieteDias()

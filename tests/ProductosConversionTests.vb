@@ -55,7 +55,7 @@ Public Class ProductosConversionTests
     End Function
     Private Const LimpiaConversionesR2 As String = "Delete From ConversionProducto Where IDCompania = 1 And IDConversionProducto Like 'R2%'; " & LimpiaProductosR2
 
-    ' PRD-08: from the menu, the outside product codes list searches the codes R2C, sorts by brand
+    ' From the menu, the outside product codes list searches the codes R2C, sorts by brand
     ' both ways and pages by ten; a code is added, edited and deleted through ConversionProducto_ABC.
     <Fact>
     Public Sub ConversionProductoListaAltaCambioYBaja()
@@ -75,7 +75,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-08: a code already given to the company is refused: the page shows the error and the
+    ' A code already given to the company is refused: the page shows the error and the
     ' code keeps its product.
     <Fact>
     Public Sub ConversionProductoRepetidaRechazada()
@@ -98,7 +98,7 @@ Public Class ProductosConversionTests
     Private Const LimpiaProductoConversionesR2 As String = "Delete From ProductoConversion Where IDCompania = 1 And IDProductoOrigen Like 'R2%'; " & LimpiaProductosR2
     Private Const ConsultaConversionR2 As String = "Select Concat(FactorConversion, '|', Cast(Cantidad As Int), '|', Prioridad) From ProductoConversion Where IDCompania = 1 And IDBodega = 1 And IDProductoOrigen = 'R2P02' And IDProductoDestino = 'R2P03'"
 
-    ' PRD-09: from the menu, the product conversion list searches the origins R2P, sorts by origin
+    ' From the menu, the product conversion list searches the origins R2P, sorts by origin
     ' name both ways and pages by ten; a conversion is added, edited and deleted through
     ' ProductoConversion_ABC.
     <Fact>
@@ -119,7 +119,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-09: a conversion already set for the warehouse, company and both products is refused: the
+    ' A conversion already set for the warehouse, company and both products is refused: the
     ' page shows the error and the conversion keeps its quantity.
     <Fact>
     Public Sub ProductoConversionRepetidaRechazada()
@@ -147,7 +147,7 @@ Public Class ProductosConversionTests
     Private Const ConsultaSustitutoR2 As String = "Select Concat(Prioridad, '|', FactorSustitucionA, '|', FactorSustitucionB, '|', Convert(varchar(10), FechaFin, 120)) From ProductoSustituto" &
         " Where IDDestino = 'R2DS2' And IDCompania = 1 And IDProductoBase = 'R2P01' And IDProductoSustituto = 'R2P02'"
 
-    ' PRD-10: from the menu, the substitute list searches the base products R2P, sorts by base product
+    ' From the menu, the substitute list searches the base products R2P, sorts by base product
     ' name both ways and pages by ten; a substitute is added, edited and deleted through
     ' ProductoSustituto_ABC.
     <Fact>
@@ -169,7 +169,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-10: Alta en bloque adds the substitute for each destination ticked in the grid, in one
+    ' Alta en bloque adds the substitute for each destination ticked in the grid, in one
     ' transaction; with none ticked it asks for one and adds nothing.
     <Fact>
     Public Sub ProductoSustitutoAltaEnBloque()
@@ -192,7 +192,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-10: the start date may not come after the end date: nothing is added.
+    ' The start date may not come after the end date: nothing is added.
     <Fact>
     Public Sub ProductoSustitutoFechasInvertidasRechazadas()
         If EnOtroDominio() Then Return
@@ -234,7 +234,7 @@ Public Class ProductosConversionTests
     End Function
     Private Const LimpiaEmpaquesR2 As String = "Delete From TipoEmpaque Where IDTipoEmpaque Between 8200 And 8299"
 
-    ' PRD-11: from the menu, the product type list searches the types "Tipo R2", sorts by name both
+    ' From the menu, the product type list searches the types "Tipo R2", sorts by name both
     ' ways and pages by ten; a type is added, edited and deleted through TipoProducto_ABC.
     <Fact>
     Public Sub TipoProductoListaAltaCambioYBaja()
@@ -252,7 +252,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-11: a type number already taken is refused: the page shows the error and the type keeps its name.
+    ' A type number already taken is refused: the page shows the error and the type keeps its name.
     <Fact>
     Public Sub TipoProductoRepetidoRechazado()
         If EnOtroDominio() Then Return
@@ -263,7 +263,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-12: from the menu, the expiry rule list searches the re-analysis days 82.., sorts by expiry
+    ' From the menu, the expiry rule list searches the re-analysis days 82.., sorts by expiry
     ' days both ways and pages by ten; a rule is added, edited and deleted through Caducidad_ABC.
     <Fact>
     Public Sub CaducidadListaAltaCambioYBaja()
@@ -281,7 +281,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-12: a rule number already taken is refused: the page shows the error and the rule keeps its days.
+    ' A rule number already taken is refused: the page shows the error and the rule keeps its days.
     <Fact>
     Public Sub CaducidadRepetidaRechazada()
         If EnOtroDominio() Then Return
@@ -292,7 +292,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-13: from the menu, the packaging type list searches the types "Empaque R2", sorts by name
+    ' From the menu, the packaging type list searches the types "Empaque R2", sorts by name
     ' both ways and pages by ten; a type is added, edited and deleted through TipoEmpaque_ABC.
     <Fact>
     Public Sub TipoEmpaqueListaAltaCambioYBaja()
@@ -312,7 +312,7 @@ Public Class ProductosConversionTests
             End Sub)
     End Sub
 
-    ' PRD-13: a packaging type number already taken is refused: the page shows the error and the type keeps its name.
+    ' A packaging type number already taken is refused: the page shows the error and the type keeps its name.
     <Fact>
     Public Sub TipoEmpaqueRepetidoRechazado()
         If EnOtroDominio() Then Return

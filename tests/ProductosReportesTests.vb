@@ -1,6 +1,6 @@
 Imports Xunit
 
-' Informes de análisis de producto (PRO-07 a PRO-11), cada uno por su página como lo usa el usuario,
+' Informes de análisis de producto, cada uno por su página como lo usa el usuario,
 ' desde el menú de visualización. Filas de la bodega 4500 y 'U3...' (el fixture de pallet de
 ' DatosMovimiento), firmado como U3USR; cada prueba borra sus filas al terminar.
 Public Class ProductosReportesTests
@@ -50,7 +50,7 @@ Public Class ProductosReportesTests
         Return Common_Class.DiaDeSemana(Weekday(Date.Now, FirstDayOfWeek.Sunday))
     End Function
 
-    ' PRO-07 prod_CompraProducto: desde el menú, el cálculo de hoy en la bodega 4500 registra la
+    ' prod_CompraProducto: desde el menú, el cálculo de hoy en la bodega 4500 registra la
     ' compra de U3P1 (promedio 2 al día, mínimo 10, máximo 20, 8 disponibles y 4 por recibir: 8 por
     ' ordenar), lleva las fechas del calendario a los 9 días que tomó y muestra la fila, que se ordena;
     ' la bodega queda para la siguiente visita.
@@ -78,7 +78,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-07 prod_CompraProducto: con 1 pieza disponible lo que hay que ordenar (15) pasa del mínimo y
+    ' prod_CompraProducto: con 1 pieza disponible lo que hay que ordenar (15) pasa del mínimo y
     ' también se registra; sin calendario para el día el cálculo se rechaza con su mensaje y los
     ' requerimientos registrados antes se quedan; sin bodega el cálculo no corre.
     <Fact>
@@ -102,7 +102,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-07 prod_CompraProducto: un producto sustituto de otro (U3P0, para el destino U3D) se
+    ' prod_CompraProducto: un producto sustituto de otro (U3P0, para el destino U3D) se
     ' registra con su producto base; sin el destino de la sustitución el cálculo se rechaza con su
     ' mensaje.
     <Fact>
@@ -121,7 +121,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-07 prod_CompraProducto: en la página cargada un sábado, un día anterior de la semana se
+    ' prod_CompraProducto: en la página cargada un sábado, un día anterior de la semana se
     ' rechaza con su mensaje y el día vuelve a sábado; uno posterior pone la fecha esos días adelante.
     <Fact>
     Public Sub CompraDiaAnteriorSeRechaza()
@@ -140,7 +140,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-08 prod_ProductoSinMovimiento: desde el menú, U3P1 (6 piezas en la bodega 4500) sale sin
+    ' prod_ProductoSinMovimiento: desde el menú, U3P1 (6 piezas en la bodega 4500) sale sin
     ' movimiento desde 2024, por producto y por fecha de caducidad; con una salida (transacción 7) en
     ' el periodo ya no sale.
     <Fact>
@@ -181,7 +181,7 @@ Public Class ProductosReportesTests
         Assert.DoesNotContain("U3P1", N.Texto)
     End Sub
 
-    ' PRO-08 prod_ProductoSinMovimiento: el periodo es obligatorio y no puede terminar antes de
+    ' prod_ProductoSinMovimiento: el periodo es obligatorio y no puede terminar antes de
     ' empezar; cada caso se rechaza con su mensaje y sin filas.
     <Fact>
     Public Sub ProductosSinMovimientoSinPeriodo()
@@ -190,7 +190,7 @@ Public Class ProductosReportesTests
                                                   "No se ha indicado la fecha inicial", "La fecha de final debe ser mayor o igual a la fecha inicial"))
     End Sub
 
-    ' PRO-08 prod_ProductoSinMovimiento: una fecha inicial mal tecleada (una O en lugar del cero) se
+    ' prod_ProductoSinMovimiento: una fecha inicial mal tecleada (una O en lugar del cero) se
     ' rechaza con su mensaje, sin error del servidor, al filtrar y al cambiar la paginación.
     <Fact>
     Public Sub ProductosSinMovimientoFechaMalTecleada()
@@ -215,7 +215,7 @@ Public Class ProductosReportesTests
         " Insert Into HistTransConjunto (IDConjunto, FechaHora, IDUsuario, IDTipoTransaccion, IDCompania, IDProducto, IDBodega, Cantidad, IDEstadoCalidad, IDUnidadMedida, CajaXConjunto, UnidadXCaja)" &
         " Values ('U3T1', '2024-01-01 10:00:00', 'U3USR', 1, 1, 'U3P1', 4500, 6, 'A', 'PZA', 2, 5);"
 
-    ' PRO-09 prod_MovimientoProducto: desde el menú, los movimientos de U3P1 en la bodega 4500: el
+    ' prod_MovimientoProducto: desde el menú, los movimientos de U3P1 en la bodega 4500: el
     ' actual (ubicación), el histórico (creación), ambos, y el histórico de un día.
     <Fact>
     Public Sub MovimientosDeProducto()
@@ -243,7 +243,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-10 prod_Conjunto: desde el menú, los pallets de la bodega 4500 muestran U3T1 con su
+    ' prod_Conjunto: desde el menú, los pallets de la bodega 4500 muestran U3T1 con su
     ' producto, ubicación, documento, lote y cantidad; filtrados por producto, estado y lote.
     <Fact>
     Public Sub ConjuntosPorProducto()
@@ -274,7 +274,7 @@ Public Class ProductosReportesTests
         " Insert Into TransDetalleIngreso (FechaHora, IDUsuario, IDTipoTransaccion, IDDetalleIngreso, IDDocumentoIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida)" &
         " Values (" & Dia(-1) & ", 'U3USR', 1, 1, 'U3DI1', 'U3P1', 1, 10, 6);"
 
-    ' PRO-09 a PRO-11: una bodega sin permiso del usuario se rechaza con su mensaje y sin filas.
+    ' Una bodega sin permiso del usuario se rechaza con su mensaje y sin filas.
     <Fact>
     Public Sub ReportesDeBodegaSinPermiso()
         If EnOtroDominio() Then Return
@@ -289,7 +289,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-11 prod_CantidadConjuntoAgrupado: desde el menú, el pallet recibido U3T1 (6 piezas, peso y
+    ' prod_CantidadConjuntoAgrupado: desde el menú, el pallet recibido U3T1 (6 piezas, peso y
     ' volumen 1 cada una) agrupado por cada opción muestra su documento, línea, origen, destino o
     ' producto con los totales; recibido fuera del periodo no sale.
     <Fact>
@@ -315,7 +315,7 @@ Public Class ProductosReportesTests
         End Sub)
     End Sub
 
-    ' PRO-11 prod_CantidadConjuntoAgrupado: un periodo lleva ambas fechas, en orden; cada caso se
+    ' prod_CantidadConjuntoAgrupado: un periodo lleva ambas fechas, en orden; cada caso se
     ' rechaza con su mensaje.
     <Fact>
     Public Sub CantidadAgrupadaConPeriodoIncompleto()

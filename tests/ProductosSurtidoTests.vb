@@ -44,7 +44,7 @@ Public Class ProductosSurtidoTests
         Assert.Equal(Guardado, DB.ObtienePrimerDato(Consulta))
     End Sub
 
-#Region "PRD-15 Rotaciones ABC"
+#Region "Rotaciones ABC"
 
     Private Const LimpiaRotacionR3 As String = "Delete From RotacionABC Where IDRotacionABC Between 8300 And 8399"
 
@@ -52,7 +52,7 @@ Public Class ProductosSurtidoTests
         Return "Insert Into RotacionABC (IDRotacionABC, Nombre, ConteoXCiclo, Dispersion, Trabajo, Nmonico) Values (" & IDRotacionABC & ", '" & Nombre & "', 4, 2, 1.5, 'R3');"
     End Function
 
-    ' PRD-15: from the menu, the ABC rotation list searches by name, sorts by name both ways and pages
+    ' From the menu, the ABC rotation list searches by name, sorts by name both ways and pages
     ' by ten; a class is added (the page then proposes the next number), edited and deleted through
     ' RotacionABC_ABC.
     <Fact>
@@ -78,7 +78,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-15: a rotation number already stored is refused by the database and shown; the stored class
+    ' A rotation number already stored is refused by the database and shown; the stored class
     ' keeps its name.
     <Fact>
     Public Sub RotacionABCRepetidaNoSeAgrega()
@@ -90,7 +90,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-15: a class whose work field is left empty is refused with a message on the form (no
+    ' A class whose work field is left empty is refused with a message on the form (no
     ' server error); nothing is stored.
     <Fact>
     Public Sub RotacionABCSinTrabajoNoSeAgrega()
@@ -104,7 +104,7 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
-#Region "PRD-16 Rotación por sector"
+#Region "Rotación por sector"
 
     ' Warehouse 8300 with building 8300, area 1 and sector 1, and the ABC classes 8301 to 8312.
     Private Shared Function BodegaR3() As String
@@ -119,7 +119,7 @@ Public Class ProductosSurtidoTests
     Private Const LimpiaBodegaR3 As String = LimpiaRotacionR3 & "; Delete From RotacionSector Where IDBodega = 8300; Delete From Bodega Where IDBodega = 8300;" &
         " Delete From Nave Where IDBodega = 8300; Delete From Area Where IDBodega = 8300; Delete From Sector Where IDBodega = 8300"
 
-    ' PRD-16: from the menu, the rotation-per-sector list searches warehouse 8300, sorts by capacity
+    ' From the menu, the rotation-per-sector list searches warehouse 8300, sorts by capacity
     ' both ways and pages by ten; a class's sector is added, edited and deleted through
     ' RotacionSector_ABC, and deleting it leaves the ABC class in place.
     <Fact>
@@ -147,7 +147,7 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
-#Region "PRD-14 Criterios de empaque"
+#Region "Criterios de empaque"
 
     ' The products R3P01 to R3P(Cuantos) of company 1, named "Producto R3 01" and on.
     Private Shared Function ProductosR3(ByVal Cuantos As Integer) As String
@@ -169,7 +169,7 @@ Public Class ProductosSurtidoTests
         Return " Insert Into CriterioEmpaque (IDTipoEmpaque, IDCompania, IDProducto, MezclarProducto, MezclarLote, MezclarEstadoCalidad) Values (8300, 1, '" & IDProducto & "', 'SI', 'SI', 'NO');"
     End Function
 
-    ' PRD-14: from the menu, the packing-rule list searches packaging type 8300, sorts by product both
+    ' From the menu, the packing-rule list searches packaging type 8300, sorts by product both
     ' ways and pages by ten; a product's rule is added, edited and deleted through CriterioEmpaque_ABC.
     <Fact>
     Public Sub CriteriosDeEmpaqueListaAltaCambioYBaja()
@@ -193,7 +193,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-14: a second rule for the same packaging type and product is refused by the database and
+    ' A second rule for the same packaging type and product is refused by the database and
     ' shown; the stored rule keeps its choices.
     <Fact>
     Public Sub CriterioDeEmpaqueRepetidoNoSeAgrega()
@@ -208,7 +208,7 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
-#Region "PRD-17 Pasillos de surtido"
+#Region "Pasillos de surtido"
 
     ' Warehouse 8300's aisle P1 with the locations 8301 to 8312 of fixed picking (use 2) and multiple
     ' type (2), 8313 of fixed picking but simple type (1) and 8314 of general storage (use 1); the
@@ -245,7 +245,7 @@ Public Class ProductosSurtidoTests
 
     Private Const AltaPasilloR3 As String = "PasilloSurtido_ABC.aspx?IDBodega=0&IDUbicacion=0&IDCompania=0&IDProducto=0"
 
-    ' PRD-17: from the menu, the picking-aisle list searches warehouse 8300, sorts by product both
+    ' From the menu, the picking-aisle list searches warehouse 8300, sorts by product both
     ' ways and pages by ten; a product's fixed pick location is added, edited and deleted through
     ' PasilloSurtido_ABC.
     <Fact>
@@ -270,7 +270,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-17: a fixed pick location is added only for a product with a picking criterion, on a
+    ' A fixed pick location is added only for a product with a picking criterion, on a
     ' location of fixed-picking use that is not of the simple type; each refusal is shown and
     ' nothing is stored.
     <Fact>
@@ -291,7 +291,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-17: for a product that makes piece movements, its only piece location (replenished by
+    ' For a product that makes piece movements, its only piece location (replenished by
     ' piece, type 3) is neither deleted nor changed to another replenishment type.
     <Fact>
     Public Sub PasilloDePiezasNoSeBorraNiCambiaDeTipo()
@@ -320,7 +320,7 @@ Public Class ProductosSurtidoTests
     Private Const LimpiaPiezasJ7 As String = "Delete From PasilloSurtido Where IDBodega = 4800; Delete From Ubicacion Where IDBodega = 4800; Delete From Bodega Where IDBodega = 4800;" &
         " Delete From CriterioSurtido Where IDProducto Like 'J7%'; Delete From Producto Where IDProducto Like 'J7%'"
 
-    ' PRD-17: the piece location is not deleted either when its type box was changed on the page
+    ' The piece location is not deleted either when its type box was changed on the page
     ' before Borrar.
     <Fact>
     Public Sub PasilloDePiezasNoSeBorraConOtroTipoEnPantalla()
@@ -336,7 +336,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-17: for a product that makes piece movements, a location not replenished by piece changes
+    ' For a product that makes piece movements, a location not replenished by piece changes
     ' to another type that is not by piece either.
     <Fact>
     Public Sub PasilloQueNoEsDePiezasCambiaDeTipo()
@@ -354,7 +354,7 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
-#Region "PRD-18 Etiquetas de producto"
+#Region "Etiquetas de producto"
 
     ' The products R3P01 to R3P03 of company 1, of type 8300 and its catalogues, each with the label
     ' 8300 (a start line and its name) in its configuration of warehouse 1.
@@ -374,7 +374,7 @@ Public Class ProductosSurtidoTests
         " Delete From UnidadProducto Where IDUnidadProducto = '8300'; Delete From DefinicionAlmacenaje Where IDDefinicionAlmacenaje = 8300;" &
         " Delete From Caducidad Where IDCaducidad = 8300; Delete From Etiqueta Where IDEtiqueta = 8300; Delete From DetalleEtiqueta Where IDEtiqueta = 8300"
 
-    ' PRD-18: from the menu, the label page filters the products of type 8300 and sorts them by name
+    ' From the menu, the label page filters the products of type 8300 and sorts them by name
     ' both ways; printing with no row ticked asks for one, and with two rows ticked (one and two
     ' copies) writes one file to strRutaEtiqueta with their labels.
     <Fact>
@@ -423,7 +423,7 @@ Public Class ProductosSurtidoTests
 
 #End Region
 
-#Region "PRD-19 Cambiar ID de producto"
+#Region "Cambiar ID de producto"
 
     ' The products R3VIEJO1 and R3VIEJO2 of company 1 with 12 pieces each at location 8301 of
     ' warehouse 1.
@@ -448,7 +448,7 @@ Public Class ProductosSurtidoTests
         Return String.Join("; ", Renglones)
     End Function
 
-    ' PRD-19: from the menu, a CSV of two rows changes both codes: the first divides the stock by 2,
+    ' From the menu, a CSV of two rows changes both codes: the first divides the stock by 2,
     ' the second multiplies it by 3.
     <Fact>
     Public Sub CambioDeIDProductoDesdeElMenu()
@@ -461,7 +461,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-19: with no file the page asks for one; a bad line (no units per box, both factors, too
+    ' With no file the page asks for one; a bad line (no units per box, both factors, too
     ' few fields) is refused with its message and no code is changed.
     <Fact>
     Public Sub CambioDeIDProductoSinArchivoOConLineaMala()
@@ -479,7 +479,7 @@ Public Class ProductosSurtidoTests
             End Sub)
     End Sub
 
-    ' PRD-19: a row whose new code is already taken stops the change there with the database's error,
+    ' A row whose new code is already taken stops the change there with the database's error,
     ' the rows before it staying changed; a row of an unknown old code finds nothing to copy and
     ' makes no product.
     <Fact>

@@ -77,7 +77,7 @@ Public Class ProductosTests
                 "txtIDUnidadProducto", "8100", "txtIDDefinicionAlmacenaje", "8100", "txtIDCaducidad", "8100", "txtIDUnidadCubicacion", "1"}
     End Function
 
-    ' PRD-01: from the menu, the product list searches "R1P", sorts by name both ways and pages by
+    ' From the menu, the product list searches "R1P", sorts by name both ways and pages by
     ' ten; a product is added, viewed (read only), edited and deleted through Producto_ABC.
     <Fact>
     Public Sub ProductosListaAltaConsultaCambioYBaja()
@@ -104,7 +104,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-01: a product code already in the company is refused by the database and shown; the stored
+    ' A product code already in the company is refused by the database and shown; the stored
     ' product keeps its name.
     <Fact>
     Public Sub ProductoRepetidoNoSeAgrega()
@@ -122,7 +122,7 @@ Public Class ProductosTests
             " Values (1, 1, " & IDUsoUbicacion & ", 1, '" & IDProducto & "', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
     End Function
 
-    ' PRD-02: from the menu, the storage-criteria list searches the products "R1P", sorts by product
+    ' From the menu, the storage-criteria list searches the products "R1P", sorts by product
     ' name both ways and pages by ten; a criterion is added, edited and deleted through its _ABC page.
     <Fact>
     Public Sub CriteriosAlmacenajeListaAltaCambioYBaja()
@@ -142,7 +142,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-02: a criterion already given for the warehouse, use, type and product is refused and shown.
+    ' A criterion already given for the warehouse, use, type and product is refused and shown.
     <Fact>
     Public Sub CriterioAlmacenajeRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -154,7 +154,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-02: reached from the product's set-up chain (not from its list), a criterion added with
+    ' Reached from the product's set-up chain (not from its list), a criterion added with
     ' "Configuración de producto" ticked sends the user on to the product's configuration.
     <Fact>
     Public Sub CriterioAlmacenajeSigueAConfiguracionDelProducto()
@@ -176,7 +176,7 @@ Public Class ProductosTests
         Return " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta, DiasInventarioSeguro, DiasEntregaProveedor) Values (1, 1, '" & IDProducto & "', 1, 5, 3);"
     End Function
 
-    ' PRD-03: from the menu, the product-configuration list searches the products "R1P", sorts by
+    ' From the menu, the product-configuration list searches the products "R1P", sorts by
     ' product name both ways and pages by ten; a configuration is added, edited and deleted through
     ' its _ABC page.
     <Fact>
@@ -197,7 +197,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-03: a product already configured in the warehouse is refused and shown.
+    ' A product already configured in the warehouse is refused and shown.
     <Fact>
     Public Sub ConfiguracionDeProductoRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -217,7 +217,7 @@ Public Class ProductosTests
             " Values (1, '" & IDProducto & "', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 0, 'NO', 'NO', 'NO', 'NO', 0, 0, 'NO', 'NO', 'NO', 'NO', 'NO', 'NO', 'NO');"
     End Function
 
-    ' PRD-04: from the menu, the picking-criteria list searches the products "R1P", sorts by product
+    ' From the menu, the picking-criteria list searches the products "R1P", sorts by product
     ' name both ways and pages by ten; a criterion is added, edited and deleted through its _ABC page.
     <Fact>
     Public Sub CriteriosSurtidoListaAltaCambioYBaja()
@@ -237,7 +237,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-04: a product that already has picking criteria in the company is refused and shown.
+    ' A product that already has picking criteria in the company is refused and shown.
     <Fact>
     Public Sub CriterioSurtidoRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -249,7 +249,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-04: piece movements (GeneraMovPiezas) need a picking-aisle location of the product with
+    ' Piece movements (GeneraMovPiezas) need a picking-aisle location of the product with
     ' piece replenishment: an add without one saves NO, an edit to SI without one is refused with its
     ' message, and once the product has such a location the edit is saved.
     <Fact>
@@ -283,7 +283,7 @@ Public Class ProductosTests
         Return " Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (" & IDArmado & ", 1, '" & IDProducto & "', 40, 6, 5);"
     End Function
 
-    ' PRD-05: from the menu, the pallet-build list searches the products "R1P", sorts by product name
+    ' From the menu, the pallet-build list searches the products "R1P", sorts by product name
     ' both ways and pages by ten; a build is added, edited and deleted through Armado_ABC.
     <Fact>
     Public Sub ArmadosListaAltaCambioYBaja()
@@ -301,7 +301,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-05: a second build of the product with the same boxes, units and layers is refused with its
+    ' A second build of the product with the same boxes, units and layers is refused with its
     ' message and not stored.
     <Fact>
     Public Sub ArmadoRepetidoDelProductoNoSeAgrega()
@@ -319,7 +319,7 @@ Public Class ProductosTests
     ' Origin (supplier) "R1O01".
     Private Const OrigenR1 As String = " Insert Into Origen (IDOrigen, IDCompania, Nombre) Values ('R1O01', 1, 'Origen R1');"
 
-    ' PRD-06: from the menu, the list of pallet builds by origin searches the products "R1P", sorts
+    ' From the menu, the list of pallet builds by origin searches the products "R1P", sorts
     ' by product name both ways and pages by ten; a build is given an origin through its _ABC page,
     ' shown there with Aceptar disabled, and deleted.
     <Fact>
@@ -344,7 +344,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-05, PRD-06: a build added with "Armado por origen" ticked goes on to its origin with the
+    ' A build added with "Armado por origen" ticked goes on to its origin with the
     ' build filled in; the origin added there with "Regresa Armado" ticked goes back to a new build.
     <Fact>
     Public Sub ArmadoSigueASuOrigenYRegresa()
@@ -365,7 +365,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-06: an origin the build already has is refused by the database and shown.
+    ' An origin the build already has is refused by the database and shown.
     <Fact>
     Public Sub ArmadoOrigenRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -376,7 +376,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-07: from the menu, the product-unit list searches the units entered in "R1M", sorts by the
+    ' From the menu, the product-unit list searches the units entered in "R1M", sorts by the
     ' entry factor both ways and pages by ten; a unit is added, edited and deleted through its _ABC
     ' page.
     <Fact>
@@ -397,7 +397,7 @@ Public Class ProductosTests
             End Sub)
     End Sub
 
-    ' PRD-07: a unit number already taken is refused by the database and shown.
+    ' A unit number already taken is refused by the database and shown.
     <Fact>
     Public Sub UnidadDeProductoRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return

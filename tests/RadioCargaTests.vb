@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF truck loading (RF-18 to RF-22): the RF user V4RF signs in at ra_Index2, reaches the job by option
+' RF truck loading: the RF user V4RF signs in at ra_Index2, reaches the job by option
 ' numbers of the Carga/Empaque menu, and loads the master label of a picked shipment (DatosSalida.Embarque
 ' "V4" at dock 3400) form by form.
 Public Class RadioCargaTests
@@ -59,7 +59,7 @@ Public Class RadioCargaTests
         Assert.Equal(Cantidad, DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C1' And IDTipoTransaccion = 6 And IDDocumentoSalida = 'V4DS'"))
     End Sub
 
-    ' RF-18: carga dirigida (ra_Carga): dock, master label and the quantity picked load the label and
+    ' Carga dirigida (ra_Carga): dock, master label and the quantity picked load the label and
     ' leave the shipment detail loaded (state 3); the page then says so and asks for the dock again.
     <Fact>
     Public Sub CargaDirigidaCargaLaEtiquetaMaestra()
@@ -85,7 +85,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-18: segunda versión (ra_Carga2, in no menu: opened by its address): 8 of the 10 picked, typed
+    ' Segunda versión (ra_Carga2, in no menu: opened by its address): 8 of the 10 picked, typed
     ' twice, need the supervisor; the user V4RF is no supervisor, a wrong password is refused, V4SUP
     ' approves, and the 8 typed again load: the pallet gives 8 to the truck (transaction 6) and the 2
     ' missing are adjusted out of it (transaction 13).
@@ -121,7 +121,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-18: a label line already loaded in part (3 of its 10 picked) takes the 7 pending in full:
+    ' A label line already loaded in part (3 of its 10 picked) takes the 7 pending in full:
     ' the line ends loaded with 10 and nothing is adjusted out of its pallet (no transaction 13).
     <Fact>
     Public Sub CargaDelPendienteNoAjustaLoYaCargado()
@@ -143,7 +143,7 @@ Public Class RadioCargaTests
             End Sub, "OPERADOR")
     End Sub
 
-    ' RF-18: ra_Carga with a weighed product (Pesar): the label holds 14 of V4P on two lines of V4DS (10
+    ' ra_Carga with a weighed product (Pesar): the label holds 14 of V4P on two lines of V4DS (10
     ' from V4C1, 4 from V4C2); 6 and 5 weighed and closed short need the supervisor, and the 3 missing
     ' are charged to the line chosen from the list (line 2), so 10 load on line 1 and 1 on line 2.
     <Fact>
@@ -180,7 +180,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-18: ra_Carga refuses a dock whose shipment is not loading by truck, a label of another
+    ' ra_Carga refuses a dock whose shipment is not loading by truck, a label of another
     ' shipment and a label already loaded, each time back at the form that asked for it; a product
     ' checked at loading (VerificaProductoCarga) must be scanned, an unknown code is refused, and
     ' cancelling there releases the label and goes back to the menu.
@@ -221,7 +221,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-19: carga por producto (ra_CargaProducto, menu Carga 2): at the label the product is scanned
+    ' Carga por producto (ra_CargaProducto, menu Carga 2): at the label the product is scanned
     ' (an unknown code is refused); "Cantidad" loads 6, a plain scan loads one unit (the code is no
     ' box's DUN14) and 3 more close the label's row; more than is left is refused.
     <Fact>
@@ -253,7 +253,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-19: carga por etiqueta (ra_CargaProducto, menu Carga 3): the master label alone loads all it
+    ' Carga por etiqueta (ra_CargaProducto, menu Carga 3): the master label alone loads all it
     ' holds, and the page asks for the next label.
     <Fact>
     Public Sub CargaPorEtiquetaCargaLaEtiquetaCompleta()
@@ -291,7 +291,7 @@ Public Class RadioCargaTests
         End Try
     End Sub
 
-    ' RF-20: carga por destino (ra_CargaEmbarque, menu Carga 8): the destination shows its next label by
+    ' Carga por destino (ra_CargaEmbarque, menu Carga 8): the destination shows its next label by
     ' priority; both labels load under one new load number, and with none left the page asks for the
     ' destination again.
     <Fact>
@@ -316,7 +316,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-20: ra_CargaEmbarque refuses an unknown destination, a destination with nothing to load, a
+    ' ra_CargaEmbarque refuses an unknown destination, a destination with nothing to load, a
     ' label already loaded, one of another destination and one that does not exist, each time back
     ' at the form that asked for it.
     <Fact>
@@ -362,7 +362,7 @@ Public Class RadioCargaTests
         " Delete From DocumentoSalida Where DocumentoReferencia = 'V4DS'; Delete From Anden Where IDBodega = 1 And IDAnden = 3402;" &
         " Delete From Contenedor Where IDContenedor = 'V4EM1'; Delete From Destino Where IDDestino = '3403';"
 
-    ' RF-21: carga de camión de remisión (ra_CamionRemision, in no menu: opened by its address): the
+    ' Carga de camión de remisión (ra_CamionRemision, in no menu: opened by its address): the
     ' truck's dock and a master label picked at another dock move the label's pallet to a new exit
     ' document of the truck's dock; back at the dock, Remisionar closes the truck: the document's line
     ' is picked from the pallet and the dock's document is loaded.
@@ -396,7 +396,7 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
-    ' RF-21: ra_CamionRemision refuses a dock a shipment is using, a label not waiting at a dock and
+    ' ra_CamionRemision refuses a dock a shipment is using, a label not waiting at a dock and
     ' closing a truck with nothing loaded, each time back at the form that asked for it.
     <Fact>
     Public Sub CamionRemisionRechazaAndenEnUsoYEtiquetaAjena()
@@ -427,7 +427,7 @@ Public Class RadioCargaTests
         " Values (1, 3410, 3410, 1, 1, 'V4', 1, 1, 1, 1, 7, 1, 1, 2, 5, 10, 'PREEMB-V4'), (1, 3411, 3410, 1, 1, 'V4', 2, 1, 1, 1, 1, 1, 1, 3, 1, 10, 'RACK-V4')"
     Private Const QuitaUbicaciones As String = "; Delete From Ubicacion Where IDBodega = 1 And IDUbicacion In (3410, 3411)"
 
-    ' RF-22: traspaso de etiqueta maestra (ra_UbicaEtiquetaMaestra, menu Carga 7): a label to load shows
+    ' Traspaso de etiqueta maestra (ra_UbicaEtiquetaMaestra, menu Carga 7): a label to load shows
     ' its destination and is staged at a location for master labels; the page asks for the next label,
     ' and the destination's loading (ra_CargaEmbarque) then shows the label's aisle and position.
     <Fact>
@@ -449,7 +449,7 @@ Public Class RadioCargaTests
             End Sub, "OPERADOR")
     End Sub
 
-    ' RF-22: ra_UbicaEtiquetaMaestra refuses a label already loaded, one that does not exist, and a
+    ' ra_UbicaEtiquetaMaestra refuses a label already loaded, one that does not exist, and a
     ' location that is not a number, does not exist or is not for master labels.
     <Fact>
     Public Sub UbicaEtiquetaMaestraRechazaEtiquetaYUbicacion()

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF jobs of packing, replenishment and extraction to production (RF-23 to RF-27): the RF user V5RF
+' RF jobs of packing, replenishment and extraction to production: the RF user V5RF
 ' signs in at ra_Index2, reaches the page by the menus' option numbers and walks its forms on rows of
 ' its own (ids V5..., numbers 3500-3599).
 Public Class RadioEmpaqueTests
@@ -52,7 +52,7 @@ Public Class RadioEmpaqueTests
         " Delete From TipoSalida Where IDTipoSalida = 3501; Delete From ConfiguracionSurtido Where IDTipoSalida = 3501;" &
         " Delete From EtiquetaEmpaque Where EtiquetaEmpaque = 'V5EP3501'; Delete From DetalleTareaSurtido Where IDEmbarque = 'V5EMB3501'; Delete From TransConjunto Where IDConjunto = 'V5C3501'; Delete From CargaEmbarque Where EtiquetaMaestra Like 'V5%'"
 
-    ' RF-23 ra_EmpaqueSurtido: from Carga/Empaque, the master label's document is chosen, the packing
+    ' ra_EmpaqueSurtido: from Carga/Empaque, the master label's document is chosen, the packing
     ' label scanned and one piece of the product packed (a part: the page asks to confirm); closing the
     ' packing label leaves that piece in it, packed (state 7, user freed) and queued for loading, the rest
     ' in the master label, and its packing list in the label spool folder.
@@ -87,7 +87,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido: what the page refuses: a master label with nothing picked to pack, a
+    ' ra_EmpaqueSurtido: what the page refuses: a master label with nothing picked to pack, a
     ' packing label the warehouse lacks, several pieces at once when the company packs one by one, and
     ' closing a packing label with nothing in it.
     <Fact>
@@ -111,7 +111,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido: with the output type set to pack several master labels at once, the
+    ' ra_EmpaqueSurtido: with the output type set to pack several master labels at once, the
     ' master label added (AgregaEtiqMaestra) lists its document to choose.
     <Fact>
     Public Sub EmpaqueSurtidoAgregaEtiquetaMaestraYListaSuDocumento()
@@ -126,7 +126,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido2 (the page's second version, not on the menu): the master label's
+    ' ra_EmpaqueSurtido2 (the page's second version, not on the menu): the master label's
     ' document chosen from its list, the packing label scanned and the master label's one piece packed
     ' without asking (all of it); closing leaves it packed and, the shipment's picking task finished, the
     ' shipment ready to close (state 6); back at the master label the page finds nothing left to pack.
@@ -157,7 +157,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido21 (the hand-held version of the second page): the master label scanned,
+    ' ra_EmpaqueSurtido21 (the hand-held version of the second page): the master label scanned,
     ' Continuar lists its documents, one is selected and the packing label scanned: the data form shows
     ' the master labels chosen and asks for the product, the user's packing label recorded for it.
     <Fact>
@@ -183,7 +183,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido21: on the data form one piece of the master label's product is packed (a
+    ' ra_EmpaqueSurtido21: on the data form one piece of the master label's product is packed (a
     ' part: the page asks to confirm, and packs nothing before); confirmed, that piece goes to the
     ' packing label, in packing, and the rest stays in the master label.
     <Fact>
@@ -215,7 +215,7 @@ Public Class RadioEmpaqueTests
         " Values ('V5DS3502', 1, 0, 1, 'V5P3502', 'V5EMB3502', 1, 6, 6, 'Fragil V5')"
     Private Shared ReadOnly LimpiaEmpacada As String = DatosSalida.BorraCajaEmpacada("V5", 3502) & "; Delete From DetalleSalida Where IDDocumentoSalida = 'V5DS3502'"
 
-    ' RF-24 ra_ReimpresionEtiquetaEmpaque: from Carga/Empaque, the closed packing label, weighed on
+    ' ra_ReimpresionEtiquetaEmpaque: from Carga/Empaque, the closed packing label, weighed on
     ' scale 3502, is reprinted: its label, from the warehouse's reprint template (3502 for the test),
     ' with its document, destination and weight, goes to the label spool folder.
     <Fact>
@@ -245,7 +245,7 @@ Public Class RadioEmpaqueTests
         End Try
     End Sub
 
-    ' RF-24 ra_ReimpresionEtiquetaEmpaque: a label with no packed goods is not reprinted.
+    ' ra_ReimpresionEtiquetaEmpaque: a label with no packed goods is not reprinted.
     <Fact>
     Public Sub ReimpresionEtiquetaEmpaqueSinEmpaqueNoSeReimprime()
         If EnOtroDominio() Then Return
@@ -257,7 +257,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-24 ra_ConsultaEtiquetaEmpaque: from Movimientos Internos, Consultas: a shipment without
+    ' ra_ConsultaEtiquetaEmpaque: from Movimientos Internos, Consultas: a shipment without
     ' packing labels is not found; of a shipment's labels, one of another shipment is refused and one
     ' scanned twice is refused the second time; after Cancelar, a shipment not found asks for a
     ' shipment again.
@@ -364,7 +364,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-25 ra_ResurtidoManual: from Resurtido, the picking-aisle location is given: its product needs
+    ' ra_ResurtidoManual: from Resurtido, the picking-aisle location is given: its product needs
     ' refilling, so a replenishment task takes a box of the storage pallet; the user confirms the origin
     ' location, takes the box from the pallet, confirms the destination and the replenishment: a new
     ' pallet with the box stands in the picking aisle, the storage pallet keeps the rest, the task is
@@ -384,7 +384,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-25 ra_ResurtidoManual: the location is asked again when none is given, when it is not a number
+    ' ra_ResurtidoManual: the location is asked again when none is given, when it is not a number
     ' and when the picking aisle holds more than its minimum (a pallet of 2 boxes).
     <Fact>
     Public Sub ResurtidoManualRechazaUbicacionesSinResurtido()
@@ -404,7 +404,7 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaResurtido Where IDBodega = 3510"))
             End Sub, Modelo)
     End Sub
-    ' RF-25 ra_ResurtidoAutomatico (Resurtido automático): the picking aisle's replenishment task, queued by
+    ' ra_ResurtidoAutomatico (Resurtido automático): the picking aisle's replenishment task, queued by
     ' the program, is handed to the user, who takes the box from the storage pallet; no other task being
     ' queued, the page has the user place what was taken in the aisle, and has nothing left to place.
     <Fact>
@@ -422,7 +422,7 @@ Public Class RadioEmpaqueTests
                 Muestra(N, "Ya no hay producto por distribuir")
             End Sub, Modelo)
     End Sub
-    ' RF-25 ra_ResurtidoAutomatico (Resurtido automático simple): the queued task's box, once taken, is
+    ' ra_ResurtidoAutomatico (Resurtido automático simple): the queued task's box, once taken, is
     ' placed in the picking aisle at once, and the page looks for the next task (there is none).
     <Fact>
     Public Sub ResurtidoAutomaticoSimpleUbicaLaCajaAlTomarla()
@@ -436,7 +436,7 @@ Public Class RadioEmpaqueTests
                 Muestra(N, "No existen tareas de resurtido por el momento")
             End Sub, Modelo)
     End Sub
-    ' RF-25 ra_ResurtidoAutomatico (Ubicar resurtido): placing asks for the container the replenished
+    ' ra_ResurtidoAutomatico (Ubicar resurtido): placing asks for the container the replenished
     ' goods travel in; a container that does not exist, and one with no pallets in it, are refused.
     <Fact>
     Public Sub UbicarResurtidoRechazaContenedoresSinReabasto()
@@ -468,7 +468,7 @@ Public Class RadioEmpaqueTests
     Private Shared ReadOnly LimpiaSustituto As String = LimpiaResurtido & "; Delete From Producto Where IDCompania = 1 And IDProducto = 'V5P2'; Delete From ProductoConversion Where IDBodega = 3510; Delete From Armado Where IDArmado = 3510;" &
         " Delete From Estacion Where IDBodega = 3510; Delete From EstacionUbicacion Where IDBodega = 3510"
 
-    ' RF-26 ra_ResurtidoSustituto: from Resurtido, the station and its picking-aisle location are given:
+    ' ra_ResurtidoSustituto: from Resurtido, the station and its picking-aisle location are given:
     ' V5P2 needs refilling and is listed; Siguiente leads to the substitute's pallet V5T1 at its storage
     ' location, and taking all of it puts the pallet on the user's way to the aisle, whose confirmation
     ' the page asks for (the rest of the process: RadioMovimientosExternosTests).
@@ -486,7 +486,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-26 ra_ResurtidoSustituto: a station that does not exist, a location outside the station, a pallet
+    ' ra_ResurtidoSustituto: a station that does not exist, a location outside the station, a pallet
     ' other than the one shown and more pieces than it holds are refused.
     <Fact>
     Public Sub ResurtidoSustitutoRechazaEstacionUbicacionYPalletAjenos()
@@ -509,7 +509,7 @@ Public Class RadioEmpaqueTests
             End Sub, Modelo)
     End Sub
 
-    ' RF-26 ra_ResurtidoSustituto: taking 0 pieces of the substitute's pallet splits no empty pallet
+    ' ra_ResurtidoSustituto: taking 0 pieces of the substitute's pallet splits no empty pallet
     ' from it.
     <Fact>
     Public Sub ResurtidoSustitutoSinPiezasNoDivideElPallet()
@@ -574,7 +574,7 @@ Public Class RadioEmpaqueTests
         N.Llena(N.Nombre("txtLote"), Lote).Llena(N.Nombre("txtCajasXModelo"), "1").Llena(N.Nombre("txtEstadoCalidad"), "A").Clic(N.Nombre("cmdAceptarLote"))
     End Sub
 
-    ' RF-27 ra_ExtraccionProduccion: from Resurtido, the supplier lot, boxes and quality are given: its
+    ' ra_ExtraccionProduccion: from Resurtido, the supplier lot, boxes and quality are given: its
     ' pallet is shown at its location; the user confirms the location and the pallet, which goes to the
     ' production location, then distributes: the pallet is adjusted to zero and its pieces received
     ' there as a pallet of the production container type, and the page asks for the next lot.
@@ -602,7 +602,7 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("3512|5|3527|V5LP|A", DB.ObtienePrimerDato("Select Concat(IDUbicacion, '|', Cantidad, '|', IDTipoContenedor, '|', LoteProveedor, '|', IDEstadoCalidad) From Conjunto Where IDBodega = 3510 And IDProducto = 'V5P1'"))
             End Sub, Modelo)
     End Sub
-    ' RF-27 ra_ExtraccionProduccion: a pallet of the lot already at the production location (first in the
+    ' ra_ExtraccionProduccion: a pallet of the lot already at the production location (first in the
     ' lot's list) is passed over: the user is sent to the location of the lot's next pallet, and that
     ' pallet is the one asked for.
     <Fact>
@@ -618,7 +618,7 @@ Public Class RadioEmpaqueTests
                 Muestra(N, "V5T1")
             End Sub, Modelo)
     End Sub
-    ' RF-27 ra_ExtraccionProduccion: a supplier lot without pallets, a location other than the pallet's and
+    ' ra_ExtraccionProduccion: a supplier lot without pallets, a location other than the pallet's and
     ' a pallet other than the one shown are refused.
     <Fact>
     Public Sub ExtraccionProduccionRechazaLoteUbicacionYPalletAjenos()

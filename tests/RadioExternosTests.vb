@@ -72,7 +72,7 @@ Public Class RadioExternosTests
             " Values ('G7C1', 1, 'G7P', 1, 9701, 'A', 10, 1, 1, 10, 'PZA', 'G7L1', 'G7DI1', 1)")
     End Sub
 
-    ' RF-24 ra_ConsultaEtiquetaEmpaque: the packing labels scanned for a shipment, on closing, go to the
+    ' ra_ConsultaEtiquetaEmpaque: the packing labels scanned for a shipment, on closing, go to the
     ' label spool folder as the shipment's packing list.
     <Fact>
     Public Sub ConsultaEtiquetaEmpaqueDejaLaListaDeEmpaqueEnLaCola()
@@ -103,7 +103,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-20 ra_CargaEmbarque: a master label of the destination, loaded, is sent to the interface DB (H2)
+    ' ra_CargaEmbarque: a master label of the destination, loaded, is sent to the interface DB (H2)
     ' as a DetalleCargaExportacion row of the destination's load, pending export.
     <Fact>
     Public Sub CargaEmbarqueExportaLaEtiquetaCargada()
@@ -133,7 +133,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-16 ra_SurtidoAjuste: a pick of 4 from a pallet at a location adjusts the pallet down and sends
+    ' ra_SurtidoAjuste: a pick of 4 from a pallet at a location adjusts the pallet down and sends
     ' the internal-movement document to the interface DB (H2) as a MovimientoInternoExportacion row.
     <Fact>
     Public Sub SurtidoAjusteExportaElMovimientoInterno()
@@ -164,7 +164,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido: printing a packing label takes a new packing number, records it and leaves
+    ' ra_EmpaqueSurtido: printing a packing label takes a new packing number, records it and leaves
     ' the label, from the company's packing template, in the label spool folder.
     <Fact>
     Public Sub EmpaqueSurtidoImprimeLaEtiquetaDeEmpaque()
@@ -196,7 +196,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-23 ra_EmpaqueSurtido2 (H12): with the packing-list module on (ModuloPackingList), closing the
+    ' ra_EmpaqueSurtido2 (H12): with the packing-list module on (ModuloPackingList), closing the
     ' user's pending packing label sends its packing list to the packing-list printer's folder.
     <Fact>
     Public Sub EmpaqueSurtidoCierraLaEtiquetaEnLaListaDeEmpaque()
@@ -236,7 +236,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-13 ra_Surtido: a picker who left the picking task at the dock confirmation (the page resumes the
+    ' ra_Surtido: a picker who left the picking task at the dock confirmation (the page resumes the
     ' user's form) confirms the dock; the picked goods are placed there and the master label's picking
     ' list goes to the label spool folder.
     <Fact>
@@ -295,7 +295,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-13 ra_Surtido (H14): for a GALVAREL company the dock form offers the sorter's view; it lists
+    ' ra_Surtido (H14): for a GALVAREL company the dock form offers the sorter's view; it lists
     ' the sorter's rows of the dock's latest shipment, from the interface database's own Embarque,
     ' by product (its DUN14 is the sorter's barcode).
     <Fact>
@@ -336,7 +336,7 @@ Public Class RadioExternosTests
         End Try
     End Sub
 
-    ' RF-06 ra_IngresoDoctoIngreso: receiving a document's line at the dock (dock, document, line, data)
+    ' ra_IngresoDoctoIngreso: receiving a document's line at the dock (dock, document, line, data)
     ' creates the pallet and, with the receipt type's print level, queues its label for the automatic
     ' label printing (ImpresionEtiquetas, read by no code of the program).
     <Fact>

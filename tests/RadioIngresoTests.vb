@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' RF receiving jobs on the hand-held (RF-05 to RF-09): the RF user V1RF signs in at ra_Index2 and reaches
+' RF receiving jobs on the hand-held: the RF user V1RF signs in at ra_Index2 and reaches
 ' each job by option numbers from ra_Index, on a reception at a dock of its own (DatosPrueba.RecepcionEnAnden,
 ' tag V1, numbers from 3100).
 Public Class RadioIngresoTests
@@ -73,7 +73,7 @@ Public Class RadioIngresoTests
         " Update RecepcionTransporte Set PlacaTractor = 'V1PL1', IDTipoTransporte = 3100 Where IDRecepcionTransporte = 'V1RT1';"
     Private Const QuitaCamion As String = " Delete From TipoTransporte Where IDTipoTransporte = 3100; Delete From Anden Where IDBodega = 1 And IDAnden = 3101;"
 
-    ' RF-08 ra_AndenPatio: the truck assigned to the dock is confirmed there by its plates (Anden y
+    ' ra_AndenPatio: the truck assigned to the dock is confirmed there by its plates (Anden y
     ' patio, 1), and once unloaded the dock is released (Anden y patio, 2): the dock is free again and
     ' the truck waits in the yard.
     <Fact>
@@ -109,7 +109,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-08: the dock must be a number, the plates must be of a truck in the yard and assigned to that
+    ' The dock must be a number, the plates must be of a truck in the yard and assigned to that
     ' dock, and a dock is released only when its truck has finished (pending release); each error
     ' shows its message and Aceptar goes back to the dock form.
     <Fact>
@@ -151,7 +151,7 @@ Public Class RadioIngresoTests
     Private Const QuitaContenedor As String = " Delete From Contenedor Where IDContenedor Like 'V1%'; Delete From ConfiguracionContenedor Where IDTipoContenedor = 3100;" &
         " Delete From TipoContenedor Where IDTipoContenedor = 3100;"
 
-    ' RF-09 ra_AsociaContenedor, ra_DesAsociaContenedor (Recibo, 4 and 5): the pallet is put in the
+    ' ra_AsociaContenedor, ra_DesAsociaContenedor (Recibo, 4 and 5): the pallet is put in the
     ' container, the container's detail lists it, and back at the menu it is taken out again (a pallet
     ' on its own is its own container).
     <Fact>
@@ -186,7 +186,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-09 ra_CambiaTipoContenedor, ra_AsociaContenedorUbicacion (Recibo, 6 and 7): the pallet's
+    ' ra_CambiaTipoContenedor, ra_AsociaContenedorUbicacion (Recibo, 6 and 7): the pallet's
     ' container type is changed, then the pallets at the dock's location go into the container.
     <Fact>
     Public Sub ContenedorCambiaTipoYAsociaLaUbicacion()
@@ -215,7 +215,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-09 ra_AsociaContenedorUbicacion (Recibo, 7): at the dock's location a pallet of another quality
+    ' ra_AsociaContenedorUbicacion (Recibo, 7): at the dock's location a pallet of another quality
     ' (V1CJ2) does not go into the container with V1CJ1 (the type does not mix them), so the page does
     ' not say the container was associated.
     <Fact>
@@ -233,7 +233,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-09: a container that does not exist is refused; into the container goes neither the pallet it
+    ' A container that does not exist is refused; into the container goes neither the pallet it
     ' already holds nor a pallet of another quality (the type's configuration does not mix them); each
     ' error shows its message and Aceptar goes back to the form it came from.
     <Fact>
@@ -252,7 +252,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-09: the container type of a pallet whose picking criteria apply container types is not
+    ' The container type of a pallet whose picking criteria apply container types is not
     ' changed, and a location with no pallets has nothing to put in a container.
     <Fact>
     Public Sub ContenedorNoCambiaTipoConCriterioNiAsociaUbicacionVacia()
@@ -280,7 +280,7 @@ Public Class RadioIngresoTests
         " Values (Now(), 'V1RF', 5, 'V1CJ9', 'V1DS5', 1, 'V1P1', 1, 8, 'LP9', 'LF9');"
     Private Const QuitaDevolucion As String = " Delete From DocumentoSalida Where IDDocumentoSalida = 'V1DS5';"
 
-    ' RF-05 ra_DocumentoIngreso (Recibo, 1): an inbound document of the reception's type is captured on
+    ' ra_DocumentoIngreso (Recibo, 1): an inbound document of the reception's type is captured on
     ' the hand-held: its reference (no number typed: the warehouse's document sequence gives it), its
     ' origin, then a pallet the origin got back, with the quantity; accepting the line writes the
     ' document and its line, and closing goes back to the menu.
@@ -316,7 +316,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-05: the document's number must be new and its origin known; the pallet must be one the origin
+    ' The document's number must be new and its origin known; the pallet must be one the origin
     ' got back and not already in stock, and its quantity a number no more than was shipped; each
     ' error shows its message and Aceptar goes back to the form that asked for it.
     <Fact>
@@ -353,7 +353,7 @@ Public Class RadioIngresoTests
         " Select 1, 'V1P2', 'Otra V1', IDTipoProducto, IDLineaVenta, IDUnidadProducto, IDDefinicionAlmacenaje, IDCaducidad, IDUnidadCubicacion, SeEmpaca, Etiqueta From Producto Where IDCompania = 1 And IDProducto = 'V1P1';"
     Private Const QuitaPorRecibir As String = QuitaCamion & " Delete From Armado Where IDArmado = 3100; Delete From ArmadoOrigen Where IDArmado = 3100;"
 
-    ' RF-06 ra_IngresoDoctoIngreso (Anden y patio, 3): at the dock, the document's line is received in
+    ' ra_IngresoDoctoIngreso (Anden y patio, 3): at the dock, the document's line is received in
     ' two pallets, the first by choosing the line, the second by the product's code; with the line
     ' complete the page lists the dock's documents still pending (none), and Cancelar twice goes back
     ' to the menu.
@@ -389,7 +389,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-06 ra_IngresoXProducto (Anden y patio, 4): at the dock the product is scanned and its pending
+    ' ra_IngresoXProducto (Anden y patio, 4): at the dock the product is scanned and its pending
     ' line received as one pallet; the page asks for the next product, and Cancelar twice goes back to
     ' the menu.
     <Fact>
@@ -416,7 +416,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-06 ra_IngresoXCodigo (Anden y patio, 6): at the dock each scan of the product's code counts one
+    ' ra_IngresoXCodigo (Anden y patio, 6): at the dock each scan of the product's code counts one
     ' piece; Recibir receives the pieces counted against the document's pending line and starts over at
     ' the dock, whose Cancelar goes back to the menu (receipt type
     ' printing no labels: this page prints them within its open transaction, where the label's own
@@ -445,7 +445,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-06: a dock with no documents has nothing to receive; a line takes no more than was ordered,
+    ' A dock with no documents has nothing to receive; a line takes no more than was ordered,
     ' and receiving by code takes only a product of the document; each error shows its message and
     ' nothing is received.
     <Fact>
@@ -482,7 +482,7 @@ Public Class RadioIngresoTests
         Return DB.ObtienePrimerDato("Select IDConjunto From Conjunto Where IDDocumentoIngreso = 'V1DI6'")
     End Function
 
-    ' RF-07 ra_ChkAduanaB (Recibo, 3): the received pallet is verified with its quantity; it leaves the
+    ' ra_ChkAduanaB (Recibo, 3): the received pallet is verified with its quantity; it leaves the
     ' verification for its put-away and the page asks for the next pallet.
     <Fact>
     Public Sub VerificacionVerificaElPalletRecibido()
@@ -506,7 +506,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-07 ra_ChkAduanaB (Recibo, 2 and 3), with pre-verification: the pallet's quantity is
+    ' ra_ChkAduanaB (Recibo, 2 and 3), with pre-verification: the pallet's quantity is
     ' pre-verified, then its verification shows the pre-verified data and takes the security key the
     ' form shows; the pallet leaves the verification.
     <Fact>
@@ -537,7 +537,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-07: only a pallet waiting for verification is verified, with no more than its quantity; with
+    ' Only a pallet waiting for verification is verified, with no more than its quantity; with
     ' pre-verification, a pallet must be pre-verified first and its key typed as shown.
     <Fact>
     Public Sub VerificacionRechazaPalletCantidadYClave()
@@ -564,7 +564,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-07 ra_ChkAduanaBConContenedor (Recibo, 8): the container is given first, then the received
+    ' ra_ChkAduanaBConContenedor (Recibo, 8): the container is given first, then the received
     ' pallet is verified into it (the receipt type verifies the quantity); the container's detail lists
     ' the pallet.
     <Fact>
@@ -593,7 +593,7 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
-    ' RF-07 ra_ChkAduana (the older receiving-and-verification page, linked from no menu): at the dock
+    ' ra_ChkAduana (the older receiving-and-verification page, linked from no menu): at the dock
     ' the document is received whole, then its pallet is verified with its quantity; the page asks for
     ' the next pallet, and its Menú goes back to the receiving menu.
     <Fact>
@@ -622,7 +622,7 @@ Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
             End Sub)
     End Sub
 
-    ' RF-06 ra_ingreso (the older receiving page, linked from no menu): the document's line is received
+    ' ra_ingreso (the older receiving page, linked from no menu): the document's line is received
     ' straight into a yard storage location, as a new container; with nothing left to receive the page
     ' asks for a document again, and Cancelar goes back to the menu.
     <Fact>
@@ -652,7 +652,7 @@ Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
             End Sub)
     End Sub
 
-    ' RF-06: receiving by scanned code takes only a known product, and no more pieces than the line
+    ' Receiving by scanned code takes only a known product, and no more pieces than the line
     ' still lacks.
     <Fact>
     Public Sub IngresoXCodigoRechazaProductoAjenoYPiezasDeMas()
@@ -670,7 +670,7 @@ Elige(N, "olDoctosIngreso", "V1DI6", "Recibir")
             End Sub)
     End Sub
 
-    ' RF-09 ra_AsociaContenedor, Agrupar: the container's pallets of the same product, lot, expiry,
+    ' ra_AsociaContenedor, Agrupar: the container's pallets of the same product, lot, expiry,
     ' location and quality become one pallet, the largest, holding their pieces.
     <Fact>
     Public Sub ContenedorAgrupaSusPalletsIguales()

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF quality, pallet and inventory jobs (RF-32 to RF-37), reached as the hand-held reaches them: the RF
+' RF quality, pallet and inventory jobs, reached as the hand-held reaches them: the RF
 ' user V7RF (a copy of OPERADOR) signs in at ra_Index2 and picks the job by option numbers from
 ' ra_Index's menus. The pallet is the fixture's (DatosMovimiento: warehouse 3700, pallet V7T1 of 6
 ' pieces of product V7P1 at location 3700).
@@ -59,7 +59,7 @@ Public Class RadioInventarioTests
         Return New VariablesRF_Class().ObtieneValor(Usuario, Nombre)
     End Function
 
-    ' RF-33: pallet control (movements menu 2, option 4): pallet V7T1 takes a new expiry date, and
+    ' Pallet control (movements menu 2, option 4): pallet V7T1 takes a new expiry date, and
     ' accepting the message asks for the next pallet.
     <Fact>
     Public Sub ControlPalletCambiaLaFechaDeCaducidad()
@@ -76,7 +76,7 @@ Public Class RadioInventarioTests
                       End Sub)
     End Sub
 
-    ' RF-33: an unknown pallet and a date that is no date are shown as errors, and accepting them goes
+    ' An unknown pallet and a date that is no date are shown as errors, and accepting them goes
     ' back to the form that asked; the pallet keeps its date; Cancelar leaves for the RF menu.
     <Fact>
     Public Sub ControlPalletRechazaPalletDesconocidoYFechaInvalida()
@@ -100,7 +100,7 @@ Public Class RadioInventarioTests
                       End Sub)
     End Sub
 
-    ' RF-37: pallet check (inventory menu 8, option 7): product V7P1, then pallet V7T1 is recorded as
+    ' Pallet check (inventory menu 8, option 7): product V7P1, then pallet V7T1 is recorded as
     ' read for it, and the page asks for the next product.
     <Fact>
     Public Sub InventarioConjuntoRegistraElPalletLeido()
@@ -121,7 +121,7 @@ Public Class RadioInventarioTests
 
     Private Const LimpiaLeidos As String = "Delete From UbicacionConjuntoInventario Where IDConjunto Like 'V7%';"
 
-    ' RF-37: a product not given or unknown, a pallet not given, and a pallet read before are shown as
+    ' A product not given or unknown, a pallet not given, and a pallet read before are shown as
     ' messages, and the pallet is recorded once; Cancelar goes back to the RF menu.
     <Fact>
     Public Sub InventarioConjuntoRechazaProductoDesconocidoYPalletRepetido()
@@ -147,7 +147,7 @@ Public Class RadioInventarioTests
               End Sub)
     End Sub
 
-    ' RF-32: quality control (transfers menu 6, option 7): 2 of pallet V7T1's 6 pieces go to quarantine
+    ' Quality control (transfers menu 6, option 7): 2 of pallet V7T1's 6 pieces go to quarantine
     ' with reason 3732 on a pallet of their own (V7C1); the message names the internal movement
     ' document, and accepting it asks for the next pallet.
     <Fact>
@@ -171,7 +171,7 @@ Public Class RadioInventarioTests
                                            End Sub)
     End Sub
 
-    ' RF-32: an unknown pallet, and a quantity above the pallet's, of 0 or no number, are shown as errors;
+    ' An unknown pallet, and a quantity above the pallet's, of 0 or no number, are shown as errors;
     ' accepting one goes back to the form that asked. Cancelar on the quality states goes back to the
     ' quantity, and on the pallet form to the RF menu. The pallet is left as it was.
     <Fact>
@@ -218,7 +218,7 @@ Public Class RadioInventarioTests
     Private Const Conversion As String = "Insert Into ProductoConversion (IDCompania, IDBodega, IDProductoOrigen, IDProductoDestino, FactorConversion, Cantidad, Prioridad) Values (1, 3700, 'V7P1', 'V7P2', '*', 2, 1);"
     Private Const LimpiaConversion As String = "Delete From ProductoConversion Where IDProductoOrigen Like 'V7%';"
 
-    ' RF-34: product conversion (movements menu 2, option 5): a supervisor of role 1 gives the go-ahead,
+    ' Product conversion (movements menu 2, option 5): a supervisor of role 1 gives the go-ahead,
     ' product V7P1 lists its conversion into V7P2, and choosing it keeps the destination product for
     ' the conversion.
     <Fact>
@@ -243,7 +243,7 @@ Public Class RadioInventarioTests
                                             End Sub)
     End Sub
 
-    ' RF-34: the go-ahead is refused for a wrong password and for a supervisor of another role (V7SUP,
+    ' The go-ahead is refused for a wrong password and for a supervisor of another role (V7SUP,
     ' role 3799); an unknown product and a product with no conversion are refused; each error,
     ' accepted, goes back to the form that asked. Cancelar on the product goes back to the go-ahead,
     ' and there to the movements menu, with the user's RF variables cleared.
@@ -282,7 +282,7 @@ Public Class RadioInventarioTests
         End Try
     End Sub
 
-    ' RF-34: a user whose role may not run the conversion (role 3799) is stopped on entering it, and
+    ' A user whose role may not run the conversion (role 3799) is stopped on entering it, and
     ' Aceptar goes back to the movements menu.
     <Fact>
     Public Sub ConversionProductoSinPermisoNoEntra()
@@ -308,7 +308,7 @@ Public Class RadioInventarioTests
         Assert.False(Inventario.Err, Inventario.ErrorStr)
     End Sub
 
-    ' RF-35: initial count (inventory menu 8, option 1): first count (the only one the warehouse
+    ' Initial count (inventory menu 8, option 1): first count (the only one the warehouse
     ' counts), location 3700 holds product, a new label from the pallet sequence, 6 pieces of V7P1 (the
     ' rest from its initial-count set-up): the pallet is counted and the location, one pallet a place,
     ' ends inventoried; the page asks for the next location.
@@ -348,7 +348,7 @@ Public Class RadioInventarioTests
         Assert.Contains(N.Nombre(Campo), N.Html)
     End Sub
 
-    ' RF-35: a location not given, not a number or unknown, a label that is not 15
+    ' A location not given, not a number or unknown, a label that is not 15
     ' characters, an unknown product and a quantity of 0 or no number are each refused with their
     ' message, and accepting it goes back to the form that asked; Cancelar on the product gives the
     ' label back, and on the label frees the location: nothing is counted.
@@ -383,7 +383,7 @@ Public Class RadioInventarioTests
               End Sub, 3700)
     End Sub
 
-    ' RF-35: a label of 15 characters with the pallet prefix and a date but letters where the number
+    ' A label of 15 characters with the pallet prefix and a date but letters where the number
     ' goes (a misread scan) is refused as not a pallet label, instead of breaking the count.
     <Fact>
     Public Sub InventarioRechazaEtiquetaConConsecutivoNoNumerico()
@@ -401,7 +401,7 @@ Public Class RadioInventarioTests
         End Try
     End Sub
 
-    ' RF-35: with the warehouse counting more than once, all four counts are offered; a location ready
+    ' With the warehouse counting more than once, all four counts are offered; a location ready
     ' for its first count is refused to the second (accepted: back to the location; Cancelar: back to
     ' the counts). Closing the location (Cerrar Ubicación, confirmed
     ' after a first Cancelar) with no pallet counted closes it empty (inventoried, no pallet); Cancelar then goes back to the
@@ -443,7 +443,7 @@ Public Class RadioInventarioTests
     Private Const CompaniaDelUsuario As String = "Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('V7RF', 3700, 3799, 'NO')"
     Private Const QuitaSegundaCompania As String = "Delete From Compania Where IDCompania = 3799;"
 
-    ' RF-35: a user who counts for two companies in the warehouse is asked for the company: Cancelar
+    ' A user who counts for two companies in the warehouse is asked for the company: Cancelar
     ' leaves for the inventory menu; taken again, the company chosen (the list's Seleccionar) leads to
     ' the counts.
     <Fact>
@@ -487,7 +487,7 @@ Public Class RadioInventarioTests
               End Sub, 3700, Cambio)
     End Sub
 
-    ' RF-36: cyclic count (inventory menu 8, option 2) of location 3700, started from the office: the
+    ' Cyclic count (inventory menu 8, option 2) of location 3700, started from the office: the
     ' location holds product, 4 pieces of V7P1 are counted, and the location is closed (Cuenta).
     <Fact>
     Public Sub InventarioCiclicoCuentaYCierraLaUbicacion()
@@ -499,7 +499,7 @@ Public Class RadioInventarioTests
               End Sub)
     End Sub
 
-    ' RF-36: the original version of the cyclic count page (opened by its address: nothing links it)
+    ' The original version of the cyclic count page (opened by its address: nothing links it)
     ' counts and closes the location the same way.
     <Fact>
     Public Sub InventarioCiclicoOriginalCuentaYCierraLaUbicacion()
@@ -530,7 +530,7 @@ Public Class RadioInventarioTests
         Assert.Equal("10", DB.ObtienePrimerDato("Select IDEstadoInventario From UbicacionInventario Where IDBodega = 3700 And IDUbicacion = 3700"))
     End Sub
 
-    ' RF-36: a location not given, not a number or not started for a count (adjusted before), and a
+    ' A location not given, not a number or not started for a count (adjusted before), and a
     ' location holding a product with no cyclic-count set-up are refused; on a started location, an unknown product and a
     ' quantity of 0, with a comma or no number are refused; each error, accepted, goes back to the form
     ' that asked, and nothing is counted.
@@ -563,7 +563,7 @@ Public Class RadioInventarioTests
               End Sub, 3700)
     End Sub
 
-    ' RF-36: a location said to hold no product asks to confirm (Sí hay producto goes back); a counted
+    ' A location said to hold no product asks to confirm (Sí hay producto goes back); a counted
     ' product listed under Productos Contados and deleted there is no longer counted; Cancelar on the
     ' product leaves the count (the location waits for a counter) for the inventory menu; taken again
     ' and confirmed empty (No hay producto), the location is closed with nothing counted.
@@ -601,7 +601,7 @@ Public Class RadioInventarioTests
               End Sub)
     End Sub
 
-    ' RF-36: with the product's count asking for its build, boxes that match no build of the product are
+    ' With the product's count asking for its build, boxes that match no build of the product are
     ' refused; Buscar Armado lists its builds, and the one chosen (2 boxes of 5) fills the boxes: the
     ' count is registered with that build.
     <Fact>
@@ -625,7 +625,7 @@ Public Class RadioInventarioTests
               End Sub)
     End Sub
 
-    ' RF-36: Buscar Producto by a name no product has is refused and asks again; by the product's name
+    ' Buscar Producto by a name no product has is refused and asks again; by the product's name
     ' it lists it, and the one chosen is counted; Cancelar on the close confirmation goes back to the
     ' product.
     <Fact>
@@ -651,7 +651,7 @@ Public Class RadioInventarioTests
               End Sub)
     End Sub
 
-    ' RF-36: a user who counts for two companies in the warehouse chooses the company first (the
+    ' A user who counts for two companies in the warehouse chooses the company first (the
     ' list's Seleccionar), on the original version of the page (its choice undone to try it) as on
     ' the current one, then counts the location.
     <Fact>

@@ -78,7 +78,7 @@ Public Class RadioMovimientosExternosTests
         Return ConfigurationSettings.AppSettings("strRutaEtiqueta") & Archivo
     End Function
 
-    ' RF-41 ra_EtiquetaProducto (H12): the product's label, from its product configuration's template,
+    ' ra_EtiquetaProducto (H12): the product's label, from its product configuration's template,
     ' goes to the spool folder with as many copies as the user asked for.
     <Fact>
     Public Sub EtiquetaProductoDejaLasCopiasEnLaCola()
@@ -108,7 +108,7 @@ Public Class RadioMovimientosExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
-    ' RF-32 ra_ControlCalidad (H2): moving 4 of the pallet's 10 pieces to quarantine writes the internal
+    ' ra_ControlCalidad (H2): moving 4 of the pallet's 10 pieces to quarantine writes the internal
     ' movement document, and the interface exports it to MovimientoInternoExportacion with a log entry.
     <Fact>
     Public Sub ControlCalidadExportaElMovimientoALaInterfaz()
@@ -139,7 +139,7 @@ Public Class RadioMovimientosExternosTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
-    ' RF-31 ra_AjusteDePallet (H2): taking 3 pieces off the pallet with a reason writes the internal
+    ' ra_AjusteDePallet (H2): taking 3 pieces off the pallet with a reason writes the internal
     ' movement document, and the interface exports it to the host's tables with the reason and quantity.
     <Fact>
     Public Sub AjusteDePalletExportaElMovimientoALaInterfaz()
@@ -170,7 +170,7 @@ Public Class RadioMovimientosExternosTests
             DB.EjecutaQuery(Limpia)
         End Try
     End Sub
-    ' RF-29 ra_TraspasosPiezaCalidad (H2): moving the location's 10 pieces to another location in
+    ' ra_TraspasosPiezaCalidad (H2): moving the location's 10 pieces to another location in
     ' quarantine moves the pallet and runs the interface for its quality movement document, which logs
     ' it in BitacoraInterfaz. (The page runs the interface before it commits the movement, so the export
     ' finds no rows yet.)
@@ -197,7 +197,7 @@ Public Class RadioMovimientosExternosTests
             DB.EjecutaQuery(LimpiaTarima)
         End Try
     End Sub
-    ' RF-27 ra_ExtraccionProduccionAMP (H12): the pallet collected for production goes to the container
+    ' ra_ExtraccionProduccionAMP (H12): the pallet collected for production goes to the container
     ' type's start location; distributing it creates a container whose label, from the container type's
     ' template, goes to the spool folder.
     <Fact>
@@ -238,7 +238,7 @@ Public Class RadioMovimientosExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
-    ' RF-26 ra_ResurtidoSustituto (H2): the user, resumed at the destination of the replenishment of
+    ' ra_ResurtidoSustituto (H2): the user, resumed at the destination of the replenishment of
     ' product H8P1, confirms pallet H7C1 of its substitute H7P1; the page receives the converted quantity
     ' of H8P1 there and exports the receipt document, then the adjustment of H7C1 to zero.
     <Fact>

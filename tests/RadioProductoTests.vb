@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF product utilities and inquiries (RF-38 to RF-42): the RF user V8RF signs in at ra_Index2, reaches the
+' RF product utilities and inquiries: the RF user V8RF signs in at ra_Index2, reaches the
 ' job by option numbers of its submenu and runs it form by form on the pallet fixture of warehouse 3800
 ' (DatosMovimiento.Tarima, prefix V8: pallet V8T1 of 6 of V8P1 at location 3800).
 Public Class RadioProductoTests
@@ -39,7 +39,7 @@ Public Class RadioProductoTests
         Assert.True(N.Texto.Contains(Texto), N.Pagina & ": " & N.Texto & N.ErrorServidor)
     End Sub
 
-    ' RF-42: consulta de existencias (Consultas 1, ra_ConsultaProducto): the product's stock in the
+    ' Consulta de existencias (Consultas 1, ra_ConsultaProducto): the product's stock in the
     ' warehouse; Aceptar asks for another product.
     <Fact>
     Public Sub ConsultaProductoMuestraSuInventario()
@@ -54,7 +54,7 @@ Public Class RadioProductoTests
                               Sale(N, "cmdCancelaProducto")
                           End Sub)
     End Sub
-    ' RF-42: pallets de una ubicación (Consultas 3, ra_ConsultaUbicacionPallet): the location's pallets
+    ' Pallets de una ubicación (Consultas 3, ra_ConsultaUbicacionPallet): the location's pallets
     ' with their count and pieces; Aceptar asks for another location.
     <Fact>
     Public Sub ConsultaUbicacionPalletMuestraSusPallets()
@@ -71,7 +71,7 @@ Public Class RadioProductoTests
                           End Sub)
     End Sub
 
-    ' RF-42: datos del pallet (Consultas 4, ra_ConsultaPallet): product, quantity, document and location
+    ' Datos del pallet (Consultas 4, ra_ConsultaPallet): product, quantity, document and location
     ' of the pallet; Aceptar asks for another pallet.
     <Fact>
     Public Sub ConsultaPalletMuestraSusDatos()
@@ -87,7 +87,7 @@ Public Class RadioProductoTests
                               Assert.Contains(N.Nombre("txtIDConjunto"), N.Html)
                           End Sub)
     End Sub
-    ' RF-42: ubicaciones del producto (Consultas 5, ra_ConsultaProductoUbicacion): the locations that hold
+    ' Ubicaciones del producto (Consultas 5, ra_ConsultaProductoUbicacion): the locations that hold
     ' the product; Aceptar asks for another product.
     <Fact>
     Public Sub ConsultaProductoUbicacionMuestraSusUbicaciones()
@@ -102,7 +102,7 @@ Public Class RadioProductoTests
                           End Sub)
     End Sub
 
-    ' RF-42: contenedores de una ubicación (Consultas 6, ra_ConsultaUbicacionContenedor): the location's
+    ' Contenedores de una ubicación (Consultas 6, ra_ConsultaUbicacionContenedor): the location's
     ' containers; choosing one shows its pallets, Aceptar goes back to the containers, then to the location.
     <Fact>
     Public Sub ConsultaUbicacionContenedorMuestraSusPallets()
@@ -140,7 +140,7 @@ Public Class RadioProductoTests
         Assert.Contains(N.Nombre("txtOpcionMenuConsulta"), N.Html)
     End Sub
 
-    ' RF-42: the inquiries refuse a missing or unknown product, a missing or non-numeric location,
+    ' The inquiries refuse a missing or unknown product, a missing or non-numeric location,
     ' an unknown location and an unknown pallet, each with its message, and ask for it again; the
     ' location inquiries (Consultas 3 and 6) refuse a number too long for a location the same way.
     <Fact>
@@ -177,7 +177,7 @@ Public Class RadioProductoTests
     Private Const EtiquetaV8 As String = " Insert Into ConfiguracionProducto (IDBodega, IDCompania, IDProducto, IDEtiqueta) Values (3800, 1, 'V8P1', 3800);"
     Private Const BorraEtiquetaV8 As String = " Delete From ConfiguracionProducto Where IDBodega = 3800;"
 
-    ' RF-41: etiquetas de producto (Inventario 6, ra_EtiquetaProducto): the product found by its name
+    ' Etiquetas de producto (Inventario 6, ra_EtiquetaProducto): the product found by its name
     ' (BuscaProducto, list, Seleccionar) and 2 labels asked for leave the labels in the spool folder; the
     ' message's Aceptar asks for another product and Cancelar goes back to the Inventario menu.
     <Fact>
@@ -206,7 +206,7 @@ Public Class RadioProductoTests
         For Each Archivo As String In System.IO.Directory.GetFiles(Ruta, "V8RF*") : System.IO.File.Delete(Archivo) : Next
     End Sub
 
-    ' RF-41: a product name with no match (Cancelar there goes back to the product), an unknown product and a missing, non-numeric or zero number of
+    ' A product name with no match (Cancelar there goes back to the product), an unknown product and a missing, non-numeric or zero number of
     ' labels are refused with their messages, and the form asks again.
     <Fact>
     Public Sub EtiquetaProductoRechazaProductoOCantidadErroneos()
@@ -229,7 +229,7 @@ Public Class RadioProductoTests
                       AceptaYPide(N, "txtEtiquetas")
                   End Sub)
     End Sub
-    ' RF-39: códigos del producto (Inventario 4, ra_CodigoProducto): the bar codes captured for the product
+    ' Códigos del producto (Inventario 4, ra_CodigoProducto): the bar codes captured for the product
     ' are saved on it, then VistaProducto shows them; Cancelar goes back to the Inventario menu.
     <Fact>
     Public Sub CodigoProductoGuardaSusCodigos()
@@ -252,7 +252,7 @@ Public Class RadioProductoTests
                           End Sub)
     End Sub
 
-    ' RF-39: the product found by its name; an unknown product and a non-numeric EAN13 or DUN14 are
+    ' The product found by its name; an unknown product and a non-numeric EAN13 or DUN14 are
     ' refused and leave the product's codes as they were.
     <Fact>
     Public Sub CodigoProductoRechazaCodigosNoNumericos()
@@ -276,7 +276,7 @@ Public Class RadioProductoTests
     Private Const SurtidoFijo As String = " Update Ubicacion Set IDUsoUbicacion = 2 Where IDBodega = 3800;"
     Private Const BorraPasilloSurtido As String = " Delete From PasilloSurtido Where IDBodega = 3800;"
 
-    ' RF-38: pasillo de surtido (Inventario 3, ra_PasilloSurtido): the product assigned to the fixed picking
+    ' Pasillo de surtido (Inventario 3, ra_PasilloSurtido): the product assigned to the fixed picking
     ' location with its minimum, reorder point and priority; VistaProducto lists it, Eliminar removes it
     ' again; Cancelar goes back to the location, then to the Inventario menu.
     <Fact>
@@ -305,7 +305,7 @@ Public Class RadioProductoTests
                       Assert.Equal("Radio/ra_Index.aspx?SubMenu=Inventario", N.Pagina)
                   End Sub)
     End Sub
-    ' RF-38: a location not for fixed picking, a missing product and a minimum, reorder point or priority
+    ' A location not for fixed picking, a missing product and a minimum, reorder point or priority
     ' that is not a positive number are refused with their messages, and nothing is assigned.
     <Fact>
     Public Sub PasilloSurtidoRechazaUbicacionYValoresErroneos()
@@ -332,7 +332,7 @@ Public Class RadioProductoTests
     End Sub
     Private Const BorraArmado As String = " Delete From ArmadoOrigen Where IDArmado In (Select IDArmado From Armado Where IDProducto = 'V8P1'); Delete From Armado Where IDProducto = 'V8P1';"
 
-    ' RF-40: armado del producto (Inventario 5, ra_Armado): the pallet build captured for the product (boxes
+    ' Armado del producto (Inventario 5, ra_Armado): the pallet build captured for the product (boxes
     ' a pallet, units a box, layers) is saved; the product again lists its builds, and Origen ties the
     ' build to the supplier.
     <Fact>
@@ -365,7 +365,7 @@ Public Class RadioProductoTests
         Return N.Teclea("txtCamaPallet", Camas, "cmdAceptaArmado")
     End Function
 
-    ' RF-40: an unknown product, a zero or non-numeric value and a build the product already has are
+    ' An unknown product, a zero or non-numeric value and a build the product already has are
     ' refused with their messages; only the first good build is saved.
     <Fact>
     Public Sub ArmadoRechazaValoresErroneosYRepetidos()
@@ -388,7 +388,7 @@ Public Class RadioProductoTests
                   End Sub)
     End Sub
 
-    ' RF-40: a build opened with Modificar and accepted unchanged is saved, not refused as repeated.
+    ' A build opened with Modificar and accepted unchanged is saved, not refused as repeated.
     <Fact>
     Public Sub ArmadoModificadoSinCambiosSeGuarda()
         If EnOtroDominio() Then Return
@@ -404,7 +404,7 @@ Public Class RadioProductoTests
                       Assert.Equal("4|5|2", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, '|', UnidadXCaja, '|', CamaConjunto) From Armado Where IDCompania = 1 And IDProducto = 'V8P1'"))
                   End Sub)
     End Sub
-    ' RF-42: consulta de etiqueta maestra (Carga 4, ra_ConsultaEtiquetaMtra): the master label V8EM1 picked
+    ' Consulta de etiqueta maestra (Carga 4, ra_ConsultaEtiquetaMtra): the master label V8EM1 picked
     ' for shipment V8EMB (DatosSalida.Embarque at dock 3850) shows its warehouse, company, dock and state;
     ' Regresar asks for another label; an unknown label is refused; the page opened again after a label
     ' was shown asks for a label; Cancelar goes back to the Carga menu.

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF picking jobs (RF-13 to RF-17) as the hand-held reaches them: the RF user V3RF signs in at
+' RF picking jobs as the hand-held reaches them: the RF user V3RF signs in at
 ' ra_Index2, opens the job by option numbers from ra_Index (or ra_MenuIndex) and walks its forms on
 ' the shipment of DatosSalida.Embarque (keys starting V3, numbers 3300-3399), removed after.
 Public Class RadioSurtidoTests
@@ -52,7 +52,7 @@ Public Class RadioSurtidoTests
         " Delete From DocumentoSalida Where IDDestino = 'V3D'; Delete From DetalleSalida Where IDProducto = 'V3P'; Delete From Conjunto Where IDProducto = 'V3P';" &
         " Delete From TransConjunto Where IDProducto = 'V3P'; Delete From HistTransConjunto Where IDProducto = 'V3P'"
 
-    ' RF-17 ra_SalidaPalletXDestino (movimientos internos, opción 3): the pallet scanned, the document
+    ' ra_SalidaPalletXDestino (movimientos internos, opción 3): the pallet scanned, the document
     ' closed and output type 3300 chosen make an outbound document for the pallet's destination with
     ' a line of its product, lot and quantity; the form asks for the next container.
     <Fact>
@@ -74,7 +74,7 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
-    ' RF-17 ra_SalidaPalletXDestino: closing with no container, a container that is not there, the
+    ' ra_SalidaPalletXDestino: closing with no container, a container that is not there, the
     ' same container twice and a pallet whose lot is already on an outbound document are refused with
     ' their message; no document is made.
     <Fact>
@@ -101,7 +101,7 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
-    ' RF-16 ra_SurtidoAjuste (ra_MenuIndex: Surtido, Surtido General, 4): a location with no stock (the dock) is
+    ' ra_SurtidoAjuste (ra_MenuIndex: Surtido, Surtido General, 4): a location with no stock (the dock) is
     ' refused; on the pallet of the location, a quantity above the pallet's or not a number is
     ' refused and the pallet keeps its 10.
     <Fact>
@@ -132,7 +132,7 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
-    ' RF-16 ra_SurtidoAjuste: a quantity of zero on the pallet of the location is refused with its
+    ' ra_SurtidoAjuste: a quantity of zero on the pallet of the location is refused with its
     ' message, and the pallet keeps its 10.
     <Fact>
     Public Sub SurtidoAjusteRechazaCantidadCero()
@@ -154,7 +154,7 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
-    ' RF-13 ra_Surtido (tareas automáticas, opción 4: surtido de documento): a document left empty, or
+    ' ra_Surtido (tareas automáticas, opción 4: surtido de documento): a document left empty, or
     ' one whose shipment is not released for picking (V3DS), is refused with its message.
     <Fact>
     Public Sub SurtidoDeDocumentoRechazaDocumentoSinLiberar()
@@ -193,7 +193,7 @@ Public Class RadioSurtidoTests
         " Insert Into ConfiguracionEquipo (IDConfiguracionEquipo, IDEquipo, IDLineaVenta, IDTipoTarea, IDTipoMovimiento) Values (1, 3300, 3300, 5, 1), (2, 3300, 3300, 5, 2), (3, 3300, 3300, 5, 3);" &
         " Insert Into PermisoNave (IDUsuario, IDBodega, IDNave) Values ('V3RF', 1, 3300)"
 
-    ' RF-13 ra_Surtido (tareas automáticas, opción 5: surtido de embarque por andén): on the released
+    ' ra_Surtido (tareas automáticas, opción 5: surtido de embarque por andén): on the released
     ' shipment, the picker gives the dock and his equipment, confirms the start location, scans the
     ' pallet (the whole 10 asked) and confirms the dock: the task is picked, the pallet (master label
     ' V3C1) stands at the dock's location, the line is picked and the shipment is done picking.
@@ -226,7 +226,7 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
-    ' RF-13 ra_Surtido (tareas automáticas, opción 4: surtido de documento): the document V3DS of the
+    ' ra_Surtido (tareas automáticas, opción 4: surtido de documento): the document V3DS of the
     ' released shipment (by document, type 3) takes the picker to its task; a start location other than
     ' the task's and a pallet that does not exist are refused, and the form asks again; nothing is picked.
     <Fact>
@@ -254,7 +254,7 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
-    ' RF-13 ra_Surtido from the interleaving menu (andén/patio 7, interleaving 2): it asks for the dock;
+    ' ra_Surtido from the interleaving menu (andén/patio 7, interleaving 2): it asks for the dock;
     ' cancelled, it goes back to the interleaving menu.
     <Fact>
     Public Sub SurtidoDesdeInterleavingRegresaASuMenu()
@@ -276,7 +276,7 @@ Public Class RadioSurtidoTests
         " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
         " Values (1, 3302, 3300, 1, 1, 'V3', 1, 1, 3300, 3300, 6, 1, 1, 5, 1, 10, 'STAGING-V3')"
 
-    ' RF-14 ra_SurtidoCons (tareas automáticas, opción 7) and ra_UbicaEnAnden (opción 8): the
+    ' ra_SurtidoCons (tareas automáticas, opción 7) and ra_UbicaEnAnden (opción 8): the
     ' consolidated picker takes the pallet's 10 and leaves them at a staging location (not at a rack
     ' location, refused); at the staging location the 10 are taken (not 12, refused) to the dock under
     ' the master label the page gives: the picks stand at dock 3300 under it, the shipment picked.
@@ -331,7 +331,7 @@ Public Class RadioSurtidoTests
         " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
         " Values (1, 3303, 3300, 1, 1, 'V3', 1, 1, 3300, 3300, 1, 1, 1, 6, 1, 10, 'EQUIPO-V3'); Insert Into EquipoUbicacion (IDBodega, IDEquipo, IDUbicacion) Values (1, 3300, 3303)"
 
-    ' RF-15 ra_SurtidoSeleccion (tareas automáticas, opción 6): with the selection picking of warehouse
+    ' ra_SurtidoSeleccion (tareas automáticas, opción 6): with the selection picking of warehouse
     ' 1 set to output type 3300, the picker with his equipment 3300 (its location 3303) chooses
     ' destination V3D, master label V3EM15 (one not in the system, refused), location 3301 and product
     ' V3P, and takes 4 of the pallet's 10 (not 12, refused): a new outbound document for V3D holds the

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF jobs: sign-in at ra_Index2 (RF-02), the menus of ra_Index (RF-01) and ra_MenuIndex (RF-03), sign-out (RF-04).
+' RF jobs: sign-in at ra_Index2, the menus of ra_Index and ra_MenuIndex, sign-out.
 Public Class RadioTests
     Inherits PruebaEnSitio
 

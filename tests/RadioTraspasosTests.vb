@@ -1,6 +1,6 @@
 Imports Xunit
 
-' RF transfers and adjustments (RF-28 to RF-31), reached from the hand-held's menus by option number:
+' RF transfers and adjustments, reached from the hand-held's menus by option number:
 ' pallet transfers, piece transfers, the dynamic picking aisle and the stock adjustments.
 Public Class RadioTraspasosTests
     Inherits PruebaEnSitio
@@ -90,7 +90,7 @@ Public Class RadioTraspasosTests
         Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
     End Sub
 
-    ' RF-28 ra_Traspasos: Traspaso 1 (Traspaso Interno); the pallet scanned, then the free location:
+    ' ra_Traspasos: Traspaso 1 (Traspaso Interno); the pallet scanned, then the free location:
     ' the pallet moves there with its movement history; asked for another transfer, No goes back
     ' to the Traspaso menu.
     <Fact>
@@ -109,7 +109,7 @@ Public Class RadioTraspasosTests
                           End Sub)
     End Sub
 
-    ' RF-28 ra_Traspasos: two pallets of the location taken together (Agregar, then Aceptar) go one
+    ' ra_Traspasos: two pallets of the location taken together (Agregar, then Aceptar) go one
     ' after the other to the multiple location 3601, the last scanned first; between them Vista lists
     ' the pallets already moved and its row returns to the location step.
     <Fact>
@@ -137,7 +137,7 @@ Public Class RadioTraspasosTests
     Private Const Tarea As String = " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal, IDEstadoTarea, CantidadTransito)" &
         " Values ('V6T1', 6, 3600, 3600, 3601, 4, 0);"
 
-    ' RF-28 ra_TraspasoAutomatico: Traspaso 4 (Traspaso Automatico); with no filter, the pending task
+    ' ra_TraspasoAutomatico: Traspaso 4 (Traspaso Automatico); with no filter, the pending task
     ' shows its start location, then its pallet, then its target: the pallet moves there, the task
     ' is done, and with no task left the user goes back to the menu.
     <Fact>
@@ -161,7 +161,7 @@ Public Class RadioTraspasosTests
                              End Sub)
     End Sub
 
-    ' RF-28 ra_TraspasoAutomaticoProducto: Traspaso 8 (Traspaso Aut. X Producto); the pending task
+    ' ra_TraspasoAutomaticoProducto: Traspaso 8 (Traspaso Aut. X Producto); the pending task
     ' of 2 pieces of the product from 3600 to 3601: the operator confirms the location and product,
     ' the page splits the 2 pieces off a pallet there, and confirming the target moves them; the
     ' task is done and the page is back at its filter, whose Cancelar leaves to the menu.
@@ -187,7 +187,7 @@ Public Class RadioTraspasosTests
                   End Sub)
     End Sub
 
-    ' RF-28 ra_Traspasos: a destination that can't take the pallet says why and asks again (the
+    ' ra_Traspasos: a destination that can't take the pallet says why and asks again (the
     ' pallet's own occupied location, a blocked location, a location that is not a number); Cancelar
     ' then releases the pallet where it was.
     <Fact>
@@ -208,7 +208,7 @@ Public Class RadioTraspasosTests
                   End Sub)
     End Sub
 
-    ' RF-28 ra_Traspasos: a pallet another user is moving, a pallet that does not exist, and a
+    ' ra_Traspasos: a pallet another user is moving, a pallet that does not exist, and a
     ' pallet of another location than the one already taken are refused; Sí on "otro traspaso"
     ' starts again with an empty list.
     <Fact>
@@ -235,7 +235,7 @@ Public Class RadioTraspasosTests
                   End Sub)
     End Sub
 
-    ' RF-28 ra_TraspasoAutomatico: each scan must be the one the task names: another start location,
+    ' ra_TraspasoAutomatico: each scan must be the one the task names: another start location,
     ' another pallet and another target are refused and the same step is asked again, until the
     ' right ones move the pallet.
     <Fact>
@@ -259,7 +259,7 @@ Public Class RadioTraspasosTests
                              End Sub)
     End Sub
 
-    ' RF-28 ra_TraspasoAutomaticoProducto: another product scanned at the task's location is refused
+    ' ra_TraspasoAutomaticoProducto: another product scanned at the task's location is refused
     ' and no pallet is split.
     <Fact>
     Public Sub TraspasoAutomaticoProductoRechazaOtroProducto()
@@ -285,7 +285,7 @@ Public Class RadioTraspasosTests
         " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
         " Values (3600, 1, 1, 2, 'V6P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
 
-    ' RF-29 ra_TraspasosPieza: Traspaso 2 (Traspaso de Piezas); location, product (picked from the
+    ' ra_TraspasosPieza: Traspaso 2 (Traspaso de Piezas); location, product (picked from the
     ' location's list), 7 of its 10 pieces, and the destination: the smaller pallet (4) goes whole,
     ' 3 pieces are split off the other into a new pallet that goes too, and the message's Aceptar
     ' asks for the next product at the same location.
@@ -313,7 +313,7 @@ Public Class RadioTraspasosTests
                                End Sub)
     End Sub
 
-    ' RF-29 ra_TraspasosPieza: what the location does not hold is refused with its message (a location
+    ' ra_TraspasosPieza: what the location does not hold is refused with its message (a location
     ' with no stock, a product that does not exist, more pieces than the location has), the
     ' hand-held's back key returning to the step; Cancelar leaves to the menu with nothing moved.
     <Fact>
@@ -337,7 +337,7 @@ Public Class RadioTraspasosTests
                                End Sub)
     End Sub
 
-    ' RF-29 ra_TraspasosPiezaCalidad: Traspaso 3 (Traspaso de Piezas Calidad); a quality state that
+    ' ra_TraspasosPiezaCalidad: Traspaso 3 (Traspaso de Piezas Calidad); a quality state that
     ' does not exist is refused before any piece moves.
     <Fact>
     Public Sub TraspasoDePiezasCalidadRechazaUnEstadoInexistente()
@@ -361,7 +361,7 @@ Public Class RadioTraspasosTests
         " Insert Into CriterioAlmacenaje (IDBodega, IDCompania, IDUsoUbicacion, IDTipoUbicacion, IDProducto, MezclarProducto, MezclarLote, MezclarArmado, MezclarCaducidad, MezclarEstadoCalidad, MezclarTipoContenedor)" &
         " Values (3600, 1, 2, 1, 'V6P1', 'SI', 'SI', 'SI', 'SI', 'SI', 'SI');"
 
-    ' RF-30 ra_PasilloSurtidoDinamico: Traspaso 5 (Pasillo Surtido Dinamico); location, product, 7
+    ' ra_PasilloSurtidoDinamico: Traspaso 5 (Pasillo Surtido Dinamico); location, product, 7
     ' pieces and a picking location: the page offers its picking settings, and Aceptar makes the
     ' location the product's picking slot with the settings typed and moves the 7 pieces there (the
     ' pallet of 4 whole, 3 split off the other); the message's Aceptar asks for the next location,
@@ -389,7 +389,7 @@ Public Class RadioTraspasosTests
                                End Sub)
     End Sub
 
-    ' RF-30 ra_PasilloSurtidoDinamico: each step refuses what it can't take and asks again (a
+    ' ra_PasilloSurtidoDinamico: each step refuses what it can't take and asks again (a
     ' location that is not free, a product that does not exist, more pieces than the location has, a
     ' priority that is not a number); nothing is assigned or moved.
     <Fact>
@@ -423,7 +423,7 @@ Public Class RadioTraspasosTests
         Return System.Web.HttpUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Match(N.Html, "href=""([^""]*" & System.Text.RegularExpressions.Regex.Escape(Final) & ")""").Groups(1).Value)
     End Function
 
-    ' RF-31 ra_AjusteDePallet: Traspaso 6 (Ajuste de pallet); the pallet, Ajuste a Mas, 4 pieces with
+    ' ra_AjusteDePallet: Traspaso 6 (Ajuste de pallet); the pallet, Ajuste a Mas, 4 pieces with
     ' an observation, the reason, and the confirmation: the pallet has 10 pieces, the internal
     ' movement document carries the observation and the interface exports it with the reason;
     ' the message's Aceptar asks for the next pallet.
@@ -449,7 +449,7 @@ Public Class RadioTraspasosTests
                               End Sub)
     End Sub
 
-    ' RF-31 ra_AjusteDePallet: Ajuste a Cero goes from the type straight to the reasons; the
+    ' ra_AjusteDePallet: Ajuste a Cero goes from the type straight to the reasons; the
     ' confirmation asks for its observation; the pallet's 4 pieces are taken off and it goes to the
     ' history, and the movement document with the observation goes to the interface.
     <Fact>
@@ -484,7 +484,7 @@ Public Class RadioTraspasosTests
         Return N.Clic(N.Nombre(Lista), "c" & Fila & ":Seleccionar")
     End Function
 
-    ' RF-31 ra_AjusteUbicacion: Movimientos Internos 2 (Ajuste a Ubicacion); the location, the reason
+    ' ra_AjusteUbicacion: Movimientos Internos 2 (Ajuste a Ubicacion); the location, the reason
     ' class Ajuste (which adds), the reason, the product with 3 pieces and an observation: the
     ' location's first pallet gets the 3 pieces, the internal movement is exported to the interface
     ' with the reason, and the message's Aceptar asks for the next location.
@@ -507,7 +507,7 @@ Public Class RadioTraspasosTests
                               End Sub)
     End Sub
 
-    ' RF-31 ra_AjusteDePallet: a pallet with a movement pending is not available; taking off as many
+    ' ra_AjusteDePallet: a pallet with a movement pending is not available; taking off as many
     ' pieces as the pallet has, or a quantity that is not a number, is refused and the quantity is
     ' asked again; nothing is adjusted.
     <Fact>
@@ -528,7 +528,7 @@ Public Class RadioTraspasosTests
                   End Sub)
     End Sub
 
-    ' RF-31 ra_AjusteUbicacion: a location with no stock, a location that is not a number, and a
+    ' ra_AjusteUbicacion: a location with no stock, a location that is not a number, and a
     ' product the location does not hold are refused with nothing adjusted; Cancelar on the product
     ' goes back to the reasons.
     <Fact>

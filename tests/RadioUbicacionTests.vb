@@ -1,7 +1,7 @@
 Imports Xunit
 
-' RF put-away jobs: containerising by destination (RF-10), task-driven put-away (RF-11) and manual
-' put-away (RF-12), each reached from the hand-held's menus by option number as its RF user V2RF and
+' RF put-away jobs: containerising by destination, task-driven put-away and manual
+' put-away, each reached from the hand-held's menus by option number as its RF user V2RF and
 ' carried through on a reception of its own (DatosPrueba.RecepcionEnAnden "V2", numbers from 3200).
 Public Class RadioUbicacionTests
     Inherits PruebaEnSitio
@@ -89,7 +89,7 @@ Public Class RadioUbicacionTests
         Assert.Equal("3200 2", DB.ObtienePrimerDato("Select Concat(IDUbicacion, ' ', (Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & IDConjunto & "')) From Conjunto Where IDConjunto = '" & IDConjunto & "'"))
     End Sub
 
-    ' RF-12 ra_ArrastreManualPS: from the automatic tasks menu (1, 2), the pallet scanned at the dock
+    ' ra_ArrastreManualPS: from the automatic tasks menu (1, 2), the pallet scanned at the dock
     ' goes to the rack typed: it is placed there, its task is gone, the move is in the history, and
     ' the page shows the rack's room left before asking for the next pallet.
     <Fact>
@@ -110,7 +110,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualPS: a code that is no pallet or container is refused and scanning starts
+    ' ra_ArrastreManualPS: a code that is no pallet or container is refused and scanning starts
     ' again; a location typed as text, or a rack that is not free, is refused and
     ' the pallet stays at the dock with its task, asking for the location again.
     <Fact>
@@ -133,7 +133,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualPS: two pallets scanned in a row (Agregar pallet, then Aceptar) are put
+    ' ra_ArrastreManualPS: two pallets scanned in a row (Agregar pallet, then Aceptar) are put
     ' away one after the other, the last scanned first, each to the rack typed for it; between them
     ' the placed one is listed under Pallets ubicados; after the second the page asks for a pallet.
     <Fact>
@@ -155,7 +155,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualPS: a code that is no pallet or container, scanned after V2CJ1 was added
+    ' ra_ArrastreManualPS: a code that is no pallet or container, scanned after V2CJ1 was added
     ' to the run, is refused without taking V2CJ1 out of the run: after V2CJ2 is put away, V2CJ1 is next.
     <Fact>
     Public Sub ArrastreManualCodigoErroneoNoSacaElPalletAgregado()
@@ -173,7 +173,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualPS: the product has an empty fixed picking location 3203 (box
+    ' ra_ArrastreManualPS: the product has an empty fixed picking location 3203 (box
     ' replenishment, minimum 5), so the pallet scanned is sent there: another location confirmed is
     ' refused and the picking location shown again; confirming 3203 places the pallet there and the
     ' page asks for the next pallet.
@@ -195,7 +195,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualPS: cancelling the picking location 3203 offered for V2CJ1 goes back to
+    ' ra_ArrastreManualPS: cancelling the picking location 3203 offered for V2CJ1 goes back to
     ' scanning, and V2CJ1 scanned again is offered that location again.
     <Fact>
     Public Sub ArrastreManualCancelaElPasilloDeSurtidoYVuelveAlPallet()
@@ -214,7 +214,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManual (no RF menu offers it: opened at its address): the pallet scanned at the
+    ' ra_ArrastreManual (no RF menu offers it: opened at its address): the pallet scanned at the
     ' dock and the rack typed show the rack for confirmation; accepting places the pallet there and
     ' the page asks for the next pallet.
     <Fact>
@@ -232,7 +232,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualMultiple (no RF menu offers it: opened at its address): the rack typed
+    ' ra_ArrastreManualMultiple (no RF menu offers it: opened at its address): the rack typed
     ' first shows its room (2 pallets); the pallet scanned is placed there at once, the rack becoming
     ' the product's fixed picking location, and the page asks for the next pallet for the same rack,
     ' whose room now shows 1; a second pallet does not fit the rack the first one
@@ -255,7 +255,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreManualMultiple: a pallet scanned for a rack that is not free is refused and no
+    ' ra_ArrastreManualMultiple: a pallet scanned for a rack that is not free is refused and no
     ' longer held by V2RF: its task waits at the dock for any user again.
     <Fact>
     Public Sub ArrastreManualMultipleLiberaElPalletRechazado()
@@ -270,7 +270,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11 ra_Arrastre: from the automatic tasks menu (1, 1), the pallet scanned at the dock gets
+    ' ra_Arrastre: from the automatic tasks menu (1, 1), the pallet scanned at the dock gets
     ' the free rack of its storage range; confirming that rack places the pallet there, its task is
     ' gone, the move is in the history, and the page asks for the next pallet.
     <Fact>
@@ -291,7 +291,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11 ra_Arrastre: two pallets scanned in a row (Agregar pallet, then Aceptar) each get a free
+    ' ra_Arrastre: two pallets scanned in a row (Agregar pallet, then Aceptar) each get a free
     ' rack of the range (3201, 3202), the last scanned shown first; after confirming it the other is
     ' shown, and the placed one is listed under Pallets ubicados; confirming the second ends the run.
     <Fact>
@@ -316,7 +316,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11 ra_Arrastre: a code that is no pallet is refused; confirming another rack than the
+    ' ra_Arrastre: a code that is no pallet is refused; confirming another rack than the
     ' one assigned is refused and the assigned rack is shown again, the task still waiting for its
     ' confirmation at the dock.
     <Fact>
@@ -346,7 +346,7 @@ Public Class RadioUbicacionTests
     Private Const LimpiaPorDestino As String = " Delete From Destino Where IDDestino = 'V2DEST'; Delete From DestinoTipoContenedor Where IDDestino = 'V2DEST';" &
         " Delete From TipoContenedor Where IDTipoContenedor = 3200; Delete From ConfiguracionContenedor Where IDTipoContenedor = 3200; Delete From Contenedor Where IDContenedor Like 'V2%';"
 
-    ' RF-10 ra_AsociaContenedorXDestino: from the dock/yard menu (4, 5), 4 of the 10 pieces the dock
+    ' ra_AsociaContenedorXDestino: from the dock/yard menu (4, 5), 4 of the 10 pieces the dock
     ' holds of the product for destination V2DEST go to rack 3201 in container V2CONT1: the pallet is
     ' split, the new pallet of 4 is in the rack in the container, 6 stay at the dock, and the page
     ' asks for the next product.
@@ -361,7 +361,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-10 ra_AsociaContenedorXDestino: asking for more than the dock holds for the destination (12
+    ' ra_AsociaContenedorXDestino: asking for more than the dock holds for the destination (12
     ' of 10) takes the whole pallet, unsplit; a complete build may not go into a container of this
     ' type (its setting), so the container is refused, the pallet having already moved to the rack
     ' on its own.
@@ -398,7 +398,7 @@ Public Class RadioUbicacionTests
         Assert.Contains(N.Nombre("txtIDProducto"), N.Html)
     End Sub
 
-    ' RF-10 ra_AsociaContenedorXDestino: a location without stock for a destination, a quantity that is
+    ' ra_AsociaContenedorXDestino: a location without stock for a destination, a quantity that is
     ' not a number, a destination location equal to the origin and a container holding another
     ' destination's goods are each refused, the form asked again; nothing moves.
     <Fact>
@@ -428,7 +428,7 @@ Public Class RadioUbicacionTests
         " Values ('V2CJ2', 1, 'V2P1', 1, 3200, 'A', 8, 1, 'V2DI1', 1, 1, 10, 'PZA', 'V2L1', 'V2RT1', '2099-12-31');" &
         " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDEstadoTarea, CantidadTransito) Values ('V2CJ2', 2, 1, 3200, 4, 0);"
 
-    ' RF-12 ra_ArrastreMultipleXProducto: from the automatic tasks menu (1, 3), one of the product's two
+    ' ra_ArrastreMultipleXProducto: from the automatic tasks menu (1, 3), one of the product's two
     ' pallets waiting at the dock (the lowest id) goes to the rack typed, which becomes the product's
     ' fixed picking location (box replenishment); the other keeps waiting, and the page asks for the
     ' next location.
@@ -449,7 +449,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-12 ra_ArrastreMultipleXProducto: more pallets than the product has waiting, or none, are
+    ' ra_ArrastreMultipleXProducto: more pallets than the product has waiting, or none, are
     ' refused; asking for both into a rack that takes one pallet (warehouse 1 counts a location's
     ' capacity by none of pallets, pieces or volume, so one pallet fills it) places the first and
     ' refuses the second, which keeps waiting at the dock.
@@ -476,7 +476,7 @@ Public Class RadioUbicacionTests
     Private Const LimpiaMontacargas As String = " Delete From TipoEquipo Where IDTipoEquipo = 3200; Delete From Equipo Where IDEquipo = 3200;" &
         " Delete From NoAccesoTipoEquipo Where IDTipoEquipo = 3200;"
 
-    ' RF-11 ra_ArrastreDirigido (no RF menu offers it: opened at its address): at dock 3200 with
+    ' ra_ArrastreDirigido (no RF menu offers it: opened at its address): at dock 3200 with
     ' forklift 3200, the pallet waiting there is offered; scanning it assigns the free rack of its
     ' storage range, and confirming that rack places the pallet there; with no pallet left to move
     ' the page says so and asks for the equipment again.
@@ -499,7 +499,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11 ra_ArrastreDirigido: an unknown dock or equipment is refused; a rack other than the one
+    ' ra_ArrastreDirigido: an unknown dock or equipment is refused; a rack other than the one
     ' assigned is refused, the pallet still waiting at the dock for its rack; and when the
     ' forklift's equipment type may not reach the rack assigned, the operator is told so and the
     ' pallet is handed back, waiting at the dock for another equipment to take it there: the page
@@ -536,7 +536,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11 ra_ArrastreContenedor: from the dock/yard menu (4, 8), the received pallet V2CJ1 (no location
+    ' ra_ArrastreContenedor: from the dock/yard menu (4, 8), the received pallet V2CJ1 (no location
     ' yet) goes into the empty container V2CONT1; with no location holding the product, the rack typed
     ' takes it: the pallet is placed there, the page says the container's pallets are placed and
     ' returns to the menu.
@@ -562,7 +562,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11 ra_ArrastreContenedor: an unknown container and one already holding a pallet are refused;
+    ' ra_ArrastreContenedor: an unknown container and one already holding a pallet are refused;
     ' putting away an empty container is refused; a pallet already in a location is not taken; on the
     ' pallet form another pallet or another quantity than shown is refused; and a location that is
     ' not general storage (the dock) is refused, the pallet still without a location.
@@ -595,12 +595,12 @@ Public Class RadioUbicacionTests
     End Sub
 
     ' Forklifts 6770 and 6771 (type 6770, with serial and economic numbers), free, for the equipment
-    ' sign-in of RF-11 (Equipo_Class, as ra_ArrastreDirigido signs it in and the RF pages release it).
+    ' sign-in of the task-driven put-away (Equipo_Class, as ra_ArrastreDirigido signs it in and the RF pages release it).
     Private Const Montacargas6770 As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (6770, 'Montacargas K6');" &
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroSerie, NumeroEconomico, NumeroContenedores) Values (6770, 6770, 1, 'Montacargas K6', 'K6S0', 'K6E0', 1), (6771, 6770, 1, 'Otro K6', 'K6S1', 'K6E1', 1)"
     Private Const LimpiaMontacargas6770 As String = "Delete From TipoEquipo Where IDTipoEquipo = 6770; Delete From Equipo Where IDEquipo In (6770, 6771)"
 
-    ' RF-11: a user who has signed in forklift 6770 is refused a second one, which stays free.
+    ' A user who has signed in forklift 6770 is refused a second one, which stays free.
     <Fact>
     Public Sub EquipoFirmadoNoFirmaUnSegundoEquipo()
         If EnOtroDominio() Then Return
@@ -616,7 +616,7 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
-    ' RF-11: releasing a forklift that another user has signed in leaves it signed in to that user.
+    ' Releasing a forklift that another user has signed in leaves it signed in to that user.
     <Fact>
     Public Sub EquipoDeOtroUsuarioNoSeLibera()
         If EnOtroDominio() Then Return

@@ -39,7 +39,7 @@ Public Class RutasCalendariosTests
         Return Alta
     End Function
 
-    ' PAR-10: desde el menú, la lista de tipos de transporte por andén busca la bodega 8500, ordena
+    ' Desde el menú, la lista de tipos de transporte por andén busca la bodega 8500, ordena
     ' por tipo en ambos sentidos y pagina de diez; un tipo se liga al andén por la página _ABC, que
     ' lo muestra después con Aceptar deshabilitado, y se desliga con Borrar.
     <Fact>
@@ -63,7 +63,7 @@ Public Class RutasCalendariosTests
             End Sub)
     End Sub
 
-    ' PAR-10: un tipo de transporte ya ligado al andén lo rechaza la base de datos y la página lo muestra.
+    ' Un tipo de transporte ya ligado al andén lo rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub TipoTransporteAndenRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -74,7 +74,7 @@ Public Class RutasCalendariosTests
             End Sub)
     End Sub
 
-    ' PAR-11: desde el menú, la lista de tipos de transporte por cajón busca la bodega 8500, ordena por
+    ' Desde el menú, la lista de tipos de transporte por cajón busca la bodega 8500, ordena por
     ' tipo en ambos sentidos y pagina de diez (su página de alta y cambio no está en las fuentes).
     <Fact>
     Public Sub TiposTransporteCajonListaBuscaOrdenaYPagina()
@@ -107,7 +107,7 @@ Public Class RutasCalendariosTests
         " Delete From CostoRuta Where IDCostoRuta Between 8500 And 8599 Or IDRuta Between 8500 And 8599; Delete From RutaDestino Where IDRuta Between 8500 And 8599;" &
         " Delete From Destino Where IDDestino Like 'R5%'"
 
-    ' PAR-12: desde el menú, la lista de rutas busca por nombre, ordena por nombre en ambos sentidos y
+    ' Desde el menú, la lista de rutas busca por nombre, ordena por nombre en ambos sentidos y
     ' pagina de diez; una ruta se agrega con "Costo de ruta" marcado, que lleva a la alta de su costo
     ' con la ruta ya puesta; luego se cambia y se borra por Ruta_ABC.
     <Fact>
@@ -137,7 +137,7 @@ Public Class RutasCalendariosTests
             End Sub)
     End Sub
 
-    ' PAR-12: una ruta con un número que ya existe la rechaza la base de datos y la página lo muestra.
+    ' Una ruta con un número que ya existe la rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub RutaRepetidaNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -151,7 +151,7 @@ Public Class RutasCalendariosTests
             End Sub)
     End Sub
 
-    ' PAR-13: desde el menú, la lista de costos de ruta busca la ruta 8501, ordena por costo en ambos
+    ' Desde el menú, la lista de costos de ruta busca la ruta 8501, ordena por costo en ambos
     ' sentidos y pagina de diez; un costo se agrega desde Alta, se cambia y se borra por CostoRuta_ABC.
     <Fact>
     Public Sub CostosRutaListaAltaCambioYBaja()
@@ -174,7 +174,7 @@ Public Class RutasCalendariosTests
                     "txtCosto", "475")
             End Sub)
     End Sub
-    ' PAR-14: desde el menú, la lista de destinos por ruta busca la ruta 8501, ordena por destino en
+    ' Desde el menú, la lista de destinos por ruta busca la ruta 8501, ordena por destino en
     ' ambos sentidos y pagina de diez; un destino se liga a la ruta, se cambia y se borra por
     ' RutaDestino_ABC.
     <Fact>
@@ -200,7 +200,7 @@ Public Class RutasCalendariosTests
             End Sub)
     End Sub
 
-    ' PAR-14: un destino ya ligado a la ruta lo rechaza la base de datos y la página lo muestra.
+    ' Un destino ya ligado a la ruta lo rechaza la base de datos y la página lo muestra.
     <Fact>
     Public Sub DestinoPorRutaRepetidoNoSeAgrega()
         If EnOtroDominio() Then Return
@@ -211,7 +211,7 @@ Public Class RutasCalendariosTests
                     "Select Secuencia From RutaDestino Where IDRuta = 8501", "1", "txtIDRuta", "8501", "txtIDDestino", "R5D01", "txtSecuencia", "5")
             End Sub)
     End Sub
-    ' PAR-15: desde el menú, la lista de periodos de cita busca por nombre, ordena por nombre en ambos
+    ' Desde el menú, la lista de periodos de cita busca por nombre, ordena por nombre en ambos
     ' sentidos y pagina de diez; un periodo se agrega (su hora de hora, minuto y segundo), se cambia y
     ' se borra por PeriodoCita_ABC.
     <Fact>
@@ -237,7 +237,7 @@ Public Class RutasCalendariosTests
     End Sub
     Private Const LimpiaFechasR5 As String = "Delete From FechaNoLaborable Where IDFechaNoLaborable Between 8500 And 8599"
 
-    ' PAR-16: desde el menú, la lista de fechas no laborables (solo las de la prueba, del 1 al 11 de
+    ' Desde el menú, la lista de fechas no laborables (solo las de la prueba, del 1 al 11 de
     ' enero de 2091) busca por fecha y por número, ordena por fecha en ambos sentidos y pagina de
     ' diez; una fecha se agrega, se cambia y se borra por FechaNoLaborable_ABC.
     <Fact>
@@ -265,7 +265,7 @@ Public Class RutasCalendariosTests
             End Sub)
     End Sub
 
-    ' PAR-16: una fecha mal escrita no se guarda: la página dice que el formato es incorrecto.
+    ' Una fecha mal escrita no se guarda: la página dice que el formato es incorrecto.
     <Fact>
     Public Sub FechaNoLaborableMalEscritaNoSeGuarda()
         If EnOtroDominio() Then Return
@@ -291,7 +291,7 @@ Public Class RutasCalendariosTests
     Private Const LimpiaCalendarioR5 As String = "Delete From Bodega Where IDBodega = 8500; Delete From CalendarioCompra Where IDBodega = 8500;" &
         " Delete From DivisionProducto Where IDDivisionProducto Between 8500 And 8599"
 
-    ' PAR-17: desde el menú, el calendario de compras de la compañía busca la bodega 8500, ordena por
+    ' Desde el menú, el calendario de compras de la compañía busca la bodega 8500, ordena por
     ' división en ambos sentidos y pagina de diez; un día de compra se agrega (la compañía es la de la
     ' sesión), se cambia y se borra por CalendarioCompra_ABC.
     <Fact>
@@ -311,7 +311,7 @@ Public Class RutasCalendariosTests
                     "txtDiasCalculo", "20", "ddlTipoPromedio", "Mensual")
             End Sub)
     End Sub
-    ' PAR-17: el mismo día de compra de la bodega, compañía y división lo rechaza la base de datos y
+    ' El mismo día de compra de la bodega, compañía y división lo rechaza la base de datos y
     ' la página lo muestra.
     <Fact>
     Public Sub CalendarioCompraRepetidoNoSeAgrega()

@@ -69,7 +69,7 @@ Public Class SalidasCargaColaTests
         Return N
     End Function
 
-    ' SAL-16: the truck-loaded detail at dock 5700 is listed (the floor-loaded one is not); on its
+    ' The truck-loaded detail at dock 5700 is listed (the floor-loaded one is not); on its
     ' detail page master label T7M1 shows T7P with 10 picked, and registering it loaded as zero
     ' closes the picking record, takes the pallet's 10 out (adjustment 13, its task back to 1) and
     ' leaves the detail ready to close (load state 3); the product leaves the list. The dock look-up
@@ -94,7 +94,7 @@ Public Class SalidasCargaColaTests
             End Sub)
     End Sub
 
-    ' SAL-16: with no product ticked the page asks for one; when the picked pallet is gone the zero
+    ' With no product ticked the page asks for one; when the picked pallet is gone the zero
     ' load fails and nothing of it stays (the picking record is still to load).
     <Fact>
     Public Sub FaltanteDeCargaPideProductoYNoDejaNadaSiFalla()
@@ -119,7 +119,7 @@ Public Class SalidasCargaColaTests
         " ('T7M1', 1, '2024-03-05 08:00:00', 1, 'T7D', 5701, NULL, NULL, 'T7EMB'), ('T7M2', 1, '2024-03-05 09:00:00', 1, 'T7D', 5701, 5, NULL, 'T7EMB')," &
         " ('T7M3', 2, '2024-03-05 11:00:00', 1, 'T7D', 5701, NULL, 'T7USR', 'T7EMB')"
 
-    ' SAL-17: the queue of destination T7D lists T7M2 (priority 5) before T7M1 (none); giving T7M1
+    ' The queue of destination T7D lists T7M2 (priority 5) before T7M1 (none); giving T7M1
     ' priority 1 saves it and puts it first; the loaded history of 05/03/2024 shows T7M3 and its user.
     <Fact>
     Public Sub ColaDeCargaPrioridadEHistorico()
@@ -150,7 +150,7 @@ Public Class SalidasCargaColaTests
             End Sub)
     End Sub
 
-    ' SAL-17: the queue asks for a numeric warehouse and a destination, the history for dates.
+    ' The queue asks for a numeric warehouse and a destination, the history for dates.
     <Fact>
     Public Sub ColaDeCargaPideBodegaDestinoYFechas()
         If EnOtroDominio() Then Return
@@ -187,7 +187,7 @@ Public Class SalidasCargaColaTests
         Return N
     End Function
 
-    ' SAL-18: document T7DS, to be shipped, is listed with no priority; giving it priority 2 saves it
+    ' Document T7DS, to be shipped, is listed with no priority; giving it priority 2 saves it
     ' and the list shows it with its total priority (2 and its destination's 3).
     <Fact>
     Public Sub CalificaPrioridadDelDocumento()
@@ -206,7 +206,7 @@ Public Class SalidasCargaColaTests
             End Sub)
     End Sub
 
-    ' SAL-18: accepting before a warehouse is given does nothing; a priority that is not a number
+    ' Accepting before a warehouse is given does nothing; a priority that is not a number
     ' leaves the document as it was; a document already in a shipment is not offered.
     <Fact>
     Public Sub CalificaIgnoraPrioridadNoNumericaYDocumentosEmbarcados()
@@ -226,7 +226,7 @@ Public Class SalidasCargaColaTests
             End Sub)
     End Sub
 
-    ' SAL-19: the shipment report of warehouse 1 in state 2 (the fixture's) shows T7EMB/1 with its dock
+    ' The shipment report of warehouse 1 in state 2 (the fixture's) shows T7EMB/1 with its dock
     ' and the 10 assigned to it, and counts the rows in its footer; in state 3 it leaves it out. The
     ' state look-up offers state 2.
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Shipment loading jobs (SAL-11 to SAL-15) through their pages, as user T6USR reaches them from the
+' Shipment loading jobs through their pages, as user T6USR reaches them from the
 ' physical-handling menu, on the small shipment of DatosSalida (prefix T6, numbers 5600 and 5601):
 ' released and picked with the program's own pages before the loading pages read it.
 Public Class SalidasCargaTests
@@ -49,7 +49,7 @@ Public Class SalidasCargaTests
         Assert.Equal("Registros: 1 Total: " & Total, Pie(N))
     End Sub
 
-    ' SAL-11: the loading guide of the picked shipment, from the menu's page with the shipment the
+    ' The loading guide of the picked shipment, from the menu's page with the shipment the
     ' closing page passes: by pallet set the pallet T6C1 picked for document T6DS with its quantity
     ' and total; by container the same pallet as its own container.
     <Fact>
@@ -68,7 +68,7 @@ Public Class SalidasCargaTests
         End Try
     End Sub
 
-    ' SAL-11: once the shipment is closed the guide reads the pallets from the history; a shipment
+    ' Once the shipment is closed the guide reads the pallets from the history; a shipment
     ' detail that does not exist shows the page's error and no rows.
     <Fact>
     Public Sub GuiaDeEmbarqueCerradoYDetalleInexistente()
@@ -125,7 +125,7 @@ Public Class SalidasCargaTests
         Return N
     End Function
 
-    ' SAL-12: container T6K1 picked in units on the web with plates and dock 1: a shipment in state 6
+    ' Container T6K1 picked in units on the web with plates and dock 1: a shipment in state 6
     ' (picked, loading) with its outbound document, the pallet taken to the dock under a new master
     ' label, the dock occupied and the yard empty; the loading guide by container shows it.
     <Fact>
@@ -152,7 +152,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-12: picking 4 of the 6 in units splits the pallet: a new pallet of 4 (from the warehouse's
+    ' Picking 4 of the 6 in units splits the pallet: a new pallet of 4 (from the warehouse's
     ' pallet sequence) goes to dock 1 and T6T1 keeps 2 in the yard; picking the rest as a whole
     ' container (no dock, quantity fixed) makes a shipment of type 2 with no dock and leaves the yard
     ' list empty.
@@ -177,7 +177,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-12: a pallet already reserved for picking (a task row of type 5) picked whole in units
+    ' A pallet already reserved for picking (a task row of type 5) picked whole in units
     ' goes to dock 1 under the new master label, as one with no task row does.
     <Fact>
     Public Sub SurtidoDeContenedorConTareaPrevia()
@@ -193,7 +193,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-12: asking for 8 from the pallet of 6 picks the whole pallet: the outbound line keeps the 8
+    ' Asking for 8 from the pallet of 6 picks the whole pallet: the outbound line keeps the 8
     ' required and records the 6 picked, as the pick record does.
     <Fact>
     Public Sub SurtidoDeContenedorMayorQueElPallet()
@@ -208,7 +208,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-12: with container T6K1 chosen, filtering again with the warehouse left blank says the
+    ' With container T6K1 chosen, filtering again with the warehouse left blank says the
     ' warehouse must be a number and leaves no pallet chosen to move.
     <Fact>
     Public Sub SurtidoDeContenedorPideBodegaNumerica()
@@ -226,7 +226,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-12: a dock that does not exist, or one that is occupied, stops the pick on its page with
+    ' A dock that does not exist, or one that is occupied, stops the pick on its page with
     ' nothing made; moving the container into storage goes to sld_SurtidoContenedorIA, a page the
     ' sources lack (not written).
     <Fact>
@@ -263,7 +263,7 @@ Public Class SalidasCargaTests
         " Delete From DetalleEmbarque Where IDEmbarque In ('T6E13', 'T6E14'); Delete From TipoSalida Where IDTipoSalida = 5610; Delete From Destino Where IDDestino = 'T6D13';" &
         " Delete From Producto Where IDCompania = 1 And IDProducto = 'T6P13'"
 
-    ' SAL-13: from the menu, the outbound documents of warehouse 1 whose shipment is closed, searched
+    ' From the menu, the outbound documents of warehouse 1 whose shipment is closed, searched
     ' by reference, sorted and paged (T6A01, still being picked, is not among them); a document's link
     ' opens its label page with its line and its shipment.
     <Fact>
@@ -285,7 +285,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-13: a label date that is not a date is refused and the document is left as it was.
+    ' A label date that is not a date is refused and the document is left as it was.
     <Fact>
     Public Sub EtiquetaDeSalidaConFechaNoValida()
         If EnOtroDominio() Then Return
@@ -308,7 +308,7 @@ Public Class SalidasCargaTests
         Return DatosSalida.Aviso(N)
     End Function
 
-    ' SAL-14: from the menu, the truck-load and the packing label pages show the user's company; for
+    ' From the menu, the truck-load and the packing label pages show the user's company; for
     ' warehouse 5660, which has no warehouse configuration, neither makes a label.
     <Fact>
     Public Sub EtiquetasEnBlancoSinConfiguracionDeBodega()
@@ -325,7 +325,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-14: asking for no labels is refused on both pages.
+    ' Asking for no labels is refused on both pages.
     <Fact>
     Public Sub EtiquetasEnBlancoSinNumero()
         If EnOtroDominio() Then Return
@@ -349,7 +349,7 @@ Public Class SalidasCargaTests
     Private Const BorraMaestras As String = "Delete From Anden Where IDBodega = 1 And IDAnden = 5670; Delete From Embarque Where IDEmbarque Like 'T6M0%';" &
         " Delete From DetalleEmbarque Where IDEmbarque Like 'T6M0%'; Delete From DetalleTareaSurtido Where IDEmbarque Like 'T6M0%'"
 
-    ' SAL-15: from the menu, the consolidated shipments being picked at dock 5670 (not the one
+    ' From the menu, the consolidated shipments being picked at dock 5670 (not the one
     ' picked without consolidation, nor the closed one), sorted by shipment; T6M02's link opens its
     ' master labels, sorted by loading sequence, and Regresar goes back to the dock's list.
     <Fact>
@@ -376,7 +376,7 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' SAL-15: printing with no master label ticked asks for one and writes no label file.
+    ' Printing with no master label ticked asks for one and writes no label file.
     <Fact>
     Public Sub EtiquetasMaestrasSinSeleccion()
         If EnOtroDominio() Then Return

@@ -87,7 +87,7 @@ Public Class SalidasExternosTests
 
 
 
-    ' SAL-03 sld_LiberacionSurtido (H9): releasing the shipment makes its picking task and, with
+    ' sld_LiberacionSurtido (H9): releasing the shipment makes its picking task and, with
     ' alerts on for the output type, mails the destination the document's lines to be picked.
     <Fact>
     Public Sub LiberacionAvisaAlClientePorCorreo()
@@ -107,7 +107,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-03 sld_LiberacionSurtido (H14): for a GALVAREL company the release sends the sorter one row
+    ' sld_LiberacionSurtido (H14): for a GALVAREL company the release sends the sorter one row
     ' per dock and DUN14 of the products picked from sector 1, in the interface database's own
     ' Embarque; a second release of the shipment is refused.
     <Fact>
@@ -135,7 +135,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-05 sld_SurtidoEmbarquesLS -> sld_SurtidoListaSurtido (H2): once the automatic processor has
+    ' sld_SurtidoEmbarquesLS -> sld_SurtidoListaSurtido (H2): once the automatic processor has
     ' given the released shipment's task its location, registering the checked task on the web picks it,
     ' takes it to the dock and, with closing on for the output type, closes the shipment and queues the
     ' document for the host.
@@ -173,7 +173,7 @@ Public Class SalidasExternosTests
     End Sub
 
 
-    ' SAL-06 sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
+    ' sld_SurtidoDocumentoSalidaDet (H2): for the released shipment of the document, with
     ' picking and closing on in the output type's settings, accepting picks the pallet, closes the
     ' shipment and queues the document for the host in the interface tables.
     <Fact>
@@ -194,7 +194,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-07 sld_SurtidoProductoSeleccionado -> Det (H2): the document assigned to equipment 9500 is
+    ' sld_SurtidoProductoSeleccionado -> Det (H2): the document assigned to equipment 9500 is
     ' listed for it; with picking and closing on, accepting its checked line picks it, closes the released
     ' shipment, frees the equipment and queues the document for the host in the interface tables.
     <Fact>
@@ -233,7 +233,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-08 sld_CierreSurtido (H9, H2, H5): closing the picked shipment mails the destination the
+    ' sld_CierreSurtido (H9, H2, H5): closing the picked shipment mails the destination the
     ' delivery receipt PDF, queues the document in the interface tables and, with the company linked
     ' to the TMS, sends the TMS the picked quantity and volume of the line.
     <Fact>
@@ -281,7 +281,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-08 sld_CierreSurtido (H3): with the output type in ListaDoctosNoCarga, closing the picked
+    ' sld_CierreSurtido (H3): with the output type in ListaDoctosNoCarga, closing the picked
     ' shipment first has the host close its truck remission (t_4U_Termina_Remision_Camion on BDHost).
     <Fact>
     Public Sub CierreDeEmbarqueTerminaLaRemisionEnElHost()
@@ -315,7 +315,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-09 sld_CierreSurtidoRemisionII (H2): with the output type in TipoSalida, closing the picked
+    ' sld_CierreSurtidoRemisionII (H2): with the output type in TipoSalida, closing the picked
     ' remission shipment detaches its document, removes the shipment and queues the document with the
     ' shipment in the interface's DocumentoSalidaRemisionExportacion.
     <Fact>
@@ -347,7 +347,7 @@ Public Class SalidasExternosTests
         End Try
     End Sub
 
-    ' SAL-11 sld_ReporteGuiaEmbarqueXConjunto (PDF): asked for the PDF dispatch receipt, the page
+    ' sld_ReporteGuiaEmbarqueXConjunto (PDF): asked for the PDF dispatch receipt, the page
     ' writes the shipment's receipt, built from the pallets loaded on it, into strRutaPDF.
     <Fact>
     Public Sub GuiaDeEmbarqueEnPdf()

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Surtido y cierre (SAL-06 a SAL-10) por sus páginas, desde los menús, sobre el embarque de
+' Surtido y cierre por sus páginas, desde los menús, sobre el embarque de
 ' DatosSalida (prefijo T5, números 5500/5501, usuario T5USR): documento T5DS de 10 T5P en el embarque
 ' T5EMB/1 del andén 5500, asignado todo del pallet T5C1 en la ubicación 5501 de la bodega 1.
 Public Class SalidasSurtidoTests
@@ -63,7 +63,7 @@ Public Class SalidasSurtidoTests
                                     "txtBodegaID", "1", "ddlBusqueda", "IDDocumentoSalida", "txtBusqueda", "T5DS")
     End Function
 
-    ' El surtido de SAL-06: en la página del documento, con el andén del embarque, Aceptar libera y
+    ' El surtido: en la página del documento, con el andén del embarque, Aceptar libera y
     ' surte el embarque (liberación y surtido activos para el tipo de salida).
     Private Shared Sub Surte(ByVal DB As DBNew_Class)
         Dim N As Navegador = Documento()
@@ -80,7 +80,7 @@ Public Class SalidasSurtidoTests
                                     "txtBodegaID", "1", "txtIDEquipo", "5500")
     End Function
 
-    ' SAL-06: desde la lista de documentos por surtir del menú, la página del documento libera su
+    ' Desde la lista de documentos por surtir del menú, la página del documento libera su
     ' embarque programado en su andén y surte el pallet T5C1 en un paso (liberación y surtido activos
     ' para el tipo de salida): el embarque queda surtido (estado 6) y el surtido registrado.
     <Fact>
@@ -92,7 +92,7 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
-    ' SAL-06: sin andén el embarque programado no se libera ("Falta el anden") y sigue programado.
+    ' Sin andén el embarque programado no se libera ("Falta el anden") y sigue programado.
     <Fact>
     Public Sub SurtidoDeDocumentoSinAndenNoLibera()
         If EnOtroDominio() Then Return
@@ -106,7 +106,7 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
-    ' SAL-06: en la lista de documentos por surtir, una bodega que no es número se rechaza con su
+    ' En la lista de documentos por surtir, una bodega que no es número se rechaza con su
     ' mensaje, sin error de la página.
     <Fact>
     Public Sub ListaDeDocumentosConBodegaNoNumerica()
@@ -127,7 +127,7 @@ Public Class SalidasSurtidoTests
 
     Private Const SinEquipo As String = "Delete From Equipo Where IDEquipo = 5500; Delete From EquipoDoctoSalida Where IDEquipo = 5500; Delete From TipoEquipo Where IDTipoEquipo = 5500"
 
-    ' SAL-07: desde la lista de documentos de un montacargas del menú, aceptar la partida marcada libera
+    ' Desde la lista de documentos de un montacargas del menú, aceptar la partida marcada libera
     ' el embarque programado del documento y lo surte (estado 6, la partida surtida completa).
     <Fact>
     Public Sub SurtidoDeProductoSeleccionadoDesdeElMenu()
@@ -141,7 +141,7 @@ Public Class SalidasSurtidoTests
             End Sub, Equipo, SinEquipo)
     End Sub
 
-    ' SAL-07: con cierre activo y el camión sin cargar, surtir la partida marcada deja el embarque
+    ' Con cierre activo y el camión sin cargar, surtir la partida marcada deja el embarque
     ' surtido (estado 6), por cargar, y libera el montacargas de su documento.
     <Fact>
     Public Sub SurtidoDeProductoSeleccionadoConCierreLiberaElMontacargas()
@@ -156,7 +156,7 @@ Public Class SalidasSurtidoTests
             End Sub, Equipo & "; Update DetalleEmbarque Set CargaCamion = 'SI' Where IDEmbarque = 'T5EMB'", SinEquipo)
     End Sub
 
-    ' SAL-07: sin partida marcada no se surte nada ("Seleccionar al menos un producto").
+    ' Sin partida marcada no se surte nada ("Seleccionar al menos un producto").
     <Fact>
     Public Sub SurtidoDeProductoSinSeleccionNoSurte()
         If EnOtroDominio() Then Return
@@ -203,7 +203,7 @@ Public Class SalidasSurtidoTests
 
     Private Const SinUnidad As String = "Delete From TipoTransporte Where IDTipoTransporte = 5500; Delete From LineaTransporte Where IDLineaTransporte = 5500; Delete From UnidadTransporte Where IDUnidadTransporte = 5500"
 
-    ' SAL-08: el embarque surtido aparece por cerrar; su página de cierre abre sus observaciones y
+    ' El embarque surtido aparece por cerrar; su página de cierre abre sus observaciones y
     ' temperaturas (guardadas en el documento) y, quitada su unidad de transporte, lo cierra (estado 7)
     ' y libera la unidad (estado 1): sale de la lista.
     <Fact>
@@ -233,7 +233,7 @@ Public Class SalidasSurtidoTests
             End Sub, Manual, SinUnidad)
     End Sub
 
-    ' SAL-08: un embarque sin surtir no aparece por cerrar; una temperatura que no es número se rechaza
+    ' Un embarque sin surtir no aparece por cerrar; una temperatura que no es número se rechaza
     ' y las notas del documento quedan como estaban.
     <Fact>
     Public Sub CierreDeEmbarqueSinSurtirYTemperaturaNoNumerica()
@@ -248,7 +248,7 @@ Public Class SalidasSurtidoTests
             End Sub, Manual)
     End Sub
 
-    ' SAL-08: la lista de embarques por cerrar abierta para la bodega 2 (como la abre Regresar de la
+    ' La lista de embarques por cerrar abierta para la bodega 2 (como la abre Regresar de la
     ' página de cierre) se queda en la bodega 2.
     <Fact>
     Public Sub PorCerrarConservaLaBodega()
@@ -268,7 +268,7 @@ Public Class SalidasSurtidoTests
         Return N
     End Function
 
-    ' SAL-09: un embarque con surtido registrado en web (SAL-06) no aparece en la lista de embarques de
+    ' Un embarque con surtido registrado en web no aparece en la lista de embarques de
     ' remisión; su página de cierre de remisión (como la abre la liga de la lista) desliga su documento,
     ' borra el embarque y regresa a la lista.
     <Fact>
@@ -290,7 +290,7 @@ Public Class SalidasSurtidoTests
             End Sub, Manual)
     End Sub
 
-    ' SAL-09: la lista rechaza un andén que no es número ("El Anden debe ser númerico.").
+    ' La lista rechaza un andén que no es número ("El Anden debe ser númerico.").
     <Fact>
     Public Sub RemisionesConAndenNoNumerico()
         If EnOtroDominio() Then Return
@@ -302,7 +302,7 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
-    ' SAL-10: el cierre de surtido por traspaso se detiene en la revisión de licencia de su lista,
+    ' El cierre de surtido por traspaso se detiene en la revisión de licencia de su lista,
     ' desde el menú (sin licencia instalada), y en la de la página del documento que abren sus ligas:
     ' no se lista nada, no se escribe traspaso y el documento conserva su embarque.
     <Fact>

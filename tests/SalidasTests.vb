@@ -96,7 +96,7 @@ Public Class SalidasTests
         Throw New Exception("No hay fila con " & Texto & " en " & N.Pagina & " " & Aviso(N) & N.Texto)
     End Function
 
-    ' SAL-01: from the transport menu's shipment sub-menu, a new shipment of type 1 in warehouse 1:
+    ' From the transport menu's shipment sub-menu, a new shipment of type 1 in warehouse 1:
     ' its header, a second detail line added and deleted, the detail's inquiry page, the document
     ' T4DS added to detail 1 and taken out again (assembly report and products on the way), the
     ' header's inquiry page, the header changed and deleted.
@@ -167,7 +167,7 @@ Public Class SalidasTests
         DatosPrueba.Filas("Embarque", "IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1") &
         DatosPrueba.Filas("DetalleEmbarque", "IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDTipoAgrupacion, IDBodega", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 2, 1, 1")
 
-    ' SAL-01: the shipments being built in warehouse 1 (T4L01 to T4L11, each with a scheduled
+    ' The shipments being built in warehouse 1 (T4L01 to T4L11, each with a scheduled
     ' line) are searched by their key, sorted and paged; a picking date typed in the wrong format
     ' is not searched.
     <Fact>
@@ -183,7 +183,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-01: a header whose picking date falls after its delivery date is refused and not saved;
+    ' A header whose picking date falls after its delivery date is refused and not saved;
     ' adding documents with none ticked only asks for one.
     <Fact>
     Public Sub ArmadoPideFechasEnOrdenYUnDocumento()
@@ -206,7 +206,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-01: a shipment line already being picked (state 4) is neither changed from the detail list
+    ' A shipment line already being picked (state 4) is neither changed from the detail list
     ' nor given documents: its assembly page sends the user back to the list.
     <Fact>
     Public Sub DetalleEnSurtidoNoSeModifica()
@@ -224,7 +224,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-02: from the physical-handling menu, warehouse 1's unassigned document T4DS (its lines on
+    ' From the physical-handling menu, warehouse 1's unassigned document T4DS (its lines on
     ' the detail page) gets its 10 pieces assigned, then from the unassignment pages its line is
     ' released again.
     <Fact>
@@ -257,7 +257,7 @@ Public Class SalidasTests
                 End Sub))
     End Sub
 
-    ' SAL-06: with T4DS's output type assigning stock but building no shipment, accepting the
+    ' With T4DS's output type assigning stock but building no shipment, accepting the
     ' unassigned document on its picking page assigns its 10 pieces and keeps them.
     <Fact>
     Public Sub SurtidoDeDocumentoSoloAsignaExistencias()
@@ -273,7 +273,7 @@ Public Class SalidasTests
                 End Sub))
     End Sub
 
-    ' SAL-02: with its shipment line being picked (state 3, a finished picking task of T4USR), the
+    ' With its shipment line being picked (state 3, a finished picking task of T4USR), the
     ' assigned document T4DS is not offered for stock release.
     <Fact>
     Public Sub DesasignacionNoOfreceDocumentoEnSurtido()
@@ -290,7 +290,7 @@ Public Class SalidasTests
                 End Sub))
     End Sub
 
-    ' SAL-02: assigning with no document ticked only asks for one; a whole-document back order (type
+    ' Assigning with no document ticked only asks for one; a whole-document back order (type
     ' 1) asking 20 pieces when 10 are in stock gets nothing and stays listed to assign.
     <Fact>
     Public Sub AsignacionPideUnDocumentoYNoPasaDeLaExistencia()
@@ -312,7 +312,7 @@ Public Class SalidasTests
                 End Sub))
     End Sub
 
-    ' SAL-02: with warehouse 1 assigning by internal lot, the lot assignment splits T4DS's base line
+    ' With warehouse 1 assigning by internal lot, the lot assignment splits T4DS's base line
     ' (subdetail 1) into a subdetail of lot T4L for the 10 pieces of pallet T4C1; the lot
     ' unassignment joins them back into the base line.
     <Fact>
@@ -353,7 +353,7 @@ Public Class SalidasTests
         Return N
     End Function
 
-    ' SAL-03: from the transport menu's shipment sub-menu, the releasable shipment T4EMB/1 of
+    ' From the transport menu's shipment sub-menu, the releasable shipment T4EMB/1 of
     ' warehouse 1 (grouped as consolidated) is released grouped by sequence instead, with the first
     ' load sequence type (the page then lists its destinations), destination T4D given load
     ' sequence 7: the line is released (state 3) at dock 5400, now occupied, with that sequence and
@@ -380,7 +380,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-03: the shipment's transport unit 5400 (assigned) cleared on the release page is released
+    ' The shipment's transport unit 5400 (assigned) cleared on the release page is released
     ' with the shipment and set back to unassigned (state 1).
     <Fact>
     Public Sub LiberacionSinUnidadLiberaLaUnidadAnterior()
@@ -401,7 +401,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-03: with T4P picked on the PC and its code also used by another company (4700), the release
+    ' With T4P picked on the PC and its code also used by another company (4700), the release
     ' makes picking tasks for the 10 pieces assigned, not for 10 per company.
     <Fact>
     Public Sub LiberacionConPesoNoSumaElProductoDeOtraCompania()
@@ -418,7 +418,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-03: the releasable shipments of warehouse 1 (T4L01 to T4L11, scheduled) sorted by shipment
+    ' The releasable shipments of warehouse 1 (T4L01 to T4L11, scheduled) sorted by shipment
     ' descending keep that order when paged: T4L11 on the first page, T4L01 on the second. Moved to
     ' warehouse 5400, that warehouse's list (as linked with its BodegaID) still lists them when sorted.
     <Fact>
@@ -445,7 +445,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-03: a dock with no location is refused and the shipment stays scheduled; a shipment line
+    ' A dock with no location is refused and the shipment stays scheduled; a shipment line
     ' already being picked is no longer listed to release, and releasing it from its page is refused.
     <Fact>
     Public Sub LiberacionPideAndenConUbicacionYNoRepiteSurtido()
@@ -467,7 +467,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-03: a shipment whose product T4P has no picking criterion is not released: the page names
+    ' A shipment whose product T4P has no picking criterion is not released: the page names
     ' the product and the line stays scheduled (state 2).
     <Fact>
     Public Sub LiberacionPideCriterioDeSurtido()
@@ -501,7 +501,7 @@ Public Class SalidasTests
         Return N
     End Function
 
-    ' SAL-04: once T4EMB/1 is released at dock 5400, the pick list of the dock shows its task (10
+    ' Once T4EMB/1 is released at dock 5400, the pick list of the dock shows its task (10
     ' of T4P, with totals), the pending picks of the dock its document, and the pending picks by
     ' station (tasks without station included) the shipment, whose picking report lists the task.
     <Fact>
@@ -522,7 +522,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-04: asking for chosen storage classes (pending by dock) or chosen stations (pending by
+    ' Asking for chosen storage classes (pending by dock) or chosen stations (pending by
     ' station) with none chosen lists nothing and says what is missing.
     <Fact>
     Public Sub VistasPorSeleccionPidenUnaSeleccion()
@@ -539,7 +539,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-04: in a warehouse with no stations, the pending picks by station (all stations) list the
+    ' In a warehouse with no stations, the pending picks by station (all stations) list the
     ' released shipment.
     <Fact>
     Public Sub VistaPorEstacionSinEstacionesListaElEmbarque()
@@ -567,7 +567,7 @@ Public Class SalidasTests
         Return N
     End Function
 
-    ' SAL-05: the shipment released with T4P picked on the PC is pending picking by document; 6 of
+    ' The shipment released with T4P picked on the PC is pending picking by document; 6 of
     ' its 10 pieces are registered as picked, then the line's picking is closed (confirmed): its task
     ' ends (state 13) with the 6 picked and the line leaves the list.
     <Fact>
@@ -594,7 +594,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-05: registering with no line ticked only asks for one; registering more than the line asks
+    ' Registering with no line ticked only asks for one; registering more than the line asks
     ' (11 of 10) is refused and nothing is picked.
     <Fact>
     Public Sub SurtidoPorDocumentoPideLineaYNoPasaDeLoRequerido()
@@ -611,7 +611,7 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
-    ' SAL-05: once the automatic processor has given the released shipment's task its location, the
+    ' Once the automatic processor has given the released shipment's task its location, the
     ' shipment is pending by pick list (reached from the menu); registering with no task ticked only
     ' asks for one, and taking 20 when pallet T4C1 holds 10 picks those 10, refuses the rest (no more
     ' product in the location) and hands the task back to be done (state 4).

@@ -47,7 +47,7 @@ Public Class SeguridadTests
                         " Delete From VariablesPC Where IDUsuario = 'ADMIN' And (NombreVariable Like '/LORSANIX/Catalogos/Usuario%' Or NombreVariable Like '/LORSANIX/Catalogos/PermisoBodega%')")
     End Sub
 
-    ' SEC-01: from the security menu the user list searches, sorts and pages; a user opened from
+    ' From the security menu the user list searches, sorts and pages; a user opened from
     ' the list is changed and then deleted from its page.
     <Fact>
     Public Sub UsuariosSeBuscanOrdenanPaginanModificanYBorran()
@@ -76,7 +76,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-01: the list's search by expiry date reads the date as dd/mm/yyyy; another form is refused
+    ' The list's search by expiry date reads the date as dd/mm/yyyy; another form is refused
     ' with its message and the list stays as it was.
     <Fact>
     Public Sub UsuariosSeBuscanPorFechaDeCaducidad()
@@ -99,7 +99,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-01: a change keeps the expiry date today or later and in dd/mm/yyyy; otherwise the page
+    ' A change keeps the expiry date today or later and in dd/mm/yyyy; otherwise the page
     ' says so and the user is left unchanged.
     <Fact>
     Public Sub UsuarioNoSeModificaConFechaDeCaducidadInvalida()
@@ -122,7 +122,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-01: changing an inactive user asks the licence for its user count; with no licence
+    ' Changing an inactive user asks the licence for its user count; with no licence
     ' installed the change stops there and the user is left unchanged.
     <Fact>
     Public Sub UsuarioInactivoSeDetieneEnLaLicenciaAlModificarse()
@@ -141,7 +141,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-01: on a new user, ticking "go on to warehouse/company" is kept for the user and shown
+    ' On a new user, ticking "go on to warehouse/company" is kept for the user and shown
     ' ticked the next time the page opens (the add itself stops at the licence).
     <Fact>
     Public Sub UsuarioNuevoRecuerdaSeguirABodegaCompania()
@@ -173,7 +173,7 @@ Public Class SeguridadTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' SEC-02: from the security menu the user-role list searches (by user and by role), sorts and
+    ' From the security menu the user-role list searches (by user and by role), sorts and
     ' pages; a role added on its page shows in the list, opens from it and is deleted there.
     <Fact>
     Public Sub RolesDeUsuarioSeBuscanOrdenanPaginanAgreganYBorran()
@@ -207,7 +207,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-02: an operative user holds one role only; an administrative one takes a second role but
+    ' An operative user holds one role only; an administrative one takes a second role but
     ' not the same role twice (the duplicate key is refused and shown).
     <Fact>
     Public Sub RolDeUsuarioOperativoEsUnoYNoSeRepite()
@@ -242,7 +242,7 @@ Public Class SeguridadTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' SEC-03: from the security menu the warehouse/company access list of the session's company
+    ' From the security menu the warehouse/company access list of the session's company
     ' searches, sorts and pages; an access added on its page opens from the list, is changed and
     ' deleted there.
     <Fact>
@@ -275,7 +275,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-03: the same access added twice is refused (duplicate key) and shown; one row stays.
+    ' The same access added twice is refused (duplicate key) and shown; one row stays.
     <Fact>
     Public Sub AccesoABodegaCompaniaNoSeRepite()
         If EnOtroDominio() Then Return
@@ -303,7 +303,7 @@ Public Class SeguridadTests
         Assert.Equal("", N.ErrorServidor)
     End Sub
 
-    ' SEC-04: from the security menu the warehouse permission list searches, sorts and pages; a
+    ' From the security menu the warehouse permission list searches, sorts and pages; a
     ' permission added on its page with the user's printer opens from the list, changes printer,
     ' and its delete takes the user's building permissions and warehouse/company access with it.
     <Fact>
@@ -340,7 +340,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-04: an operative user has one warehouse only; an administrative one cannot have the same
+    ' An operative user has one warehouse only; an administrative one cannot have the same
     ' warehouse twice (the duplicate key is refused and shown).
     <Fact>
     Public Sub PermisoDeBodegaOperativoEsUnoYNoSeRepite()
@@ -363,7 +363,7 @@ Public Class SeguridadTests
         End Try
     End Sub
 
-    ' SEC-04: deleting a user's warehouse permission takes the user's printer of that warehouse with it.
+    ' Deleting a user's warehouse permission takes the user's printer of that warehouse with it.
     <Fact>
     Public Sub PermisoDeBodegaBorradoQuitaLaImpresora()
         If EnOtroDominio() Then Return

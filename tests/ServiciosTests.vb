@@ -25,7 +25,7 @@ Public Class ServiciosTests
         Return M.Groups(1).Value
     End Function
 
-    ' WS-01 Interfaz.asmx AgregaDocumentoSalidaImportacion, EliminaDocumentoSalidaImportacion: the host's
+    ' Interfaz.asmx AgregaDocumentoSalidaImportacion, EliminaDocumentoSalidaImportacion: the host's
     ' outbound document is added with its line, then removed by its key.
     <Fact>
     Public Sub InterfazAgregaYEliminaDocumentoDeSalida()
@@ -44,7 +44,7 @@ Public Class ServiciosTests
         End Try
     End Sub
 
-    ' WS-01: a document sent twice is refused as existing (one line kept), and removing a document the
+    ' A document sent twice is refused as existing (one line kept), and removing a document the
     ' program does not hold answers that it does not exist.
     <Fact>
     Public Sub DocumentoDeSalidaRepetidoOInexistente()
@@ -64,7 +64,7 @@ Public Class ServiciosTests
         End Try
     End Sub
 
-    ' WS-01: in a list of two outbound documents whose first has a line sent twice, the first is
+    ' In a list of two outbound documents whose first has a line sent twice, the first is
     ' removed without leaving its later lines and the answer reports its failure, not the second's
     ' success.
     <Fact>
@@ -92,7 +92,7 @@ Public Class ServiciosTests
         End Try
     End Sub
 
-    ' WS-01 Interfaz.asmx RegresaIDDocumentoSalida: the next outbound document number of the warehouse's
+    ' Interfaz.asmx RegresaIDDocumentoSalida: the next outbound document number of the warehouse's
     ' sequence (prefix, today's date, number) on the day the sequence started; on a later day, also
     ' the same day of the month a year later, the sequence starts again from its first value.
     <Fact>
@@ -164,7 +164,7 @@ Public Class ServiciosTests
 
     Private Const TablaProducto As String = "Producto Where IDCompania = 1 And IDProducto = 'W1P02'"
 
-    ' WS-02 Interfaz.asmx AgregaProductoImportacion: the host's product is added (A), changed (C) and
+    ' Interfaz.asmx AgregaProductoImportacion: the host's product is added (A), changed (C) and
     ' removed (X) in the company's catalogue.
     <Fact>
     Public Sub InterfazImportaProducto()
@@ -172,14 +172,14 @@ Public Class ServiciosTests
         AgregaCambiaYElimina("AgregaProductoImportacion", AddressOf Producto, TablaProducto, "Delete From " & TablaProducto)
     End Sub
 
-    ' WS-02: a product the company has is not added again, and a change to one it lacks is refused.
+    ' A product the company has is not added again, and a change to one it lacks is refused.
     <Fact>
     Public Sub ProductoImportadoRepetidoOInexistente()
         If EnOtroDominio() Then Return
         RepetidoOInexistente("AgregaProductoImportacion", AddressOf Producto, TablaProducto, "Delete From " & TablaProducto, "W1P02")
     End Sub
 
-    ' WS-02: in a list of two products whose first is a change to a product the company lacks, the
+    ' In a list of two products whose first is a change to a product the company lacks, the
     ' answer reports that refusal, not the second product's success.
     <Fact>
     Public Sub ProductosImportadosReportanLaPrimeraFalla()
@@ -208,7 +208,7 @@ Public Class ServiciosTests
 
     Private Const TablaDestino As String = "Destino Where IDCompania = 1 And IDDestino = 'W1DES02'"
 
-    ' WS-02 Interfaz.asmx AgregaDestinoImportacion: the host's destination is added (A), changed (C) and
+    ' Interfaz.asmx AgregaDestinoImportacion: the host's destination is added (A), changed (C) and
     ' removed (X).
     <Fact>
     Public Sub InterfazImportaDestino()
@@ -216,13 +216,13 @@ Public Class ServiciosTests
         AgregaCambiaYElimina("AgregaDestinoImportacion", AddressOf Destino, TablaDestino, "Delete From Destino Where IDDestino = 'W1DES02'")
     End Sub
 
-    ' WS-02: a destination already held is not added again, and a change to one not held is refused.
+    ' A destination already held is not added again, and a change to one not held is refused.
     <Fact>
     Public Sub DestinoImportadoRepetidoOInexistente()
         If EnOtroDominio() Then Return
         RepetidoOInexistente("AgregaDestinoImportacion", AddressOf Destino, TablaDestino, "Delete From Destino Where IDDestino = 'W1DES02'", "W1DES02")
     End Sub
-    ' WS-02: removing one destination (X) leaves the company's other destinations in place.
+    ' Removing one destination (X) leaves the company's other destinations in place.
     <Fact>
     Public Sub DestinoImportadoEliminaSoloElSuyo()
         If EnOtroDominio() Then Return
@@ -241,7 +241,7 @@ Public Class ServiciosTests
         End Try
     End Sub
 
-    ' WS-02: removing one product (X) leaves the company's other products in place.
+    ' Removing one product (X) leaves the company's other products in place.
     <Fact>
     Public Sub ProductoImportadoEliminaSoloElSuyo()
         If EnOtroDominio() Then Return
@@ -265,7 +265,7 @@ Public Class ServiciosTests
         Return ServicioPrueba.Llama("WebServices/IngresoWMS.asmx", "VerificacionAutomaticaPorConjunto", "<_IDConjunto>" & IDConjunto & "</_IDConjunto><_IDUsuario>W1ADMIN</_IDUsuario>")
     End Function
 
-    ' WS-07 IngresoWMS.asmx: the site serves the service's description, and VerificacionAutomaticaPorConjunto
+    ' IngresoWMS.asmx: the site serves the service's description, and VerificacionAutomaticaPorConjunto
     ' verifies the received pallet W1CJ1 waiting at its dock: its verification task gives way to put-away.
     <Fact>
     Public Sub IngresoWMSVerificaElPalletRecibido()
@@ -281,7 +281,7 @@ Public Class ServiciosTests
         End Try
     End Sub
 
-    ' WS-07: a pallet the program does not hold, and one whose product lacks its picking criteria, are
+    ' A pallet the program does not hold, and one whose product lacks its picking criteria, are
     ' answered with the error and the pallet stays waiting for verification.
     <Fact>
     Public Sub IngresoWMSNoVerificaSinPalletOCriterio()

@@ -3,14 +3,14 @@ Imports System.Text.RegularExpressions
 Imports System.Web
 Imports Xunit
 
-' Jobs COM-05 to COM-07: the document, type and user look-ups and the helper pop-ups, opened as their
+' The document, type and user look-ups and the helper pop-ups, opened as their
 ' calling page opens them (the window.open of its button, with the values of its fields), searched,
 ' sorted and paged, and what they hand back to the opener (the Selecciona call of the chosen row,
 ' or the value written into the opener's field).
 Public Class VentanasAyudaTests
     Inherits PruebaEnSitio
 
-    ' COM-05: from the master-label page the shipment look-up finds the test shipments by the start
+    ' From the master-label page the shipment look-up finds the test shipments by the start
     ' of their id, pages and sorts them and hands back the one chosen; the internal-movement and
     ' outbound document look-ups find theirs by reference and hand back reference and id.
     <Fact>
@@ -60,7 +60,7 @@ Public Class VentanasAyudaTests
         End Try
     End Sub
 
-    ' COM-05: a search that matches nothing leaves each document look-up's grid empty.
+    ' A search that matches nothing leaves each document look-up's grid empty.
     <Fact>
     Public Sub DocumentosYEmbarquesSinCoincidencias()
         Dim N As Navegador = Navegador.Firmado()
@@ -73,7 +73,7 @@ Public Class VentanasAyudaTests
         Next
     End Sub
 
-    ' COM-06: the appointment page opens the free transport-unit look-up of the transport type typed
+    ' The appointment page opens the free transport-unit look-up of the transport type typed
     ' (paged, searched by name, an assigned unit left out); the transaction-type look-up lists the
     ' classes asked for, the exit/transaction one and the user one find theirs, the reception
     ' sub-type one lists those of its reception type; each row hands back its key and name. The
@@ -151,7 +151,7 @@ Public Class VentanasAyudaTests
         End Try
     End Sub
 
-    ' COM-06: the transport-unit and reception sub-type look-ups opened without their type stop with
+    ' The transport-unit and reception sub-type look-ups opened without their type stop with
     ' the error page; a user search that matches nothing leaves the grid empty; the report view with
     ' every box cleared asks for at least one column and leaves the columns stored visible.
     <Fact>
@@ -184,7 +184,7 @@ Public Class VentanasAyudaTests
         End Try
     End Sub
 
-    ' COM-07: the adjustments page opens the long-text editor on its observation with the text typed
+    ' The adjustments page opens the long-text editor on its observation with the text typed
     ' and the calendar on its start and end dates; the editor titles the field and hands its text
     ' back to the opener's field it names; the calendar lays out the month chosen from its first
     ' weekday and hands back the day clicked into the field it was opened for.
@@ -221,7 +221,7 @@ Public Class VentanasAyudaTests
         Assert.DoesNotContain("29", Dias(N))
     End Sub
 
-    ' COM-07: the editor opened for a field it does not title (Nota2 titled, a name it does not know
+    ' The editor opened for a field it does not title (Nota2 titled, a name it does not know
     ' left blank) still hands its text back to that field.
     <Fact>
     Public Sub TextoSoloTitulaSusCampos()
