@@ -67,7 +67,7 @@ Public Class ProductosReportesTests
             Assert.Contains("U3P1 Producto U3 Diario Requerido " & Date.Today.AddDays(-9).ToString("dd/MM/yyyy") & " " & Date.Today.ToString("dd/MM/yyyy") &
                             " 3 2 2 10 10 20 8 4 8 NO", N.Texto)
             Assert.Contains("Registros: 1", N.Texto)
-            Assert.Equal("8", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            Assert.Equal("8", DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'"))
             N.LigaDelGrid("IDProducto")
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("U3P1 Producto U3", N.Texto)
@@ -89,16 +89,16 @@ Public Class ProductosReportesTests
             N.Llena(N.Nombre("txtIDBodega"), "4500").Clic(N.Nombre("cmdCalcular"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("20 1 4 15 NO", N.Texto)
-            Assert.Equal("15", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            Assert.Equal("15", DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'"))
             DB.EjecutaQuery("Update RequerimientoProducto Set CantidadPorOrdenar = 5 Where IDCompania = 1 And IDProducto = 'U3P1';" &
                             " Delete From CalendarioCompra Where IDBodega = 4500")
             N.Clic(N.Nombre("cmdCalcular"))
             Assert.Equal("", N.ErrorServidor)
             Assert.Contains("Falta información en la entidad CalendarioCompra para el IDBodega 4500 IDCompania 1 Dia " & Hoy(), N.Html)
-            Assert.Equal("5", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            Assert.Equal("5", DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'"))
             N.Llena(N.Nombre("txtIDBodega"), "").Clic(N.Nombre("cmdCalcular"))
             Assert.Equal("", N.ErrorServidor)
-            Assert.Equal("5", CStr(DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'")))
+            Assert.Equal("5", DB.ObtienePrimerDato("Select CantidadPorOrdenar From RequerimientoProducto Where IDCompania = 1 And IDProducto = 'U3P1'"))
         End Sub)
     End Sub
 
