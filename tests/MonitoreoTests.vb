@@ -128,8 +128,8 @@ Public Class MonitoreoTests
     <Fact>
     Public Sub HistoricoDePalletsCreadosMuestraCadaPalletUnaVez()
         If EnOtroDominio() Then Return
-        Dim K8 As Func(Of String, String, Integer, String) = Function(IDConjunto, FechaHora, Tipo) Transaccion("HistTransConjunto", IDConjunto, FechaHora, Tipo, 4).Replace("T9", "K8").Replace(B.ToString(), "6900")
-        DatosMovimiento.ConTarima(6900, "K8", "K8USR", K8("K8T2", "2024-01-10 09:00:00", 1) & K8("K8T2", "2024-01-11 09:00:00", 17) & K8("K8T4", "2024-01-10 09:00:00", 1), "", Sub(DB, N)
+        Dim Historial As Func(Of String, String, Integer, String) = Function(IDConjunto, FechaHora, Tipo) Transaccion("HistTransConjunto", IDConjunto, FechaHora, Tipo, 4).Replace("T9", "K8").Replace(B.ToString(), "6900")
+        DatosMovimiento.ConTarima(6900, "K8", "K8USR", Historial("K8T2", "2024-01-10 09:00:00", 1) & Historial("K8T2", "2024-01-11 09:00:00", 17) & Historial("K8T4", "2024-01-10 09:00:00", 1), "", Sub(DB, N)
             N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
             N.Llena(N.Nombre("txtIDBodega"), "6900").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
             Assert.True(N.ErrorServidor = "", N.ErrorServidor)
@@ -160,8 +160,8 @@ Public Class MonitoreoTests
     <Fact>
     Public Sub HistoricoConSoloFechaInicial()
         If EnOtroDominio() Then Return
-        Dim J5 As String = Transaccion("HistTransConjunto", "J5T2", "2024-01-10 09:00:00", 1, 4).Replace("T9", "J5").Replace(B.ToString(), "3900")
-        DatosMovimiento.ConTarima(3900, "J5", "J5USR", J5, "", Sub(DB, N)
+        Dim Historial As String = Transaccion("HistTransConjunto", "J5T2", "2024-01-10 09:00:00", 1, 4).Replace("T9", "J5").Replace(B.ToString(), "3900")
+        DatosMovimiento.ConTarima(3900, "J5", "J5USR", Historial, "", Sub(DB, N)
             N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
             N.Llena(N.Nombre("txtIDBodega"), "3900").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
             N.Llena(N.Nombre("txtFechaInicial"), "01/01/2024").Clic(N.Nombre("cmdAplicaFiltro"))
@@ -175,8 +175,8 @@ Public Class MonitoreoTests
     <Fact>
     Public Sub FiltroRepetidoNoRepiteLasColumnas()
         If EnOtroDominio() Then Return
-        Dim J5 As String = Transaccion("HistTransConjunto", "J5T2", "2024-01-10 09:00:00", 1, 4).Replace("T9", "J5").Replace(B.ToString(), "3900")
-        DatosMovimiento.ConTarima(3900, "J5", "J5USR", J5, "", Sub(DB, N)
+        Dim Historial As String = Transaccion("HistTransConjunto", "J5T2", "2024-01-10 09:00:00", 1, 4).Replace("T9", "J5").Replace(B.ToString(), "3900")
+        DatosMovimiento.ConTarima(3900, "J5", "J5USR", Historial, "", Sub(DB, N)
             N.DesdeMenu("men_IndexVisualizacion", "Monitoreo de pallets")
             N.Llena(N.Nombre("txtIDBodega"), "3900").Llena(N.Nombre("ddlTipo"), "Histórico").Evento(N.Nombre("ddlTipo"))
             Dim Posiciones As String = N.Valor("txtPosiciones")
