@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports System.Web
 Imports Xunit
 
-' Jobs COM: the shared look-up pop-ups, opened as their calling page opens them (the window.open of
+' The shared look-up pop-ups, opened as their calling page opens them (the window.open of
 ' its button, with the values of its fields), searched, sorted and paged, and the row they hand back
 ' to the opener (the Selecciona call of the chosen row).
 Public Class BusquedasTests

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CAT jobs of the warehouse layout: docks, dock types, dock locations, warehouses, companies and
+' Jobs of the warehouse layout: docks, dock types, dock locations, warehouses, companies and
 ' their links, each from its line in the catalogue menu, through its list and its _ABC page.
 Public Class CatalogosBodegaTests
     Inherits PruebaEnSitio

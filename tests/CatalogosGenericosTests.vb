@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CAT jobs of the printers, containers, container types, storage definitions and the generic
+' Jobs of the printers, containers, container types, storage definitions and the generic
 ' catalogues chosen by ?Entidad=: each list reached from its area menu, listed, searched, sorted and
 ' paged, and its rows added, changed and deleted through the _ABC page where the sources have one.
 ' Rows of their own: ids 7900-7999 and "Q9...".

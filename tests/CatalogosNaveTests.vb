@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CAT jobs of the warehouse layout (buildings, areas, sectors, aisles and their sides) and of the
+' Jobs of the warehouse layout (buildings, areas, sectors, aisles and their sides) and of the
 ' yard bays and equipment per warehouse-company: each list reached from its area menu, listed,
 ' searched, sorted and paged, and its rows added, changed and deleted through the _ABC page.
 ' Rows of their own under warehouse 1 and company 1: ids 7600-7699 and "Q6...".

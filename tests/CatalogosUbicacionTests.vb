@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CAT jobs of the warehouse layout and the yard: zones, storage locations (one and by block), the
+' Jobs of the warehouse layout and the yard: zones, storage locations (one and by block), the
 ' location finder, location labels, yard areas, bays and aisles; each reached from the catalogue
 ' menu and run through its pages. Test rows: keys 7700-7799 and names starting "Q7".
 Public Class CatalogosUbicacionTests

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports LORSANIX
 Imports Xunit
 
-' Transport appointments, receiving by appointment and the truck at the gate (jobs CIT and REC), on
+' Transport appointments, receiving by appointment and the truck at the gate, on
 ' warehouse 9700 of the tests' own with the appointment module on: a supplier, an inbound document,
 ' one appointment period a day of the appointment's weekday taking one appointment at a time.
 Public Class CitasTests

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' CFG jobs of document settings and numbering: shipment and appointment document fields,
+' Jobs of document settings and numbering: shipment and appointment document fields,
 ' sequences and their settings, sequence periods and the location ranges of storage definitions
 ' and destinations, each from its line in the system menu, through its list and its _ABC page.
 ' The rows are of warehouse 8800 (company 1) and of ids starting R8, so the seeded sequences and

@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports Xunit
 
-' Trabajos CFG de tipos de transacción, kardex y prioridades: tipos de transacción, kardex por
+' Trabajos de tipos de transacción, kardex y prioridades: tipos de transacción, kardex por
 ' ajuste, por ingreso y por salida, tipos de salida, tipos de proceso de bitácora, prioridades y
 ' prioridades de reabasto y de surtido; cada lista desde su línea del menú del sistema, con
 ' búsqueda, orden y paginación, y sus altas, cambios y bajas por su página _ABC. Datos propios:

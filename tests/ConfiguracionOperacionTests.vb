@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CFG jobs of the operating rules (picking, docks and yard, appointments, locations, containers and
+' Jobs of the operating rules (picking, docks and yard, appointments, locations, containers and
 ' document fields), each from its line in the system menu, through its list and its _ABC page.
 Public Class ConfiguracionOperacionTests
     Inherits PruebaEnSitio

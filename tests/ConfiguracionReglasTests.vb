@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Trabajos CFG de reglas de operación: rangos de ubicación por origen y por tipo de contenedor,
+' Trabajos de reglas de operación: rangos de ubicación por origen y por tipo de contenedor,
 ' cambios de estado de calidad, motivos de ajuste, etiquetas, tipos de etiqueta maestra, plantillas
 ' PDF y transacciones de ingreso y de salida; cada lista desde su línea del menú de sistema, con
 ' búsqueda, orden y paginación, y sus altas, cambios y bajas por su página _ABC. Datos propios:

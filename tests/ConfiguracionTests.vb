@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' CFG jobs of the settings area: system, warehouse, warehouse-company, company, station, equipment,
+' Jobs of the settings area: system, warehouse, warehouse-company, company, station, equipment,
 ' inventory, inventory label, product receiving and replenishment settings, each from its line in
 ' the system menu, through its list and its _ABC page, on rows of ids of its own (R6, 8600-8699).
 Public Class ConfiguracionTests

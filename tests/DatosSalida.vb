@@ -1,4 +1,4 @@
-' The small shipment the shipment tests (SAL) start from, for key prefix P (its strings), number B
+' The small shipment the shipment tests start from, for key prefix P (its strings), number B
 ' (its numbers: B and B + 1) and office user U.
 Public Module DatosSalida
 

@@ -1,7 +1,7 @@
 Imports System.Configuration
 Imports Xunit
 
-' DIA jobs: diagnostics, logs and interface tools, each reached from the system menu.
+' Diagnostics, logs and interface tools, each reached from the system menu.
 Public Class DiagnosticoTests
     Inherits PruebaEnSitio
 

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' DOC jobs of inbound documents: the documents and their lines, the received ones, their cancelling,
+' Jobs of inbound documents: the documents and their lines, the received ones, their cancelling,
 ' the receipt of a customer return and the analysis of a receipt, each from its line in the physical
 ' handling menu. The tests use their own rows (keys starting S3, numbers 9800-9899) and user S3USR.
 Public Class DocumentosTests

@@ -4,7 +4,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Receiving jobs (ENT) with an outside need, each through its page: label files in the spool folder
+' Receiving jobs with an outside need, each through its page: label files in the spool folder
 ' (H12), mail through the SMTP stand-in (H9), PDFs (strRutaPDF / strRutaArchivoAdjunto) and the
 ' interface tables (H2). They run as their own user C7ADMIN (role 1, warehouse 1) and share one
 ' reception: document C7DI1 (receipt type 9300, product C7P1) with pallet C7CJ1.

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Trabajos KAR del kardex: genera el kardex de una bodega, consulta el kardex por fecha (kardex,
+' Trabajos del kardex: genera el kardex de una bodega, consulta el kardex por fecha (kardex,
 ' ingresos, ajustes, salidas y resumen) y el kardex automático con su resumen; cada uno desde su
 ' línea del menú de manejo físico. Datos propios: claves "T3..." y números 5300-5399; usuario T3USR.
 Public Class KardexTests

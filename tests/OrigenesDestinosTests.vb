@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' PAR jobs of origins, destinations and transport: each from its line in the catalogue menu,
+' Jobs of origins, destinations and transport: each from its line in the catalogue menu,
 ' through its list and its _ABC page, on rows of the tests' own (ids R4..., numbers 8400-8499).
 Public Class OrigenesDestinosTests
     Inherits PruebaEnSitio

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' PRO jobs of user productivity and product consumption, each from its line in the visualisation
+' Jobs of user productivity and product consumption, each from its line in the visualisation
 ' menu, on warehouse 4400 (DatosMovimiento.Tarima with prefix U2: pallet U2T1 of product U2P1 at
 ' location 4400) and the transactions there of users U2USR (who signs in) and U2OPE.
 Public Class ProductividadTests

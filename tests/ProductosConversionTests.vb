@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' PRD jobs of the product catalogues: outside product codes, product-to-product conversion,
+' Jobs of the product catalogues: outside product codes, product-to-product conversion,
 ' substitute products, product types, expiry rules and packaging types, each from its line in the
 ' catalogue menu, through its list and its _ABC page.
 Public Class ProductosConversionTests

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' PRD jobs of packing rules, ABC rotation, picking aisles, product labels and the product-code
+' Jobs of packing rules, ABC rotation, picking aisles, product labels and the product-code
 ' change, each from its line in the catalogue menu, through its list and its _ABC page.
 Public Class ProductosSurtidoTests
     Inherits PruebaEnSitio

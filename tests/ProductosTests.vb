@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' PRD jobs of the product set-up: products, storage and picking criteria, product configuration,
+' Jobs of the product set-up: products, storage and picking criteria, product configuration,
 ' pallet builds (and by origin) and product units, each from its line in the catalogue menu, through
 ' its list and its _ABC page. Rows of their own under company 1: ids 8100-8199 and "R1...".
 Public Class ProductosTests

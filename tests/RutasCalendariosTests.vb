@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Trabajos PAR de transporte y calendarios: tipos de transporte por andén y por cajón, rutas, sus
+' Trabajos de transporte y calendarios: tipos de transporte por andén y por cajón, rutas, sus
 ' costos y destinos, periodos de cita, fechas no laborables y calendario de compra; cada lista desde
 ' su línea del menú de catálogos, con búsqueda, orden y paginación, y sus altas, cambios y bajas por
 ' su página _ABC. Datos propios: claves "R5..." y números 8500-8599; usuario R5USR.

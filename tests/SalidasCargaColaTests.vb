@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' SAL jobs of truck loading, the loading queue, the outbound documents' priority and the shipment
+' Jobs of truck loading, the loading queue, the outbound documents' priority and the shipment
 ' report, each from its line in the physical-handling menu, on the small shipment of DatosSalida
 ' with prefix T7 and number 5700: user T7USR, shipment T7EMB/1 at dock 5700 of warehouse 1,
 ' document T7DS (destination T7D) asking 10 of T7P, pallet T7C1 (10 pieces) in location 5701.

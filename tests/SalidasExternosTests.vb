@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Imports System.Xml
 Imports Xunit
 
-' Shipment jobs (SAL) with an outside need, through their pages: each test turns the switch on with
+' Shipment jobs with an outside need, through their pages: each test turns the switch on with
 ' its own rows or settings, restores them after, and checks what the stand-in received. They share
 ' one small shipment: one outbound document of one product, one pallet in a location, one dock.
 Public Class SalidasExternosTests

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' SAL jobs (shipments, stock assignment, release, pick lists, web picking) through their pages, on
+' Outbound jobs (shipments, stock assignment, release, pick lists, web picking) through their pages, on
 ' the small shipment of DatosSalida with prefix T4, number 5400 and user T4USR.
 Public Class SalidasTests
     Inherits PruebaEnSitio

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' SEC jobs: users, their roles, their warehouse/company access and their warehouse permissions,
+' Security jobs: users, their roles, their warehouse/company access and their warehouse permissions,
 ' each from the security menu through its list and _ABC pages, on rows of their own (ids Q1...).
 Public Class SeguridadTests
     Inherits PruebaEnSitio
