@@ -2,7 +2,7 @@ Imports System.Configuration
 Imports System.IO
 Imports Xunit
 
-' Catalogue and set-up jobs with an outside need (HOSTS.md, JOBS.md), each through its page: the
+' Catalogue and set-up jobs with an outside need (HOSTS.md), each through its page: the
 ' licence checks (no licence installed: the page's own check stops the action), the interface
 ' settings file (InterfazConfig), the upload, label and transport-type files, the TMS and SMTP.
 Public Class CatalogosExternosTests

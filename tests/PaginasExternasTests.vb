@@ -216,7 +216,7 @@ Public Class PaginasExternasTests
         End Try
     End Sub
 
-    ' (H14): a GALVAREL company's shipment monitor offers the sorter's state; the sorter's rows
+    ' A GALVAREL company's shipment monitor (H14) offers the sorter's state; the sorter's rows
     ' of the shipment, in the interface database's own Embarque table, are shown and cancelled there
     ' (state 5); the shipment of the same id in the main database keeps its state.
     <Fact>
