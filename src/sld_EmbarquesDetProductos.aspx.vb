@@ -53,6 +53,10 @@ Public Class sld_EmbarquesDetProductos
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim _Seguridad As New Seguridad_Class
+        If Not _Seguridad.Valida(User.Identity.Name, Session("Rol"), 1, 1, 4, 5) Then
+            Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
+        End If
         If Not Page.IsPostBack Then
             _refreshGrid()
         End If

@@ -162,6 +162,20 @@ Public Class SalidasTests
             End Sub)
     End Sub
 
+    ' A role without the shipments permission (1.1.4) that opens the products of a shipment
+    ' detail goes to the access-denied page, as on the shipment's other inquiry pages.
+    <Fact>
+    Public Sub ProductosDelEmbarqueSinPermisoLlevaAAccesoInvalido()
+        If EnOtroDominio() Then Return
+        ConEmbarque("",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.PonSesion("Rol", 999L)
+                N.Abre("/LORSANIX/Salidas/sld_EmbarquesDetProductos.aspx?IDEmbarque=T4EMB&IDDetalleEmbarque=1")
+                Assert.Equal("Personal/prs_InvalidAccess.aspx", N.Pagina)
+            End Sub)
+    End Sub
+
     ' Shipments T4L01 to T4L11 of warehouse 1, each with a scheduled line (state 2).
     Private Shared ReadOnly Programados As String =
         DatosPrueba.Filas("Embarque", "IDEmbarque, IDBodega, IDCompania, IDTipoEmbarque", 1, 11, Function(n) "'T4L" & n.ToString("00") & "', 1, 1, 1") &
