@@ -63,7 +63,8 @@ Partial Public Class Prioridad_ABC
 #Region " Metodo para control de Permisos "
 
     ''' <summary>
-    ''' Only read permission 1/5/127 is checked; buttons stay enabled regardless.
+    ''' Read permission 1/5/127 opens the page; Aceptar needs modify (4) in edit mode or add (2) in add
+    ''' mode, and Borrar needs delete (3).
     ''' </summary>
     Private Sub ValidaPermisos()
         Dim obj As New Seguridad_Class
@@ -72,6 +73,13 @@ Partial Public Class Prioridad_ABC
         'Se valida que el usuario tenga permisos de lectura
         If obj.Valida(User.Identity.Name, Session("Rol"), 1, 5, 127) = False Then
             Response.Redirect("/LORSANIX/Personal/prs_InvalidAccess.aspx")
+        Else
+            If Me.Page.Request.QueryString.Get("IDPrioridad") <> "0" And Me.Page.Request.QueryString.Get("Nombre") <> "0" Then
+                Me.cmdAceptar.Visible = obj.Valida(User.Identity.Name, Session("Rol"), 1, 5, 127, 4)
+            Else
+                Me.cmdAceptar.Visible = obj.Valida(User.Identity.Name, Session("Rol"), 1, 5, 127, 2)
+            End If
+            Me.cmdBorrar.Visible = obj.Valida(User.Identity.Name, Session("Rol"), 1, 5, 127, 3)
         End If
         obj = Nothing
     End Sub

@@ -243,6 +243,24 @@ Public Class ConfiguracionKardexTests
             End Sub)
     End Sub
 
+    ' Un rol que sólo consulta prioridades (proceso 1 de 1.5.127) abre una prioridad sin los botones
+    ' Aceptar ni Borrar.
+    <Fact>
+    Public Sub PrioridadSoloConsultaNoMuestraAceptarNiBorrar()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioS1, LimpiaPrioridadS1 & "; Delete From Permiso Where IDRol = 9650; Delete From Rol Where IDRol = 9650",
+                 "Insert Into Prioridad (IDPrioridad, Nombre) Values (9651, 'S1 Guardada'); Insert Into Rol (IDRol, Nombre) Values (9650, 'Rol S1');" &
+                 " Insert Into Permiso (IDProceso, IDSistema, IDModulo, IDSubModulo, IDRol) Values (1, 1, 5, 127, 9650); Insert Into UsuarioRol (IDUsuario, IDRol) Values ('S1USR', 9650)",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioS1)
+                N.PonSesion("Rol", 9650L)
+                N.Abre("/LORSANIX/Catalogos/Prioridad_ABC.aspx?IDPrioridad=9651&Nombre=S1+Guardada")
+                Assert.Equal("S1 Guardada", N.Valor("txtNombrePrioridad"))
+                Assert.DoesNotContain("id=""cmdAceptar""", N.Html)
+                Assert.DoesNotContain("id=""cmdBorrar""", N.Html)
+            End Sub)
+    End Sub
+
     ' Una prioridad con un número que no es número la rechaza la página, y una con un número
     ' que ya existe la rechaza la base de datos; ninguna se agrega.
     <Fact>
