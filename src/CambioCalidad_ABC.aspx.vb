@@ -89,8 +89,8 @@ Public Class CambioCalidad_ABC
         danCambioCalidad.IDCompania = CLng(Session("Cia"))
         danCambioCalidad.IDEstadoCalidadOrigen = CStr(Me.txtIDEstadoCalidadOrigen.Text)
         danCambioCalidad.IDEstadoCalidadDestino = CStr(Me.txtIDEstadoCalidadDestino.Text)
-        Me.Origen.Text = Me.txtIDEstadoCalidadOrigen.Text
-        Me.Destino.Text = Me.txtIDEstadoCalidadDestino.Text
+        Me.Origen.Text = Server.HtmlEncode(Me.txtIDEstadoCalidadOrigen.Text)
+        Me.Destino.Text = Server.HtmlEncode(Me.txtIDEstadoCalidadDestino.Text)
 
         danCambioCalidad.SeleccionaProceso()
         Me.txtTipoMovimiento.Text = CStr(danCambioCalidad.TipoMovimiento)
@@ -126,7 +126,7 @@ Public Class CambioCalidad_ABC
         Else
             danCambioCalidad.IDBodega = CLng(Me.txtIDBodega.Text)
             danCambioCalidad.IDCompania = CLng(Session("Cia"))
-            danCambioCalidad.IDEstadoCalidadOrigen = CStr(Me.Origen.Text)
+            danCambioCalidad.IDEstadoCalidadOrigen = Server.HtmlDecode(Me.Origen.Text)
             danCambioCalidad.IDEstadoCalidadDestino = CStr(Me.txtIDEstadoCalidadDestino.Text)
 
             If danCambioCalidad._CuentaPorLlave() > 0 Then
@@ -135,8 +135,8 @@ Public Class CambioCalidad_ABC
                 Common_Class.DisplayMsg(Me, "Información Existente", _ErrorStr)
                 Inicializa()
             Else
-                danCambioCalidad.IDEstadoCalidadOrigen = CStr(Me.Origen.Text)
-                danCambioCalidad.IDEstadoCalidadDestino = CStr(Me.Destino.Text)
+                danCambioCalidad.IDEstadoCalidadOrigen = Server.HtmlDecode(Me.Origen.Text)
+                danCambioCalidad.IDEstadoCalidadDestino = Server.HtmlDecode(Me.Destino.Text)
                 danCambioCalidad.Modifica(Me.txtIDEstadoCalidadDestino.Text, CStr(Me.txtTipoMovimiento.Text))
             End If
         End If

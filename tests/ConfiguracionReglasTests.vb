@@ -201,6 +201,24 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' Un cambio de la bodega 8900 cuyo estado de origen es "A<1>" se abre por su liga: la página no
+    ' lo muestra como marca, y cambiarlo de destino lo guarda con ese mismo origen.
+    <Fact>
+    Public Sub CambioCalidadConSignosSeMuestraYSeCambia()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaCambiosCalidadR9, BodegaR9 & " Insert Into CambiosCalidad (IDEstadoCalidadOrigen, IDEstadoCalidadDestino, IDBodega, IDCompania, TipoMovimiento)" &
+                 " Values ('A<1>', 'Q', 8900, 1, 'R9 TM 1')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR9)
+                N.Abre("/LORSANIX/Catalogos/CambioCalidad_ABC.aspx?IDBodega=8900&IDEstadoCalidadOrigen=A%3C1%3E&IDEstadoCalidadDestino=Q")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.DoesNotContain("A<1>", N.Html)
+                LlenaYAcepta(N, {"txtIDEstadoCalidadDestino", "S", "txtTipoMovimiento", "R9 TM 5"})
+                Assert.Equal("Catalogos/CambioCalidad.aspx", N.Pagina)
+                Assert.Equal("S|R9 TM 5", DB.ObtienePrimerDato("Select Concat(IDEstadoCalidadDestino, '|', TipoMovimiento) From CambiosCalidad Where IDBodega = 8900 And IDEstadoCalidadOrigen = 'A<1>'"))
+            End Sub)
+    End Sub
+
     ' Motivos de ajuste 8901 a 8911 ("R9 MA 01" a "11") de la clase 1.
     Private Shared Function MotivosAjusteR9() As String
         Return Filas("Insert Into MotivoAjuste (IDMotivoAjuste, IDClaseMotivoAjuste, Nombre) Values ({0}, 1, 'R9 MA {1}');")
