@@ -182,7 +182,7 @@ Partial Public Class BodegaCompaniaEquipo
         oUsuario = Nothing
     End Sub
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Call ValidaPermisos()
         If Page.IsPostBack = False Then
             ' lblUsuario must be filled before IniciaCamposGrid, because the stored search and

@@ -159,6 +159,18 @@ Public Class CatalogosNaveTests
             End Sub)
     End Sub
 
+    ' The equipment list, on its first visit, offers each field of "Buscar por" once.
+    <Fact>
+    Public Sub EquiposPorBodegaCompaniaBuscanPorCadaCampoUnaVez()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEquiposQ6, EquiposQ6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipos por bodega y compañía")
+                Dim Lista As String = Regex.Match(N.Html, "<select[^>]*ddlBusqueda[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+                Assert.Equal("IDBodega,Bodega,IDEquipo,Equipo", String.Join(",", Regex.Matches(Lista, ">([^<]*)</option>").Cast(Of Match)().Select(Function(M) M.Groups(1).Value)))
+            End Sub)
+    End Sub
+
     ' Warehouse 1's building 7600 and, under it, rows 7600 to 7610 (aisles Q6P00 to Q6P10) at the
     ' level Nivel (0 buildings, 1 areas, 2 sectors, 3 aisles, 4 sides), each level above holding one.
     Private Shared Function NaveQ6(ByVal Nivel As Integer) As String
