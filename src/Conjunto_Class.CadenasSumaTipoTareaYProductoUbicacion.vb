@@ -19,20 +19,20 @@ Partial Public Class Conjunto_Class
         If ListaTipoTarea = Nothing Then
             cmd2 &= " AND CT.IDTipoTarea = " & IDTipoTarea.ToString & ControlChars.NewLine
         Else
-            cmd2 &= " AND CT.IDTipoTarea IN (" & ListaTipoTarea & ")" & ControlChars.NewLine
+            cmd2 &= " AND CT.IDTipoTarea IN (" & _ListaEnteros(ListaTipoTarea) & ")" & ControlChars.NewLine
         End If
-        If IDConjunto <> Nothing Then cmd2 &= " AND C.IDConjunto LIKE '" & IDConjunto & "%'" & ControlChars.NewLine
+        If IDConjunto <> Nothing Then cmd2 &= " AND C.IDConjunto LIKE '" & EscapaTextoSql(IDConjunto) & "%'" & ControlChars.NewLine
         If IDBodega <> Nothing Then cmd2 &= " AND C.IDBodega = " & IDBodega.ToString & ControlChars.NewLine
         If IDCompania <> Nothing Then cmd2 &= " AND C.IDCompania = " & IDCompania.ToString & ControlChars.NewLine
         If IDTipoContenedor <> Nothing Then cmd2 &= " AND C.IDTipoContenedor = " & IDTipoContenedor.ToString & ControlChars.NewLine
-        If IDContenedor <> Nothing Then cmd2 &= " AND C.IDContenedor LIKE '" & IDContenedor & "%'" & ControlChars.NewLine
-        If IDDocumentoIngreso <> Nothing Then cmd2 &= " AND C.IDDocumentoIngreso = '" & IDDocumentoIngreso & "'" & ControlChars.NewLine
+        If IDContenedor <> Nothing Then cmd2 &= " AND C.IDContenedor LIKE '" & EscapaTextoSql(IDContenedor) & "%'" & ControlChars.NewLine
+        If IDDocumentoIngreso <> Nothing Then cmd2 &= " AND C.IDDocumentoIngreso = '" & EscapaTextoSql(IDDocumentoIngreso) & "'" & ControlChars.NewLine
         If IDDetalleIngreso <> Nothing Then cmd2 &= " AND C.IDDetalleIngreso = " & IDDetalleIngreso.ToString & ControlChars.NewLine
-        If IDProducto <> Nothing Then cmd2 &= " AND C.IDProducto LIKE '" & IDProducto & "%'" & ControlChars.NewLine
+        If IDProducto <> Nothing Then cmd2 &= " AND C.IDProducto LIKE '" & EscapaTextoSql(IDProducto) & "%'" & ControlChars.NewLine
         If IDUbicacion <> Nothing Then cmd2 &= " AND C.IDUbicacion = " & IDUbicacion.ToString & ControlChars.NewLine
-        If IDEstadoCalidad <> Nothing Then cmd2 &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'" & ControlChars.NewLine
-        If LoteInterno <> Nothing Then cmd2 &= " AND C.LoteInterno LIKE '" & LoteInterno & "%'" & ControlChars.NewLine
-        If IDDestino <> Nothing Then cmd2 &= " AND C.IDDestino = '" & IDDestino & "'" & ControlChars.NewLine
+        If IDEstadoCalidad <> Nothing Then cmd2 &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'" & ControlChars.NewLine
+        If LoteInterno <> Nothing Then cmd2 &= " AND C.LoteInterno LIKE '" & EscapaTextoSql(LoteInterno) & "%'" & ControlChars.NewLine
+        If IDDestino <> Nothing Then cmd2 &= " AND C.IDDestino = '" & EscapaTextoSql(IDDestino) & "'" & ControlChars.NewLine
         Return cmd2
     End Function
 
@@ -49,20 +49,20 @@ Partial Public Class Conjunto_Class
         If ListaTipoTarea = Nothing Then
             cmd3 &= " AND CT.IDTipoTarea = " & IDTipoTarea.ToString & ControlChars.NewLine
         Else
-            cmd3 &= " AND CT.IDTipoTarea IN (" & ListaTipoTarea & ")" & ControlChars.NewLine
+            cmd3 &= " AND CT.IDTipoTarea IN (" & _ListaEnteros(ListaTipoTarea) & ")" & ControlChars.NewLine
         End If
-        If IDConjunto <> Nothing Then cmd3 &= " AND C.IDConjunto LIKE '" & IDConjunto & "%'" & ControlChars.NewLine
+        If IDConjunto <> Nothing Then cmd3 &= " AND C.IDConjunto LIKE '" & EscapaTextoSql(IDConjunto) & "%'" & ControlChars.NewLine
         If IDBodega <> Nothing Then cmd3 &= " AND C.IDBodega = " & IDBodega.ToString & ControlChars.NewLine
         If IDCompania <> Nothing Then cmd3 &= " AND C.IDCompania = " & IDCompania.ToString & ControlChars.NewLine
         If IDTipoContenedor <> Nothing Then cmd3 &= " AND C.IDTipoContenedor = " & IDTipoContenedor.ToString & ControlChars.NewLine
-        If IDContenedor <> Nothing Then cmd3 &= " AND C.IDContenedor LIKE '" & IDContenedor & "%'" & ControlChars.NewLine
-        If IDDocumentoIngreso <> Nothing Then cmd3 &= " AND C.IDDocumentoIngreso = '" & IDDocumentoIngreso & "'" & ControlChars.NewLine
+        If IDContenedor <> Nothing Then cmd3 &= " AND C.IDContenedor LIKE '" & EscapaTextoSql(IDContenedor) & "%'" & ControlChars.NewLine
+        If IDDocumentoIngreso <> Nothing Then cmd3 &= " AND C.IDDocumentoIngreso = '" & EscapaTextoSql(IDDocumentoIngreso) & "'" & ControlChars.NewLine
         If IDDetalleIngreso <> Nothing Then cmd3 &= " AND C.IDDetalleIngreso = " & IDDetalleIngreso.ToString & ControlChars.NewLine
-        If IDProducto <> Nothing Then cmd3 &= " AND C.IDProducto LIKE '" & IDProducto & "%'" & ControlChars.NewLine
+        If IDProducto <> Nothing Then cmd3 &= " AND C.IDProducto LIKE '" & EscapaTextoSql(IDProducto) & "%'" & ControlChars.NewLine
         If IDUbicacion <> Nothing Then cmd3 &= " AND C.IDUbicacion = " & IDUbicacion.ToString & ControlChars.NewLine
-        If IDEstadoCalidad <> Nothing Then cmd3 &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'" & ControlChars.NewLine
-        If LoteInterno <> Nothing Then cmd3 &= " AND C.LoteInterno LIKE '" & LoteInterno & "%'" & ControlChars.NewLine
-        If IDDestino <> Nothing Then cmd3 &= " AND C.IDDestino = '" & IDDestino & "'" & ControlChars.NewLine
+        If IDEstadoCalidad <> Nothing Then cmd3 &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'" & ControlChars.NewLine
+        If LoteInterno <> Nothing Then cmd3 &= " AND C.LoteInterno LIKE '" & EscapaTextoSql(LoteInterno) & "%'" & ControlChars.NewLine
+        If IDDestino <> Nothing Then cmd3 &= " AND C.IDDestino = '" & EscapaTextoSql(IDDestino) & "'" & ControlChars.NewLine
         Return cmd3
     End Function
 

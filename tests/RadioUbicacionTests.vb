@@ -470,6 +470,26 @@ Public Class RadioUbicacionTests
             End Sub)
     End Sub
 
+    ' ra_ArrastreMultipleXProducto's count of the product's pallets waiting for a location (task 2),
+    ' as its quantity check asks the class, and the sum of their pieces, for a product id with an
+    ' apostrophe: the reception's product as V2P'1, its pallet V2CJ1 of 10 pieces waiting.
+    <Fact>
+    Public Sub ArrastreMultipleXProductoCuentaProductoConApostrofo()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorUbicar & " Update Producto Set IDProducto = 'V2P''1' Where IDCompania = 1 And IDProducto = 'V2P1';" &
+            " Update CriterioSurtido Set IDProducto = 'V2P''1' Where IDCompania = 1 And IDProducto = 'V2P1'; Update Conjunto Set IDProducto = 'V2P''1' Where IDConjunto = 'V2CJ1';",
+            Sub(DB, N)
+                Dim Conjunto As New LORSANIX.Conjunto_Class
+                Conjunto.IDBodega = 1
+                Conjunto.IDCompania = 1
+                Conjunto.IDProducto = "V2P'1"
+                Conjunto.IDTipoTarea = 2
+                Assert.Equal(1.0, Conjunto.CuentaPorCondicion(LORSANIX.Conjunto_Class.OpcionCuenta.SumaDistintosConjuntoPorTipoTarea, LORSANIX.Conjunto_Class.TipoCuenta.CuentaPallet))
+                Assert.Equal(10.0, Conjunto.CuentaPorCondicion(LORSANIX.Conjunto_Class.OpcionCuenta.SumaCantidadPorTipoTarea, LORSANIX.Conjunto_Class.TipoCuenta.CuentaPallet))
+                Assert.False(Conjunto.Err, Conjunto.ErrorStr)
+            End Sub)
+    End Sub
+
     ' Forklift 3200 (equipment type 3200), free.
     Private Const Montacargas As String = " Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (3200, 'Montacargas V2');" &
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (3200, 3200, 1, 'Montacargas V2', 1);"
