@@ -78,22 +78,22 @@ Partial Public Class Conjunto_Class
         cmd &= " LEFT OUTER JOIN CriterioSurtido CS ON CS.IDCompania = P.IDCompania AND CS.IDProducto = P.IDProducto "
         cmd &= " LEFT OUTER JOIN Destino D ON D.IDDestino = C.IDDestino "
         cmd &= " WHERE C.IDConjunto NOT IN (SELECT IDConjunto FROM ConjuntoTarea CT WHERE CT.IDTipoTarea IN (1,13)) "
-        If IDConjunto <> Nothing Then cmd &= " AND C.IDConjunto LIKE '" & IDConjunto & "%'"
+        If IDConjunto <> Nothing Then cmd &= " AND C.IDConjunto LIKE '" & EscapaTextoSql(IDConjunto) & "%'"
         If IDBodega <> Nothing Then cmd &= " AND C.IDBodega = " & IDBodega.ToString
         If IDCompania <> Nothing Then cmd &= " AND C.IDCompania = " & IDCompania.ToString
         If IDTipoContenedor <> Nothing Then cmd &= " AND C.IDTipoContenedor = " & IDTipoContenedor.ToString
-        If IDContenedor <> Nothing Then cmd &= " AND C.IDContenedor LIKE '" & IDContenedor & "%'"
-        If IDDocumentoIngreso <> Nothing Then cmd &= " AND C.IDDocumentoIngreso = '" & IDDocumentoIngreso & "'"
+        If IDContenedor <> Nothing Then cmd &= " AND C.IDContenedor LIKE '" & EscapaTextoSql(IDContenedor) & "%'"
+        If IDDocumentoIngreso <> Nothing Then cmd &= " AND C.IDDocumentoIngreso = '" & EscapaTextoSql(IDDocumentoIngreso) & "'"
         If IDDetalleIngreso <> Nothing Then cmd &= " AND C.IDDetalleIngreso = " & IDDetalleIngreso.ToString
-        If IDProducto <> Nothing Then cmd &= " AND C.IDProducto LIKE '" & IDProducto & "%'"
+        If IDProducto <> Nothing Then cmd &= " AND C.IDProducto LIKE '" & EscapaTextoSql(IDProducto) & "%'"
         If IDUbicacion <> Nothing Then cmd &= " AND C.IDUbicacion = " & IDUbicacion.ToString
-        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
-        If LoteInterno <> Nothing Then cmd &= " AND C.LoteInterno LIKE '" & LoteInterno & "%'"
-        If IDDestino <> Nothing Then cmd &= " AND C.IDDestino = '" & IDDestino & "'"
+        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
+        If LoteInterno <> Nothing Then cmd &= " AND C.LoteInterno LIKE '" & EscapaTextoSql(LoteInterno) & "%'"
+        If IDDestino <> Nothing Then cmd &= " AND C.IDDestino = '" & EscapaTextoSql(IDDestino) & "'"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cmd &= " ORDER BY C.IDConjunto"
         Else
-            cmd &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            cmd &= ClausulaOrden(CampoOrdena, TipoOrdena)
         End If
         Return cmd
     End Function
@@ -134,7 +134,7 @@ Partial Public Class Conjunto_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cmd &= " ORDER BY C.IDConjunto"
         Else
-            cmd &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            cmd &= ClausulaOrden(CampoOrdena, TipoOrdena)
         End If
         Return cmd
     End Function
@@ -165,7 +165,7 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDUbicacion = " & IDUbicacion.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
         cmd &= " AND C.IDProducto = '" & IDProducto & "'"
-        If CampoOrdena <> Nothing And TipoOrdena <> Nothing Then cmd &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
+        If CampoOrdena <> Nothing And TipoOrdena <> Nothing Then cmd &= ClausulaOrden(CampoOrdena, TipoOrdena)
         Return cmd
     End Function
 
@@ -203,7 +203,7 @@ Partial Public Class Conjunto_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cmd &= " ORDER BY C.IDEstadoCalidad DESC, IDConjunto ASC"
         Else
-            cmd &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            cmd &= ClausulaOrden(CampoOrdena, TipoOrdena)
         End If
         Return cmd
     End Function
@@ -263,7 +263,7 @@ Partial Public Class Conjunto_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cmd &= " ORDER BY C.IDCompania, C.IDProducto"
         Else
-            cmd &= " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            cmd &= ClausulaOrden(CampoOrdena, TipoOrdena)
         End If
         Return cmd
     End Function

@@ -146,6 +146,22 @@ Public Class EntradasUbicacionTests
             End Sub)
     End Sub
 
+    ' ent_VerificaConjunto: a document id with an apostrophe (S6DI'2) lists its pallet S6CJ9, which
+    ' has no verification task, among the pallets already verified.
+    <Fact>
+    Public Sub VerificaConjuntoListaDocumentoConApostrofo()
+        If EnOtroDominio() Then Return
+        ConRecepcion("Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDEstadoCalidad, Cantidad, IDTipoContenedor, IDDocumentoIngreso, IDDetalleIngreso, CajaXConjunto, UnidadXCaja, IDUnidadMedida, LoteInterno)" &
+            " Values ('S6CJ9', 1, 'S6P1', 1, 'A', 5, 1, 'S6DI''2', 1, 1, 5, 'PZA', 'S6L9')",
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(Usuario)
+                N.Abre("/LORSANIX/Recepcion/ent_VerificaConjunto.aspx")
+                N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtDocumentoIngreso"), "S6DI'2").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("S6CJ9", N.Texto)
+            End Sub)
+    End Sub
+
     ' Storage location 6301 (rack, free) in the reception's aisle, for the weighed product S6P1.
     Private Shared ReadOnly Rack As String = Criterio("S6") &
         " Insert Into Ubicacion (IDBodega, IDUbicacion, IDNave, IDArea, IDSector, IDPasillo, IDLado, IDBloqueo, IDVolumen, IDGrupoUbicacion, IDUsoUbicacion, IDTipoUbicacion, IDEstadoUbicacion, PosX, PosY, Capacidad, NombreUbicacion)" &
