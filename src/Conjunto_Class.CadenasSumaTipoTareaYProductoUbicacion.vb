@@ -118,17 +118,17 @@ Partial Public Class Conjunto_Class
         cmd &= " AND CT.IDUbicacionActual = UA.IDUbicacion"
         cmd &= " AND UA.IDBodega = A.IDBodega"
         cmd &= " AND UA.IDAnden = A.IDAnden"
-        If IDConjunto <> Nothing Then cmd &= " AND C.IDConjunto LIKE '" & IDConjunto & "%'"
+        If IDConjunto <> Nothing Then cmd &= " AND C.IDConjunto LIKE '" & EscapaTextoSql(IDConjunto) & "%'"
         If IDBodega <> Nothing Then cmd &= " AND C.IDBodega = " & IDBodega.ToString
         If IDCompania <> Nothing Then cmd &= " AND C.IDCompania = " & IDCompania.ToString
         If IDTipoContenedor <> Nothing Then cmd &= " AND C.IDTipoContenedor = " & IDTipoContenedor.ToString
-        If IDContenedor <> Nothing Then cmd &= " AND C.IDContenedor LIKE '" & IDContenedor & "%'"
-        If IDDocumentoIngreso <> Nothing Then cmd &= " AND C.IDDocumentoIngreso = '" & IDDocumentoIngreso & "'"
+        If IDContenedor <> Nothing Then cmd &= " AND C.IDContenedor LIKE '" & EscapaTextoSql(IDContenedor) & "%'"
+        If IDDocumentoIngreso <> Nothing Then cmd &= " AND C.IDDocumentoIngreso = '" & EscapaTextoSql(IDDocumentoIngreso) & "'"
         If IDDetalleIngreso <> Nothing Then cmd &= " AND C.IDDetalleIngreso = " & IDDetalleIngreso.ToString
-        If IDProducto <> Nothing Then cmd &= " AND C.IDProducto LIKE '" & IDProducto & "%'"
+        If IDProducto <> Nothing Then cmd &= " AND C.IDProducto LIKE '" & EscapaTextoSql(IDProducto) & "%'"
         If IDUbicacion <> Nothing Then cmd &= " AND C.IDUbicacion = " & IDUbicacion.ToString
-        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
-        If LoteInterno <> Nothing Then cmd &= " AND C.LoteInterno LIKE '" & LoteInterno & "%'"
+        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
+        If LoteInterno <> Nothing Then cmd &= " AND C.LoteInterno LIKE '" & EscapaTextoSql(LoteInterno) & "%'"
         If IDAnden <> Nothing Then cmd &= " AND A.IDAnden = " & IDAnden.ToString
 
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
