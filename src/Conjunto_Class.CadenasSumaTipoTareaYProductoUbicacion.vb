@@ -164,7 +164,7 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDBodega = " & IDBodega.ToString
         cmd &= " AND C.IDUbicacion = " & IDUbicacion.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
-        cmd &= " AND C.IDProducto = '" & IDProducto & "'"
+        cmd &= " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         If CampoOrdena <> Nothing And TipoOrdena <> Nothing Then cmd &= ClausulaOrden(CampoOrdena, TipoOrdena)
         Return cmd
     End Function

@@ -276,6 +276,27 @@ Public Class RadioTraspasosTests
                   End Sub)
     End Sub
 
+    ' ra_TraspasoAutomaticoProducto's look-up of a pallet of the task's product at its location, as
+    ' the page asks the class, for a product id with an apostrophe: the fixture's product as V6P'1
+    ' finds one of its pallets at 3600.
+    <Fact>
+    Public Sub TraspasoAutomaticoProductoEncuentraProductoConApostrofo()
+        If EnOtroDominio() Then Return
+        ConTarimaRF(" Update Producto Set IDProducto = 'V6P''1' Where IDCompania = 1 And IDProducto = 'V6P1'; Update CriterioSurtido Set IDProducto = 'V6P''1' Where IDCompania = 1 And IDProducto = 'V6P1';" &
+                    " Update Conjunto Set IDProducto = 'V6P''1' Where IDBodega = 3600;",
+                    " Delete From Producto Where IDCompania = 1 And IDProducto = 'V6P''1'; Delete From CriterioSurtido Where IDCompania = 1 And IDProducto = 'V6P''1';",
+                  Sub(DB, N)
+                      Dim Conjunto As New LORSANIX.Conjunto_Class
+                      Conjunto.IDUbicacion = 3600
+                      Conjunto.IDProducto = "V6P'1"
+                      Conjunto.IDCompania = 1
+                      Conjunto.IDBodega = 3600
+                      Conjunto.SeleccionaProceso(LORSANIX.Conjunto_Class.OpcionConsulta.SeleccionaProductoUbicacion)
+                      Assert.False(Conjunto.Err, Conjunto.ErrorStr)
+                      Assert.Contains(Conjunto.IDConjunto, {"V6T1", "V6T2"})
+                  End Sub)
+    End Sub
+
     ' Location 3600 open for piece transfers (state 1: it takes more stock), and 3601 a multiple
     ' location (type 2) that takes up to its capacity of pallets of the product (the warehouse counts
     ' capacity by pallet).
