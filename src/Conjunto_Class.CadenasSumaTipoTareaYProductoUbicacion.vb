@@ -194,11 +194,11 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDBodega = " & IDBodega.ToString
         cmd &= " AND C.IDUbicacion = " & IDUbicacion.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
-        cmd &= " AND C.IDProducto = '" & IDProducto & "'"
-        If LoteProveedor <> Nothing Then cmd &= " AND C.LoteProveedor = '" & LoteProveedor & "'"
-        If LoteFabricante <> Nothing Then cmd &= " AND C.LoteFabricante = '" & LoteFabricante & "'"
+        cmd &= " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
+        If LoteProveedor <> Nothing Then cmd &= " AND C.LoteProveedor = '" & EscapaTextoSql(LoteProveedor) & "'"
+        If LoteFabricante <> Nothing Then cmd &= " AND C.LoteFabricante = '" & EscapaTextoSql(LoteFabricante) & "'"
         If FechaCaducidad <> Nothing Then cmd &= " AND C.FechaCaducidad = " & General_Module.FormateaFecha(FechaCaducidad)
-        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
+        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
         If CajaXConjunto <> Nothing And UnidadXCaja <> Nothing Then cmd &= " AND C.CajaXConjunto='" & CajaXConjunto & "'" & " AND C.UnidadXCaja='" & UnidadXCaja & "'"
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             cmd &= " ORDER BY C.IDEstadoCalidad DESC, IDConjunto ASC"

@@ -102,6 +102,27 @@ Public Class InventariosTests
               End Sub)
     End Sub
 
+    ' The close's look-up of the location's pallets of the product with the lots counted, as the
+    ' inventory class asks for them, for lots with an apostrophe: pallet S9T1 with supplier lot
+    ' LP'1 and manufacturer lot LF'1 is found.
+    <Fact>
+    Public Sub CierreInventarioCiclicoEncuentraLotesConApostrofo()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Update Conjunto Set LoteProveedor = 'LP''1', LoteFabricante = 'LF''1' Where IDConjunto = 'S9T1'")
+                  Dim Conjunto As New LORSANIX.Conjunto_Class
+                  Conjunto.IDBodega = 6600
+                  Conjunto.IDUbicacion = 6600
+                  Conjunto.IDCompania = 1
+                  Conjunto.IDProducto = "S9P1"
+                  Conjunto.LoteFabricante = "LF'1"
+                  Conjunto.LoteProveedor = "LP'1"
+                  Dim Pallets As DataSet = Conjunto.Selecciona(LORSANIX.Conjunto_Class.OpcionConsulta.SeleccionaProductoUbicacionSinMovimientoPendiente)
+                  Assert.False(Conjunto.Err, Conjunto.ErrorStr)
+                  Assert.Equal("S9T1", Pallets.Tables(0).Rows(0)("IDConjunto"))
+              End Sub)
+    End Sub
+
     ' The count of location 6600 as the RF count page records it: the user takes the location,
     ' registers Cantidad pieces of S9P1 (no lot, expiry or build: its count set-up asks none), and
     ' CantidadS9P2 pieces of S9P2 when given, and closes it.
