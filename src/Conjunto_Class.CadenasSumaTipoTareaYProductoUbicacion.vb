@@ -227,8 +227,8 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDEstadoCalidad = EC.IDEstadoCalidad"
         cmd &= " AND C.IDBodega = " & IDBodega.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
-        cmd &= " AND C.IDProducto = '" & IDProducto & "'"
-        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
+        cmd &= " AND C.IDProducto = '" & EscapaTextoSql(IDProducto) & "'"
+        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
         cmd &= " GROUP BY C.IDCompania, C.IDProducto, P.Nombre, "
         cmd &= " U.IDUsoUbicacion, UU.Nombre, "
         cmd &= " U.IDTipoUbicacion, TU.Nombre, "
@@ -251,8 +251,8 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDEstadoCalidad = EC.IDEstadoCalidad"
         cmd &= " AND C.IDBodega = " & IDBodega.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
-        cmd &= " AND C.IDProducto = '" & IDProducto & "'"
-        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & IDEstadoCalidad & "'"
+        cmd &= " AND C.IDProducto = '" & EscapaTextoSql(IDProducto) & "'"
+        If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
         cmd &= " AND C.IDUbicacion IS NULL"
         cmd &= " AND CT.IDTipoTarea = 2" 'Ingreso
         cmd &= " GROUP BY C.IDCompania, C.IDProducto, P.Nombre, "

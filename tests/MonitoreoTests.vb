@@ -413,6 +413,19 @@ Public Class MonitoreoTests
         End Sub)
     End Sub
 
+    ' The stock detail of a product whose id has an apostrophe (the fixture's product as T9P'1), at
+    ' the address its list links to, shows its 6 approved pieces.
+    <Fact>
+    Public Sub InventarioDeProductoConApostrofo()
+        If EnOtroDominio() Then Return
+        ConTarima(" Update Producto Set IDProducto = 'T9P''1' Where IDCompania = 1 And IDProducto = 'T9P1'; Update Conjunto Set IDProducto = 'T9P''1' Where IDConjunto = 'T9T1';",
+                  " Delete From Producto Where IDCompania = 1 And IDProducto = 'T9P''1';", Sub(DB, N)
+            N.Abre("/LORSANIX/Monitoreo/mon_MonitoreoInventarioProductoDet.aspx?IDBodega=" & B & "&IDCompania=1&IDProducto=T9P%271&IDEstadoCalidad=A&Tipo=1&IDProd=&IDEdoCalidad=")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Matches("T9P'1 Producto T9 1 [^0-9]+ 1 [^0-9]+ A Aprobado 6", N.Texto)
+        End Sub)
+    End Sub
+
     ' A warehouse the user has no permission for is refused with its message; a quality state
     ' with no stock of the product shows none.
     <Fact>
