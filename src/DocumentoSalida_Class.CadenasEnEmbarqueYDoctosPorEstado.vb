@@ -105,22 +105,22 @@ Partial Public Class DocumentoSalida_Class
         sCadena += " FROM DocumentoSalida AS DS INNER JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         sCadena += " WHERE DS.IDBodega = " & CStr(IDBodega)
         sCadena += " AND DS.IDCompania = " & CStr(IDCompania)
-        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & IDOrigen & "'"
-        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & IDDestino & "'"
-        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & Replace(IDOrigen, "'", "''") & "'"
+        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
+        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & Replace(IDDocumentoSalida, "'", "''") & "'"
         Select Case CampoBusca
-            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & ValorBusca & "%'"
-            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & ValorBusca
-            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & ValorBusca & "%'"
-            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & ValorBusca & "%'"
-            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & ValorBusca & "%'"
+            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & _ValorNumericoBusca()
+            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             sCadena += " ORDER BY DS.IDDocumentoSalida"
         Else
-            sCadena += " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            sCadena += _ClausulaOrden()
         End If
 
         Return sCadena
@@ -133,17 +133,17 @@ Partial Public Class DocumentoSalida_Class
         sCadena += " FROM DocumentoSalida AS DS INNER JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         sCadena += " WHERE DS.IDBodega = " & CStr(IDBodega)
         sCadena += " AND DS.IDCompania = " & CStr(IDCompania)
-        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & IDOrigen & "'"
-        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & IDDestino & "'"
-        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & Replace(IDOrigen, "'", "''") & "'"
+        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
+        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & Replace(IDDocumentoSalida, "'", "''") & "'"
         Select Case CampoBusca
-            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & ValorBusca & "%'"
-            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & ValorBusca
-            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & ValorBusca & "%'"
-            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & ValorBusca & "%'"
-            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & ValorBusca & "%'"
+            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & _ValorNumericoBusca()
+            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
         sCadena += " AND DS.IDDocumentoSalida NOT IN (SELECT IDDocumentoSalida"
         sCadena += " FROM DetalleSalida "
@@ -152,7 +152,7 @@ Partial Public Class DocumentoSalida_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             sCadena += " ORDER BY DS.IDDocumentoSalida"
         Else
-            sCadena += " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            sCadena += _ClausulaOrden()
         End If
 
         Return sCadena
@@ -165,17 +165,17 @@ Partial Public Class DocumentoSalida_Class
         sCadena += " FROM DocumentoSalida AS DS INNER JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         sCadena += " WHERE DS.IDBodega = " & CStr(IDBodega)
         sCadena += " AND DS.IDCompania = " & CStr(IDCompania)
-        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & IDOrigen & "'"
-        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & IDDestino & "'"
-        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & Replace(IDOrigen, "'", "''") & "'"
+        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
+        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & Replace(IDDocumentoSalida, "'", "''") & "'"
         Select Case CampoBusca
-            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & ValorBusca & "%'"
-            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & ValorBusca
-            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & ValorBusca & "%'"
-            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & ValorBusca & "%'"
-            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & ValorBusca & "%'"
+            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & _ValorNumericoBusca()
+            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
         sCadena += " AND DS.IDDocumentoSalida IN (SELECT IDDocumentoSalida"
         sCadena += " FROM DetalleSalida"
@@ -184,7 +184,7 @@ Partial Public Class DocumentoSalida_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             sCadena += " ORDER BY DS.IDDocumentoSalida"
         Else
-            sCadena += " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            sCadena += _ClausulaOrden()
         End If
 
         Return sCadena
@@ -197,17 +197,17 @@ Partial Public Class DocumentoSalida_Class
         sCadena += " FROM DocumentoSalida AS DS INNER JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         sCadena += " WHERE DS.IDBodega = " & CStr(IDBodega)
         sCadena += " AND DS.IDCompania = " & CStr(IDCompania)
-        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & IDOrigen & "'"
-        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & IDDestino & "'"
-        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & Replace(IDOrigen, "'", "''") & "'"
+        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
+        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & Replace(IDDocumentoSalida, "'", "''") & "'"
         Select Case CampoBusca
-            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & ValorBusca & "%'"
-            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & ValorBusca
-            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & ValorBusca & "%'"
-            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & ValorBusca & "%'"
-            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & ValorBusca & "%'"
+            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & _ValorNumericoBusca()
+            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
         sCadena += " AND DS.IDDocumentoSalida IN (SELECT IDDocumentoSalida"
         sCadena += " FROM DetalleSalida"
@@ -217,7 +217,7 @@ Partial Public Class DocumentoSalida_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             sCadena += " ORDER BY DS.IDDocumentoSalida"
         Else
-            sCadena += " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            sCadena += _ClausulaOrden()
         End If
 
         Return sCadena
@@ -230,17 +230,17 @@ Partial Public Class DocumentoSalida_Class
         sCadena += " FROM DocumentoSalida AS DS INNER JOIN Destino AS D ON DS.IDDestino = D.IDDestino"
         sCadena += " WHERE DS.IDBodega = " & CStr(IDBodega)
         sCadena += " AND DS.IDCompania = " & CStr(IDCompania)
-        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & IDOrigen & "'"
-        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & IDDestino & "'"
-        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & IDDocumentoSalida & "'"
+        If IDOrigen <> Nothing Then sCadena += " AND DS.IDOrigen = '" & Replace(IDOrigen, "'", "''") & "'"
+        If IDDestino <> Nothing Then sCadena += " AND DS.IDDestino = '" & Replace(IDDestino, "'", "''") & "'"
+        If IDDocumentoSalida <> Nothing Then sCadena += " AND DS.IDDocumentoSalida = '" & Replace(IDDocumentoSalida, "'", "''") & "'"
         Select Case CampoBusca
-            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & ValorBusca & "%'"
-            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & ValorBusca
-            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & ValorBusca & "%'"
-            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & ValorBusca & "%'"
-            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & ValorBusca & "%'"
-            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & ValorBusca & "%'"
+            Case "IDDocumentoSalida" : sCadena += " AND DS.IDDocumentoSalida LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDTipoSalida" : sCadena += " AND DS.IDTipoSalida = " & _ValorNumericoBusca()
+            Case "TipoSalida" : sCadena += " AND TS.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDDestino" : sCadena += " AND DS.IDDestino LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "Destino" : sCadena += " AND D.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "IDOrigen" : sCadena += " AND DS.IDOrigen LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
+            Case "DocumentoReferencia" : sCadena += " AND DS.DocumentoReferencia LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
         sCadena += " AND DS.IDDocumentoSalida IN (SELECT IDDocumentoSalida"
         sCadena += " FROM DetalleSalida AS DetS INNER JOIN"
@@ -249,7 +249,7 @@ Partial Public Class DocumentoSalida_Class
         If CampoOrdena = Nothing Or TipoOrdena = Nothing Then
             sCadena += " ORDER BY DS.IDDocumentoSalida"
         Else
-            sCadena += " ORDER BY " & CampoOrdena & " " & TipoOrdena
+            sCadena += _ClausulaOrden()
         End If
 
         Return sCadena

@@ -41,6 +41,17 @@ Public Class MonitoreoDocumentosTests
         " Delete From Destino Where IDDestino = 'U1DEST'; Delete From TransDetalleIngreso Where IDDocumentoIngreso Like 'U1%';" &
         DatosPrueba.LimpiaRecepcionEnAnden("U1", 4300)
 
+    ' Además de DatosDocumentos, el destino U1O'BRIEN ("Tienda O'Brien") con dos documentos de salida del
+    ' proveedor U1PROV: U1O'BRIEN1 (2 de U1P1, asignadas) y U1O'BRIEN2 (4 pedidas, 1 asignada).
+    Private Shared ReadOnly DatosOBrien As String = DatosDocumentos &
+        " Insert Into Destino (IDDestino, IDCompania, Nombre) Values ('U1O''BRIEN', 1, 'Tienda O''Brien');" &
+        " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino, DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin)" &
+        " Values ('U1O''BRIEN1', 1, 1, 1, 1, 'U1PROV', 'U1O''BRIEN', 'PED-U1D', '2024-03-05', '2024-03-05', '2099-12-31'), ('U1O''BRIEN2', 1, 1, 1, 1, 'U1PROV', 'U1O''BRIEN', 'PED-U1E', '2024-03-05', '2024-03-05', '2099-12-31');" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDProcedencia, CantidadRequerida, CantidadAsignada)" &
+        " Values ('U1O''BRIEN1', 1, 1, 1, 'U1P1', 2, 2, 2), ('U1O''BRIEN2', 1, 1, 1, 'U1P1', 2, 4, 1);"
+
+    Private Shared ReadOnly LimpiaOBrien As String = LimpiaDocumentos & " Delete From Destino Where IDDestino = 'U1O''BRIEN';"
+
     ' El embarque U1E1 de la bodega 4300 (DatosMovimiento.Bodega), partida 1 surtiendo (por cargar, placas
     ' U1-PLACA) en su andén 4300, con el documento de salida U1DS3 al destino U1DEST (partida 1: 6 de U1P1
     ' asignadas, 4 surtidas); la tarima U1CJ1 de U1DI1 surtió 4 piezas a U1DS3 el 07/03/2024 09:00 y salió
@@ -230,6 +241,44 @@ Public Class MonitoreoDocumentosTests
                 Assert.Equal("", N.Valor("txtTotal"))
                 Assert.Equal("", N.Valor("txtNombreBodega"))
                 Assert.Equal("", DB.ObtienePrimerDato("Select Valor From VariablesPC Where IDUsuario = 'U1USR' And NombreVariable Like '%.IDOrigen'"))
+            End Sub)
+    End Sub
+
+    ' La búsqueda por documento "U1O'BRIEN" (guardada para todas las listas del resumen) deja en el
+    ' total ambos documentos de O'Brien, en los asignados U1O'BRIEN1, en los faltantes de asignación
+    ' U1O'BRIEN2 y en proceso sin embarque ambos; ningún otro documento.
+    <Fact>
+    Public Sub DocumentosDeSalidaBuscaDocumentoConApostrofe()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaOBrien, DatosOBrien,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenuConBodega("Documentos de salida en proceso", "1")
+                Dim Listas As String() = {N.Destino("cmdTotal"), N.Destino("cmdAsignados"), N.Destino("cmdFaltanteAsignados"), N.Destino("cmdProcesoNoEmbarque")}
+                Abre(N, Listas(0))
+                N.Busca("IDDocumentoSalida", "U1O'BRIEN")
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                For Each Caso As String() In {New String() {Listas(0), "U1O'BRIEN1 U1O'BRIEN2"}, New String() {Listas(1), "U1O'BRIEN1"},
+                                               New String() {Listas(2), "U1O'BRIEN2"}, New String() {Listas(3), "U1O'BRIEN1 U1O'BRIEN2"}}
+                    Abre(N, Caso(0))
+                    For Each Docto As String In {"U1O'BRIEN1", "U1O'BRIEN2", "U1DS1", "U1DS2"}
+                        Assert.True(Caso(1).Contains(Docto) = N.Texto.Contains(Docto), Caso(0) & ": " & Docto)
+                    Next
+                Next
+            End Sub)
+    End Sub
+
+    ' Con el destino U1O'BRIEN, el resumen cuenta sus 2 documentos y el total lista ambos.
+    <Fact>
+    Public Sub DocumentosDeSalidaDeDestinoConApostrofe()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaOBrien, DatosOBrien,
+            Sub(DB)
+                Dim N As Navegador = DesdeMenuConBodega("Documentos de salida en proceso", "1", "txtIDDestino", "U1O'BRIEN")
+                Assert.Equal("2", N.Valor("txtTotal"))
+                Abre(N, N.Destino("cmdTotal"))
+                Assert.Contains("U1O'BRIEN1", N.Texto)
+                Assert.Contains("U1O'BRIEN2", N.Texto)
+                Assert.DoesNotContain("U1DS1", N.Texto)
             End Sub)
     End Sub
 
