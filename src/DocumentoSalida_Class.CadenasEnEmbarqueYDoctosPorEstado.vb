@@ -35,10 +35,10 @@ Partial Public Class DocumentoSalida_Class
             sSql += " AND (v.FechaInicio <= " & FormateaFecha(dFechaSistema)
             sSql += " AND v.FechaFin >= " & FormateaFecha(dFechaSistema) & ")"
             sSql += " AND v.ArmaEmbarqueAutomatico = '" & ArmaEmbarqueAutomatico & "'"
-            If DocumentoReferencia <> Nothing Then sSql += " AND v.DocumentoReferencia LIKE '" & DocumentoReferencia & "'"
-            If IDDocumentoSalida <> Nothing Then sSql += " AND v.IDDocumentoSalida LIKE '" & IDDocumentoSalida & "'"
+            If DocumentoReferencia <> Nothing Then sSql += " AND v.DocumentoReferencia LIKE '" & Replace(DocumentoReferencia, "'", "''") & "'"
+            If IDDocumentoSalida <> Nothing Then sSql += " AND v.IDDocumentoSalida LIKE '" & Replace(IDDocumentoSalida, "'", "''") & "'"
             If IDTipoSalida <> 0 Then sSql += " AND v.IDTipoSalida = " & IDTipoSalida.ToString
-            If IDDestino <> Nothing Then sSql += " AND v.IDDestino LIKE '" & IDDestino & "'"
+            If IDDestino <> Nothing Then sSql += " AND v.IDDestino LIKE '" & Replace(IDDestino, "'", "''") & "'"
             If IDZona <> 0 Then sSql += " AND v.IDZona = " & IDZona.ToString
             If IDRuta <> 0 Then
                 sSql += " AND v.IDDestino IN (SELECT IDDestino FROM RutaDestino "

@@ -226,6 +226,19 @@ Public Class SalidasCargaColaTests
             End Sub)
     End Sub
 
+    ' A search by reference with an apostrophe (PED-O'BRIEN, given to T7DS) lists T7DS.
+    <Fact>
+    Public Sub CalificaBuscaReferenciaConApostrofe()
+        If EnOtroDominio() Then Return
+        Corre(PorEmbarcar() & "; Update DocumentoSalida Set DocumentoReferencia = 'PED-O''BRIEN' Where IDDocumentoSalida = 'T7DS'",
+            Sub(N, DB)
+                N.DesdeMenu(Menu, "Calificación de documentos de salida")
+                N.Llena(N.Nombre("txtBodegaID"), "1").Busca("DocumentoReferencia", "PED-O'BRIEN")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("<td>T7DS</td>", N.Html)
+            End Sub)
+    End Sub
+
     ' The shipment report of warehouse 1 in state 2 (the fixture's) shows T7EMB/1 with its dock
     ' and the 10 assigned to it, and counts the rows in its footer; in state 3 it leaves it out. The
     ' state look-up offers state 2.
