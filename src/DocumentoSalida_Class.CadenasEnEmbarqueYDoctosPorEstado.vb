@@ -82,7 +82,7 @@ Partial Public Class DocumentoSalida_Class
             End If
             sSql += " WHERE IDBodega = " & IDBodega.ToString
             sSql += " AND IDCompania = " & IDCompania.ToString
-            sSql += " AND IDEmbarque = '" & IDEmbarque & "'"
+            sSql += " AND IDEmbarque = '" & Replace(IDEmbarque, "'", "''") & "'"
             sSql += " AND IDDetalleEmbarque = " & IDDetalleEmbarque.ToString
             sSql += " GROUP BY IDDocumentoSalida,IDBodega,IDCompania,IDTipoSalida,NombreTipoSalida,"
             sSql += " IDDestino,NombreDestino,IDOrigen,IDProducto,IDTipoBackOrder,DocumentoReferencia,"
