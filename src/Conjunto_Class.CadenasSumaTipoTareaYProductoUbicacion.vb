@@ -227,7 +227,7 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDEstadoCalidad = EC.IDEstadoCalidad"
         cmd &= " AND C.IDBodega = " & IDBodega.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
-        cmd &= " AND C.IDProducto = '" & EscapaTextoSql(IDProducto) & "'"
+        cmd &= " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
         cmd &= " GROUP BY C.IDCompania, C.IDProducto, P.Nombre, "
         cmd &= " U.IDUsoUbicacion, UU.Nombre, "
@@ -251,7 +251,7 @@ Partial Public Class Conjunto_Class
         cmd &= " AND C.IDEstadoCalidad = EC.IDEstadoCalidad"
         cmd &= " AND C.IDBodega = " & IDBodega.ToString
         cmd &= " AND C.IDCompania = " & IDCompania.ToString
-        cmd &= " AND C.IDProducto = '" & EscapaTextoSql(IDProducto) & "'"
+        cmd &= " AND C.IDProducto = '" & Replace(IDProducto, "'", "''") & "'"
         If IDEstadoCalidad <> Nothing Then cmd &= " AND C.IDEstadoCalidad = '" & EscapaTextoSql(IDEstadoCalidad) & "'"
         cmd &= " AND C.IDUbicacion IS NULL"
         cmd &= " AND CT.IDTipoTarea = 2" 'Ingreso
