@@ -336,7 +336,7 @@ Public Class ConfiguracionDoctoSalida_ABC
 #End Region
 
 #Region "SUBRUTINAS DE EVENTOS"
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ValidaPermisos()
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name

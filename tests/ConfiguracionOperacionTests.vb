@@ -387,6 +387,18 @@ Public Class ConfiguracionOperacionTests
             "Select ValorDefault From ConfiguracionDocumentoSalida Where IDBodega = 8702", "Nota R7")
     End Sub
 
+    ' The outbound document field settings page, opened to add, offers each entity once.
+    <Fact>
+    Public Sub DoctoSalidaOfreceCadaEntidadUnaVez()
+        If EnOtroDominio() Then Return
+        ConDatos("",
+            Sub(DB, N)
+                N.Abre("/LORSANIX/Catalogos/ConfiguracionDoctoSalida_ABC.aspx?IDBodega=0&IDCompania=0&IDTipoSalida=0&Entidad=0&Campo=0")
+                Dim Lista As String = Regex.Match(N.Html, "<select[^>]*ddlEntidad[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+                Assert.Equal("DocumentoSalida,DetalleSalida", String.Join(",", Regex.Matches(Lista, ">([^<]*)</option>").Cast(Of Match)().Select(Function(M) M.Groups(1).Value)))
+            End Sub)
+    End Sub
+
     ' A rule's range type is edited with its priority, and both are saved.
     <Fact>
     Public Sub UbicacionCambiaTipoRango()
