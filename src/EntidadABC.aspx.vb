@@ -521,7 +521,7 @@ Public Class EntidadABC
 
 #End Region
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '------------------------------------------------------------------------
         'Fecha:  03/Dic/2004
         'Escriba aquí el objetivo de la Rutina: Revisa los permisos del usuario

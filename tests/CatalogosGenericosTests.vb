@@ -259,6 +259,18 @@ Public Class CatalogosGenericosTests
             End Sub)
     End Sub
 
+    ' A generic catalogue, on its first visit, offers each field of "Buscar por" once.
+    <Fact>
+    Public Sub CatalogoNumericoBuscaPorCadaCampoUnaVez()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaFamiliasQ9, "Insert Into FamiliaProducto (IDFamiliaProducto, Nombre) Values (7900, 'Familia Q9 7900')",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexCatalogo", "Familia de productos")
+                Dim Lista As String = Regex.Match(N.Html, "<select[^>]*ddlBusqueda[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+                Assert.Equal("Identificador,Nombre", String.Join(",", Regex.Matches(Lista, ">([^<]*)</option>").Cast(Of Match)().Select(Function(M) M.Groups(1).Value)))
+            End Sub)
+    End Sub
+
     ' A number already in the catalogue is not added again (the key's error is shown); an
     ' ?Entidad= the pages do not handle has no permission and goes to the access-denied page.
     <Fact>
