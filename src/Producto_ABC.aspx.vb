@@ -498,7 +498,7 @@ Public Class Producto_ABC
     ''' saved. The combos are filled before refreshCampos because AsignaControles selects items by
     ''' searching the lists, so an empty list would leave nothing selected.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ValidaPermisos()
         If Not Page.IsPostBack Then
             ' This must be set before refreshCampos(True), which uses it as the per-user key. On
