@@ -422,9 +422,9 @@ Public Class Secuencia_Class
         End If
     End Sub
     Private Sub _NmonicoCompania(ByRef sNmonico As String)
-        Dim Com As New Bodega_Class
+        Dim Com As New Compania_Class
 
-        Com.IDBodega = Me.IDCompania
+        Com.IDCompania = Me.IDCompania
         Com.SeleccionaProceso()
 
         If Not Com.Err Then

@@ -15,7 +15,7 @@ Public Class CitasTests
 
     Private Const Limpia As String = "Delete From Bodega Where IDBodega = 9700; Delete From BodegaCompania Where IDBodega = 9700;" &
         " Delete From ConfiguracionBodegaCompania Where IDBodega = 9700;" &
-        " Delete From ConfiguracionCita Where IDBodega = 9700; Delete From SecuenciaCitaTransporte Where IDBodega = 9700;" &
+        " Delete From ConfiguracionCita Where IDBodega = 9700; Delete From SecuenciaCitaTransporte Where IDBodega = 9700; Delete From ConfiguracionSecuencia Where IDBodega = 9700;" &
         " Delete From PeriodoCita Where IDPeriodoCita In (9700, 9701); Delete From ConfiguracionDocumentoCita Where IDBodega = 9700; Delete From Origen Where IDOrigen = 'S2ORI';" &
         " Delete From ConfiguracionIngreso Where IDBodega = 9700; Delete From DocumentoIngreso Where IDBodega = 9700;" &
         " Delete From CitaDoctoIngreso Where IDCitaTransporte In (Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700);" &
@@ -137,6 +137,25 @@ Public Class CitasTests
             ' The appointment row stays for the history reports; its documents are let go and its moves go to history.
             Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From CitaDoctoIngreso Where IDCitaTransporte = '" & IDCita & "'"))
             Assert.NotEqual("0", DB.ObtienePrimerDato("Select Count(*) From HistTransCitaTransporte Where IDCitaTransporte = '" & IDCita & "'"))
+        Finally
+            Borra(DB)
+        End Try
+    End Sub
+
+    ' With the sequence configured to the company mnemonic, the appointment's key carries company
+    ' 1's mnemonic (CIA1), not that of warehouse 1 (BOD1).
+    <Fact>
+    Public Sub CitaLlevaNmonicoDeCompania()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        CreaBodega(DB)
+        Try
+            DB.EjecutaQuery("Insert Into ConfiguracionSecuencia (IDBodega, IDCompania, IDTipoSecuencia, Anio, Mes, Dia, NmonicoBodega, NmonicoCompania) Values (9700, 1, 1, 'NO', 'NO', 'NO', 'NO', 'SI')")
+            Dim N As Navegador = NuevaCita()
+            EligeHorario(N)
+            N.Llena(N.Nombre("txtIDOrigen"), "S2ORI").Clic(N.Nombre("cmdAceptar"))
+            SinError(N)
+            Assert.Equal("S2CCIA1000000000", DB.ObtienePrimerDato("Select IDCitaTransporte From CitaTransporte Where IDBodega = 9700"))
         Finally
             Borra(DB)
         End Try
