@@ -227,7 +227,7 @@ Public Class ProcesoSubModulo_Class
             Case "IDProceso"
                 ' Val reads only the leading number, so "12abc" searches 12. Text with no leading
                 ' digits searches 0.
-                Consulta += " AND SM.IDProceso = " & Val(ValorBusca)
+                Consulta += " AND PSM.IDProceso = " & Val(ValorBusca)
             Case "Proceso"
                 ' Quotes are doubled so the value stays inside the literal. The trailing % makes
                 ' this a prefix match: "Ven" finds "Ventas". A % or _ typed by the user also acts
@@ -246,7 +246,7 @@ Public Class ProcesoSubModulo_Class
             Case "SubModulo"
                 Consulta += " AND SM.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDEstadoSeguridad"
-                Consulta += " AND SM.IDEstadoSeguridad = " & Val(ValorBusca)
+                Consulta += " AND PSM.IDEstadoSeguridad = " & Val(ValorBusca)
             Case "EstadoSeguridad"
                 Consulta += " AND ES.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select
@@ -341,7 +341,7 @@ Public Class ProcesoSubModulo_Class
             Case "SubModulo"
                 Consulta += " AND SM.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
             Case "IDEstadoSeguridad"
-                Consulta += " AND SM.IDEstadoSeguridad = " & Val(ValorBusca)
+                Consulta += " AND PSM.IDEstadoSeguridad = " & Val(ValorBusca)
             Case "EstadoSeguridad"
                 Consulta += " AND ES.Nombre LIKE '" & Replace(ValorBusca, "'", "''") & "%'"
         End Select

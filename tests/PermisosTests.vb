@@ -358,6 +358,26 @@ Public Class PermisosTests
         End Try
     End Sub
 
+    ' The processes of 5.7201 searched by security state 2 show the link in that state (Alta),
+    ' although the sub-module itself is in state 1.
+    <Fact>
+    Public Sub ProcesosSeBuscanPorEstadoDeSeguridad()
+        If EnOtroDominio() Then Return
+        Dim DB As New DBNew_Class
+        Dim N As Navegador = PreparaEstructura(DB)
+        Try
+            N.Abre("/LORSANIX/Catalogos/ProcesoSubmodulo.aspx?IDSistema=1&IDModulo=5&IDSubmodulo=7201&Url=/LORSANIX/Catalogos/SubModuloHijo.aspx" &
+                   "&IDSistemaHijo=1&IDModuloHijo=5&IDSubmoduloHijo=7200&NodoRaiz=1&IDSistemaPadre=0&IDModuloPadre=0&IDSubmoduloPadre=0")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            N.Busca("IDEstadoSeguridad", "2")
+            Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+            Assert.Contains("Alta", Tabla(N, "DGDatos"))
+            Assert.DoesNotContain("Consulta", Tabla(N, "DGDatos"))
+        Finally
+            DB.EjecutaQuery(Limpia)
+        End Try
+    End Sub
+
     ' The processes page keeps only a local return address; one on another site is
     ' dropped and Regresar keeps only the child list's keys.
     <Fact>
