@@ -996,12 +996,13 @@ Public Class ConjuntoTarea_Class
     Private Function _CreaCadenaCuentaUbicacionesEnTipoTarea() As String
         Dim strComando As String
 
+        strComando = "SELECT Count(*) AS nRegistros FROM ("
         strComando &= " SELECT Count(*) AS nRegistros"
         strComando &= " FROM ConjuntoTarea AS CT INNER JOIN Conjunto AS C ON CT.IDConjunto = C.IDConjunto"
         strComando &= " WHERE C.IDBodega = " & IDBodega.ToString
         strComando &= " AND C.IDCompania = " & IDCompania.ToString
         strComando &= " AND CT.IDTipoTarea = " & IDTipoTarea.ToString
-        strComando &= " GROUP BY CT.IDUbicacionFinal"
+        strComando &= " GROUP BY CT.IDUbicacionFinal) AS Ubicaciones"
 
         Return strComando
     End Function

@@ -568,6 +568,25 @@ Public Class MonitoreoDocumentosTests
             End Sub)
     End Sub
 
+    ' Las tarimas por confirmar U1CJ7 y U1CJ8 van a las ubicaciones 4301 y 4302, y las tarimas por
+    ' subir U1CJ9 y U1CJ10 van ambas a la 4301: el monitoreo de tareas de la bodega 4300 cuenta 2
+    ' ubicaciones por confirmar y 1 por subir.
+    <Fact>
+    Public Sub TareasDeIngresoCuentanUbicacionesDistintas()
+        If EnOtroDominio() Then Return
+        Dim Tarimas As String = " Delete From ConjuntoTarea Where IDConjunto In ('U1CJ7', 'U1CJ8', 'U1CJ9', 'U1CJ10'); Delete From Conjunto Where IDConjunto In ('U1CJ7', 'U1CJ8', 'U1CJ9', 'U1CJ10');"
+        ConDatos(UsuarioU1, Tarimas & LimpiaEmbarque, DatosDocumentos & DatosEmbarque &
+            " Insert Into Conjunto (IDConjunto, IDBodega, IDCompania, IDProducto, Cantidad, UnidadXCaja, IDTipoContenedor)" &
+            " Values ('U1CJ7', 4300, 1, 'U1P1', 1, 1, 1), ('U1CJ8', 4300, 1, 'U1P1', 1, 1, 1), ('U1CJ9', 4300, 1, 'U1P1', 1, 1, 1), ('U1CJ10', 4300, 1, 'U1P1', 1, 1, 1);" &
+            " Insert Into ConjuntoTarea (IDConjunto, IDTipoTarea, IDBodega, IDUbicacionActual, IDUbicacionFinal)" &
+            " Values ('U1CJ7', 3, 4300, 4300, 4301), ('U1CJ8', 3, 4300, 4300, 4302), ('U1CJ9', 4, 4300, 4300, 4301), ('U1CJ10', 4, 4300, 4300, 4301);",
+            Sub(DB)
+                Dim N As Navegador = DesdeMenuConBodega("Monitoreo de tareas", "4300")
+                Assert.Equal("2|2", N.Valor("txtConjuntosPorConfirmar") & "|" & N.Valor("txtUbicacionesPorConfirmar"))
+                Assert.Equal("2|1", N.Valor("txtConjuntosPorSubir") & "|" & N.Valor("txtUbicacionesPorSubir"))
+            End Sub)
+    End Sub
+
     ' Sin bodega, Aplicar filtro del monitoreo de tareas no falla ni cuenta tareas.
     <Fact>
     Public Sub TareasPorTipoSinBodega()
