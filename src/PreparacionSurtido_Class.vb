@@ -90,6 +90,7 @@ Public Class PreparacionSurtido_Class
                 .IDCompania = DatosProducto.IDCompania
                 .IDProducto = DatosProducto.IDProducto
                 .IDEstadoCalidad = DatosProducto.IDEstadoCalidad
+                Ds = .Selecciona(DetalleSalida_Class.TipoConsulta.PreparaSurtidoDetalles_DALTETRO)
                 If .Err = False Then
                     DTable = Ds.Tables(0)
                     nRows = DTable.Rows.Count
@@ -194,6 +195,7 @@ Public Class PreparacionSurtido_Class
                 .IDCompania = DatosProducto.IDCompania
                 .IDProducto = DatosProducto.IDProducto
                 .IDEstadoCalidad = DatosProducto.IDEstadoCalidad
+                Ds = .Selecciona(DetalleSalida_Class.TipoConsulta.PreparaSurtidoDetalles_DALTETRO)
                 If .Err = False Then
                     DTable = Ds.Tables(0)
                     nRows = DTable.Rows.Count
@@ -359,6 +361,7 @@ Public Class PreparacionSurtido_Class
                     .IDCompania = DatosProducto.IDCompania
                     .IDProducto = DatosProducto.IDProducto
                     .IDEstadoCalidad = DatosProducto.IDEstadoCalidad
+                    Ds = .Selecciona(DetalleSalida_Class.TipoConsulta.PreparaSurtidoDetalles_DALTETRO)
                     If .Err = False Then
                         DTable = Ds.Tables(0)
                         nRows = DTable.Rows.Count

@@ -120,6 +120,22 @@ Public Class SalidasSurtidoTests
             End Sub)
     End Sub
 
+    ' La programación del surtido del detalle T5EMB/1 con 16 piezas asignadas (conjuntos de 2 cajas
+    ' de 5): una tarea de conjunto (10), una de cajas (5) y una de piezas sueltas (1), cada una
+    ' desglosada contra la partida de T5DS.
+    <Fact>
+    Public Sub PreparacionDeSurtidoConPiezasSueltas()
+        If EnOtroDominio() Then Return
+        ConEmbarque("LiberacionEmbarque = 'NO'",
+            Sub(DB)
+                Dim Preparacion As New PreparacionSurtido_Class
+                Preparacion.IDEmbarque = "T5EMB" : Preparacion.IDDetalleEmbarque = 1
+                Preparacion.PreparaSurtido()
+                Assert.False(Preparacion.Err, Preparacion.ErrorStr)
+                Assert.Equal("3|16", DB.ObtienePrimerDato("Select Concat(Count(*), '|', Sum(CantidadRequerida)) From DesgloseDetalleTareaSurtido Where IDDocumentoSalida = 'T5DS'"))
+            End Sub, "Update DetalleSalida Set CantidadRequerida = 16, CantidadAsignada = 16 Where IDDocumentoSalida = 'T5DS'")
+    End Sub
+
     ' El montacargas 5500 (tipo 5500) con el documento T5DS asignado.
     Private Const Equipo As String = "Insert Into TipoEquipo (IDTipoEquipo, Nombre) Values (5500, 'Montacargas T5');" &
         " Insert Into Equipo (IDEquipo, IDTipoEquipo, IDEstadoEquipo, Nombre, NumeroContenedores) Values (5500, 5500, 1, 'Montacargas T5', 1);" &
