@@ -20,6 +20,7 @@ Partial Public Class SurteTarea_Class
 
         objDetalleTareaSurtido.IDEmbarque = _DetalleEmbarque.IDEmbarque
         objDetalleTareaSurtido.IDDetalleEmbarque = _DetalleEmbarque.IDDetalleEmbarque
+        objDetalleTareaSurtido.Comando = _TransaccionDB.cmd
         nRTS = objDetalleTareaSurtido.TotalTareasEmbarque()
         nRTSTerminadas = objDetalleTareaSurtido.TotalTareasEmbarqueCanTer()
 
