@@ -153,7 +153,7 @@ Public Class Preingreso_Class
         Dim dsAux As DataSet
         Dim dtPreingreso As DataTable
 
-        dsAux = _SeleccionaLlave() ' Obtiene por la llave(Folio) el registro incluyendo el producto
+        dsAux = _SeleccionaLlave() ' Obtiene por la llave(Folio, IDCompania) el registro incluyendo el producto
         If Not _Err Then
             dtPreingreso = dsAux.Tables(0)
             If dtPreingreso.Rows.Count > 0 Then
@@ -190,7 +190,7 @@ Public Class Preingreso_Class
         ' missing information.
         cSQL += "   INNER JOIN DetalleIngreso DI(NOLOCK)ON DI.IDDocumentoIngreso=P.IDDocumentoIngreso " + vbCrLf
         cSQL += "       AND DI.IDDetalleIngreso=P.IDDetalleIngreso AND DI.IDCompania=P.IDCompania" + vbCrLf
-        cSQL += " WHERE P.Folio = " & Folio.ToString
+        cSQL += " WHERE P.Folio = " & Folio.ToString & " AND P.IDCompania = " & IDCompania.ToString
         _dsResultado = _vConn.SeleccionaDB(cSQL, "Preingreso")
         _Err = _vConn.Err
         _ErrorStr = _vConn.ErrorStr
@@ -206,7 +206,7 @@ Public Class Preingreso_Class
     End Function
 
     ''' <summary>
-    ''' Folio must be set before calling. Only the first matching row is loaded.
+    ''' Folio and IDCompania must be set before calling. Only the first matching row is loaded.
     ''' </summary>
     Public Sub SeleccionaProceso()
         _SeleccionaProceso()
