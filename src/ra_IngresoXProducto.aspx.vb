@@ -74,6 +74,7 @@ Partial Public Class ra_IngresoXProducto
 
                 'Mandamos el folio como parametro
                 preCnt.Folio = txtIDAnden.Text
+                preCnt.IDCompania = Session("Cia")
 
                 'Seleccionamos para obtener el iddocumentoingreso
                 preCnt.SeleccionaProceso()

@@ -416,6 +416,22 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
+    ' ra_IngresoXProducto, Preingreso: folio 3190 is numbered for company 2 (its document V1DI5) and
+    ' for company 1; the user of company 1 gets the line of its own folio, V1DI6.
+    <Fact>
+    Public Sub IngresoXProductoPreingresoTomaElFolioDeLaCompania()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & " Insert Into DetalleIngreso (IDDocumentoIngreso, IDDetalleIngreso, IDProducto, IDCompania, CantidadPedida, CantidadRecibida, IDEstadoIngreso) Values ('V1DI5', 1, 'V1P1', 2, 10, 0, 1);" &
+                     " Insert Into Preingreso (IDDocumentoIngreso, IDDetalleIngreso, IDCompania, Folio) Values ('V1DI5', 1, 2, 3190), ('V1DI6', 1, 1, 3190);", QuitaPorRecibir,
+            Sub(DB, N)
+                DesdeMenuRF(N, "4", "AndenPatio", "4")
+                N.Llena(N.Nombre("txtIDAnden"), "3190").Clic(N.Nombre("cmdAceptaPreingreso"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("V1DI6"), N.Texto)
+                Assert.Contains(N.Nombre("txtCantidad"), N.Html)
+            End Sub)
+    End Sub
+
     ' ra_IngresoXCodigo (Anden y patio, 6): at the dock each scan of the product's code counts one
     ' piece; Recibir receives the pieces counted against the document's pending line and starts over at
     ' the dock, whose Cancelar goes back to the menu (receipt type
