@@ -55,11 +55,11 @@ Public Class ProductoTarea_Class
             _CantidadTransito = Value
         End Set
     End Property
-    Property Lote() As Double
+    Property Lote() As String
         Get
             Return _Lote
         End Get
-        Set(ByVal Value As Double)
+        Set(ByVal Value As String)
             _Lote = Value
         End Set
     End Property
@@ -110,7 +110,7 @@ Public Class ProductoTarea_Class
         Sql &= IIf(IDUbicacionActual = 0, "NULL", IDUbicacionActual.ToString) & ","
         Sql &= IIf(IDUbicacionFinal = 0, "NULL", IDUbicacionFinal.ToString) & ","
         Sql &= IIf(CantidadTransito = 0, "NULL", CantidadTransito.ToString(System.Globalization.CultureInfo.InvariantCulture)) & ","
-        Sql &= IIf(Lote = 0, "NULL", "'" & Lote.ToString & "'") & ","
+        Sql &= IIf(Lote = Nothing, "NULL", "'" & SqlTexto(Lote) & "'") & ","
         Sql &= IIf(IDEstadoTarea = 0, "NULL", IDEstadoTarea) & ","
         Sql &= IIf(IDConjunto = Nothing, "NULL", "'" & SqlTexto(IDConjunto) & "'") & ")"
 
@@ -163,8 +163,8 @@ Public Class ProductoTarea_Class
         If IDEstadoTarea <> 0 Then
             Sql &= "   IDEstadoTarea=" & IIf(IDEstadoTarea = 0, "NULL", IDEstadoTarea) & ","
         End If
-        If Lote <> 0 Then
-            Sql &= "   Lote=" & IIf(Lote = 0, "NULL", "'" & Lote.ToString & "'") & ","
+        If Lote <> Nothing Then
+            Sql &= "   Lote=" & IIf(Lote = Nothing, "NULL", "'" & SqlTexto(Lote) & "'") & ","
         End If
         If IDConjunto <> Nothing Then
             Sql &= "   IDConjunto=" & IIf(IDConjunto = Nothing, "NULL", "'" & SqlTexto(IDConjunto.ToString) & "'")

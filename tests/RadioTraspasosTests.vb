@@ -259,6 +259,20 @@ Public Class RadioTraspasosTests
                              End Sub)
     End Sub
 
+    ' ra_TraspasoAutomaticoProducto: a pending task that names its lot, V6L1, is shown and taken
+    ' (state 5) with its lot kept.
+    <Fact>
+    Public Sub TraspasoAutomaticoProductoTomaTareaConLote()
+        If EnOtroDominio() Then Return
+        ConTarimaRF(" Insert Into ProductoTarea (IDBodega, IDProducto, IDUbicacionActual, IDEstadoTarea, IDUbicacionFinal, CantidadTransito, Lote) Values (3600, 'V6P1', 3600, 1, 3601, 2, 'V6L1');", "",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "8")
+                      N.Clic(N.Nombre("cmdAceptarUbicacionSector"))
+                      Muestra(N, "V6-P1-01")
+                      Assert.Equal("5 V6L1", DB.ObtienePrimerDato("Select Concat(IDEstadoTarea, ' ', Lote) From ProductoTarea Where IDBodega = 3600"))
+                  End Sub)
+    End Sub
+
     ' ra_TraspasoAutomaticoProducto: another product scanned at the task's location is refused
     ' and no pallet is split.
     <Fact>
