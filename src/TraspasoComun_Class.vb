@@ -386,7 +386,7 @@ Public Class TraspasoComun_Class
     ''' </summary>
     Protected Sub _DatosFila(ByRef Fila As Fila_Class, ByRef dProductos As Double)
         Fila.IDBodega = _Conjunto.IDBodega
-        Fila.IDUbicacion = _Conjunto.IDUbicacion
+        Fila.IDUbicacion = _IDUbicacionOrigen
         Fila.IDCompania = _Conjunto.IDCompania
         Fila.IDProducto = _Conjunto.IDProducto
         dProductos = Fila.CuentaPorCondicion(Fila_Class.OpcionCuenta.CuentaPorLlave)
@@ -417,15 +417,19 @@ Public Class TraspasoComun_Class
         If Not _Err Then
             If dProductos > 0.0 Then
                 Dim dPallets As Double
-                dPallets = _Conjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaPorUbicacion, Conjunto_Class.TipoCuenta.CuentaPallet)
-                If Not _Conjunto.Err Then
+                Dim ClassConjunto As New Conjunto_Class
+                ClassConjunto.Comando = _Conjunto.Comando
+                ClassConjunto.IDBodega = _Conjunto.IDBodega
+                ClassConjunto.IDUbicacion = _IDUbicacionOrigen
+                dPallets = ClassConjunto.CuentaPorCondicion(Conjunto_Class.OpcionCuenta.CuentaPorUbicacion, Conjunto_Class.TipoCuenta.CuentaPallet)
+                If Not ClassConjunto.Err Then
                     If dPallets = 0 Then
                         _EliminaFila(ClassFila)
                     Else
                         _Err = False : _ErrorStr = Nothing
                     End If
                 Else
-                    _Err = _Conjunto.Err : _ErrorStr = _Conjunto.ErrorStr
+                    _Err = ClassConjunto.Err : _ErrorStr = ClassConjunto.ErrorStr
                 End If
             Else
                 _Err = False : _ErrorStr = Nothing

@@ -273,6 +273,22 @@ Public Class RadioTraspasosTests
                   End Sub)
     End Sub
 
+    ' ra_Traspasos: the last pallet of location 3600, which holds the product's row record, goes
+    ' to 3601; the row record of 3600 is deleted.
+    <Fact>
+    Public Sub TraspasoInternoLiberaLaFilaDelOrigen()
+        If EnOtroDominio() Then Return
+        ConTarimaRF(" Delete From Conjunto Where IDConjunto = 'V6T2'; Insert Into Fila (IDBodega, IDUbicacion, IDCompania, IDProducto) Values (3600, 3600, 1, 'V6P1');", " Delete From Fila Where IDBodega = 3600;",
+                  Sub(DB, N)
+                      Opcion(N, "6", "Traspaso", "1")
+                      Captura(N, "txtConjuntoID", "V6T1", "cmdAceptaConjunto")
+                      Captura(N, "txtUbicacionID", "3601", "cmdAceptaUbicacion")
+                      Muestra(N, "¿Desea realizar otro traspaso?")
+                      Trasladado(DB, "V6T1", "3601")
+                      Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From Fila Where IDBodega = 3600"))
+                  End Sub)
+    End Sub
+
     ' ra_TraspasoAutomaticoProducto: another product scanned at the task's location is refused
     ' and no pallet is split.
     <Fact>
