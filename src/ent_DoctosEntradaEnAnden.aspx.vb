@@ -409,7 +409,7 @@ Public Class ent_DoctosEntradaEnAnden
 
 #Region " Eventos de la Pagina "
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ValidaPermisos()
 

@@ -129,6 +129,19 @@ Public Class DocumentosTests
         End Sub)
     End Sub
 
+    ' ent_DoctosEntradaEnAnden: from the menu, "Buscar por" offers each field of the documents once.
+    <Fact>
+    Public Sub DoctosEnAndenBuscaPorCadaCampoUnaVez()
+        If EnOtroDominio() Then Return
+        ConDatos("", Sub(DB, N)
+            N.DesdeMenu("men_IndexManejoFisico", "Recepción de documentos en andén")
+            SinError(N)
+            Dim Lista As String = Regex.Match(N.Html, "<select[^>]*ddlBusqueda[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+            Assert.Equal("IDDocumentoIngreso,IDTipoIngreso,TipoIngreso,IDEstadoIngreso,EstadoIngreso,IDOrigen,Origen,DocumentoReferencia",
+                String.Join(",", Regex.Matches(Lista, ">([^<]*)</option>").Cast(Of Match)().Select(Function(M) M.Groups(1).Value)))
+        End Sub)
+    End Sub
+
     ' doc_IngresoHea: a document whose key is taken is refused with the database's error, and a
     ' start date after the end date is refused before saving; neither leaves the header page.
     <Fact>
