@@ -395,7 +395,7 @@ Public Class ent_ReporteAcuseReciboXRecepcion
     ''' check. When a PDF is requested, Response.Redirect ends the request, so the grid below is
     ''' never bound.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ValidaPermisos()
         GeneraAcuseReciboPDF()
 

@@ -390,4 +390,17 @@ Public Class EntradasTests
             Assert.Contains("S5P1", N.Texto)
         End Sub)
     End Sub
+
+    ' The reprint of reception S5RT1, with no saved column view, offers each of its 17 columns once
+    ' to the view's configuration.
+    <Fact>
+    Public Sub ReimpresionAcusePorRecepcionOfreceCadaColumnaUnaVez()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Acusada, Sub(DB)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Entradas/ent_ReporteAcuseReciboXRecepcion.aspx?IDRecepcion=S5RT1&Tipo=Vigente")
+            SinError(N)
+            Assert.Equal(String.Join(",", Enumerable.Range(0, 17)), N.Valor("txtPosiciones"))
+        End Sub)
+    End Sub
 End Class
