@@ -783,7 +783,7 @@ Public Class ent_ReporteAcuseRecibo
         objSeguridad = Nothing
     End Sub
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ValidaPermisos()
         If Not Page.IsPostBack Then
             lblUsuario.Text = User.Identity.Name

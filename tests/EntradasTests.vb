@@ -313,6 +313,19 @@ Public Class EntradasTests
         End Sub)
     End Sub
 
+    ' The acknowledgement page, with no saved column view, offers each of its 20 columns once to
+    ' the view's configuration.
+    <Fact>
+    Public Sub AcuseReciboOfreceCadaColumnaUnaVez()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, Limpia, Recibida, Sub(DB)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Entradas/ent_ReporteAcuseRecibo.aspx?IDRecepcion=S5RT1")
+            SinError(N)
+            Assert.Equal(String.Join(",", Enumerable.Range(0, 20)), N.Valor("txtPosiciones"))
+        End Sub)
+    End Sub
+
     ' A reception whose documents are all still to receive has no acknowledgement.
     <Fact>
     Public Sub AcuseReciboSinDocumentoRecibidoLoDice()
