@@ -342,7 +342,7 @@ Public Class inv_DetalleConjunto
         End If
 
         ' Builds the comma-separated state filter. For example, SegundoConteo gives "2,6",
-        ' Ajustada gives "4,11", and Todas leaves it empty. States 5 to 8 and 11 match no case and
+        ' Ajustada gives "11,12", and Todas leaves it empty. States 5 to 8 and 11 match no case and
         ' leave the list unchanged.
         Select Case CInt(txtIDEstadoInventario.Text)
             Case EstadoInventario.Todas
@@ -360,7 +360,7 @@ Public Class inv_DetalleConjunto
             Case EstadoInventario.Inventariada
                 txtListaEstadoInventario.Text = CStr(EstadoInventario.Inventariada)
             Case EstadoInventario.Ajustada
-                txtListaEstadoInventario.Text = EstadoInventario.CuartoConteo & "," & EstadoInventario.EnProcesoAjuste
+                txtListaEstadoInventario.Text = EstadoInventario.EnProcesoAjuste & "," & EstadoInventario.Ajustada
         End Select
 
         ' Must run after ObtieneValores, because it reads the warehouse and location IDs filled

@@ -275,6 +275,21 @@ Public Class InventariosTests
                   Assert.Contains("Registros: 2", N.Texto)
               End Sub)
     End Sub
+    ' Location 6600, adjusted, with pallet Y4T1 counted once: the pallet link of the monitor's
+    ' adjusted button lists the pallet.
+    <Fact>
+    Public Sub MonitoreoInventarioMuestraLosPalletsDeLaUbicacionAjustada()
+        If EnOtroDominio() Then Return
+        Corre(Sub(DB)
+                  DB.EjecutaQuery("Insert Into CuentaInventario (IDConjunto, NumeroConteo, IDCompania, IDProducto, IDTipoContenedor, IDContenedor, IDEstadoCalidad, IDBodega, IDUbicacion," &
+                      " CajaXConjunto, UnidadXCaja, Cantidad, FechaCaducidad) Values ('Y4T1', 1, 1, 'S9P1', 1, 'Y4T1', 'A', 6600, 6600, 2, 5, 6, '2031-01-01')")
+                  Dim N As Navegador = Navegador.Firmado(Usuario).DesdeMenu("men_IndexManejoFisico", "Monitoreo de inventario")
+                  N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
+                  N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdAjustada")).Sigue("inv_DetalleConjunto.aspx")
+                  Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Y4T1 1 S9P1", N.Texto)
+              End Sub)
+    End Sub
     ' The monitor's Aplicar filtro with the warehouse box empty shows the page again; after
     ' warehouse 6600 (its adjusted location, 100%), a filter that matches no location (nave 99) shows
     ' 0 locations and no percentages.
