@@ -33,7 +33,7 @@ Public Class cit_CitaTransporteDet
         txtIDEstadoCita.Text = _CitaTransporte.IDEstadoCita
         txtNombreEstadoCita.Text = _CitaTransporte.NombreEstadoCita
         ' An ID of 0 shows as an empty box instead of "0". The same rule applies to the unit,
-        ' dock, origin, destination and period IDs below.
+        ' dock and period IDs below.
         txtIDTipoTransporte.Text = IIf(_CitaTransporte.IDTipoTransporte = 0, Nothing, _CitaTransporte.IDTipoTransporte)
         txtNombreTipoTransporte.Text = _CitaTransporte.NombreTipoTransporte
         txtIDUnidadTransporte.Text = IIf(_CitaTransporte.IDUnidadTransporte = 0, Nothing, _CitaTransporte.IDUnidadTransporte)
