@@ -1397,7 +1397,7 @@ Public Class doc_SalidaPalletXDestino
             If CType(DGDatos.Items(i).Cells(DGDatos.Columns.Count - 3).Controls(1), CheckBox).Checked Then
                 ConDocuSal = True
                 IDcontenedor = DGDatos.Items(i).Cells(0).Text
-                cellContent = DGDatos.Items(i).Cells(DGDatos.Columns.Count - 3).Text
+                cellContent = DGDatos.Items(i).Cells(DGDatos.Columns.Count - 4).Text
 
                 ' A row with no destination text, or with the "&nbsp;" a DataGrid renders for an
                 ' empty value, skips the destination check and is only validated as a pallet or

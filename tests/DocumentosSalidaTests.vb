@@ -388,4 +388,20 @@ Public Class DocumentosSalidaTests
                 Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'S4DS08'"))
             End Sub)
     End Sub
+
+    ' doc_SalidaPalletXDestino: container S4C08 held for destination S4X, ticked for a document to
+    ' S4D, is refused with its message and no document is made.
+    <Fact>
+    Public Sub SalidaDePalletDeOtroDestinoSeRechaza()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaPallet, DatosPallet() & "; Update Conjunto Set IDDestino = 'S4X' Where IDConjunto = 'S4C08'",
+            Sub(DB)
+                Try
+                    Assert.Contains("El pallet/contenedor S4C08 pertenece al destino S4X que es diferente al destino del documento de salida a crear que es S4D", GeneraSalida("on", "6108", "S4DS08").Html)
+                    Assert.Equal("", DB.ObtienePrimerDato("Select IDDocumentoSalida From DocumentoSalida Where IDDocumentoSalida = 'S4DS08'"))
+                Finally
+                    QuitaEmbarque(DB)
+                End Try
+            End Sub)
+    End Sub
 End Class
