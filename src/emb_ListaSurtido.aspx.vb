@@ -110,7 +110,7 @@ Public Class emb_ListaSurtido
     Private Sub refreshGrid()
         Dim oDetalleEmbarque As New DetalleEmbarque_Class
 
-        ' Both ids must hold numbers. An empty text box makes CType throw.
+        ' Both ids must hold numbers; AplicaFiltro calls this only when both are filled.
         oDetalleEmbarque.IDBodega = CType(txtIDBodega.Text, Long)
         oDetalleEmbarque.IDAnden = CType(txtIDAnden.Text, Integer)
 
@@ -132,7 +132,12 @@ Public Class emb_ListaSurtido
         If txtIDBodega.Text <> vbNullString Then
             txtNombreBodega.Text = Bodega_Class.readIndex(CType(txtIDBodega.Text, Long))
         Else
+            ' Without a warehouse no dock or station can be looked up: the name and the grid are
+            ' cleared.
             txtNombreBodega.Text = vbNullString
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+            Exit Sub
         End If
 
         If txtIDAnden.Text <> vbNullString Then
@@ -149,7 +154,13 @@ Public Class emb_ListaSurtido
             txtNombreEstacion.Text = vbNullString
         End If
 
-        refreshGrid()
+        ' The pick list is that of the dock's shipment, so without a dock the grid is cleared.
+        If txtIDAnden.Text <> vbNullString Then
+            refreshGrid()
+        Else
+            DGDatos.DataSource = Nothing
+            DGDatos.DataBind()
+        End If
     End Sub
 
     ''' <summary>

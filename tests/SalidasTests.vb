@@ -653,4 +653,15 @@ Public Class SalidasTests
                     Assert.Equal("10", DB.ObtienePrimerDato("Select Round(CantidadSurtida, 0) From DetalleSalida Where IDDocumentoSalida = 'T4DS'"))
                 End Sub))
     End Sub
+
+    ' The pick list's filter applied with the warehouse box empty, then with only the warehouse,
+    ' lists nothing and shows no error.
+    <Fact>
+    Public Sub ListaDeSurtidoSinBodegaOSinAndenNoFalla()
+        Dim N As Navegador = Navegador.Firmado().DesdeMenu("men_IndexManejoFisico", "Lista de surtido")
+        N.Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+        N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAplicaFiltro"))
+        Assert.Equal("", N.ErrorServidor)
+    End Sub
 End Class
