@@ -30,8 +30,9 @@ Public Class mon_MonitoreoDocSalEnProceso
 
         orden.IDBodega = txtIDBodega.Text
         orden.IDCompania = txtIDCompania.Text
-        ' In VB an empty string equals Nothing, so a blank destination leaves IDDestino unset on
-        ' the order.
+        ' In VB an empty string equals Nothing, so a blank origin or destination leaves IDOrigen or
+        ' IDDestino unset on the order.
+        If Not txtIDOrigen.Text = Nothing Then orden.IDOrigen = txtIDOrigen.Text.Trim
         If Not txtIDDestino.Text = Nothing Then orden.IDDestino = txtIDDestino.Text.Trim
 
         '---Número de documentos totales---

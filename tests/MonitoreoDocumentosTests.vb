@@ -107,7 +107,7 @@ Public Class MonitoreoDocumentosTests
 
     ' El resumen de documentos de salida en proceso de la bodega 1, el proveedor U1PROV y el destino
     ' U1DEST (Aplicar filtro guarda esos filtros para las consultas que abre; los totales cuentan por
-    ' bodega y destino).
+    ' bodega, proveedor y destino).
     Private Shared Function ResumenSalidas() As Navegador
         Return DesdeMenuConBodega("Documentos de salida en proceso", "1", "txtIDOrigen", "U1PROV", "txtIDDestino", "U1DEST")
     End Function
@@ -624,6 +624,18 @@ Public Class MonitoreoDocumentosTests
                 DB.EjecutaQuery("Update Tarea Set Mensaje = 'Ubicacion vacia U1' Where IDTarea = 'U1T1'")
                 N.Clic(N.Nombre("cmdAplicaFiltro"))
                 Assert.Contains("U1T1 07/03/2024 08:30 Ubicacion vacia U1 En Proceso Usuario U1P1 6 U1E1 1 4300", N.Texto)
+            End Sub)
+    End Sub
+
+    ' Con el documento U1DS9 de otro proveedor (U1OTRO) al mismo destino, el resumen de U1PROV y
+    ' U1DEST cuenta sólo los 2 documentos de U1PROV.
+    <Fact>
+    Public Sub ResumenDeSalidasCuentaPorProveedor()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioU1, LimpiaDocumentos, DatosDocumentos & " Insert Into DocumentoSalida (IDDocumentoSalida, IDBodega, IDCompania, IDTipoSalida, IDTipoBackOrder, IDOrigen, IDDestino," &
+                 " DocumentoReferencia, FechaDocumento, FechaInicio, FechaFin) Values ('U1DS9', 1, 1, 1, 1, 'U1OTRO', 'U1DEST', 'PED-U1F', '2024-03-05', '2024-03-05', '2099-12-31')",
+            Sub(DB)
+                Assert.Equal("2", ResumenSalidas().Valor("txtTotal"))
             End Sub)
     End Sub
 End Class
