@@ -162,7 +162,7 @@ Partial Public Class comm_AndenSTT
         o = Nothing
     End Sub
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
             Me.IniciaCamposGrid()
 

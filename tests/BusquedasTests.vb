@@ -243,4 +243,13 @@ Public Class BusquedasTests
         Assert.Equal("", N.ErrorServidor)
         Assert.Empty(N.Selecciones())
     End Sub
+
+    ' The dock look-up by state offers each field of "Buscar por" once.
+    <Fact>
+    Public Sub AndenSTTBuscaPorCadaCampoUnaVez()
+        Dim N As Navegador = Navegador.Firmado()
+        N.Abre("/LORSANIX/Catalogos/comm_AndenSTT.aspx?BodegaID=1&EstadoAndenID=1&UsoAndenID=2")
+        Dim Lista As String = Regex.Match(N.Html, "<select[^>]*ddlBusqueda[^>]*>(.*?)</select>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Equal("IDAnden,Nombre", String.Join(",", Regex.Matches(Lista, ">([^<]*)</option>").Cast(Of Match)().Select(Function(M) M.Groups(1).Value)))
+    End Sub
 End Class
