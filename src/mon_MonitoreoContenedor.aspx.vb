@@ -527,7 +527,7 @@ Public Class mon_MonitoreoContenedor
 #End Region
 
 #Region " Eventos del Sistema "
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Introducir aquí el código de usuario para inicializar la página
         ValidaPermisos()
         If Not Me.Page.IsPostBack Then

@@ -530,4 +530,12 @@ Public Class MonitoreoTests
             End Sub)
     End Sub
 
+
+    ' The container monitor offers "Vigente" once in its Tipo list.
+    <Fact>
+    Public Sub ContenedorOfreceVigenteUnaVez()
+        Dim N As Navegador = Navegador.Firmado().DesdeMenu("men_IndexVisualizacion", "Monitoreo de contenedores")
+        Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+        Assert.Contains("Tipo Vigente Paginación", N.Texto)
+    End Sub
 End Class
