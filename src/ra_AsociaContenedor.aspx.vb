@@ -408,7 +408,7 @@ Public Class ra_AsociaContenedor
 #End Region
 
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim objVariables As New VariablesRF_Class
         Dim frm As System.Web.UI.MobileControls.Form
 

@@ -186,6 +186,21 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
+    ' ra_AsociaContenedor (Recibo, 4) for a user with no single warehouse shows the error screen
+    ' and stays on the page.
+    <Fact>
+    Public Sub ContenedorMuestraElErrorDeBodegaDelUsuario()
+        If EnOtroDominio() Then Return
+        ConRecepcion("", "",
+            Sub(DB, N)
+                DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = '" & Usuario & "'")
+                DesdeMenuRF(N, "3", "RecepcionVer", "4")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("Radio/Contenedor/ra_AsociaContenedor.aspx", N.Pagina)
+                Assert.Contains("el usuario contiene más de una bodega", N.Texto)
+            End Sub)
+    End Sub
+
     ' ra_CambiaTipoContenedor, ra_AsociaContenedorUbicacion (Recibo, 6 and 7): the pallet's
     ' container type is changed, then the pallets at the dock's location go into the container.
     <Fact>
