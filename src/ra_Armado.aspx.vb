@@ -472,15 +472,16 @@ Public Class ra_Armado
     End Function
 
     ''' <summary>
-    ''' Looks up the existing setup by product, cases per pallet and units per case only; the layer
-    ''' text box is not part of the lookup. On success it marks "Existe" as SI and stores the found
-    ''' id and values. frmArmado, frmSeleccionOrigen and frmEliminaArmado later read these stored
-    ''' values.
+    ''' Looks up the existing setup by product, cases per pallet and units per case; of setups that
+    ''' differ only in layers, the one with the layers of the text box is taken. On success it marks
+    ''' "Existe" as SI and stores the found id and values. frmArmado, frmSeleccionOrigen and
+    ''' frmEliminaArmado later read these stored values.
     ''' </summary>
     Private Function _ObtieneArmado() As Boolean
         Dim lblError As Label = CType(PanelError.Content.FindControl("lblErrorMsg"), Label)
         Dim txtCajaxPallet As TextBox = CType(PanelArmado.Content.FindControl("txtCajaxPallet"), TextBox)
         Dim txtUnidadxCaja As TextBox = CType(PanelArmado.Content.FindControl("txtUnidadxCaja"), TextBox)
+        Dim txtCamaPallet As TextBox = CType(PanelArmado.Content.FindControl("txtCamaPallet"), TextBox)
 
         Dim oVariablesRF As New VariablesRF_Class
         Dim oArmado As New Armado_Class
@@ -502,6 +503,12 @@ Public Class ra_Armado
                 oArmado.CajaXConjunto = lngCajaXPallet
                 oArmado.UnidadXCaja = lngUnidadXCaja
                 oArmado.SeleccionaProceso(LORSANIX.Armado_Class.TipoConsulta.PresentacionXUxCyCxC)
+                If Not oArmado.Err AndAlso oArmado.CamaConjunto <> CInt(txtCamaPallet.Text) Then
+                    For Each Fila As DataRow In oArmado.Selecciona(LORSANIX.Armado_Class.TipoConsulta.PresentacionXUxCyCxC).Tables(0).Select("CamaConjunto = " & CInt(txtCamaPallet.Text))
+                        oArmado.IDArmado = CInt(Fila.Item("IDArmado"))
+                    Next
+                    oArmado.SeleccionaProceso(LORSANIX.Armado_Class.TipoConsulta.PorLlave)
+                End If
                 If Not oArmado.Err Then
                     _ObtieneArmado = True
                     oVariablesRF.Escribe(Me.User.Identity.Name, "Existe", "SI")

@@ -404,6 +404,18 @@ Public Class RadioProductoTests
                       Assert.Equal("4|5|2", DB.ObtienePrimerDato("Select Concat(CajaXConjunto, '|', UnidadXCaja, '|', CamaConjunto) From Armado Where IDCompania = 1 And IDProducto = 'V8P1'"))
                   End Sub)
     End Sub
+    ' Of two builds that differ only in layers, Eliminar on the second deletes that one.
+    <Fact>
+    Public Sub ArmadoEliminaElDeLasCamasElegidas()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into Armado (IDArmado, IDCompania, IDProducto, CajaXConjunto, UnidadXCaja, CamaConjunto) Values (3801, 1, 'V8P1', 4, 5, 2), (3802, 1, 'V8P1', 4, 5, 3);", BorraArmado,
+                  Sub(DB)
+                      Dim N As Navegador = DesdeMenu("8", "Inventario", "5").Teclea("txtProductoID", "V8P1", "cmdAceptaProducto")
+                      N.Clic(N.Nombre("olArmados"), "c1:Eliminar")
+                      N.Clic(N.Nombre("cmdAceptaEliminaArmado"))
+                      Assert.Equal("3801|2", DB.ObtienePrimerDato("Select Concat(IDArmado, '|', CamaConjunto) From Armado Where IDProducto = 'V8P1'"))
+                  End Sub)
+    End Sub
     ' Consulta de etiqueta maestra (Carga 4, ra_ConsultaEtiquetaMtra): the master label V8EM1 picked
     ' for shipment V8EMB (DatosSalida.Embarque at dock 3850) shows its warehouse, company, dock and state;
     ' Regresar asks for another label; an unknown label is refused; the page opened again after a label
