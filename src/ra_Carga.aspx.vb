@@ -730,6 +730,7 @@ Public Class ra_Carga
                     _DatosCarga.CantidadUsuario = _DatosCarga.CantidadTotal
                     _RegistraCargaProducto()
                 Else
+                    VarRF.Escribe(User.Identity.Name, "CantidadMerma", _DatosCarga.CantidadMerma.ToString)
                     VarRF.Escribe(User.Identity.Name, "FormaActual", "frmSeleccionaDocto")
                     _ActivafrmSeleccionaDocto()
                 End If

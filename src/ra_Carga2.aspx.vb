@@ -839,6 +839,7 @@ Public Class ra_Carga2
                     _DatosCarga.CantidadUsuario = _DatosCarga.CantidadTotal
                     _RegistraCargaProducto()
                 Else
+                    _VariablesRF.Escribe(Me.User.Identity.Name, "CantidadMerma", _DatosCarga.CantidadMerma.ToString)
                     _VariablesRF.Escribe(Me.User.Identity.Name, "FormaActual", "frmSeleccionaDocto")
                     _ActivafrmSeleccionaDocto()
                 End If

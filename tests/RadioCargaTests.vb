@@ -143,18 +143,22 @@ Public Class RadioCargaTests
             End Sub, "OPERADOR")
     End Sub
 
-    ' ra_Carga with a weighed product (Pesar): the label holds 14 of V4P on two lines of V4DS (10
-    ' from V4C1, 4 from V4C2); 6 and 5 weighed and closed short need the supervisor, and the 3 missing
-    ' are charged to the line chosen from the list (line 2), so 10 load on line 1 and 1 on line 2.
+    ' The product weighed (Pesar), and the label holding 14 of V4P on two lines of V4DS (10 from V4C1,
+    ' 4 from V4C2).
+    Private Shared ReadOnly ConPeso As String = "; Update CriterioSurtido Set Pesar = 'SI' Where IDCompania = 1 And IDProducto = 'V4P';" &
+        " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada, CantidadSurtida)" &
+        " Values ('V4DS', 2, 0, 1, 'V4P', 'A', 2, 5, 2, 'V4EMB', 1, 1, 4, 4, 4);" &
+        " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso)" &
+        " Values ('V4C2', 1, 'V4P', 1, 3400, 'A', 1, 'PZA', 4, 5, 2, 'V4DI', 1);" & DatosSalida.Surtida("V4", 3400, 2, "10:05", 4, "V4C2")
+    Private Const QuitaConPeso As String = "Delete From Conjunto Where IDConjunto = 'V4C2'; Delete From TransConjunto Where IDConjunto = 'V4C2'; Delete From HistTransConjunto Where IDConjunto = 'V4C2';"
+
+    ' ra_Carga with the weighed label of ConPeso: 6 and 5 weighed and closed short need the supervisor,
+    ' and the 3 missing are charged to the line chosen from the list (line 2), so 10 load on line 1 and 1
+    ' on line 2.
     <Fact>
     Public Sub CargaConPesoCargaElFaltanteALaLineaElegida()
         If EnOtroDominio() Then Return
-        ConSurtido("; Update CriterioSurtido Set Pesar = 'SI' Where IDCompania = 1 And IDProducto = 'V4P';" &
-            " Insert Into DetalleSalida (IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDEstadoCalidad, IDEstadoAsignacion, UnidadXCaja, CajaXConjunto, IDEmbarque, IDDetalleEmbarque, SecuenciaCarga, CantidadRequerida, CantidadAsignada, CantidadSurtida)" &
-            " Values ('V4DS', 2, 0, 1, 'V4P', 'A', 2, 5, 2, 'V4EMB', 1, 1, 4, 4, 4);" &
-            " Insert Into Conjunto (IDConjunto, IDCompania, IDProducto, IDBodega, IDUbicacion, IDEstadoCalidad, IDTipoContenedor, IDUnidadMedida, Cantidad, UnidadXCaja, CajaXConjunto, IDDocumentoIngreso, IDDetalleIngreso)" &
-            " Values ('V4C2', 1, 'V4P', 1, 3400, 'A', 1, 'PZA', 4, 5, 2, 'V4DI', 1);" & DatosSalida.Surtida("V4", 3400, 2, "10:05", 4, "V4C2"),
-            "Delete From Conjunto Where IDConjunto = 'V4C2'; Delete From TransConjunto Where IDConjunto = 'V4C2'; Delete From HistTransConjunto Where IDConjunto = 'V4C2';",
+        ConSurtido(ConPeso, QuitaConPeso,
             Sub(DB)
                 Dim N As Navegador = CargaDesdeMenu("1")
                 N.Teclea("txtAndenID", "3400", "cmdAceptaAnden")
@@ -177,6 +181,46 @@ Public Class RadioCargaTests
                 Assert.Equal("7|1|3", DB.ObtienePrimerDato("Select Concat(IDEstadoRegistroSurtido, '|', CantidadCargada, '|', IfNull(CantidadFaltante, '')) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1' And IDDetalleSalida = 2"))
                 Assert.Equal("1", DB.ObtienePrimerDato("Select CantidadCargada From DetalleSalida Where IDDocumentoSalida = 'V4DS' And IDDetalleSalida = 2"))
                 Assert.Equal("1", DB.ObtienePrimerDato("Select Cantidad From TransConjunto Where IDConjunto = 'V4C2' And IDTipoTransaccion = 6"))
+            End Sub)
+    End Sub
+
+    ' At the dock and label of ConPeso (ra_Carga or ra_Carga2), Peso weighed is closed short, the
+    ' supervisor approves and the loss is accepted: the lines are listed.
+    Private Shared Function PesaCorto(ByVal N As Navegador, ByVal Peso As String) As Navegador
+        N.Teclea("txtAndenID", "3400", "cmdAceptaAnden")
+        N.Teclea("txtEtiquetaM", "V4EM1", "cmdAceptaEtiquetaM")
+        N.Teclea("txtCantidad", Peso, "cmdAceptaCantidadConPeso")
+        Acepta(N.Clic(N.Nombre("cmdCierraCargaProducto")))
+        Return Autoriza(N, Supervisor, "Lorsanix2024").Clic(N.Nombre("cmdAceptaAjuste"))
+    End Function
+
+    ' ra_Carga: 8 of the 14 weighed leave 6 missing; line 2 takes its 4, and line 1, chosen next, the
+    ' 2 left.
+    <Fact>
+    Public Sub CargaConPesoRepartePorLineasSoloElFaltante()
+        If EnOtroDominio() Then Return
+        ConSurtido(ConPeso, QuitaConPeso,
+            Sub(DB)
+                Dim N As Navegador = PesaCorto(CargaDesdeMenu("1"), "8")
+                N.Clic(N.Nombre("olDoctos"), "c1:Seleccionar")
+                N.Clic(N.Nombre("olDoctos"), "c0:Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("4|2", DB.ObtienePrimerDato("Select Concat(Max(CantidadFaltante), '|', Min(CantidadFaltante)) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
+            End Sub)
+    End Sub
+
+    ' ra_Carga2: the same 6 missing spread over the two lines.
+    <Fact>
+    Public Sub Carga2ConPesoRepartePorLineasSoloElFaltante()
+        If EnOtroDominio() Then Return
+        ConSurtido(ConPeso, QuitaConPeso,
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("9")
+                PesaCorto(N.Abre("/LORSANIX/Radio/Carga/ra_Carga2.aspx"), "8")
+                N.Clic(N.Nombre("olDoctos"), "c1:Seleccionar")
+                N.Clic(N.Nombre("olDoctos"), "c0:Seleccionar")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Equal("4|2", DB.ObtienePrimerDato("Select Concat(Max(CantidadFaltante), '|', Min(CantidadFaltante)) From RegistroSurtido Where EtiquetaMaestra = 'V4EM1'"))
             End Sub)
     End Sub
 
