@@ -1307,7 +1307,7 @@ Public Class ra_Carga
     ''' Runs its routing only on the first request. Postbacks rely on the button handlers, which
     ''' each check through ValidaFormaRF that the stored step matches the form that posted.
     ''' </summary>
-    Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim _URLAnterior As String
         Dim lblError As Label, lblAcceso As Label
         lblError = PanelError.Content.FindControl("lblErrorMsg")

@@ -1422,7 +1422,7 @@ Public Class ra_Carga2
     ''' The page object is rebuilt on every request, so the select command is created here each
     ''' time. It exists before any ObjectList event that adds it through addCommand.
     ''' </summary>
-    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim lblErrorMsg As Label = CType(Me.PanelError.Content.FindControl("lblErrorMsg"), Label)
         Dim lblMsgAcceso As Label = CType(Me.PanelNoAcceso.Content.FindControl("lblMsgAcceso"), Label)
 

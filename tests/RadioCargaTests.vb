@@ -224,6 +224,23 @@ Public Class RadioCargaTests
             End Sub)
     End Sub
 
+    ' ra_Carga and ra_Carga2, opened by a user with no single warehouse, show the error screen and
+    ' stay on the page.
+    <Fact>
+    Public Sub CargaMuestraElErrorDeBodegaDelUsuario()
+        If EnOtroDominio() Then Return
+        ConSurtido("", "",
+            Sub(DB)
+                Dim N As Navegador = CargaDesdeMenu("9")
+                DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = 'V4RF'")
+                For Each Pagina As String In {"Radio/Carga/ra_Carga.aspx", "Radio/Carga/ra_Carga2.aspx"}
+                    DB.EjecutaQuery("Delete From VariablesRF Where IDUsuario = 'V4RF'")
+                    Assert.Equal(Pagina, N.Abre("/LORSANIX/" & Pagina).Pagina)
+                    Assert.Contains("el usuario contiene más de una bodega", N.Texto)
+                Next
+            End Sub)
+    End Sub
+
     ' ra_Carga refuses a dock whose shipment is not loading by truck, a label of another
     ' shipment and a label already loaded, each time back at the form that asked for it; a product
     ' checked at loading (VerificaProductoCarga) must be scanned, an unknown code is refused, and
