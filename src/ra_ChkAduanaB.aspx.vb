@@ -1029,7 +1029,9 @@ Partial Public Class ra_ChkAduanaB
                                 If Not ValidaDiasCaducidad(DatosVerificacion.FechaCaducidad, ConfiguracionIngreso.DiasCaducidad, lblErrorMsg.Text) Then
                                     bValidaOK = False
                                 Else
-                                    VariablesRF.Escribe(User.Identity.Name, "FechaCaducidad", DatosVerificacion.FechaCaducidad)
+                                    If FaseProceso = "SolicitaVerificacion" Then
+                                        VariablesRF.Escribe(User.Identity.Name, "FechaCaducidad", DatosVerificacion.FechaCaducidad)
+                                    End If
                                 End If
 
                             Else
@@ -1041,7 +1043,9 @@ Partial Public Class ra_ChkAduanaB
                                     If Not ValidaDiasCaducidad(Trim(txtFechaCaducidad.Text), ConfiguracionIngreso.DiasCaducidad, lblErrorMsg.Text) Then
                                         bValidaOK = False
                                     Else
-                                        VariablesRF.Escribe(User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                        If FaseProceso = "SolicitaVerificacion" Then
+                                            VariablesRF.Escribe(User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                        End If
                                         DatosVerificacion.FechaCaducidad = Trim(txtFechaCaducidad.Text)
                                     End If
                                 End If
@@ -1056,7 +1060,9 @@ Partial Public Class ra_ChkAduanaB
                                 If Not ValidaDiasCaducidad(Trim(txtFechaCaducidad.Text), ConfiguracionIngreso.DiasCaducidad, lblErrorMsg.Text) Then
                                     bValidaOK = False
                                 Else
-                                    VariablesRF.Escribe(User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                    If FaseProceso = "SolicitaVerificacion" Then
+                                        VariablesRF.Escribe(User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                    End If
                                     DatosVerificacion.FechaCaducidad = Trim(txtFechaCaducidad.Text)
                                 End If
                             End If

@@ -862,7 +862,9 @@ Public Class ra_ChkAduanaBConContenedor
                                 If Not ValidaDiasCaducidad(DatosVerificacion.FechaCaducidad, Me.ConfiguracionIngreso.DiasCaducidad, ErrorMsg.Text) Then
                                     ValidaDatos = False
                                 Else
-                                    VariablesRF.Escribe(Me.User.Identity.Name, "FechaCaducidad", DatosVerificacion.FechaCaducidad)
+                                    If FaseProceso = "SolicitaVerificacion" Then
+                                        VariablesRF.Escribe(Me.User.Identity.Name, "FechaCaducidad", DatosVerificacion.FechaCaducidad)
+                                    End If
                                 End If
                             Else
                                 If Not ValidaFecha(txtFechaCaducidad.Text) Then
@@ -873,7 +875,9 @@ Public Class ra_ChkAduanaBConContenedor
                                     If Not ValidaDiasCaducidad(Trim(txtFechaCaducidad.Text), Me.ConfiguracionIngreso.DiasCaducidad, ErrorMsg.Text) Then
                                         ValidaDatos = False
                                     Else
-                                        VariablesRF.Escribe(Me.User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                        If FaseProceso = "SolicitaVerificacion" Then
+                                            VariablesRF.Escribe(Me.User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                        End If
                                         DatosVerificacion.FechaCaducidad = Trim(txtFechaCaducidad.Text)
                                     End If
                                 End If
@@ -887,7 +891,9 @@ Public Class ra_ChkAduanaBConContenedor
                                 If Not ValidaDiasCaducidad(Trim(txtFechaCaducidad.Text), Me.ConfiguracionIngreso.DiasCaducidad, ErrorMsg.Text) Then
                                     ValidaDatos = False
                                 Else
-                                    VariablesRF.Escribe(Me.User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                    If FaseProceso = "SolicitaVerificacion" Then
+                                        VariablesRF.Escribe(Me.User.Identity.Name, "FechaCaducidad", Trim(txtFechaCaducidad.Text))
+                                    End If
                                     DatosVerificacion.FechaCaducidad = Trim(txtFechaCaducidad.Text)
                                 End If
                             End If

@@ -624,6 +624,26 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
+    ' ra_ChkAduanaBConContenedor with the expiry verified: an expiry other than the pallet's asks for
+    ' it again, and a second one unlike the first is refused; the pallet stays unverified.
+    <Fact>
+    Public Sub VerificacionConContenedorRechazaCaducidadConfirmadaDistinta()
+        If EnOtroDominio() Then Return
+        ConRecepcion(PorRecibir & Caja & " Update ConfiguracionIngreso Set VerificaCantidad = 'SI', VerificaFechaCaducidad = 'SI' Where IDBodega = 1 And IDCompania = 1 And IDTipoIngreso = 3100;", QuitaPorRecibir & QuitaContenedor,
+            Sub(DB, N)
+                Dim Pallet As String = Recibido(DB)
+                DesdeMenuRF(N, "3", "RecepcionVer", "8")
+                N.Llena(N.Nombre("txtIDContenedor"), "V1CT1").Clic(N.Nombre("cmdAceptaContenedor"))
+                N.Llena(N.Nombre("txtIDConjunto"), Pallet).Clic(N.Nombre("cmdAceptaConjunto"))
+                For Each Fecha As String In {"31/12/2031", "30/11/2031"}
+                    N.Llena(N.Nombre("txtCantidad"), "10").Llena(N.Nombre("txtFechaCaducidad"), Fecha).Clic(N.Nombre("cmdAceptaVerificacion"))
+                Next
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("La fecha de caducidad confirmada no coincide con la indicada inicialmente"), N.Texto)
+                Assert.Equal("1", DB.ObtienePrimerDato("Select IDTipoTarea From ConjuntoTarea Where IDConjunto = '" & Pallet & "'"))
+            End Sub)
+    End Sub
+
     ' ra_ChkAduana (the older receiving-and-verification page, linked from no menu): at the dock
     ' the document is received whole, then its pallet is verified with its quantity; the page asks for
     ' the next pallet, and its Menú goes back to the receiving menu.
