@@ -2526,7 +2526,7 @@ Partial Public Class ra_ChkAduanaB
     '	Comandos Principales de la Página
     '  
     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim VariablesRF As New VariablesRF_Class
         Dim lblErrorMsg As Label
         Dim lblMsgAcceso As Label

@@ -2234,7 +2234,7 @@ Public Class ra_ChkAduanaBConContenedor
     ''' GET: permissions, redirect to another page already holding the session, and resuming the
     ''' stored form or starting at the container scan.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim lblError As Label = CType(PanelError.Content.FindControl("lblErrorMsg"), Label)
         Dim lblMsgAcceso As Label = CType(PanelNoAcceso.Content.FindControl("lblMsgAcceso"), Label)
         Dim VariablesRF As New VariablesRF_Class

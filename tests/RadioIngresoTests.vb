@@ -595,6 +595,19 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
+    ' ra_ChkAduanaB for a user of two warehouses shows why it can't start, and stays on it.
+    <Fact>
+    Public Sub VerificacionMuestraElErrorDeUsuarioConDosBodegas()
+        If EnOtroDominio() Then Return
+        ConRecepcion(" Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (3100, 'Bodega V1', 'Bodega V1');", " Delete From Bodega Where IDBodega = 3100;",
+            Sub(DB, N)
+                DB.EjecutaQuery("Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('" & Usuario & "', 3100, 1, 'NO')")
+                DesdeMenuRF(N, "3", "RecepcionVer", "3")
+                Assert.Equal("", N.ErrorServidor)
+                Assert.True(N.Texto.Contains("el usuario contiene más de una bodega"), N.Pagina & ": " & N.Texto)
+            End Sub)
+    End Sub
+
     ' ra_ChkAduanaBConContenedor (Recibo, 8): the container is given first, then the received
     ' pallet is verified into it (the receipt type verifies the quantity); the container's detail lists
     ' the pallet.
