@@ -483,7 +483,7 @@ Public Class mi_Ajustes
         _producto = Nothing
     End Function
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ValidaPermisos()
 
