@@ -523,7 +523,7 @@ Public Class ra_ConsultaProducto
     ''' then this page's URL is recorded, then the run either resumes at FormaActual or starts
     ''' fresh. Postbacks skip all of it and only restyle.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim VariablesRF As New VariablesRF_Class
         If Not Page.IsPostBack Then
             If _ValidaPermisos(True) Then

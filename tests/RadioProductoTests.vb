@@ -54,6 +54,13 @@ Public Class RadioProductoTests
                               Sale(N, "cmdCancelaProducto")
                           End Sub)
     End Sub
+    ' A user with two warehouses who opens Consulta de existencias sees the warehouse error, not the menu.
+    <Fact>
+    Public Sub ConsultaProductoMuestraElErrorDeBodega()
+        If EnOtroDominio() Then Return
+        ConTarima(" Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('V8RF', 1, 1, 'NO');", "",
+                  Sub(DB) Muestra(Consulta("1"), "el usuario contiene más de una bodega"))
+    End Sub
     ' Pallets de una ubicación (Consultas 3, ra_ConsultaUbicacionPallet): the location's pallets
     ' with their count and pieces; Aceptar asks for another location.
     <Fact>
