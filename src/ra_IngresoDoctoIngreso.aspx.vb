@@ -1094,7 +1094,7 @@ Public Class ra_IngresoDoctoIngreso
         RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?SubMenu=AndenPatio")
     End Sub
 
-    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim _Valores As New VariablesRF_Class
 
         ' The commands are rebuilt on every request because page fields do not survive between

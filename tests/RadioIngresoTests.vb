@@ -404,6 +404,18 @@ Public Class RadioIngresoTests
             End Sub)
     End Sub
 
+    ' A user with no warehouse who opens ra_IngresoDoctoIngreso sees the warehouse error, not the menu.
+    <Fact>
+    Public Sub IngresoDoctoIngresoMuestraElErrorDeBodega()
+        If EnOtroDominio() Then Return
+        ConRecepcion("", "",
+            Sub(DB, N)
+                DB.EjecutaQuery("Delete From UsuarioBodegaCompania Where IDUsuario = '" & Usuario & "'")
+                DesdeMenuRF(N, "4", "AndenPatio", "3")
+                Assert.True(N.Texto.Contains("el usuario contiene más de una bodega"), N.Pagina & ": " & N.Texto)
+            End Sub)
+    End Sub
+
     ' ra_IngresoXProducto (Anden y patio, 4): at the dock the product is scanned and its pending
     ' line received as one pallet; the page asks for the next product, and Cancelar twice goes back to
     ' the menu.
