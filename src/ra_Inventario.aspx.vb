@@ -2166,7 +2166,7 @@ Public Class ra_Inventario
     End Sub
 
 
-    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Rebuilt on every request because page fields do not survive between requests. addCommand
         ' attaches it when the list shows its commands.
         cmdSelCia = New ObjectListCommand("Seleccionar", "Seleccionar")

@@ -1997,7 +1997,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
     ''' FormaActual resumes this page at that form. With neither, warehouse and company are resolved
     ''' before the first form.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'CODIGO DE USUARIO: colocar el código de usuario para inicializar la página
 

@@ -437,6 +437,20 @@ Public Class RadioInventarioTests
               End Sub, 3700)
     End Sub
 
+    ' A user with two warehouses who opens the initial or the cyclic count sees the warehouse error, not the menu.
+    <Fact>
+    Public Sub InventariosMuestranElErrorDeBodega()
+        If EnOtroDominio() Then Return
+        Corre("", "", Sub(DB, N)
+                          N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "8").Clic(N.Nombre("cmdAceptaOpcionMain"))
+                          For Each Numero As String In {"1", "2"}
+                              N.Llena(N.Nombre("txtOpcionMenuInventario"), Numero).Clic(N.Nombre("cmdAceptaOpcionInventario"))
+                              Assert.True(N.Texto.Contains("el usuario tiene permisos para mas de una bodega"), N.Pagina & ": " & N.Texto)
+                              N.Clic(N.Nombre("cmdErrorAceptar"))
+                          Next
+                      End Sub, 3700, "Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('V7RF', 1, 1, 'NO')")
+    End Sub
+
     ' A second company (3799) in warehouse 3700, for which V7RF also counts (CompaniaDelUsuario, a
     ' FirmaRF change).
     Private Const SegundaCompania As String = " Insert Into Compania (IDCompania, Nombre) Values (3799, 'Compania V7'); Insert Into BodegaCompania (IDBodega, IDCompania) Values (3700, 3799);"
