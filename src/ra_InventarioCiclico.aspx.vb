@@ -863,7 +863,7 @@ Public Class ra_InventarioCiclico : Inherits System.Web.UI.MobileControls.Mobile
                     ' it. With zero or negative stock it is refused.
                     If Not Producto.ProductoActivo = "SI" Then
                         InventarioBodega.IDCompania = _DatosInventario.IDCompania
-                        InventarioBodega.IDBodega = _DatosInventario.IDBodega
+                        InventarioBodega.IDBodega = Variables.ObtieneValor(Me.User.Identity.Name, "IDBodega")
                         InventarioBodega.IDProducto = _DatosInventario.IDProducto
                         If InventarioBodega.InventarioGeneral <= 0 Then
                             _productoSinInventario = True

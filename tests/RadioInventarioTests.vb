@@ -615,6 +615,18 @@ Public Class RadioInventarioTests
               End Sub)
     End Sub
 
+    ' An inactive product with stock in another warehouse only (warehouse 1) is refused in the count of warehouse 3700.
+    <Fact>
+    Public Sub InventarioCiclicoRechazaProductoInactivoSinInventarioEnLaBodega()
+        If EnOtroDominio() Then Return
+        ConteoCiclico(" Update Producto Set ProductoActivo = 'NO' Where IDCompania = 1 And IDProducto = 'V7P1'; Update InventarioBodega Set IDBodega = 1 Where IDBodega = 3700;",
+              Sub(DB, N)
+                  N.Llena(N.Nombre("txtUbicacionID"), "3700").Clic(N.Nombre("cmdAceptaUbicacion")).Clic(N.Nombre("cmdExisteProductoSI"))
+                  N.Llena(N.Nombre("txtProductoID"), "V7P1").Clic(N.Nombre("cmdAceptaProducto"))
+                  ErrorYRegresa(N, "El producto se encuentra inactivo, no se puede inventariar porque no hay inventario.", "txtProductoID")
+              End Sub, Quita:=" Delete From InventarioBodega Where IDProducto = 'V7P1';")
+    End Sub
+
     ' With the product's count asking for its build, boxes that match no build of the product are
     ' refused; Buscar Armado lists its builds, and the one chosen (2 boxes of 5) fills the boxes: the
     ' count is registered with that build.
