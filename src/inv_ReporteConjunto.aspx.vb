@@ -154,7 +154,7 @@ Public Class inv_ReporteConjunto
         End If
 
         ' Each count stage also lists its in-process state, so stage 2 gives "2,6". Ajustada (12)
-        ' lists states 4 and 11. Todas leaves the list empty.
+        ' lists states 11 and 12. Todas leaves the list empty.
         Select Case CInt(txtIDEstadoInventario.Text)
             Case 0
                 txtListaEstadoInventario.Text = Nothing
@@ -169,7 +169,7 @@ Public Class inv_ReporteConjunto
             Case 10
                 txtListaEstadoInventario.Text = 10
             Case 12
-                txtListaEstadoInventario.Text = 4 & "," & 11
+                txtListaEstadoInventario.Text = 11 & "," & 12
         End Select
 
         txtIDUbicacion.Text = Request.QueryString.Get("IDUbicacion")

@@ -179,7 +179,7 @@ Public Class inv_ReporteUbicacion
         End If
 
         ' This builds the state filter for the query. Count N lists itself and its in-process
-        ' code: stage 3 gives "3,7". Stage 10 gives "10", and stage 12 gives "4,11".
+        ' code: stage 3 gives "3,7". Stage 10 gives "10", and stage 12 gives "11,12".
         Select Case CInt(txtIDEstadoInventario.Text)
             Case 0 'Todos='0' ,recuerda que viene '0,1,2,3,4'. Por tal motivo hay que dejar 0 el querystring.
                 ' An empty list means no state filter, so every stage is listed.
@@ -202,7 +202,7 @@ Public Class inv_ReporteUbicacion
                 txtListaEstadoInventario.Text = EstadoInventario.Inventariada
 
             Case 12 'Ajustada
-                txtListaEstadoInventario.Text = EstadoInventario.CuartoConteo & "," & EstadoInventario.EnProcesoAjuste
+                txtListaEstadoInventario.Text = EstadoInventario.EnProcesoAjuste & "," & EstadoInventario.Ajustada
 
         End Select
         txtIDUbicacion.Text = Page.Request.QueryString.Get("IDUbicacion")

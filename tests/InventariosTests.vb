@@ -276,7 +276,7 @@ Public Class InventariosTests
               End Sub)
     End Sub
     ' Location 6600, adjusted, with pallet Y4T1 counted once: the pallet link of the monitor's
-    ' adjusted button lists the pallet.
+    ' adjusted button lists the pallet, and so does that list's report.
     <Fact>
     Public Sub MonitoreoInventarioMuestraLosPalletsDeLaUbicacionAjustada()
         If EnOtroDominio() Then Return
@@ -287,6 +287,8 @@ Public Class InventariosTests
                   N.Llena(N.Nombre("txtIDBodega"), "6600").Clic(N.Nombre("cmdAplicaFiltro"))
                   N.Abre("/LORSANIX/Inventario/" & N.Destino("cmdAjustada")).Sigue("inv_DetalleConjunto.aspx")
                   Assert.Equal("", N.ErrorServidor)
+                  Assert.Contains("Y4T1 1 S9P1", N.Texto)
+                  N.Abre("/LORSANIX/Inventario/inv_ReporteConjunto.aspx?IDBodega=6600&IDEstadoInventario=12&IDUbicacion=6600")
                   Assert.Contains("Y4T1 1 S9P1", N.Texto)
               End Sub)
     End Sub
