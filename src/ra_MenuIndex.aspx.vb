@@ -308,14 +308,14 @@ Public Class ra_MenuIndex
 
         _item = New System.Web.UI.MobileControls.MobileListItem()
 
-        _item.Text = "99.- Menú Pricipal"
-        _item.Value = "MNU Principal"
+        _item.Text = "7.- Resurtido Producto Sustituto"
+        _item.Value = "MNU ProductoSustituto"
         _listMenuIndex.Items.Add(_item)
 
         _item = New System.Web.UI.MobileControls.MobileListItem()
 
-        _item.Text = "7.- Resurtido Producto Sustituto"
-        _item.Value = "MNU ProductoSustituto"
+        _item.Text = "99.- Menú Pricipal"
+        _item.Value = "MNU Principal"
         _listMenuIndex.Items.Add(_item)
 
     End Sub

@@ -62,6 +62,19 @@ Public Class RadioTests
         Assert.Contains("1.- Aduana", N.Texto)
     End Sub
 
+    ' In ra_MenuIndex's picking menu, 99 goes back to the main menu.
+    <Fact>
+    Public Sub MenuIndexRFRegresaDelSurtidoAlMenuPrincipal()
+        If EnOtroDominio() Then Return
+        Dim N As Navegador = Navegador.FirmadoRF("OPERADOR")
+        N.Abre("/LORSANIX/Radio/ra_MenuIndex.aspx")
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "2").Clic(N.Nombre("cmdAceptaOpcionMain"))
+        Assert.Contains("Menú General de Surtido", N.Texto)
+        N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "99").Clic(N.Nombre("cmdAceptaOpcionMain"))
+        Assert.Equal("", N.ErrorServidor)
+        Assert.Contains("Menú Principal Radio Frecuencia", N.Texto)
+    End Sub
+
     <Fact>
     Public Sub SalirRFCierraLaSesion()
         If EnOtroDominio() Then Return
