@@ -1906,7 +1906,7 @@ Public Class ra_SurtidoCons
         RedirectToMobilePage("/LORSANIX/Radio/ra_Index.aspx?SubMenu=TareaAutomatica")
     End Sub
 
-    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim lblError As Label
         Dim lblMsgAcceso As Label
         Dim oVariablesRF As New VariablesRF_Class

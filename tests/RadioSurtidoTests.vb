@@ -323,6 +323,21 @@ Public Class RadioSurtidoTests
             End Sub)
     End Sub
 
+    ' ra_SurtidoCons (tareas automáticas, opción 7): a user with two warehouses sees the warehouse
+    ' error, not the menu.
+    <Fact>
+    Public Sub SurtidoConsolidadoMuestraElErrorDeBodega()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, "Delete From Bodega Where IDBodega = 3300", "Insert Into Bodega (IDBodega, Nombre, RazonSocial) Values (3300, 'Bodega V3', 'Bodega V3')",
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                DB.EjecutaQuery("Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('V3RF', 3300, 1, 'NO')")
+                N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "1").Clic(N.Nombre("cmdAceptaOpcionMain"))
+                N.Llena(N.Nombre("txtOpcionMenuTareaAuto"), "7").Clic(N.Nombre("cmdAceptaOpcionTareaAuto"))
+                Assert.True(N.Texto.Contains("el usuario contiene más de una bodega"), N.Pagina & ": " & N.Texto)
+            End Sub)
+    End Sub
+
     ' The selection picking of warehouse 1 set to output type 3300 (the seeded value is restored after),
     ' the pallet's stock free, master label V3EM15 (type 3300) and the equipment's location 3303.
     Private Const PorSeleccion As String = "Insert Into TipoEtiquetaMaestra (IDTipoEtiquetaMaestra, Nombre, Tolerancia, Peso, Largo, Ancho, Alto, Volumen) Values (3300, 'Tarima V3', 0, 1000, 1, 1, 1, 1000);" &
