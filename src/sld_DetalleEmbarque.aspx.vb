@@ -446,7 +446,7 @@ Public Class sld_DetalleEmbarque
                 Common_Class.DisplayMsg(Me, "Modifica", "Información modificada", False)
             End If
             refreshGrid()
-            cmdBorrar.Disabled = False
+            cmdBorrar.Disabled = (DGDatos.SelectedIndex = -1)
         End If
         _DetalleEmbarque = Nothing
     End Sub

@@ -97,9 +97,9 @@ Public Class SalidasTests
     End Function
 
     ' From the transport menu's shipment sub-menu, a new shipment of type 1 in warehouse 1:
-    ' its header, a second detail line added and deleted, the detail's inquiry page, the document
-    ' T4DS added to detail 1 and taken out again (assembly report and products on the way), the
-    ' header's inquiry page, the header changed and deleted.
+    ' its header, a second detail line added (Borrar stays off with no line selected) and deleted,
+    ' the detail's inquiry page, the document T4DS added to detail 1 and taken out again (assembly
+    ' report and products on the way), the header's inquiry page, the header changed and deleted.
     <Fact>
     Public Sub ArmadoDeEmbarque()
         If EnOtroDominio() Then Return
@@ -121,6 +121,7 @@ Public Class SalidasTests
                 N.Acepta("txtDetalleEmbarque", "2", "txtTipoAgrupacionID", "1", "txtPlacas", "T4-PLACA")
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
                 Assert.Equal("T4-PLACA", DB.ObtienePrimerDato("Select Placas From DetalleEmbarque Where IDEmbarque = 'T4EMB2' And IDDetalleEmbarque = 2"))
+                Assert.Matches("<input[^>]*id=""cmdBorrar""[^>]*disabled", N.Html)
                 N.Evento(EnFila(N, "T4-PLACA", "Seleccionar"))
                 Assert.Equal("2", N.Valor("txtDetalleEmbarque"))
                 N.Clic(N.Nombre("cmdBorrar"))
