@@ -40,14 +40,15 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
     Private Sub Grid(ByVal _DetalleEmbarque As DetalleEmbarque_Class)
         Dim ds As DataSet
 
-        _DetalleEmbarque.IDBodega = CLng(txtIDBodega.Text)
-        txtNombreBodega.Text = Bodega_Class.readIndex(CLng(txtIDBodega.Text))
+        ' A blank warehouse is taken as 0, which no shipment has, so the grid comes back empty.
+        _DetalleEmbarque.IDBodega = CLng(SSi(txtIDBodega.Text, Nothing, txtIDBodega.Text))
+        txtNombreBodega.Text = Bodega_Class.readIndex(CLng(SSi(txtIDBodega.Text, Nothing, txtIDBodega.Text)))
 
         _DetalleEmbarque.IDCompania = CLng(txtIDCompania.Text)
         ' In VB an empty Text equals Nothing, so a blank box means no filter on that field.
         If txtIDAnden.Text <> Nothing Then
             _DetalleEmbarque.IDAnden = CInt(txtIDAnden.Text)
-            txtNombreAnden.Text = Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
+            txtNombreAnden.Text = Anden_Class.readIndex(CLng(SSi(txtIDBodega.Text, Nothing, txtIDBodega.Text)), CInt(txtIDAnden.Text))
         Else
             txtNombreAnden.Text = Nothing
         End If
@@ -102,7 +103,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
             _DetalleEmbarque.CampoOrdena = CStr(ViewState("CampoOrdena"))
             _DetalleEmbarque.TipoOrdena = CStr(ViewState("TipoOrdena"))
         End If
-        _DetalleEmbarque.IDBodega = CLng(Me.txtIDBodega.Text)
+        _DetalleEmbarque.IDBodega = CLng(SSi(Me.txtIDBodega.Text, Nothing, Me.txtIDBodega.Text))
 
         Grid(_DetalleEmbarque)
 
@@ -163,7 +164,7 @@ Public Class sld_ImpresionEtqtaMtraEmbarque
         txtNombreCompania.Text = Session("CiaDesc")
         Me.txtIDAnden.Text = Me.Page.Request.QueryString.Get("IDAnden")
         If txtIDAnden.Text <> Nothing Then
-            txtNombreAnden.Text = Anden_Class.readIndex(CLng(txtIDBodega.Text), CInt(txtIDAnden.Text))
+            txtNombreAnden.Text = Anden_Class.readIndex(CLng(SSi(txtIDBodega.Text, Nothing, txtIDBodega.Text)), CInt(txtIDAnden.Text))
         Else
             txtNombreAnden.Text = Nothing
         End If

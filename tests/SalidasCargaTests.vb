@@ -349,9 +349,10 @@ Public Class SalidasCargaTests
     Private Const BorraMaestras As String = "Delete From Anden Where IDBodega = 1 And IDAnden = 5670; Delete From Embarque Where IDEmbarque Like 'T6M0%';" &
         " Delete From DetalleEmbarque Where IDEmbarque Like 'T6M0%'; Delete From DetalleTareaSurtido Where IDEmbarque Like 'T6M0%'"
 
-    ' From the menu, the consolidated shipments being picked at dock 5670 (not the one
-    ' picked without consolidation, nor the closed one), sorted by shipment; T6M02's link opens its
-    ' master labels, sorted by loading sequence, and Regresar goes back to the dock's list.
+    ' From the menu, with the warehouse left blank the dock 5670 lists nothing; with warehouse 1,
+    ' the consolidated shipments being picked at that dock (not the one picked without
+    ' consolidation, nor the closed one), sorted by shipment; T6M02's link opens its master labels,
+    ' sorted by loading sequence, and Regresar goes back to the dock's list.
     <Fact>
     Public Sub EtiquetasMaestrasPorEmbarqueDelAnden()
         If EnOtroDominio() Then Return
@@ -360,6 +361,9 @@ Public Class SalidasCargaTests
                 Dim N As Navegador = Navegador.Firmado(Usuario)
                 N.DesdeMenu("men_IndexManejoFisico", "Etiquetas maestras por embarque")
                 Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                N.Llena(N.Nombre("txtIDAnden"), "5670").Clic(N.Nombre("cmdAplicaFiltro"))
+                Assert.True(N.ErrorServidor = "", N.ErrorServidor)
+                Assert.DoesNotContain("T6M01", N.Html)
                 N.Llena(N.Nombre("txtIDBodega"), "1").Llena(N.Nombre("txtIDAnden"), "5670").Clic(N.Nombre("cmdAplicaFiltro"))
                 Assert.Contains(">T6M01</a>", N.Html)
                 Assert.DoesNotContain("T6M03", N.Html)
