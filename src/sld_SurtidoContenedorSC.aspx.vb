@@ -33,9 +33,9 @@ Public Class sld_SurtidoContenedorSC
     End Enum
 
     ''' <summary>
-    ''' Returns True when no dock was entered, or when the dock exists. In that case IDAnden and
-    ''' IDUbicacionDestino are written into the object passed in, so the caller must send that same
-    ''' instance.
+    ''' Returns True when no dock was entered, or when the dock exists and has a location. In that
+    ''' case IDAnden and IDUbicacionDestino are written into the object passed in, so the caller must
+    ''' send that same instance.
     ''' </summary>
     Private Function ValidaDatos(ByVal _SurteContenedor As SurteContenedor_Class) As Boolean
         Dim Band As Boolean = False
@@ -57,7 +57,6 @@ Public Class sld_SurtidoContenedorSC
             If Anden.Err Then
                 Common_Class.DisplayError(Me, Anden.ErrorStr, False)
             ElseIf Cuenta > 0 Then
-                Band = True
                 'Datos para obtener IDUbicacion
                 Ubicacion.IDBodega = txtIDBodega.Text
                 Ubicacion.IDAnden = txtIDAnden.Text
@@ -70,6 +69,7 @@ Public Class sld_SurtidoContenedorSC
                     If Tab.Tables(0).Rows.Count > 0 Then
                         ' Only the first location row is used when the dock has several.
                         _SurteContenedor.IDUbicacionDestino = Tab.Tables(0).Rows(0)("IDUbicacion")
+                        Band = True
                     Else
                         Common_Class.DisplayError(Me, "No existe ubicacion definida para el anden", False)
                     End If

@@ -226,9 +226,9 @@ Public Class SalidasCargaTests
             End Sub)
     End Sub
 
-    ' A dock that does not exist, or one that is occupied, stops the pick on its page with
-    ' nothing made; moving the container into storage goes to sld_SurtidoContenedorIA, a page the
-    ' sources lack (not written).
+    ' A dock that does not exist, one that is occupied, or one with no location stops the pick on
+    ' its page with nothing made; moving the container into storage goes to
+    ' sld_SurtidoContenedorIA, a page the sources lack (not written).
     <Fact>
     Public Sub SurtidoDeContenedorConAndenNoValido()
         If EnOtroDominio() Then Return
@@ -240,6 +240,9 @@ Public Class SalidasCargaTests
                 DB.EjecutaQuery("Update Anden Set IDEstadoAnden = 2 Where IDBodega = 5650 And IDAnden = 1")
                 N.Acepta("txtIDAnden", "1")
                 Assert.Contains("El anden indicado se encuentra ocupado", DatosSalida.Aviso(N))
+                DB.EjecutaQuery("Update Anden Set IDEstadoAnden = 1 Where IDBodega = 5650 And IDAnden = 1; Delete From UbicacionAnden Where IDBodega = 5650")
+                N.Acepta("txtIDAnden", "1")
+                Assert.Contains("No existe ubicacion definida para el anden", DatosSalida.Aviso(N))
                 Assert.Equal("0|6|5650", DB.ObtienePrimerDato("Select Concat((Select Count(*) From Embarque Where IDBodega = 5650), '|', Cantidad, '|', IDUbicacion) From Conjunto Where IDConjunto = 'T6T1'"))
                 N = EligeContenedor("2")
                 Assert.Equal("Salidas/sld_SurtidoContenedorIA.aspx?IDConjunto=T6T1", N.Pagina)
