@@ -82,7 +82,8 @@ Public Class BusquedasTests
             " Delete From TipoTransporteAnden Where IDBodega = 1 And IDAnden Between 7301 And 7303;" &
             " Delete From Cajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From BodegaCompaniaCajon Where IDBodega = 1 And IDAreaCajon = 7301;" &
             " Delete From TipoTransporteCajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From LadoCajon Where IDBodega = 1 And IDAreaCajon = 7301;" &
-            " Delete From PasilloCajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From AreaCajon Where IDBodega = 1 And IDAreaCajon = 7301"
+            " Delete From PasilloCajon Where IDBodega = 1 And IDAreaCajon = 7301; Delete From AreaCajon Where IDBodega = 1 And IDAreaCajon = 7301;" &
+            " Delete From DetalleEmbarque Where IDEmbarque = 'Q3EMB'; Delete From RecepcionTransporte Where IDRecepcionTransporte Like 'Q3REC%'"
         DB.EjecutaQuery(Limpia)
         Try
             ' Dock 7301 free for unloading, 7302 occupied for unloading, 7303 free for loading.
@@ -114,6 +115,9 @@ Public Class BusquedasTests
             N.Abre("/LORSANIX/Catalogos/comm_Anden.aspx?BodegaID=1&TipoTransporteID=1&UsoAndenID=1")
             N.Busca("Nombre", "Q3")
             Assert.Equal({"7301|Q3 Anden Libre"}, N.Selecciones())
+            ' A shipment line loading and a reception, both with no dock, leave dock 7303 free.
+            DB.EjecutaQuery("Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, IDAnden) Values ('Q3EMB', 2, 4, 1, Null);" &
+                " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDAnden) Values ('Q3REC2', 1, Null)")
             N.Abre("/LORSANIX/Catalogos/comm_AndenSTT.aspx?BodegaID=1&EstadoAndenID=1&UsoAndenID=2")
             Assert.Contains("7303|Q3 Anden Carga", N.Selecciones())
             Assert.DoesNotContain("7301|Q3 Anden Libre", N.Selecciones())
