@@ -637,11 +637,11 @@ Public Class Anden_Class
         CadOper += " AND A.IDEstadoAnden = " & IDEstadoAnden.ToString()
         CadOper += " AND A.IDUsoAnden IN (2,3)"
         CadOper += " AND A.IDBloqueo = 1"
-        ' Any dock that appears in DetalleEmbarque with embarque state 3 to 6, or that appears in
-        ' RecepcionTransporte at all, is left out of the loading list. Lines with no dock are
-        ' skipped, as one NULL in a NOT IN list would leave every dock out.
-        CadOper += " AND A.IDAnden NOT IN ( SELECT IDAnden FROM DetalleEmbarque WHERE IDEstadoEmbarque IN (3,4,5,6) AND IDAnden IS NOT NULL)"
-        CadOper += " AND A.IDAnden NOT IN (SELECT IDAnden FROM RecepcionTransporte WHERE IDAnden IS NOT NULL)"
+        ' Any dock of the warehouse that appears in DetalleEmbarque with embarque state 3 to 6, or
+        ' that appears in RecepcionTransporte at all, is left out of the loading list. Lines with no
+        ' dock are skipped, as one NULL in a NOT IN list would leave every dock out.
+        CadOper += " AND A.IDAnden NOT IN ( SELECT IDAnden FROM DetalleEmbarque WHERE IDBodega = " & IDBodega.ToString() & " AND IDEstadoEmbarque IN (3,4,5,6) AND IDAnden IS NOT NULL)"
+        CadOper += " AND A.IDAnden NOT IN (SELECT IDAnden FROM RecepcionTransporte WHERE IDBodega = " & IDBodega.ToString() & " AND IDAnden IS NOT NULL)"
 
 
         If Not _OrdenValido() Then

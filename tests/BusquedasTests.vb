@@ -115,9 +115,10 @@ Public Class BusquedasTests
             N.Abre("/LORSANIX/Catalogos/comm_Anden.aspx?BodegaID=1&TipoTransporteID=1&UsoAndenID=1")
             N.Busca("Nombre", "Q3")
             Assert.Equal({"7301|Q3 Anden Libre"}, N.Selecciones())
-            ' A shipment line loading and a reception, both with no dock, leave dock 7303 free.
-            DB.EjecutaQuery("Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, IDAnden) Values ('Q3EMB', 2, 4, 1, Null);" &
-                " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDAnden) Values ('Q3REC2', 1, Null)")
+            ' A shipment line loading and a reception, both with no dock, and dock 7303 of warehouse
+            ' 7300 loading and receiving leave dock 7303 of warehouse 1 free.
+            DB.EjecutaQuery("Insert Into DetalleEmbarque (IDEmbarque, IDDetalleEmbarque, IDEstadoEmbarque, IDBodega, IDAnden) Values ('Q3EMB', 1, 4, 7300, 7303), ('Q3EMB', 2, 4, 1, Null);" &
+                " Insert Into RecepcionTransporte (IDRecepcionTransporte, IDBodega, IDAnden) Values ('Q3REC1', 7300, 7303), ('Q3REC2', 1, Null)")
             N.Abre("/LORSANIX/Catalogos/comm_AndenSTT.aspx?BodegaID=1&EstadoAndenID=1&UsoAndenID=2")
             Assert.Contains("7303|Q3 Anden Carga", N.Selecciones())
             Assert.DoesNotContain("7301|Q3 Anden Libre", N.Selecciones())
