@@ -70,10 +70,10 @@ Partial Public Class DocumentoSalida_Class
         ' The GROUP BY must list every non-summed column that the projection for the same
         ' TipoConsulta selects.
         cad &= _CreaAgrupadoDoctos(TipoConsulta)
-        ' If either the field or the direction is empty, the query falls back to ordering by
-        ' document.
+        ' If either the field or the direction is empty, the query falls back to ordering by the
+        ' result's document column, which the groupings without a document leave NULL.
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
-            cad &= " ORDER BY DS.IDDocumentoSalida"
+            cad &= " ORDER BY IDDocumentoSalida"
         Else
             cad &= _CreaOrdenamiento()
         End If
@@ -207,8 +207,9 @@ Partial Public Class DocumentoSalida_Class
         ' This is appended after the GROUP BY list, so every grouping is also split per shipment
         ' detail.
         cad &= ",DetS.IDDetalleEmbarque"
+        ' As in _CreaCadenaTotalDoctos, the fallback order is the result's document column.
         If Me.CampoOrdena = Nothing Or Me.TipoOrdena = Nothing Then
-            cad &= " ORDER BY DS.IDDocumentoSalida"
+            cad &= " ORDER BY IDDocumentoSalida"
         Else
             cad &= _CreaOrdenamiento()
         End If
