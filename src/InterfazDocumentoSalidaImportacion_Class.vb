@@ -545,9 +545,10 @@ Public Class InterfazDocumentoSalidaImportacion_Class
                     DetalleSalidaImportacion.Nota2 = IIf(DT.Rows(i).IsNull("Nota2"), Nothing, DT.Rows(i).Item("Nota2"))
                     DetalleSalidaImportacion.FacturaCliente = IIf(DT.Rows(i).IsNull("FacturaCliente"), Nothing, DT.Rows(i).Item("FacturaCliente"))
 
-                    ' Lines with no imported quantity, including nulls read as Nothing, are only
-                    ' logged and are not validated or written.
-                    If DetalleSalidaImportacion.CantidadImportada > 0 Then
+                    ' Lines with no imported quantity, including nulls read as Nothing, go on to be
+                    ' validated only when the order already holds the line, which they then remove.
+                    ' Otherwise they are only logged and are not written.
+                    If DetalleSalidaImportacion.CantidadImportada > 0 OrElse _ExisteDetalleSalida(DetalleSalidaImportacion.IDDocumentoSalida, DetalleSalidaImportacion.IDDetalleSalida, DetalleSalidaImportacion.IDSubDetalleSalida) Then
                         _ValidaDetalleSalidaImportacion(DetalleSalidaImportacion)
                     Else
                         _RegistraBitacora(TipoIntercambio.DocumentoSalidaImportacion, "...... Producto " & DetalleSalidaImportacion.IDProducto & " con cantidad importada=0")
