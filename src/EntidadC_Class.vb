@@ -489,6 +489,9 @@ Public Class EntidadC_Class
             Case Entidad.UsoUbicacion
                 _NombreCampo = "IDUsoUbicacion"
                 _NombreTabla = "UsoUbicacion"
+            Case Entidad.TipoPDF
+                _NombreCampo = "IDTipoPDF"
+                _NombreTabla = "TipoPDF"
         End Select
     End Sub
 
