@@ -95,6 +95,7 @@ Partial Class comm_EntidadIDNom
             Case "TipoEmpaque" : Return New TipoEmpaque_Class
             Case "TipoEquipo" : Return New TipoEquipo_Class
             Case "TipoTarea" : Return New EntidadC_Class(EntidadC_Class.Entidad.TipoTarea)
+            Case "TipoPDF" : Return New EntidadC_Class(EntidadC_Class.Entidad.TipoPDF)
             Case "TipoMovimiento" : Return New EntidadC_Class(EntidadC_Class.Entidad.TipoMovimiento)
             Case "TipoRecepcion" : Return New EntidadC_Class(EntidadC_Class.Entidad.TipoRecepcion)
             Case "TipoSecuenciaCarga" : Return New EntidadC_Class(EntidadC_Class.Entidad.TipoSecuenciaCarga)
@@ -481,6 +482,9 @@ Partial Class comm_EntidadIDNom
             Case "TipoTarea"
                 lblTitulo.Text = "Selección de tipos de tarea"
                 lblSubtitulo.Text = "Tipo Tarea"
+            Case "TipoPDF"
+                lblTitulo.Text = "Selección de tipos de PDF"
+                lblSubtitulo.Text = "Tipo PDF"
             Case "TipoMovimiento"
                 lblTitulo.Text = "Selección de tipos de movimiento"
                 lblSubtitulo.Text = "Tipo Movimiento"
@@ -606,6 +610,7 @@ Partial Class comm_EntidadIDNom
             Case "TipoEmpaque" : lblNombreCampo.Text = "IDTipoEmpaque"
             Case "TipoEquipo" : lblNombreCampo.Text = "IDTipoEquipo"
             Case "TipoTarea" : lblNombreCampo.Text = "IDTipoTarea"
+            Case "TipoPDF" : lblNombreCampo.Text = "IDTipoPDF"
             Case "TipoMovimiento" : lblNombreCampo.Text = "IDTipoMovimiento"
             Case "TipoRecepcion" : lblNombreCampo.Text = "IDTipoRecepcion"
             Case "TipoSecuenciaCarga" : lblNombreCampo.Text = "IDTipoSecuenciaCarga"

@@ -448,6 +448,10 @@ Public Class ConfiguracionReglasTests
                 Assert.Contains("location.href='/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=' + document.Form1.txtIDPDF.value + '&IDTipoPDF=' + document.Form1.txtIDTipoPDF.value", Detalles)
                 Assert.Equal("8920|2", N.Valor("txtIDPDF") & "|" & N.Valor("txtIDTipoPDF"))
                 Assert.Contains("location.href='/LORSANIX/Catalogos/PDF_CamposIngreso.aspx' + location.search", Web.HttpUtility.HtmlDecode(N.Html))
+                ' Su botón "Tipo de PDF" abre la selección de los tipos de PDF.
+                N.Abre(Regex.Match(Web.HttpUtility.HtmlDecode(N.Html), "window\.open\('(/LORSANIX/Catalogos/comm_EntidadIDNom\.aspx\?Entidad=TipoPDF)'").Groups(1).Value)
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Tipo PDF 2", N.Texto)
 
                 N.Abre("/LORSANIX/Catalogos/DetallePDF.aspx?IDPDF=8920&IDTipoPDF=2")
                 Assert.Equal("1", N.Valor("txtIDDetallePDF"))
