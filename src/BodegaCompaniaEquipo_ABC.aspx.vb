@@ -59,6 +59,10 @@ Public Class BodegaCompaniaEquipo_ABC
         [MyBase] = New BodegaCompaniaEquipo_Class
         With [MyBase]
             If Page.Request.QueryString.Get("IDBodega") = "0" And Page.Request.QueryString.Get("IDCompania") = "0" And Page.Request.QueryString.Get("IDEquipo") = "0" Then
+                If Not IsNumeric(txtIDBodega.Text) Or Not IsNumeric(txtIDEquipo.Text) Then
+                    DisplayError(Me, "Capture la bodega y el equipo")
+                    Exit Sub
+                End If
                 .IDBodega = txtIDBodega.Text
                 .IDCompania = CStr(Session("Cia"))
                 .IDEquipo = txtIDEquipo.Text

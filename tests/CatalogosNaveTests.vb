@@ -159,6 +159,22 @@ Public Class CatalogosNaveTests
             End Sub)
     End Sub
 
+    ' Equipment left empty on Alta is not a number: the page asks for the warehouse and the
+    ' equipment and adds nothing.
+    <Fact>
+    Public Sub EquipoPorBodegaCompaniaVacioNoSeAgrega()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaEquiposQ6, EquiposQ6(),
+            Sub(DB)
+                Dim N As Navegador = DesdeMenu("men_IndexEquipo", "Equipos por bodega y compañía")
+                N.Abre(N.Destino("cmdAlta"))
+                N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
+                Assert.Equal("", N.ErrorServidor)
+                Assert.Contains("Capture la bodega y el equipo", N.Html)
+                Assert.Equal("10", Cuenta("From BodegaCompaniaEquipo Where IDEquipo Between 7600 And 7699"))
+            End Sub)
+    End Sub
+
     ' The equipment list, on its first visit, offers each field of "Buscar por" once.
     <Fact>
     Public Sub EquiposPorBodegaCompaniaBuscanPorCadaCampoUnaVez()
