@@ -129,7 +129,7 @@ Public Class CambioCalidad_ABC
             danCambioCalidad.IDEstadoCalidadOrigen = Server.HtmlDecode(Me.Origen.Text)
             danCambioCalidad.IDEstadoCalidadDestino = CStr(Me.txtIDEstadoCalidadDestino.Text)
 
-            If danCambioCalidad._CuentaPorLlave() > 0 Then
+            If Me.txtIDEstadoCalidadDestino.Text <> Server.HtmlDecode(Me.Destino.Text) AndAlso danCambioCalidad._CuentaPorLlave() > 0 Then
                 _Err = -1
                 _ErrorStr = "El registro ya existe"
                 Common_Class.DisplayMsg(Me, "Información Existente", _ErrorStr)

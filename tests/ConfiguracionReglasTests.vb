@@ -201,6 +201,22 @@ Public Class ConfiguracionReglasTests
             End Sub)
     End Sub
 
+    ' Un cambio de la bodega 8900 al que sólo se le cambia el tipo de movimiento, con el mismo
+    ' destino, se guarda y vuelve a la lista.
+    <Fact>
+    Public Sub CambioCalidadConElMismoDestinoCambiaTipoMovimiento()
+        If EnOtroDominio() Then Return
+        ConDatos(UsuarioR9, LimpiaCambiosCalidadR9, CambiosCalidadR9,
+            Sub(DB)
+                Dim N As Navegador = Navegador.Firmado(UsuarioR9)
+                N.Abre("/LORSANIX/Catalogos/" & Web.HttpUtility.HtmlDecode(LigaCambioCalidad) & "A&IDEstadoCalidadDestino=Q")
+                LlenaYAcepta(N, {"txtTipoMovimiento", "R9 TM 7"})
+                Assert.DoesNotContain("El registro ya existe", N.Html)
+                Assert.Equal("Catalogos/CambioCalidad.aspx", N.Pagina)
+                Assert.Equal("R9 TM 7", DB.ObtienePrimerDato("Select TipoMovimiento From CambiosCalidad Where IDBodega = 8900 And IDEstadoCalidadOrigen = 'A' And IDEstadoCalidadDestino = 'Q'"))
+            End Sub)
+    End Sub
+
     ' Un cambio de la bodega 8900 cuyo estado de origen es "A<1>" se abre por su liga: la página no
     ' lo muestra como marca, y cambiarlo de destino lo guarda con ese mismo origen.
     <Fact>
