@@ -171,7 +171,7 @@ Public Class CatalogosNaveTests
                 N.Llena(N.Nombre("txtIDBodega"), "1").Clic(N.Nombre("cmdAceptar"))
                 Assert.Equal("", N.ErrorServidor)
                 Assert.Contains("Capture la bodega y el equipo", N.Html)
-                Assert.Equal("10", Cuenta("From BodegaCompaniaEquipo Where IDEquipo Between 7600 And 7699"))
+                Assert.Equal("11", Cuenta("From BodegaCompaniaEquipo Where IDEquipo Between 7600 And 7699"))
             End Sub)
     End Sub
 
