@@ -185,11 +185,12 @@ Partial Public Class ReportePDF_Class
 #Region "AcuseSalidaBCLote"
     ''' <summary>
     ''' Writes the receipt with warehouse header, lots and paging. Failures set _Err and _ErrorStr
-    ''' instead of throwing.
+    ''' instead of throwing, and remove the partial file.
     ''' </summary>
     Public Sub AcuseSalidaBCLote(ByRef IDEmbarque As String, ByRef ArchivoPDF As String)
         Dim oDocumento As New Document(PageSize.LETTER, 0, 0, 0, 0)
         Dim oPDFWriter As PdfWriter
+        Dim oArchivo As FileStream = Nothing
         Dim oContent As PdfContentByte
         Dim oFuente As BaseFont
         ' The first item row sits 20 points below the column headings at 140, and each row adds
@@ -209,7 +210,8 @@ Partial Public Class ReportePDF_Class
             If (dtAcuse.Rows.Count > 0) Then
                 If File.Exists(ArchivoPDF) Then File.Delete(ArchivoPDF)
 
-                oPDFWriter = PdfWriter.GetInstance(oDocumento, New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None))
+                oArchivo = New FileStream(ArchivoPDF, FileMode.Create, FileAccess.Write, FileShare.None)
+                oPDFWriter = PdfWriter.GetInstance(oDocumento, oArchivo)
                 oDocumento.Open()
                 oContent = oPDFWriter.DirectContent
 
@@ -361,7 +363,14 @@ Partial Public Class ReportePDF_Class
             _Err = True
             _ErrorStr = ex.Message
             CierraDocumento(oDocumento, oContent)
+            ' The partial file is released before it is deleted.
+            If oArchivo IsNot Nothing Then
+                oArchivo.Close()
+                File.Delete(ArchivoPDF)
+            End If
         Finally
+            ' The PDF library leaves the file stream open on Close, so the file is released here.
+            If oArchivo IsNot Nothing Then oArchivo.Close()
             oContent = Nothing
             oPDFWriter = Nothing
             oDocumento = Nothing

@@ -372,4 +372,29 @@ Public Class SalidasExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+
+    ' sld_ReporteGuiaEmbarqueXConjunto (PDF, lot receipt): a receipt that stops on a row (the
+    ' destination has no business name) shows the error and leaves no file behind.
+    <Fact>
+    Public Sub GuiaDeEmbarquePorLoteFallidaNoDejaArchivo()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaPDF") & "E7EMB.pdf"
+        Dim DB As New DBNew_Class
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update Destino Set RazonSocial = Null Where IDDestino = 'E7D';" &
+                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, LoteProveedor)" &
+                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 10, 'E7LP')")
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Archivo)))
+            File.Delete(Archivo)
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=Lote")
+            Assert.DoesNotContain("PDF/E7EMB.pdf", N.Pagina)
+            Assert.Contains("showErrorScript('Error'", N.Html)
+            Assert.False(File.Exists(Archivo))
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
