@@ -101,10 +101,7 @@ Partial Public Class ReportePDF_Class
                     ' A null or non-numeric Detalle makes CInt throw, which ends in the Catch
                     ' below: the file is deleted and the error rethrown.
                     intPesoV += CInt(dtAcuse.Rows(iContArray).Item("Detalle"))
-                    ' CInt rounds each quantity to a whole number (halves to even) before it is
-                    ' added, while the line above prints the unrounded value. Lines of 2.4 and 3.4
-                    ' therefore add up to 5.
-                    intPesoT += CInt(dtAcuse.Rows(iContArray).Item("Cantidad"))
+                    intPesoT += CDbl(dtAcuse.Rows(iContArray).Item("Cantidad"))
 
                     iContArray = iContArray + 1
                     intPosY = intPosY + 10
@@ -273,9 +270,7 @@ Partial Public Class ReportePDF_Class
                     ' Two decimals with thousands separators from the current culture, so 1234.5
                     ' shows as 1,234.50.
                     oContent.ShowTextAligned(2, Format(CDbl(dtAcuse.Rows(iContArray).Item("Cantidad")), "###,##0.00").ToString, 560, PageSize.LETTER.Height - intPosY, 0) 'Cantidad
-                    ' Each Cantidad is rounded to a whole number before summing, so lines of 2.40
-                    ' and 3.40 give a total of 5.00.
-                    intPesoT += CInt(dtAcuse.Rows(iContArray).Item("Cantidad"))
+                    intPesoT += CDbl(dtAcuse.Rows(iContArray).Item("Cantidad"))
 
                     iContArray = iContArray + 1
                     intPosY = intPosY + 10

@@ -397,4 +397,36 @@ Public Class SalidasExternosTests
             File.Delete(Archivo)
         End Try
     End Sub
+
+    ' sld_ReporteGuiaEmbarqueXConjunto (PDF): lines of 2.4 and 3.4 total 5.8 in the general
+    ' receipt and 5.80 in the lot receipt, the sum of the amounts the lines show.
+    <Fact>
+    Public Sub GuiaDeEmbarqueEnPdfSumaLasCantidadesDeLasLineas()
+        If EnOtroDominio() Then Return
+        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaPDF") & "E7EMB.pdf"
+        Dim DB As New DBNew_Class
+        Try
+            CreaEmbarque(DB)
+            DB.EjecutaQuery("Update Embarque Set FechaSurtido = '2024-03-05' Where IDEmbarque = 'E7EMB';" &
+                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDDocumentoIngreso, IDDetalleIngreso, LoteProveedor)" &
+                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 2.4, 'E7DI', 1, 'E7L1'), ('2024-03-05 10:01:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 3.4, 'E7DI', 1, 'E7L2')," &
+                " ('2024-03-05 11:00:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 2.4, 'E7DI', 1, 'E7L1'), ('2024-03-05 11:01:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 3.4, 'E7DI', 1, 'E7L2')")
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Archivo)))
+            Dim N As Navegador = Navegador.Firmado(Usuario)
+            For Each Reporte As String() In New String()() {New String() {"General", "(2.4)", "(3.4)", "(5.8)"}, New String() {"Lote", "(2.40)", "(3.40)", "(5.80)"}}
+                File.Delete(Archivo)
+                N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=" & Reporte(0))
+                Assert.Contains("PDF/E7EMB.pdf", N.Pagina)
+                Dim Lector As New iTextSharp.text.pdf.PdfReader(Archivo)
+                Dim Pagina As String = Encoding.Default.GetString(Lector.GetPageContent(1))
+                Lector.Close()
+                For Each Dato As String In Reporte.Skip(1)
+                    Assert.Contains(Dato, Pagina)
+                Next
+            Next
+        Finally
+            DB.EjecutaQuery(Limpia)
+            File.Delete(Archivo)
+        End Try
+    End Sub
 End Class
