@@ -2137,7 +2137,7 @@ Salir:
     ''' All flow setup runs only on the first GET. Postbacks are handled by the button events, and
     ''' only the style step below runs on every request.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim _VariablesRF As New VariablesRF_Class
         Dim _lblError As Label
         Dim _ReabastePorEstacion As String

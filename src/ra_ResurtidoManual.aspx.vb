@@ -1478,7 +1478,7 @@ Public Class ra_ResurtidoManual
     ''' Only the first request decides which form to show. Postbacks are handled by the command
     ''' handlers.
     ''' </summary>
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Variables As New VariablesRF_Class
         ' Recreated on every request because page fields do not survive. addCommand attaches it to
         ' the list.

@@ -2323,7 +2323,7 @@ Partial Public Class ra_ResurtidoSustituto
         Return datos
     End Function
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim VariablesRF As New VariablesRF_Class
 
         ' The commands are rebuilt on every request, postbacks included, because addCommand and

@@ -404,6 +404,22 @@ Public Class RadioEmpaqueTests
                 Assert.Equal("0", DB.ObtienePrimerDato("Select Count(*) From DetalleTareaResurtido Where IDBodega = 3510"))
             End Sub, Modelo)
     End Sub
+    ' A user with two warehouses who opens the manual, the automatic or the substitute replenishment
+    ' sees the warehouse error, not the menu.
+    <Fact>
+    Public Sub ResurtidosMuestranElErrorDeBodega()
+        If EnOtroDominio() Then Return
+        DatosPrueba.Corre(Usuario, LimpiaResurtido, Resurtido & "; Insert Into UsuarioBodegaCompania (IDUsuario, IDBodega, IDCompania, EsSupervisor) Values ('V5RF', 1, 1, 'NO')",
+            Sub(DB)
+                Dim N As Navegador = FirmaRF()
+                N.Llena(N.Nombre("txtOpcionMenuPrincipal"), "7").Clic(N.Nombre("cmdAceptaOpcionMain"))
+                For Each Opcion As String In {"1", "2", "7"}
+                    N.Llena(N.Nombre("txtOpcionMenuResurtido"), Opcion).Clic(N.Nombre("cmdAceptaOpcionResurtido"))
+                    Muestra(N, "el usuario contiene más de una bodega")
+                    N.Clic(N.Nombre("cmdErrorAceptar"))
+                Next
+            End Sub, Modelo)
+    End Sub
     ' ra_ResurtidoAutomatico (Resurtido automático): the picking aisle's replenishment task, queued by
     ' the program, is handed to the user, who takes the box from the storage pallet; no other task being
     ' queued, the page has the user place what was taken in the aisle, and has nothing left to place.
