@@ -619,7 +619,7 @@ Public Class ra_TraspasoAutomatico
     End Sub
 #End Region
 
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load, Me.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim objVariable As New VariablesRF_Class
 
         If Not Page.IsPostBack Then

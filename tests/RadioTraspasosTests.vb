@@ -259,6 +259,21 @@ Public Class RadioTraspasosTests
                              End Sub)
     End Sub
 
+    ' ra_TraspasoAutomatico: the user who comes back to the task shown after another has finished it
+    ' is told that no task is left, not sent to the menu.
+    <Fact>
+    Public Sub TraspasoAutomaticoRetomadoSinTareaLoAvisa()
+        If EnOtroDominio() Then Return
+        ConTarimaRF(Tarea, "", Sub(DB, N)
+                                 Opcion(N, "6", "Traspaso", "4")
+                                 N.Clic(N.Nombre("cmdAceptaUbicacionSector"))
+                                 Muestra(N, "V6-P1-01")
+                                 DB.EjecutaQuery("Delete From ConjuntoTarea Where IDConjunto = 'V6T1'")
+                                 N.Abre("/LORSANIX/Radio/ra_Index.aspx")
+                                 Muestra(N, "No hay tareas por procesar.")
+                             End Sub)
+    End Sub
+
     ' ra_TraspasoAutomaticoProducto: a pending task that names its lot, V6L1, is shown and taken
     ' (state 5) with its lot kept.
     <Fact>
