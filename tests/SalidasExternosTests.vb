@@ -348,7 +348,9 @@ Public Class SalidasExternosTests
     End Sub
 
     ' sld_ReporteGuiaEmbarqueXConjunto (PDF): asked for the PDF dispatch receipt, the page
-    ' writes the shipment's receipt, built from the pallets loaded on it, into strRutaPDF.
+    ' writes the shipment's receipt, built from the pallets loaded on it, into strRutaPDF; lines of
+    ' 2.4 and 3.4 total 5.8 in the general receipt and 5.80 in the lot receipt, the sum of the
+    ' amounts the lines show.
     <Fact>
     Public Sub GuiaDeEmbarqueEnPdf()
         If EnOtroDominio() Then Return
@@ -357,16 +359,25 @@ Public Class SalidasExternosTests
         Try
             CreaEmbarque(DB)
             DB.EjecutaQuery("Update Embarque Set FechaSurtido = '2024-03-05' Where IDEmbarque = 'E7EMB';" &
-                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDDocumentoIngreso, IDDetalleIngreso)" &
-                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 10, 'E7DI', 1)")
+                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDDocumentoIngreso, IDDetalleIngreso, LoteProveedor)" &
+                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 2.4, 'E7DI', 1, 'E7L1'), ('2024-03-05 10:01:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 3.4, 'E7DI', 1, 'E7L2')," &
+                " ('2024-03-05 11:00:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 2.4, 'E7DI', 1, 'E7L1'), ('2024-03-05 11:01:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 3.4, 'E7DI', 1, 'E7L2')")
             Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Archivo)))
-            File.Delete(Archivo)
             Dim N As Navegador = Navegador.Firmado(Usuario)
-            N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=General")
-            Assert.Contains("PDF/E7EMB.pdf", N.Pagina)
-            Dim Pdf As Byte() = File.ReadAllBytes(Archivo)
-            Assert.Equal("%PDF-", Encoding.ASCII.GetString(Pdf, 0, 5))
-            Assert.True(Pdf.Length > 1000)
+            For Each Reporte As String() In New String()() {New String() {"General", "(2.4)", "(3.4)", "(5.8)"}, New String() {"Lote", "(2.40)", "(3.40)", "(5.80)"}}
+                File.Delete(Archivo)
+                N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=" & Reporte(0))
+                Assert.Contains("PDF/E7EMB.pdf", N.Pagina)
+                Dim Pdf As Byte() = File.ReadAllBytes(Archivo)
+                Assert.Equal("%PDF-", Encoding.ASCII.GetString(Pdf, 0, 5))
+                Assert.True(Pdf.Length > 1000)
+                Dim Lector As New iTextSharp.text.pdf.PdfReader(Archivo)
+                Dim Pagina As String = Encoding.Default.GetString(Lector.GetPageContent(1))
+                Lector.Close()
+                For Each Dato As String In Reporte.Skip(1)
+                    Assert.Contains(Dato, Pagina)
+                Next
+            Next
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Archivo)
@@ -392,38 +403,6 @@ Public Class SalidasExternosTests
             Assert.DoesNotContain("PDF/E7EMB.pdf", N.Pagina)
             Assert.Contains("showErrorScript('Error'", N.Html)
             Assert.False(File.Exists(Archivo))
-        Finally
-            DB.EjecutaQuery(Limpia)
-            File.Delete(Archivo)
-        End Try
-    End Sub
-
-    ' sld_ReporteGuiaEmbarqueXConjunto (PDF): lines of 2.4 and 3.4 total 5.8 in the general
-    ' receipt and 5.80 in the lot receipt, the sum of the amounts the lines show.
-    <Fact>
-    Public Sub GuiaDeEmbarqueEnPdfSumaLasCantidadesDeLasLineas()
-        If EnOtroDominio() Then Return
-        Dim Archivo As String = ConfigurationSettings.AppSettings("strRutaPDF") & "E7EMB.pdf"
-        Dim DB As New DBNew_Class
-        Try
-            CreaEmbarque(DB)
-            DB.EjecutaQuery("Update Embarque Set FechaSurtido = '2024-03-05' Where IDEmbarque = 'E7EMB';" &
-                " Insert Into HistTransConjunto (FechaHora, IDUsuario, IDTipoTransaccion, IDConjunto, IDDocumentoSalida, IDDetalleSalida, IDSubDetalleSalida, IDCompania, IDProducto, IDBodega, Cantidad, IDDocumentoIngreso, IDDetalleIngreso, LoteProveedor)" &
-                " Values ('2024-03-05 10:00:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 2.4, 'E7DI', 1, 'E7L1'), ('2024-03-05 10:01:00', 'E7ADMIN', 5, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 3.4, 'E7DI', 1, 'E7L2')," &
-                " ('2024-03-05 11:00:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 2.4, 'E7DI', 1, 'E7L1'), ('2024-03-05 11:01:00', 'E7ADMIN', 7, 'E7C1', 'E7DS', 1, 0, 1, 'E7P', 1, 3.4, 'E7DI', 1, 'E7L2')")
-            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Archivo)))
-            Dim N As Navegador = Navegador.Firmado(Usuario)
-            For Each Reporte As String() In New String()() {New String() {"General", "(2.4)", "(3.4)", "(5.8)"}, New String() {"Lote", "(2.40)", "(3.40)", "(5.80)"}}
-                File.Delete(Archivo)
-                N.Abre("/LORSANIX/Salidas/sld_ReporteGuiaEmbarqueXConjunto.aspx?IDEmbarque=E7EMB&IDDetalleEmbarque=1&PDF=true&TipoReporte=" & Reporte(0))
-                Assert.Contains("PDF/E7EMB.pdf", N.Pagina)
-                Dim Lector As New iTextSharp.text.pdf.PdfReader(Archivo)
-                Dim Pagina As String = Encoding.Default.GetString(Lector.GetPageContent(1))
-                Lector.Close()
-                For Each Dato As String In Reporte.Skip(1)
-                    Assert.Contains(Dato, Pagina)
-                Next
-            Next
         Finally
             DB.EjecutaQuery(Limpia)
             File.Delete(Archivo)
